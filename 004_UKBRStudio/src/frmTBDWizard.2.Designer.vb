@@ -1,0 +1,65 @@
+Partial Class frmTBDWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TreeColumn8 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn9 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn10 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn11 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn12 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents NodeTextBox2 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox3 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox4 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox5 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox6 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox7 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox8 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox9 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox10 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox12 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox11 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents tvaBE As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents TreeColumn13 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn14 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents NodeTextBox13 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox14 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents imgList As System.Windows.Forms.ImageList
+    Friend WithEvents NodeIcon1 As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents NodeIcon2 As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents tcDemandSystem As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcDemandType As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodDemandIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents nodDemandName As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodDemandType As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ContextMenuDC As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents NoneToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ControlBasedOnOccupancyDensityToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ControlBasedOnGasSensorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EnhancedNaturalVentilationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tcSource As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcNotionalSource As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents ncSourceTextBox As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ncTBDIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents ncNotionalTextBox As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ContextMenuSourceSet As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ReExportAndMergeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UseActualSourceTBDToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectExistingTBDToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WizardPageBase10 As EDSL.Controls.Wizard.WizardPageBase
+    Friend WithEvents tcHeatingCircuit As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcHeatingSystemType As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcHeatSource As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcHVACSystemType As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents ncHeatingCircuit As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nccmbHeatingSystemType As EDSL.Controls.Tree.NodeControls.NodeComboBox
+    Friend WithEvents nccmbHeatSource As EDSL.Controls.Tree.NodeControls.NodeComboBox
+    Friend WithEvents nccmbHVACSystemType As EDSL.Controls.Tree.NodeControls.NodeComboBox
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents btnSourceTBD As System.Windows.Forms.Button
+    Friend WithEvents tvaSourceTBD As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents lblProg As System.Windows.Forms.Label
+    Friend WithEvents chkLightMetering As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbElecPowerFactor As System.Windows.Forms.ComboBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+
+End Class

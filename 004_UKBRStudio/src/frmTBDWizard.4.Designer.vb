@@ -1,0 +1,56 @@
+Partial Class frmTBDWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtEPCgenCode As TextBox
+    Friend WithEvents Label43 As Label
+    Friend WithEvents Label42 As Label
+    Friend WithEvents Label41 As Label
+    Friend WithEvents cmbQualifications As ComboBox
+    Friend WithEvents txtAssesorNumber As TextBox
+    Friend WithEvents txtAccreditationScheme As TextBox
+    Friend WithEvents txtAddress3 As TextBox
+    Friend WithEvents txtAddress2 As TextBox
+    Friend WithEvents TabEmployerDetails As TabPage
+    Friend WithEvents Label47 As Label
+    Friend WithEvents Label46 As Label
+    Friend WithEvents Label45 As Label
+    Friend WithEvents Label44 As Label
+    Friend WithEvents txtInsurancePILimit As TextBox
+    Friend WithEvents txtInsurancePolicyNumber As TextBox
+    Friend WithEvents txtInsurer As TextBox
+    Friend WithEvents txtEmployerAddress As TextBox
+    Friend WithEvents txtEmployerName As TextBox
+    Friend WithEvents Label51 As Label
+    Friend WithEvents Label50 As Label
+    Friend WithEvents Label49 As Label
+    Friend WithEvents Label48 As Label
+    Friend WithEvents TabAirConditioningQuestionaire As TabPage
+    Friend WithEvents txtExactTotalRatedOutput As TextBox
+    Friend WithEvents cmbAirConInspection As ComboBox
+    Friend WithEvents cmbRatedOutput As ComboBox
+    Friend WithEvents cmbAirCon As ComboBox
+    Friend WithEvents Label59 As Label
+    Friend WithEvents Label58 As Label
+    Friend WithEvents Label57 As Label
+    Friend WithEvents Label56 As Label
+    Friend WithEvents dtpInspectionDate As DateTimePicker
+    Friend WithEvents dtpInsuranceExpiryDate As DateTimePicker
+    Friend WithEvents dtpInsuranceStartDate As DateTimePicker
+    Friend WithEvents cmbRelatedPartyDisclosure As ComboBox
+    Friend WithEvents chkHVACMonitoring As CheckBox
+    Friend WithEvents chkDoEPC As CheckBox
+    Friend WithEvents chkDoPartL As CheckBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents cmbCountry As ComboBox
+    Friend WithEvents UpdateSourceTBDToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents TableLayoutPanel3 As TableLayoutPanel
+    Friend WithEvents chkAccreditedConstructions As CheckBox
+    Friend WithEvents btnSaveCertifierDetails As Button
+    Friend WithEvents btnLoadCertifierDetails As Button
+    Friend WithEvents tcHidden As TabControl
+    Friend WithEvents tlpTabControlHider As TableLayoutPanel
+    Friend WithEvents btnSaveEmployerDetails As Button
+    Friend WithEvents btnLoadEmployerDetails As Button
+    Friend WithEvents tcLightingEfficiency As EDSL.Controls.Tree.TreeColumn
+End Class

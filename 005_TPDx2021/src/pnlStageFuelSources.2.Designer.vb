@@ -1,0 +1,49 @@
+Partial Class pnlStageFuelSources
+    Inherits TPDx2021.pnlBase
+
+    Friend WithEvents tvwComponents As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents tlpStage3 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents grpComponents As System.Windows.Forms.GroupBox
+    Friend WithEvents tlpZones As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents tsComponents As System.Windows.Forms.ToolStrip
+    Friend WithEvents btnExpandComps As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnCollapseComps As System.Windows.Forms.ToolStripButton
+    Friend WithEvents grpCircuits As System.Windows.Forms.GroupBox
+    Friend WithEvents tlpSystems As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents tsCircuits As System.Windows.Forms.ToolStrip
+    Friend WithEvents tvwCircuits As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents tcComps As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodZonIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents nodZonText As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents tcCircName As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcCircType As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodCircIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents nodCircName As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents imgs As System.Windows.Forms.ImageList
+    Friend WithEvents stSepZones2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnRefreshComps As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnNewCirc As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnRemCirc As System.Windows.Forms.ToolStripButton
+    Friend WithEvents stSepSys As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnCircExpand As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnCircCollapse As System.Windows.Forms.ToolStripButton
+    Friend WithEvents stSepSys2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnCircRefresh As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuFuelSources As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnRemoveSystem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents BiomassToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BiogasToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WasteHeatToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NaturalGasToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DualFuelAppliancesMineralWoodToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LPGToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FuelOilToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AnthraciteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ManufacturedSmokelessFuelincCokeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CoalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GridSuppliedElectricityToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GridDisplacedElectricityToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CustomToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UnassignToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

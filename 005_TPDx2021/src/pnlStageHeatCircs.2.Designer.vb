@@ -1,0 +1,52 @@
+Partial Class pnlStageHeatCircs
+    Inherits pnlBase
+
+    Friend WithEvents tvwComponents As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents tlpStage3 As TableLayoutPanel
+    Friend WithEvents grpComponents As GroupBox
+    Friend WithEvents tlpZones As TableLayoutPanel
+    Friend WithEvents tsComponents As ToolStrip
+    Friend WithEvents btnExpandComps As ToolStripButton
+    Friend WithEvents btnCollapseComps As ToolStripButton
+    Friend WithEvents grpCircuits As GroupBox
+    Friend WithEvents tlpSystems As TableLayoutPanel
+    Friend WithEvents tsCircuits As ToolStrip
+    Friend WithEvents tvwCircuits As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents tcComps As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodZonIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents nodZonText As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents tcCircName As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcDetails As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodCircIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents nodCircName As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodDetails As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents imgs As ImageList
+    Friend WithEvents stSepZones2 As ToolStripSeparator
+    Friend WithEvents btnRefreshComps As ToolStripButton
+    Friend WithEvents btnRemCirc As ToolStripButton
+    Friend WithEvents stSepSys As ToolStripSeparator
+    Friend WithEvents btnCircExpand As ToolStripButton
+    Friend WithEvents btnCircCollapse As ToolStripButton
+    Friend WithEvents stSepSys2 As ToolStripSeparator
+    Friend WithEvents btnCircRefresh As ToolStripButton
+    Friend WithEvents mnuCircuits As ContextMenuStrip
+    Friend WithEvents btnRemoveSystem As ToolStripMenuItem
+    Friend WithEvents spltStg3 As SplitContainer
+    Friend WithEvents spltCirc As SplitContainer
+    Friend WithEvents circPanel As SystemPanel
+    Friend WithEvents pgCircuit As PropertyGrid
+    Friend WithEvents ToolStripDropDownButton1 As ToolStripDropDownButton
+    Friend WithEvents SingleBoilerToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents CombinationCircuitsGoHereToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents AddCircuitToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents SingleBoilerToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents CombinationCircuitsGoHereToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents tcCompDetails As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodZonDet As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents BoilerHeatingDHWSHWWithTankToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents BoilerHeatingDHWSHWWithTwoTanksToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents BoilerHeatingDHWSHWWithTankToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents BoilerHeatingDHWWithTankToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents CHPHeatingDHWBackupBoilersToolStripMenuItem As ToolStripMenuItem
+End Class

@@ -1,0 +1,11 @@
+namespace LEEDSpreadsheetTool {
+/// <summary>
+/// Severity of a logged issue, from most to least serious.
+/// </summary>
+public enum IssueType
+	{
+		Error,
+		Warning,
+		Notification
+	}
+}

@@ -1,0 +1,22 @@
+using System;
+using System.ComponentModel;
+using System.Windows.Forms;
+
+using Ionic.Zip;
+using PEGraphNET;
+using SpreadsheetLight;
+using TasUserPeer.XML;
+using TasUserPeer;
+
+namespace cbdmResultsViewer
+{
+    /// <summary>
+    /// Implemented by workers that report progress and signal completion.
+    /// </summary>
+    public interface IProgress
+    {
+        event EventHandler<ProgressChangedEventArgs> ProgressUpdated;
+        //Event is raised when processing is finished
+        event EventHandler Finished;
+    }
+}

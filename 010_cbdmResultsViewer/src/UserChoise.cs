@@ -1,0 +1,14 @@
+using System.Security.Cryptography;
+using System.Windows.Forms;
+
+namespace cbdmResultsViewer
+{
+    /// <summary>
+    /// The user's choice between amending and discarding.
+    /// </summary>
+    public enum UserChoise
+    {
+        Ammend,
+        Discard
+    }
+}

@@ -1,0 +1,10 @@
+Imports EDSL.Controls.Tree
+
+''' <summary>
+''' Adds nothing yet to the EDSL tree view that the dialog hosts.
+''' </summary>
+Friend Class BoreholeTypeTreeView
+    Inherits TreeView
+
+
+End Class

@@ -1,0 +1,21 @@
+using DaylightAnalysisWizard.WzdEventArgs;
+using start_panels;
+using System.Windows.Forms;
+
+namespace DaylightAnalysisWizard.WizardControls
+{
+    /// <summary>
+    /// Kinds of zone tag that overrides can be keyed on.
+    /// </summary>
+    public enum tagTypes
+    {
+        RoomUse,        
+        BuildingRef
+    }
+
+    public enum calculationPlaneAlignment
+    {
+        Wall,
+        WindowPane
+    }
+}

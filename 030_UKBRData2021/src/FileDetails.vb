@@ -1,0 +1,99 @@
+Imports System.IO
+Imports TPDx2021
+<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
+<ComClass()> _
+Public Class FileDetails
+    Implements TPDx2021.IXmlSerialise
+    Public Sub New()
+
+    End Sub
+    Public Sub New(FullFilePath As String)
+        FilePath = FullFilePath
+        UpdateLastModified()
+    End Sub
+
+    Public ReadOnly Property FileName As String
+        Get
+            If FilePathField Is Nothing Then Return ""
+            Return FilePathField.Split("\"c).Last()
+        End Get
+    End Property
+
+    Private ModifiedField As Date
+    Public Property LastModified As Date
+        Get
+            Return ModifiedField
+        End Get
+        Set(value As Date)
+            ModifiedField = value
+        End Set
+    End Property
+    Public Sub UpdateLastModified()
+        Dim fi As System.IO.FileInfo = New System.IO.FileInfo(FilePath)
+        LastModified = fi.LastWriteTime
+    End Sub
+
+    Private FilePathField As String
+    ''' <summary>
+    ''' Both paths are lowercased, so the result is always lowercase. Example: "C:\Proj\Runs\A.tsd"
+    ''' against "C:\Proj\" gives ".\runs\a.tsd".
+    ''' </summary>
+    Public Shared Function GetRelativePath(FullPath As String, BasePath As String) As String
+        FullPath = FullPath.ToLower
+        BasePath = BasePath.ToLower
+        If BasePath.EndsWith("\") Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
+        If FullPath.EndsWith("\") Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
+        If FullPath.IndexOf(BasePath) > -1 Then
+            Return FullPath.Replace(BasePath, ".")
+        Else
+            Dim strStub As String = ""
+            Dim strTest As String = BasePath
+            Dim lastBackslash = strTest.LastIndexOf("\")
+            ' Walks up one folder of the base at a time, adding "..\" for each step. Example:
+            ' "c:\other\x.tsd" against "c:\proj\sub" gives "..\..\other\x.tsd". With no common
+            ' prefix, the lowercased full path is returned.
+            Do While lastBackslash > 0
+                strTest = strTest.Substring(0, lastBackslash)
+                strStub = strStub & "..\"
+                If FullPath.IndexOf(strTest) > -1 Then
+                    ' A target that is itself an ancestor folder gets the stub without its
+                    ' trailing backslash, e.g. "..".
+                    If FullPath = strTest Then
+                        Return FullPath.Replace(strTest, strStub.Substring(0, strStub.Length - 1))
+                    Else
+                        Return FullPath.Replace(strTest & If(FullPath = strTest, "", "\"), strStub)
+                    End If
+                End If
+                lastBackslash = strTest.LastIndexOf("\", strTest.Length - 1)
+            Loop
+            Return FullPath
+        End If
+
+    End Function
+
+    ''' <summary>
+    ''' Shared by every instance. It must be set before any path is assigned, because the setter
+    ''' makes the path relative to it at that moment.
+    ''' </summary>
+    Public Shared ProjectDirectory As String
+    Public Property FilePath As String
+        Get
+            ' VB string comparison treats Nothing as "". An unset path or an unset
+            ' ProjectDirectory gives "" instead of throwing.
+            If FilePathField = "" Or ProjectDirectory = "" Then Return ""
+            Return System.IO.Path.GetFullPath(System.IO.Path.Combine(ProjectDirectory, FilePathField))
+        End Get
+        Set(strFullPath As String)
+            FilePathField = GetRelativePath(strFullPath, ProjectDirectory)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Only the relative path is saved. The full path is rebuilt from ProjectDirectory when it is
+    ''' read.
+    ''' </summary>
+    Public Sub Serialise(node As TPDx2021.XmlWrapper) Implements TPDx2021.IXmlSerialise.Serialise
+        node.Serialise("Modified", ModifiedField)
+        node.Serialise("FilePath", FilePathField)
+    End Sub
+End Class

@@ -1,0 +1,191 @@
+Public Enum FPSEquation
+    FPS1
+    FPS2
+    FPS3
+    FPS4
+    FPS5
+End Enum
+
+''' <summary>
+''' Plain sequential values, starting at England = 0.
+''' </summary>
+Public Enum CountryType
+    England
+    Scotland
+    NorthernIreland
+    RepublicOfIreland
+    Wales
+End Enum
+
+Public Enum BuildingType
+    A1A2
+    A3A4A5
+    B1
+    B2B7
+    B8
+    C1
+    C2Hosp
+    C2Res
+    C2Uni
+    C2A
+    Rs
+    D1Com
+    D1Lib
+    D1Edu
+    D1Prim
+    D1Crown
+    D2
+    OtherPass
+    OtherEmerg
+    OtherTel
+    OtherMisc
+    OtherCar
+    OtherStand
+End Enum
+
+' labels equivalent subject area
+Public Enum CIBSEBuildingUseType
+    OfficeType1
+    OfficeType2
+    OfficeType3
+    OfficeType4
+    Factory
+    School
+    Hospital
+    Hotel
+    Dwelling
+End Enum
+
+Public Enum BuildingCategoryType
+    Other
+    ShellFitOut
+    Extensions
+End Enum
+
+''' <summary>
+''' The values are explicit, so adding a member does not shift the existing ones.
+''' </summary>
+Public Enum BuildingElementType
+    Unassigned = 0
+    ExternalWalls = 1
+    CurtainWalling = 2
+    Windows = 3
+    ExposedAndGroundFloors = 4
+    PitchedRoof = 5
+    Rooflights = 6
+    RoofWindows = 7
+    InternalWalls = 8
+    InternalWindows = 9
+    InternalFloors = 10
+    PedestrianDoors = 11
+    DisplayWindows = 12
+    VehicleAccessDoors = 13
+    HighUsageEntranceDoors = 14
+    FlatRoof = 15
+End Enum
+
+
+''' <summary>
+''' Prescriptive is 99, so the integers 4 to 98 cast to undefined members.
+''' </summary>
+Public Enum EPCAnalysis
+    Actual = 0
+    Notional = 1
+    Reference = 2
+    Typical = 3			' typical buildings type
+    Prescriptive = 99
+End Enum
+
+Public Enum FoundationAreaMethod
+    Calculate = 0
+    Specify_Value = 1
+End Enum
+
+''' <summary>
+''' By the band comments, exactly 0.9 falls in the middle band and exactly 0.95 in the top band.
+''' </summary>
+Public Enum ElecPowerFraction
+    LessThanNoughtPointNine  ' < 0.9
+    NoughtPointNinetoNoughtPointNineFive   '(0.9 to <0.95)
+    GreaterThanNoughtPointNineFive   ' >= 0.95
+End Enum
+
+Public Enum DemandType
+    Heating
+    Cooling
+    DHW
+    Auxiliary
+    Equipment
+    Lighting
+End Enum
+
+Public Enum DaylightControlType
+    None
+    Manual
+    PhotocellOnOff
+    PhotocellDimming
+End Enum
+
+Public Enum BuildFileType
+    Design
+    Notional
+    Reference
+End Enum
+
+Public Enum BuildingRegulationType
+    EnglandBuildingRegulationsPartL
+    ScottishBuildingRegulations
+    NorthernIrelandBuildingRegulations
+    RepublicOfIrelandBuildingRegulations
+    WalesBuildingRegulationsPartL
+End Enum
+
+''' <summary>
+''' Used to define Warning, Critical Error, Informational type Feedback Messages
+''' </summary>
+''' <remarks></remarks>
+Public Enum FeedbackType
+    Critical
+    Warning
+    Information
+End Enum
+
+Public Enum APDType
+    ManualOnOff
+    AutoOn_Dimmed
+    AutoOn_AutoOff
+    ManualOn_Dimmed
+    ManualOn_AutoOff
+    ManualOnOff_WithAutoSweepingExtinctionSignal
+End Enum
+
+'store file version information
+Public Enum FileVersionEnum ' Update values on the translation document!
+
+    v9_2_0 ' ORIGINAL NCM FILE
+
+    v9_2_1 ' NEW FILE VERSION AS FROM NOW -> THE BIG CHANGE!
+
+    v9_2_1_1
+    v9_2_1_2
+
+
+    v9_2_4 ' no version change inc, change in NCM data only.
+
+    v9_2_5 ' no version change inc, change in NCM data only.
+
+    v9_3 'SK03 changes
+
+    v9_4 'SK04 changes (no file version update, just new file data)
+
+    v9_4_2 ' changes added to MaterialisedNotionalBuilding class to deal with SAPDefaults
+
+    v9_4_4 ' add new programme area entries in notionalbuilding and update file version
+
+    v9_5_4 ' get rid of islanded heat types and change heat generator reading from tbd files to NotionalHeatGeneratorDescriptions (no equiv in tiaxx)
+
+    v9_5_6 ' changes to lighting code to allow the reading of multiple lighting circuits
+
+    v9_5_7 ' Changes to the Notional Circulation Pump data as it is a function of two variables (Rated Flow and Rated Head)
+
+End Enum

@@ -1,0 +1,10 @@
+namespace TasGenOpt
+{
+    /// <summary>
+    /// Has no members yet.
+    /// </summary>
+    internal class TasScript
+    {
+
+    }
+}

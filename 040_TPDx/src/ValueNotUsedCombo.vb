@@ -1,0 +1,24 @@
+<System.Runtime.InteropServices.ComVisible(False)> _
+Public Class ValueNotUsedCombo
+    Inherits GridComboBox
+
+    Private rm As Resources.ResourceManager = My.Resources.Resources.ResourceManager
+
+    Protected Overrides Function GetDataObjectSelected(context As System.ComponentModel.ITypeDescriptorContext) As Object
+        Return ListBox.SelectedItem
+    End Function
+
+    ''' <summary>
+    ''' Two localized choices: the not-used entry first, then the explicit value entry.
+    ''' </summary>
+    Protected Overrides Sub RetrieveDataList(context As System.ComponentModel.ITypeDescriptorContext)
+        Dim _list As New List(Of String)
+
+        _list.Add(rm.GetString("LBL_NotUsed"))
+        _list.Add(rm.GetString("LBL_Value"))
+
+        DataList = _list
+
+    End Sub
+
+End Class

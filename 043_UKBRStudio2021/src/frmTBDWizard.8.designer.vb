@@ -1,0 +1,57 @@
+Partial Class frmTBDWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cmbElecPowerFactor As System.Windows.Forms.ComboBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents cmbModularYears As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbModularADL2T3 As System.Windows.Forms.ComboBox
+    Friend WithEvents chkModular As System.Windows.Forms.CheckBox
+    Friend WithEvents lblModularADL2T3 As System.Windows.Forms.Label
+    Friend WithEvents lblModularYears As System.Windows.Forms.Label
+    Friend WithEvents tcBRUCKL As System.Windows.Forms.TabControl
+    Friend WithEvents TabProjDetails As System.Windows.Forms.TabPage
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents cmbProjBuildCat As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbProjBuildType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents txtProjPostcode As System.Windows.Forms.TextBox
+    Friend WithEvents txtProjCity As System.Windows.Forms.TextBox
+    Friend WithEvents txtAddress1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtProjName As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents cmbProjBuildStage As System.Windows.Forms.ComboBox
+    Friend WithEvents TabCertDetails As System.Windows.Forms.TabPage
+    Friend WithEvents txtCertPostcode As System.Windows.Forms.TextBox
+    Friend WithEvents txtCertCity As System.Windows.Forms.TextBox
+    Friend WithEvents txtCertAddress As System.Windows.Forms.TextBox
+    Friend WithEvents txtCertTelephone As System.Windows.Forms.TextBox
+    Friend WithEvents txtCertName As System.Windows.Forms.TextBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents cmbZGTFilter As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents TabGeneral As System.Windows.Forms.TabPage
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents cmbTransactionType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents CBS63APheatingcontrols As System.Windows.Forms.CheckBox
+    Friend WithEvents CBS63APtankinsulation As System.Windows.Forms.CheckBox
+    Friend WithEvents CBS63APloftaccess As System.Windows.Forms.CheckBox
+    Friend WithEvents CBS63APoldboiler As System.Windows.Forms.CheckBox
+    Friend WithEvents TBS63energy As System.Windows.Forms.TextBox
+    Friend WithEvents TBS63carbon As System.Windows.Forms.TextBox
+    Friend WithEvents LabelS63_1 As System.Windows.Forms.Label
+    Friend WithEvents LabelS63_2 As System.Windows.Forms.Label
+    Friend WithEvents LabelS63_3 As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxS63ActionPlan As System.Windows.Forms.GroupBox
+    Friend WithEvents cmbIndexType As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbNOSLevel As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbContextType As System.Windows.Forms.ComboBox
+End Class

@@ -1,0 +1,57 @@
+Partial Class frmTBDWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cmbBuildingEnvironment As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbMainHeatingFuel As System.Windows.Forms.ComboBox
+    Friend WithEvents Label38 As System.Windows.Forms.Label
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents cmbLanguage As System.Windows.Forms.ComboBox
+    Friend WithEvents txtPropertyRef As System.Windows.Forms.TextBox
+    Friend WithEvents lblPropertyRef As System.Windows.Forms.Label
+    Friend WithEvents chkEPCgenkey As System.Windows.Forms.CheckBox
+    Friend WithEvents lblEPCGenCode As System.Windows.Forms.Label
+    Friend WithEvents txtEPCgenCode As System.Windows.Forms.TextBox
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents Label42 As System.Windows.Forms.Label
+    Friend WithEvents Label41 As System.Windows.Forms.Label
+    Friend WithEvents cmbQualifications As System.Windows.Forms.ComboBox
+    Friend WithEvents txtAssesorNumber As System.Windows.Forms.TextBox
+    Friend WithEvents txtAccreditationScheme As System.Windows.Forms.TextBox
+    Friend WithEvents txtAddress3 As System.Windows.Forms.TextBox
+    Friend WithEvents txtAddress2 As System.Windows.Forms.TextBox
+    Friend WithEvents TabEmployerDetails As System.Windows.Forms.TabPage
+    Friend WithEvents Label47 As System.Windows.Forms.Label
+    Friend WithEvents Label46 As System.Windows.Forms.Label
+    Friend WithEvents Label45 As System.Windows.Forms.Label
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents txtInsurancePILimit As System.Windows.Forms.TextBox
+    Friend WithEvents txtInsurancePolicyNumber As System.Windows.Forms.TextBox
+    Friend WithEvents txtInsurer As System.Windows.Forms.TextBox
+    Friend WithEvents txtEmployerAddress As System.Windows.Forms.TextBox
+    Friend WithEvents txtEmployerName As System.Windows.Forms.TextBox
+    Friend WithEvents Label51 As System.Windows.Forms.Label
+    Friend WithEvents Label50 As System.Windows.Forms.Label
+    Friend WithEvents Label49 As System.Windows.Forms.Label
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents TabAirConditioningQuestionaire As System.Windows.Forms.TabPage
+    Friend WithEvents txtExactTotalRatedOutput As System.Windows.Forms.TextBox
+    Friend WithEvents cmbAirConInspection As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbRatedOutput As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbAirCon As System.Windows.Forms.ComboBox
+    Friend WithEvents Label59 As System.Windows.Forms.Label
+    Friend WithEvents Label58 As System.Windows.Forms.Label
+    Friend WithEvents Label57 As System.Windows.Forms.Label
+    Friend WithEvents Label56 As System.Windows.Forms.Label
+    Friend WithEvents dtpInspectionDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpInsuranceExpiryDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpInsuranceStartDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents cmbRelatedPartyDisclosure As System.Windows.Forms.ComboBox
+    Friend WithEvents chkHVACMonitoring As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDoEPC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDoPartL As System.Windows.Forms.CheckBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+End Class
