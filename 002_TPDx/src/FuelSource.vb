@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports Tas3D
 Imports System.Xml.Serialization
 Imports TPDx.tpdxDelegates

@@ -1,6 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports Tas3D
 Imports TPDx.tpdxEnums
 Imports TPDx.tpdxDelegates
@@ -101,8 +101,8 @@ Public Class dcircBoilerNoTank
         End Set
     End Property
 
-    <CYDAFEN.Controls.OurCategory("LBL_Circuit")>
-    <CYDAFEN.Controls.OurDisplayName("LBL_CircuitLength")>
+    <OurCategory("LBL_Circuit")>
+    <OurDisplayName("LBL_CircuitLength")>
     Public Property CircuitLengthConv() As String
         Get
             Return Converter.GetStringByValue(CircuitLength, UnitType.CircuitLength, 0, -1)
@@ -115,8 +115,8 @@ Public Class dcircBoilerNoTank
 
     ' The boiler component
     Private BoilerField As New compBoiler(Me)
-    <CYDAFEN.Controls.OurCategory("LBL_Components")>
-    <CYDAFEN.Controls.OurDisplayName("LBL_Boiler")>
+    <OurCategory("LBL_Components")>
+    <OurDisplayName("LBL_Boiler")>
     Public Property Boiler() As compBoiler
         Get
             Return BoilerField
@@ -128,8 +128,8 @@ Public Class dcircBoilerNoTank
 
     ' The pump component
     Private PumpField As New compPump(Me)
-    <CYDAFEN.Controls.OurCategory("LBL_Components")>
-    <CYDAFEN.Controls.OurDisplayName("LBL_Pump")>
+    <OurCategory("LBL_Components")>
+    <OurDisplayName("LBL_Pump")>
     Public Property Pump() As compPump
         Get
             Return PumpField
@@ -141,8 +141,8 @@ Public Class dcircBoilerNoTank
 
 
     Private GroupField As DHWGroup = Nothing
-    <CYDAFEN.Controls.OurCategory("LBL_Components")>
-    <CYDAFEN.Controls.OurDisplayName("LBL_DHWGroup")>
+    <OurCategory("LBL_Components")>
+    <OurDisplayName("LBL_DHWGroup")>
     Public Property DHWGroup() As DHWGroup
         Get
             Return GroupField

@@ -1,5 +1,5 @@
 Imports System.Collections.ObjectModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports Ionic.Zip
 Imports System.Xml
 

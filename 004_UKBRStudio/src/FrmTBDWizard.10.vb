@@ -1,7 +1,7 @@
 Imports UKBRData
 Imports TPDx
-Imports CYDAFEN.Controls.Tree
-Imports CYDAFEN.Controls.Wizard
+Imports EDSL.Controls.Tree
+Imports EDSL.Controls.Wizard
 Imports System.ComponentModel
 Imports System.Collections.ObjectModel
 Imports System.Linq

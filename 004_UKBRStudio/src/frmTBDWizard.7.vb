@@ -42,7 +42,7 @@ Partial Public Class frmTBDWizard
 
         ' Only LightingZoneNode tags count; other node types in a mixed selection are ignored.
         ' node.Tag.tag is resolved late-bound.
-        For Each node As CYDAFEN.Controls.Tree.TreeNodeAdv In tvaLighting.SelectedNodes
+        For Each node As EDSL.Controls.Tree.TreeNodeAdv In tvaLighting.SelectedNodes
             If node.Tag.GetType Is GetType(LightingZoneNode) Then col.Add(node.Tag.tag)
         Next
 

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports HelperObjects
 Imports UKBRData
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports System.Collections.ObjectModel
 
 ''' <summary>

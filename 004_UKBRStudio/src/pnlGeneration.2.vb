@@ -8,7 +8,7 @@ Imports UKBRData.Scene
 Imports UKBRFunctionsEPC
 Imports UKBRFunctionsTBD
 Imports UKBRFunctionsTPD
-Imports CYDAFEN.Controls.Tree
+Imports EDSL.Controls.Tree
 Imports Karvonite40
 Imports TBD
 Imports UKBRFunctionsGenDoc

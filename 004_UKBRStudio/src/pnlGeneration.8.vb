@@ -1,7 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports System.Threading
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports UKBRData
 Imports HelperObjects
 

@@ -2,7 +2,7 @@ Imports CYDAFEN.ReportGenerator
 Imports UKBRData
 Imports TPDx
 Imports UKBRData.HelperClasses
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 Partial Public Class pnlReports
     Inherits UserControl

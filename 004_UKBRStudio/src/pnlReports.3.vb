@@ -1,7 +1,7 @@
 #Region "Imports"
 
 Imports UKBRData.UKBRDataHelper
-Imports CYDAFEN.Controls.EdDialogs.EdMessageBox
+Imports EDSL.Controls.EdDialogs.EdMessageBox
 
 #End Region
 

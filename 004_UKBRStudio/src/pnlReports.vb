@@ -1,4 +1,4 @@
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 Imports System.Threading
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -34,7 +34,7 @@ Partial Public Class pnlReports
         Me.Label2 = New System.Windows.Forms.Label()
         Me.cmbRptType = New System.Windows.Forms.ComboBox()
         Me.btnLighting = New System.Windows.Forms.Button()
-        Me.pnlReport = New EDSL.ReportGenerator.pnlMain()
+        Me.pnlReport = New CYDAFEN.ReportGenerator.pnlMain()
         Me.tlpReports.SuspendLayout()
         Me.flpReports.SuspendLayout()
         Me.SuspendLayout()
@@ -162,7 +162,7 @@ Partial Public Class pnlReports
     Friend WithEvents cmbRptGroup As ComboBox
     Friend WithEvents Label2 As Label
     Friend WithEvents cmbRptType As ComboBox
-    Friend WithEvents pnlReport As EDSL.ReportGenerator.pnlMain
+    Friend WithEvents pnlReport As CYDAFEN.ReportGenerator.pnlMain
     Friend WithEvents btnLighting As Button
 
     Private rptAccess As Semaphore        'Pauses threads

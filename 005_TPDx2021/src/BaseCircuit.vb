@@ -3,8 +3,8 @@ Option Explicit On
 Imports System.Resources
 Imports System.ComponentModel
 
-Imports CYDAFEN.Controls.CommonDialogs
-Imports CYDAFEN.Controls
+Imports EDSL.Controls.CommonDialogs
+Imports EDSL.Controls
 Imports TasConv
 
 ''' <summary>

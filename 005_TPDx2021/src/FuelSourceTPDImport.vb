@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 Imports System.ComponentModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 ''' <summary>
 ''' Wraps a fuel source taken from the external library. The GUID is copied at construction, and

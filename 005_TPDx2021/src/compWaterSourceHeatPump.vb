@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports System.ComponentModel
 Imports TPDx2021.tpdxEnums
 

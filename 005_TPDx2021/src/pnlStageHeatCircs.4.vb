@@ -1,5 +1,5 @@
 Option Explicit On 
-Imports CYDAFEN.Controls.Tree
+Imports EDSL.Controls.Tree
 
 Partial Public Class pnlStageHeatCircs
     Inherits pnlBase
@@ -124,7 +124,7 @@ Partial Public Class pnlStageHeatCircs
         Dim alNodes = tvwCircuits.SelectedNodes
         Dim aNode As CircuitNode
 
-        For Each tn As CYDAFEN.Controls.Tree.TreeNodeAdv In alNodes
+        For Each tn As EDSL.Controls.Tree.TreeNodeAdv In alNodes
             aNode = CType(tn.Tag, CircuitNode)
             If aNode.IsGroup = False Then aNode = CType(aNode.Parent, CircuitNode)
             ' One locked circuit anywhere in the selection aborts the whole delete before anything
@@ -137,7 +137,7 @@ Partial Public Class pnlStageHeatCircs
         ' Only the project client holds systems. VRF heating and pre-heat coils linked to a group
         ' being deleted are unlinked by reference.
         If LaunchClient = tpdxEnums.ProgramType.ptProject Then
-            For Each tn As CYDAFEN.Controls.Tree.TreeNodeAdv In alNodes
+            For Each tn As EDSL.Controls.Tree.TreeNodeAdv In alNodes
                 aNode = CType(tn.Tag, CircuitNode)
                 If aNode.IsGroup = False Then aNode = CType(aNode.Parent, CircuitNode)
                 With CType(aNode.Tag, BaseGroup)
@@ -162,12 +162,12 @@ Partial Public Class pnlStageHeatCircs
                 End With
             Next
         End If
-        For Each tn As CYDAFEN.Controls.Tree.TreeNodeAdv In alNodes
+        For Each tn As EDSL.Controls.Tree.TreeNodeAdv In alNodes
             aNode = CType(tn.Tag, CircuitNode)
             If aNode.IsGroup = True Then
                 With CType(aNode.Tag, BaseGroup)
                     Dim bc As BaseCircuit = .Circuit
-                    For Each ln As CYDAFEN.Controls.Tree.Node In aNode.Nodes
+                    For Each ln As EDSL.Controls.Tree.Node In aNode.Nodes
                         ' Each child is handled on its own. A child whose Tag is not a compBase is
                         ' skipped without stopping the loop.
                         Try
@@ -340,7 +340,7 @@ again:
     Public Sub SetGroupSelected(hg As BaseGroup)
         ' Selection is cleared first, so a group with no tree node leaves nothing selected.
         tvwCircuits.SelectedNode = Nothing
-        For Each tn As CYDAFEN.Controls.Tree.TreeNodeAdv In tvwCircuits.Root.Children
+        For Each tn As EDSL.Controls.Tree.TreeNodeAdv In tvwCircuits.Root.Children
             ' TreeNodeAdv.Tag is the model node, and that node's Tag is the group, matched by
             ' reference.
             If tn.Tag.Tag Is hg Then

@@ -1,5 +1,5 @@
 Imports System.Collections.ObjectModel
-Imports CYDAFEN.Controls.Tree
+Imports EDSL.Controls.Tree
 
 Partial Public Class pnlStageHeatCircs
     Inherits pnlBase

@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 ''' <summary>
 ''' Air-side system: fresh air passes an optional pre-heat coil, a heat recovery exchanger, a
 ''' mixing box, a heating coil and the supply fan, then reaches the zones. Extract air is split

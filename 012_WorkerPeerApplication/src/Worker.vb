@@ -7,8 +7,8 @@ Imports System.ServiceModel.Description
 Imports System.ServiceModel.Channels
 Imports System.IO
 Imports System.Linq
-Imports CYDAFEN.Controls.Security
-Imports CYDAFEN.Controls
+Imports EDSL.Controls.Security
+Imports EDSL.Controls
 Imports System.Diagnostics
 Imports System.Reflection
 Imports System.ComponentModel
@@ -341,7 +341,7 @@ Public Class Worker
             End While
 
             If System.IO.File.Exists(file) Then
-                While CYDAFEN.Controls.FileAccess.IsFileOpen(file)
+                While EDSL.Controls.FileAccess.IsFileOpen(file)
                     System.Threading.Thread.Sleep(1000)
                     retry = retry + 1
                     If retry = 10 Then '' Every ten seconds, inform the user
@@ -353,7 +353,7 @@ Public Class Worker
             Dim t3dDoc As TAS3D.T3DDocument = AutomationHelper.CreateInstanceT3D(10, 50)
             t3dDoc.Open(file)
             t3dDoc.ExportNew(wrk.intStartDay, wrk.intEndDay, wrk.intStepSize, 1, 1, 1, tbdFile, 0, 0, 0)
-            CYDAFEN.Controls.FileAccess.ClearCOMObject(t3dDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(t3dDoc)
         Catch ex As Exception
             tasEventLog.addEntry("Failed run shading calc because: " + ex.ToString(), EventLogEntryType.Error, 11)
         End Try
@@ -392,7 +392,7 @@ Public Class Worker
             Loop
 
             If System.IO.File.Exists(file) Then
-                Do While CYDAFEN.Controls.FileAccess.IsFileOpen(file)
+                Do While EDSL.Controls.FileAccess.IsFileOpen(file)
                     Thread.Sleep(1000)
                     retry = retry + 1
                     If retry = 10 Then '' Every ten seconds, inform the user
@@ -404,13 +404,13 @@ Public Class Worker
 
             t3dDoc = AutomationHelper.CreateInstanceT3D(10, 50)
             For i As Integer = 0 To 4
-                If Not CYDAFEN.Controls.FileAccess.IsFileOpen(file) Then
+                If Not EDSL.Controls.FileAccess.IsFileOpen(file) Then
                     If t3dDoc.Open(file) = True Then
                         Exit For
                     End If
                 End If
                 If t3dDoc IsNot Nothing Then
-                    CYDAFEN.Controls.FileAccess.ClearCOMObject(t3dDoc)
+                    EDSL.Controls.FileAccess.ClearCOMObject(t3dDoc)
                     t3dDoc = Nothing
                 End If
                 Throw New IOException(My.Resources.str_CannotOpenT3DFile + file)
@@ -419,7 +419,7 @@ Public Class Worker
 
             DaylightCalcWork(t3dDoc, wrk)
         Catch ex As Exception
-            CYDAFEN.Controls.FileAccess.ClearCOMObject(t3dDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(t3dDoc)
             t3dDoc = Nothing
             tasEventLog.addEntry("Job: " + Path.GetFileNameWithoutExtension(wrk.PathT3D.FilePathToUse) + ControlChars.CrLf + ex.Message, EventLogEntryType.Error, 5)
             wrk.isErrored = True
@@ -427,7 +427,7 @@ Public Class Worker
 
 
         If t3dDoc IsNot Nothing Then
-            CYDAFEN.Controls.FileAccess.ClearCOMObject(t3dDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(t3dDoc)
             t3dDoc = Nothing
         End If
 
@@ -612,7 +612,7 @@ Public Class Worker
         End SyncLock
     End Sub
 
-    Public Sub WorkerValidatePing(ByVal targetWorkerID As Guid, path As CYDAFEN.Controls.Security.SecureString) Implements IWorker.WorkerValidatePing ' Get the workers tased license status and other test results
+    Public Sub WorkerValidatePing(ByVal targetWorkerID As Guid, path As EDSL.Controls.Security.SecureString) Implements IWorker.WorkerValidatePing ' Get the workers tased license status and other test results
         If targetWorkerID <> _id Then
             Exit Sub
         End If

@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 ''' <summary>
 ''' Wrapper class around a backgroundworker, to make it easier to hook some events.

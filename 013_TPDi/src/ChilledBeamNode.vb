@@ -1,5 +1,5 @@
 Friend Class ChilledBeamNode
-    Inherits CYDAFEN.Controls.Tree.Node
+    Inherits EDSL.Controls.Tree.Node
 
     Dim rm As System.Resources.ResourceManager = My.Resources.Resources.ResourceManager
 

@@ -1,8 +1,8 @@
 Imports System.Text
-Imports CYDAFEN.Controls.Wizard
-Imports CYDAFEN.Controls
-Imports CYDAFEN.Controls.Tree
-Imports CYDAFEN.Controls.Tree.NodeControls
+Imports EDSL.Controls.Wizard
+Imports EDSL.Controls
+Imports EDSL.Controls.Tree
+Imports EDSL.Controls.Tree.NodeControls
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form

@@ -7,7 +7,7 @@ using System.Windows.Forms;
 
 using DaylightAnalysis;
 using DaylightAnalysisResults.data;
-using EDSL.ReportGenerator;
+using CYDAFEN.ReportGenerator;
 using Wz =  DaylightAnalysisWizard.ResultExtraction;
 
 namespace DaylightAnalysisWizard {

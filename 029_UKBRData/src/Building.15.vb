@@ -1,5 +1,5 @@
 Imports TPDx.AuxFunctions
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TPDx
 Imports TPDx.tpdxEnums
 Imports TPDx2013

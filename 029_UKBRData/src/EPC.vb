@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Threading
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TPDx
 
 ''' <summary>
@@ -255,7 +255,7 @@ Public Class EPC
             ' Polls once a second; after 10 polls the user is asked to close the document, and the
             ' count restarts, so the prompt repeats about every 10 seconds until the file is
             ' closed.
-            While CYDAFEN.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCPDF.FilePath)
+            While EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCPDF.FilePath)
                 Thread.Sleep(1000)
                 IsOpen += 1
                 If IsOpen = 10 Then
@@ -272,7 +272,7 @@ Public Class EPC
 
         If File.Exists(fs.ResultSet.EPCRECPDF.FilePath) Then
 
-            While CYDAFEN.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCRECPDF.FilePath)
+            While EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCRECPDF.FilePath)
                 Thread.Sleep(1000)
                 IsOpen = IsOpen + 1
                 If IsOpen = 10 Then
@@ -287,7 +287,7 @@ Public Class EPC
         End If
 
         If File.Exists(fs.ResultSet.EPCSRECPDF.FilePath) Then
-            While CYDAFEN.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCSRECPDF.FilePath)
+            While EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCSRECPDF.FilePath)
                 Thread.Sleep(1000)
                 IsOpen += 1
                 If IsOpen = 10 Then
@@ -305,7 +305,7 @@ Public Class EPC
         If bo.EPC_LANGUAGE = epcLanguage.WELSH Then
             If File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath) Then
 
-                While CYDAFEN.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCEPCWPDF.FilePath)
+                While EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCEPCWPDF.FilePath)
                     Thread.Sleep(1000)
                     IsOpen += 1
                     If IsOpen = 10 Then
@@ -341,22 +341,22 @@ Public Class EPC
                 ' Automated tests skip opening the certificate viewer.
                 If Not Project.AutomatedTest Then
                     If bo.EPC_LANGUAGE <> epcLanguage.WELSH Then
-                        If CYDAFEN.Controls.FileAccess.TryOpenFile(fs.ResultSet.EPCPDF.FilePath) Then
+                        If EDSL.Controls.FileAccess.TryOpenFile(fs.ResultSet.EPCPDF.FilePath) Then
                             Process.Start(fs.ResultSet.EPCPDF.FilePath)
                         End If
                     Else
-                        If CYDAFEN.Controls.FileAccess.TryOpenFile(fs.ResultSet.EPCEPCWPDF.FilePath) Then
+                        If EDSL.Controls.FileAccess.TryOpenFile(fs.ResultSet.EPCEPCWPDF.FilePath) Then
                             Process.Start(fs.ResultSet.EPCEPCWPDF.FilePath)
                         End If
                     End If
 
                 End If
 
-                If File.Exists(fs.ResultSet.EPCRECPDF.FilePath) And Not CYDAFEN.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCRECPDF.FilePath) Then
+                If File.Exists(fs.ResultSet.EPCRECPDF.FilePath) And Not EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCRECPDF.FilePath) Then
                 End If
                 ' The secondary recommendations document is removed after the run unless it is
                 ' open.
-                If File.Exists(fs.ResultSet.EPCSRECPDF.FilePath) And Not CYDAFEN.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCSRECPDF.FilePath) Then
+                If File.Exists(fs.ResultSet.EPCSRECPDF.FilePath) And Not EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCSRECPDF.FilePath) Then
                     File.Delete(fs.ResultSet.EPCSRECPDF.FilePath)
                 End If
             Else

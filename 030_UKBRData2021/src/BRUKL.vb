@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports System.IO
 Imports System.Collections.ObjectModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TPDx2021
 
 ''' <summary>
@@ -368,7 +368,7 @@ Public Class BRUKL
         If File.Exists(fs.ResultSet.BRUKLPDF.FilePath) Then
             ' Polls once a second with no upper limit. Every 10 polls it shows the message again
             ' and restarts the count.
-            While CYDAFEN.Controls.FileAccess.IsFileOpen(fs.ResultSet.BRUKLPDF.FilePath)
+            While EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.BRUKLPDF.FilePath)
                 System.Threading.Thread.Sleep(1000)
                 iErrorCount = iErrorCount + 1
                 If (iErrorCount = 10) Then
@@ -416,7 +416,7 @@ Public Class BRUKL
             If File.Exists(fs.ResultSet.BRUKLPDF.FilePath) Then
                 If bShow Then
                     If Not Project.AutomatedTest Then
-                        If CYDAFEN.Controls.FileAccess.TryOpenFile(fs.ResultSet.BRUKLPDF.FilePath) Then
+                        If EDSL.Controls.FileAccess.TryOpenFile(fs.ResultSet.BRUKLPDF.FilePath) Then
                             Process.Start(fs.ResultSet.BRUKLPDF.FilePath)
                         End If
                     End If

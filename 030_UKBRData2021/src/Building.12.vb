@@ -2,7 +2,7 @@
 
 Imports System.Collections.Generic
 Imports EDSL.Controls
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 Imports SpreadsheetLight
 Imports TPDx2021
 

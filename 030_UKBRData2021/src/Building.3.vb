@@ -1,7 +1,7 @@
 Imports System.Math
 Imports TPDx2021
 Imports System.Security.Permissions
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports SpreadsheetLight

@@ -1,7 +1,7 @@
 Imports TBD
 Imports TCD
 Imports TPD
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TPDx2021
 
 Partial Public Class Building

@@ -1,5 +1,5 @@
 Imports Microsoft.Office.Interop
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 Imports EDSL.Controls
 Imports System.Threading
 Imports TAS3D

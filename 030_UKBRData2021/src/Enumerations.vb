@@ -1,5 +1,5 @@
 Imports TPDx2021
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 
 ''' <summary>

@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports TBD
 Imports TPDx2021
 
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 
 Imports Ionic.Zip
 

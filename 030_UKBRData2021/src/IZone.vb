@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TPDx2021
 ''' <summary>
 ''' Expression of the requirements for a zone

@@ -1,4 +1,4 @@
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 Imports TPDx2021
 Imports SpreadsheetLight
 Imports UKBRData2021.ZoneReports

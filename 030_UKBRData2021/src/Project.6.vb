@@ -7,7 +7,7 @@ Imports System.Xml.Serialization
 Imports WK.Library
 Imports System.Xml
 Imports HelperClasses
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 
 Partial Public Class Project
     Implements IXmlSerialise

@@ -1,5 +1,5 @@
 Imports TPDx2021
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports UKBRData2021.Functions
 
 Partial Public Class S63APData

@@ -15,7 +15,7 @@ namespace WindowSunDurationCalculator
   using TAS3D;
   using WindowSunDurationCalculator.ViewModel;
   using Microsoft.Win32;
-  using CYDAFEN.Controls;
+  using EDSL.Controls;
 
   /// <summary>
   /// Sleeps the calling thread and then lets its dispatcher run any work queued at a priority

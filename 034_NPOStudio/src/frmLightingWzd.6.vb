@@ -1,6 +1,6 @@
 Imports NPOData
 Imports NPOData.LightingEnums
-Imports CYDAFEN.Controls.Tree
+Imports EDSL.Controls.Tree
 
 Partial Public Class frmLightingWzd
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,6 @@
 Imports NPOData
-Imports CYDAFEN.Controls.Tree
-Imports CYDAFEN.Controls.Tree.NodeControls
+Imports EDSL.Controls.Tree
+Imports EDSL.Controls.Tree.NodeControls
 Imports System.ComponentModel
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
@@ -30,16 +30,16 @@ Partial Public Class frmLightingWzd
     ''' WithEvents lets Handles clauses bind handlers to these fields. Assigning a new instance
     ''' moves the handlers onto that instance.
     ''' </summary>
-    Friend WithEvents wzdLighting As CYDAFEN.Controls.Wizard.WizardForm
-    Friend WithEvents WizardWelcomePage1 As CYDAFEN.Controls.Wizard.WizardWelcomePage
-    Friend WithEvents WizardPageBase1 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Friend WithEvents WizardPageBase2 As CYDAFEN.Controls.Wizard.WizardPageBase
+    Friend WithEvents wzdLighting As EDSL.Controls.Wizard.WizardForm
+    Friend WithEvents WizardWelcomePage1 As EDSL.Controls.Wizard.WizardWelcomePage
+    Friend WithEvents WizardPageBase1 As EDSL.Controls.Wizard.WizardPageBase
+    Friend WithEvents WizardPageBase2 As EDSL.Controls.Wizard.WizardPageBase
     Friend WithEvents rbnBuildingArea As RadioButton
     Friend WithEvents rbnSpaceBySpace As RadioButton
-    Friend WithEvents tvaZones As CYDAFEN.Controls.Tree.TreeViewAdv
+    Friend WithEvents tvaZones As EDSL.Controls.Tree.TreeViewAdv
     Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
     Friend WithEvents cmbBuildingType As ComboBox
-    Friend WithEvents WizardPageBase3 As CYDAFEN.Controls.Wizard.WizardPageBase
+    Friend WithEvents WizardPageBase3 As EDSL.Controls.Wizard.WizardPageBase
     Friend WithEvents lstOutput As ListView
     Friend WithEvents colTask As ColumnHeader
     Friend WithEvents btnRun As Button
@@ -48,36 +48,36 @@ Partial Public Class frmLightingWzd
     Friend WithEvents miSetUnlighted As ToolStripMenuItem
     Friend WithEvents mnuSpaceType As ContextMenuStrip
     Friend WithEvents imgIcons As ImageList
-    Friend WithEvents tcName As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcType As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcLighted As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents nodIcon As CYDAFEN.Controls.Tree.NodeControls.NodeIcon
-    Friend WithEvents nodName As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodType As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodLighted As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents tcName As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcType As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcLighted As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents nodName As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodType As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodLighted As EDSL.Controls.Tree.NodeControls.NodeTextBox
     Friend WithEvents chkProRata As CheckBox
     Friend WithEvents TableLayoutPanel2 As TableLayoutPanel
     Friend WithEvents bgw As System.ComponentModel.BackgroundWorker
     Friend WithEvents bgwImport As System.ComponentModel.BackgroundWorker
-    Friend WithEvents WizardPageBase4 As CYDAFEN.Controls.Wizard.WizardPageBase
+    Friend WithEvents WizardPageBase4 As EDSL.Controls.Wizard.WizardPageBase
     Friend WithEvents txtProg As Label
     Friend WithEvents prgLoading As ProgressBar
     Friend WithEvents txtTBDFile As TextBox
     Friend WithEvents Label1 As Label
-    Friend WithEvents tcRCH As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcRCRExceeded As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents nodRCH As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents tcRCRCalc As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcRCRLimit As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents nodRCR As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodRCRLimit As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodRCRExceeded As CYDAFEN.Controls.Tree.NodeControls.NodeComboBox
-    Friend WithEvents tcAtriumHeight As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents nodAtriumHeight As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents tcRCH As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcRCRExceeded As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodRCH As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents tcRCRCalc As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcRCRLimit As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodRCR As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodRCRLimit As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodRCRExceeded As EDSL.Controls.Tree.NodeControls.NodeComboBox
+    Friend WithEvents tcAtriumHeight As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodAtriumHeight As EDSL.Controls.Tree.NodeControls.NodeTextBox
     Friend WithEvents Label2 As Label
     Friend WithEvents cmbRegulation As ComboBox
-    Friend WithEvents tcOSFlag As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents nodOSFlag As CYDAFEN.Controls.Tree.NodeControls.NodeCheckBox
+    Friend WithEvents tcOSFlag As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents nodOSFlag As EDSL.Controls.Tree.NodeControls.NodeCheckBox
 
     Public inFile As FileDetails
 

@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports System.IO
 Imports CYDAFEN.ReportGenerator
 Imports NPOData
@@ -85,7 +85,7 @@ Public Class frmProgress
             e.Result = rm.GetString("LBL_NoBaselineSystemFileTPDSelectedDotDotDot")
             Exit Sub
         End If
-        Dim node As CYDAFEN.Controls.Tree.Node = CType(frmField.tvaProject.SelectedNode.Tag, CYDAFEN.Controls.Tree.Node)
+        Dim node As EDSL.Controls.Tree.Node = CType(frmField.tvaProject.SelectedNode.Tag, EDSL.Controls.Tree.Node)
         ' GetType Is requires exactly FileDetails, so a derived type is treated as the wrong file
         ' type.
         If node.Tag IsNot Nothing AndAlso node.Tag.GetType() Is GetType(FileDetails) Then
@@ -103,31 +103,31 @@ Public Class frmProgress
                 If tpdPath.EndsWith("090.tpd") Then ext = "090.tpd"
                 If tpdPath.EndsWith("180.tpd") Then ext = "180.tpd"
                 If tpdPath.EndsWith("270.tpd") Then ext = "270.tpd"
-                If Not CYDAFEN.Controls.FileAccess.TryOpenFile(tpdPath) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath : Exit Sub
+                If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath : Exit Sub
                 ' The selected orientation is skipped, so the file is never copied onto itself.
                 If fd.NPOType <> NPOType.Base0 Then
                     ' An existing target must be openable before it is overwritten. A failure at a
                     ' later orientation exits with the earlier copies already written.
                     If File.Exists(tpdPath.Replace(ext, "000.tpd")) Then
-                        If Not CYDAFEN.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "000.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "000.tpd") : Exit Sub
+                        If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "000.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "000.tpd") : Exit Sub
                     End If
                     File.Copy(tpdPath, tpdPath.Replace(ext, "000.tpd"), True)
                 End If
                 If fd.NPOType <> NPOType.Base90 Then
                     If File.Exists(tpdPath.Replace(ext, "090.tpd")) Then
-                        If Not CYDAFEN.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "090.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "090.tpd") : Exit Sub
+                        If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "090.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "090.tpd") : Exit Sub
                     End If
                     File.Copy(tpdPath, tpdPath.Replace(ext, "090.tpd"), True)
                 End If
                 If fd.NPOType <> NPOType.Base180 Then
                     If File.Exists(tpdPath.Replace(ext, "180.tpd")) Then
-                        If Not CYDAFEN.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "180.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "180.tpd") : Exit Sub
+                        If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "180.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "180.tpd") : Exit Sub
                     End If
                     File.Copy(tpdPath, tpdPath.Replace(ext, "180.tpd"), True)
                 End If
                 If fd.NPOType <> NPOType.Base270 Then
                     If File.Exists(tpdPath.Replace(ext, "270.tpd")) Then
-                        If Not CYDAFEN.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "270.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "270.tpd") : Exit Sub
+                        If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "270.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "270.tpd") : Exit Sub
                     End If
                     File.Copy(tpdPath, tpdPath.Replace(ext, "270.tpd"), True)
                 End If
@@ -195,7 +195,7 @@ Public Class frmProgress
                     ZoneGuidTSDDic.Add(zlGUID, tsdPath)
                 Next
                 ' The selected file is released before its copies are opened for writing.
-                CYDAFEN.Controls.FileAccess.ClearCOMObject(tpdDoc)  'Housekeeping
+                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)  'Housekeeping
                 tpdDoc = Nothing
                 Dim currentTpd As TPD.TPDDoc
                 Dim currentExt As String
@@ -252,7 +252,7 @@ Public Class frmProgress
                     Dim newTbdPath As String = ""
                     For Each fDet As FileDetails In currentColl
                         If fDet.FileName.EndsWith(".tsd") Then
-                            If Not CYDAFEN.Controls.FileAccess.TryOpenFileReadOnly(fDet.FilePath, False) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & fDet.FilePath : Exit Sub
+                            If Not EDSL.Controls.FileAccess.TryOpenFileReadOnly(fDet.FilePath, False) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & fDet.FilePath : Exit Sub
                             tsdDoc = New TSD.TSDDocument
                             tsdDoc.openReadOnly(fDet.FilePath)
                             Dim bFound As Boolean = False
@@ -279,7 +279,7 @@ Public Class frmProgress
                                 If bFound = True Then Exit Do
                                 groupIndex += 1
                             Loop
-                            CYDAFEN.Controls.FileAccess.ClearCOMObject(tsdDoc)
+                            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
                             tsdDoc = Nothing
                         ElseIf fDet.FileName.EndsWith(".tbd") Then
                             ' If several .tbd entries exist, the last one wins. With none, every
@@ -307,7 +307,7 @@ Public Class frmProgress
                     Next
                     ' Saved and released before the next orientation opens its own copy.
                     currentTpd.Save()
-                    CYDAFEN.Controls.FileAccess.ClearCOMObject(currentTpd)
+                    EDSL.Controls.FileAccess.ClearCOMObject(currentTpd)
                     currentTpd = Nothing
                     'Do requisite File List/Project management
                     For jj = currentColl.Count - 1 To 0 Step -1
@@ -526,7 +526,7 @@ jump_over270:
         If File.Exists(XLSPath) Then
             ' An existing file is deleted only if the user agrees and the file can be opened.
             ' Otherwise the chain is aborted through DocumentComplete.
-            If MsgBox(rm.GetString("STR_ASHRAEExcelDocumentAlreadyExistsEtc"), MsgBoxStyle.YesNo, rm.GetString("LBL_Tas901Studio")) = MsgBoxResult.No OrElse CYDAFEN.Controls.FileAccess.TryOpenFile(XLSPath) = False Then bCancel = True : DocumentComplete() : Exit Sub Else File.Delete(XLSPath)
+            If MsgBox(rm.GetString("STR_ASHRAEExcelDocumentAlreadyExistsEtc"), MsgBoxStyle.YesNo, rm.GetString("LBL_Tas901Studio")) = MsgBoxResult.No OrElse EDSL.Controls.FileAccess.TryOpenFile(XLSPath) = False Then bCancel = True : DocumentComplete() : Exit Sub Else File.Delete(XLSPath)
         End If
         frmMain.SetActive()
         frmMain.ClearDataSources()

@@ -45,7 +45,7 @@ Module DesignDayGlobals
     Public ASHRAEWeatherDataName As String = Nothing
 
     Private WithEvents bwDDSetup As New System.ComponentModel.BackgroundWorker
-    Private watcher As New CYDAFEN.Controls.WinMessageInterceptor
+    Private watcher As New EDSL.Controls.WinMessageInterceptor
 
     Public Sub generate()
         ' The dictionary is cleared so that each run makes its own cooling IC copies.

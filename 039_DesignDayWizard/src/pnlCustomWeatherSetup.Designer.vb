@@ -43,14 +43,14 @@ Partial Class pnlCustomWeatherSetup
         Me.tpgHeatingDesignCondition = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel()
         Me.lblExternalDrybulbTemp = New System.Windows.Forms.Label()
-        Me.ntxtExtDB = New CYDAFEN.Controls.NumericTextBox()
+        Me.ntxtExtDB = New EDSL.Controls.NumericTextBox()
         Me.tpgCoolingDesignCondition = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.PegoWeather = New Gigasoft.ProEssentials.Pego()
         Me.lblDay = New System.Windows.Forms.Label()
         Me.cbxPeakDay = New System.Windows.Forms.ComboBox()
         Me.lblTempAdjust = New System.Windows.Forms.Label()
-        Me.ntxtTempAdjust = New CYDAFEN.Controls.NumericTextBox()
+        Me.ntxtTempAdjust = New EDSL.Controls.NumericTextBox()
         Me.BtnTempAdjust = New System.Windows.Forms.Button()
         Me.btnReset = New System.Windows.Forms.Button()
         Me.TableLayoutPanel4.SuspendLayout()
@@ -504,10 +504,10 @@ Partial Class pnlCustomWeatherSetup
     Friend WithEvents lblDay As Label
     Friend WithEvents cbxPeakDay As ComboBox
     Friend WithEvents lblTempAdjust As Label
-    Friend WithEvents ntxtTempAdjust As CYDAFEN.Controls.NumericTextBox
+    Friend WithEvents ntxtTempAdjust As EDSL.Controls.NumericTextBox
     Friend WithEvents BtnTempAdjust As Button
     Friend WithEvents btnReset As Button
     Friend WithEvents TableLayoutPanel2 As TableLayoutPanel
     Friend WithEvents lblExternalDrybulbTemp As Label
-    Friend WithEvents ntxtExtDB As CYDAFEN.Controls.NumericTextBox
+    Friend WithEvents ntxtExtDB As EDSL.Controls.NumericTextBox
 End Class

@@ -1,13 +1,13 @@
 Imports System.Math
 Imports System.Drawing.Color
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports Gigasoft.ProEssentials.Enums
 Imports Gigasoft.ProEssentials.Props
 Imports System.Configuration
 Imports System.Xml
 Imports Misc
 Imports System.IO
-Imports CYDAFEN.Controls.FileAccess
+Imports EDSL.Controls.FileAccess
 Imports DesignDayWizard.BaseClasses
 Imports Gigasoft.ProEssentials
 Imports TasConv

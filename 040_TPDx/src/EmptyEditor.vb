@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports System.Windows.Forms.Design
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 <System.Runtime.InteropServices.ComVisible(False)>
 Public Class EmptyEditor
     Inherits UITypeEditor

@@ -1,6 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 ''' <summary>
 ''' Water-source chiller in the plant room. The Left and Right settings go to the engine's 1 and 2
@@ -309,7 +309,7 @@ Public Class compWSChiller
             ' The table is emptied before the profile points are added, so only the current
             ' profile is sent.
             .Clear()
-            For Each p As CYDAFEN.Controls.COPPoint In EfficiencyProfile
+            For Each p As COPPoint In EfficiencyProfile
                 .AddPoint(p.X, p.Y)
             Next
         End With

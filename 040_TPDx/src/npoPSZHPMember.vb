@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TPD
 Imports TPDx.TPD_Extensions
 Imports Karvonite40.TPDFanSizer

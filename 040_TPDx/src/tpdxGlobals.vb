@@ -1,5 +1,5 @@
 Imports System.Collections.ObjectModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports System.IO
 Imports System.Collections.Generic
 Imports System.ComponentModel
@@ -134,7 +134,7 @@ Module tpdxGlobals
 
         Dim tbdDoc As New TBD.TBDDocument
 
-        If Not CYDAFEN.Controls.FileAccess.TryOpenFileReadOnly(strTBDPath, False) Then
+        If Not EDSL.Controls.FileAccess.TryOpenFileReadOnly(strTBDPath, False) Then
             Return False
         End If
 
@@ -157,8 +157,8 @@ Module tpdxGlobals
             Return False
         End If
 
-        CYDAFEN.Controls.FileAccess.ClearCOMObject(tbdDoc)
-        CYDAFEN.Controls.FileAccess.ClearCOMObject(tsdDoc)
+        EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+        EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
 
         ' The project is saved only after all three import steps succeed.
         _thread.ReportProgress(6, rm.GetString("LBL_SavingDotDotDot"))

@@ -278,7 +278,7 @@ Public Class CBDMModel
 
         If File.Exists(filePath) Then
             'If the file exists, try to access it, if it is not accessible, wait for 10 seconds till it is unlocked. If not, it tries for 10 seconds and gives up.
-            While CYDAFEN.Controls.FileAccess.IsFileOpen(filePath)
+            While EDSL.Controls.FileAccess.IsFileOpen(filePath)
                 System.Threading.Thread.Sleep(1000)
                 attempts += 1
                 If attempts = 10 Then

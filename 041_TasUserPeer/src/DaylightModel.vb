@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 ''' <summary>
 ''' Dta model for current Daylight Factor processing session
 ''' </summary>

@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class IncludeExcludeNode
 
-    Inherits CYDAFEN.Controls.Tree.Node
+    Inherits EDSL.Controls.Tree.Node
 
 
     Sub New(label As String)

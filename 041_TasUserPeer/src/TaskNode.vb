@@ -1,5 +1,5 @@
 Imports TAS3D
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 ''' <summary>
 ''' Tree node for one simulation job. It keeps the latest status text and progress for display and

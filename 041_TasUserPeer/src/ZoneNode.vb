@@ -1,6 +1,6 @@
 Public Class ZoneNode
 
-    Inherits CYDAFEN.Controls.Tree.Node
+    Inherits EDSL.Controls.Tree.Node
 
     ''' <summary>
     ''' The image list must be stored before setIcon runs, because setIcon reads images from it.

@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 ''' <summary>
 ''' Moves zone nodes between the included and excluded groups. It keeps each group's Nodes and its
@@ -6,7 +6,7 @@ Imports CYDAFEN.Controls
 ''' </summary>
 Public Class ZoneSelectionHelper
 
-    Private WithEvents tvSelectZones As CYDAFEN.Controls.Tree.TreeViewAdv 'defined within the user control
+    Private WithEvents tvSelectZones As EDSL.Controls.Tree.TreeViewAdv 'defined within the user control
     Private WithEvents RightClickMenu As ContextMenuStrip
     Private WithEvents ExcludeToolStripMenuItem As ToolStripMenuItem
     Private WithEvents _includeNode As IncludeExcludeNode
@@ -15,7 +15,7 @@ Public Class ZoneSelectionHelper
     Private WithEvents _userControl As UserControl
 
 
-    Public Sub New(ByRef uc As UserControl, ByRef treeView As CYDAFEN.Controls.Tree.TreeViewAdv, ByRef right_click_menu As ContextMenuStrip, ByRef incNode As IncludeExcludeNode, ByRef exNode As IncludeExcludeNode, ByRef includeMenu As ToolStripMenuItem, ByRef excludeMenu As ToolStripMenuItem)
+    Public Sub New(ByRef uc As UserControl, ByRef treeView As EDSL.Controls.Tree.TreeViewAdv, ByRef right_click_menu As ContextMenuStrip, ByRef incNode As IncludeExcludeNode, ByRef exNode As IncludeExcludeNode, ByRef includeMenu As ToolStripMenuItem, ByRef excludeMenu As ToolStripMenuItem)
         Me.tvSelectZones = treeView
         Me.RightClickMenu = right_click_menu
         Me.ExcludeToolStripMenuItem = excludeMenu
@@ -97,7 +97,7 @@ Public Class ZoneSelectionHelper
         End If
     End Sub
 
-    Private Sub SortNodeCollection(ByRef collection As System.Collections.ObjectModel.Collection(Of CYDAFEN.Controls.Tree.Node))
+    Private Sub SortNodeCollection(ByRef collection As System.Collections.ObjectModel.Collection(Of EDSL.Controls.Tree.Node))
 
         ' Natural sort on each Tag's zoneName, so "Zone 2" comes before "Zone 10". Every Tag must
         ' expose zoneName, because this is late bound.

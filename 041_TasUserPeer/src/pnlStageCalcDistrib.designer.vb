@@ -34,18 +34,18 @@ Partial Class pnlStageCalcDistrib
         Me.pbarPerformingCalcs = New System.Windows.Forms.ProgressBar()
         Me.pbarInterpolating = New System.Windows.Forms.ProgressBar()
         Me.pbCollatingResults = New System.Windows.Forms.PictureBox()
-        Me.tvaWorkers = New CYDAFEN.Controls.Tree.TreeViewAdv()
-        Me.TaskName = New CYDAFEN.Controls.Tree.TreeColumn()
-        Me.Stat = New CYDAFEN.Controls.Tree.TreeColumn()
-        Me.Pending = New CYDAFEN.Controls.Tree.TreeColumn()
-        Me.Prog = New CYDAFEN.Controls.Tree.TreeColumn()
-        Me.niIcon = New CYDAFEN.Controls.Tree.NodeControls.NodeIcon()
-        Me.ndName = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
-        Me.ndProgress = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
-        Me.Progress = New CYDAFEN.Controls.Tree.NodeControls.NodeStateIcon()
-        Me.ProgressText = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
-        Me.ndPendingJobs = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
-        Me.ndStatus = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
+        Me.tvaWorkers = New EDSL.Controls.Tree.TreeViewAdv()
+        Me.TaskName = New EDSL.Controls.Tree.TreeColumn()
+        Me.Stat = New EDSL.Controls.Tree.TreeColumn()
+        Me.Pending = New EDSL.Controls.Tree.TreeColumn()
+        Me.Prog = New EDSL.Controls.Tree.TreeColumn()
+        Me.niIcon = New EDSL.Controls.Tree.NodeControls.NodeIcon()
+        Me.ndName = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
+        Me.ndProgress = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
+        Me.Progress = New EDSL.Controls.Tree.NodeControls.NodeStateIcon()
+        Me.ProgressText = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
+        Me.ndPendingJobs = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
+        Me.ndStatus = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
         Me.btnRecover = New System.Windows.Forms.Button()
         Me.lblPendingQueueSize = New System.Windows.Forms.Label()
         Me.lblStatus = New System.Windows.Forms.Label()
@@ -212,7 +212,7 @@ Partial Class pnlStageCalcDistrib
         Me.tvaWorkers.NodeControls.Add(Me.ndPendingJobs)
         Me.tvaWorkers.NodeControls.Add(Me.ndStatus)
         Me.tvaWorkers.SelectedNode = Nothing
-        Me.tvaWorkers.SelectionMode = CYDAFEN.Controls.Tree.TreeSelectionMode.Multi
+        Me.tvaWorkers.SelectionMode = EDSL.Controls.Tree.TreeSelectionMode.Multi
         Me.tvaWorkers.Size = New System.Drawing.Size(660, 325)
         Me.tvaWorkers.TabIndex = 12
         Me.tvaWorkers.Text = "TreeViewAdv1"
@@ -476,19 +476,19 @@ Partial Class pnlStageCalcDistrib
 
     End Sub
     Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
-    Friend WithEvents TaskName As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents Prog As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents Pending As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents Stat As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents ndName As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents ndProgress As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents ndPendingJobs As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents ndStatus As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents TaskName As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents Prog As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents Pending As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents Stat As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents ndName As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ndProgress As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ndPendingJobs As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ndStatus As EDSL.Controls.Tree.NodeControls.NodeTextBox
     Friend WithEvents imgProgGreen As ImageList
-    Friend WithEvents Progress As CYDAFEN.Controls.Tree.NodeControls.NodeStateIcon
-    Friend WithEvents ProgressText As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents Progress As EDSL.Controls.Tree.NodeControls.NodeStateIcon
+    Friend WithEvents ProgressText As EDSL.Controls.Tree.NodeControls.NodeTextBox
     Friend WithEvents imglstIcons As ImageList
-    Friend WithEvents niIcon As CYDAFEN.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents niIcon As EDSL.Controls.Tree.NodeControls.NodeIcon
     Friend WithEvents imglstNodeIcons As ImageList
     Friend WithEvents tvaRightClick As ContextMenuStrip
     Friend WithEvents itmExpand As ToolStripMenuItem
@@ -506,7 +506,7 @@ Partial Class pnlStageCalcDistrib
     Friend WithEvents pbarSendingJobs As ProgressBar
     Friend WithEvents pbarPerformingCalcs As ProgressBar
     Friend WithEvents lblStatus As Label
-    Friend WithEvents tvaWorkers As CYDAFEN.Controls.Tree.TreeViewAdv
+    Friend WithEvents tvaWorkers As EDSL.Controls.Tree.TreeViewAdv
     Friend WithEvents Label3 As Label
     Friend WithEvents Label1 As Label
     Friend WithEvents lblPerform As Label

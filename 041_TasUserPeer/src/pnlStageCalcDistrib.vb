@@ -17,7 +17,7 @@ Public Class pnlStageCalcDistrib
     Dim _factory As ChannelFactory(Of TasPeerWCFComm.TasPeerWCFComm.IWorker)
     Dim _clientChannel As TasPeerWCFComm.TasPeerWCFComm.IWorker
     Dim _workers As Dictionary(Of Guid, WorkerStatus)
-    Dim workerModel As New CYDAFEN.Controls.Tree.TreeModel
+    Dim workerModel As New EDSL.Controls.Tree.TreeModel
     Dim computerNodesCollection As Collection = New Collection
     Dim WithEvents bwReturnWork As BackgroundWorker
     Dim bwBtnRun As BackgroundWorker
@@ -47,7 +47,7 @@ Public Class pnlStageCalcDistrib
                 Else
                     fp = "stream"
                 End If
-                Dim ss As CYDAFEN.Controls.Security.SecureString = New CYDAFEN.Controls.Security.SecureString(fp)
+                Dim ss As EDSL.Controls.Security.SecureString = New EDSL.Controls.Security.SecureString(fp)
                 ss.Encrypt(TasPeerWCFComm.EncryptionKey.getKey)
                 _clientChannel.WorkerValidatePing(ws.WorkerID, ss)
             Next
@@ -351,7 +351,7 @@ TerminateLoops:
 
 
                 If System.IO.File.Exists(returnedWork.PathT3D.FilePathToUse) Then
-                    While CYDAFEN.Controls.FileAccess.IsFileOpen(returnedWork.PathT3D.FilePathToUse)
+                    While EDSL.Controls.FileAccess.IsFileOpen(returnedWork.PathT3D.FilePathToUse)
 
                         Threading.Thread.Sleep(1000)
                         maxRetries += 1
@@ -397,7 +397,7 @@ TerminateLoops:
 
                 Next
 
-                CYDAFEN.Controls.FileAccess.ClearCOMObject(TasDoc)
+                EDSL.Controls.FileAccess.ClearCOMObject(TasDoc)
 
                 For Each myCalc As CalcObj In theApp.cbdmData.CalcObjCol
                     If returnedWork.WorkItemId = myCalc.WorkerItem.WorkItemId Then
@@ -497,7 +497,7 @@ TerminateLoops:
                                 End If
                             Next
                             consolidatedTBDfile.save()
-                            CYDAFEN.Controls.FileAccess.ClearCOMObject(consolidatedTBDfile)
+                            EDSL.Controls.FileAccess.ClearCOMObject(consolidatedTBDfile)
 
                             If File.Exists(theApp.shadingModel.t3dMasterCopy) Then
                                 My.Computer.FileSystem.DeleteFile(theApp.shadingModel.t3dMasterCopy)
@@ -553,7 +553,7 @@ TerminateLoops:
 
                                 Next
                             End If
-                            CYDAFEN.Controls.FileAccess.ClearCOMObject(fileToImport)
+                            EDSL.Controls.FileAccess.ClearCOMObject(fileToImport)
                         Next
                         T3dActiveDoc.Save()
                     End If
@@ -695,7 +695,7 @@ TerminateLoops:
                     Next
                 Next
 
-                CYDAFEN.Controls.FileAccess.ClearCOMObject(masterfile)
+                EDSL.Controls.FileAccess.ClearCOMObject(masterfile)
                 masterfile = Nothing
 
                 Dim calcObjName As String = ""
@@ -943,12 +943,12 @@ TerminateLoops:
     Sub RedistributeWork(Target As Guid, Destination As Guid) Implements IWorker.RedistributeWork
     End Sub
 
-    Sub WorkerValidatePing(targetWorkerID As Guid, path As CYDAFEN.Controls.Security.SecureString) Implements IWorker.WorkerValidatePing
+    Sub WorkerValidatePing(targetWorkerID As Guid, path As EDSL.Controls.Security.SecureString) Implements IWorker.WorkerValidatePing
 
 
     End Sub
 
-    Sub WorkerValidatePong(workerID As Guid, path As CYDAFEN.Controls.Security.SecureString, validation As TasPeerWCFComm.validationResult) Implements IWorker.WorkerValidatePong
+    Sub WorkerValidatePong(workerID As Guid, path As EDSL.Controls.Security.SecureString, validation As TasPeerWCFComm.validationResult) Implements IWorker.WorkerValidatePong
         If Not validation Is Nothing Then
             If (_workers(workerID).State And WorkerState.validationFailed) = 0 Then
                 If Not validation.passedAllTests Then
@@ -1022,14 +1022,14 @@ TerminateLoops:
                 If ((WorkerState.AbortedByUser And status.State) = 0) Then
                     'pending 
                     _workers(status.WorkerID).State = WorkerState.Validating
-                    Dim ss As CYDAFEN.Controls.Security.SecureString
+                    Dim ss As EDSL.Controls.Security.SecureString
                     Dim fp As String
                     If theApp.WzdData.FileShareMode = FileTransfers.Enums.FileSharingMode.CopyToServer Then
                         fp = theApp.WzdData.UNCDirectory
                     Else
                         fp = "stream"
                     End If
-                    ss = New CYDAFEN.Controls.Security.SecureString(fp)
+                    ss = New EDSL.Controls.Security.SecureString(fp)
                     ss.Encrypt(TasPeerWCFComm.EncryptionKey.getKey)
                     _clientChannel.WorkerValidatePing(status.WorkerID, ss)
                 Else
@@ -1073,12 +1073,12 @@ TerminateLoops:
     End Sub
 
 
-    Private Sub tvaWorkers_ColumnClicked(ByVal sender As Object, ByVal e As CYDAFEN.Controls.Tree.TreeColumnEventArgs) Handles tvaWorkers.ColumnClicked
+    Private Sub tvaWorkers_ColumnClicked(ByVal sender As Object, ByVal e As EDSL.Controls.Tree.TreeColumnEventArgs) Handles tvaWorkers.ColumnClicked
         SyncLock (workerModel)
 
-            Dim tvAdv As CYDAFEN.Controls.Tree.TreeViewAdv = CType(sender, CYDAFEN.Controls.Tree.TreeViewAdv)
-            Dim myListofNodes As New List(Of CYDAFEN.Controls.Tree.Node)
-            For Each n As CYDAFEN.Controls.Tree.Node In workerModel.Nodes
+            Dim tvAdv As EDSL.Controls.Tree.TreeViewAdv = CType(sender, EDSL.Controls.Tree.TreeViewAdv)
+            Dim myListofNodes As New List(Of EDSL.Controls.Tree.Node)
+            For Each n As EDSL.Controls.Tree.Node In workerModel.Nodes
                 myListofNodes.Add(n)
             Next
 
@@ -1086,17 +1086,17 @@ TerminateLoops:
                 Case SortOrder.None, SortOrder.Ascending
                     Select Case e.Column.Index
                         Case 0
-                            myListofNodes = (myListofNodes.OrderBy(Function(x As computerNode) x.Name, New CYDAFEN.Controls.Tree.NaturalStringComparer)).ToList
+                            myListofNodes = (myListofNodes.OrderBy(Function(x As computerNode) x.Name, New EDSL.Controls.Tree.NaturalStringComparer)).ToList
                     End Select
                 Case SortOrder.Descending
                     Select Case e.Column.Index
                         Case 0
-                            myListofNodes = (myListofNodes.OrderByDescending(Function(x As computerNode) x.Name, New CYDAFEN.Controls.Tree.NaturalStringComparer)).ToList
+                            myListofNodes = (myListofNodes.OrderByDescending(Function(x As computerNode) x.Name, New EDSL.Controls.Tree.NaturalStringComparer)).ToList
                     End Select
             End Select
 
 
-            For Each thisNode As CYDAFEN.Controls.Tree.Node In myListofNodes
+            For Each thisNode As EDSL.Controls.Tree.Node In myListofNodes
                 Dim thisCMNode As computerNode = CType(thisNode, computerNode)
                 Dim x As Boolean = tvaWorkers.FindNodeByTag(thisNode).IsExpanded()
                 workerModel.Nodes.Remove(thisCMNode)
@@ -1124,7 +1124,7 @@ TerminateLoops:
     Private Sub tvaWorkers_KeyPress(sender As Object, e As KeyEventArgs) Handles tvaWorkers.KeyDown
         'Ctrl+A selects all nodes 
         If (e.KeyCode And Keys.KeyCode) = Keys.A AndAlso e.Modifiers = Keys.Control Then
-            For Each n As CYDAFEN.Controls.Tree.TreeNodeAdv In tvaWorkers.AllNodes
+            For Each n As EDSL.Controls.Tree.TreeNodeAdv In tvaWorkers.AllNodes
                 n.IsSelected = True
             Next
         End If
@@ -1137,19 +1137,19 @@ TerminateLoops:
     End Sub
 
     Private Sub itmExpand_Click(sender As Object, e As EventArgs) Handles itmExpand.Click
-        For Each thisNode As CYDAFEN.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
+        For Each thisNode As EDSL.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
             thisNode.Expand()
         Next
     End Sub
 
     Private Sub itmCollapse_Click(sender As Object, e As EventArgs) Handles itmCollapse.Click
-        For Each thisNode As CYDAFEN.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
+        For Each thisNode As EDSL.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
             thisNode.Collapse()
         Next
     End Sub
 
     Private Sub itmExclude_Click(sender As Object, e As EventArgs) Handles itmExclude.Click
-        For Each thisNode As CYDAFEN.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
+        For Each thisNode As EDSL.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
             Dim thisTag = thisNode.Tag
             Dim myWorker As workerNode = TryCast(thisTag, workerNode)
             Dim myComputer As computerNode = TryCast(thisTag, computerNode)
@@ -1177,7 +1177,7 @@ TerminateLoops:
 
     Private Sub itmInclude_Click(sender As Object, e As EventArgs) Handles itmInclude.Click
         Dim myWorkerCollection As New List(Of workerNode)
-        For Each thisNode As CYDAFEN.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
+        For Each thisNode As EDSL.Controls.Tree.TreeNodeAdv In tvaWorkers.SelectedNodes
             Dim thisTag = thisNode.Tag
 
 
@@ -1201,7 +1201,7 @@ TerminateLoops:
             Else
                 fp = "stream"
             End If
-            Dim ss As CYDAFEN.Controls.Security.SecureString = New CYDAFEN.Controls.Security.SecureString(fp)
+            Dim ss As EDSL.Controls.Security.SecureString = New EDSL.Controls.Security.SecureString(fp)
             ss.Encrypt(TasPeerWCFComm.EncryptionKey.getKey)
             _clientChannel.WorkerValidatePing(myWorker.workerIDField, ss)
             myWorker.setIcon(workerNode.iconState.Included)

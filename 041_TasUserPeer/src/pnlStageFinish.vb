@@ -87,7 +87,7 @@ Public Class pnlStageFinish
         t.T3DFileName_Field = theApp.WzdData.t3dRootPath
         t.FilePath_Field = theApp.WzdData.t3dRootPath
         t.DateCreated_Field = DateTime.Now
-        t.AutomaticImageOption = CYDAFEN.Controls.TasDrawZones.ZoneResultDisplays.Surfaces
+        t.AutomaticImageOption = EDSL.Controls.TasDrawZones.ZoneResultDisplays.Surfaces
         t.tbdGen = New objTBDGen(T3dActiveDoc)
         t.tbdGen.GenerateTBD(openMode.nightVent, False)
         Me.PnlMain1.SetReportType(reportEnums.ReportType.CBDM)
@@ -118,7 +118,7 @@ Public Class pnlStageFinish
             t.T3DFileName_Field = theApp.WzdData.t3dRootPath
             t.FilePath_Field = theApp.WzdData.t3dRootPath
             t.DateCreated_Field = DateTime.Now
-            t.AutomaticImageOption = CYDAFEN.Controls.TasDrawZones.ZoneResultDisplays.Thermostat
+            t.AutomaticImageOption = EDSL.Controls.TasDrawZones.ZoneResultDisplays.Thermostat
             t.tbdGen = New objTBDGen(T3dActiveDoc)
             t.tbdGen.GenerateTBD(openMode.nightVent, False)
             Me.PnlMain1.SetReportType(reportEnums.ReportType.CBDM)

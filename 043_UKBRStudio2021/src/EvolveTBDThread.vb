@@ -2,7 +2,7 @@ Imports UKBRData2021.Functions
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports UKBRData2021
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 
 ''' <summary>
 ''' Converts the TBD file on a BackgroundWorker. No exception escapes DoWork; failures set

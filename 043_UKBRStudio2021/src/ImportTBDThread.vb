@@ -107,9 +107,9 @@ Class ImportTBDThread
                     Dim strTBDFile As String = ss.SourceTBD.FilePath
                     ' Exit Sub leaves DoWork without reaching the Catch, so ThreadResult stays OK
                     ' and no error is reported.
-                    If Not CYDAFEN.Controls.FileAccess.TryOpenFileReadOnly(strTBDFile, frmMain.AutomatedTest) Then Exit Sub
+                    If Not EDSL.Controls.FileAccess.TryOpenFileReadOnly(strTBDFile, frmMain.AutomatedTest) Then Exit Sub
                     srcTBD = Nothing
-                    CYDAFEN.Controls.Retry.RetryAction(Sub() srcTBD = New TBD.TBDDocumentClass, 5, 100)
+                    EDSL.Controls.Retry.RetryAction(Sub() srcTBD = New TBD.TBDDocumentClass, 5, 100)
                     srcTBD.openReadOnly(strTBDFile)
                     'Getting rid of misbehaved/outputs
                     Dim tbdPolyType As TBD.ApertureType = Nothing
@@ -187,7 +187,7 @@ Class ImportTBDThread
                                 TheThread.ReportProgress(ThreadProgress.ImportTBDProgress.LoadSourceFileError, msg)
                                 ' The COM document is released here because the Throw skips the
                                 ' normal close further down.
-                                CYDAFEN.Controls.FileAccess.ClearCOMObject(srcTBD)
+                                EDSL.Controls.FileAccess.ClearCOMObject(srcTBD)
                                 srcTBD = Nothing
                                 Throw New Exception(msg)
                             End If
@@ -309,7 +309,7 @@ Class ImportTBDThread
                         If Not tbdZone.GetIC(1) Is Nothing Then
                             Dim msg = "Zone """ & tbdZone.name & """  has more than one internal condition."
                             TheThread.ReportProgress(ThreadProgress.ImportTBDProgress.LoadSourceFileError, msg)
-                            CYDAFEN.Controls.FileAccess.ClearCOMObject(srcTBD)
+                            EDSL.Controls.FileAccess.ClearCOMObject(srcTBD)
                             srcTBD = Nothing
                             Throw New Exception(msg)
                         End If
@@ -319,7 +319,7 @@ Class ImportTBDThread
                     ' This covers a model with no zones at all. The next check covers zones that
                     ' exist but are all hidden.
                     If m.Zones.Count = 0 Then
-                        CYDAFEN.Controls.FileAccess.ClearCOMObject(srcTBD)
+                        EDSL.Controls.FileAccess.ClearCOMObject(srcTBD)
                         srcTBD = Nothing
                         Dim msg2 = "No servicable zones in model." & vbNewLine &
                             "Ensure that your zones have the latest version of the NCM internal conditions applied."
@@ -510,7 +510,7 @@ Class ImportTBDThread
                     ' Normal release of the COM document. The error paths above release it
                     ' themselves before throwing.
                     srcTBD.close()
-                    CYDAFEN.Controls.FileAccess.ClearCOMObject(srcTBD)
+                    EDSL.Controls.FileAccess.ClearCOMObject(srcTBD)
                     srcTBD = Nothing
 
 #End Region

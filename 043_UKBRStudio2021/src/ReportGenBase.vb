@@ -3,9 +3,9 @@
 ''' per-floor-area summaries.
 ''' </summary>
 Public MustInherit Class ReportGenBase
-    Protected ReportView As EDSL.ReportGenerator.pnlMain
+    Protected ReportView As CYDAFEN.ReportGenerator.pnlMain
 
-    Public Sub New(ByRef rptView As EDSL.ReportGenerator.pnlMain)
+    Public Sub New(ByRef rptView As CYDAFEN.ReportGenerator.pnlMain)
         ' Rejects a null panel here, so derived reports can use ReportView without checking it.
         If rptView Is Nothing Then Throw New ArgumentNullException(NameOf(rptView))
         ReportView = rptView
@@ -32,13 +32,13 @@ Public MustInherit Class ReportGenBase
         End Select
     End Sub
 
-    Protected Shared Function GenerateEPCEnergyUseObjectForCO2EmissionsResults(_set As UKBRData2021.FileSet, _type As UKBRData2021.EPCAnalysis) As EDSL.ReportGenerator.objEPCEnergyUse
+    Protected Shared Function GenerateEPCEnergyUseObjectForCO2EmissionsResults(_set As UKBRData2021.FileSet, _type As UKBRData2021.EPCAnalysis) As CYDAFEN.ReportGenerator.objEPCEnergyUse
         ' Returns Nothing when there are no results, so callers must handle a missing summary.
         If _set?.ResultSet Is Nothing Then Return Nothing
 
         ' Each end use is the first yearly value divided by FloorArea. A zero area gives infinity
         ' or NaN here rather than an exception.
-        Dim bldgInfo As New EDSL.ReportGenerator.objEPCEnergyUse With {.Area = _set.ResultSet.FloorArea,
+        Dim bldgInfo As New CYDAFEN.ReportGenerator.objEPCEnergyUse With {.Area = _set.ResultSet.FloorArea,
                                                                       .Heating = _set.ResultSet.Heating.CalculateCO2Emissions(UKBRData2021.ResultTimeStepType.YEAR)(0) / _set.ResultSet.FloorArea,
                                                                       .Cooling = _set.ResultSet.Cooling.CalculateCO2Emissions(UKBRData2021.ResultTimeStepType.YEAR)(0) / _set.ResultSet.FloorArea,
                                                                       .DHW = _set.ResultSet.DHW.CalculateCO2Emissions(UKBRData2021.ResultTimeStepType.YEAR)(0) / _set.ResultSet.FloorArea,
@@ -60,10 +60,10 @@ Public MustInherit Class ReportGenBase
         Return bldgInfo
     End Function
 
-    Protected Shared Function GenerateEPCEnergyUseObjectForPrimaryEnergyResults(_set As UKBRData2021.FileSet, _type As UKBRData2021.EPCAnalysis) As EDSL.ReportGenerator.objEPCEnergyUse
+    Protected Shared Function GenerateEPCEnergyUseObjectForPrimaryEnergyResults(_set As UKBRData2021.FileSet, _type As UKBRData2021.EPCAnalysis) As CYDAFEN.ReportGenerator.objEPCEnergyUse
         If _set?.ResultSet Is Nothing Then Return Nothing
 
-        Dim bldgInfo As New EDSL.ReportGenerator.objEPCEnergyUse With {.Area = _set.ResultSet.FloorArea,
+        Dim bldgInfo As New CYDAFEN.ReportGenerator.objEPCEnergyUse With {.Area = _set.ResultSet.FloorArea,
                                                                       .Heating = _set.ResultSet.Heating.CalculatePrimaryEnergyConsumption(UKBRData2021.ResultTimeStepType.YEAR)(0) / _set.ResultSet.FloorArea,
                                                                       .Cooling = _set.ResultSet.Cooling.CalculatePrimaryEnergyConsumption(UKBRData2021.ResultTimeStepType.YEAR)(0) / _set.ResultSet.FloorArea,
                                                                       .DHW = _set.ResultSet.DHW.CalculatePrimaryEnergyConsumption(UKBRData2021.ResultTimeStepType.YEAR)(0) / _set.ResultSet.FloorArea,
@@ -81,11 +81,11 @@ Public MustInherit Class ReportGenBase
         Return bldgInfo
     End Function
 
-    Protected Shared Function GenerateEPCEnergyUseObjectForAnnualConsumption(theSet As UKBRData2021.FileSet, type As UKBRData2021.EPCAnalysis, typeString As String) As EDSL.ReportGenerator.objEPCEnergyUse
+    Protected Shared Function GenerateEPCEnergyUseObjectForAnnualConsumption(theSet As UKBRData2021.FileSet, type As UKBRData2021.EPCAnalysis, typeString As String) As CYDAFEN.ReportGenerator.objEPCEnergyUse
         ' Returns Nothing when there are no results.
         If theSet?.ResultSet Is Nothing Then Return Nothing
 
-        Dim bldgInfo As New EDSL.ReportGenerator.objEPCEnergyUse
+        Dim bldgInfo As New CYDAFEN.ReportGenerator.objEPCEnergyUse
         bldgInfo.Name = typeString
         bldgInfo.Area = theSet.ResultSet.FloorArea
         ' Each total is divided by 1000 times the area, e.g. 250000 over 500 m² gives 0.5.
@@ -113,8 +113,8 @@ Public MustInherit Class ReportGenBase
     ''' _set and its ResultSet must both be set, since this function dereferences them without a
     ''' check.
     ''' </summary>
-    Protected Shared Function GenerateEPCEnergyUseObjectForAnnualDemand(_set As UKBRData2021.FileSet, _type As UKBRData2021.EPCAnalysis) As EDSL.ReportGenerator.objEPCEnergyUse
-        Dim bldgInfo As New EDSL.ReportGenerator.objEPCEnergyUse
+    Protected Shared Function GenerateEPCEnergyUseObjectForAnnualDemand(_set As UKBRData2021.FileSet, _type As UKBRData2021.EPCAnalysis) As CYDAFEN.ReportGenerator.objEPCEnergyUse
+        Dim bldgInfo As New CYDAFEN.ReportGenerator.objEPCEnergyUse
         bldgInfo.Area = _set.ResultSet.FloorArea
         bldgInfo.Heating = _set.ResultSet.GetHeatingDemand(UKBRData2021.ResultTimeStepType.YEAR)(0) / (1000 * bldgInfo.Area)
         bldgInfo.Cooling = _set.ResultSet.GetCoolingDemand(UKBRData2021.ResultTimeStepType.YEAR)(0) / (1000 * bldgInfo.Area)

@@ -1,5 +1,5 @@
 Imports EDSL.Controls
-Imports EDSL.ReportGenerator
+Imports CYDAFEN.ReportGenerator
 Public Class SolarGainReportGenerator
     Inherits ReportGenBase
 

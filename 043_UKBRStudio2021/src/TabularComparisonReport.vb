@@ -1,6 +1,6 @@
 Imports UKBRData2021
 Imports CYDAFEN.ReportGenerator
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 
 
 Public Class TabularComparisonReport

@@ -1,7 +1,7 @@
 Imports UKBRData2021
 Imports TBD
 Imports CYDAFEN.ReportGenerator
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TPDx2021
 Imports TPDx2021.tpdxEnums
 

@@ -23,13 +23,13 @@ Partial Class frmLightingImportFeedback
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmLightingImportFeedback))
-        Me.tv = New CYDAFEN.Controls.Tree.TreeViewAdv()
-        Me.tcSeverity = New CYDAFEN.Controls.Tree.TreeColumn()
-        Me.tcMessage = New CYDAFEN.Controls.Tree.TreeColumn()
-        Me.tcZone = New CYDAFEN.Controls.Tree.TreeColumn()
-        Me.ntSeverity = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
-        Me.ntMessage = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
-        Me.ntZone = New CYDAFEN.Controls.Tree.NodeControls.NodeTextBox()
+        Me.tv = New EDSL.Controls.Tree.TreeViewAdv()
+        Me.tcSeverity = New EDSL.Controls.Tree.TreeColumn()
+        Me.tcMessage = New EDSL.Controls.Tree.TreeColumn()
+        Me.tcZone = New EDSL.Controls.Tree.TreeColumn()
+        Me.ntSeverity = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
+        Me.ntMessage = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
+        Me.ntZone = New EDSL.Controls.Tree.NodeControls.NodeTextBox()
         Me.btnContinue = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
@@ -124,12 +124,12 @@ Partial Class frmLightingImportFeedback
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents tv As CYDAFEN.Controls.Tree.TreeViewAdv
-    Friend WithEvents tcSeverity As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcMessage As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcZone As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents ntSeverity As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents ntMessage As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents ntZone As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents tv As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents tcSeverity As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcMessage As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcZone As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents ntSeverity As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ntMessage As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents ntZone As EDSL.Controls.Tree.NodeControls.NodeTextBox
     Friend WithEvents btnContinue As Button
 End Class

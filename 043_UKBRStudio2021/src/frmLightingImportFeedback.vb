@@ -1,6 +1,6 @@
 Option Strict On
 
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports UKBRData2021
 
 Public Class frmLightingImportFeedback

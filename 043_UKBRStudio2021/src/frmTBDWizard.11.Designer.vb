@@ -3,61 +3,61 @@ Partial Class frmTBDWizard
 
     Friend WithEvents TableLayoutPanel5 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents tvaInfiltration As CYDAFEN.Controls.Tree.TreeViewAdv
+    Friend WithEvents tvaInfiltration As EDSL.Controls.Tree.TreeViewAdv
     Friend WithEvents chkAirPermCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents WizardPageBase9 As CYDAFEN.Controls.Wizard.WizardPageBase
+    Friend WithEvents WizardPageBase9 As EDSL.Controls.Wizard.WizardPageBase
     Friend WithEvents tlpHVACSetup As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents flpActive As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents lblActive As System.Windows.Forms.Label
     Friend WithEvents lblName As System.Windows.Forms.Label
     Friend WithEvents TableLayoutPanel6 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents tvwHVACSetups As CYDAFEN.Controls.Tree.TreeViewAdv
-    Friend WithEvents tcHVACName As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcHVACSys As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcHVACDesc As CYDAFEN.Controls.Tree.TreeColumn
+    Friend WithEvents tvwHVACSetups As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents tcHVACName As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcHVACSys As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcHVACDesc As EDSL.Controls.Tree.TreeColumn
     Friend WithEvents flpButtons As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents btnHVACAdd As System.Windows.Forms.Button
     Friend WithEvents btnHVACCopy As System.Windows.Forms.Button
     Friend WithEvents btnHVACDel As System.Windows.Forms.Button
-    Friend WithEvents nodHVACName As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodHVACCount As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodHVACDesc As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodActive As CYDAFEN.Controls.Tree.NodeControls.NodeIcon
-    Public WithEvents tvaLighting As CYDAFEN.Controls.Tree.TreeViewAdv
+    Friend WithEvents nodHVACName As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodHVACCount As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodHVACDesc As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodActive As EDSL.Controls.Tree.NodeControls.NodeIcon
+    Public WithEvents tvaLighting As EDSL.Controls.Tree.TreeViewAdv
     Friend WithEvents chkAlt6 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAlt5 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAlt4 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAlt3 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAlt2 As System.Windows.Forms.CheckBox
     Friend WithEvents chkAlt1 As System.Windows.Forms.CheckBox
-    Friend WithEvents TreeColumn15 As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents TreeColumn16 As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents NodeTextBox17 As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents NodeTextBox18 As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents TreeColumn17 As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents NodeTextBox19 As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents TreeColumn15 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn16 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents NodeTextBox17 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents NodeTextBox18 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents TreeColumn17 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents NodeTextBox19 As EDSL.Controls.Tree.NodeControls.NodeTextBox
     Friend WithEvents chkLENI As System.Windows.Forms.CheckBox
     Friend WithEvents tlpProjectDetails As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents txtAncillaryFan As System.Windows.Forms.TextBox
     Friend WithEvents txtAncillaryPump As System.Windows.Forms.TextBox
-    Friend WithEvents WizardPageBase11 As CYDAFEN.Controls.Wizard.WizardPageBase
+    Friend WithEvents WizardPageBase11 As EDSL.Controls.Wizard.WizardPageBase
     Friend WithEvents tlpLSSetup As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents flpLSActive As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents lblLSActive As System.Windows.Forms.Label
     Friend WithEvents lblLSName As System.Windows.Forms.Label
     Friend WithEvents TableLayoutPanelLS As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents tvwLSSetups As CYDAFEN.Controls.Tree.TreeViewAdv
-    Friend WithEvents tcLSName As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents tcLSDesc As CYDAFEN.Controls.Tree.TreeColumn
+    Friend WithEvents tvwLSSetups As EDSL.Controls.Tree.TreeViewAdv
+    Friend WithEvents tcLSName As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents tcLSDesc As EDSL.Controls.Tree.TreeColumn
     Friend WithEvents flpLSButtons As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents btnLSAdd As System.Windows.Forms.Button
     Friend WithEvents btnLSCopy As System.Windows.Forms.Button
     Friend WithEvents btnLSDel As System.Windows.Forms.Button
-    Friend WithEvents nodLSName As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodLSDesc As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents nodLSActive As CYDAFEN.Controls.Tree.NodeControls.NodeIcon
+    Friend WithEvents nodLSName As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodLSDesc As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents nodLSActive As EDSL.Controls.Tree.NodeControls.NodeIcon
     Friend WithEvents txtSTER2002 As System.Windows.Forms.TextBox
     Friend WithEvents lblSTER2002 As System.Windows.Forms.Label
 End Class

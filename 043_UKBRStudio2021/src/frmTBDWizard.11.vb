@@ -2,11 +2,11 @@ Option Explicit On
 
 Imports UKBRData2021
 Imports System.Windows.Forms
-Imports CYDAFEN.Controls.Tree
+Imports EDSL.Controls.Tree
 Imports CYDAFEN.Reports
 Imports System.Drawing.Printing
 Imports System.Drawing
-Imports CYDAFEN.Controls.CYDAFENText
+Imports EDSL.Controls.CYDAFENText
 Imports System.Collections.ObjectModel
 
 Partial Public Class frmTBDWizard
@@ -14,7 +14,7 @@ Partial Public Class frmTBDWizard
 
 #Region "TV Node Classes"
     Friend Class InfiltrationBuildingNode
-        Inherits CYDAFEN.Controls.Tree.Node
+        Inherits EDSL.Controls.Tree.Node
 
         ''' <summary>
         ''' It starts as a new SourceSet, so GetACH can read CIBSEBuildingSize before one is
@@ -92,7 +92,7 @@ Partial Public Class frmTBDWizard
     End Class
 
     Friend Class InfiltrationNode
-        Inherits CYDAFEN.Controls.Tree.Node
+        Inherits EDSL.Controls.Tree.Node
         Private zonesField As New Collection(Of Zone)
         Private activityIDField As Integer
         Private icNameField As String
@@ -233,7 +233,7 @@ Partial Public Class frmTBDWizard
 
 
     Friend Class BuildingElementNode
-        Inherits CYDAFEN.Controls.Tree.Node
+        Inherits EDSL.Controls.Tree.Node
 
         Private buildingElementsField As New Collection(Of BuildingElement)
 
@@ -261,7 +261,7 @@ Partial Public Class frmTBDWizard
     End Class
 
     Friend Class LightingZoneNode
-        Inherits CYDAFEN.Controls.Tree.Node
+        Inherits EDSL.Controls.Tree.Node
 
         Private zoneField As Zone
 
@@ -445,7 +445,7 @@ Partial Public Class frmTBDWizard
     End Class
 
     Friend Class HVACSetupNode
-        Inherits CYDAFEN.Controls.Tree.Node
+        Inherits EDSL.Controls.Tree.Node
 
         Dim isActive As Boolean
         Dim ModelField As TPDx2021.Model
@@ -518,7 +518,7 @@ Partial Public Class frmTBDWizard
     End Class
 
     Friend Class LightingSetupNode
-        Inherits CYDAFEN.Controls.Tree.Node
+        Inherits EDSL.Controls.Tree.Node
 
         Dim isActive As Boolean
         Dim SetupField As LightingSetup

@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls.Wizard
+Imports EDSL.Controls.Wizard
 Imports TPDx2021
 Imports UKBRData2021
 
@@ -60,7 +60,7 @@ Partial Public Class frmTBDWizard
 
     End Sub
 
-    Private Sub WizardForm1_PageShown(ByVal sender As Object, ByVal e As CYDAFEN.Controls.Wizard.WizardForm.EventNextArgs) Handles WizardForm1.PageShown
+    Private Sub WizardForm1_PageShown(ByVal sender As Object, ByVal e As EDSL.Controls.Wizard.WizardForm.EventNextArgs) Handles WizardForm1.PageShown
         Try
             ' The list entry is only selected when it exists. Errors are swallowed so that keeping
             ' the list in step never stops the page from showing.
@@ -75,7 +75,7 @@ Partial Public Class frmTBDWizard
         End Try
     End Sub
 
-    Private Sub WizardForm1_Next(ByVal sender As Object, ByVal e As CYDAFEN.Controls.Wizard.WizardForm.EventNextArgs) Handles WizardForm1.Next
+    Private Sub WizardForm1_Next(ByVal sender As Object, ByVal e As EDSL.Controls.Wizard.WizardForm.EventNextArgs) Handles WizardForm1.Next
 
         If ValidatePage(e.CurrentPage) Then
         Else

@@ -258,7 +258,7 @@ Partial Class frmTBDWizard
         Me.tvaInfiltration.NodeControls.Add(Me.NodeInfAirPerm)
         Me.tvaInfiltration.NodeControls.Add(Me.NodeInfACH)
         Me.tvaInfiltration.SelectedNode = Nothing
-        Me.tvaInfiltration.SelectionMode = CYDAFEN.Controls.Tree.TreeSelectionMode.MultiSameParent
+        Me.tvaInfiltration.SelectionMode = EDSL.Controls.Tree.TreeSelectionMode.MultiSameParent
         Me.tvaInfiltration.Size = New System.Drawing.Size(757, 449)
         Me.tvaInfiltration.TabIndex = 6
         Me.tvaInfiltration.Text = "TreeViewAdv1"
@@ -374,7 +374,7 @@ Partial Class frmTBDWizard
         Me.tvaBE.NodeControls.Add(Me.NodeTextBox14)
         Me.tvaBE.Padding = New System.Windows.Forms.Padding(10)
         Me.tvaBE.SelectedNode = Nothing
-        Me.tvaBE.SelectionMode = CYDAFEN.Controls.Tree.TreeSelectionMode.Multi
+        Me.tvaBE.SelectionMode = EDSL.Controls.Tree.TreeSelectionMode.Multi
         Me.tvaBE.Size = New System.Drawing.Size(763, 569)
         Me.tvaBE.TabIndex = 0
         Me.tvaBE.UseColumns = True
@@ -931,7 +931,7 @@ Partial Class frmTBDWizard
         Me.tvaLighting.NodeControls.Add(Me.NodeTextBox19)
         Me.tvaLighting.Padding = New System.Windows.Forms.Padding(10)
         Me.tvaLighting.SelectedNode = Nothing
-        Me.tvaLighting.SelectionMode = CYDAFEN.Controls.Tree.TreeSelectionMode.Multi
+        Me.tvaLighting.SelectionMode = EDSL.Controls.Tree.TreeSelectionMode.Multi
         Me.tvaLighting.Size = New System.Drawing.Size(750, 506)
         Me.tvaLighting.TabIndex = 0
         Me.tvaLighting.Text = "TreeViewAdv1"

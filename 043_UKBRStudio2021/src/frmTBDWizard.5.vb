@@ -3,8 +3,8 @@ Imports System.ComponentModel
 Imports System.Collections.ObjectModel
 Imports System.Windows
 Imports UKBRStudio2021.TextBoxValidation
-Imports CYDAFEN.Controls.Tree
-Imports CYDAFEN.Controls.GridView
+Imports EDSL.Controls.Tree
+Imports EDSL.Controls.GridView
 Imports UKBRData2021
 
 Partial Public Class frmTBDWizard

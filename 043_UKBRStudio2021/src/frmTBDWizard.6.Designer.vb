@@ -10,15 +10,15 @@ Partial Class frmTBDWizard
     Friend WithEvents lblStep4Label2 As System.Windows.Forms.Label
     Friend WithEvents Label12 As System.Windows.Forms.Label
     Friend WithEvents Label10 As System.Windows.Forms.Label
-    Private WithEvents WizardForm1 As CYDAFEN.Controls.Wizard.WizardForm
-    Private WithEvents WizardPageBase1 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Private WithEvents WizardPageBase2 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Private WithEvents WizardPageBase3 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Private WithEvents WizardPageBase4 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Private WithEvents WizardPageBase5 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Private WithEvents WizardPageBase6 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Friend WithEvents WizardPageBase7 As CYDAFEN.Controls.Wizard.WizardPageBase
-    Friend WithEvents WizardPageBase8 As CYDAFEN.Controls.Wizard.WizardPageBase
+    Private WithEvents WizardForm1 As EDSL.Controls.Wizard.WizardForm
+    Private WithEvents WizardPageBase1 As EDSL.Controls.Wizard.WizardPageBase
+    Private WithEvents WizardPageBase2 As EDSL.Controls.Wizard.WizardPageBase
+    Private WithEvents WizardPageBase3 As EDSL.Controls.Wizard.WizardPageBase
+    Private WithEvents WizardPageBase4 As EDSL.Controls.Wizard.WizardPageBase
+    Private WithEvents WizardPageBase5 As EDSL.Controls.Wizard.WizardPageBase
+    Private WithEvents WizardPageBase6 As EDSL.Controls.Wizard.WizardPageBase
+    Friend WithEvents WizardPageBase7 As EDSL.Controls.Wizard.WizardPageBase
+    Friend WithEvents WizardPageBase8 As EDSL.Controls.Wizard.WizardPageBase
     Friend WithEvents btnConOpenDlg As System.Windows.Forms.Button
     Friend WithEvents txtConDatabasePath As System.Windows.Forms.TextBox
     Friend WithEvents Label15 As System.Windows.Forms.Label
@@ -52,10 +52,10 @@ Partial Class frmTBDWizard
     Friend WithEvents ColumnHeader7 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader9 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader10 As System.Windows.Forms.ColumnHeader
-    Friend WithEvents NodeTextBox1 As CYDAFEN.Controls.Tree.NodeControls.NodeTextBox
-    Friend WithEvents TreeColumn1 As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents TreeColumn2 As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents TreeColumn3 As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents TreeColumn4 As CYDAFEN.Controls.Tree.TreeColumn
-    Friend WithEvents TreeColumn5 As CYDAFEN.Controls.Tree.TreeColumn
+    Friend WithEvents NodeTextBox1 As EDSL.Controls.Tree.NodeControls.NodeTextBox
+    Friend WithEvents TreeColumn1 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn2 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn3 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn4 As EDSL.Controls.Tree.TreeColumn
+    Friend WithEvents TreeColumn5 As EDSL.Controls.Tree.TreeColumn
 End Class

@@ -1,10 +1,10 @@
 Imports System.ComponentModel
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports UKBRData2021
 Imports System.IO
 Imports System.Text.RegularExpressions
-Imports CYDAFEN.Controls.Grid
-Imports CYDAFEN.Controls.Tree
+Imports EDSL.Controls.Grid
+Imports EDSL.Controls.Tree
 
 Partial Public Class frmTBDWizard
     Inherits Form

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
-Imports CYDAFEN.Controls
-Imports CYDAFEN.Controls.Tree
+Imports EDSL.Controls
+Imports EDSL.Controls.Tree
 Imports UKBRData2021
 
 

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Collections.ObjectModel
 Imports System.Runtime.InteropServices
 Imports System.Threading
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TBD
 Imports TPD
 Imports UKBRStudio2021.HelperObjects

@@ -1,7 +1,7 @@
 using System.Collections.Generic;
 
 using DaylightAnalysis;
-using CYDAFEN.Controls.Tree;
+using EDSL.Controls.Tree;
 
 namespace DaylightAnalysisWizard.WizardControls
 {

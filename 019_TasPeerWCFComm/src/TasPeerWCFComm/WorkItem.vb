@@ -1,4 +1,4 @@
-Imports CYDAFEN.Controls.Security.BlowFish
+Imports EDSL.Controls.Security.BlowFish
 Imports System.Runtime.Serialization
 Imports TasPeerWCFComm.TasPeerWCFComm.FileTransfers
 Namespace TasPeerWCFComm
@@ -7,7 +7,7 @@ Namespace TasPeerWCFComm
 ''' Everything else travels as it is.
 ''' </summary>
 Public Class WorkItem
-    Inherits CYDAFEN.Controls.Security.Encryptable
+    Inherits EDSL.Controls.Security.Encryptable
 
     Private privateWorkItemId As Guid
 
@@ -293,7 +293,7 @@ Public Class WorkItem
                 Next
             End If
         Catch ex As Exception
-            Throw New CYDAFEN.Controls.Security.EncryptionException(ex.Message)
+            Throw New EDSL.Controls.Security.EncryptionException(ex.Message)
         End Try
 
     End Sub
@@ -331,7 +331,7 @@ End Class
 ''' still matches while the zone is encrypted.
 ''' </summary>
 Public Class Zone
-    Inherits CYDAFEN.Controls.Security.Encryptable
+    Inherits EDSL.Controls.Security.Encryptable
 
     Private nameField As String = ""
     Private guidField As String = ""

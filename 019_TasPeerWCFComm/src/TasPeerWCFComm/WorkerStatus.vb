@@ -1,5 +1,5 @@
 Imports System.Runtime.Serialization
-Imports CYDAFEN.Controls.Security.BlowFish
+Imports EDSL.Controls.Security.BlowFish
 
 Namespace TasPeerWCFComm
 ''' <summary>
@@ -9,7 +9,7 @@ Namespace TasPeerWCFComm
 ''' </summary>
 <DataContract()>
 Public Class WorkerStatus
-    Inherits CYDAFEN.Controls.Security.Encryptable
+    Inherits EDSL.Controls.Security.Encryptable
 
     <DataMember()>
     Public WorkerID As Guid

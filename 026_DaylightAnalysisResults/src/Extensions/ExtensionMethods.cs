@@ -1,11 +1,11 @@
 using System.Collections.Generic;
 using System.Linq;
-using CYDAFEN.Controls;
+using EDSL.Controls;
 using System.Windows.Forms;
 using System.Threading;
-using CYDAFEN.Controls.TasDrawZones;
+using EDSL.Controls.TasDrawZones;
 using DaylightAnalysisResults.data;
-using ZoneData = CYDAFEN.Controls.TasDrawZones.ZoneData;
+using ZoneData = EDSL.Controls.TasDrawZones.ZoneData;
 
 namespace DaylightAnalysisResults.Extensions
 {

@@ -1,8 +1,8 @@
 using DaylightAnalysisResults.data;
 using System.Xml.Serialization;
 using System.Windows.Forms;
-using CYDAFEN.Controls.TasDrawZones;
-using CYDAFEN.Controls;
+using EDSL.Controls.TasDrawZones;
+using EDSL.Controls;
 
 namespace DaylightAnalysisResults.HelperClasses
 {

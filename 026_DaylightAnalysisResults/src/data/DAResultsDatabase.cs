@@ -4,7 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using DaylightAnalysis;
 using TAS3D;
-using CYDAFEN.Controls.TasDrawZones;
+using EDSL.Controls.TasDrawZones;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;

@@ -1,6 +1,6 @@
 using System;
 using TAS3D;
-using CYDAFEN.Controls.TasDrawZones;
+using EDSL.Controls.TasDrawZones;
 using DaylightAnalysis;
 using CYDAFEN.Control.Win;
 using System.Windows.Forms;

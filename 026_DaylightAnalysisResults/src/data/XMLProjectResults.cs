@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using DaylightAnalysis;
 using DaylightAnalysisResults.ReportCode;
 using DaylightAnalysisResults.XMLSerialization;
-using CYDAFEN.Controls.TasDrawZones;
+using EDSL.Controls.TasDrawZones;
 using TAS3D;
 
 namespace DaylightAnalysisResults.data

@@ -6,7 +6,7 @@ using DaylightAnalysisResults.ctrls;
 using DaylightAnalysisResults.ctrls.SettingCtrls;
 using DaylightAnalysisResults.data;
 using DaylightAnalysisResults.Properties;
-using CYDAFEN.Controls.Tree;
+using EDSL.Controls.Tree;
 
 namespace DaylightAnalysisResults.tvNavigation
 {

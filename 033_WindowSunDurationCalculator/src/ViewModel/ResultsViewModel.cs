@@ -13,7 +13,7 @@ namespace WindowSunDurationCalculator.ViewModel
   using GalaSoft.MvvmLight.Command;
   using WindowSunDurationCalculator.Export;
   using System;
-  using CYDAFEN.Controls;
+  using EDSL.Controls;
 
   /// <summary>
   /// Builds per-zone and per-window report rows once the simulation finishes, and pushes

@@ -8,7 +8,7 @@ namespace WindowSunDurationCalculator.ViewModel
   using System.Threading;
   using System.Windows.Input;
   using WindowSunDurationCalculator.Analysis;
-  using CYDAFEN.Controls;
+  using EDSL.Controls;
   using System;
   using Properties;
 

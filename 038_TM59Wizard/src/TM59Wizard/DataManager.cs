@@ -1,4 +1,4 @@
-using CYDAFEN.Controls;
+using EDSL.Controls;
 using TM59Wizard.Data;
 using TM59Wizard.UI.FormsControls;
 using unvell.ReoGrid;

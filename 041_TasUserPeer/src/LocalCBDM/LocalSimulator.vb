@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 Imports System.Windows.Forms
-Imports CYDAFEN.Controls
+Imports EDSL.Controls
 Imports TAS3D
 Imports TasPeerWCFComm
 

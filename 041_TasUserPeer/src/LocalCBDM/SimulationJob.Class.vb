@@ -30,11 +30,11 @@ Namespace LocalCBDM
     Public Class SimulationJob
 
         Public Event SimulationFinished()
-        Public Event ProgressUpdate(stage As CYDAFEN.Controls.TasDaylightStage, value As Double)
+        Public Event ProgressUpdate(stage As EDSL.Controls.TasDaylightStage, value As Double)
         Public Event ErrorOccured(message As String)
 
         Private WithEvents _tempTas3DDoc As TempT3DFile = Nothing
-        Private WithEvents _interceptor As CYDAFEN.Controls.WinMessageInterceptor = Nothing
+        Private WithEvents _interceptor As EDSL.Controls.WinMessageInterceptor = Nothing
 
         Private _isStarted As Boolean = False
         Private _isFinished As Boolean = False
@@ -53,7 +53,7 @@ Namespace LocalCBDM
             ' Invoke blocks until the delegate has run on the control's thread, so the interceptor
             ' exists, and its handle belongs to that thread, before anything reads it.
             control.Invoke(Sub()
-                               _interceptor = New CYDAFEN.Controls.WinMessageInterceptor
+                               _interceptor = New EDSL.Controls.WinMessageInterceptor
                            End Sub)
             control.Invoke(Sub()
                                tas3dHandle = _interceptor.Handle
@@ -82,7 +82,7 @@ Namespace LocalCBDM
 
         End Sub
 
-        Private Sub DaylightProgressEvent(stage As CYDAFEN.Controls.TasDaylightStage, progress As Integer) Handles _interceptor.T3DDaylightProgressEvent
+        Private Sub DaylightProgressEvent(stage As EDSL.Controls.TasDaylightStage, progress As Integer) Handles _interceptor.T3DDaylightProgressEvent
             RaiseEvent ProgressUpdate(stage, progress)
         End Sub
 

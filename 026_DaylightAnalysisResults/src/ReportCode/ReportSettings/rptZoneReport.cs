@@ -4,7 +4,7 @@ using System.Windows.Forms;
 using Microsoft.Reporting.WinForms;
 using DaylightAnalysisResults.data;
 using System.CodeDom.Compiler;
-using CYDAFEN.Controls;
+using EDSL.Controls;
 using DaylightAnalysisResults.HelperClasses;
 
 namespace DaylightAnalysisResults.ReportCode.ReportSettings

@@ -3,8 +3,8 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
 using System.Windows.Forms;
-using CYDAFEN.Controls.Tree;
-using CYDAFEN.Controls.Tree.NodeControls;
+using EDSL.Controls.Tree;
+using EDSL.Controls.Tree.NodeControls;
 using TM59Wizard.Other;
 
 namespace TM59Wizard.Error_Form
@@ -110,15 +110,15 @@ namespace TM59Wizard.Error_Form
         private void InitializeComponent()
         {
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(ErrorForm));
-            this.tvwErrors = new CYDAFEN.Controls.Tree.TreeViewAdv();
-            this.tcIcon = new CYDAFEN.Controls.Tree.TreeColumn();
-            this.tcZone = new CYDAFEN.Controls.Tree.TreeColumn();
-            this.tcProperty = new CYDAFEN.Controls.Tree.TreeColumn();
-            this.tcError = new CYDAFEN.Controls.Tree.TreeColumn();
-            this.nodeIcon = new CYDAFEN.Controls.Tree.NodeControls.NodeStateIcon();
-            this.nodeError = new CYDAFEN.Controls.Tree.NodeControls.NodeTextBox();
-            this.nodeZone = new CYDAFEN.Controls.Tree.NodeControls.NodeTextBox();
-            this.nodeProperty = new CYDAFEN.Controls.Tree.NodeControls.NodeTextBox();
+            this.tvwErrors = new EDSL.Controls.Tree.TreeViewAdv();
+            this.tcIcon = new EDSL.Controls.Tree.TreeColumn();
+            this.tcZone = new EDSL.Controls.Tree.TreeColumn();
+            this.tcProperty = new EDSL.Controls.Tree.TreeColumn();
+            this.tcError = new EDSL.Controls.Tree.TreeColumn();
+            this.nodeIcon = new EDSL.Controls.Tree.NodeControls.NodeStateIcon();
+            this.nodeError = new EDSL.Controls.Tree.NodeControls.NodeTextBox();
+            this.nodeZone = new EDSL.Controls.Tree.NodeControls.NodeTextBox();
+            this.nodeProperty = new EDSL.Controls.Tree.NodeControls.NodeTextBox();
             this.tableLayoutPanel1 = new System.Windows.Forms.TableLayoutPanel();
             this.btnOK = new System.Windows.Forms.Button();
             this.lblErrorExplan = new System.Windows.Forms.Label();

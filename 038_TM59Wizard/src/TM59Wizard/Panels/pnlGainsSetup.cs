@@ -6,7 +6,7 @@ using System.Text;
 using System.Windows.Forms;
 using TM59Wizard.Data;
 using TM59Wizard.Other;
-using CYDAFEN.Controls;
+using EDSL.Controls;
 using unvell.ReoGrid.Events;
 using System.IO;
 using TasConv;

@@ -1,5 +1,5 @@
-using CYDAFEN.Controls.Tree;
-using CYDAFEN.Controls.Tree.NodeControls;
+using EDSL.Controls.Tree;
+using EDSL.Controls.Tree.NodeControls;
 using CYDAFEN.ReportGenerator;
 using System;
 using System.Collections.Generic;
@@ -204,7 +204,7 @@ namespace TM59Wizard.Panels
         /// Triggers the report generation when the user double clicks a node.
         /// </summary>
         
-        private void tvwReports_NodeMouseDoubleClick(object sender, CYDAFEN.Controls.Tree.TreeNodeAdvMouseEventArgs e)
+        private void tvwReports_NodeMouseDoubleClick(object sender, EDSL.Controls.Tree.TreeNodeAdvMouseEventArgs e)
         {
             // tap the selected node
             ReportNode node = e.Node.Tag as ReportNode;
@@ -313,9 +313,9 @@ namespace TM59Wizard.Panels
         {
             this.components = new System.ComponentModel.Container();
             this.tableLayoutPanel1 = new System.Windows.Forms.TableLayoutPanel();
-            this.tvwReports = new CYDAFEN.Controls.Tree.TreeViewAdv();
-            this.tcFile = new CYDAFEN.Controls.Tree.TreeColumn();
-            this.nodeTSDFileName = new CYDAFEN.Controls.Tree.NodeControls.NodeTextBox();
+            this.tvwReports = new EDSL.Controls.Tree.TreeViewAdv();
+            this.tcFile = new EDSL.Controls.Tree.TreeColumn();
+            this.nodeTSDFileName = new EDSL.Controls.Tree.NodeControls.NodeTextBox();
             this.pnlMain1 = new CYDAFEN.ReportGenerator.pnlMain();
             this.prbProgress = new System.Windows.Forms.ProgressBar();
             this.toolTip1 = new System.Windows.Forms.ToolTip(this.components);
@@ -357,7 +357,7 @@ namespace TM59Wizard.Panels
             this.tvwReports.TabIndex = 0;
             this.tvwReports.Text = "treeViewAdv1";
             this.tvwReports.UseColumns = true;
-            this.tvwReports.NodeMouseDoubleClick += new System.EventHandler<CYDAFEN.Controls.Tree.TreeNodeAdvMouseEventArgs>(this.tvwReports_NodeMouseDoubleClick);
+            this.tvwReports.NodeMouseDoubleClick += new System.EventHandler<EDSL.Controls.Tree.TreeNodeAdvMouseEventArgs>(this.tvwReports_NodeMouseDoubleClick);
             this.tvwReports.MouseMove += new System.Windows.Forms.MouseEventHandler(this.tvwReports_MouseMove);
             // 
             // tcFile
@@ -418,7 +418,7 @@ namespace TM59Wizard.Panels
         }
     }
 
-    public class ReportNode : CYDAFEN.Controls.Tree.Node
+    public class ReportNode : EDSL.Controls.Tree.Node
     {
         public string TSDFilepath { get; set; }
         /// <summary>
