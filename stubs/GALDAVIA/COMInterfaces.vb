@@ -1,3 +1,4 @@
+' Stand-in for the host's GALDAVIA weather library: the day and year interfaces (moved from 001_WeatherUtility).
 Imports WeatherUtility
 Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
