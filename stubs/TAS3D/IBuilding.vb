@@ -1,3 +1,4 @@
+' Stand-in for the host's TAS3D 3D model library: the building interface (moved from 032_SAPGeom).
 Imports SAPGeom
 Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices

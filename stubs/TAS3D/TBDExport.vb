@@ -1,0 +1,120 @@
+' Stand-in for the host's TAS3D 3D model library: the export of a model into a TBD file, through the TBD stand-in (late bound).
+Imports System.IO
+
+Friend Module TBDExport
+
+    ' Building element types written for window types (pane and frame).
+    Private Const GlazingBEType As Integer = 12
+    Private Const FrameBEType As Integer = 15
+
+    Function Write(doc As T3DDocument, tbdPath As String) As Boolean
+        Dim model = doc.Building
+        Dim tbdType = Type.GetType("TBD.TBDDocument, TBD", True)
+        Dim tbd As Object = Activator.CreateInstance(tbdType)
+        If File.Exists(tbdPath) Then
+            If Not tbd.open(tbdPath) Then Return False
+        Else
+            tbd.create(tbdPath)
+        End If
+        Dim b As Object = tbd.Building
+        b.GUID = model.GUID
+        b.path3DFile = doc.FilePath
+
+        Dim bes As New Dictionary(Of Element, Object)
+        For Each el In model.Elements
+            Dim be As Object = b.AddBuildingElement()
+            be.name = el.name
+            be.colour = el.colour
+            be.BEType = el.BEType
+            be.ghost = el.ghost
+            bes(el) = be
+        Next
+        Dim panes As New Dictionary(Of window, Object)
+        For Each w In model.Windows
+            Dim pane As Object = b.AddBuildingElement()
+            pane.name = w.name & "-pane"
+            pane.colour = w.colour
+            pane.BEType = GlazingBEType
+            panes(w) = pane
+            Dim frame As Object = b.AddBuildingElement()
+            frame.name = w.name & "-frame"
+            frame.colour = w.colour
+            frame.BEType = FrameBEType
+        Next
+
+        Dim zones As New Dictionary(Of Zone, Object)
+        For Each z In model.Zones
+            Dim tz As Object = b.AddZone()
+            tz.name = z.name
+            tz.colour = z.colour
+            Dim room As Object = tz.AddRoom()
+            room.name = z.name
+            zones(z) = tz
+        Next
+
+        For Each z In model.Zones
+            For Each f In z.Faces
+                Dim be As Object = If(f.Element Is Nothing, Nothing, bes(f.Element))
+                Dim type = If(f.OtherZone IsNot Nothing, 3, If(f.Adiabatic, 4, If(f.Element IsNot Nothing AndAlso f.Element.ground, 1, 0)))
+                Dim ez = AddSurface(zones(z), be, type, f.Points, f.Openings.ConvertAll(Function(o) o.Value))
+                For Each o In f.Openings
+                    AddSurface(zones(z), panes(o.Key), type, o.Value, New List(Of List(Of Double())))
+                Next
+                If f.OtherZone IsNot Nothing Then
+                    Dim back As New List(Of Double())(f.Points)
+                    back.Reverse()
+                    Dim exz = AddSurface(zones(f.OtherZone), be, 3, back, New List(Of List(Of Double())))
+                    exz.reversed = True
+                    exz.linkSurface = ez
+                    ez.linkSurface = exz
+                End If
+            Next
+        Next
+
+        Dim saved As Boolean = tbd.save()
+        tbd.close()
+        Return saved
+    End Function
+
+    ''' <summary>A zone surface with its room surface, whose perimeter face has the points and one hole per opening.</summary>
+    Private Function AddSurface(tz As Object, be As Object, type As Integer, points As List(Of Double()), holes As List(Of List(Of Double()))) As Object
+        Dim ez As Object = tz.AddSurface()
+        If be IsNot Nothing Then ez.buildingElement = be
+        Dim nx, ny, nz As Double
+        Dim zmin = Double.MaxValue, zmax = Double.MinValue
+        For i = 0 To points.Count - 1
+            Dim p = points(i), q = points((i + 1) Mod points.Count)
+            nx += (p(1) - q(1)) * (p(2) + q(2))
+            ny += (p(2) - q(2)) * (p(0) + q(0))
+            nz += (p(0) - q(0)) * (p(1) + q(1))
+            zmin = Math.Min(zmin, p(2))
+            zmax = Math.Max(zmax, p(2))
+        Next
+        Dim len = Math.Sqrt(nx * nx + ny * ny + nz * nz)
+        ez.area = len / 2
+        ez.altitude = (zmin + zmax) / 2
+        ez.altitudeRange = zmax - zmin
+        If len > 0 Then
+            ez.inclination = Math.Acos(Math.Max(-1, Math.Min(1, nz / len))) * 180 / Math.PI
+            ez.orientation = (Math.Atan2(nx, ny) * 180 / Math.PI + 360) Mod 360
+        End If
+        ez.type = type
+
+        Dim rs As Object = tz.GetRoom(0).AddSurface()
+        rs.area = ez.area
+        rs.zoneSurface = ez
+        rs.CreatePerimeter()
+        rs.GetPerimeter.CreateFace()
+        For Each p In points
+            rs.GetPerimeter.GetFace.AddCoordinate(p(0), p(1), p(2))
+        Next
+        For h = 0 To holes.Count - 1
+            rs.GetPerimeter.AddHole()
+            For Each p In holes(h)
+                rs.GetPerimeter.GetHole(h).AddCoordinate(p(0), p(1), p(2))
+            Next
+        Next
+        Return ez
+    End Function
+
+End Module
