@@ -56,6 +56,7 @@ namespace TasGenExecute
             _settings = TasGenCommSettings.Default;
             //Setup streams for later writing.
             setupStreams();
+            AppDomain.CurrentDomain.ProcessExit += CurrentDomain_ProcessExit;
 
             //Setup file to run
             _settings = TasGenCommSettings.Default;
@@ -95,11 +96,11 @@ namespace TasGenExecute
             
             // The variable file comes from the current directory, not the project folder.
             // ToDictionary throws on a repeated variable name, and that happens outside any try
-            // block.
+            // block. A missing variable file leaves Variables null.
             Dictionary<string, TasVariable> variableMap = TasVariableIO.ReadVariables(
                 Path.Combine(Directory.GetCurrentDirectory(),
                 TasGenCommSettings.Default.VariableFileName))
-                .ToDictionary(g => g.VariableName, g=> g
+                ?.ToDictionary(g => g.VariableName, g=> g
             );
             sArgs.Variables = variableMap;
 

@@ -76,10 +76,10 @@ namespace TasGenComm.TasFiles
             List<TasFile> returnf = new List<TasFile>();
             foreach (TasExtension ext in Enum.GetValues(typeof(TasExtension)))
             {
-                // The extension is appended as the enum name. The EndsWith filter is needed
-                // because a Windows pattern like "*.abc" can also match longer extensions such as
-                // ".abcd".
-                foreach (string file in Directory.GetFiles(directoryPath, "*." + ext.ToString()).Where(s => s.EndsWith(ext.ToString(), StringComparison.InvariantCultureIgnoreCase)))
+                // The extension is matched as the enum name, whatever its case, by the EndsWith
+                // filter: a file pattern is case-sensitive here, and a Windows pattern like "*.abc"
+                // can also match longer extensions such as ".abcd".
+                foreach (string file in Directory.GetFiles(directoryPath).Where(s => s.EndsWith("." + ext.ToString(), StringComparison.InvariantCultureIgnoreCase)))
                 {
                     returnf.Add(new TasFile(file));
                 }

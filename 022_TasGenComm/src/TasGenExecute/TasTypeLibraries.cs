@@ -62,9 +62,10 @@ namespace TasGenExecute
             }
 
             var system = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, view);
-            // A missing key gives null here, and the next line then throws NullReferenceException
-            // rather than a clearer error.
+            // A missing key (server not installed) gives an empty folder, so the interop is then
+            // looked for by its bare name and left out of the references when absent.
             var clskey = system.OpenSubKey(@"SOFTWARE\Classes\CLSID\{" + clsid + @"}\LocalServer32");
+            if (clskey == null) return string.Empty;
             // The default value may be quoted when the path holds spaces, so quotes are stripped
             // before path parsing.
             var exePath = clskey.GetValue("").ToString().Replace("\"", "");
