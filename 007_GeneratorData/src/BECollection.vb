@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 ''' <summary>
 ''' Summary of BECollection.
 ''' </summary>
-<ComClass()> _
+<ClassInterface(ClassInterfaceType.None)> _
 Public Class BECollection
   Inherits CollectionBase
   Implements BECollection._BECollection
@@ -85,7 +85,7 @@ Public Class BECollection
   ''' <summary>
   ''' Returns the item at the specified index.
   ''' </summary>
-  Public ReadOnly Property Item(ByVal index As Integer) As BuildingElement
+  Default Public ReadOnly Property Item(ByVal index As Integer) As BuildingElement
     Get
       ' An index equal to Count returns Nothing. Any other index outside 0 to Count-1, including a
       ' negative one, throws ArgumentOutOfRangeException.

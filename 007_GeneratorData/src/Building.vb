@@ -1239,7 +1239,7 @@ Public Class Building
         End Get
         Set(ByVal value As BuildingElement())
             xmlBECollection.Clear()
-            xmlBECollection.AddRange(value)
+            If value IsNot Nothing Then xmlBECollection.AddRange(value)
         End Set
     End Property
 
@@ -1253,7 +1253,7 @@ Public Class Building
         End Get
         Set(ByVal value As ZoneGroup())
             xmlZGCollection.Clear()
-            xmlZGCollection.AddRange(value)
+            If value IsNot Nothing Then xmlZGCollection.AddRange(value)
         End Set
     End Property
 
@@ -1267,7 +1267,7 @@ Public Class Building
         End Get
         Set(ByVal value As Zone())
             xmlZoneCollection.Clear()
-            xmlZoneCollection.AddRange(value)
+            If value IsNot Nothing Then xmlZoneCollection.AddRange(value)
         End Set
     End Property
 

@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 ''' <summary>
 ''' Summary of ErrorCollection.
 ''' </summary>
-<ComClass()> _
+<ClassInterface(ClassInterfaceType.None)> _
 Public Class ErrorCollection
   Inherits CollectionBase
   Implements ErrorCollection._ErrorCollection
@@ -80,7 +80,7 @@ Public Class ErrorCollection
   ''' <summary>
   ''' Returns the item at the specified index.
   ''' </summary>
-     Public ReadOnly Property Item(ByVal index As Integer) As ErrorObject
+     Default Public ReadOnly Property Item(ByVal index As Integer) As ErrorObject
         Get
             ' Index Count returns Nothing. Other indexes outside 0 to Count-1 throw
             ' ArgumentOutOfRangeException.

@@ -12,7 +12,7 @@ Imports System.Xml.Serialization
 <GeneratedCode("xsd", "2.0.50727.42")>
 <DebuggerStepThrough()>
 <DesignerCategory("code")>
-<XmlType([Namespace]:="http://www.vendor.example/GeneratorData.xsd")>
+<XmlType([Namespace]:="http://www.cydafen.net/GeneratorData.xsd")>
 Public Class VentFunctionParams
 
     Private occupiedPeakFlowField As Single = 1

@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 ''' <summary>
 ''' Summary of WeightedUValueCollection.
 ''' </summary>
-<ComClass()> _
+<ClassInterface(ClassInterfaceType.None)> _
 Public Class WeightedUValueCollection
   Inherits CollectionBase
   Implements WeightedUValueCollection._WeightedUValueCollection
@@ -83,7 +83,7 @@ Public Class WeightedUValueCollection
   ''' <summary>
   ''' Returns the item at the specified index.
   ''' </summary>
-    Public ReadOnly Property Item(ByVal index As Integer) As WeightedUValueObj
+    Default Public ReadOnly Property Item(ByVal index As Integer) As WeightedUValueObj
         Get
             ' An index equal to Count yields Nothing. Any other out-of-range index throws
             ' ArgumentOutOfRangeException.

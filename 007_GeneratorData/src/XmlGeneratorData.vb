@@ -12,7 +12,7 @@ Imports System.Xml.Serialization
 <GeneratedCode("xsd", "2.0.50727.42")>
 <DebuggerStepThrough()>
 <DesignerCategory("code")>
-<XmlType([Namespace]:="http://www.vendor.example/GeneratorData.xsd")>
+<XmlType([Namespace]:="http://www.cydafen.net/GeneratorData.xsd")>
 Public Class BuildingElement
 
     <XmlIgnoreAttribute()> Private bRemoveField As Boolean
@@ -100,7 +100,7 @@ End Class
 <GeneratedCode("xsd", "2.0.50727.42")>
 <DebuggerStepThrough()>
 <DesignerCategory("code")>
-<XmlType([Namespace]:="http://www.vendor.example/GeneratorData.xsd")>
+<XmlType([Namespace]:="http://www.cydafen.net/GeneratorData.xsd")>
 Public Class Zone
 
     <XmlIgnoreAttribute()> Private bRemoveField As Boolean
@@ -409,7 +409,7 @@ End Class
 <GeneratedCode("xsd", "2.0.50727.42")>
 <DebuggerStepThrough()>
 <DesignerCategory("code")>
-<XmlType([Namespace]:="http://www.vendor.example/GeneratorData.xsd")>
+<XmlType([Namespace]:="http://www.cydafen.net/GeneratorData.xsd")>
 Public Class ZoneGroup
 
     ''' <summary>

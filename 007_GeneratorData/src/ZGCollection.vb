@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 ''' <summary>
 ''' Summary of ZGCollection.
 ''' </summary>
-<ComClass()> _
+<ClassInterface(ClassInterfaceType.None)> _
 Public Class ZGCollection
   Inherits CollectionBase
   Implements ZGCollection._ZGCollection
@@ -86,7 +86,7 @@ Public Class ZGCollection
   ''' <summary>
   ''' Returns the item at the specified index.
   ''' </summary>
-    Public ReadOnly Property Item(ByVal index As Integer) As ZoneGroup
+    Default Public ReadOnly Property Item(ByVal index As Integer) As ZoneGroup
         Get
             ' An index equal to Count gives Nothing. Other out-of-range indexes, negative ones
             ' included, throw ArgumentOutOfRangeException.

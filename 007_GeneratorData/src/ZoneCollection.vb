@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 ''' <summary>
 ''' Summary of ZoneCollection.
 ''' </summary>
-<ComClass()> _
+<ClassInterface(ClassInterfaceType.None)> _
 Public Class ZoneCollection
   Inherits CollectionBase
   Implements ZoneCollection._ZoneCollection
@@ -84,7 +84,7 @@ Public Class ZoneCollection
   ''' <summary>
   ''' Returns the item at the specified index.
   ''' </summary>
-  Public ReadOnly Property Item(ByVal index As Integer) As Zone
+  Default Public ReadOnly Property Item(ByVal index As Integer) As Zone
     Get
       ' Asking for index Count returns Nothing. Every other index outside 0 to Count-1 throws
       ' ArgumentOutOfRangeException.
