@@ -22,16 +22,15 @@ namespace TasGenComm
         }
 
         /// <summary>
-        /// Null bounds convert to 0.0 because of the double target, so an unbounded variable reads
-        /// back with a 0,0,0 range.
+        /// Null bounds become 0.0, so an unbounded variable reads back with a 0,0,0 range.
         /// </summary>
         public TasVariable(string name, object value, object minVal,  object maxVal, object step)
         {
             VariableName = name;
             VariableValue = (dynamic)value;
-            MinValue = (dynamic)minVal;
-            MaxValue = (dynamic)maxVal;
-            Step = (dynamic)step;                        
+            MinValue = (dynamic)minVal ?? 0.0;
+            MaxValue = (dynamic)maxVal ?? 0.0;
+            Step = (dynamic)step ?? 0.0;                        
         }
     }
 }

@@ -27,6 +27,18 @@ namespace TasGenComm.Tests
         }
 
         [Fact]
+        public void LineWithoutBoundsReadsAZeroRange()
+        {
+            string file = Path.Combine(TestDir.Make(), "Variables.txt");
+            File.WriteAllText(file, "z,1.5,,,,System.Double\n");
+
+            var z = TasVariableIO.ReadVariables(file)[0];
+
+            Assert.Equal(1.5, z.VariableValue);
+            Assert.Equal(new[] { 0.0, 0.0, 0.0 }, new[] { z.MinValue, z.MaxValue, z.Step });
+        }
+
+        [Fact]
         public void TemplateFileHoldsPlaceholdersAndMissingFileReadsNull()
         {
             string dir = TestDir.Make();
