@@ -88,8 +88,12 @@ namespace MP.Karvonite
         /// <summary>True when a field, element or item of this declared type may hold something that is kept.</summary>
         public bool CanHold(Type declared)
         {
-            if (declared == typeof(object) || declared.IsInterface || (declared.IsAbstract && !declared.IsSealed && declared != typeof(Array)))
-                return true;
+            if (declared == typeof(object)) return true;
+            // An interface or abstract class may hold kept objects when it is the model's own or the framework's
+            // (a host type library's interface, e.g. a zone of a building document, is not kept).
+            if (declared.IsInterface || (declared.IsAbstract && !declared.IsSealed && declared != typeof(Array)))
+                return IsModelAssembly(declared.Assembly) || declared.Assembly == typeof(object).Assembly
+                    || declared.Assembly.GetName().Name.StartsWith("System", StringComparison.Ordinal);
             if (declared.IsGenericParameter) return true;
             return KindOf(declared) != StoreKind.None;
         }
