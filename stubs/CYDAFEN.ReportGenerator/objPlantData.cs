@@ -1,0 +1,23 @@
+// Stand-in for the report generator: one plant-circuit row of the plant summary.
+namespace CYDAFEN.ReportGenerator
+{
+    public class objPlantData
+    {
+        public objPlantData(string circuitName, string circuitNumber, int circuitType, string component, string property, string value)
+        {
+            CircuitName = circuitName;
+            CircuitNumber = circuitNumber;
+            CircuitType = circuitType;
+            Component = component;
+            Property = property;
+            Value = value;
+        }
+
+        public string CircuitName { get; set; }
+        public string CircuitNumber { get; set; }
+        public int CircuitType { get; set; }
+        public string Component { get; set; }
+        public string Property { get; set; }
+        public string Value { get; set; }
+    }
+}

@@ -1,0 +1,42 @@
+// Stand-in for the report generator: the report kinds and output formats the callers name.
+namespace CYDAFEN.ReportGenerator
+{
+    public class reportEnums
+    {
+        public enum ReportType
+        {
+            None,
+            Building,
+            CBDM,
+            CarbonComparison,
+            CarbonPerArea,
+            ConsumptionComparison,
+            ConsumptionPerArea,
+            CostBreakdown,
+            CostPerArea,
+            FuelComparision,
+            FuelUse,
+            InputSummary,
+            OverallResults,
+            PeriodicDemandAndConsumption,
+            PrimaryEnergyComparison,
+            Renewables,
+            Results,
+            SolarGain,
+            TM59,
+            UnmetHoursReport,
+            WholeNPO,
+            ZoneSum,
+            rtAnnualConsumptionComparison,
+            rtAuxCalc,
+            rtCategoryUsage,
+            rtPrimaryEnergy
+        }
+
+        public enum OutputType
+        {
+            PDF,
+            XLS
+        }
+    }
+}
