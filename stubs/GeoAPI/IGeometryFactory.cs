@@ -1,0 +1,8 @@
+// Stand-in for the geometry interfaces: makes points.
+namespace GeoAPI.Geometries
+{
+    public interface IGeometryFactory
+    {
+        IPoint CreatePoint(Coordinate coordinate);
+    }
+}
