@@ -43,7 +43,7 @@ Public Class Form1
     Private Sub CalcEfficiency(ByVal strPath As String, ByVal strFileName As String)
 
         ' The document is opened read-only below, so nothing is saved back into the model file.
-        Dim tpd As TPD.TPDDoc = New TPD.TPDDocClass
+        Dim tpdDoc As TPD.TPDDoc = New TPD.TPDDocClass
         Dim ec As TPD.EnergyCentre
         Dim pr As TPD.PlantRoom
         Dim pc As TPD.PlantComponent
@@ -71,10 +71,10 @@ Public Class Form1
         Try
 
             'Open tpd file in read only mode
-            tpd.OpenReadOnly(strPath)
+            tpdDoc.OpenReadOnly(strPath)
 
             'Loop through HeatPumps in energy centre.
-            ec = tpd.EnergyCentre
+            ec = tpdDoc.EnergyCentre
             ' Plant rooms, components and circuit members are numbered from 1.
             For n = 1 To ec.GetPlantRoomCount
                 pr = ec.GetPlantRoom(n)
@@ -158,7 +158,7 @@ Public Class Form1
                                     fan = TryCast(dxCoil.GetOutputDuct(1, 1).GetDownstreamComponent(), TPD.Fan)
                                 End If
                                 'No supply fan so check input duct.
-                                If (fan Is Nothing AndAlso dxCoil.GetOutPutPortCount > 0) And dxCoil.GetOutputDuctCount(1) > 0 Then
+                                If (fan Is Nothing AndAlso dxCoil.GetInputPortCount > 0) And dxCoil.GetInputDuctCount(1) > 0 Then
                                     fan = TryCast(dxCoil.GetInputDuct(1, 1).GetUpstreamComponent(), TPD.Fan)
                                 End If
 
