@@ -1,0 +1,5 @@
+' Stand-in for the host's TPD type library: CoolingCoil (system component).
+Public Class CoolingCoil
+    Inherits TPDComponentBase
+    Implements SystemComponent
+End Class

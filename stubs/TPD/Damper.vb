@@ -1,0 +1,5 @@
+' Stand-in for the host's TPD type library: Damper (system component).
+Public Class Damper
+    Inherits TPDComponentBase
+    Implements SystemComponent
+End Class

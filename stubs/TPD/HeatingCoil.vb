@@ -1,0 +1,5 @@
+' Stand-in for the host's TPD type library: HeatingCoil (system component).
+Public Class HeatingCoil
+    Inherits TPDComponentBase
+    Implements SystemComponent
+End Class
