@@ -5,4 +5,16 @@ Public Class AirSourceHeatPump
 
     Public Property ManufacturerName As String = ""
     Public Property ProductName As String = ""
+
+    Public Property HeatingCapacity As New SizedVariable
+    Public Property CoolingCapacity As New SizedVariable
+    Public Property HeatingPower As New ProfileData
+    Public Property CoolingPower As New ProfileData
+    Public Property AncillaryLoad As New ProfileData
+    Public Property CondenserFanLoad As New ProfileData
+    Public Property Type As tpdHeatPumpType
+    Public Property StandbyPower As Double
+    Public Property PowHeatPort As Double
+    Public Property PowCoolPort As Double
+    Public Property ManufacturerLogo As Integer
 End Class

@@ -2,4 +2,6 @@
 Public Class CoolingCoil
     Inherits TPDComponentBase
     Implements SystemComponent
+
+    Public Property Duty As New SizedVariable
 End Class

@@ -2,4 +2,6 @@
 Public Class Damper
     Inherits TPDComponentBase
     Implements SystemComponent
+
+    Public Property DesignPressureDrop As Double
 End Class

@@ -25,4 +25,10 @@ Public Class EnergyCentre
     Public Function AddTSDData(tsdPath As String, tbdPath As String) As TSDData
         Return AddChild(New TSDData With {.TSDPath = tsdPath, .TBDPath = tbdPath})
     End Function
+
+    Public Property DataStore As New DataStore
+
+    Public Function GetTSDDataCount() As Integer
+        Return Children.OfType(Of TSDData)().Count()
+    End Function
 End Class

@@ -2,4 +2,12 @@
 Public Class Exchanger
     Inherits TPDComponentBase
     Implements SystemComponent
+
+    Public Property SensibleEfficiency As New ProfileData
+    Public Property LatentEfficiency As New ProfileData
+    Public Property ExchLatType As tpdExchangerLatentType
+    Public Property ExchangerType As tpdExchangerType
+    Public Property ManufacturerName As String = ""
+    Public Property ProductName As String = ""
+    Public Property ManufacturerLogo As Integer
 End Class

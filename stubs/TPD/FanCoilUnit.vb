@@ -2,4 +2,7 @@
 Public Class FanCoilUnit
     Inherits TPDComponentBase
     Implements ZoneComponent
+
+    Public Property HeatingDuty As New SizedVariable
+    Public Property CoolingDuty As New SizedVariable
 End Class

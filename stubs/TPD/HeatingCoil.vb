@@ -2,4 +2,6 @@
 Public Class HeatingCoil
     Inherits TPDComponentBase
     Implements SystemComponent
+
+    Public Property Duty As New SizedVariable
 End Class

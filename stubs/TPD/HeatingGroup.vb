@@ -2,4 +2,7 @@
 Public Class HeatingGroup
     Inherits TPDComponentBase
     Implements PlantComponent
+
+    Public Property DesignPressureDrop As Double
+    Public Property DesignDeltaT As Double
 End Class

@@ -2,4 +2,8 @@
 Public Class Optimiser
     Inherits TPDComponentBase
     Implements SystemComponent
+
+    Public Property MinFreshAirRate As New SizedVariable
+    Public Property DesignFlowRate As New SizedVariable
+    Public Property DesignPressureDrop As Double
 End Class

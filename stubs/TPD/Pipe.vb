@@ -10,4 +10,16 @@ Public Class Pipe
     Public Function GetDownstreamComponent() As PlantComponent
         Return TryCast(Downstream, PlantComponent)
     End Function
+
+    Public Property FlowTemperature As Double
+    Public Property Fluid As New Fluid
+
+    ''' <summary>The pipe's flow temperature (one value for every index).</summary>
+    Public Function GetTemp(index As Integer) As Double
+        Return FlowTemperature
+    End Function
+
+    Public Function GetFluid() As Fluid
+        Return Fluid
+    End Function
 End Class

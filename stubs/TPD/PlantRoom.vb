@@ -32,4 +32,17 @@ Public Class PlantRoom
         Connections.Add(p)
         Return p
     End Function
+
+    Public Function GetEnergyCentre() As EnergyCentre
+        Return TryCast(Owner, EnergyCentre)
+    End Function
+
+    ''' <summary>0 when no system or component of the plant room holds results, as System.GetSimulationData.</summary>
+    Public Function GetSimulationData() As Integer
+        Dim count As Integer = Children.Concat(Connections).Sum(Function(c) c.Series.Count)
+        For Each s In Children.OfType(Of System)()
+            count += s.GetSimulationData()
+        Next
+        Return count
+    End Function
 End Class

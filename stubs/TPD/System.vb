@@ -36,4 +36,9 @@ Public Class System
         Connections.Add(d)
         Return d
     End Function
+
+    ''' <summary>The system's ducts, 1-based; Nothing past the last.</summary>
+    Public Function GetDuct(index As Integer) As Duct
+        Return Connections.OfType(Of Duct)().ElementAtOrDefault(index - 1)
+    End Function
 End Class

@@ -146,4 +146,12 @@ Public MustInherit Class TPDComponentBase
         Return Item(Outputs(Of Pipe)(port), index)
     End Function
 
+    ''' <summary>The plant room the object stands in.</summary>
+    Public Function GetPlantRoom() As PlantRoom
+        Dim c = Owner
+        While c IsNot Nothing AndAlso Not TypeOf c Is PlantRoom
+            c = c.Owner
+        End While
+        Return CType(c, PlantRoom)
+    End Function
 End Class

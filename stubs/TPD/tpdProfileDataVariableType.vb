@@ -1,0 +1,30 @@
+' Stand-in for the host's TPD type library: tpdProfileDataVariableType (members named as the callers name them).
+Public Enum tpdProfileDataVariableType
+    ID_FLOWRATE_VARTYPE = 0
+    ID_FLOWRATIO_VARTYPE = 1
+    VAR_CFM = 2
+    VAR_COIL_ANERGY_DELIVERED_EW_HTG_WATER_EWT_LWT_FR = 3
+    VAR_SENS_COOL_CAP_TOT_SYS_POWR_INP_PERC_CFM_TDB_TWB_EDB_WB = 4
+    VAR_TOT_COOL_CAP_TOT_SYS_POWR_INP_PERC_CFM_TDB_TWB_EDB_WB = 5
+    tpdProfileDataVariableODB = 6
+    tpdProfileDataVariableOWB = 7
+    tpdProfileDataVariableTEDB = 8
+    tpdProfileDataVariableTotalInternal = 9
+    tpdProfileDataVariableTypeFlowRate = 10
+    tpdProfileDataVariableTypeODB = 11
+    tpdProfileDataVariableTypePartLoad = 12
+    tpdProfileDataVariableTypeTemperatureDB = 13
+    tpdProfileDataVariableTypeTemperatureOutdoorDB = 14
+    tpdProfileDataVariableTypeTemperatureWB = 15
+    tpdProfileDataVariableTypeTemperatureWaterWC = 16
+    tpdProfileDataVariableTypeVariableRH = 17
+    tpdProfileDataVariableTypeVolumeWaterLMin = 18
+    tpdProfileDataVariableTypeWaterTemp = 19
+    tpdProfileDataVariable_PercentageRating = 20
+    tpdVariableTypeADBCaseTemperature = 21
+    tpdVariableTypeAEDBCaseTemperature = 22
+    tpdVariableTypeAWBCaseTemperature = 23
+    tpdVariableTypeRatedCapacityIndex = 24
+    tpdVariableTypeRatedPowerInputIndex = 25
+    tpdVariableTypeUnassigned = 26
+End Enum
