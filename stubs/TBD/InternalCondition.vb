@@ -1,0 +1,43 @@
+' Stand-in for the host's TBD type library: an internal condition (its gains and thermostat).
+<DataContract(IsReference:=True)>
+Public Class InternalCondition
+    <DataMember> Private nameField As String = ""
+    <DataMember> Private descriptionField As String = ""
+    <DataMember> Private gainField As New InternalGain()
+    <DataMember> Private thermostatField As New Thermostat()
+
+    Public Property name As String
+        Get
+            Return nameField
+        End Get
+        Set(value As String)
+            nameField = value
+        End Set
+    End Property
+
+    Public Property description As String
+        Get
+            Return descriptionField
+        End Get
+        Set(value As String)
+            descriptionField = value
+        End Set
+    End Property
+
+    Public Function GetInternalGain() As InternalGain
+        Return gainField
+    End Function
+
+    Public Function GetThermostat() As Thermostat
+        Return thermostatField
+    End Function
+
+    Friend Function Copy() As InternalCondition
+        Dim c As New InternalCondition()
+        c.nameField = nameField
+        c.descriptionField = descriptionField
+        c.gainField = gainField.Copy()
+        c.thermostatField = thermostatField.Copy()
+        Return c
+    End Function
+End Class

@@ -1,0 +1,19 @@
+' Stand-in for the host's TBD type library: the kinds of profile of internal gains and thermostats, under the callers' names.
+Public Enum Profiles
+    ' thermostat
+    ifHumidSP = 5
+    ifDehumidSP = 6
+    ' internal gains
+    ticI = 8
+    ifInfiltration = 8
+    ticLG = 9
+    ifLights = 9
+    ticOSG = 10
+    ifOccupant = 10
+    ticOLG = 11
+    ifOccupantRadToNode = 11
+    ticESG = 12
+    ifEquipSens = 12
+    ticELG = 13
+    ifEquipLat = 13
+End Enum

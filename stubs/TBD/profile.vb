@@ -1,0 +1,104 @@
+' Stand-in for the host's TBD type library: a profile (type, value, factor, setback, function string, schedule, hourly values).
+<DataContract(IsReference:=True)>
+Public Class profile
+    <DataMember> Friend Kind As Integer
+    <DataMember> Private typeField As ProfileTypes = ProfileTypes.Hourly
+    <DataMember> Private valueField As Single
+    <DataMember> Private factorField As Single = 1
+    <DataMember> Private setbackValueField As Single
+    <DataMember> Private functionField As String = ""
+    <DataMember> Private scheduleField As schedule
+    ' hour values, 1-based: 1..24 for a day, 1..12 for months, 1..8760 for a year
+    <DataMember> Private valuesField As Single() = New Single(8760) {}
+
+    Public Property type As ProfileTypes
+        Get
+            Return typeField
+        End Get
+        Set(value As ProfileTypes)
+            typeField = value
+        End Set
+    End Property
+
+    Public Property value As Single
+        Get
+            Return valueField
+        End Get
+        Set(v As Single)
+            valueField = v
+        End Set
+    End Property
+
+    Public Property factor As Single
+        Get
+            Return factorField
+        End Get
+        Set(v As Single)
+            factorField = v
+        End Set
+    End Property
+
+    Public Property setbackValue As Single
+        Get
+            Return setbackValueField
+        End Get
+        Set(v As Single)
+            setbackValueField = v
+        End Set
+    End Property
+
+    Public Property [function] As String
+        Get
+            Return functionField
+        End Get
+        Set(v As String)
+            functionField = v
+        End Set
+    End Property
+
+    Public Property schedule As schedule
+        Get
+            Return scheduleField
+        End Get
+        Set(v As schedule)
+            scheduleField = v
+        End Set
+    End Property
+
+    Public Property hourlyValues(index As Integer) As Single
+        Get
+            Return valuesField(index)
+        End Get
+        Set(v As Single)
+            valuesField(index) = v
+        End Set
+    End Property
+
+    ''' <summary>Highest (or lowest) value the profile reaches, factor included.</summary>
+    Public Function GetExtremeValue(highest As Boolean) As Single
+        Dim vals As IEnumerable(Of Single)
+        Select Case typeField
+            Case ProfileTypes.ifNone
+                Return 0
+            Case ProfileTypes.Daily, ProfileTypes.DailyChangeToKeepValue
+                vals = valuesField.Skip(1).Take(24)
+            Case ProfileTypes.Monthly, ProfileTypes.MonthlyChangeToKeepValue
+                vals = valuesField.Skip(1).Take(12)
+            Case ProfileTypes.ticYearlyProfile
+                vals = valuesField.Skip(1)
+            Case Else
+                If scheduleField IsNot Nothing Then
+                    vals = {valueField, setbackValueField}
+                Else
+                    vals = {valueField}
+                End If
+        End Select
+        Return If(highest, vals.Max(), vals.Min()) * factorField
+    End Function
+
+    Friend Function Copy() As profile
+        Dim c As profile = CType(MemberwiseClone(), profile)
+        c.valuesField = CType(valuesField.Clone(), Single())
+        Return c
+    End Function
+End Class

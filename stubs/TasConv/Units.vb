@@ -1,0 +1,36 @@
+' Stand-in for the host's TasConv type library: the unit codes the callers convert, their SI -> IP factors and names (internal table).
+Friend Module Units
+    ' code: (SI name, IP name, factor SI -> IP); temperature is handled apart
+    Private ReadOnly table As New Dictionary(Of Integer, Tuple(Of String, String, Double)) From {
+        {71, Tuple.Create("W/m²", "W/ft²", 0.09290304)},
+        {81, Tuple.Create("m²", "ft²", 10.7639104)},
+        {82, Tuple.Create("m³", "ft³", 35.3146667)},
+        {101, Tuple.Create("W", "Btu/h", 3.41214163)},
+        {102, Tuple.Create("l", "gal", 0.264172052)},
+        {103, Tuple.Create("l/s", "cfm", 2.11888)},
+        {111, Tuple.Create("lux", "fc", 0.09290304)},
+        {112, Tuple.Create("lm/W", "lm/W", 1.0)},
+        {113, Tuple.Create("W/m²/100lux", "W/ft²/100fc", 1.0)},
+        {121, Tuple.Create("g/h", "lb/h", 0.00220462262)}}
+
+    Function ToIP(value As Double, unitType As Integer) As Double
+        If unitType = Temperature.TC_C Then Return value * 9 / 5 + 32
+        Return value * Factor(unitType)
+    End Function
+
+    Function FromIP(value As Double, unitType As Integer) As Double
+        If unitType = Temperature.TC_C Then Return (value - 32) * 5 / 9
+        Return value / Factor(unitType)
+    End Function
+
+    Function Name(unitType As Integer, system As Integer) As String
+        If unitType = Temperature.TC_C Then Return If(system = 1, "°F", "°C")
+        If Not table.ContainsKey(unitType) Then Return ""
+        Return If(system = 1, table(unitType).Item2, table(unitType).Item1)
+    End Function
+
+    Private Function Factor(unitType As Integer) As Double
+        If Not table.ContainsKey(unitType) Then Return 1
+        Return table(unitType).Item3
+    End Function
+End Module
