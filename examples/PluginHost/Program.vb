@@ -1,0 +1,46 @@
+' The host's part for the plug-ins:
+'   PluginHost <PluginAssembly.dll> <Namespace.ClassName> <document> [RunMethodName]
+' opens the stand-in document (chosen by its extension), creates the plug-in class, calls its SetPointer(doc[, path])
+' and then its run method (the first public Run* method when none is named), passing the path where the method takes one.
+Imports System.Reflection
+
+Module Program
+
+    <STAThread>
+    Function Main(args As String()) As Integer
+        If args.Length < 3 Then
+            Console.Error.WriteLine("usage: PluginHost <PluginAssembly.dll> <Namespace.ClassName> <document> [RunMethodName]")
+            Return 2
+        End If
+        Dim docPath As String = IO.Path.GetFullPath(args(2))
+        Dim doc As Object = OpenDocument(docPath)
+        If doc Is Nothing Then
+            Console.Error.WriteLine("cannot open " & docPath)
+            Return 1
+        End If
+
+        Dim pluginType As Type = Assembly.LoadFrom(IO.Path.GetFullPath(args(0))).GetType(args(1), True, True)
+        Dim plugin As Object = Activator.CreateInstance(pluginType)
+        Invoke(plugin, pluginType.GetMethod("SetPointer"), doc, docPath)
+        Dim run As MethodInfo = If(args.Length > 3, pluginType.GetMethod(args(3)),
+            pluginType.GetMethods().First(Function(m) m.Name.StartsWith("Run")))
+        Invoke(plugin, run, doc, docPath)
+        Return 0
+    End Function
+
+    ' Each document kind the plug-ins take: add a Case for another stand-in (.tpd, .t3d, ...).
+    Function OpenDocument(path As String) As Object
+        Select Case IO.Path.GetExtension(path).ToLowerInvariant()
+            Case ".tbd"
+                Dim tbdDoc As New TBD.TBDDocument()
+                If tbdDoc.open(path) Then Return tbdDoc
+        End Select
+        Return Nothing
+    End Function
+
+    ' Passes the document to a parameter of a document type and the path to a String parameter.
+    Sub Invoke(target As Object, method As MethodInfo, doc As Object, path As String)
+        Dim values = method.GetParameters().Select(Function(p) If(p.ParameterType Is GetType(String), CObj(path), doc)).ToArray()
+        method.Invoke(target, values)
+    End Sub
+End Module
