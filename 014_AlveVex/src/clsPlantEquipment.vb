@@ -190,7 +190,7 @@ Public Class clsPlantEquipment
             ElseIf myPlantType = PlantEquip.ASHP _
                 AndAlso (myASHPType = PlantASHPType.NoneSelected _
                 OrElse ((myASHPType = PlantASHPType.RooftopAC OrElse myASHPType = PlantASHPType.RooftopHP) _
-                AndAlso myBoilerFuel = PlantHeatingType.None)) Then
+                AndAlso myBoilerFuel = PlantHeatingType.NoneSelected)) Then
                 CoolingEfficiencyDisplay = FmtStr("LBL_NA")
             Else
                 CoolingEfficiencyDisplay = CStr(Math.Round(myCoolingEfficiency * 100) / 100)
@@ -223,19 +223,19 @@ Public Class clsPlantEquipment
                 Select Case myPlantType
                     Case PlantEquip.WaterSourceChiller
                         'No heating on water source chillers
-                        If myBoilerFuel = PlantHeatingType.None Then
+                        If myBoilerFuel = PlantHeatingType.NoneSelected Then
                             HeatingEfficiencyDisplay = FmtStr("LBL_NA")
                             Exit Property
                         End If
                     Case PlantEquip.ASHP
                         If myASHPType = PlantASHPType.NoneSelected _
                                 OrElse ((myASHPType = PlantASHPType.RooftopAC OrElse myASHPType = PlantASHPType.RooftopHP) _
-                                AndAlso myBoilerFuel = PlantHeatingType.None) Then
+                                AndAlso myBoilerFuel = PlantHeatingType.NoneSelected) Then
                             HeatingEfficiencyDisplay = FmtStr("LBL_NA")
                             Exit Property
                         End If
                     Case PlantEquip.Boiler
-                        If myBoilerFuel = PlantHeatingType.Electric OrElse myBoilerFuel = PlantHeatingType.DistrictSteam Then
+                        If myBoilerFuel = PlantHeatingType.ElectricOrNone OrElse myBoilerFuel = PlantHeatingType.AllOther Then
                             HeatingEfficiencyDisplay = FmtStr("LBL_InvalidHeatingType")
                             Exit Property
                         End If
@@ -367,7 +367,7 @@ Public Class clsPlantEquipment
         Select Case Fuel
             ' These fuels leave without setting HeatingEfficiency. myIdenticalUnits stays at -1,
             ' so the unit column reads N/A.
-            Case PlantHeatingType.None, PlantHeatingType.Electric, PlantHeatingType.DistrictSteam
+            Case PlantHeatingType.NoneSelected, PlantHeatingType.ElectricOrNone, PlantHeatingType.AllOther
                 Exit Sub
             Case Else
                 Select Case RegsVersion
@@ -385,7 +385,7 @@ Public Class clsPlantEquipment
 
                         ' Natural gas has its own values. Every other fuel that gets this far
                         ' takes the else branch.
-                        If Fuel = PlantHeatingType.NaturalGas Then
+                        If Fuel = PlantHeatingType.Gas Then
                             If tempBlrCapacity_Btuhr < 300000 Then
                                 tempEff = 80
                             ElseIf tempBlrCapacity_Btuhr <= 2500000 Then
@@ -411,7 +411,7 @@ Public Class clsPlantEquipment
                             tempBlrCapacity_Btuhr /= 2
                         End If
 
-                        If Fuel = PlantHeatingType.NaturalGas Then
+                        If Fuel = PlantHeatingType.Gas Then
                             If tempBlrCapacity_Btuhr < 300000 Then
                                 tempEff = 82
                             ElseIf tempBlrCapacity_Btuhr <= 2500000 Then
@@ -615,7 +615,7 @@ Public Class clsPlantEquipment
     Private Sub CalcRooftopHPEff()
         ' With no fuel nothing is set here, and the grid shows N/A for both efficiencies of a
         ' rooftop unit.
-        If Fuel = PlantHeatingType.None Then Exit Sub
+        If Fuel = PlantHeatingType.NoneSelected Then Exit Sub
 
         'ASHRAE uses 94.0 deg F and PNNL uses 95.0 deg F but these DX curves do not change with outdoor
         '   temp therefore they can be used
@@ -640,21 +640,21 @@ Public Class clsPlantEquipment
                 ElseIf tempCoolBtuhr < 135000 Then
                     ' Fuel Electric takes the first value. Any other fuel takes the second, lower
                     ' value; None was already excluded above.
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 322.37822222222184
                     Else
                         tempReqCoolEff = 316.5167999999996
                     End If
                     tempReqHeatEff = 330
                 ElseIf tempCoolBtuhr < 240000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 310.6553777777774
                     Else
                         tempReqCoolEff = 304.79395555555516
                     End If
                     tempReqHeatEff = 320
                 Else
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 278.4175555555552
                     Else
                         tempReqCoolEff = 272.556133333333
@@ -669,21 +669,21 @@ Public Class clsPlantEquipment
                     tempReqCoolEff /= 3.41214115648838
                     tempReqHeatEff = 225.66475555555527
                 ElseIf tempCoolBtuhr < 135000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 322.37822222222184
                     Else
                         tempReqCoolEff = 316.5167999999996
                     End If
                     tempReqHeatEff = 330
                 ElseIf tempCoolBtuhr < 240000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 310.6553777777774
                     Else
                         tempReqCoolEff = 304.79395555555516
                     End If
                     tempReqHeatEff = 320
                 Else
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 278.4175555555552
                     Else
                         tempReqCoolEff = 272.556133333333
@@ -696,7 +696,7 @@ Public Class clsPlantEquipment
                     tempReqCoolEff = 382.48
                     tempReqHeatEff = 385.9576
                 ElseIf tempCoolBtuhr < 135000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         ' The requirement is linear in capacity. Example: at 100,000 Btu/hr an
                         ' Electric unit needs 100 × (0.08624 + 3.718) = 380.42.
                         tempReqCoolEff = 100 * (0.0000008624 * tempCoolBtuhr + 3.7180000000000004)
@@ -705,14 +705,14 @@ Public Class clsPlantEquipment
                     End If
                     tempReqHeatEff = 100 * (0.0000004884 * tempCoolBtuhr + 3.5046)
                 ElseIf tempCoolBtuhr < 240000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 100 * (0.00000083104 * tempCoolBtuhr + 3.5828)
                     Else
                         tempReqCoolEff = 100 * (0.00000081536 * tempCoolBtuhr + 3.5152000000000005)
                     End If
                     tempReqHeatEff = 100 * (0.0000004736 * tempCoolBtuhr + 3.3984000000000005)
                 Else
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 100 * (0.0000007448 * tempCoolBtuhr + 3.2110000000000003)
                     Else
                         tempReqCoolEff = 100 * (0.00000072912000000000009 * tempCoolBtuhr + 3.1434000000000006)
@@ -753,7 +753,7 @@ Public Class clsPlantEquipment
         ' it returns early.
         HeatingEfficiency = -1
 
-        If Fuel = PlantHeatingType.None Then Exit Sub
+        If Fuel = PlantHeatingType.NoneSelected Then Exit Sub
 
         Dim tempCoolBtuhr As Double
         Dim tempReqCoolEff As Double
@@ -767,26 +767,26 @@ Public Class clsPlantEquipment
                     tempReqCoolEff *= 100
                     tempReqCoolEff /= 3.41214115648838
                 ElseIf tempCoolBtuhr < 135000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 328.239644444444
                     Else
                         tempReqCoolEff = 322.37822222222184
                     End If
                 ElseIf tempCoolBtuhr < 240000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 322.37822222222184
                     Else
                         tempReqCoolEff = 316.5167999999996
                     End If
                 ElseIf tempCoolBtuhr < 760000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 293.0711111111108
                     Else
                         tempReqCoolEff = 287.20968888888854
                     End If
                 Else
                     'greater than 760000
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 284.2789777777774
                     Else
                         tempReqCoolEff = 278.4175555555552
@@ -797,26 +797,26 @@ Public Class clsPlantEquipment
                 If tempCoolBtuhr < 65000 Then
                     tempReqCoolEff = 365.04
                 ElseIf tempCoolBtuhr < 135000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 100 * (0.00000087808 * tempCoolBtuhr + 3.7856)
                     Else
                         tempReqCoolEff = 100 * (0.0000008624 * tempCoolBtuhr + 3.7180000000000004)
                     End If
                 ElseIf tempCoolBtuhr < 240000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 100 * (0.0000008624 * tempCoolBtuhr + 3.7180000000000004)
                     Else
                         tempReqCoolEff = 100 * (0.00000084672000000000009 * tempCoolBtuhr + 3.6504000000000003)
                     End If
                 ElseIf tempCoolBtuhr < 760000 Then
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 100 * (0.000000784 * tempCoolBtuhr + 3.3800000000000003)
                     Else
                         tempReqCoolEff = 100 * (0.00000076832 * tempCoolBtuhr + 3.3124000000000007)
                     End If
                 Else
                     'greater than 760000
-                    If Fuel = PlantHeatingType.Electric Then
+                    If Fuel = PlantHeatingType.ElectricOrNone Then
                         tempReqCoolEff = 100 * (0.00000076047999999999991 * tempCoolBtuhr + 3.2786)
                     Else
                         tempReqCoolEff = 100 * (0.0000007448 * tempCoolBtuhr + 3.2110000000000003)

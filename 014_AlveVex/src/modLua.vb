@@ -909,7 +909,7 @@ Module modLua
 			Case 2007
 				' With this flag, an FAR of 5000 or more returns 0 before the DAF test, so it
 				' overrides the 0.5 below. For example, DAF 6000 with FAR 5000 gives 0.
-				If EI.HasFlag(okToAdd.noB9Sec6d51) = True Then
+				If EI.HasFlag(NPOExchFlags.eIsLab) = True Then
 					ExchangerLuaString &= vbCrLf & vbTab & "if FAR >= 5000 then"
 					ExchangerLuaString &= vbCrLf & vbTab & vbTab & vbTab & "return 0"
 					ExchangerLuaString &= vbCrLf & vbTab & "end"

@@ -29,10 +29,10 @@ Module modMain
                 If sysType <> modEnums.BaselineSystemType.NoneSelected Then
                     hasAHU = True
                     If sysType = modEnums.BaselineSystemType.BL_CAV OrElse sysType = modEnums.BaselineSystemType.BL_VAV Then
-                        If thisSys.Opt = modEnums.FanHPOpt.NoChoice Then
+                        If thisSys.Opt = modEnums.FanHPOption.NoneSelected Then
                             SecondChanceApply(modMisc.FmtStr("FMT_NoFanHPCalcMethod", thisSys.Name))
                             Return False
-                        ElseIf thisSys.FanEffMethod = modEnums.FanEffMethod.NoneChosen Then
+                        ElseIf thisSys.FanEffMethod = modEnums.FanEffMethod.NoneSelected Then
                             SecondChanceApply(modMisc.FmtStr("FMT_NoFanEffMethod", thisSys.Name))
                             Return False
                         ElseIf thisSys.TPDFans.Count = 0 Then
@@ -41,7 +41,7 @@ Module modMain
                         ElseIf thisSys.TPDFans.Count > 3 Then
                             SecondChanceApply(modMisc.FmtStr("FMT_TooManyFansInSystem", thisSys.Name))
                             Return False
-                        ElseIf thisSys.DAF = 0 AndAlso (thisSys.Opt = modEnums.FanHPOpt.EnterValue OrElse modMisc.IsEnterValueMethod(thisSys.FanEffMethod)) Then
+                        ElseIf thisSys.DAF = 0 AndAlso (thisSys.Opt = modEnums.FanHPOption.EnterValue OrElse modMisc.IsEnterValueMethod(thisSys.FanEffMethod)) Then
                             SecondChanceApply(modMisc.FmtStr("FMT_SystemHasADesignFlowRateOfZero", thisSys.Name))
                             Return False
                         End If
@@ -110,14 +110,14 @@ Module modMain
                 SecondChanceApply(modMisc.FmtStr("STR_NoBaselineSystemsSelected"))
                 Return False
             End If
-            ' Climate zone m5 is refused for the 2007, 2010 and 2013 regs versions, for every
+            ' Climate zone 0 (z0) is refused for the 2007, 2010 and 2013 regs versions, for every
             ' exchanger entry whether or not its system has a baseline type. CheckEnableBaselineHR
-            ' only handles m5 in the 2016 and later branches.
+            ' only handles z0 in the 2016 and later branches.
             For Each thisExch As clsExchangerInfo In thisExchList
                 Select Case thisExch.ClimateZone
-                    Case modEnums.NPOClimateZone.m5
+                    Case modEnums.NPOClimateZone.z0
                         Select Case thisExch.RegsVersion
-                            Case modEnums.NPORegsVersion.Ashrae90_1_2007, modEnums.NPORegsVersion.ANSIAshrae90_1_2010, modEnums.NPORegsVersion.ANSIAshrae90_1_2013
+                            Case modEnums.NPORegsVersion.v2007, modEnums.NPORegsVersion.v2010, modEnums.NPORegsVersion.v2013
                                 SecondChanceApply(modMisc.FmtStr("STR_ClimateZeroNotPre2016"))
                                 Return False
                         End Select
@@ -143,23 +143,23 @@ Module modMain
     End Sub
     ''' <summary>
     ''' Sets EnableBaselineExchanger for one system from its method, regs version and climate zone.
-    ''' Climate zone m0, method NoChoice and RegsVersionNone leave the flag as it was. So do the
+    ''' No climate zone, method NoneSelected and regs version NoneSelected leave the flag as it was. So do the
     ''' zones reported as not allowed for 2010 and 2013. An unknown regs version reports 0062 and
     ''' ends with the flag False.
     ''' </summary>
     Sub CheckEnableBaselineHR(ByRef ExchInfo As clsExchangerInfo)       ' We need to calculate the conditions for Baseline HR to be enabled unless some climate zones force a reject
 
         Dim tempOK As Boolean = False
-        If ExchInfo.ClimateZone = modEnums.NPOClimateZone.m0 Then Exit Sub
+        If ExchInfo.ClimateZone = modEnums.NPOClimateZone.NoneSelected Then Exit Sub
         Select Case ExchInfo.Method
-            Case modEnums.ExchMethod.NoChoice
+            Case modEnums.ExchangerMethod.NoneSelected
                 '	reject all
                 Exit Sub
-            Case modEnums.ExchMethod.NoSystemHR
+            Case modEnums.ExchangerMethod.OverrideOff
                 '	no HR allowed regardless
                 ExchInfo.EnableBaselineExchanger = False
                 Exit Sub
-            Case modEnums.ExchMethod.RequireSystemHR
+            Case modEnums.ExchangerMethod.OverrideOn
                 'Require Sys HR regardless
                 ExchInfo.EnableBaselineExchanger = True
                 Exit Sub
@@ -167,12 +167,12 @@ Module modMain
                 '	must be min energy or increased energy
 
                 Select Case ExchInfo.RegsVersion
-                    Case modEnums.NPORegsVersion.RegsVersionNone
+                    Case modEnums.NPORegsVersion.NoneSelected
                         Exit Sub
                     ' DAF × 2.11888 is the design flow in cfm, so the 5000 cfm test passes from
                     ' DAF ≈ 2359.7. AndAlso skips the FAR / DAF division when DAF is 0, because
                     ' the flow test has already failed.
-                    Case modEnums.NPORegsVersion.Ashrae90_1_2007
+                    Case modEnums.NPORegsVersion.v2007
                         'The criteria are as follows:
                         '	design flow >= 5000 cfm
                         '	min FAR / design DAF >= 0.7
@@ -195,14 +195,14 @@ Module modMain
                             '	case "Heating to 60F":
                             If ExchInfo.HeatingTo60F Then
                                 Select Case ExchInfo.ClimateZone
-                                    Case modEnums.NPOClimateZone.m01a, modEnums.NPOClimateZone.m01b, modEnums.NPOClimateZone.m02a, modEnums.NPOClimateZone.m02b, modEnums.NPOClimateZone.m03a, modEnums.NPOClimateZone.m03b, modEnums.NPOClimateZone.m03c
+                                    Case modEnums.NPOClimateZone.z1A, modEnums.NPOClimateZone.z1B, modEnums.NPOClimateZone.z2A, modEnums.NPOClimateZone.z2B, modEnums.NPOClimateZone.z3A, modEnums.NPOClimateZone.z3B, modEnums.NPOClimateZone.z3C
                                         tempOK = False
                                 End Select
                             End If
                             '	case "Cooling":
                             If ExchInfo.HasCooling Then
                                 Select Case ExchInfo.ClimateZone
-                                    Case modEnums.NPOClimateZone.m03c, modEnums.NPOClimateZone.m04c, modEnums.NPOClimateZone.m05b, modEnums.NPOClimateZone.m05c, modEnums.NPOClimateZone.m06b, modEnums.NPOClimateZone.m07, modEnums.NPOClimateZone.m08
+                                    Case modEnums.NPOClimateZone.z3C, modEnums.NPOClimateZone.z4C, modEnums.NPOClimateZone.z5B, modEnums.NPOClimateZone.z5C, modEnums.NPOClimateZone.z6B, modEnums.NPOClimateZone.z7, modEnums.NPOClimateZone.z8
                                         tempOK = False
                                 End Select
                             End If
@@ -217,7 +217,7 @@ Module modMain
                         End If
                         ExchInfo.EnableBaselineExchanger = tempOK
 
-                    Case modEnums.NPORegsVersion.ANSIAshrae90_1_2010
+                    Case modEnums.NPORegsVersion.v2010
                         Dim tempFARDAF As Single = 0
                         Dim tempDAF As Double = ExchInfo.DAF * 2.11888
                         ' tempFARDAF stays 0 when DAF is 0, so no row of the tables below can
@@ -229,14 +229,14 @@ Module modMain
                         ' fails the 0.7 row but passes the 0.6/12000 row.
                         Select Case ExchInfo.ClimateZone
                             'lookup table
-                            Case modEnums.NPOClimateZone.m03b, modEnums.NPOClimateZone.m03c, modEnums.NPOClimateZone.m04b, modEnums.NPOClimateZone.m04c, modEnums.NPOClimateZone.m05b
+                            Case modEnums.NPOClimateZone.z3B, modEnums.NPOClimateZone.z3C, modEnums.NPOClimateZone.z4B, modEnums.NPOClimateZone.z4C, modEnums.NPOClimateZone.z5B
                                 If tempFARDAF >= 0.7 AndAlso tempDAF >= 5000 Then tempOK = True
-                            Case modEnums.NPOClimateZone.m01b, modEnums.NPOClimateZone.m02b, modEnums.NPOClimateZone.m05c
+                            Case modEnums.NPOClimateZone.z1B, modEnums.NPOClimateZone.z2B, modEnums.NPOClimateZone.z5C
                                 If tempFARDAF >= 0.8 AndAlso tempDAF >= 4000 Then tempOK = True
                                 If tempFARDAF >= 0.7 AndAlso tempDAF >= 5000 Then tempOK = True
                                 If tempFARDAF >= 0.6 AndAlso tempDAF >= 12000 Then tempOK = True
                                 If tempFARDAF >= 0.5 AndAlso tempDAF >= 26000 Then tempOK = True
-                            Case modEnums.NPOClimateZone.m06b
+                            Case modEnums.NPOClimateZone.z6B
                                 If tempFARDAF >= 0.8 AndAlso tempDAF >= 1500 Then tempOK = True
                                 If tempFARDAF >= 0.7 AndAlso tempDAF >= 2500 Then tempOK = True
                                 If tempFARDAF >= 0.6 AndAlso tempDAF >= 3500 Then tempOK = True
@@ -244,14 +244,14 @@ Module modMain
                                 If tempFARDAF >= 0.4 AndAlso tempDAF >= 5500 Then tempOK = True
                                 If tempFARDAF >= 0.3 AndAlso tempDAF >= 11000 Then tempOK = True
 
-                            Case modEnums.NPOClimateZone.m01a, modEnums.NPOClimateZone.m02a, modEnums.NPOClimateZone.m03a, modEnums.NPOClimateZone.m04a, modEnums.NPOClimateZone.m05a, modEnums.NPOClimateZone.m06a
+                            Case modEnums.NPOClimateZone.z1A, modEnums.NPOClimateZone.z2A, modEnums.NPOClimateZone.z3A, modEnums.NPOClimateZone.z4A, modEnums.NPOClimateZone.z5A, modEnums.NPOClimateZone.z6A
                                 If tempFARDAF >= 0.8 AndAlso tempDAF > 0 Then tempOK = True
                                 If tempFARDAF >= 0.7 AndAlso tempDAF >= 1000 Then tempOK = True
                                 If tempFARDAF >= 0.6 AndAlso tempDAF >= 2000 Then tempOK = True
                                 If tempFARDAF >= 0.5 AndAlso tempDAF >= 3500 Then tempOK = True
                                 If tempFARDAF >= 0.4 AndAlso tempDAF >= 4500 Then tempOK = True
                                 If tempFARDAF >= 0.3 AndAlso tempDAF >= 5500 Then tempOK = True
-                            Case modEnums.NPOClimateZone.m07, modEnums.NPOClimateZone.m08
+                            Case modEnums.NPOClimateZone.z7, modEnums.NPOClimateZone.z8
                                 If tempFARDAF >= 0.5 AndAlso tempDAF > 0 Then tempOK = True
                                 If tempFARDAF >= 0.4 AndAlso tempDAF >= 1000 Then tempOK = True
                                 If tempFARDAF >= 0.3 AndAlso tempDAF >= 2500 Then tempOK = True
@@ -282,7 +282,7 @@ Module modMain
                             End If
                         End If
                         ExchInfo.EnableBaselineExchanger = tempOK
-                    Case modEnums.NPORegsVersion.ANSIAshrae90_1_2013
+                    Case modEnums.NPORegsVersion.v2013
                         Dim tempFARDAF As Single = 0
                         Dim tempDAF As Double = ExchInfo.DAF * 2.11888
                         If ExchInfo.DAF > 0 Then tempFARDAF = CSng(ExchInfo.FAR / ExchInfo.DAF)
@@ -290,9 +290,9 @@ Module modMain
                         ' zones 3b, 3c, 4b, 4c and 5b are always off.
                         If ExchInfo.Over8000Hrs Then
                             Select Case ExchInfo.ClimateZone
-                                Case modEnums.NPOClimateZone.m03c
+                                Case modEnums.NPOClimateZone.z3C
                                     tempOK = False
-                                Case modEnums.NPOClimateZone.m01b, modEnums.NPOClimateZone.m02b, modEnums.NPOClimateZone.m03b, modEnums.NPOClimateZone.m04c, modEnums.NPOClimateZone.m05c
+                                Case modEnums.NPOClimateZone.z1B, modEnums.NPOClimateZone.z2B, modEnums.NPOClimateZone.z3B, modEnums.NPOClimateZone.z4C, modEnums.NPOClimateZone.z5C
                                     If tempFARDAF >= 0.8 AndAlso tempDAF > 0 Then tempOK = True
                                     If tempFARDAF >= 0.7 AndAlso tempDAF >= 1500 Then tempOK = True
                                     If tempFARDAF >= 0.6 AndAlso tempDAF >= 3000 Then tempOK = True
@@ -301,13 +301,13 @@ Module modMain
                                     If tempFARDAF >= 0.3 AndAlso tempDAF >= 9000 Then tempOK = True
                                     If tempFARDAF >= 0.2 AndAlso tempDAF >= 19500 Then tempOK = True
 
-                                Case modEnums.NPOClimateZone.m01a, modEnums.NPOClimateZone.m02a, modEnums.NPOClimateZone.m03a, modEnums.NPOClimateZone.m04b, modEnums.NPOClimateZone.m05b
+                                Case modEnums.NPOClimateZone.z1A, modEnums.NPOClimateZone.z2A, modEnums.NPOClimateZone.z3A, modEnums.NPOClimateZone.z4B, modEnums.NPOClimateZone.z5B
                                     If tempFARDAF >= 0.5 AndAlso tempDAF > 0 Then tempOK = True
                                     If tempFARDAF >= 0.4 AndAlso tempDAF >= 500 Then tempOK = True
                                     If tempFARDAF >= 0.3 AndAlso tempDAF >= 1000 Then tempOK = True
                                     If tempFARDAF >= 0.2 AndAlso tempDAF >= 2000 Then tempOK = True
                                     If tempFARDAF >= 0.1 AndAlso tempDAF >= 2500 Then tempOK = True
-                                Case modEnums.NPOClimateZone.m04a, modEnums.NPOClimateZone.m05a, modEnums.NPOClimateZone.m06a, modEnums.NPOClimateZone.m07, modEnums.NPOClimateZone.m08
+                                Case modEnums.NPOClimateZone.z4A, modEnums.NPOClimateZone.z5A, modEnums.NPOClimateZone.z6A, modEnums.NPOClimateZone.z7, modEnums.NPOClimateZone.z8
                                     If tempFARDAF >= 0.1 AndAlso tempDAF > 0 Then tempOK = True
                                 Case Else
                                     MsgBox(modMisc.FmtStr("FMT_ClimateZoneCannotBeChosenForRegsVersion", modEnums.EnumToStringClimateZone(ExchInfo.ClimateZone), "2013"))
@@ -316,14 +316,14 @@ Module modMain
                         Else
                             Select Case ExchInfo.ClimateZone
                                 'lookup table
-                                Case modEnums.NPOClimateZone.m03b, modEnums.NPOClimateZone.m03c, modEnums.NPOClimateZone.m04b, modEnums.NPOClimateZone.m04c, modEnums.NPOClimateZone.m05b
+                                Case modEnums.NPOClimateZone.z3B, modEnums.NPOClimateZone.z3C, modEnums.NPOClimateZone.z4B, modEnums.NPOClimateZone.z4C, modEnums.NPOClimateZone.z5B
                                     tempOK = False
-                                Case modEnums.NPOClimateZone.m01b, modEnums.NPOClimateZone.m02b, modEnums.NPOClimateZone.m05c
+                                Case modEnums.NPOClimateZone.z1B, modEnums.NPOClimateZone.z2B, modEnums.NPOClimateZone.z5C
                                     If tempFARDAF >= 0.8 AndAlso tempDAF >= 4000 Then tempOK = True
                                     If tempFARDAF >= 0.7 AndAlso tempDAF >= 5000 Then tempOK = True
                                     If tempFARDAF >= 0.6 AndAlso tempDAF >= 12000 Then tempOK = True
                                     If tempFARDAF >= 0.5 AndAlso tempDAF >= 26000 Then tempOK = True
-                                Case modEnums.NPOClimateZone.m06b
+                                Case modEnums.NPOClimateZone.z6B
                                     If tempFARDAF >= 0.8 AndAlso tempDAF >= 1500 Then tempOK = True
                                     If tempFARDAF >= 0.7 AndAlso tempDAF >= 2500 Then tempOK = True
                                     If tempFARDAF >= 0.6 AndAlso tempDAF >= 3500 Then tempOK = True
@@ -333,7 +333,7 @@ Module modMain
                                     If tempFARDAF >= 0.2 AndAlso tempDAF >= 26500 Then tempOK = True
                                     If tempFARDAF >= 0.1 AndAlso tempDAF >= 28000 Then tempOK = True
 
-                                Case modEnums.NPOClimateZone.m01a, modEnums.NPOClimateZone.m02a, modEnums.NPOClimateZone.m03a, modEnums.NPOClimateZone.m04a, modEnums.NPOClimateZone.m05a, modEnums.NPOClimateZone.m06a
+                                Case modEnums.NPOClimateZone.z1A, modEnums.NPOClimateZone.z2A, modEnums.NPOClimateZone.z3A, modEnums.NPOClimateZone.z4A, modEnums.NPOClimateZone.z5A, modEnums.NPOClimateZone.z6A
                                     If tempFARDAF >= 0.8 AndAlso tempDAF > 0 Then tempOK = True
                                     If tempFARDAF >= 0.7 AndAlso tempDAF >= 1000 Then tempOK = True
                                     If tempFARDAF >= 0.6 AndAlso tempDAF >= 2000 Then tempOK = True
@@ -342,7 +342,7 @@ Module modMain
                                     If tempFARDAF >= 0.3 AndAlso tempDAF >= 5500 Then tempOK = True
                                     If tempFARDAF >= 0.2 AndAlso tempDAF >= 16000 Then tempOK = True
                                     If tempFARDAF >= 0.1 AndAlso tempDAF >= 26000 Then tempOK = True
-                                Case modEnums.NPOClimateZone.m07, modEnums.NPOClimateZone.m08
+                                Case modEnums.NPOClimateZone.z7, modEnums.NPOClimateZone.z8
                                     If tempFARDAF >= 0.5 AndAlso tempDAF > 0 Then tempOK = True
                                     If tempFARDAF >= 0.4 AndAlso tempDAF >= 1000 Then tempOK = True
                                     If tempFARDAF >= 0.3 AndAlso tempDAF >= 2500 Then tempOK = True
@@ -375,11 +375,11 @@ Module modMain
                     ' only without cooling, and the test below then also requires HeatingTo60F. So
                     ' only uncooled systems heated to 60F can qualify. Zones in neither list, such
                     ' as 4a, leave tempOK False.
-                    Case modEnums.NPORegsVersion.ASHRAE907_2016, modEnums.NPORegsVersion.ASHRAE907_2019
+                    Case modEnums.NPORegsVersion.v2016, modEnums.NPORegsVersion.v2019
                         Select Case ExchInfo.ClimateZone
-                            Case modEnums.NPOClimateZone.m5, modEnums.NPOClimateZone.m01a, modEnums.NPOClimateZone.m01b, modEnums.NPOClimateZone.m02a, modEnums.NPOClimateZone.m02b, modEnums.NPOClimateZone.m03a, modEnums.NPOClimateZone.m03b, modEnums.NPOClimateZone.m03c
+                            Case modEnums.NPOClimateZone.z0, modEnums.NPOClimateZone.z1A, modEnums.NPOClimateZone.z1B, modEnums.NPOClimateZone.z2A, modEnums.NPOClimateZone.z2B, modEnums.NPOClimateZone.z3A, modEnums.NPOClimateZone.z3B, modEnums.NPOClimateZone.z3C
                                 tempOK = False
-                            Case modEnums.NPOClimateZone.m04c, modEnums.NPOClimateZone.m05b, modEnums.NPOClimateZone.m05c, modEnums.NPOClimateZone.m06b, modEnums.NPOClimateZone.m07, modEnums.NPOClimateZone.m08
+                            Case modEnums.NPOClimateZone.z4C, modEnums.NPOClimateZone.z5B, modEnums.NPOClimateZone.z5C, modEnums.NPOClimateZone.z6B, modEnums.NPOClimateZone.z7, modEnums.NPOClimateZone.z8
                                 tempOK = Not ExchInfo.HasCooling
                             Case Else
                         End Select
@@ -395,12 +395,12 @@ Module modMain
                             End If
                         End If
                         ExchInfo.EnableBaselineExchanger = tempOK
-                    Case modEnums.NPORegsVersion.ASHRAE907_2022
+                    Case modEnums.NPORegsVersion.v2022
                         Dim tempDAF As Double = ExchInfo.DAF * 2.11888
                         Select Case ExchInfo.ClimateZone
-                            Case modEnums.NPOClimateZone.m5, modEnums.NPOClimateZone.m01a, modEnums.NPOClimateZone.m01b, modEnums.NPOClimateZone.m02a, modEnums.NPOClimateZone.m02b, modEnums.NPOClimateZone.m03a, modEnums.NPOClimateZone.m03b, modEnums.NPOClimateZone.m03c
+                            Case modEnums.NPOClimateZone.z0, modEnums.NPOClimateZone.z1A, modEnums.NPOClimateZone.z1B, modEnums.NPOClimateZone.z2A, modEnums.NPOClimateZone.z2B, modEnums.NPOClimateZone.z3A, modEnums.NPOClimateZone.z3B, modEnums.NPOClimateZone.z3C
                                 tempOK = False
-                            Case modEnums.NPOClimateZone.m04c, modEnums.NPOClimateZone.m05b, modEnums.NPOClimateZone.m05c, modEnums.NPOClimateZone.m06b, modEnums.NPOClimateZone.m07, modEnums.NPOClimateZone.m08
+                            Case modEnums.NPOClimateZone.z4C, modEnums.NPOClimateZone.z5B, modEnums.NPOClimateZone.z5C, modEnums.NPOClimateZone.z6B, modEnums.NPOClimateZone.z7, modEnums.NPOClimateZone.z8
                                 tempOK = Not ExchInfo.HasCooling
                             Case Else
                         End Select
@@ -461,29 +461,29 @@ Module modMain
             AshSys.SFP = CStr(0.6356639999999999)
             AshSys.TotalFanPower = CStr(CDbl(AshSys.SFP) * AshSys.DAF)
         Else
-            If AshSys.Opt <> modEnums.FanHPOpt.NoChoice Then     'if we want any of the calculated fan hp options
+            If AshSys.Opt <> modEnums.FanHPOption.NoneSelected Then     'if we want any of the calculated fan hp options
                 If sysType = modEnums.BaselineSystemType.BL_CAV Then      'Cav
                     ' For EnterValue, HP is left as it is, holding the custom value loaded from
                     ' the data store or typed on the form.
-                    If AshSys.Opt = modEnums.FanHPOpt.ACFR Then
+                    If AshSys.Opt = modEnums.FanHPOption.Option1 Then
                         ' HP = cfm × 0.0011, with cfm = DAF × 2.11888. Example: DAF 5000 gives
                         ' 10594.4 cfm and 11.65 hp.
                         AshSys.HP = CStr(AshSys.DAF * 2.11888 * 0.0011)
-                    ElseIf AshSys.Opt = modEnums.FanHPOpt.ACFRPlusDP Then
+                    ElseIf AshSys.Opt = modEnums.FanHPOption.Option2 Then
                         ' PDA is divided by 4131 and added to the per-cfm factor. Example: PDA 0.5
                         ' adds 0.000121, so the CAV factor becomes 0.001061, and DAF 5000 gives
                         ' 11.24 hp.
                         AshSys.HP = CStr(AshSys.DAF * 2.11888 * (0.00094 + CDbl(AshSys.PDA) / 4131))
-                    ElseIf AshSys.Opt = modEnums.FanHPOpt.EnterValue Then
+                    ElseIf AshSys.Opt = modEnums.FanHPOption.EnterValue Then
                     Else
                         UnexpectedError("0005")
                     End If
                 ElseIf sysType = modEnums.BaselineSystemType.BL_VAV Then     'Vav
-                    If AshSys.Opt = modEnums.FanHPOpt.ACFR Then
+                    If AshSys.Opt = modEnums.FanHPOption.Option1 Then
                         AshSys.HP = CStr(AshSys.DAF * 2.11888 * 0.0015)
-                    ElseIf AshSys.Opt = modEnums.FanHPOpt.ACFRPlusDP Then
+                    ElseIf AshSys.Opt = modEnums.FanHPOption.Option2 Then
                         AshSys.HP = CStr(AshSys.DAF * 2.11888 * (0.0013 + CDbl(AshSys.PDA) / 4131))
-                    ElseIf AshSys.Opt = modEnums.FanHPOpt.EnterValue Then
+                    ElseIf AshSys.Opt = modEnums.FanHPOption.EnterValue Then
                     Else
                         UnexpectedError("0006")
                     End If
@@ -495,7 +495,7 @@ Module modMain
             End If
 
             'Assign efficiency
-            If AshSys.Opt <> FanHPOpt.NoChoice AndAlso AshSys.FanEffMethod <> 0 Then
+            If AshSys.Opt <> FanHPOption.NoneSelected AndAlso AshSys.FanEffMethod <> 0 Then
                 ' The efficiency is looked up from the unrounded HP, since rounding to 2 d.p.
                 ' happens at the end. With an enter-value method, Eff already holds the user's
                 ' percentage.
@@ -518,7 +518,7 @@ Module modMain
 
             'Fan efficiency is held as a percentage rounded to 1 d.p.
 
-            If AshSys.Opt <> modEnums.FanHPOpt.NoChoice Then AshSys.HP = CStr(Math.Round(CDbl(AshSys.HP) * 100) / 100)
+            If AshSys.Opt <> modEnums.FanHPOption.NoneSelected Then AshSys.HP = CStr(Math.Round(CDbl(AshSys.HP) * 100) / 100)
         End If
     End Sub
     ''' <summary>
@@ -557,9 +557,9 @@ Module modMain
                     If tempInt = 0 Then tempInt = 1
                     thisPlantEq.RegsVersion = CType(tempInt, NPORegsVersion)
                     thisPlantEq.TPDBoiler = myBoiler
-                    thisPlantEq.PlantType = Enums.PlantType.Boiler
-                    thisPlantEq.Fuel = CType(thisEnergyCentre.DataStore.GetInt("AshraeHeatingType" & myBoiler.GUID), Enums.PlantFuel)     'defaults to 0
-                    thisPlantEq.ASHPType = Enums.ASHPType.NA
+                    thisPlantEq.PlantType = PlantEquip.Boiler
+                    thisPlantEq.Fuel = CType(thisEnergyCentre.DataStore.GetInt("AshraeHeatingType" & myBoiler.GUID), PlantHeatingType)     'defaults to 0
+                    thisPlantEq.ASHPType = PlantASHPType.NoneSelected
                     thisPlantEq.Area = thisEnergyCentre.DataStore.GetDbl("ServedArea" & myBoiler.guid)    'defaults to 0
                     thisPlantEq.LargeArea = thisEnergyCentre.DataStore.GetInt("AshraeBoilerLargeArea" & myBoiler.guid) <> 0   'defaults to 0 (false)
                     thisPlantEqList.Add(thisPlantEq)
@@ -575,9 +575,9 @@ Module modMain
                     If tempInt = 0 Then tempInt = 1
                     thisPlantEq.RegsVersion = CType(tempInt, NPORegsVersion)
                     thisPlantEq.TPDWSChiller = myWSChiller
-                    thisPlantEq.PlantType = Enums.PlantType.Chiller
-                    thisPlantEq.Fuel = CType(thisEnergyCentre.DataStore.GetInt("AshraeHeatingType" & myWSChiller.GUID), Enums.PlantFuel)     'defaults to 0
-                    thisPlantEq.ASHPType = Enums.ASHPType.NA
+                    thisPlantEq.PlantType = PlantEquip.WaterSourceChiller
+                    thisPlantEq.Fuel = CType(thisEnergyCentre.DataStore.GetInt("AshraeHeatingType" & myWSChiller.GUID), PlantHeatingType)     'defaults to 0
+                    thisPlantEq.ASHPType = PlantASHPType.NoneSelected
                     thisPlantEq.Area = thisEnergyCentre.DataStore.GetDbl("ServedArea" & myWSChiller.guid)    'defaults to 0
                     thisPlantEqList.Add(thisPlantEq)
                 ElseIf TypeOf (thisPlantRoom.GetComponent(ComponentNo)) Is TPD.AirSourceHeatPump Then
@@ -602,9 +602,9 @@ Module modMain
                     If tempInt = 0 Then tempInt = 1
                     thisPlantEq.RegsVersion = CType(tempInt, NPORegsVersion)
                     thisPlantEq.TPDASHP = myASHP
-                    thisPlantEq.PlantType = Enums.PlantType.ASHP
-                    thisPlantEq.Fuel = CType(thisEnergyCentre.DataStore.GetInt("AshraeHeatingType" & myASHP.GUID), Enums.PlantFuel)     'defaults to 0
-                    thisPlantEq.ASHPType = CType(thisEnergyCentre.DataStore.GetInt("AshraeASHPType" & myASHP.GUID), Enums.ASHPType)     'defaults to 0
+                    thisPlantEq.PlantType = PlantEquip.ASHP
+                    thisPlantEq.Fuel = CType(thisEnergyCentre.DataStore.GetInt("AshraeHeatingType" & myASHP.GUID), PlantHeatingType)     'defaults to 0
+                    thisPlantEq.ASHPType = CType(thisEnergyCentre.DataStore.GetInt("AshraeASHPType" & myASHP.GUID), PlantASHPType)     'defaults to 0
                     thisPlantEq.Area = thisEnergyCentre.DataStore.GetDbl("ServedArea" & myASHP.guid)     'defaults to 0
                     thisPlantEqList.Add(thisPlantEq)
                 End If
@@ -816,30 +816,30 @@ Module modMain
             thisExch.FAR = SystemMinFR
             ExistingRegsVersion = myEnergyCentre.DataStore.GetInt("AshraeExchRegsVersion" & thisTPDSystem.GUID)    'defaults to 0
             ' No saved exchanger regs version means no saved exchanger data, so defaults come from
-            ' the system. Any baseline type gets MinEnergy and heating to 60F. The regs version
+            ' the system. Any baseline type gets CheckRegs and heating to 60F. The regs version
             ' follows the fan efficiency method, and sys 9/10 get no cooling.
             If ExistingRegsVersion = 0 Then     'fill in some default data
                 Select Case tempSys.BLType
                     Case modEnums.BaselineSystemType.NoneSelected
-                        thisExch.Method = modEnums.ExchMethod.NoChoice
+                        thisExch.Method = modEnums.ExchangerMethod.NoneSelected
                     Case Else
-                        thisExch.Method = modEnums.ExchMethod.MinEnergy
+                        thisExch.Method = modEnums.ExchangerMethod.CheckRegs
                 End Select
                 Select Case tempSys.FanEffMethod
-                    Case modEnums.FanEffMethod.NoneChosen
-                        thisExch.RegsVersion = modEnums.NPORegsVersion.RegsVersionNone
-                    Case modEnums.FanEffMethod.NPO2007, modEnums.FanEffMethod.ASHRAE90_1_2007
-                        thisExch.RegsVersion = modEnums.NPORegsVersion.Ashrae90_1_2007
-                    Case modEnums.FanEffMethod.NPO2010A, modEnums.FanEffMethod.NPO2010B, modEnums.FanEffMethod.NPO2010C, modEnums.FanEffMethod.ASHRAE90_1_2010
-                        thisExch.RegsVersion = modEnums.NPORegsVersion.ANSIAshrae90_1_2010
-                    Case modEnums.FanEffMethod.NPO2013, modEnums.FanEffMethod.ASHRAE90_1_2013
-                        thisExch.RegsVersion = modEnums.NPORegsVersion.ANSIAshrae90_1_2013
-                    Case modEnums.FanEffMethod.NPO2016, modEnums.FanEffMethod.ASHRAE90_1_2016
-                        thisExch.RegsVersion = modEnums.NPORegsVersion.ASHRAE907_2016
-                    Case modEnums.FanEffMethod.NPO2019, modEnums.FanEffMethod.ASHRAE90_1_2019
-                        thisExch.RegsVersion = modEnums.NPORegsVersion.ASHRAE907_2019
-                    Case modEnums.FanEffMethod.NPO2022, modEnums.FanEffMethod.ASHRAE90_1_2022
-                        thisExch.RegsVersion = modEnums.NPORegsVersion.ASHRAE907_2022
+                    Case modEnums.FanEffMethod.NoneSelected
+                        thisExch.RegsVersion = modEnums.NPORegsVersion.NoneSelected
+                    Case modEnums.FanEffMethod.NPO2007, modEnums.FanEffMethod.EnterValue2007
+                        thisExch.RegsVersion = modEnums.NPORegsVersion.v2007
+                    Case modEnums.FanEffMethod.NPO2010A, modEnums.FanEffMethod.NPO2010B, modEnums.FanEffMethod.NPO2010C, modEnums.FanEffMethod.EnterValue2010
+                        thisExch.RegsVersion = modEnums.NPORegsVersion.v2010
+                    Case modEnums.FanEffMethod.NPO2013, modEnums.FanEffMethod.EnterValue2013
+                        thisExch.RegsVersion = modEnums.NPORegsVersion.v2013
+                    Case modEnums.FanEffMethod.NPO2016, modEnums.FanEffMethod.EnterValue2016
+                        thisExch.RegsVersion = modEnums.NPORegsVersion.v2016
+                    Case modEnums.FanEffMethod.NPO2019, modEnums.FanEffMethod.EnterValue2019
+                        thisExch.RegsVersion = modEnums.NPORegsVersion.v2019
+                    Case modEnums.FanEffMethod.NPO2022, modEnums.FanEffMethod.EnterValue2022
+                        thisExch.RegsVersion = modEnums.NPORegsVersion.v2022
                 End Select
                 Select Case tempSys.BLType
                     Case modEnums.BaselineSystemType.NoneSelected, modEnums.BaselineSystemType.BLsys9, modEnums.BaselineSystemType.BLsys10, modEnums.BaselineSystemType.sys9or10
@@ -860,7 +860,7 @@ Module modMain
                 ExistingExchMethod = myEnergyCentre.DataStore.GetInt("AshraeExchMethod" & thisTPDSystem.GUID)       'defaults to 0 (none selected)
                 thisExch.RegsVersion = CType(ExistingRegsVersion, NPORegsVersion)
                 thisExch.ClimateZone = CType(ExistingExchClimateZone, NPOClimateZone)
-                thisExch.Method = CType(ExistingExchMethod, ExchMethod)
+                thisExch.Method = CType(ExistingExchMethod, ExchangerMethod)
                 ' NPOFlags is restored as the single integer ApplyAirsideDataStore saved.
                 thisExch.NPOFlags = ExistingExchFlags
             End If
@@ -875,7 +875,7 @@ Module modMain
     Sub ApplyPlantDataStore()       'we have made a change to the plant data so ensure it is saved in the data store
         For Each thisPlant As clsPlantEquipment In thisPlantEqList
             Select Case thisPlant.PlantType
-                Case Enums.PlantType.ASHP
+                Case PlantEquip.ASHP
                     Try
                         thisPlant.TPDASHP.GetPlantRoom.GetEnergyCentre.DataStore.SetString("LastRunLuaVersion", "9.5.7")        'to make sure all bets are off
                     Catch ex As Exception
@@ -896,7 +896,7 @@ Module modMain
                     Catch ex As Exception
                         SomeSortOfError(FmtStr("FMT_FailedToMakeChangesToPlantProperties", thisPlant.Name), "0064")
                     End Try
-                Case Enums.PlantType.Boiler
+                Case PlantEquip.Boiler
                     Try
                         thisPlant.TPDBoiler.GetPlantRoom.GetEnergyCentre.DataStore.SetString("LastRunLuaVersion", "9.5.7")        'to make sure all bets are off
                     Catch ex As Exception
@@ -919,7 +919,7 @@ Module modMain
                     Catch ex As Exception
                         SomeSortOfError(FmtStr("FMT_FailedToMakeChangesToPlantProperties", thisPlant.Name), "0061")
                     End Try
-                Case Enums.PlantType.Chiller
+                Case PlantEquip.WaterSourceChiller
                     Try
                         thisPlant.TPDWSChiller.GetPlantRoom.GetEnergyCentre.DataStore.SetString("LastRunLuaVersion", "9.5.7")        'to make sure all bets are off
                     Catch ex As Exception
@@ -1021,40 +1021,40 @@ Module modMain
     ''' <summary>
     ''' Refreshes EnableBaselineExchanger for each entry. Exchanger efficiencies are then written
     ''' only for systems that have an exchanger, an optimiser and a regs version. The branches are
-    ''' tried in order: an explicit NoSystemHR or RequireSystemHR wins over NonFlowException and
+    ''' tried in order: an explicit OverrideOff or OverrideOn wins over NonFlowException and
     ''' NonFlowCompulsion, and an exception wins over a compulsion.
     ''' </summary>
     Sub ApplyExchangerChangesToTPD()
         For Each thisExchInfo As clsExchangerInfo In thisExchList
             CheckEnableBaselineHR(thisExchInfo)
-            If thisExchInfo.HasExchanger AndAlso thisExchInfo.HasOptimiser AndAlso Not thisExchInfo.RegsVersion = modEnums.NPORegsVersion.RegsVersionNone Then
+            If thisExchInfo.HasExchanger AndAlso thisExchInfo.HasOptimiser AndAlso Not thisExchInfo.RegsVersion = modEnums.NPORegsVersion.NoneSelected Then
                 Dim thisExchanger As TPD.Exchanger = thisExchInfo.TPDExch
                 Dim Code As String = ""
-                If thisExchInfo.Method = modEnums.ExchMethod.RequireSystemHR Then
+                If thisExchInfo.Method = modEnums.ExchangerMethod.OverrideOn Then
                     thisExchanger.SensibleEfficiency.ClearModifiers()
                     thisExchanger.SensibleEfficiency.Value = 0.5
                     thisExchanger.ExchLatType = CType(1, TPD.tpdExchangerLatentType)
                     thisExchanger.LatentEfficiency.ClearModifiers()
                     thisExchanger.LatentEfficiency.Value = 0.5
-                ElseIf thisExchInfo.Method = modEnums.ExchMethod.NoSystemHR Then
+                ElseIf thisExchInfo.Method = modEnums.ExchangerMethod.OverrideOff Then
                     thisExchanger.SensibleEfficiency.ClearModifiers()
                     thisExchanger.SensibleEfficiency.Value = 0.0
                     thisExchanger.ExchLatType = CType(1, TPD.tpdExchangerLatentType)
                     thisExchanger.LatentEfficiency.ClearModifiers()
                     thisExchanger.LatentEfficiency.Value = 0.0
-                ElseIf Not thisExchInfo.ClimateZone = modEnums.NPOClimateZone.m0 AndAlso thisExchInfo.NonFlowException Then
+                ElseIf Not thisExchInfo.ClimateZone = modEnums.NPOClimateZone.NoneSelected AndAlso thisExchInfo.NonFlowException Then
                     thisExchanger.SensibleEfficiency.ClearModifiers()
                     thisExchanger.SensibleEfficiency.Value = 0.0
                     thisExchanger.ExchLatType = CType(1, TPD.tpdExchangerLatentType)
                     thisExchanger.LatentEfficiency.ClearModifiers()
                     thisExchanger.LatentEfficiency.Value = 0.0
-                ElseIf Not thisExchInfo.ClimateZone = modEnums.NPOClimateZone.m0 AndAlso thisExchInfo.NonFlowCompulsion Then
+                ElseIf Not thisExchInfo.ClimateZone = modEnums.NPOClimateZone.NoneSelected AndAlso thisExchInfo.NonFlowCompulsion Then
                     thisExchanger.SensibleEfficiency.ClearModifiers()
                     thisExchanger.SensibleEfficiency.Value = 0.5
                     thisExchanger.ExchLatType = CType(1, TPD.tpdExchangerLatentType)
                     thisExchanger.LatentEfficiency.ClearModifiers()
                     thisExchanger.LatentEfficiency.Value = 0.5
-                ElseIf (thisExchInfo.Method = modEnums.ExchMethod.MinEnergy) AndAlso Not thisExchInfo.ClimateZone = modEnums.NPOClimateZone.m0 Then
+                ElseIf (thisExchInfo.Method = modEnums.ExchangerMethod.CheckRegs) AndAlso Not thisExchInfo.ClimateZone = modEnums.NPOClimateZone.NoneSelected Then
                     'get the multiline function string from the module
                     thisExchanger.SensibleEfficiency.ClearModifiers()
                     thisExchanger.SensibleEfficiency.Value = 0.5
@@ -1097,7 +1097,7 @@ Module modMain
                     SfpW = 0.6356639999999999
                     SfpPa = 1000 * SfpW
                 Case modEnums.BaselineSystemType.BL_CAV
-                    If thisSystem.Opt = modEnums.FanHPOpt.ACFR Then
+                    If thisSystem.Opt = modEnums.FanHPOption.Option1 Then
                         SfpW = 2.11888 * 0.0011
                         ' SfpW is horsepower per unit of DAF, and × 746 W/hp × 1000 turns it into
                         ' a pressure in Pa at an efficiency of 1. Example: 2.11888 × 0.0011 =
@@ -1107,7 +1107,7 @@ Module modMain
                         ' With an enter-value efficiency method Code stays empty, and the fan
                         ' efficiency is taken from Eff further down.
                         If Not IsEnterValueMethod(thisSystem.FanEffMethod) Then Code = FanLuaString(SfpW, thisSystem.FanEffMethod)
-                    ElseIf thisSystem.Opt = modEnums.FanHPOpt.ACFRPlusDP Then
+                    ElseIf thisSystem.Opt = modEnums.FanHPOption.Option2 Then
                         ' This repeats the HP formula in CalcAshraeSFP per unit of flow instead of
                         ' for the whole DAF. The two have to change together, or the HP shown to
                         ' the user and the pressure written to the model will disagree.
@@ -1124,11 +1124,11 @@ Module modMain
                         SfpPa = 1000 * CDbl(thisSystem.SFP) * CDbl(thisSystem.Eff) * 0.01
                     End If
                 Case modEnums.BaselineSystemType.BL_VAV
-                    If thisSystem.Opt = modEnums.FanHPOpt.ACFR Then
+                    If thisSystem.Opt = modEnums.FanHPOption.Option1 Then
                         SfpW = 2.11888 * 0.0015
                         SfpPa = 746000 * SfpW             'Pa
                         If Not IsEnterValueMethod(thisSystem.FanEffMethod) Then Code = FanLuaString(SfpW, thisSystem.FanEffMethod)
-                    ElseIf thisSystem.Opt = modEnums.FanHPOpt.ACFRPlusDP Then
+                    ElseIf thisSystem.Opt = modEnums.FanHPOption.Option2 Then
                         SfpW = 2.11888 * (0.0013 + CDbl(thisSystem.PDA) / 4131)
                         SfpPa = 746000 * SfpW             'Pa
                         If Not IsEnterValueMethod(thisSystem.FanEffMethod) Then Code = FanLuaString(SfpW, thisSystem.FanEffMethod)
@@ -1153,7 +1153,7 @@ Module modMain
                 Dim OptimiserPressureDrop As Double = (SupplyFanPressure - ExtractFanPressure) / 3
 
                 Try
-                    If thisSystem.Opt = modEnums.FanHPOpt.EnterValue OrElse IsEnterValueMethod(thisSystem.FanEffMethod) Then
+                    If thisSystem.Opt = modEnums.FanHPOption.EnterValue OrElse IsEnterValueMethod(thisSystem.FanEffMethod) Then
                         ' 1 - ExtractFanIndex picks the supply fan, so this relies on
                         ' ExtractFanIndex being 0 or 1. ImportAirsideStuff only ever matches the
                         ' first two fans, and CheckInputsGood rejects VAV systems other than sys
@@ -1173,7 +1173,7 @@ Module modMain
                 End Try
 
                 Try
-                    If thisSystem.Opt = modEnums.FanHPOpt.EnterValue OrElse IsEnterValueMethod(thisSystem.FanEffMethod) Then
+                    If thisSystem.Opt = modEnums.FanHPOption.EnterValue OrElse IsEnterValueMethod(thisSystem.FanEffMethod) Then
                         thisSystem.TPDFans.Item(thisSystem.ExtractFanIndex).OverallEfficiency.ClearModifiers()
                         thisSystem.TPDFans.Item(thisSystem.ExtractFanIndex).OverallEfficiency.Value = CDbl(thisSystem.Eff) * 0.01
                     Else
@@ -1219,7 +1219,7 @@ Module modMain
                             ' The pressure is divided equally between all fans of the system.
                             ' Example: 900 Pa over two fans gives 450 Pa each.
                             thisFan.Pressure = SfpPa / thisSystem.TPDFans.Count
-                        ElseIf thisSystem.Opt = modEnums.FanHPOpt.EnterValue OrElse IsEnterValueMethod(thisSystem.FanEffMethod) Then
+                        ElseIf thisSystem.Opt = modEnums.FanHPOption.EnterValue OrElse IsEnterValueMethod(thisSystem.FanEffMethod) Then
                             thisFan.Pressure = SfpPa / thisSystem.TPDFans.Count
                             thisFan.OverallEfficiency.ClearModifiers()
                             thisFan.OverallEfficiency.Value = CDbl(thisSystem.Eff) * 0.01
@@ -1384,7 +1384,7 @@ Module modMain
     ''' <summary>
     ''' Writes Lua efficiency modifiers to each plant item that has a regs version. Returns True if
     ''' at least one item was changed and the default False otherwise. ASHPs with no fuel chosen,
-    ''' and boilers with no fuel, HoursFuelMix or SitePower, are left untouched. Chillers are
+    ''' and boilers with no fuel, AllOther or ElectricOrNone, are left untouched. Chillers are
     ''' written whatever their fuel.
     ''' </summary>
     Function ApplyPlantChangesToTPD() As Boolean
@@ -1398,24 +1398,24 @@ Module modMain
             ChillerString = ""
             ASHPStringHeating = ""
             ASHPStringCooling = ""
-            If Not thisPlant.RegsVersion = NPORegsVersion.RegsVersionNone Then
+            If Not thisPlant.RegsVersion = NPORegsVersion.NoneSelected Then
                 Select Case thisPlant.PlantType
-                    Case Enums.PlantType.ASHP
-                        If thisPlant.Fuel = Enums.PlantFuel.NoFuelChosen Then
+                    Case PlantEquip.ASHP
+                        If thisPlant.Fuel = PlantHeatingType.NoneSelected Then
                             'must have no fuel chosen so nothing to do
                         Else
                             Dim thisASHP As TPD.AirSourceHeatPump = thisPlant.TPDASHP
                             Select Case thisPlant.ASHPType
-                                Case Enums.ASHPType.PTAC
+                                Case PlantASHPType.PTAC
                                     ASHPStringCooling = modLua.PTACLuaStringCooling(thisPlant)
                                     ASHPStringHeating = modLua.PTACLuaStringHeating(thisPlant)
-                                Case Enums.ASHPType.PTHP
+                                Case PlantASHPType.PTHP
                                     ASHPStringCooling = modLua.PTHPLuaStringCooling(thisPlant)
                                     ASHPStringHeating = modLua.PTHPLuaStringHeating(thisPlant)
-                                Case Enums.ASHPType.RoofTopAC
+                                Case PlantASHPType.RooftopAC
                                     ASHPStringCooling = modLua.RoofTopACLuaStringCooling(thisPlant)
                                     ASHPStringHeating = modLua.RooftopACLuaStringHeating(thisPlant)
-                                Case Enums.ASHPType.RoofTopHP
+                                Case PlantASHPType.RooftopHP
                                     ASHPStringCooling = modLua.RoofTopHPLuaStringCooling(thisPlant)
                                     ASHPStringHeating = modLua.RooftopHPLuaStringHeating(thisPlant)
                                 ' An unrecognised ASHP type skips this plant item, so neither
@@ -1432,11 +1432,11 @@ Module modMain
                             thisASHP.HeatingPower.AddModifierLua.Code = ASHPStringHeating
                             ApplyPlantChangesToTPD = True
                         End If
-                    Case Enums.PlantType.Boiler
+                    Case PlantEquip.Boiler
                         Select Case thisPlant.Fuel
-                            Case Enums.PlantFuel.NoFuelChosen       'must have no fuel chosen so nothing to do
-                            Case Enums.PlantFuel.HoursFuelMix
-                            Case Enums.PlantFuel.SitePower
+                            Case PlantHeatingType.NoneSelected       'must have no fuel chosen so nothing to do
+                            Case PlantHeatingType.AllOther
+                            Case PlantHeatingType.ElectricOrNone
                             Case Else    'all fuel sources are the same in terms of efficiency
                                 BoilerString = modLua.BoilerLuaString(thisPlant)
                                 With thisPlant.TPDBoiler
@@ -1448,7 +1448,7 @@ Module modMain
                                 End With
                                 ApplyPlantChangesToTPD = True
                         End Select
-                    Case Enums.PlantType.Chiller
+                    Case PlantEquip.WaterSourceChiller
                         ChillerString = modLua.ChillerLuaString(thisPlant)
                         With thisPlant.TPDWSChiller
                             .Efficiency.ClearModifiers()            'not that there should be any anyway

@@ -145,12 +145,12 @@ Module modMisc
 
     Public Function IsEnterValueMethod(method As modEnums.FanEffMethod) As Boolean
         Select Case method
-            Case modEnums.FanEffMethod.EnteredValue,
-                 modEnums.FanEffMethod.EnteredValueFromFanCurve,
-                 modEnums.FanEffMethod.EnteredValueFromVFDCurve,
-                 modEnums.FanEffMethod.EnteredValueFromPerformanceTable,
-                 modEnums.FanEffMethod.EnteredValueCustom,
-                 modEnums.FanEffMethod.CalculatedFromTASdocument
+            Case modEnums.FanEffMethod.EnterValue2007,
+                 modEnums.FanEffMethod.EnterValue2010,
+                 modEnums.FanEffMethod.EnterValue2013,
+                 modEnums.FanEffMethod.EnterValue2016,
+                 modEnums.FanEffMethod.EnterValue2019,
+                 modEnums.FanEffMethod.EnterValue2022
                 Return True
             Case Else
                 Return False
