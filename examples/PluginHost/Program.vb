@@ -25,6 +25,8 @@ Module Program
         Dim run As MethodInfo = If(args.Length > 3, pluginType.GetMethod(args(3)),
             pluginType.GetMethods().First(Function(m) m.Name.StartsWith("Run")))
         Invoke(plugin, run, doc, docPath)
+        ' A systems document keeps what the plug-in changed, as the host saves it after the tool.
+        If TypeOf doc Is TPD.TPDDoc Then CType(doc, TPD.TPDDoc).Save()
         Return 0
     End Function
 
@@ -34,6 +36,9 @@ Module Program
             Case ".tbd"
                 Dim tbdDoc As New TBD.TBDDocument()
                 If tbdDoc.open(path) Then Return tbdDoc
+            Case ".tpd"
+                Dim tpdDoc As New TPD.TPDDocClass()
+                If tpdDoc.Open(path) Then Return tpdDoc
         End Select
         Return Nothing
     End Function

@@ -28,4 +28,18 @@ Public Class ProfileData
         Modifiers.Add(m)
         Return m
     End Function
+
+    ''' <summary>The Lua modifiers' code as the stand-in saves it (each code base64, space-separated; Nothing when none); set to rebuild them.</summary>
+    Public Property LuaModifiersText As String
+        Get
+            Dim codes = Modifiers.OfType(Of ProfileDataModifierLua)().Select(Function(m) Convert.ToBase64String(Global.System.Text.Encoding.UTF8.GetBytes(m.Code))).ToArray()
+            Return If(codes.Length = 0, Nothing, String.Join(" ", codes))
+        End Get
+        Set(value As String)
+            Modifiers.RemoveAll(Function(m) TypeOf m Is ProfileDataModifierLua)
+            For Each code In If(value, "").Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+                AddModifierLua().Code = Global.System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(code))
+            Next
+        End Set
+    End Property
 End Class
