@@ -69,7 +69,7 @@ Public Class clsExchangerInfo
         Set(ByVal Value As Integer)
             myClimateZone = Value
             ' The null-conditional means this works before the form exists: a missing form gives
-            ' Nothing, which If treats as False. The other flag setters need the form.
+            ' Nothing, which If treats as False. So do HasCooling and HeatingTo60F, which the import sets; the other flag setters need the form.
             If theAirSideForm?.PanelExchangers.PanelLoaded Then CheckEnableBaselineHR(Me)
             theAirSideForm?.PanelExchangers.dataGridExch.Refresh()
         End Set
@@ -188,8 +188,8 @@ Public Class clsExchangerInfo
             Else
                 myFlags = myFlags And Not NPOExchFlags.eHasCooling
             End If
-            If theAirSideForm.PanelExchangers.PanelLoaded Then CheckEnableBaselineHR(Me)
-            theAirSideForm.PanelExchangers.dataGridExch.Refresh()
+            If theAirSideForm?.PanelExchangers.PanelLoaded Then CheckEnableBaselineHR(Me)
+            theAirSideForm?.PanelExchangers.dataGridExch.Refresh()
         End Set
     End Property
     Public ReadOnly Property HasExchanger() As Boolean        ' has an exchanger been selected for this system
@@ -212,8 +212,8 @@ Public Class clsExchangerInfo
             Else
                 myFlags = myFlags And Not NPOExchFlags.eHeatingTo60F
             End If
-            If theAirSideForm.PanelExchangers.PanelLoaded Then CheckEnableBaselineHR(Me)
-            theAirSideForm.PanelExchangers.dataGridExch.Refresh()
+            If theAirSideForm?.PanelExchangers.PanelLoaded Then CheckEnableBaselineHR(Me)
+            theAirSideForm?.PanelExchangers.dataGridExch.Refresh()
         End Set
     End Property
     Public Property IsLab() As Boolean
