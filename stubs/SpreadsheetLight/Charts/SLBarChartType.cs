@@ -1,0 +1,8 @@
+// Replacement for SpreadsheetLight: the bar chart types callers pick.
+namespace SpreadsheetLight.Charts
+{
+    public enum SLBarChartType
+    {
+        StackedBar
+    }
+}
