@@ -217,11 +217,6 @@ namespace SpreadsheetLight
             return true;
         }
 
-        public bool SetCellStyle(string StartCellReference, string EndCellReference, SLStyle Style)
-        {
-            Style.ApplyTo(_sheet.Range(StartCellReference + ":" + EndCellReference).Style);
-            return true;
-        }
 
         public bool SetColumnStyle(int ColumnIndex, SLStyle Style) { Style.ApplyTo(_sheet.Column(ColumnIndex).Style); return true; }
 
