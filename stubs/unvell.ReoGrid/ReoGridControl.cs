@@ -110,14 +110,16 @@ namespace unvell.ReoGrid
                     for (int i = 0; i < sheet.ColumnHeaders.List.Count; i++)
                         if (!sheet.ColumnHeaders.List[i].IsVisible) ws.Column(i + 1).Hide();
                 }
-                book.SaveAs(path);
+                // Saved through a stream: callers use their own extension (.T59) for the workbook.
+                using (var file = System.IO.File.Create(path)) book.SaveAs(file);
             }
         }
 
         /// <summary>Replaces the sheets with those of an .xlsx workbook: text as strings, numbers as doubles.</summary>
         public void Load(string path, FileFormat format)
         {
-            using (var book = new XLWorkbook(path))
+            using (var file = System.IO.File.OpenRead(path))
+            using (var book = new XLWorkbook(file))
             {
                 Worksheets.List.Clear();
                 foreach (IXLWorksheet ws in book.Worksheets)
