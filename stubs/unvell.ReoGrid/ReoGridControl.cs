@@ -161,7 +161,21 @@ namespace unvell.ReoGrid
         {
             if (cell.Worksheet != _current || _updating || cell.Row >= _grid.RowCount || cell.Column >= _grid.ColumnCount) return;
             _updating = true;
-            try { _grid.Rows[cell.Row].Cells[cell.Column] = MakeGridCell(cell); }
+            try
+            {
+                // The grid cell is kept while its kind fits (it may be the one being edited); else its row is made anew.
+                DataGridViewCell g = _grid.Rows[cell.Row].Cells[cell.Column];
+                var drop = cell.Body as DropdownListCell;
+                if ((drop != null) != (g is DataGridViewComboBoxCell))
+                {
+                    _grid.Rows.RemoveAt(cell.Row);
+                    _grid.Rows.Insert(cell.Row, MakeRow(_current, cell.Row));
+                    return;
+                }
+                if (drop != null) FillItems((DataGridViewComboBoxCell)g, drop, cell.DisplayText);
+                g.Value = cell.DisplayText;
+                g.Style.ForeColor = cell.Style.TextColor;
+            }
             finally { _updating = false; }
         }
 
@@ -184,7 +198,7 @@ namespace unvell.ReoGrid
             _updating = true;
             try
             {
-                ShowTabsInner();
+                ShowTabs();
                 Worksheet s = _current;
                 _grid.Rows.Clear();
                 _grid.ColumnCount = s.ColumnCount;
@@ -198,37 +212,44 @@ namespace unvell.ReoGrid
                     col.SortMode = s.FilterColumns.HasValue && c >= s.FilterColumns.Value.Col && c <= s.FilterColumns.Value.EndCol
                         ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;
                 }
-                _grid.RowCount = s.RowCount;
-                foreach (Cell cell in s.CellMap.Values)
-                    if (cell.Row < _grid.RowCount && cell.Column < _grid.ColumnCount)
-                        _grid.Rows[cell.Row].Cells[cell.Column] = MakeGridCell(cell);
+                for (int r = 0; r < s.RowCount; r++) _grid.Rows.Add(MakeRow(s, r));
             }
             finally { _updating = false; }
         }
 
-        private void ShowTabsInner()
+
+        // Rows are built whole: a cell put into a shown row's Cells is added, not swapped, under Mono.
+        private DataGridViewRow MakeRow(Worksheet s, int r)
         {
-            _tabs.TabPages.Clear();
-            foreach (Worksheet w in Worksheets) _tabs.TabPages.Add(w.Name);
-            _tabs.SelectedIndex = Worksheets.List.IndexOf(_current);
+            var row = new DataGridViewRow();
+            for (int c = 0; c < s.ColumnCount; c++)
+            {
+                Cell cell;
+                s.CellMap.TryGetValue(Worksheet.Key(r, c), out cell);
+                var drop = cell == null ? null : cell.Body as DropdownListCell;
+                DataGridViewCell g;
+                if (drop != null)
+                {
+                    var combo = new DataGridViewComboBoxCell();
+                    FillItems(combo, drop, cell.DisplayText);
+                    g = combo;
+                }
+                else g = new DataGridViewTextBoxCell();
+                if (cell != null)
+                {
+                    g.Value = cell.DisplayText;
+                    g.Style.ForeColor = cell.Style.TextColor;
+                }
+                row.Cells.Add(g);
+            }
+            return row;
         }
 
-        private static DataGridViewCell MakeGridCell(Cell cell)
+        private static void FillItems(DataGridViewComboBoxCell combo, DropdownListCell drop, string current)
         {
-            DataGridViewCell g;
-            var drop = cell.Body as DropdownListCell;
-            if (drop != null)
-            {
-                var combo = new DataGridViewComboBoxCell();
-                foreach (object item in drop.Items) combo.Items.Add(Convert.ToString(item));
-                string text = cell.DisplayText;
-                if (!combo.Items.Contains(text)) combo.Items.Add(text);
-                g = combo;
-            }
-            else g = new DataGridViewTextBoxCell();
-            g.Value = cell.DisplayText;
-            g.Style.ForeColor = cell.Style.TextColor;
-            return g;
+            combo.Items.Clear();
+            foreach (object item in drop.Items) combo.Items.Add(Convert.ToString(item));
+            if (!combo.Items.Contains(current)) combo.Items.Add(current);
         }
 
         private void Grid_CellValueChanged(object sender, DataGridViewCellEventArgs e)
