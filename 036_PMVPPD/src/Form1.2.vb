@@ -67,7 +67,7 @@ Partial Public Class Form1
 
         '--- Write XML file
         Dim lastDirectoryPosition As Integer = filepath.LastIndexOf("\")
-        Dim directoryPath As String = filepath.Substring(0, lastDirectoryPosition).Insert(lastDirectoryPosition, "\Report XMLs")
+        Dim directoryPath As String = Path.Combine(Path.GetDirectoryName(filepath), "Report XMLs")
 
         ' Splitting on both separators takes the last path segment. ".tsd" becomes "PMVPPD.xml",
         ' so run.tsd gives runPMVPPD.xml. Replace is case-sensitive.
@@ -78,7 +78,7 @@ Partial Public Class Form1
             My.Computer.FileSystem.CreateDirectory(directoryPath)
         End If
 
-        Dim XmlFilepath As String = directoryPath.Insert(directoryPath.Length, "\" & filenameForXml)
+        Dim XmlFilepath As String = Path.Combine(directoryPath, filenameForXml)
 
         ' StreamWriter replaces an existing file of the same name. The XML is written before any
         ' results are read, so it exists even if the run is later cancelled or fails.
@@ -1073,9 +1073,8 @@ Partial Public Class Form1
 
         bw1.ReportProgress(100)
 
-        ' Opens the saved file with its associated program through the Windows shell; 1 shows the
-        ' window normally.
-        CreateObject("shell.application").shellExecute(SavePath, "", "", "open", 1)
+        ' Opens the saved file with its associated program.
+        Process.Start(SavePath)
 
     End Sub
 

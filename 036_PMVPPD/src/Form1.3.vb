@@ -205,12 +205,12 @@ Partial Public Class Form1
             Dim filePathLastIndex As Integer = filePath.LastIndexOf("\")
             ' For "C:\proj\model.tsd", xmlPath becomes "C:\proj\Report XMLs" and fileName becomes
             ' "modelPMVPPD.xml".
-            Dim xmlPath As String = filePath.Substring(0, filePathLastIndex).Insert(filePathLastIndex, "\Report XMLs")
+            Dim xmlPath As String = Path.Combine(Path.GetDirectoryName(filePath), "Report XMLs")
             Dim fileName As String = filePath.Replace("\", "/").Split("/").Last.Replace(".tsd", "PMVPPD.xml")
 
-            If File.Exists(xmlPath.Insert(xmlPath.Length, "\" & fileName)) Then
+            If File.Exists(Path.Combine(xmlPath, fileName)) Then
 
-                Dim myXMLreader As New StreamReader(xmlPath.Insert(xmlPath.Length, "\" & fileName))
+                Dim myXMLreader As New StreamReader(Path.Combine(xmlPath, fileName))
                 Dim myXMLserializer As New XmlSerializer(GetType(PMVPPDXmlItem))
 
                 Dim pmvxml As PMVPPDXmlItem = myXMLserializer.Deserialize(myXMLreader)

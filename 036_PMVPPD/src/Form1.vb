@@ -299,7 +299,7 @@ Partial Public Class Form1
             ' file that failed to open.
             ok = theTSD.openReadOnly(Me.txtFilePath.Text)
         Catch
-            MessageBox.Show(RM.GetString("Cannot_Open_TSD_Error "), RM.GetString("Error1"),
+            MessageBox.Show(RM.GetString("Cannot_Open_TSD_Error"), RM.GetString("Error1"),
                 MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.txtFilePath.Text = ""
             Exit Sub
