@@ -19,4 +19,123 @@ Public Class JobTests
         End Using
     End Sub
 
+
+    <Fact>
+    Public Sub Drag_MovesZonesIntoTheReportTreeAndBack()
+        Dim tsd = MakeTsd(NewDir())
+        Using form As New Form1
+            Open(form, tsd)
+            Drag(form, "tvwAvailableZones", "tvwReportZones", "Offices")
+            Assert.Equal({"model.tsd", "model.tsd/Office 2", "model.tsd/Office 10"}, Paths(form, "tvwReportZones"))
+            Assert.Equal({"model.tsd", "model.tsd/<No Zone Group>", "model.tsd/<No Zone Group>/Store"}, Paths(form, "tvwAvailableZones"))
+
+            Drag(form, "tvwReportZones", "tvwAvailableZones", "Office 2")
+            Assert.Equal({"model.tsd", "model.tsd/Office 10"}, Paths(form, "tvwReportZones"))
+            Assert.Contains("model.tsd/Offices/Office 2", Paths(form, "tvwAvailableZones"))
+        End Using
+    End Sub
+
+    ''' <summary>Sets the reference inputs of ISO 7730 (met 1.2, no external work, 0.5 clo, 0.1 m/s), opens the
+    ''' file, reports the given zones and calculates; returns the messages shown.</summary>
+    Friend Shared Function Calculate(tsd As String, hourly As Boolean, graphs As Boolean, ParamArray zones As String()) As List(Of String)
+        Dim messages As New List(Of String)
+        Using form As New Form1
+            Open(form, tsd)
+            Drag(form, "tvwAvailableZones", "tvwReportZones", zones)
+            Ctl(Of TextBox)(form, "txtMetRate").Text = "1.2"
+            Ctl(Of TextBox)(form, "txtExtWork").Text = "0"
+            Ctl(Of TextBox)(form, "txtCloLower").Text = "0.5"
+            Ctl(Of TextBox)(form, "txtCloUpper").Text = "0.5"
+            Ctl(Of TextBox)(form, "txtAirVelLower").Text = "0.1"
+            Ctl(Of TextBox)(form, "txtAirVelUpper").Text = "0.1"
+            Ctl(Of CheckBox)(form, "cbxOutputHourly").Checked = hourly
+            Ctl(Of CheckBox)(form, "cbxOutputGraphs").Checked = graphs
+            Run(form, "btnCalulate_click", {Nothing, EventArgs.Empty}, "result.xlsx", messages)
+        End Using
+        Return messages
+    End Function
+
+    <Fact>
+    Public Sub Calculate_WritesSettingsXmlAndWorkbook()
+        Dim dir = NewDir()
+        Dim messages = Calculate(MakeTsd(dir), True, True, "Offices", "Store")
+        Dim xlsx = Path.Combine(dir, "result.xlsx")
+        Assert.True(File.Exists(xlsx), String.Join("; ", messages))
+
+        Dim xml = XDocument.Load(Path.Combine(dir, "Report XMLs", "modelPMVPPD.xml")).Root
+        Assert.Equal({"g-2", "g-10", "g-s"}, xml.Element("PMVPPDZoneItemList").Elements("ZoneItem").Select(Function(z) z.Element("guid").Value))
+        Assert.Equal("1.2", xml.Element("MetRate").Value)
+        Assert.Equal("0.5", xml.Element("UpperClo").Value)
+
+        Using book As New XLWorkbook(xlsx)
+            Assert.Equal({"Inputs", "PMV Hourly", "PPD Hourly", "PMV Freq", "PMV Freq Graph", "PPD Freq", "PPD Freq Graph",
+                          "PPD Cum Freq", "PPD Cum Freq Graph", "PMV Cum Freq", "PMV Cum Freq Graph", "Peaks"},
+                         book.Worksheets.Select(Function(w) w.Name))
+            ' zones in natural order; the ISO 7730 reference room (22 °C, 60 %, 0.1 m/s, 1.2 met, 0.5 clo): PMV -0.75, PPD 17 %
+            Dim peaks = book.Worksheet("Peaks")
+            Assert.Equal({"Office 2", "Office 10", "Store"}, {2, 3, 4}.Select(Function(r) peaks.Cell(r, 1).GetString()))
+            Assert.InRange(peaks.Cell(2, 2).GetDouble(), -0.8, -0.7)
+            Assert.InRange(peaks.Cell(2, 14).GetDouble(), 15.5, 18.5)
+            Assert.Equal(30.0, peaks.Cell(3, 15).GetDouble())
+            Assert.True(peaks.Cell(4, 2).IsEmpty())            ' Store is never occupied: its row holds only its name
+
+            Dim hourly = book.Worksheet("PMV Hourly")
+            Assert.Equal("1, 1", hourly.Cell(2, 1).GetString())
+            Assert.Equal("2, 24", hourly.Cell(49, 1).GetString())
+            Assert.InRange(hourly.Cell(49, 2).GetDouble(), -0.8, -0.7)
+            Assert.True(hourly.Cell(2, 4).IsEmpty())
+
+            ' all 48 occupied hours in the band -1 <= PMV < -0.5 and in 10 % <= PPD < 20 %
+            Assert.Equal("-1 ≤ PMV < -0.5", book.Worksheet("PMV Freq").Cell(1, 6).GetString())
+            Assert.Equal(48, book.Worksheet("PMV Freq").Cell(2, 6).GetDouble())
+            Assert.Equal(48, book.Worksheet("PPD Freq").Cell(2, 3).GetDouble())
+            Assert.Equal(48, book.Worksheet("PPD Cum Freq").Cell(2, 10).GetDouble())   ' PPD <= 20 %
+            Assert.Equal(0, book.Worksheet("PPD Cum Freq").Cell(2, 11).GetDouble())    ' PPD <= 10 %
+            Assert.Equal(tsdPathIn(dir), book.Worksheet("Inputs").Cell(1, 2).GetString())
+        End Using
+    End Sub
+
+    Private Shared Function tsdPathIn(dir As String) As String
+        Return Path.Combine(dir, "model.tsd")
+    End Function
+
+    <Fact>
+    Public Sub Open_RestoresTheLastCalculationsZonesAndInputs()
+        Dim dir = NewDir()
+        Dim tsd = MakeTsd(dir)
+        Calculate(tsd, False, False, "Office 10")
+        Using form As New Form1
+            Open(form, tsd)
+            Assert.Equal({"model.tsd", "model.tsd/Office 10"}, Paths(form, "tvwReportZones"))
+            Assert.DoesNotContain("model.tsd/Offices/Office 10", Paths(form, "tvwAvailableZones"))
+            Assert.Equal("0.5", Ctl(Of TextBox)(form, "txtCloLower").Text)
+            Assert.Equal("0.1", Ctl(Of TextBox)(form, "txtAirVelUpper").Text)
+            Assert.False(Ctl(Of CheckBox)(form, "cbxOutputHourly").Checked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveSettings_AndDefaults_AreWhatTheNextFormShows()
+        Using form As New Form1
+            Ctl(Of TextBox)(form, "txtMetRate").Text = "1.4"
+            Ctl(Of TextBox)(form, "txtCloLower").Text = "0.8"
+            Ctl(Of CheckBox)(form, "cbxOutputGraphs").Checked = True
+            Run(form, "btnSaveSettings_Click", {Nothing, EventArgs.Empty})
+        End Using
+        Using form As New Form1
+            Assert.Equal("1.4", Ctl(Of TextBox)(form, "txtMetRate").Text)
+            Assert.Equal("0.8", Ctl(Of TextBox)(form, "txtCloLower").Text)
+            Assert.True(Ctl(Of CheckBox)(form, "cbxOutputGraphs").Checked)
+            Run(form, "btnDefaults_Click", {Nothing, EventArgs.Empty})
+            Assert.Equal("1.2", Ctl(Of TextBox)(form, "txtMetRate").Text)
+        End Using
+        Using form As New Form1
+            Assert.Equal("1.2", Ctl(Of TextBox)(form, "txtMetRate").Text)
+            Assert.Equal("0.6", Ctl(Of TextBox)(form, "txtCloLower").Text)
+            Assert.Equal("0.15", Ctl(Of TextBox)(form, "txtAirVelLower").Text)
+            Assert.False(Ctl(Of CheckBox)(form, "cbxOutputGraphs").Checked)
+            Assert.True(Ctl(Of CheckBox)(form, "cbxOutputHourly").Checked)
+        End Using
+    End Sub
+
 End Class
