@@ -627,7 +627,7 @@ Public Class Form1
                 Dim wd As GALDAVIA.WeatherDay = wy.weatherDays(d)
                 For h As Integer = 1 To 24
                     Dim r = (d - 1) * 24 + h - 1
-                    wd.hglobal(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnGlobalRad"))
+                    wd.globalRadiation(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnGlobalRad"))
                     wd.diffuseRadiation(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnDiffuseRad"))
                     wd.cloudCover(h) = DataTable.Rows(r).Item(FmtStr("LBL_CloudCover"))
                     wd.dryBulb(h) = DataTable.Rows(r).Item(FmtStr("LBL_DryBulb"))
@@ -690,7 +690,7 @@ Public Class Form1
                 Dim wd As GALDAVIA.WeatherDay = wy.weatherDays(d)
                 For h As Integer = 1 To 24
                     Dim r = (d - 1) * 24 + h - 1
-                    wd.hglobal(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnGlobalRad"))
+                    wd.globalRadiation(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnGlobalRad"))
                     wd.diffuseRadiation(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnDiffuseRad"))
                     wd.cloudCover(h) = DataTable.Rows(r).Item(FmtStr("LBL_CloudCover"))
                     wd.dryBulb(h) = DataTable.Rows(r).Item(FmtStr("LBL_DryBulb"))
@@ -739,7 +739,7 @@ Public Class Form1
                 Dim wd As TBD.WeatherDay = wyear.weatherDays(d)
                 For h As Integer = 1 To 24
                     Dim r = (d - 1) * 24 + h - 1
-                    wd.hglobal(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnGlobalRad"))
+                    wd.globalRadiation(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnGlobalRad"))
                     wd.diffuseRadiation(h) = DataTable.Rows(r).Item(FmtStr("LBL_ColumnDiffuseRad"))
                     wd.cloudCover(h) = DataTable.Rows(r).Item(FmtStr("LBL_CloudCover"))
                     wd.dryBulb(h) = DataTable.Rows(r).Item(FmtStr("LBL_DryBulb"))
@@ -816,7 +816,7 @@ Public Class Form1
         'START - Write to Excel spreadsheet -------------------------------------------
 
         Dim sheet = New SLDocument()
-        sheet.RenameWorksheet(SLDocument.DefaultFirstSheetName, Me.tbName.Name)
+        sheet.RenameWorksheet(SLDocument.DefaultFirstSheetName, Me.tbName.Text)
 
         'Row 1
         sheet.SetCellValue("A1", FmtStr("LBL_Name"))

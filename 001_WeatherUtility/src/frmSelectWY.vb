@@ -103,7 +103,7 @@ Public Class frmSelectWY
         theForm.tbYear.Text = w.year
 
         Dim j As Integer
-        Dim wd As TBD.WeatherDay
+        Dim wd As GALDAVIA.WeatherDay
 
         theForm.SuspendLayout()
 

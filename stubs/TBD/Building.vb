@@ -5,6 +5,7 @@ Public Class Building
     <DataMember> Private icsField As New List(Of InternalCondition)
     <DataMember> Private zonesField As New List(Of zone)
     <DataMember> Private schedulesField As New List(Of schedule)
+    <DataMember> Private weatherYearField As WeatherYear
 
     Public Property name As String
         Get
@@ -56,5 +57,16 @@ Public Class Building
     Public Function GetSchedule(index As Integer) As schedule
         If index < 0 OrElse index >= schedulesField.Count Then Return Nothing
         Return schedulesField(index)
+    End Function
+
+    ''' <summary>The building's weather year; Nothing until one is added.</summary>
+    Public Function GetWeatherYear() As WeatherYear
+        Return weatherYearField
+    End Function
+
+    ''' <summary>Gives the building a new, empty weather year in place of any it had.</summary>
+    Public Function AddWeatherYear() As WeatherYear
+        weatherYearField = New WeatherYear()
+        Return weatherYearField
     End Function
 End Class
