@@ -76,7 +76,8 @@ namespace SpreadsheetLight
             IXLWorksheet ws;
             if (!_book.Worksheets.TryGetWorksheet(ExistingWorksheetName, out ws)) return false;
             if (_book.Worksheets.Contains(NewWorksheetName)) return false;
-            ws.Name = NewWorksheetName;
+            try { ws.Name = NewWorksheetName; }
+            catch (ArgumentException) { return false; }   // a name a sheet cannot take (too long, [ ] * ? / \ :)
             return true;
         }
 

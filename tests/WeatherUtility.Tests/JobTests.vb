@@ -299,4 +299,18 @@ Public Class JobTests
             frm.Close()
         End Try
     End Sub
+
+    <Fact>
+    Sub ImportEpwThenExportToExcel_LongFileNameStillWritesTheWorkbook()
+        Dim epw = WriteEpw()                                   ' its name is longer than a sheet name may be
+        Dim frm = MainForm()
+        Answering(Sub() Invoke(frm, "ImportFromEPW", epw))
+        Dim p = TempFile(".xlsx")
+        Dim msgs = Answering(Sub() frm.OutputToExcel(New clsExcelOutputSettings(p, True, False, False, False, False, False, 0.2F)))
+        Assert.Equal({FmtStr("LBL_ExportComplete")}, msgs)
+        Using sheet As New SLDocument(p)
+            Assert.Equal(Path.GetFileName(epw), sheet.GetCellValueAsString("B1"))
+            Assert.Equal(6.0, sheet.GetCellValueAsDouble(12 + 35, 3))
+        End Using
+    End Sub
 End Class
