@@ -45,6 +45,15 @@ namespace EDSL.Controls.Tree
 
         public bool IsLeaf { get; internal set; }
 
+        /// <summary>The colour the row's text is drawn in (Empty: the tree's ForeColor).</summary>
+        public System.Drawing.Color TextColor
+        {
+            get { return textColor; }
+            set { textColor = value; Tree.Invalidate(); }
+        }
+
+        private System.Drawing.Color textColor = System.Drawing.Color.Empty;
+
         public TreeNodeAdv NextNode
         {
             get

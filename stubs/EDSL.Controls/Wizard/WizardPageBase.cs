@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace EDSL.Controls.Wizard
 {
     [ToolboxItem(true)]
-    public class WizardPageBase : Panel
+    public class WizardPageBase : UserControl
     {
         private string title = "";
         private string description = "";

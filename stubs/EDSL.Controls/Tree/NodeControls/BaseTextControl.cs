@@ -34,7 +34,7 @@ namespace EDSL.Controls.Tree.NodeControls
                 sf.Trimming = Trimming;
                 sf.Alignment = TextAlign == HorizontalAlignment.Right ? StringAlignment.Far : TextAlign == HorizontalAlignment.Center ? StringAlignment.Center : StringAlignment.Near;
                 sf.LineAlignment = VerticalAlign == VerticalAlignment.Top ? StringAlignment.Near : VerticalAlign == VerticalAlignment.Bottom ? StringAlignment.Far : StringAlignment.Center;
-                using (var b = new SolidBrush(selected ? SystemColors.HighlightText : (node.Tree?.ForeColor ?? SystemColors.ControlText)))
+                using (var b = new SolidBrush(selected ? SystemColors.HighlightText : !node.TextColor.IsEmpty ? node.TextColor : (node.Tree?.ForeColor ?? SystemColors.ControlText)))
                     g.DrawString(GetLabel(node), font, b, r, sf);
             }
         }
