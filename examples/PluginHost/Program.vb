@@ -30,7 +30,7 @@ Module Program
         Return 0
     End Function
 
-    ' Each document kind the plug-ins take: add a Case for another stand-in (.tpd, .t3d, ...).
+    ' Each document kind the plug-ins take: add a Case for another stand-in (.t3d, ...).
     Function OpenDocument(path As String) As Object
         Select Case IO.Path.GetExtension(path).ToLowerInvariant()
             Case ".tbd"
