@@ -35,6 +35,9 @@ namespace EDSL.Controls
             lock (open) open[Handle] = this;
         }
 
+        /// <summary>The window handle as the host programs take it.</summary>
+        public int getHandle() { return Handle.ToInt32(); }
+
         /// <summary>Hands a message to the interceptor that owns <paramref name="handle"/> (the managed
         /// equivalent of posting a window message); False when no interceptor has that handle.</summary>
         public static bool Send(IntPtr handle, int msg, IntPtr wParam, IntPtr lParam)

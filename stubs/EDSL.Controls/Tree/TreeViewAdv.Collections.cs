@@ -11,6 +11,12 @@ namespace EDSL.Controls.Tree
             private readonly TreeViewAdv owner;
             internal TreeColumnCollection(TreeViewAdv owner) { this.owner = owner; }
 
+            public new TreeColumn this[int index]
+            {
+                get { return base[index]; }
+                set { base[index] = value; }
+            }
+
             public void AddRange(TreeColumn[] columns) { foreach (var c in columns) Add(c); }
 
             protected override void InsertItem(int index, TreeColumn item)
@@ -39,6 +45,12 @@ namespace EDSL.Controls.Tree
         {
             private readonly TreeViewAdv owner;
             internal NodeControlsCollection(TreeViewAdv owner) { this.owner = owner; }
+
+            public new NodeControl this[int index]
+            {
+                get { return base[index]; }
+                set { base[index] = value; }
+            }
 
             public void AddRange(NodeControl[] controls) { foreach (var c in controls) Add(c); }
 

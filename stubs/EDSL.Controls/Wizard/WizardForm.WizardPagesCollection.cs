@@ -14,6 +14,12 @@ namespace EDSL.Controls.Wizard
                 this.owner = owner;
             }
 
+            public new WizardPageBase this[int index]
+            {
+                get { return base[index]; }
+                set { base[index] = value; }
+            }
+
             /// <summary>Adds a page at the place its Index names (at the end when that is out of range).</summary>
             public new void Add(WizardPageBase page)
             {
