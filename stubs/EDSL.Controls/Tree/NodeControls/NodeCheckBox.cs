@@ -39,6 +39,7 @@ namespace EDSL.Controls.Tree.NodeControls
 
         public override void Draw(TreeNodeAdv node, Graphics g, Rectangle bounds, bool selected)
         {
+            if (GetPropertyType(node) == null) return;
             var r = Align(bounds, new Size(BoxSize, BoxSize));
             var state = GetCheckState(node);
             ButtonState bs = state == CheckState.Checked ? ButtonState.Checked : ButtonState.Normal;
@@ -49,7 +50,7 @@ namespace EDSL.Controls.Tree.NodeControls
 
         internal override bool OnClick(TreeNodeAdv node, bool wasSelected, Rectangle bounds)
         {
-            if (!EditEnabled) return false;
+            if (!EditEnabled || GetPropertyType(node) == null) return false;
             var state = GetCheckState(node);
             CheckState next;
             if (state == CheckState.Unchecked) next = CheckState.Checked;
