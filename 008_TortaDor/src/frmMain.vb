@@ -27,7 +27,7 @@ Public Class frmMain
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim fpathDialog As OpenFileDialog
         fpathDialog = New System.Windows.Forms.OpenFileDialog
-        fpathDialog.InitialDirectory = GetSetting("TasManager", "CurrentProject", "Path") & "\"
+        fpathDialog.InitialDirectory = GetSetting("TasManager", "CurrentProject", "Path") & IO.Path.DirectorySeparatorChar
         fpathDialog.Filter = "TPD files (*.tpd)|*.tpd"
         fpathDialog.ShowDialog()
 

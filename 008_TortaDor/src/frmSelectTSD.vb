@@ -16,7 +16,7 @@ Public Class frmSelectTSD
 
     Public Sub userClose(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Only a close by the user shuts the main tool down.
-        If e.CloseReason = CloseReason.UserClosing Then
+        If e.CloseReason = CloseReason.UserClosing AndAlso Not IsDisposed Then
             frmMain.closeAll()
             frmMain.Dispose()
         End If
