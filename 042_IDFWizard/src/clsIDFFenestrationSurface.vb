@@ -246,9 +246,9 @@ Public Class clsIDFFenestrationSurface
         ' zone with XOrigin 10 gives 11.5.
         For pointCount = 0 To myFrameVertexHolder.NumVerts - 1
 
-            Coords(0, pointCount) = myFrameVertexHolder.Item(pointCount, 0) + TasZ.XOrigin
-            Coords(1, pointCount) = myFrameVertexHolder.Item(pointCount, 1) + TasZ.YOrigin
-            Coords(2, pointCount) = myFrameVertexHolder.Item(pointCount, 2) + TasZ.ZOrigin
+            Coords(0, pointCount) = myFrameVertexHolder.Coord(pointCount, 0) + TasZ.XOrigin
+            Coords(1, pointCount) = myFrameVertexHolder.Coord(pointCount, 1) + TasZ.YOrigin
+            Coords(2, pointCount) = myFrameVertexHolder.Coord(pointCount, 2) + TasZ.ZOrigin
 
         Next pointCount
 

@@ -131,7 +131,7 @@ Public Class clsIDFAnnualSchedule
             Return myWSEndYDay
         End Get
     End Property
-    Default Public Property YearlyValues(Index As Long) As Single
+    Default Public Property Item(Index As Long) As Single
         Get
             Return myYearlyValues(Index)
         End Get

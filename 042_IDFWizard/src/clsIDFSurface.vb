@@ -314,9 +314,9 @@ Public Class clsIDFSurface
     Zn = ParentZone(PM)
 
     For i = 0 To VH.NumVerts - 1
-      Res(0, i) = VH.Item(i, vector_X) + Zn.XOrigin
-      Res(1, i) = VH.Item(i, vector_Y) + Zn.YOrigin
-      Res(2, i) = VH.Item(i, vector_Z) + Zn.ZOrigin
+      Res(0, i) = VH.Coord(i, 0) + Zn.XOrigin
+      Res(1, i) = VH.Coord(i, 1) + Zn.YOrigin
+      Res(2, i) = VH.Coord(i, 2) + Zn.ZOrigin
     Next i
 
     Tas3DInputArray = Res

@@ -34,6 +34,33 @@ Public Class clsIDFVertexHolder
         End Set
     End Property
 
+    Public Property XCoord(VIndex As Long) As Single
+        Get
+            Return Coord(VIndex, 0)
+        End Get
+        Set(value As Single)
+            Coord(VIndex, 0) = value
+        End Set
+    End Property
+
+    Public Property YCoord(VIndex As Long) As Single
+        Get
+            Return Coord(VIndex, 1)
+        End Get
+        Set(value As Single)
+            Coord(VIndex, 1) = value
+        End Set
+    End Property
+
+    Public Property ZCoord(VIndex As Long) As Single
+        Get
+            Return Coord(VIndex, 2)
+        End Get
+        Set(value As Single)
+            Coord(VIndex, 2) = value
+        End Set
+    End Property
+
     Property NumVerts As Long
         Set(NValue As Long)
             myNumVerts = NValue

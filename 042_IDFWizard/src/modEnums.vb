@@ -60,6 +60,9 @@ Module modEnums
         ''' </summary>
         OtherSideCoefficients = 51
         OtherSideConditionsModel = 52
+        OUTSIDE = Outdoors
+        INTERZONE = Surface
+        OTHERSIDECOEFS = OtherSideCoefficients
     End Enum
 
     ''' <summary>

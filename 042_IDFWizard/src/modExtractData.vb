@@ -1755,7 +1755,7 @@ hell:
             Else
                 NextValue(Index, myArray)
             End If
-            tmpSchedDayOth.Values(j) = CSng(RemovePunctuation(myArray(Index)))
+            tmpSchedDayOth.HourValues(j) = CSng(RemovePunctuation(myArray(Index)))
         Next j
 
         PM.IDF.DaySchedOther.Add(tmpSchedDayOth)
@@ -1788,7 +1788,7 @@ hell:
             Else
                 NextValue(Index, myArray)
             End If
-            tmpSchedDayOth.Values(j) = CSng(RemovePunctuation(myArray(Index)))
+            tmpSchedDayOth.HourValues(j) = CSng(RemovePunctuation(myArray(Index)))
         Next j
 
         PM.IDF.DaySchedOther.Add(tmpSchedDayOth)
@@ -2057,7 +2057,7 @@ hell:
         ' All 8760 hourly slots (365 × 24) get the one value. Index is reused as the counter
         ' because parsing is finished. A missing value leaves every slot at 0.
         For Index = 0 To 8759
-            tmpSchedAnn.Values(Index) = tmpSingle
+            tmpSchedAnn.Item(Index) = tmpSingle
         Next Index
         tmpSchedAnn.AllValuesIdentical = True
 

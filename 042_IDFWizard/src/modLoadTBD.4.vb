@@ -535,4 +535,104 @@ Partial Module modLoadTBD
 
     End Sub
 
+    ''' <summary>
+    ''' File-schedule counterpart of ReadMultipleGainCompact: one annual (Schedule:File) schedule of
+    ''' 8760 hours, each hour taken from the IC of that day's day type, scaled to fractions of the
+    ''' yearly peak; the unscaled peak is handed back through maxVal.
+    ''' </summary>
+    Public Sub ReadMultipleGainFileSched(ByVal PM As clsProjectManager, ByVal TBDFileZone As TBD.zone, ByVal ICCodes As List(Of Integer), ByVal DayTypes As List(Of TBD.dayType), ByVal SchedName As String, ByVal myProfType As IDFGainEnum, ByRef maxVal As Single)
+        Dim TBDFileProfType As TBD.Profiles
+        Select Case myProfType
+            Case IDFGainEnum.Infiltration
+                TBDFileProfType = TBD.Profiles.ifInfiltration
+            Case IDFGainEnum.Lighting
+                TBDFileProfType = TBD.Profiles.ifLights
+            Case IDFGainEnum.EquipmentSensible
+                TBDFileProfType = TBD.Profiles.ifEquipSens
+            Case IDFGainEnum.EquipmentLatent
+                TBDFileProfType = TBD.Profiles.ifEquipLat
+            Case IDFGainEnum.Occupancy
+                TBDFileProfType = TBD.Profiles.ifOccupant
+            Case Else
+                ErrorOhHeckExport(PM, "5009")
+        End Select
+
+        Dim docFlag As Integer = 0
+        Dim IDFFileASched As clsIDFAnnualSchedule = BuildFileSchedule(PM, TBDFileZone, ICCodes, DayTypes, SchedName, "Fraction",
+            Function(ic As TBD.InternalCondition, intDay As Integer, intHour As Integer) As Single
+                Dim TBDFileProfile As TBD.profile = ic.GetInternalGain.GetProfile(TBDFileProfType)
+                Dim sngValue As Single
+                If TBDFileProfile.type = TBD.ProfileTypes.ifDocHourly OrElse TBDFileProfile.type = TBD.ProfileTypes.ifDocNone OrElse TBDFileProfile.type = TBD.ProfileTypes.ifDocSched Then
+                    If myProfType <> IDFGainEnum.Lighting Then ErrorOhHeckExport(PM, "5009")
+                    ' Doc schedules hold lighting levels, not factors of a maximum.
+                    docFlag = 1
+                    If ProfileHourValue(PM, TBDFileProfile, intDay, intHour, False) = 0 Then Return 0
+                    Return CSng((GetTargetLightLevelFromFunc(PM, TBDFileProfile) / 100) * GetLightEffFromFunc(PM, TBDFileProfile, TBDFileZone))
+                End If
+                sngValue = ProfileHourValue(PM, TBDFileProfile, intDay, intHour, True)
+                If myProfType = IDFGainEnum.Occupancy Then
+                    sngValue += ProfileHourValue(PM, ic.GetInternalGain.GetProfile(TBD.Profiles.ifOccupantRadToNode), intDay, intHour, True)
+                End If
+                Return sngValue
+            End Function)
+        IDFFileASched.FlagExtra = docFlag
+
+        maxVal = -9999
+        For k As Integer = 0 To 8759
+            If IDFFileASched.Item(k) > maxVal Then maxVal = IDFFileASched.Item(k)
+        Next
+        ' Scaled so the peak hour is 1; a zero peak leaves every hour at zero.
+        For k As Integer = 0 To 8759
+            IDFFileASched.Item(k) = If(maxVal = 0, 0, IDFFileASched.Item(k) / maxVal)
+        Next
+        PM.IDF.AnnualSchedules.Add(IDFFileASched)
+    End Sub
+
+    ''' <summary>
+    ''' An annual schedule named SchedName whose 8760 hours come from valueOf(IC, day, hour) for the IC of
+    ''' each day: ICCodes(i) is the IC for DayTypes(i), and a day whose type is not listed keeps the
+    ''' previous day's IC (as the compact writers do).
+    ''' </summary>
+    Private Function BuildFileSchedule(PM As clsProjectManager, TBDFileZone As TBD.zone, ICCodes As List(Of Integer), DayTypes As List(Of TBD.dayType), SchedName As String, Limits As String, valueOf As Func(Of TBD.InternalCondition, Integer, Integer, Single)) As clsIDFAnnualSchedule
+        Dim TBDFileSchedule As TBD.Calendar = PM.TBD.Building.GetCalendar
+        Dim sched As New clsIDFAnnualSchedule
+        sched.Name = SchedName
+        sched.ScheduleTypeLimits = Limits
+        sched.Identifiers.Add(0)
+        sched.ASType = 3
+        Dim intICCode As Integer = 0
+        For intDay As Integer = 1 To 365
+            Dim i As Integer = DayTypes.IndexOf(TBDFileSchedule.days(intDay).dayType)
+            If i >= 0 Then intICCode = ICCodes.Item(i)
+            Dim TBDFileCondition As TBD.InternalCondition = TBDFileZone.GetIC(intICCode)
+            For intHour As Integer = 1 To 24
+                sched.Item((intDay - 1) * 24 + intHour - 1) = valueOf(TBDFileCondition, intDay, intHour)
+            Next
+        Next
+        Return sched
+    End Function
+
+    ''' <summary>
+    ''' One hour's value of a profile: the setback where its schedule is off, else its constant, hourly or
+    ''' yearly value; times the factor when useFactor (setpoints take no factor).
+    ''' </summary>
+    Private Function ProfileHourValue(PM As clsProjectManager, TBDFileProfile As TBD.profile, intDay As Integer, intHour As Integer, useFactor As Boolean) As Single
+        Dim sngValue As Single
+        If TBDFileProfile.schedule IsNot Nothing AndAlso TBDFileProfile.schedule.values(intHour) = 0 Then
+            sngValue = TBDFileProfile.setbackValue
+        Else
+            Select Case TBDFileProfile.type
+                Case TBD.ProfileTypes.ifNone, TBD.ProfileTypes.ticScheduleProfile, TBD.ProfileTypes.ifDocNone
+                    sngValue = TBDFileProfile.value
+                Case TBD.ProfileTypes.ifHourly, TBD.ProfileTypes.ifDocHourly
+                    sngValue = TBDFileProfile.hourlyValues(intHour)
+                Case TBD.ProfileTypes.ifAnnSched, TBD.ProfileTypes.ifDocSched
+                    sngValue = TBDFileProfile.hourlyValues((intDay - 1) * 24 + intHour)
+                Case Else
+                    ErrorOhHeck(PM, "5009")
+            End Select
+        End If
+        Return If(useFactor, sngValue * TBDFileProfile.factor, sngValue)
+    End Function
+
 End Module

@@ -851,4 +851,14 @@ Partial Module modLoadTBD
 
         PM.IDF.EXPCompactSchedules.Add(IDFFileECSched)
     End Sub
+
+    ''' <summary>
+    ''' File-schedule counterpart of ReadMultipleHumidistatCompact: one annual relative-humidity schedule
+    ''' of 8760 hours from the dehumidification (isDehum) or humidification setpoint profile of each day's IC.
+    ''' </summary>
+    Public Sub ReadMultipleHumidistatFileSched(ByVal PM As clsProjectManager, ByVal TBDFileZone As TBD.zone, ByVal ICCodes As List(Of Integer), ByVal DayTypes As List(Of TBD.dayType), ByVal SchedName As String, ByVal isDehum As Boolean)
+        PM.IDF.AnnualSchedules.Add(BuildFileSchedule(PM, TBDFileZone, ICCodes, DayTypes, SchedName, "RelativeHumidity",
+            Function(ic As TBD.InternalCondition, intDay As Integer, intHour As Integer) ProfileHourValue(PM, ic.GetThermostat.GetProfile(If(isDehum, TBD.Profiles.ifDehumidSP, TBD.Profiles.ifHumidSP)), intDay, intHour, False)))
+    End Sub
+
 End Module

@@ -32,7 +32,7 @@ Partial Module modLoadTBD
 
                 myHourlyVals = New HourValPairList
 
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     ' A schedule value of 0 for the hour marks a setback hour, and the setback
                     ' value then overrides the hourly or constant value.
                     If MyTBDProfile.schedule IsNot Nothing AndAlso MyTBDProfile.schedule.Values(hour) = 0 Then
@@ -83,12 +83,12 @@ Partial Module modLoadTBD
                 For Timeofyear = 1 To 8760
                     If MyTBDProfile.schedule IsNot Nothing Then
                         If MyTBDProfile.schedule.Values(Timeofyear Mod 24) = 0 Then
-                            schedule.DayValues(Timeofyear - 1) = MyTBDProfile.setbackValue
+                            schedule.Item(Timeofyear - 1) = MyTBDProfile.setbackValue
                         Else
-                            schedule.DayValues(Timeofyear - 1) = VALUES(Timeofyear)
+                            schedule.Item(Timeofyear - 1) = VALUES(Timeofyear)
                         End If
                     Else
-                        schedule.DayValues(Timeofyear - 1) = VALUES(Timeofyear)
+                        schedule.Item(Timeofyear - 1) = VALUES(Timeofyear)
                     End If
                 Next
                 PM.IDF.AnnualSchedules.Add(schedule)
@@ -106,7 +106,7 @@ Partial Module modLoadTBD
 
                 myHourlyVals = New HourValPairList
 
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     If MyTBDProfile.schedule IsNot Nothing AndAlso MyTBDProfile.schedule.Values(hour) = 0 Then
                         HeatTemp = MyTBDProfile.setbackValue
                     ElseIf MyTBDProfile.type = TBD.ProfileTypes.tbdProfileByHour Then
@@ -144,7 +144,7 @@ Partial Module modLoadTBD
                 schedule1.ScheduleTypeLimits = "RelativeHumidity"
                 VALUES = MyTBDProfile.GetYearlyValues
                 For Timeofyear = 1 To 8760
-                    schedule1.DayValues(Timeofyear - 1) = VALUES(Timeofyear)
+                    schedule1.Item(Timeofyear - 1) = VALUES(Timeofyear)
                 Next
                 PM.IDF.AnnualSchedules.Add(schedule1)
                 thisName1 = schedule1.Name
@@ -363,7 +363,7 @@ Partial Module modLoadTBD
                         MyTBDProfile = MyTBDIC.GetThermostat.GetProfile(2)
                     End If
                     myHourly = New HourValPairList
-                    For hour = 1 To 24
+                    For hour As Integer = 1 To 24
                         If MyTBDProfile.schedule IsNot Nothing AndAlso MyTBDProfile.schedule.Values(hour) = 0 Then
                             HeatTemp = MyTBDProfile.setbackValue
                         ElseIf MyTBDProfile.type = TBD.ProfileTypes.tbdProfileAllHours Then
@@ -466,7 +466,7 @@ Partial Module modLoadTBD
 
                 myHourlyVals = New HourValPairList
 
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     If MyTBDProfile.schedule IsNot Nothing AndAlso MyTBDProfile.schedule.Values(hour) = 0 Then
                         HeatTemp = MyTBDProfile.setbackValue
                     ElseIf MyTBDProfile.type = TBD.ProfileTypes.tbdProfileByHour Then
@@ -506,12 +506,12 @@ Partial Module modLoadTBD
                 For Timeofyear = 1 To 8760
                     If MyTBDProfile.schedule IsNot Nothing Then
                         If MyTBDProfile.schedule.Values(Timeofyear Mod 24) = 0 Then
-                            schedule.DayValues(Timeofyear - 1) = MyTBDProfile.setbackValue
+                            schedule.Item(Timeofyear - 1) = MyTBDProfile.setbackValue
                         Else
-                            schedule.DayValues(Timeofyear - 1) = VALUES(Timeofyear)
+                            schedule.Item(Timeofyear - 1) = VALUES(Timeofyear)
                         End If
                     Else
-                        schedule.DayValues(Timeofyear - 1) = VALUES(Timeofyear)
+                        schedule.Item(Timeofyear - 1) = VALUES(Timeofyear)
                     End If
                 Next
                 PM.IDF.AnnualSchedules.Add(schedule)
@@ -529,7 +529,7 @@ Partial Module modLoadTBD
 
                 myHourlyVals = New HourValPairList
 
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     If MyTBDProfile.schedule IsNot Nothing AndAlso MyTBDProfile.schedule.Values(hour) = 0 Then
                         HeatTemp = MyTBDProfile.setbackValue
                     ElseIf MyTBDProfile.type = TBD.ProfileTypes.tbdProfileByHour Then
@@ -567,7 +567,7 @@ Partial Module modLoadTBD
                 schedule1.ScheduleTypeLimits = "Temperature"
                 VALUES = MyTBDProfile.GetYearlyValues
                 For Timeofyear = 1 To 8760
-                    schedule1.DayValues(Timeofyear - 1) = VALUES(Timeofyear)
+                    schedule1.Item(Timeofyear - 1) = VALUES(Timeofyear)
                 Next
                 PM.IDF.AnnualSchedules.Add(schedule1)
                 thisName1 = schedule1.Name
@@ -701,4 +701,14 @@ SkipThisOne:
             Loop
         End With
     End Function
+
+    ''' <summary>
+    ''' File-schedule counterpart of ReadMultipleThermostatCompact: one annual temperature schedule of 8760
+    ''' hours from profile 1 (isCooling) or 2 (heating) of each day's IC.
+    ''' </summary>
+    Sub ReadMultipleThermostatFileSched(PM As clsProjectManager, TBDFileZone As TBD.zone, ICCodes As List(Of Integer), DayTypes As List(Of TBD.dayType), SchedName As String, isCooling As Boolean)
+        PM.IDF.AnnualSchedules.Add(BuildFileSchedule(PM, TBDFileZone, ICCodes, DayTypes, SchedName, "Temperature",
+            Function(ic As TBD.InternalCondition, intDay As Integer, intHour As Integer) ProfileHourValue(PM, ic.GetThermostat.GetProfile(If(isCooling, 1, 2)), intDay, intHour, False)))
+    End Sub
+
 End Module

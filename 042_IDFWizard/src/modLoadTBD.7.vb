@@ -287,12 +287,12 @@ SkipThisWindowLayer:
                         If Rsrfptr.GetPerimeter Is Nothing Then
                             ' Surfaces without a perimeter are marked "D" and skipped in the
                             ' export pass.
-                            RoomSurfTrack.Item(RsrfIndex) = "D"c
+                            RoomSurfTrack.Code(RsrfIndex) = "D"c
                             RsrfIndex += 1
                         Else
                             vh.CopyTBDPoly(Rsrfptr.GetPerimeter.GetFace) 'Source of unit conversion mess-ups
 
-                            RoomSurfTrack.Item(RsrfIndex) = "X"c
+                            RoomSurfTrack.Code(RsrfIndex) = "X"c
                             RoomSurfTrack.Surf(RsrfIndex) = Rsrfptr
                             'parent is -3 at first
                             RoomSurfTrack.Parent(RsrfIndex) = -3
@@ -318,7 +318,7 @@ SkipThisWindowLayer:
                                 RoomSurfTrack.HasParent(RsrfIndex) = False
                                 'Zone surfaces are -2
                                 RoomSurfTrack.Parent(RsrfIndex) = -2
-                                RoomSurfTrack.Item(RsrfIndex) = "S"c
+                                RoomSurfTrack.Code(RsrfIndex) = "S"c
                             End If
 
                             RsrfIndex += 1
@@ -337,7 +337,7 @@ SkipThisWindowLayer:
                         ' A window looks up its parent's IDF surface, which is stored only in this
                         ' branch, so a parent must be handled earlier in this loop than the
                         ' windows that point at it.
-                        If RoomSurfTrack.Item(RsrfIndex) = "S" Then
+                        If RoomSurfTrack.Code(RsrfIndex) = "S" Then
                             IDFSurf = New clsIDFSurface
                             'This naming convention is measure to ensure singleness
                             IDFSurf.Name = Rsrfptr.zoneSurface.GUID & "_1_" & RmIndex & "_" & RsrfIndex
@@ -453,14 +453,14 @@ SkipThisWindowLayer:
                             x = PM.IDF.Surfaces.Count
                             PM.IDF.Surfaces.Add(IDFSurf)
                         Else
-                            If RoomSurfTrack.Item(RsrfIndex) = "F" Then
+                            If RoomSurfTrack.Code(RsrfIndex) = "F" Then
                                 'Holes (zone and parent) are discarded
                                 RsrfIndex += 1
                                 GoTo NextSurface
-                            ElseIf RoomSurfTrack.Item(RsrfIndex) = "D" Then
+                            ElseIf RoomSurfTrack.Code(RsrfIndex) = "D" Then
                                 RsrfIndex += 1
                                 GoTo NextSurface
-                            ElseIf RoomSurfTrack.Item(RsrfIndex) = "P" OrElse RoomSurfTrack.Item(RsrfIndex) = "W" Then
+                            ElseIf RoomSurfTrack.Code(RsrfIndex) = "P" OrElse RoomSurfTrack.Code(RsrfIndex) = "W" Then
                                 ' Fenestration is exported only on exterior walls, or on roofs and
                                 ' ceilings linked to an omitted zone; all other openings are
                                 ' dropped.
@@ -489,7 +489,7 @@ SkipThisWindowLayer:
                                 IDFGlass.PaVH.CopyVH(RoomSurfTrack.VH(RsrfIndex))
                                 IDFGlass.FrVH.CopyVH(RoomSurfTrack.VH(RsrfIndex))
 
-                                If RoomSurfTrack.Item(RsrfIndex) = "P" Then 'Holes
+                                If RoomSurfTrack.Code(RsrfIndex) = "P" Then 'Holes
                                     ' For "P" the window sits in an opening, and the building
                                     ' surface is the opening's own parent.
                                     IDFGlass.BuildingSurfaceName = RoomSurfTrack.IDFSurface(RoomSurfTrack.Parent(RoomSurfTrack.Parent(RsrfIndex))).Name
@@ -498,7 +498,7 @@ SkipThisWindowLayer:
                                 End If
                                 IDFGlass.BuildingSurfaceIndex = SurfaceNameToIndex(PM, IDFGlass.BuildingSurfaceName, True)
                                 IDFGlass.PaneArea = Rsrfptr.area
-                                If RoomSurfTrack.Item(RsrfIndex) = "P" Then 'Holes
+                                If RoomSurfTrack.Code(RsrfIndex) = "P" Then 'Holes
 
                                     Dim ParentSurf As TBD.RoomSurface = RmPtr.GetSurface(RoomSurfTrack.Parent(RsrfIndex))
                                     Dim strTemp As String = ""

@@ -260,7 +260,7 @@ Partial Module modLoadTBD
         ' End stops the whole program at once. Under automation the sub returns to its caller
         ' instead.
         If PM.Options.Automation = False Then
-            MsgBox(FmtStr("STR_FileExportCompletedSuccessfully"), MsgBoxStyle.Information, FmtStr("IDFConversionWizard"))
+            MsgBox(FmtStr("STR_FileExportCompletedSuccessfully"), MsgBoxStyle.Information, FmtStr("LBL_IDFConversionWizard"))
             End
         End If
 
@@ -290,7 +290,7 @@ Partial Module modLoadTBD
 
             If PM.IDF.Constructions.Item(myConstructionIndex).IsGlass Then
 
-                If mySurf.OBoundaryCondition = OutBoundaryCondition.Adiabatic Then AddCommentToLogFile(PM, FmtStr("STR_FoundAdiabaticGlassWall"))
+                If mySurf.OBoundaryCondition = OBC.Adiabatic Then AddCommentToLogFile(PM, FmtStr("STR_FoundAdiabaticGlassWall"))
 
                 dummyWallCount += 1
 
@@ -305,7 +305,7 @@ Partial Module modLoadTBD
 
                 'If we are surrounded by air then add the glass surface as a window, but we don't do this for Air to Ground
 
-                If mySurf.OBoundaryCondition <> OutBoundaryCondition.Ground Then
+                If mySurf.OBoundaryCondition <> OBC.Ground Then
                     CreateWindowFromWall(PM, mySurf)
                     ' This name must match the one CreateDummyConstruction gives the construction
                     ' it adds below.

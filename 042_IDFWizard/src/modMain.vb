@@ -208,7 +208,7 @@ Module modMain
 
             Application.DoEvents()
             'Save the TBD file.
-            If (Not PM.TBD.save()) <> 0 Then ErrorAndExit(PM, FmtStr("STR_FailedToSaveTBDFile"), "0148")
+            If Not PM.TBD.save() Then ErrorAndExit(PM, FmtStr("STR_FailedToSaveTBDFile"), "0148")
 
             ' Close the file, then release the COM object and clear the field before the merge
             ' step. This keeps later code from using the released object.
@@ -240,9 +240,9 @@ Module modMain
 
             If PM.Options.Automation = False Then
                 If PM.IDF.LogFileString <> "" Then
-                    MsgBox(FmtStr("STR_IssuesEncounteredSeeLogFile"), MsgBoxStyle.Exclamation, FmtStr("IDFConversionWizard"))
+                    MsgBox(FmtStr("STR_IssuesEncounteredSeeLogFile"), MsgBoxStyle.Exclamation, FmtStr("LBL_IDFConversionWizard"))
                 End If
-                MsgBox(FmtStr("STR_FileImportCompletedSuccessfully"), MsgBoxStyle.Information, FmtStr("IDFConversionWizard"))
+                MsgBox(FmtStr("STR_FileImportCompletedSuccessfully"), MsgBoxStyle.Information, FmtStr("LBL_IDFConversionWizard"))
             End If
 
             If PM.Options.OpenTasFile Then
@@ -260,7 +260,7 @@ Module modMain
         If PM.Options.OpenTasFile Then
             If PM.useTas3D Then
                 If PM.Options.RunningFromTas3D Then
-                    MsgBox(FmtStr("STR_Tas3DWillNowOpen"), MsgBoxStyle.Information, FmtStr("IDFConversionWizard"))
+                    MsgBox(FmtStr("STR_Tas3DWillNowOpen"), MsgBoxStyle.Information, FmtStr("LBL_IDFConversionWizard"))
                 End If
                 Process.Start(PM.Tas3DPath)
             End If

@@ -445,8 +445,8 @@ Module modMisc
         I = 0
         While I <= LastEntry
             If Trim(myArray(I)) <> "" Then
-                RemoveBlankEntriesFromStringArray(J) = Trim(myArray(I))
-                RemoveBlankEntriesFromStringArray(J) = Replace(RemoveBlankEntriesFromStringArray(J), vbTab, "")
+                RemoveBlankEntriesFromStringArray.SetValue(Trim(myArray(I)), J)
+                RemoveBlankEntriesFromStringArray.SetValue(Replace(Trim(myArray(I)), vbTab, ""), J)
                 J += 1
             End If
             I += 1

@@ -40,4 +40,18 @@ Public Class InternalCondition
         c.thermostatField = thermostatField.Copy()
         Return c
     End Function
+
+    <DataMember> Private dayTypesField As New List(Of dayType)
+
+    ''' <summary>The day types the condition applies on, 0-based; Nothing past the last one.</summary>
+    Public Function GetDayType(index As Integer) As dayType
+        If dayTypesField Is Nothing OrElse index < 0 OrElse index >= dayTypesField.Count Then Return Nothing
+        Return dayTypesField(index)
+    End Function
+
+    Public Sub SetDayType(dt As dayType, applies As Boolean)
+        If dayTypesField Is Nothing Then dayTypesField = New List(Of dayType)
+        dayTypesField.Remove(dt)
+        If applies Then dayTypesField.Add(dt)
+    End Sub
 End Class

@@ -46,4 +46,9 @@ Public Class InternalGain
         c.profilesField = profilesField.Select(Function(p) p.Copy()).ToList()
         Return c
     End Function
+
+    <DataMember> Public Property freshAirRate As Single
+    <DataMember> Public Property lightingRadProp As Single
+    <DataMember> Public Property occupantRadProp As Single
+    <DataMember> Public Property equipmentRadProp As Single
 End Class

@@ -1,27 +1,30 @@
 ' Stand-in for the host's TBD type library: profile types, under each family of names the callers use.
 Public Enum ProfileTypes
-    ifNone = 0
     ticNoProfile = 0
     ' one value for every hour
     Hourly = 1
-    ifHourly = 1
+    ifNone = 1
     ticValueProfile = 1
     tbdProfileAllHours = 1
     ' 24 hourly values
     Daily = 2
+    ifHourly = 2
     ticHourlyProfile = 2
     tbdProfileByHour = 2
-    ' 12 monthly values
-    Monthly = 3
     ' 8760 values
-    ticYearlyProfile = 4
-    ifAnnSched = 4
+    ticYearlyProfile = 3
+    ifAnnSched = 3
+    tbdProfileByDay = 3
+    ' 12 monthly values
+    Monthly = 4
     ' value and setback on a schedule
     ticScheduleProfile = 5
-    ifDocSched = 5
-    ' function strings on the three shapes
+    ' function strings on the three shapes (lighting that changes to keep its level)
     HourlyChangeToKeepValue = 6
     ticFunctionProfile = 6
+    ifDocNone = 6
     DailyChangeToKeepValue = 7
+    ifDocHourly = 7
     MonthlyChangeToKeepValue = 8
+    ifDocSched = 9
 End Enum

@@ -4,8 +4,8 @@ Public Enum Profiles
     ifHumidSP = 5
     ifDehumidSP = 6
     ' internal gains
-    ticI = 8
-    ifInfiltration = 8
+    ticI = 7
+    ifInfiltration = 7
     ticLG = 9
     ifLights = 9
     ticOSG = 10

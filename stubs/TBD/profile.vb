@@ -78,7 +78,7 @@ Public Class profile
     Public Function GetExtremeValue(highest As Boolean) As Single
         Dim vals As IEnumerable(Of Single)
         Select Case typeField
-            Case ProfileTypes.ifNone
+            Case ProfileTypes.ticNoProfile
                 Return 0
             Case ProfileTypes.Daily, ProfileTypes.DailyChangeToKeepValue
                 vals = valuesField.Skip(1).Take(24)
@@ -101,4 +101,16 @@ Public Class profile
         c.valuesField = CType(valuesField.Clone(), Single())
         Return c
     End Function
+
+    ''' <summary>The 8760 hour values, indexed 1 to 8760 (index 0 unused).</summary>
+    Public Function GetYearlyValues() As Single()
+        Return CType(valuesField.Clone(), Single())
+    End Function
+
+    ''' <summary>Takes hour values indexed 1 to 8760 (index 0 unused).</summary>
+    Public Sub SetYearlyValues(values As Single())
+        For h = 1 To Math.Min(8760, values.Length - 1)
+            valuesField(h) = values(h)
+        Next
+    End Sub
 End Class

@@ -62,4 +62,52 @@ Public Class zone
     Public Sub SetDSCData(data As Single())
         dscDataField = CType(data.Clone(), Single())
     End Sub
+
+    <DataMember> Public Property description As String = ""
+    <DataMember> Public Property colour As UInteger
+    <DataMember> Public Property floorArea As Single
+    <DataMember> Public Property volume As Single
+    <DataMember> Public Property length As Single
+    <DataMember> Public Property facadeLength As Single
+    <DataMember> Public Property exposedPerimeter As Single
+    <DataMember> Public Property wallFloorAreaRatio As Single
+    <DataMember> Public Property daylightFactor As Single
+    <DataMember> Private assignedICs As New List(Of InternalCondition)
+    <DataMember> Private roomsField As New List(Of room)
+    <DataMember> Private surfacesField As New List(Of zoneSurface)
+
+    ''' <summary>Assigns ic to the zone (or takes it off when assign is False).</summary>
+    Public Sub AssignIC(ic As InternalCondition, assign As Boolean)
+        assignedICs.Remove(ic)
+        If assign AndAlso ic IsNot Nothing Then assignedICs.Add(ic)
+    End Sub
+
+    ''' <summary>The zone's internal conditions, 0-based; Nothing past the last one.</summary>
+    Public Function GetIC(index As Integer) As InternalCondition
+        If index < 0 OrElse index >= assignedICs.Count Then Return Nothing
+        Return assignedICs(index)
+    End Function
+
+    Public Function AddRoom() As room
+        Dim r As New room()
+        roomsField.Add(r)
+        Return r
+    End Function
+
+    Public Function GetRoom(index As Integer) As room
+        If index < 0 OrElse index >= roomsField.Count Then Return Nothing
+        Return roomsField(index)
+    End Function
+
+    Public Function AddSurface() As zoneSurface
+        Dim s As New zoneSurface()
+        s.zone = Me
+        surfacesField.Add(s)
+        Return s
+    End Function
+
+    Public Function GetSurface(index As Integer) As zoneSurface
+        If index < 0 OrElse index >= surfacesField.Count Then Return Nothing
+        Return surfacesField(index)
+    End Function
 End Class
