@@ -98,7 +98,7 @@ Public Class SCExport
     If IsIDFFile(IDFFilePath) = False Then IDFFilePath = IDFFilePath & ".idf"
     ' For example, folder "C:\Out" and name "Office" give "C:\Out\Office.idf". The extension is
     ' added only when the name lacks one.
-    NewIDFPath = textboxDestFolder.Text & "\" & IDFFilePath
+    NewIDFPath = IO.Path.Combine(textboxDestFolder.Text, IDFFilePath)
     'Check for obvious problems
 
     If textboxDestFolder.Text = "" Then

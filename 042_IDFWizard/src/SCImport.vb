@@ -384,9 +384,9 @@ Public Class SCImport
         ' The paths are built before any check runs. With an empty folder they become a bare
         ' backslash plus the name, so the empty-folder test must stay ahead of the Dir calls on
         ' them.
-        destTBDString = textboxDestFolder.Text & "\" & tbdTitleString
+        destTBDString = Path.Combine(textboxDestFolder.Text, tbdTitleString)
         t3dTitleString = textboxTBDName.Text & ".t3d"
-        destT3DString = textboxDestFolder.Text & "\" & t3dTitleString
+        destT3DString = Path.Combine(textboxDestFolder.Text, t3dTitleString)
 
         'Check that folder destination has been selected
         If textboxDestFolder.Text = "" Then

@@ -595,7 +595,7 @@ NextSurface:
         If Not zeroBEpath = "NO" Then
             doc.close()
             ' The COM document is released before its file is deleted.
-            Marshal.ReleaseComObject(doc)
+            If Marshal.IsComObject(doc) Then Marshal.ReleaseComObject(doc)
             File.Delete(zeroBEpath)
         End If
 

@@ -30,7 +30,7 @@ Partial Module modLoadTBD
             If String.IsNullOrEmpty(OrigT3DPath) OrElse System.IO.File.Exists(OrigT3DPath) = False Then
                 MsgBox(FmtStr("LBL_Bad3DPath"), MsgBoxStyle.Critical, FmtStr("LBL_CannotContinue"))
                 PM.TBD.close()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+                If System.Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
                 Exit Sub
             End If
             Dim T3DPath As String = OrigT3DPath.ToLowerInvariant
@@ -72,8 +72,7 @@ Partial Module modLoadTBD
 
             T3DDoc.Close()
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(T3DDoc)
-
+            If System.Runtime.InteropServices.Marshal.IsComObject(T3DDoc) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(T3DDoc)
             ' Only the modified T3D copy is deleted. The original T3D is not touched, and the new
             ' TBD at OrigTBDPath is left for ReadTBDData.
             System.IO.File.Delete(T3DPath)
@@ -96,7 +95,7 @@ Partial Module modLoadTBD
 
         ' From here on every step works on PM.IDF alone, since the TBD is closed and released.
         PM.TBD.close()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+        If System.Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
         PM.TBD = Nothing
 
         ProgStatusText1(PM, FmtStr("STR_ExportStage3of4"))

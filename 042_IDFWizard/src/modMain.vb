@@ -213,7 +213,7 @@ Module modMain
             ' Close the file, then release the COM object and clear the field before the merge
             ' step. This keeps later code from using the released object.
             PM.TBD.close()
-            Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+            If Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
             PM.TBD = Nothing
             Application.DoEvents()
 

@@ -24,7 +24,7 @@ Module modMisc
     Sub ErrorAndExit(ByVal PM As clsProjectManager, ByVal errorDetails As String, ByVal errorCode As String)
         ' The COM reference is released before anything else, so it is let go on both the
         ' automation path, which throws, and the interactive path, which ends the process.
-        If PM?.TBD IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+        If PM?.TBD IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
         ' In automation mode the failure is raised as an exception carrying the same text as the
         ' dialog. Otherwise End stops the process. Either way control never returns, so callers
         ' that fall through to this call never return a default value.
@@ -40,7 +40,7 @@ Module modMisc
 
     'Shows a message when the user has stopped the conversion, and possibly also saved a log file
     Sub UserForcedExit(ByVal PM As clsProjectManager)
-        If PM?.TBD IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+        If PM?.TBD IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
         If PM?.Options.Automation Then
             Dim MessageText As String = FmtStr("STR_FileConversionStopped") & " " & FmtStr("STR_ConversionCancelledByUser")
             Console.WriteLine(MessageText)
@@ -50,7 +50,7 @@ Module modMisc
         End
     End Sub
     Sub ErrorBadFile(ByVal PM As clsProjectManager, ByVal errorCode As String)
-        If PM.TBD IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+        If PM.TBD IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
         Dim DetailText As String = FmtStr("STR_ErrorReadingFileProbablyFormat") & vbCrLf & vbCrLf & FmtStr("STR_EditingByHandMayBeResolved")
         If PM.Options.Automation Then
             Dim MessageText As String = FmtStr("STR_FileConversionCannotContinue") & " " & DetailText & " " & FmtStr("STR_ImportCancelled") & " 19" & errorCode
@@ -61,7 +61,7 @@ Module modMisc
         End
     End Sub
     Sub ErrorOhHeck(ByVal PM As clsProjectManager, ByVal errorCode As String)
-        If PM.TBD IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+        If PM.TBD IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
         Dim DetailText As String = FmtStr("STR_AnUnexpectedErrorOccured") & vbCrLf & vbCrLf & FmtStr("STR_ThisMayBeFormatMayBeResolved") & vbCrLf & vbCrLf & FmtStr("STR_IfProblemPersistsContactSupport")
         If PM.Options.Automation Then
             Dim MessageText As String = FmtStr("STR_FileConversionCannotContinue") & " " & DetailText & " " & FmtStr("STR_ImportCancelled") & " 19" & errorCode
@@ -72,7 +72,7 @@ Module modMisc
         End
     End Sub
     Sub ErrorOhHeckExport(ByVal PM As clsProjectManager, ByVal errorCode As String)
-        If PM.TBD IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+        If PM.TBD IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
         Dim DetailText As String = FmtStr("STR_AnUnexpectedErrorOccured") & vbCrLf & vbCrLf & FmtStr("STR_AdviseAttemptReexport") & vbCrLf & vbCrLf & FmtStr("STR_IfProblemPersistsContactSupport")
         If PM.Options.Automation Then
             Dim MessageText As String = FmtStr("STR_FileConversionCannotContinue") & " " & DetailText & " " & FmtStr("STR_ImportCancelled") & " 19" & errorCode

@@ -199,7 +199,7 @@ Module modProcess
                 ' Three locations are tried in order: the path as written, the IDF's folder with
                 ' the file name only, then the IDF folder followed directly by the written path.
                 ' The first that exists wins; if none does, error 0112 is raised.
-                TestFilePath = IO.Path.GetDirectoryName(PM.IDFPath) & "\" & IO.Path.GetFileName(roll)
+                TestFilePath = IO.Path.Combine(IO.Path.GetDirectoryName(PM.IDFPath), IO.Path.GetFileName(roll))
                 TestFilePath2 = IO.Path.Combine(IO.Path.GetDirectoryName(PM.IDFPath) & roll)
                 If Dir(roll, FileAttribute.Normal) <> "" Then
                     locFilePath = roll

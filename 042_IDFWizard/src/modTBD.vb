@@ -2982,8 +2982,7 @@ Module modTBD
 
         td.save()
         td.close()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(td)
-
+        If System.Runtime.InteropServices.Marshal.IsComObject(td) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(td)
     End Sub
 
     ''' <summary>

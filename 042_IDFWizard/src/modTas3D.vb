@@ -238,7 +238,7 @@ Module modTas3D
         t3d.Save(PM.Tas3DPath)
         t3d.Close()
         ' Releases the COM document now rather than waiting for garbage collection.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(t3d)
+        If System.Runtime.InteropServices.Marshal.IsComObject(t3d) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(t3d)
     End Sub
     Public Sub Export3DtoTBD(ByVal PM As clsProjectManager)
         Dim t3d As TAS3D.T3DDocument
@@ -248,6 +248,6 @@ Module modTas3D
         t3d.Export(0, 0, 0, 1, 1, 1, PM.TBDPath, 0)
         t3d.Save(PM.Tas3DPath)
         t3d.Close()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(t3d)
+        If System.Runtime.InteropServices.Marshal.IsComObject(t3d) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(t3d)
     End Sub
 End Module

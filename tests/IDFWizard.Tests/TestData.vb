@@ -1,0 +1,84 @@
+''' <summary>Small inputs written by the tests: a two-zone .idf with constructions, materials and schedules.</summary>
+Friend Module TestData
+
+    Function NewFolder() As String
+        Dim d = Path.Combine(Path.GetTempPath(), "idfw-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    Private Function Box(name As String, zone As String, x0 As Double, y0 As Double, other As String, otherSurface As String) As String
+        ' a 3 x 3 x 3 m box; its north wall (y = y0 + 3) faces the other zone when other is given
+        Dim x1 = x0 + 3, y1 = y0 + 3
+        Dim f = Function(v As Double) v.ToString(Globalization.CultureInfo.InvariantCulture)
+        Dim s As New Text.StringBuilder
+        Dim surf = Sub(n As String, kind As String, cons As String, obc As String, obj As String, pts As String)
+                       s.AppendLine($"BuildingSurface:Detailed,{name}_{n},{kind},{cons},{zone},{obc},{obj},{If(obc = "Outdoors", "SunExposed", "NoSun")},{If(obc = "Outdoors", "WindExposed", "NoWind")},autocalculate,4,{pts};")
+                   End Sub
+        surf("Floor", "Floor", "Floor", "Ground", "", $"{f(x0)},{f(y1)},0,{f(x0)},{f(y0)},0,{f(x1)},{f(y0)},0,{f(x1)},{f(y1)},0")
+        surf("Roof", "Roof", "Wall", "Outdoors", "", $"{f(x0)},{f(y0)},3,{f(x0)},{f(y1)},3,{f(x1)},{f(y1)},3,{f(x1)},{f(y0)},3")
+        surf("S", "Wall", "Wall", "Outdoors", "", $"{f(x0)},{f(y0)},3,{f(x0)},{f(y0)},0,{f(x1)},{f(y0)},0,{f(x1)},{f(y0)},3")
+        surf("E", "Wall", "Wall", "Outdoors", "", $"{f(x1)},{f(y0)},3,{f(x1)},{f(y0)},0,{f(x1)},{f(y1)},0,{f(x1)},{f(y1)},3")
+        surf("W", "Wall", "Wall", "Outdoors", "", $"{f(x0)},{f(y1)},3,{f(x0)},{f(y1)},0,{f(x0)},{f(y0)},0,{f(x0)},{f(y0)},3")
+        If other Is Nothing Then
+            surf("N", "Wall", "Wall", "Outdoors", "", $"{f(x1)},{f(y1)},3,{f(x1)},{f(y1)},0,{f(x0)},{f(y1)},0,{f(x0)},{f(y1)},3")
+        Else
+            surf("N", "Wall", "Wall", "Surface", otherSurface, $"{f(x1)},{f(y1)},3,{f(x1)},{f(y1)},0,{f(x0)},{f(y1)},0,{f(x0)},{f(y1)},3")
+        End If
+        Return s.ToString()
+    End Function
+
+    ''' <summary>Writes model.idf (and lights.csv for its Schedule:File) into folder; returns the .idf path.</summary>
+    Function WriteIdf(folder As String) As String
+        Dim csv As New Text.StringBuilder("Lights" & vbCrLf)
+        For h = 0 To 8759
+            csv.AppendLine(If(h Mod 24 >= 8 AndAlso h Mod 24 < 18, "1", "0.25"))
+        Next
+        File.WriteAllText(Path.Combine(folder, "lights.csv"), csv.ToString())
+        Dim idf = "Version,9.4;" & vbCrLf &
+            "Building,Test Building,0,Suburbs,0.04,0.4,FullExterior,25,6;" & vbCrLf &
+            "GlobalGeometryRules,UpperLeftCorner,Counterclockwise,Relative;" & vbCrLf &
+            "ScheduleTypeLimits,Fraction,0,1,Continuous;" & vbCrLf &
+            "ScheduleTypeLimits,Temperature,-60,200,Continuous;" & vbCrLf &
+            "Material,Brick,Rough,0.1,0.89,1920,790,0.9,0.7,0.7;" & vbCrLf &
+            "Material,Insulation,Rough,0.05,0.04,30,1400,0.9,0.7,0.7;" & vbCrLf &
+            "Construction,Wall,Brick,Insulation;" & vbCrLf &
+            "Construction,Floor,Brick;" & vbCrLf &
+            "Zone,ZoneA,0,0,0,0,1,1,3,autocalculate,autocalculate;" & vbCrLf &
+            "Zone,ZoneB,0,0,3,0,1,1,3,autocalculate,autocalculate;" & vbCrLf &
+            Box("A", "ZoneA", 0, 0, "ZoneB", "B_S") &
+            Box("B", "ZoneB", 0, 0, Nothing, Nothing).Replace("B_S,Wall,Wall,ZoneB,Outdoors,,SunExposed,WindExposed", "B_S,Wall,Wall,ZoneB,Surface,A_N,NoSun,NoWind") &
+            "Schedule:Compact,Occupancy,Fraction,Through: 12/31,For: Weekdays,Until: 09:00,0,Until: 17:00,1,Until: 24:00,0,For: AllOtherDays,Until: 24:00,0;" & vbCrLf &
+            "Schedule:Compact,Heating,Temperature,Through: 12/31,For: AllDays,Until: 07:00,12,Until: 22:00,21,Until: 24:00,12;" & vbCrLf &
+            "Schedule:Compact,Cooling,Temperature,Through: 12/31,For: AllDays,Until: 24:00,25;" & vbCrLf &
+            "Schedule:Constant,AlwaysFour,,4;" & vbCrLf &
+            "Schedule:Constant,ActivityLevel,,120;" & vbCrLf &
+            "Schedule:File,LightSched,Fraction,lights.csv,1,1,8760,Comma,No,60;" & vbCrLf &
+            "People,ZoneA People,ZoneA,Occupancy,People,2,,,0.3,autocalculate,ActivityLevel;" & vbCrLf &
+            "Lights,ZoneA Lights,ZoneA,LightSched,Watts/Area,,10,,0,0.2,0.2,0;" & vbCrLf &
+            "ThermostatSetpoint:DualSetpoint,Dual,Heating,Cooling;" & vbCrLf &
+            "ZoneControl:Thermostat,ZoneA Thermostat,ZoneA,AlwaysFour,ThermostatSetpoint:DualSetpoint,Dual;" & vbCrLf
+        Dim p = Path.Combine(folder, "model.idf")
+        File.WriteAllText(p, idf)
+        Return p
+    End Function
+
+    Function ImportOptions() As clsOptions
+        Return New clsOptions With {.Automation = True, .InternalConditions = True, .UnusedConstructions = True,
+                                    .GroupICs = True, .Latitude = 51.5F, .Longitude = -0.1F, .TimeZone = 0}
+    End Function
+
+    Function OpenTbd(p As String) As TBD.TBDDocument
+        Dim d As New TBD.TBDDocument
+        Assert.True(d.openReadOnly(p))
+        Return d
+    End Function
+
+    Function Zones(b As TBD.Building) As List(Of TBD.zone)
+        Dim l As New List(Of TBD.zone)
+        Do While b.GetZone(l.Count) IsNot Nothing
+            l.Add(b.GetZone(l.Count))
+        Loop
+        Return l
+    End Function
+End Module
