@@ -19,3 +19,52 @@ Public Class JobTests
         Assert.NotNull(zs(0).GetIC(0))
     End Sub
 End Class
+
+Public Class ExportJobTests
+    <Fact>
+    Public Sub ExportTbdWritesIdfAndScheduleCsv()
+        Dim dir = NewFolder()
+        Dim tbdPath = Path.Combine(dir, "model.tbd")
+        Dim imp As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        imp.Import(WriteIdf(dir), tbdPath, Path.Combine(dir, "model.t3d"), Nothing)
+
+        Dim outIdf = Path.Combine(dir, "out.idf")
+        Dim pm As New clsProjectManager(False, True) With {.Options = New clsOptions With {.Automation = True, .InternalConditions = True, .UnusedConstructions = True}}
+        pm.Export(tbdPath, outIdf)
+        Dim text = File.ReadAllText(outIdf)
+        Assert.Contains("Zone,", text)
+        Assert.Contains("BuildingSurface:Detailed,", text)
+        Assert.Contains("Schedule:File,", text)
+    End Sub
+End Class
+
+Public Class WeatherJobTests
+    ''' <summary>The weather-year picker: the years of a GALDAVIA file are listed and the one named is found; the import then copies it into the TBD.</summary>
+    <Fact>
+    Public Sub GaldaviaYearIsFoundByNameAndCopiedIntoTheTbd()
+        Dim dir = NewFolder()
+        Dim gPath = Path.Combine(dir, "w.galdavia")
+        Dim g As New GALDAVIA.Document
+        g.create(gPath)
+        Dim sub1 = g.weatherRoot.AddChildFolder()
+        Dim y1 = g.weatherRoot.AddWeatherYear() : y1.name = "London" : y1.latitude = 51.5F : y1.groundTemperature = 10
+        Dim y2 = sub1.AddWeatherYear() : y2.name = "Leeds" : y2.latitude = 53.8F : y2.timeZone = 0 : y2.groundTemperature = 9
+        g.save() : g.close()
+
+        Dim doc As New GALDAVIA.Document
+        doc.openReadOnly(gPath)
+        Dim years As New Collection
+        GetAllWeatherYears(doc.weatherRoot, years)
+        Assert.Equal(2, years.Count)
+        Dim leeds = FindWeatherYearFromName(doc.weatherRoot, "Leeds")
+        Assert.Equal(53.8F, leeds.latitude)
+
+        Dim tbdPath = Path.Combine(dir, "model.tbd")
+        Dim pm As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        pm.Options.WeatherGALDAVIA = True
+        pm.Import(WriteIdf(dir), tbdPath, Path.Combine(dir, "model.t3d"), leeds)
+        Dim b = OpenTbd(tbdPath).Building
+        Assert.Equal(53.8F, b.latitude)
+        Assert.Equal(9.0F, b.GetWeatherYear().groundTemperature)
+    End Sub
+End Class
