@@ -1,0 +1,132 @@
+''' <summary>Rules the jobs rest on: the Schedule:File writers, the string-array cleaner, boundary conditions, vertex access.</summary>
+Public Class RuleTests
+
+    ''' <summary>A zone whose two ICs hold on different day types (IC 0 on day type 1, IC 1 on day type 2 = day 2 only).</summary>
+    Private Shared Function TwoIcZone(pm As clsProjectManager, ByRef dayTypes As List(Of TBD.dayType)) As TBD.zone
+        pm.TBD.create(Path.Combine(NewFolder(), "s.tbd"))
+        Dim b = pm.TBD.Building
+        Dim cal = b.GetCalendar
+        cal.days(2).dayType = cal.dayTypes(2)
+        dayTypes = New List(Of TBD.dayType) From {cal.dayTypes(1), cal.dayTypes(2)}
+        Dim z = b.AddZone()
+        For i = 0 To 1
+            Dim ic = b.AddIC(Nothing)
+            z.AssignIC(ic, True)
+            With ic.GetThermostat.GetProfile(1)
+                .type = TBD.ProfileTypes.tbdProfileAllHours
+                .value = 24 + 2 * i
+            End With
+            With ic.GetInternalGain.GetProfile(TBD.Profiles.ifLights)
+                .type = TBD.ProfileTypes.ifAnnSched
+                .factor = 2
+                Dim y(8760) As Single
+                For h = 1 To 8760
+                    y(h) = If(i = 0, 5, 10)
+                Next
+                .SetYearlyValues(y)
+            End With
+        Next
+        Return z
+    End Function
+
+    <Fact>
+    Public Sub ThermostatFileScheduleTakesEachDaysIc()
+        Dim pm As New clsProjectManager(False, True)
+        Dim dts As List(Of TBD.dayType) = Nothing
+        Dim z = TwoIcZone(pm, dts)
+        ReadMultipleThermostatFileSched(pm, z, New List(Of Integer) From {0, 1}, dts, "Cool", True)
+        Dim s = pm.IDF.AnnualSchedules.Single()
+        Assert.Equal(3, CInt(s.ASType))
+        Assert.Equal("Temperature", s.ScheduleTypeLimits)
+        Assert.Equal(24.0F, s(0))          ' day 1, IC 0
+        Assert.Equal(26.0F, s(24 + 5))     ' day 2, IC 1
+        Assert.Equal(24.0F, s(8759))       ' day 365 back on IC 0
+    End Sub
+
+    <Fact>
+    Public Sub HumidistatFileScheduleReadsTheSetpointProfileWithoutFactor()
+        Dim pm As New clsProjectManager(False, True)
+        Dim dts As List(Of TBD.dayType) = Nothing
+        Dim z = TwoIcZone(pm, dts)
+        For i = 0 To 1
+            With z.GetIC(i).GetThermostat.GetProfile(TBD.Profiles.ifDehumidSP)
+                .type = TBD.ProfileTypes.ifHourly
+                .factor = 3
+                .hourlyValues(1) = 60 + i
+                .hourlyValues(2) = 70
+            End With
+        Next
+        ReadMultipleHumidistatFileSched(pm, z, New List(Of Integer) From {0, 1}, dts, "Dehum", True)
+        Dim s = pm.IDF.AnnualSchedules.Single()
+        Assert.Equal(60.0F, s(0))
+        Assert.Equal(70.0F, s(1))
+        Assert.Equal(61.0F, s(24))
+    End Sub
+
+    <Fact>
+    Public Sub GainFileScheduleIsScaledToItsPeakAndHandsThePeakBack()
+        Dim pm As New clsProjectManager(False, True)
+        Dim dts As List(Of TBD.dayType) = Nothing
+        Dim z = TwoIcZone(pm, dts)
+        Dim peak As Single
+        ReadMultipleGainFileSched(pm, z, New List(Of Integer) From {0, 1}, dts, "Light", IDFGainEnum.Lighting, peak)
+        Dim s = pm.IDF.AnnualSchedules.Single()
+        Assert.Equal(20.0F, peak)          ' 10 x factor 2 on day 2
+        Assert.Equal(0.5F, s(0))
+        Assert.Equal(1.0F, s(30))
+        Assert.Equal("Fraction", s.ScheduleTypeLimits)
+    End Sub
+
+    <Fact>
+    Public Sub SetbackHoursOfAScheduleReplaceTheProfileValue()
+        Dim pm As New clsProjectManager(False, True)
+        Dim dts As List(Of TBD.dayType) = Nothing
+        Dim z = TwoIcZone(pm, dts)
+        Dim sch = pm.TBD.Building.AddSchedule()
+        For h = 1 To 24
+            sch.values(h) = If(h <= 6, 0, 1)
+        Next
+        For i = 0 To 1
+            z.GetIC(i).GetThermostat.GetProfile(1).schedule = sch
+            z.GetIC(i).GetThermostat.GetProfile(1).setbackValue = 30
+        Next
+        ReadMultipleThermostatFileSched(pm, z, New List(Of Integer) From {0, 1}, dts, "Cool", True)
+        Dim s = pm.IDF.AnnualSchedules.Single()
+        Assert.Equal(30.0F, s(0))
+        Assert.Equal(24.0F, s(6))
+    End Sub
+
+    <Fact>
+    Public Sub BlankEntriesAndTabsAreRemovedFromTheSplitText()
+        Dim arr = {"Zone,", "  ", "A" & vbTab & ";", ""}
+        Dim res = RemoveBlankEntriesFromStringArray(Nothing, arr)
+        Assert.Equal({"Zone,", "A;"}, res)
+    End Sub
+
+    <Fact>
+    Public Sub SurfaceTypeFollowsTheBoundaryCondition()
+        Dim s As New clsIDFSurface With {.Name = "S", .ParentZoneIndex = 0}
+        s.OBoundaryCondition = OBC.Outdoors
+        Assert.Equal(0, s.TBDSurfType(Nothing))
+        s.OBoundaryCondition = OBC.Ground
+        Assert.Equal(1, s.TBDSurfType(Nothing))
+        s.OBoundaryCondition = OBC.Surface
+        s.OBoundCondObjIndex = 1
+        Assert.Equal(3, s.TBDSurfType(Nothing))
+        Assert.True(s.isLink())
+        s.OBoundCondObjIndex = 0
+        Assert.Equal(4, s.TBDSurfType(Nothing))
+        Assert.False(s.isLink())
+    End Sub
+
+    <Fact>
+    Public Sub VertexCoordinatesReadAndWriteTheSameStore()
+        Dim vh As New clsIDFVertexHolder
+        vh(0, 0) = 1 : vh(0, 1) = 2 : vh(0, 2) = 3
+        vh.XCoord(1) = 4
+        Assert.Equal(2, CInt(vh.NumVerts))
+        Assert.Equal(2.0F, vh.YCoord(0))
+        Assert.Equal(3.0F, vh.ZCoord(0))
+        Assert.Equal(4.0F, vh(1, 0))
+    End Sub
+End Class
