@@ -68,3 +68,21 @@ Public Class WeatherJobTests
         Assert.Equal(9.0F, b.GetWeatherYear().groundTemperature)
     End Sub
 End Class
+
+Public Class Tas3DJobTests
+    <Fact>
+    Public Sub ImportWithTas3DWritesModelAndMergesItIntoTheTbd()
+        Dim dir = NewFolder()
+        Dim t3dPath = Path.Combine(dir, "model.t3d")
+        Dim tbdPath = Path.Combine(dir, "model.tbd")
+        Dim pm As New clsProjectManager(True, True) With {.Options = ImportOptions()}
+        pm.Import(WriteIdf(dir), tbdPath, t3dPath, Nothing)
+
+        Dim t3d As New TAS3D.T3DDocument
+        Assert.True(t3d.Open(t3dPath))
+        Assert.Equal("ZoneA", t3d.Building.GetZone(1).name)
+        Dim b = OpenTbd(tbdPath).Building
+        Assert.True(Zones(b).Count >= 2)
+        Assert.False(String.IsNullOrEmpty(b.path3DFile))
+    End Sub
+End Class
