@@ -30,7 +30,7 @@ Partial Module modLoadTBD
             If String.IsNullOrEmpty(OrigT3DPath) OrElse System.IO.File.Exists(OrigT3DPath) = False Then
                 MsgBox(FmtStr("LBL_Bad3DPath"), MsgBoxStyle.Critical, FmtStr("LBL_CannotContinue"))
                 PM.TBD.close()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+                If System.Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
                 Exit Sub
             End If
             Dim T3DPath As String = OrigT3DPath.ToLowerInvariant
@@ -72,8 +72,7 @@ Partial Module modLoadTBD
 
             T3DDoc.Close()
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(T3DDoc)
-
+            If System.Runtime.InteropServices.Marshal.IsComObject(T3DDoc) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(T3DDoc)
             ' Only the modified T3D copy is deleted. The original T3D is not touched, and the new
             ' TBD at OrigTBDPath is left for ReadTBDData.
             System.IO.File.Delete(T3DPath)
@@ -96,7 +95,7 @@ Partial Module modLoadTBD
 
         ' From here on every step works on PM.IDF alone, since the TBD is closed and released.
         PM.TBD.close()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
+        If System.Runtime.InteropServices.Marshal.IsComObject(PM.TBD) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(PM.TBD)
         PM.TBD = Nothing
 
         ProgStatusText1(PM, FmtStr("STR_ExportStage3of4"))
@@ -260,7 +259,7 @@ Partial Module modLoadTBD
         ' End stops the whole program at once. Under automation the sub returns to its caller
         ' instead.
         If PM.Options.Automation = False Then
-            MsgBox(FmtStr("STR_FileExportCompletedSuccessfully"), MsgBoxStyle.Information, FmtStr("IDFConversionWizard"))
+            MsgBox(FmtStr("STR_FileExportCompletedSuccessfully"), MsgBoxStyle.Information, FmtStr("LBL_IDFConversionWizard"))
             End
         End If
 
@@ -290,7 +289,7 @@ Partial Module modLoadTBD
 
             If PM.IDF.Constructions.Item(myConstructionIndex).IsGlass Then
 
-                If mySurf.OBoundaryCondition = OutBoundaryCondition.Adiabatic Then AddCommentToLogFile(PM, FmtStr("STR_FoundAdiabaticGlassWall"))
+                If mySurf.OBoundaryCondition = OBC.Adiabatic Then AddCommentToLogFile(PM, FmtStr("STR_FoundAdiabaticGlassWall"))
 
                 dummyWallCount += 1
 
@@ -305,7 +304,7 @@ Partial Module modLoadTBD
 
                 'If we are surrounded by air then add the glass surface as a window, but we don't do this for Air to Ground
 
-                If mySurf.OBoundaryCondition <> OutBoundaryCondition.Ground Then
+                If mySurf.OBoundaryCondition <> OBC.Ground Then
                     CreateWindowFromWall(PM, mySurf)
                     ' This name must match the one CreateDummyConstruction gives the construction
                     ' it adds below.

@@ -1,78 +1,82 @@
-' Stand-in for the host's TBD type library: one day of the weather year, hours 1 to 24 of its series.
+' Stand-in for the host's TBD type library: one day of a weather year; hours 1 to 24 of each series.
 Public Class WeatherDay
-    Private ReadOnly yearField As WeatherYear
-    Private ReadOnly dayField As Integer
+    Private ReadOnly year As WeatherYear
+    Private ReadOnly first As Integer
 
     Friend Sub New(year As WeatherYear, day As Integer)
-        yearField = year
-        dayField = day
+        Me.year = year
+        first = (day - 1) * 24
     End Sub
 
-    Private Function Index(hour As Integer) As Integer
-        If hour < 1 OrElse hour > 24 Then Throw New ArgumentOutOfRangeException("hour")
-        Return (dayField - 1) * 24 + hour - 1
-    End Function
-
-    Default Public Property globalRadiation(hour As Integer) As Single
+    Private Property Value(series As Integer, hour As Integer) As Single
         Get
-            Return yearField.seriesField(WeatherYear.GlobalRadiationSeries)(Index(hour))
+            Return year.Series(series)(first + hour - 1)
         End Get
-        Set(value As Single)
-            yearField.seriesField(WeatherYear.GlobalRadiationSeries)(Index(hour)) = value
-        End Set
-    End Property
-
-    Public Property diffuseRadiation(hour As Integer) As Single
-        Get
-            Return yearField.seriesField(WeatherYear.DiffuseRadiationSeries)(Index(hour))
-        End Get
-        Set(value As Single)
-            yearField.seriesField(WeatherYear.DiffuseRadiationSeries)(Index(hour)) = value
-        End Set
-    End Property
-
-    Public Property cloudCover(hour As Integer) As Single
-        Get
-            Return yearField.seriesField(WeatherYear.CloudCoverSeries)(Index(hour))
-        End Get
-        Set(value As Single)
-            yearField.seriesField(WeatherYear.CloudCoverSeries)(Index(hour)) = value
+        Set(v As Single)
+            year.Series(series)(first + hour - 1) = v
         End Set
     End Property
 
     Public Property dryBulb(hour As Integer) As Single
         Get
-            Return yearField.seriesField(WeatherYear.DryBulbSeries)(Index(hour))
+            Return Value(0, hour)
         End Get
-        Set(value As Single)
-            yearField.seriesField(WeatherYear.DryBulbSeries)(Index(hour)) = value
+        Set(v As Single)
+            Value(0, hour) = v
         End Set
     End Property
 
     Public Property humidity(hour As Integer) As Single
         Get
-            Return yearField.seriesField(WeatherYear.HumiditySeries)(Index(hour))
+            Return Value(1, hour)
         End Get
-        Set(value As Single)
-            yearField.seriesField(WeatherYear.HumiditySeries)(Index(hour)) = value
+        Set(v As Single)
+            Value(1, hour) = v
+        End Set
+    End Property
+
+    Default Public Property globalRadiation(hour As Integer) As Single
+        Get
+            Return Value(2, hour)
+        End Get
+        Set(v As Single)
+            Value(2, hour) = v
+        End Set
+    End Property
+
+    Public Property diffuseRadiation(hour As Integer) As Single
+        Get
+            Return Value(3, hour)
+        End Get
+        Set(v As Single)
+            Value(3, hour) = v
+        End Set
+    End Property
+
+    Public Property cloudCover(hour As Integer) As Single
+        Get
+            Return Value(4, hour)
+        End Get
+        Set(v As Single)
+            Value(4, hour) = v
         End Set
     End Property
 
     Public Property windSpeed(hour As Integer) As Single
         Get
-            Return yearField.seriesField(WeatherYear.WindSpeedSeries)(Index(hour))
+            Return Value(5, hour)
         End Get
-        Set(value As Single)
-            yearField.seriesField(WeatherYear.WindSpeedSeries)(Index(hour)) = value
+        Set(v As Single)
+            Value(5, hour) = v
         End Set
     End Property
 
     Public Property windDirection(hour As Integer) As Single
         Get
-            Return yearField.seriesField(WeatherYear.WindDirectionSeries)(Index(hour))
+            Return Value(6, hour)
         End Get
-        Set(value As Single)
-            yearField.seriesField(WeatherYear.WindDirectionSeries)(Index(hour)) = value
+        Set(v As Single)
+            Value(6, hour) = v
         End Set
     End Property
 End Class

@@ -1,102 +1,31 @@
-' Stand-in for the host's TBD type library: the building's weather year, 365 days of hourly series with its metadata.
+' Stand-in for the host's TBD type library: a weather year of a building (location, 365 days of hourly series).
 <DataContract(IsReference:=True)>
 Public Class WeatherYear
-    Public Const Days As Integer = 365
+    ' Series numbers (SetAnnualParameter): 0 dry bulb, 1 humidity, 2 global radiation, 3 diffuse radiation, 4 cloud cover, 5 wind speed, 6 wind direction.
+    Friend Const SeriesCount As Integer = 7
 
-    ' Series numbers of the hourly data held in seriesField.
-    Friend Const GlobalRadiationSeries As Integer = 0
-    Friend Const DiffuseRadiationSeries As Integer = 1
-    Friend Const CloudCoverSeries As Integer = 2
-    Friend Const DryBulbSeries As Integer = 3
-    Friend Const HumiditySeries As Integer = 4
-    Friend Const WindSpeedSeries As Integer = 5
-    Friend Const WindDirectionSeries As Integer = 6
-
-    <DataMember> Private nameField As String = ""
-    <DataMember> Private descriptionField As String = ""
-    <DataMember> Private latitudeField As Single
-    <DataMember> Private longitudeField As Single
-    <DataMember> Private altitudeField As Single
-    <DataMember> Private groundTemperatureField As Single
-    <DataMember> Private timeZoneField As Single
-    <DataMember> Private yearField As Integer
-    <DataMember> Friend seriesField As Single()() = Enumerable.Range(0, 7).Select(Function(i) New Single(Days * 24 - 1) {}).ToArray()
-
-    Public Property name As String
-        Get
-            Return nameField
-        End Get
-        Set(value As String)
-            nameField = value
-        End Set
-    End Property
-
-    Public Property description As String
-        Get
-            Return descriptionField
-        End Get
-        Set(value As String)
-            descriptionField = value
-        End Set
-    End Property
-
-    Public Property latitude As Single
-        Get
-            Return latitudeField
-        End Get
-        Set(value As Single)
-            latitudeField = value
-        End Set
-    End Property
-
-    Public Property longitude As Single
-        Get
-            Return longitudeField
-        End Get
-        Set(value As Single)
-            longitudeField = value
-        End Set
-    End Property
-
-    Public Property altitude As Single
-        Get
-            Return altitudeField
-        End Get
-        Set(value As Single)
-            altitudeField = value
-        End Set
-    End Property
-
-    Public Property groundTemperature As Single
-        Get
-            Return groundTemperatureField
-        End Get
-        Set(value As Single)
-            groundTemperatureField = value
-        End Set
-    End Property
-
-    Public Property timeZone As Single
-        Get
-            Return timeZoneField
-        End Get
-        Set(value As Single)
-            timeZoneField = value
-        End Set
-    End Property
-
-    Public Property year As Integer
-        Get
-            Return yearField
-        End Get
-        Set(value As Integer)
-            yearField = value
-        End Set
-    End Property
+    <DataMember> Public Property name As String = ""
+    <DataMember> Public Property description As String = ""
+    <DataMember> Public Property latitude As Single
+    <DataMember> Public Property longitude As Single
+    <DataMember> Public Property timeZone As Single
+    <DataMember> Public Property altitude As Single
+    <DataMember> Public Property groundTemperature As Single
+    <DataMember> Public Property year As Integer
+    <DataMember> Friend Series As Single()() = Enumerable.Range(0, SeriesCount).Select(Function(i) New Single(8759) {}).ToArray()
 
     ''' <summary>Day 1 to 365; Nothing outside.</summary>
     Public Function weatherDays(day As Integer) As WeatherDay
-        If day < 1 OrElse day > Days Then Return Nothing
+        If day < 1 OrElse day > 365 Then Return Nothing
         Return New WeatherDay(Me, day)
     End Function
+
+    ''' <summary>Takes the hourly series numbered WID from an array of 8760 values (any lower bound).</summary>
+    Public Sub SetAnnualParameter(values As Object, WID As Integer)
+        Dim arr = CType(values, Array)
+        Dim lb = arr.GetLowerBound(0)
+        For h = 0 To 8759
+            Series(WID)(h) = CSng(arr.GetValue(lb + h))
+        Next
+    End Sub
 End Class
