@@ -45,7 +45,7 @@ Public Class Form2
             ' For a composite, entry (1) comes from its last member, so the layers shown belong to
             ' that member. The warning below says this.
             Form1.tbdCons = Form1.tbdBuild.GetBuildingElement(CInt(Form1.objBuildElFromTBD(Form1.ListBox1.SelectedIndex)(1))).GetConstruction()
-            Form1.tbdBElem = Form1.tbdBuild.GetBuildingElement(Form1.ListBox1.SelectedIndex)
+            Form1.tbdBElem = Form1.tbdBuild.GetBuildingElement(CInt(Form1.objBuildElFromTBD(Form1.ListBox1.SelectedIndex)(1)))
             If Form1.objBuildElFromTBD(Form1.ListBox1.SelectedIndex)(3) = False Then ' Auf zusammengesetzes Bauteil Prüfen
                 Label1.Text = "ACHTUNG:" & vbNewLine & "Das ausgewählte Bauteil ist ein zusammengesetztes Bauteil und dient hier nur als Platzhalter." & vbNewLine & "Der angezeigte U-Wert und der Schichtbaufbau sind nicht gültig." & vbNewLine & "Das Bauteil muss in Solar-Computer im B02 - Bauteile Hochbau Modul angepasst werden."
             Else
@@ -60,9 +60,9 @@ Public Class Form2
         Dim n As String
         numLayers = 1
         Dim lvi As New ListViewItem
-        Dim mat As TBD.CMaterial
-        Dim con As TBD.CConstruction
-        Dim bElem As TBD.CBuildingElement
+        Dim mat As TBD.material
+        Dim con As TBD.Construction
+        Dim bElem As TBD.buildingElement
         bElem = Form1.tbdBElem
         con = Form1.tbdCons
         ' Materials start at 1, and the list stops at the first empty slot.

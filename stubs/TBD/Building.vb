@@ -59,6 +59,27 @@ Public Class Building
         Return schedulesField(index)
     End Function
 
+    <DataMember> Private elementsField As New List(Of buildingElement)
+    <DataMember> Private constructionsField As New List(Of Construction)
+
+    Public Function AddBuildingElement() As buildingElement
+        Dim be As New buildingElement()
+        elementsField.Add(be)
+        Return be
+    End Function
+
+    Public Function GetBuildingElement(index As Integer) As buildingElement
+        If index < 0 OrElse index >= elementsField.Count Then Return Nothing
+        Return elementsField(index)
+    End Function
+
+    ''' <summary>Adds a new empty construction (source is not copied by this stand-in; callers pass Nothing).</summary>
+    Public Function AddConstruction(source As Construction) As Construction
+        Dim c As New Construction()
+        constructionsField.Add(c)
+        Return c
+    End Function
+
     ''' <summary>The building's weather year; Nothing until one is added.</summary>
     Public Function GetWeatherYear() As WeatherYear
         Return weatherYearField

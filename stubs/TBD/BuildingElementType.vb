@@ -1,0 +1,32 @@
+' Stand-in for the host's TBD type library: building element types, under both families of names the callers use (VB names are case-insensitive).
+Public Enum BuildingElementType
+    NoType = 0
+    NOBETYPE = 0
+    InternalWall = 1
+    ExternalWall = 2
+    Roof = 3
+    ROOFELEMENT = 3
+    InternalFloor = 4
+    Shade = 5
+    SHADEELEMENT = 5
+    UndergroundWall = 6
+    UndergroundSlab = 7
+    Ceiling = 8
+    UndergroundCeiling = 9
+    RaisedFloor = 10
+    SlabOnGrade = 11
+    Glazing = 12
+    RoofLight = 13
+    Door = 14
+    DOORELEMENT = 14
+    Frame = 15
+    FRAMEELEMENT = 15
+    CurtainWall = 16
+    Null = 17
+    NULLELEMENT = 17
+    SolarPanel = 18
+    ExposedFloor = 19
+    VehicleDoor = 20
+    Shading_Fixed = 21
+    Shading_Detached = 22
+End Enum
