@@ -25,15 +25,20 @@ Module Program
         Dim run As MethodInfo = If(args.Length > 3, pluginType.GetMethod(args(3)),
             pluginType.GetMethods().First(Function(m) m.Name.StartsWith("Run")))
         Invoke(plugin, run, doc, docPath)
+        ' A systems document keeps what the plug-in changed, as the host saves it after the tool.
+        If TypeOf doc Is TPD.TPDDoc Then CType(doc, TPD.TPDDoc).Save()
         Return 0
     End Function
 
-    ' Each document kind the plug-ins take: add a Case for another stand-in (.tpd, .t3d, ...).
+    ' Each document kind the plug-ins take: add a Case for another stand-in (.t3d, ...).
     Function OpenDocument(path As String) As Object
         Select Case IO.Path.GetExtension(path).ToLowerInvariant()
             Case ".tbd"
                 Dim tbdDoc As New TBD.TBDDocument()
                 If tbdDoc.open(path) Then Return tbdDoc
+            Case ".tpd"
+                Dim tpdDoc As New TPD.TPDDocClass()
+                If tpdDoc.Open(path) Then Return tpdDoc
         End Select
         Return Nothing
     End Function
