@@ -1,7 +1,8 @@
 ' The host's part for the plug-ins:
 '   PluginHost <PluginAssembly.dll> <Namespace.ClassName> <document> [RunMethodName]
 ' opens the stand-in document (chosen by its extension), creates the plug-in class, calls its SetPointer(doc[, path])
-' and then its run method (the first public Run* method when none is named), passing the path where the method takes one.
+' and then its run method (the first public Run* method when none is named), passing the path where the method takes one;
+' afterwards it saves the document, as the host keeps the plug-in's changes.
 Imports System.Reflection
 
 Module Program
@@ -25,6 +26,8 @@ Module Program
         Dim run As MethodInfo = If(args.Length > 3, pluginType.GetMethod(args(3)),
             pluginType.GetMethods().First(Function(m) m.Name.StartsWith("Run")))
         Invoke(plugin, run, doc, docPath)
+        ' the host keeps what the plug-in changed in its open document
+        CallByName(doc, "save", CallType.Method)
         Return 0
     End Function
 

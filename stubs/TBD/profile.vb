@@ -9,7 +9,23 @@ Public Class profile
     <DataMember> Private functionField As String = ""
     <DataMember> Private scheduleField As schedule
     ' hour values, 1-based: 1..24 for a day, 1..12 for months, 1..8760 for a year
-    <DataMember> Private valuesField As Single() = New Single(8760) {}
+    Private valuesField As Single() = New Single(8760) {}
+
+    ' saved as one line of the values up to the last non-zero one
+    <DataMember(Name:="values")>
+    Private Property ValuesText As String
+        Get
+            Dim last As Integer = Array.FindLastIndex(valuesField, Function(v) v <> 0)
+            Return String.Join(" ", valuesField.Skip(1).Take(Math.Max(last, 0)).Select(Function(v) v.ToString("R", Globalization.CultureInfo.InvariantCulture)))
+        End Get
+        Set(text As String)
+            valuesField = New Single(8760) {}
+            Dim parts As String() = If(text, "").Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+            For i As Integer = 0 To parts.Length - 1
+                valuesField(i + 1) = Single.Parse(parts(i), Globalization.CultureInfo.InvariantCulture)
+            Next
+        End Set
+    End Property
 
     Public Property type As ProfileTypes
         Get

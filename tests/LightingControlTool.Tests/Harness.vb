@@ -27,6 +27,14 @@ Module Harness
     ''' and its text collected; a file dialog gets fileName and is closed.
     ''' </summary>
     Function RunPlugin(doc As TBD.TBDDocument, act As Action(Of frmMain), Optional fileName As String = Nothing) As List(Of String)
+        Return RunUi(Sub()
+                         Dim app As New LCTApp()
+                         app.SetPointer(doc)
+                         app.RunLightingControlTool()
+                     End Sub, act, fileName)
+    End Function
+
+    Function RunUi(start As Action, act As Action(Of frmMain), Optional fileName As String = Nothing) As List(Of String)
         Dim messages As New List(Of String)
         Dim done As Boolean = False
         Dim timer As New Timer With {.Interval = 100}
@@ -53,9 +61,7 @@ Module Harness
                 End If
             End Sub
         timer.Start()
-        Dim app As New LCTApp()
-        app.SetPointer(doc)
-        app.RunLightingControlTool()
+        start()
         timer.Stop()
         Return messages
     End Function
