@@ -5,6 +5,16 @@ Public Class InternalCondition
     <DataMember> Private descriptionField As String = ""
     <DataMember> Private gainField As New InternalGain()
     <DataMember> Private thermostatField As New Thermostat()
+    <DataMember> Private heatingEmitterField As New Emitter()
+    <DataMember> Private coolingEmitterField As New Emitter()
+
+    Public Function GetHeatingEmitter() As Emitter
+        Return heatingEmitterField
+    End Function
+
+    Public Function GetCoolingEmitter() As Emitter
+        Return coolingEmitterField
+    End Function
 
     Public Property name As String
         Get
@@ -38,6 +48,8 @@ Public Class InternalCondition
         c.descriptionField = descriptionField
         c.gainField = gainField.Copy()
         c.thermostatField = thermostatField.Copy()
+        c.heatingEmitterField = heatingEmitterField.Copy()
+        c.coolingEmitterField = coolingEmitterField.Copy()
         Return c
     End Function
 End Class

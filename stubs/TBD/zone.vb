@@ -7,6 +7,45 @@ Public Class zone
     <DataMember> Private maxCoolingLoadField As Single
     <DataMember> Private fixedConvectionCoefficientField As Single
     <DataMember> Private dscDataField As Single() = New Single(1) {}
+    <DataMember> Private descriptionField As String = ""
+    <DataMember> Private icsField As New List(Of InternalCondition)
+
+    Public Property description As String
+        Get
+            Return descriptionField
+        End Get
+        Set(value As String)
+            descriptionField = value
+        End Set
+    End Property
+
+    ''' <summary>Assigns (True) or unassigns (False) a building internal condition to the zone.</summary>
+    Public Sub AssignIC(ic As InternalCondition, assign As Boolean)
+        If icsField Is Nothing Then icsField = New List(Of InternalCondition)
+        If assign Then
+            If Not icsField.Contains(ic) Then icsField.Add(ic)
+        Else
+            icsField.Remove(ic)
+        End If
+    End Sub
+
+    ''' <summary>0-based over the assigned internal conditions; Nothing past the last one.</summary>
+    Public Function GetIC(index As Integer) As InternalCondition
+        If icsField Is Nothing OrElse index < 0 OrElse index >= icsField.Count Then Return Nothing
+        Return icsField(index)
+    End Function
+
+    ''' <summary>Highest upper-limit set point (thermostat profile 1) of the first assigned internal condition; 150 without one.</summary>
+    Public Function GetUpperLimitForDeltaT() As Single
+        If GetIC(0) Is Nothing Then Return 150
+        Return GetIC(0).GetThermostat().GetProfile(1).GetExtremeValue(True)
+    End Function
+
+    ''' <summary>Lowest lower-limit set point (thermostat profile 2) of the first assigned internal condition; -50 without one.</summary>
+    Public Function GetLowerLimitForDeltaT() As Single
+        If GetIC(0) Is Nothing Then Return -50
+        Return GetIC(0).GetThermostat().GetProfile(2).GetExtremeValue(False)
+    End Function
 
     Public Property name As String
         Get
