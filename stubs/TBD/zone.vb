@@ -102,7 +102,6 @@ Public Class zone
         dscDataField = CType(data.Clone(), Single())
     End Sub
 
-    <DataMember> Public Property description As String = ""
     <DataMember> Public Property colour As UInteger
     <DataMember> Public Property floorArea As Single
     <DataMember> Public Property volume As Single
@@ -111,21 +110,8 @@ Public Class zone
     <DataMember> Public Property exposedPerimeter As Single
     <DataMember> Public Property wallFloorAreaRatio As Single
     <DataMember> Public Property daylightFactor As Single
-    <DataMember> Private assignedICs As New List(Of InternalCondition)
     <DataMember> Private roomsField As New List(Of room)
     <DataMember> Private surfacesField As New List(Of zoneSurface)
-
-    ''' <summary>Assigns ic to the zone (or takes it off when assign is False).</summary>
-    Public Sub AssignIC(ic As InternalCondition, assign As Boolean)
-        assignedICs.Remove(ic)
-        If assign AndAlso ic IsNot Nothing Then assignedICs.Add(ic)
-    End Sub
-
-    ''' <summary>The zone's internal conditions, 0-based; Nothing past the last one.</summary>
-    Public Function GetIC(index As Integer) As InternalCondition
-        If index < 0 OrElse index >= assignedICs.Count Then Return Nothing
-        Return assignedICs(index)
-    End Function
 
     Public Function AddRoom() As room
         Dim r As New room()
