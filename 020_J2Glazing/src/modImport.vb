@@ -39,7 +39,7 @@ Module modImport
                 Dim mySector As Integer
                 Select Case curSurface.type
                     Case 0  'exposed: eight 45 degree sectors centred on N, NE, E ... NW
-                        mySector = CInt(Math.Floor((((curSurface.orientation + 22.5) Mod 360) + 360) Mod 360 / 45)) Mod 8
+                        mySector = CInt(Math.Floor(((((curSurface.orientation + 22.5) Mod 360) + 360) Mod 360) / 45)) Mod 8
                         newZone(mySector) += curSurface.area
                     Case 3  'linked to another zone
                         mySector = OrientationSector.Internal
