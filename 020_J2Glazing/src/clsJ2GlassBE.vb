@@ -261,9 +261,9 @@ Public Class clsJ2GlassBE
 
                 ' A G of 1.8 or more skips the tables and P/H entirely. The later tests use strict
                 ' >, so G exactly 1.2 falls to the 0.7 family and exactly 0.5 to the 0.3 family.
-                If Me.ShadingGField >= 1.8 Then
+                If Me.ShadingGField >= 1.8! Then
                     Return 1
-                ElseIf Me.ShadingGField > 1.2 Then 'Use G = 1.5
+                ElseIf Me.ShadingGField > 1.2! Then 'Use G = 1.5
                     ' Bands use strict >, so a P/H exactly on a step such as 1.6 goes to the band
                     ' below (target 1.4) with fraction 1. That yields the band's Before row, the
                     ' same value the band above yields at its start. Single values widen to Double
@@ -359,7 +359,7 @@ Public Class clsJ2GlassBE
                         ShadingMultiplierBefore = {1.0, 1.0, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99}
                         ShadingMultiplierAfter = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     End If
-                ElseIf Me.ShadingG > 0.1 Then 'Use G = 0.3
+                ElseIf Me.ShadingG > 0.1! Then 'Use G = 0.3
                     If Me.ShadingPoverH > 1.8 Then
                         fltTargetPoverH = 1.8
                         ShadingMultiplierBefore = {0.0, 0.0, 0.03, 0.49, 0.7, 0.51, 0.15, 0.0}
@@ -450,9 +450,9 @@ Public Class clsJ2GlassBE
             ' down to P/H = 0 instead of returning 1.
             Case 6, 7
 
-                If Me.ShadingGField >= 1.8 Then
+                If Me.ShadingGField >= 1.8! Then
                     Return 1
-                ElseIf Me.ShadingGField > 1.2 Then 'Use G = 1.5
+                ElseIf Me.ShadingGField > 1.2! Then 'Use G = 1.5
                     If Me.ShadingPoverHField > 1.8 Then
                         fltTargetPoverH = 1.8
                         ShadingMultiplierBefore = {0.57, 0.69, 0.67, 0.72, 0.81, 0.74, 0.64, 0.62}
@@ -536,7 +536,7 @@ Public Class clsJ2GlassBE
                         ShadingMultiplierBefore = {1.0, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99}
                         ShadingMultiplierAfter = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     End If
-                ElseIf Me.ShadingG > 0.1 Then 'Use G = 0.3
+                ElseIf Me.ShadingG > 0.1! Then 'Use G = 0.3
                     If Me.ShadingPoverHField > 1.8 Then
                         fltTargetPoverH = 1.8
                         ShadingMultiplierBefore = {0.0, 0.0, 0.17, 0.5, 0.64, 0.48, 0.21, 0.0}
@@ -624,9 +624,9 @@ Public Class clsJ2GlassBE
 
             Case 8
 
-                If Me.ShadingGField >= 1.8 Then
+                If Me.ShadingGField >= 1.8! Then
                     Return 1
-                ElseIf Me.ShadingGField > 1.2 Then 'Use G = 1.5
+                ElseIf Me.ShadingGField > 1.2! Then 'Use G = 1.5
                     If Me.ShadingPoverHField > 1.8 Then
                         fltTargetPoverH = 1.8
                         ShadingMultiplierBefore = {0.45, 0.6, 0.67, 0.86, 0.79, 0.74, 0.68, 0.58}
@@ -710,7 +710,7 @@ Public Class clsJ2GlassBE
                         ShadingMultiplierBefore = {0.99, 0.99, 0.99, 0.98, 0.99, 0.99, 0.99, 0.99}
                         ShadingMultiplierAfter = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     End If
-                ElseIf Me.ShadingG > 0.1 Then 'Use G = 0.3
+                ElseIf Me.ShadingG > 0.1! Then 'Use G = 0.3
                     If Me.ShadingPoverHField > 1.8 Then
                         fltTargetPoverH = 1.8
                         ShadingMultiplierBefore = {0.0, 0.0, 0.0, 0.1, 0.5, 0.5, 0.0, 0.0}
@@ -1356,9 +1356,9 @@ Public Class clsJ2GlassBE
 
                 ' A G of 1.8 or more returns 1 before any table is chosen. Strict > below means G
                 ' exactly 1.2 uses the 0.7 family and exactly 0.5 the 0.3 family.
-                If Me.ShadingGField >= 1.8 Then
+                If Me.ShadingGField >= 1.8! Then
                     Return 1
-                ElseIf Me.ShadingGField > 1.2 Then 'Use G = 1.5
+                ElseIf Me.ShadingGField > 1.2! Then 'Use G = 1.5
                     ' Row order by P/H is O15 = 0.0, O11 = 0.2, O07 = 0.4, S15 = 0.6, S11 = 0.8,
                     ' S07 = 1.0, and ShadingMultiplierN1 to N5 = 1.2 to 2.0. O15 is all 1.0 in
                     ' every family, so a P/H of 0 gives exactly 1. Each P/H value appears once, so
@@ -1386,7 +1386,7 @@ Public Class clsJ2GlassBE
                     ShadingMultiplierN3 = {0.31, 0.44, 0.53, 0.54, 0.66, 0.59, 0.55, 0.46}
                     ShadingMultiplierN4 = {0.28, 0.39, 0.48, 0.5, 0.64, 0.55, 0.5, 0.41}
                     ShadingMultiplierN5 = {0.25, 0.35, 0.43, 0.46, 0.61, 0.51, 0.45, 0.37}
-                ElseIf Me.ShadingG > 0.1 Then 'Use G = 0.3
+                ElseIf Me.ShadingG > 0.1! Then 'Use G = 0.3
                     O15 = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     O11 = {0.92, 0.94, 0.95, 0.94, 0.93, 0.94, 0.95, 0.94}
                     O07 = {0.72, 0.81, 0.85, 0.83, 0.84, 0.84, 0.85, 0.81}
@@ -1414,9 +1414,9 @@ Public Class clsJ2GlassBE
 
             Case 4, 5
 
-                If Me.ShadingGField >= 1.8 Then
+                If Me.ShadingGField >= 1.8! Then
                     Return 1
-                ElseIf Me.ShadingGField > 1.2 Then 'Use G = 1.5
+                ElseIf Me.ShadingGField > 1.2! Then 'Use G = 1.5
                     O15 = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     O11 = {0.98, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99}
                     O07 = {0.94, 0.97, 0.97, 0.96, 0.97, 0.96, 0.97, 0.96}
@@ -1440,7 +1440,7 @@ Public Class clsJ2GlassBE
                     ShadingMultiplierN3 = {0.35, 0.46, 0.55, 0.58, 0.73, 0.61, 0.55, 0.44}
                     ShadingMultiplierN4 = {0.31, 0.41, 0.5, 0.54, 0.7, 0.57, 0.5, 0.39}
                     ShadingMultiplierN5 = {0.27, 0.36, 0.45, 0.5, 0.68, 0.54, 0.46, 0.35}
-                ElseIf Me.ShadingG > 0.1 Then 'Use G = 0.3
+                ElseIf Me.ShadingG > 0.1! Then 'Use G = 0.3
                     O15 = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     O11 = {0.93, 0.95, 0.96, 0.95, 0.96, 0.95, 0.95, 0.95}
                     O07 = {0.77, 0.83, 0.86, 0.85, 0.89, 0.86, 0.85, 0.82}
@@ -1468,9 +1468,9 @@ Public Class clsJ2GlassBE
 
             Case 6, 7
 
-                If Me.ShadingGField >= 1.8 Then
+                If Me.ShadingGField >= 1.8! Then
                     Return 1
-                ElseIf Me.ShadingGField > 1.2 Then
+                ElseIf Me.ShadingGField > 1.2! Then
                     O15 = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     O11 = {0.99, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99}
                     O07 = {0.95, 0.97, 0.97, 0.96, 0.97, 0.96, 0.97, 0.96}
@@ -1494,7 +1494,7 @@ Public Class clsJ2GlassBE
                     ShadingMultiplierN3 = {0.42, 0.49, 0.56, 0.61, 0.72, 0.61, 0.56, 0.46}
                     ShadingMultiplierN4 = {0.38, 0.44, 0.51, 0.57, 0.69, 0.57, 0.51, 0.42}
                     ShadingMultiplierN5 = {0.35, 0.4, 0.47, 0.54, 0.67, 0.54, 0.47, 0.38}
-                ElseIf Me.ShadingG > 0.1 Then
+                ElseIf Me.ShadingG > 0.1! Then
                     O15 = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     O11 = {0.93, 0.95, 0.95, 0.95, 0.95, 0.95, 0.95, 0.95}
                     O07 = {0.79, 0.84, 0.86, 0.86, 0.88, 0.86, 0.85, 0.82}
@@ -1522,9 +1522,9 @@ Public Class clsJ2GlassBE
 
             Case 8
 
-                If Me.ShadingGField >= 1.8 Then
+                If Me.ShadingGField >= 1.8! Then
                     Return 1
-                ElseIf Me.ShadingGField > 1.2 Then 'Use G = 1.5
+                ElseIf Me.ShadingGField > 1.2! Then 'Use G = 1.5
                     O15 = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     O11 = {0.98, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99, 0.99}
                     O07 = {0.93, 0.96, 0.96, 0.96, 0.95, 0.96, 0.96, 0.95}
@@ -1548,7 +1548,7 @@ Public Class clsJ2GlassBE
                     ShadingMultiplierN3 = {0.44, 0.45, 0.54, 0.57, 0.66, 0.6, 0.56, 0.47}
                     ShadingMultiplierN4 = {0.43, 0.42, 0.49, 0.54, 0.63, 0.57, 0.52, 0.44}
                     ShadingMultiplierN5 = {0.42, 0.4, 0.46, 0.52, 0.61, 0.53, 0.49, 0.42}
-                ElseIf Me.ShadingG > 0.1 Then 'Use G = 0.3
+                ElseIf Me.ShadingG > 0.1! Then 'Use G = 0.3
                     O15 = {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
                     O11 = {0.91, 0.94, 0.95, 0.94, 0.94, 0.95, 0.95, 0.94}
                     O07 = {0.74, 0.81, 0.84, 0.83, 0.85, 0.84, 0.85, 0.8}
