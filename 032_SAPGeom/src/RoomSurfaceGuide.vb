@@ -270,7 +270,7 @@ Public Class RoomSurfaceGuide
                     ' Later steps need at least three vertices; fewer leaves the surface
                     ' degenerate and skipped.
                     If .NumVerts >= 3 Then
-                        .HandleSplits()
+                        .HandleSplits(0.01)
                         .PurgeRedundant(False)
                         If .NumVerts >= 3 Then
                             ' Only vertical walls are smoothed, using the first angle from
@@ -284,7 +284,7 @@ Public Class RoomSurfaceGuide
                             Else
                                 'surface is horizontal or sloping...
                             End If
-                            modRoomGeom.DisentangleVH(myVH(i))
+                            modRoomGeom.DisentangleVH(myVH(i), False)
                             myVH(i).PurgeRedundant(False)
                         End If
                     End If

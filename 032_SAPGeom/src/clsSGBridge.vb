@@ -1,4 +1,4 @@
-Public Class clsSGBridge
+Partial Public Class clsSGBridge
     'Made up from two or more surfaces meeting at a junction
     'Used for calculating cold bridge heat loss
 
@@ -138,11 +138,11 @@ Public Class clsSGBridge
     Public Function GetParentDwelling() As clsSGDwelling
         ' ParentDwellingIndex must be a valid index into mySGData.Dwellings. It stays -1 until
         ' set, for example by clsSGDwelling when the bridge is added.
-        Return mySGData.Dwellings(ParentDwellingIndexField)
+        Return mySGData.Dwelling(ParentDwellingIndexField)
     End Function
 
     Public Function GetSurface(Index As Integer) As clsSGSurface
-        Return GetParentDwelling().Surfaces(SurfaceIndex(Index))
+        Return GetParentDwelling().Surface(SurfaceIndex(Index))
     End Function
 
     ''' <summary>

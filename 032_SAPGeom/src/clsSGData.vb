@@ -5,7 +5,7 @@ Public Class clsSGData
     Private myDwellings() As clsSGDwelling
     Private myNumDwellings As Integer = 0
 
-    Default Public Property Dwellings(Index As Integer) As clsSGDwelling
+    Default Public Property Dwelling(Index As Integer) As clsSGDwelling
         Get
             Return myDwellings(Index)
         End Get

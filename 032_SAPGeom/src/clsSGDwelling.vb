@@ -9,7 +9,7 @@ Public Class clsSGDwelling
     ''' Writing a lower index discards every later entry, so fill in ascending order or use the
     ''' Add...Last methods.
     ''' </summary>
-    Default Public Property Surfaces(ByVal Index As Integer) As clsSGSurface
+    Default Public Property Surface(ByVal Index As Integer) As clsSGSurface
         Get
             Return SurfacesField(Index)
         End Get

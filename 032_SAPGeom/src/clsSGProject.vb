@@ -330,7 +330,7 @@ Public Class clsSGSurface
     ''' </summary>
     Public Function ParentStorey() As clsSGStorey
         Dim myDwell As clsSGDwelling
-        myDwell = mySGData.Item(ParentDwellingIndexField)
+        myDwell = mySGData.Dwelling(ParentDwellingIndexField)
         For Counter = 0 To myDwell.NumStoreys - 1
             If myDwell.Storeys(Counter).Name = StoreyNameField Then
                 Return myDwell.Storeys(Counter)
@@ -386,11 +386,11 @@ Public Class clsSGSurface
             Dim NextIndex = Index + 1
             ' The edge from the last vertex closes back to vertex 0.
             If NextIndex = VHField.NumVerts Then NextIndex = 0
-            If Hypot(myDart(0) - VHField.Item(NextIndex, 0), myDart(1) - VHField.Item(NextIndex, 1), myDart(2) - VHField.Item(NextIndex, 2)) <= 0.01 Then
+            If Hypot(myDart(0) - VHField.Coord(NextIndex, 0), myDart(1) - VHField.Coord(NextIndex, 1), myDart(2) - VHField.Coord(NextIndex, 2)) <= 0.01 Then
                 DBGIMPORTANT("Targetted dart landing too close to an existing point")
                 Return False
             End If
-            If Hypot(myDart(0) - VHField.Item(Index, 0), myDart(1) - VHField.Item(Index, 1), myDart(2) - VHField.Item(Index, 2)) <= 0.01 Then
+            If Hypot(myDart(0) - VHField.Coord(Index, 0), myDart(1) - VHField.Coord(Index, 1), myDart(2) - VHField.Coord(Index, 2)) <= 0.01 Then
                 DBGIMPORTANT("Targetted dart landing too close to an existing point")
                 Return False
             End If
@@ -436,10 +436,10 @@ Public Class clsSGSurface
         Dim MyZ As Single = z1 + ts * Dz
         Dim NextIndex = Index + 1
         If NextIndex = VHField.NumVerts Then NextIndex = 0
-        If Hypot(MyX - VHField.Item(NextIndex, 0), MyY - VHField.Item(NextIndex, 1), MyZ - VHField.Item(NextIndex, 2)) <= 0.01 Then
+        If Hypot(MyX - VHField.Coord(NextIndex, 0), MyY - VHField.Coord(NextIndex, 1), MyZ - VHField.Coord(NextIndex, 2)) <= 0.01 Then
             Return False
         End If
-        If Hypot(MyX - VHField.Item(Index, 0), MyY - VHField.Item(Index, 1), MyZ - VHField.Item(Index, 2)) <= 0.01 Then
+        If Hypot(MyX - VHField.Coord(Index, 0), MyY - VHField.Coord(Index, 1), MyZ - VHField.Coord(Index, 2)) <= 0.01 Then
             Return False
         End If
         Dim myhypot As Single = Hypot(MyX - Px, MyY - Py, MyZ - Pz)
@@ -470,7 +470,7 @@ Public Class clsSGSurface
     ''' Valid only after ExtraSurfIndex has been set; its default of -1 is not a valid index.
     ''' </summary>
     Public Function GetExtraSurface() As clsSGSurface
-        Return mySGData.Item(ParentDwellingIndexField).ExtraSurfaces(ExtraSurfIndexField)
+        Return mySGData.Dwelling(ParentDwellingIndexField).ExtraSurfaces(ExtraSurfIndexField)
     End Function
 End Class
 ''' <summary>

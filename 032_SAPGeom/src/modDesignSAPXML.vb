@@ -48,7 +48,7 @@ Module modDesignSAPXML
 
         Do While i < NumDwellingsAll
 
-            Dim myDwel As clsSGDwelling = mySGData.Item(i)
+            Dim myDwel As clsSGDwelling = mySGData.Dwelling(i)
 
             ' Only heated dwellings are exported. If every dwelling is a cold area, the properties
             ' group is left with Items = Nothing.

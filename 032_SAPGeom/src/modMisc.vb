@@ -38,15 +38,15 @@ Module modMisc
         ' The format is the following, for each edge (column) read down, for each column of data in myVH
         '   -- Input: edge index in a vertex holder and myVH.Data
         ' v1x v1y v1z v2x v2y v2z ... vNx vNy vNz
-        Dim info1 As Single = myVH.Data(startIndex, 0)
-        Dim info2 As Single = myVH.Data(startIndex + 1, 0)
-        Dim info3 As Single = myVH.Data(startIndex + 2, 0)
-        Dim info4 As Single = myVH.Data(startIndex, 1)
-        Dim info5 As Single = myVH.Data(startIndex + 1, 1)
-        Dim info6 As Single = myVH.Data(startIndex + 2, 1)
-        Dim info7 As Single = myVH.Data(startIndex, 2)
-        Dim info8 As Single = myVH.Data(startIndex + 1, 2)
-        Dim info9 As Single = myVH.Data(startIndex + 2, 2)
+        Dim info1 As Single = myVH.Coord(startIndex, 0)
+        Dim info2 As Single = myVH.Coord(startIndex + 1, 0)
+        Dim info3 As Single = myVH.Coord(startIndex + 2, 0)
+        Dim info4 As Single = myVH.Coord(startIndex, 1)
+        Dim info5 As Single = myVH.Coord(startIndex + 1, 1)
+        Dim info6 As Single = myVH.Coord(startIndex + 2, 1)
+        Dim info7 As Single = myVH.Coord(startIndex, 2)
+        Dim info8 As Single = myVH.Coord(startIndex + 1, 2)
+        Dim info9 As Single = myVH.Coord(startIndex + 2, 2)
         ' Rule of Sarrus: the three forward diagonal products minus the three backward ones.
         Determ3 = info1 * info5 * info9 + info3 * info4 * info8 + info2 * info6 * info7 - _
           (info3 * info5 * info7 + info1 * info6 * info8 + info2 * info4 * info9)

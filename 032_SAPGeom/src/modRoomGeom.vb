@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Module modRoomGeom
+Partial Module modRoomGeom
 
     'Assumes that vertices are ordered counterclockwise
     Function JustAngles(ByVal myVH As clsSGVertexHolder) As Single()

@@ -70,6 +70,14 @@ Module modSAPEnums
         MultiR3R3 = 204
         MultiR1R2 = 205
         SpecialE4a = 304
+        ' Names used by the window, cleanup and export code.
+        UncertainBridge = 97
+        RBDTVR = 305
+        Custom = 92
+        E2_OtherLinearThermalBridges = 2
+        E25_WindowLintelNoInsulation = 25
+        E26_WindowLintelHalfInsulationOutside = 26
+        E27_WindowLintelFullInsulationOutside = 27
 
     End Enum
 
@@ -101,6 +109,8 @@ Module modSAPEnums
         InternalWall = 71
         InternalFloor = 72
         InternalCeiling = 73
+        sdtDGInternalWall = 71
+        sdtDGDivisionWall = 71
 
         'Uninsulated links handled by code.
         ColdLinkWall = 81
@@ -125,6 +135,12 @@ Module modSAPEnums
         Party = 4
         'Ground floor.
         Ground = 5
+        ' Names the survey compiler sets.
+        Interior = 1
+        Exposed = 2
+        GroundLinked = 5
+        'Cold link matched to a cold area: no heat loss through it
+        ColdLinkNoHeatLoss = 6
     End Enum
 
     ''' <summary>
@@ -146,6 +162,11 @@ Module modSAPEnums
         WallRoofRoom = 34
         CeilingRoofRoom = 35
         Ignore = 91
+        ' Names the window check uses for the door and window types.
+        Door = 11
+        DoorInConservatory = 12
+        WindowInConservatory = 14
+        WindowInRoofRoom = 15
     End Enum
 
     ''' <summary>
@@ -177,6 +198,73 @@ Module modSAPEnums
         ''' WindowNoSill has no case in EnumToStringHLType.
         ''' </summary>
         WindowNoSill = 20
+        ' Names used by the window U-values, the Plan Assessor and the JPA Designer exports.
+        WallDoor = 1
+        WallWindowNonHorizontalGlazing = 3
+        WallWindowHorizontalGlazing = 20
+        ExposedWall = 8
+        PitchedRoof = 9
+        FlatRoof = 21
+        SemiExposedFloor = 22
+        door = 1
+        roof_window = 4
+        roof_light = 23
+        ground_floor = 6
+        solid_floor = 24
+        exposed_floor = 7
+        party_exposed_floor = 25
+        party_solid_floor = 26
+        external_wall = 8
+        party_wall = 10
+        party_floor = 11
+        party_ceiling = 12
+        internal_wall = 13
+        pitched_roof = 9
+        flat_ceiling = 27
+        room_in_roof = 28
+    End Enum
+
+    ''' <summary>Heat-loss element groups of the Design SAP export, valued as the matching sapHeatLossType.</summary>
+    Enum eHeatLossElementType
+        openingExternalDoor = 1
+        glazing = 3
+        openingRoofLight = 4
+        heatlossFloorAlternative = 6
+        heatlossFloorExposed = 7
+        heatlossWall = 8
+        heatlossRoofDwelling = 9
+        heatlossParty = 10
+        HeatlossPartyfloor = 11
+        heatlossRoofParty = 12
+        heatlossinternalWall = 13
+        HeatlossInternalRoofceiling = 14
+        HeatlossInternalFloor = 15
+        heatlossroofDwellingRoofLights = 101
+        heatlossRoofDwelling15 = 102
+        heatlossRoofPartyRoofLights = 103
+        heatlossRoofParty15 = 104
+        heatlossRoofPartyFlat = 105
+    End Enum
+
+    Enum NES_ROOF_TYPE
+        PITCHED = 1
+        FLAT = 2
+        Roof_window = 3
+    End Enum
+
+    Enum NES_WALL_TYPE
+        EXPOSED = 1
+        SEMI_EXPOSED = 2
+        BASEMENT = 3
+        PARTY = 4
+    End Enum
+
+    Enum NES_FLOOR_TYPE
+        BASEMENT = 1
+        EXPOSED = 2
+        SEMI_EXPOSED = 3
+        INTERNAL = 4
+        PARTY = 5
     End Enum
 
     ''' <summary>

@@ -28,7 +28,7 @@ Public Class pnlBuildingElements
         For Each row As DataGridViewRow In dgvBE.Rows
             Dim ek As clsElementKey = row.DataBoundItem
             If ek.IsUsed = True Then
-                If ek.SAPType = SAPBuildingElementType.None Then
+                If ek.SAPType = sapBEType.NoneSelected Then
                     MsgBox("Element """ & ek.Name & """ has no type selected.", MsgBoxStyle.Exclamation, "SAP Geometry Tool")
                     Return False
                 End If
@@ -40,7 +40,7 @@ Public Class pnlBuildingElements
             Dim ek As clsElementKey = row.DataBoundItem
             ' The first used element with a real type is enough to pass.
             If ek.IsUsed = True Then
-                If ek.SAPType <> SAPBuildingElementType.Ignore Then
+                If ek.SAPType <> sapBEType.Ignore Then
                     Return True
                 End If
             End If

@@ -9,7 +9,7 @@ using SpreadsheetLight.Charts;
 
 namespace SpreadsheetLight
 {
-    public class SLDocument : IDisposable
+    public partial class SLDocument : IDisposable
     {
         public const string DefaultFirstSheetName = "Sheet1";
 

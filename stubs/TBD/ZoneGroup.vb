@@ -5,6 +5,6 @@ Public Class ZoneGroup
     <DataMember> Private zonesField As New List(Of zone)
 
     Public Sub InsertZone(z As zone)
-        If Not zonesField.Contains(z) Then zonesField.Add(z)
+        If Not zonesField.Contains(z) Then zonesField.Add(z) : z.JoinGroup(Me, True)
     End Sub
 End Class
