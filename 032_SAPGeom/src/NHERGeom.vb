@@ -68,7 +68,7 @@ Friend Module modPlanAssessorXML
         ' subdirectory is requested. The URN is used directly as the file name, and an existing
         ' file with that name is overwritten.
         If CreateSubdirectory = True Then
-            directorypath = directorypath & "\NHER"
+            directorypath = System.IO.Path.Combine(directorypath, "NHER")
         End If
         ' CreateDirectory also creates any missing parent folders.
         If Directory.Exists(directorypath) = False Then
@@ -76,7 +76,7 @@ Friend Module modPlanAssessorXML
         End If
 
         'Open file for serialisation
-        writer = New StreamWriter(directorypath & "\" & URN & ".xml")
+        writer = New StreamWriter(System.IO.Path.Combine(directorypath, URN & ".xml"))
 
         'Serialize data and close file
         x.Serialize(writer, nes)

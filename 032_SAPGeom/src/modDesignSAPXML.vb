@@ -27,7 +27,7 @@ Module modDesignSAPXML
         myXMLSerializer = New System.Xml.Serialization.XmlSerializer(GetType(DesignSAP))
 
         ' Writing the file requires a TextWriter.
-        Dim writer As IO.TextWriter = New IO.StreamWriter(directoryPath & "\test.xml")
+        Dim writer As IO.TextWriter = New IO.StreamWriter(IO.Path.Combine(directoryPath, "test.xml"))
 
         ' StreamWriter with only a path creates the file or overwrites an existing test.xml in the
         ' folder.

@@ -57,7 +57,7 @@ Module modJPADesignerXML
         If Not System.IO.Directory.Exists(directoryPath) Then System.IO.Directory.CreateDirectory(directoryPath)
         ' The dwelling name becomes the file name. It must be valid in a Windows path, and a file
         ' of the same name is overwritten.
-        Dim file As System.IO.TextWriter = New System.IO.StreamWriter(directoryPath & "\" & myDwelling.Name & ".xml")
+        Dim file As System.IO.TextWriter = New System.IO.StreamWriter(System.IO.Path.Combine(directoryPath, myDwelling.Name & ".xml"))
         writer.Serialize(file, jpaDes)
         file.Close()
 

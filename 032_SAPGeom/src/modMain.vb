@@ -145,10 +145,10 @@ Module modMain
         Call modExport.ExportToExcel(myTargetFilepath)
 
         If globalOptions.PlanAssessorXML Then
-            Call OutputPlanAssessorXMLs(DirectoryFromPath(myTargetFilepath))
+            Call OutputPlanAssessorXMLs(System.IO.Path.GetDirectoryName(myTargetFilepath))
         End If
         If globalOptions.JPADesignerXML Then
-            Call OutputJPADesignerXMLs(DirectoryFromPath(myTargetFilepath))
+            Call OutputJPADesignerXMLs(System.IO.Path.GetDirectoryName(myTargetFilepath))
         End If
 
         Call UpdateProg(99)
