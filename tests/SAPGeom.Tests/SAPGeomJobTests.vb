@@ -14,10 +14,17 @@ Public Class SAPGeomJobTests
 
         Using book As New XLWorkbook(IO.Path.Combine(dir, "box.xlsx"))
             Dim sheet = book.Worksheets.First()
-            Dim text = String.Join("|", sheet.CellsUsed().Select(Function(c) c.GetFormattedString()))
-            Assert.Contains("Flat 1", sheet.Name & text)
-            Assert.Contains("Ground", text)
-            Assert.Contains("12", text)
+            Assert.Equal("Flat 1", sheet.Name)
+            ' storey: floor area 12, volume 30
+            Assert.Equal("Ground", sheet.Cell("B7").GetString())
+            Assert.Equal(12.0, sheet.Cell("C7").GetDouble())
+            Assert.Equal(30.0, sheet.Cell("E7").GetDouble())
+            ' the four walls: 35 m2 gross with the 1 m2 window as opening
+            Assert.Equal(35.0, sheet.Cell("D20").GetDouble())
+            Assert.Equal(1.0, sheet.Cell("E20").GetDouble())
+            ' bridges: the window's lintel, sill and jambs, then the wall/floor junctions
+            Dim lengths = Enumerable.Range(31, 20).Select(Function(r) sheet.Cell(r, 6).GetString()).ToList()
+            Assert.Equal({"1", "1", "1", "1", "3", "3", "4", "4"}, lengths.Take(8))
         End Using
     End Sub
 
