@@ -2,4 +2,6 @@
 Public Enum ConstructionTypes
     ltCONSTR_OPAQUE = 1
     ltCONSTR_GLAZING = 2
+    tcdOpaqueConstruction = 1
+    tcdTransparentConstruction = 2
 End Enum

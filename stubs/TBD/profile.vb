@@ -81,7 +81,7 @@ Public Class profile
         End Set
     End Property
 
-    Public Property hourlyValues(index As Integer) As Single
+    Default Public Property hourlyValues(index As Integer) As Single
         Get
             Return valuesField(index)
         End Get

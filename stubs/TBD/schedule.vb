@@ -15,7 +15,7 @@ Public Class schedule
     ' on/off value per hour 1 to 24 (index 0 is hour 24, as callers index by hour Mod 24)
     <DataMember> Private valuesField As Single() = New Single(24) {}
 
-    Public Property values(hour As Integer) As Single
+    Default Public Property values(hour As Integer) As Single
         Get
             Return valuesField(If(hour = 0, 24, hour))
         End Get

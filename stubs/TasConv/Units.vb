@@ -2,6 +2,7 @@
 Friend Module Units
     ' code: (SI name, IP name, factor SI -> IP); temperature is handled apart
     Private ReadOnly table As New Dictionary(Of Integer, Tuple(Of String, String, Double)) From {
+        {32, Tuple.Create("m/s", "mph", 2.23693629)},
         {71, Tuple.Create("W/m²", "W/ft²", 0.09290304)},
         {81, Tuple.Create("m²", "ft²", 10.7639104)},
         {82, Tuple.Create("m³", "ft³", 35.3146667)},

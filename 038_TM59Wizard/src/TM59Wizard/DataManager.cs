@@ -1,6 +1,5 @@
 using EDSL.Controls;
 using TM59Wizard.Data;
-using TM59Wizard.UI.FormsControls;
 using unvell.ReoGrid;
 using System.Windows.Forms;
 using TM59Wizard.RunAsDll;
@@ -176,7 +175,11 @@ namespace TM59Wizard
             /// Other is the highest value, so a check that treats values from zero to twelve as
             /// valid covers every member.
             /// </summary>
-            Other = 12
+            Other = 12,
+            /// <summary>
+            /// A zone whose room type has not been set; the report counts it as a bedroom.
+            /// </summary>
+            NotSet = -1
 
         };
     }

@@ -22,7 +22,7 @@ namespace TM59Wizard
             try
             {
                 Application.EnableVisualStyles();
-                if (DataStorage.alreadyRun)
+                if (!DataStorage.alreadyRun)
                 {
                     Application.SetCompatibleTextRenderingDefault(false);
                     DataStorage.alreadyRun = true;

@@ -42,7 +42,7 @@ namespace TM59Wizard.Data
         public HelperTBD(string filepath, Control control)
         {
             // Error checking
-            if( helperTBD.open(filepath) == 0 )
+            if( !helperTBD.open(filepath) )
             {
                 throw new Exception(RM.GetString("Error_TBDFileDoesNotExist"));
             }
@@ -154,7 +154,7 @@ namespace TM59Wizard.Data
             // Day types are read from index 1 up to the count, inclusive.
             for (int i = 1; i <= maxDayTypes; i++)
             {
-                allDayTypes.Add(helperTBD.Building.GetCalendar().dayTypes(i));
+                allDayTypes.Add(helperTBD.Building.GetCalendar().get_dayTypes(i));
             }
 
             // Loop all zones
@@ -255,7 +255,7 @@ namespace TM59Wizard.Data
             while ((thisBE = helperTBD.Building.GetBuildingElement(iter)) != null)
             {
                 // Skip ghost elements
-                if (thisBE.ghost != 0)
+                if (thisBE.ghost)
                 {
                     iter++;
                     continue;
@@ -306,7 +306,7 @@ namespace TM59Wizard.Data
                     // Create the new transparent, blindless construction
                     int matlC;
                     Construction newBlindlessConsInt = createTransparentConstruction(cons.name);
-                    for (matlC = 3; (consMatl = cons.materials(matlC)) != null; matlC++)
+                    for (matlC = 3; (consMatl = cons.get_materials(matlC)) != null; matlC++)
                     {
                         newBlindlessConsInt.AddMaterial().DuplicateMaterial(consMatl);
                     }
@@ -327,14 +327,14 @@ namespace TM59Wizard.Data
                     int matlC;
                     // On exit, matlC is one past the last material. For example, with 5 materials
                     // matlC is 6, and the copy loop below takes materials 1 to 3.
-                    for (matlC = 1; cons.materials(matlC) != null; matlC++) { }
+                    for (matlC = 1; cons.get_materials(matlC) != null; matlC++) { }
                     
                     // Create the new transparent, blindless construction
                     Construction newBlindlessConsExt = createTransparentConstruction(cons.name);
                     for (int i = 1; i < matlC - 2; i++)
                     {
                         newBlindlessConsExt.AddMaterial();
-                        newBlindlessConsExt.materials(i).DuplicateMaterial(cons.materials(i));
+                        newBlindlessConsExt.get_materials(i).DuplicateMaterial(cons.get_materials(i));
                     }
                     try
                     {
@@ -611,22 +611,22 @@ namespace TM59Wizard.Data
                     toReturn = wd[hour];
                     break;
                 case 1:
-                    toReturn = wd.diffuseRadiation[hour];
+                    toReturn = wd.get_diffuseRadiation(hour);
                     break;
                 case 2:
-                    toReturn = wd.cloudCover[hour];
+                    toReturn = wd.get_cloudCover(hour);
                     break;
                 case 3:
-                    toReturn = wd.dryBulb[hour];
+                    toReturn = wd.get_dryBulb(hour);
                     break;
                 case 4:
-                    toReturn = wd.humidity[hour];
+                    toReturn = wd.get_humidity(hour);
                     break;
                 case 5:
-                    toReturn = wd.windSpeed[hour];
+                    toReturn = wd.get_windSpeed(hour);
                     break;
                 case 6:
-                    toReturn = wd.windDirection[hour];
+                    toReturn = wd.get_windDirection(hour);
                     break;
                 default:
                     throw new Exception("An unexpected type was passed to the getWeatherDataValueMethod");

@@ -106,8 +106,8 @@ namespace TM59Wizard.Data
                 // This throws if no model path has been set, because the split on the next line
                 // runs on null.
                 string dirPath = Path.GetDirectoryName(mainTBDFilePathField);
-                string finalPath = mainTBDFilePathField.Split(new char[] { '\\' }).Last().Replace("tbd", "T59");
-                return String.Format("{0}\\TM59Runs\\{1}", dirPath, finalPath);
+                string finalPath = Path.GetFileName(mainTBDFilePathField).Replace("tbd", "T59");
+                return Path.Combine(dirPath, "TM59Runs", finalPath);
             }
         }
 

@@ -56,7 +56,7 @@ namespace TM59Wizard.Error_Form
         #endregion
 
         #region Class Methods
-        public ErrorNodes(string error, IssueType type, string name, string property)
+        public ErrorNodes(string error, IssueType type, string name, string property = null)
         {
             TheError = error;
 

@@ -53,7 +53,7 @@ namespace TM59Wizard.Panels
             while (done)
             {
                 newRunName = Other.RM.FmtStr("pnlCAndS_NewRun", counter.ToString());
-                if (Directory.Exists(string.Format("{0}\\TM59Runs\\{1}", Path.GetDirectoryName(MainTBD.MainTBDFilePath), newRunName)))
+                if (Directory.Exists(Path.Combine(Path.GetDirectoryName(MainTBD.MainTBDFilePath), "TM59Runs", newRunName)))
                 {
                     counter++;
                 }
@@ -72,7 +72,7 @@ namespace TM59Wizard.Panels
         private void tbdSetup_DoWork(object sender, DoWorkEventArgs e)
         {
             //Creates base file to work from.
-            string fn = this.newFolderPath + "\\" + MainTBD.MainTBDFilePath.Split('\\').Last().Replace(".tbd", "_base.tbd");
+            string fn = Path.Combine(this.newFolderPath, Path.GetFileName(MainTBD.MainTBDFilePath).Replace(".tbd", "_base.tbd"));
             MainTBD.copyMainTBD(fn);
 
             //Opens Base file.
@@ -203,7 +203,7 @@ namespace TM59Wizard.Panels
                     return;
                 }
             }
-            this.newFolderPath = string.Format("{0}\\TM59Runs\\{1}", Path.GetDirectoryName(MainTBD.MainTBDFilePath), txtRunName.Text);
+            this.newFolderPath = Path.Combine(Path.GetDirectoryName(MainTBD.MainTBDFilePath), "TM59Runs", txtRunName.Text);
             if (Directory.Exists(newFolderPath))
             {
                 if (MessageBox.Show(Other.RM.FmtStr("pnlCAndS_Warning_OverwriteRun", txtRunName.Text), Other.RM.GetString("Warning_Warning"), MessageBoxButtons.YesNo, MessageBoxIcon.Warning) == DialogResult.Yes)
@@ -241,7 +241,7 @@ namespace TM59Wizard.Panels
             {
                 try
                 {
-                    File.Copy(MainTBD.ReoGridSavePath, string.Format("{0}\\{1}", newFolderPath, MainTBD.ReoGridSavePath.Split('\\').Last().Replace("T59", "xlsx")));
+                    File.Copy(MainTBD.ReoGridSavePath, Path.Combine(newFolderPath, Path.GetFileName(MainTBD.ReoGridSavePath).Replace("T59", "xlsx")));
                 }
                 catch { }
             }
@@ -272,7 +272,7 @@ namespace TM59Wizard.Panels
             {
                 if (this.thisTBD != null)
                 {
-                    return this.thisTBD.Filepath.Split('\\').Last();
+                    return Path.GetFileName(this.thisTBD.Filepath);
                 }
                 else
                 {

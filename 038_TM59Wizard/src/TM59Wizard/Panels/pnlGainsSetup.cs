@@ -147,7 +147,7 @@ namespace TM59Wizard.Panels
 
             // Zones are sorted by name with a natural comparer, so "Zone 2" comes before "Zone
             // 10".
-            foreach (KeyValuePair<String, ZoneData> zone in MainTBD.ZoneDataDict.OrderBy(x => x.Value.ZoneName, new NaturalComparer()))
+            foreach (KeyValuePair<String, ZoneData> zone in MainTBD.ZoneDataDict.OrderBy(x => x.Value.ZoneName, new EDSL.Controls.Tree.NaturalStringComparer()))
             {
                 //Initialising zone guid
                 workSheet[currentRow, 0] = zone.Key;

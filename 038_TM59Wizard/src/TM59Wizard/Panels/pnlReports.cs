@@ -422,10 +422,10 @@ namespace TM59Wizard.Panels
     {
         public string TSDFilepath { get; set; }
         /// <summary>
-        /// File name is the text after the last backslash; a path with no backslash is returned
-        /// whole.
+        /// File name is the text after the last directory separator; a path without one is
+        /// returned whole.
         /// </summary>
-        public string TSDFileName { get { return TSDFilepath.Split('\\').Last(); } }
+        public string TSDFileName { get { return System.IO.Path.GetFileName(TSDFilepath); } }
 
         public ReportNode(string filepath)
         {
