@@ -46,14 +46,17 @@ namespace unvell.ReoGrid
 
         public bool UseAutoFillSerial { get; set; } = true;
 
-        /// <summary>The cell's data (null when empty); assigning a DropdownListCell sets the cell's body instead.</summary>
+        /// <summary>The cell's data (null when empty); assigning a DropdownListCell sets the cell's body instead.
+        /// Setting data raises CellDataChanged.</summary>
         public object this[int row, int col]
         {
             get { Cell c; return CellMap.TryGetValue(Key(row, col), out c) ? c.Data : null; }
             set
             {
                 Cell c = CreateAndGetCell(row, col);
-                if (value is DropdownListCell) c.Body = value; else c.Data = value;
+                if (value is DropdownListCell) { c.Body = value; return; }
+                c.Data = value;
+                if (CellDataChanged != null) CellDataChanged(this, new CellEventArgs(c));
             }
         }
 
@@ -129,12 +132,13 @@ namespace unvell.ReoGrid
 
         internal void OnCellChanged(Cell cell) { if (Owner != null) Owner.OnCellChanged(cell); }
 
-        /// <summary>A user's edit: AfterCellEdit may change the data, which is then stored and CellDataChanged raised.</summary>
+        /// <summary>A user's edit: AfterCellEdit may change the data, which is then stored and CellDataChanged raised.
+        /// A pick from a dropdown cell's list is no text edit: it is stored without AfterCellEdit.</summary>
         internal void UserEdit(int row, int col, object newData)
         {
             Cell cell = CreateAndGetCell(row, col);
             var args = new CellAfterEditEventArgs(cell, newData);
-            if (AfterCellEdit != null) AfterCellEdit(this, args);
+            if (AfterCellEdit != null && !(cell.Body is DropdownListCell)) AfterCellEdit(this, args);
             cell.Data = args.NewData;
             if (CellDataChanged != null) CellDataChanged(this, new CellEventArgs(cell));
         }

@@ -95,12 +95,14 @@ namespace EDSL.Controls.Wizard
             }
         }
 
-        /// <summary>The buttons offered; set anew to the page's own set each time a page is shown.</summary>
+        /// <summary>The buttons offered; set anew to the page's own set each time a page is shown, unless a
+        /// Next or Back handler set them for the page it moves to.</summary>
         public TWizardsButtons WizardButtons
         {
             get { return wizardButtons; }
-            set { wizardButtons = value; ApplyButtons(); }
+            set { wizardButtons = value; buttonsSet++; ApplyButtons(); }
         }
+        private int buttonsSet;
 
         public void LockControls() { locked = true; ApplyButtons(); }
         public void UnlockControls() { locked = false; ApplyButtons(); }
@@ -119,8 +121,9 @@ namespace EDSL.Controls.Wizard
         {
             if (Pages.Count == 0 || PageIndex >= Pages.Count - 1) return;
             var e = new EventNextArgs(Pages[PageIndex], 1);
+            int set = buttonsSet;
             Next?.Invoke(this, e);
-            if (e.Step != 0) MoveTo(PageIndex + e.Step);
+            if (e.Step != 0) MoveTo(PageIndex + e.Step, set != buttonsSet ? wizardButtons : (TWizardsButtons?)null);
         }
 
         /// <summary>What the Back button does: raises Back, then moves back by the Step the handlers left.</summary>
@@ -128,8 +131,9 @@ namespace EDSL.Controls.Wizard
         {
             if (Pages.Count == 0 || PageIndex <= 0) return;
             var e = new EventNextArgs(Pages[PageIndex], 1);
+            int set = buttonsSet;
             Back?.Invoke(this, e);
-            if (e.Step != 0) MoveTo(PageIndex - e.Step);
+            if (e.Step != 0) MoveTo(PageIndex - e.Step, set != buttonsSet ? wizardButtons : (TWizardsButtons?)null);
         }
 
         public void PerformFinish()
@@ -149,10 +153,11 @@ namespace EDSL.Controls.Wizard
             FindForm()?.Close();
         }
 
-        private void MoveTo(int index)
+        private void MoveTo(int index, TWizardsButtons? buttons = null)
         {
             if (Pages.Count == 0) return;
             ShowPage(Math.Max(0, Math.Min(Pages.Count - 1, index)));
+            if (buttons.HasValue) WizardButtons = buttons.Value;
         }
 
         private WizardPageBase currentPage;
