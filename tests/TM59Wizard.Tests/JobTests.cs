@@ -14,10 +14,12 @@ namespace TM59Wizard.Tests
         private string RunFolder => Path.Combine(dir, "TM59Runs", "Run 1");
 
         [Fact]
-        public void GainsGrid_RoomTypesSetTheZonesProfilesAndAreSavedAsT59()
+        public void GainsGrid_ThroughPluginHost_RoomTypesSetTheZonesProfilesAndAreSavedAsT59()
         {
-            var doc = MakeTbd(TbdPath);
-            var msgs = RunPlugin(doc, TbdPath, ThroughGains);
+            MakeTbd(TbdPath).close();
+            var main = System.Reflection.Assembly.Load("PluginHost").GetType("PluginHost.Program").GetMethod("Main");
+            string[] args = { typeof(RunAsDll.TM59WizardApp).Assembly.Location, "TM59Wizard.RunAsDll.TM59WizardApp", TbdPath, "RunTM59Wizard" };
+            var msgs = RunUi(() => main.Invoke(null, new object[] { args }), ThroughGains);
 
             Assert.Empty(msgs);
             string t59 = Path.Combine(dir, "TM59Runs", "flat.T59");
