@@ -21,7 +21,7 @@ Module modFileHandling
         End If
 
         Dim lenPath As Long = Len(TBDPath)
-        Dim lenName As Long = InStrRev(TBDPath, "\", , CompareMethod.Text)
+        Dim lenName As Long = InStrRev(TBDPath, IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
         ' Keeps the text after the last backslash. For "C:\a\b.tbd" lenPath is 10 and lenName is
         ' 5, giving "b.tbd". With no backslash InStrRev gives 0 and the whole path is kept.
         tbdName = Right(TBDPath, lenPath - lenName) 'get the tbd file name
@@ -52,7 +52,7 @@ Module modFileHandling
             Dim saveDialog As New SaveFileDialog
             ' Removes the file name, leaving the folder with its trailing backslash as the dialog
             ' start.
-            Dim initialdir As String = TBDPath.Replace(TBDPath.Split("\"c).Last, "")
+            Dim initialdir As String = IO.Path.GetDirectoryName(TBDPath)
             saveDialog.InitialDirectory = initialdir
             saveDialog.Filter = "TBD Files (*.tbd)|*.tbd"
             'get the filename
@@ -206,7 +206,7 @@ Module modFileHandling
         End If
 
         Dim lenPath As Long = Len(TBDPath)
-        Dim lenName As Long = InStrRev(TBDPath, "\", , CompareMethod.Text)
+        Dim lenName As Long = InStrRev(TBDPath, IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
         tbdName = Right(TBDPath, lenPath - lenName) 'get the tbd file name
         RunCheckdeleteTDEFile = True
 
@@ -227,7 +227,7 @@ Module modFileHandling
         ''ask to create source tbd file
         If MsgBox("Create PCM source tbd file copy?" & vbNewLine & vbNewLine & "(This is required for PartL/EPC analysis.)", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, UtilityName) = MsgBoxResult.Yes Then
             Dim saveDialog As New SaveFileDialog
-            Dim initialdir As String = TBDPath.Replace(TBDPath.Split("\"c).Last, "")
+            Dim initialdir As String = IO.Path.GetDirectoryName(TBDPath)
             saveDialog.InitialDirectory = initialdir
             saveDialog.Filter = "TBD Files (*.tbd)|*.tbd"
             'get the filename
@@ -345,7 +345,7 @@ Module modFileHandling
         ' Scans from the end for the last backslash. "C:\x\m.tbd" gives "m.tbd"; a path with no
         ' backslash gives "".
         For i As Integer = Len(FilePath) To 1 Step -1
-            If Mid(FilePath, i, 1) = "\" Then
+            If Mid(FilePath, i, 1) = IO.Path.DirectorySeparatorChar Then
                 fileName = Mid(FilePath, i + 1, Len(FilePath) - i)
                 Exit For
             End If

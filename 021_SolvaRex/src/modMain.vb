@@ -36,6 +36,7 @@ Module modMain
     Public dragdropInAction As Boolean = False
     Public myTBDBElistview As Boolean = False
     Public myPCMBElistview As Boolean = False
+    Public TBDBE_ListView_Check As Boolean = False
     Public builtPCMCollection As New System.Collections.ObjectModel.Collection(Of tdePCM)
     ''' <summary>
     ''' Cleared after the first construction check in AddpcmBEToTreeview, so that check runs once

@@ -2,4 +2,7 @@
 Public Enum ConstructionTypes
     ltCONSTR_OPAQUE = 1
     ltCONSTR_GLAZING = 2
+    tbdExternalWall = 1
+    tbdConstructionTransparent = 2
+    tbd_transparent = 2
 End Enum
