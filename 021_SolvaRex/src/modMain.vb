@@ -748,7 +748,7 @@ Module modMain
         'declare and reset variables
         Dim MylistvewItems As System.Windows.Forms.ListView.ListViewItemCollection = theExplorerForm.CtlPCMBE1.ListView2.Items
 
-        For Each MylvItem As System.Windows.Forms.ListViewItem In MylistvewItems
+        For Each MylvItem As System.Windows.Forms.ListViewItem In MylistvewItems.Cast(Of System.Windows.Forms.ListViewItem)().ToArray()
             MylvItem.Remove()
         Next
         Dim icon As Integer

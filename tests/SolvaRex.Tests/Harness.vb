@@ -1,5 +1,8 @@
 Imports SolvaRex
 
+' The plug-in keeps its state in modules, as the host runs one plug-in at a time: the tests run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Makes input TBDs with the stand-in's API and drives the plug-in's explorer as a user would.</summary>
 Module Harness
 
