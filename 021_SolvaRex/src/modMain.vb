@@ -36,6 +36,7 @@ Module modMain
     Public dragdropInAction As Boolean = False
     Public myTBDBElistview As Boolean = False
     Public myPCMBElistview As Boolean = False
+    Public TBDBE_ListView_Check As Boolean = False
     Public builtPCMCollection As New System.Collections.ObjectModel.Collection(Of tdePCM)
     ''' <summary>
     ''' Cleared after the first construction check in AddpcmBEToTreeview, so that check runs once
@@ -747,7 +748,7 @@ Module modMain
         'declare and reset variables
         Dim MylistvewItems As System.Windows.Forms.ListView.ListViewItemCollection = theExplorerForm.CtlPCMBE1.ListView2.Items
 
-        For Each MylvItem As System.Windows.Forms.ListViewItem In MylistvewItems
+        For Each MylvItem As System.Windows.Forms.ListViewItem In MylistvewItems.Cast(Of System.Windows.Forms.ListViewItem)().ToArray()
             MylvItem.Remove()
         Next
         Dim icon As Integer

@@ -4,4 +4,7 @@ Public Enum ConstructionTypes
     ltCONSTR_GLAZING = 2
     tcdOpaqueConstruction = 1
     tcdTransparentConstruction = 2
+    tbdExternalWall = 1
+    tbdConstructionTransparent = 2
+    tbd_transparent = 2
 End Enum
