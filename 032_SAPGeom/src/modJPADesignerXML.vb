@@ -52,7 +52,7 @@ Module modJPADesignerXML
         ' With CreateSubdirectory set, files go to directoryPath\JPA rather than directoryPath
         ' itself.
         If CreateSubdirectory Then
-            directoryPath += "\JPA"
+            directoryPath = System.IO.Path.Combine(directoryPath, "JPA")
         End If
         If Not System.IO.Directory.Exists(directoryPath) Then System.IO.Directory.CreateDirectory(directoryPath)
         ' The dwelling name becomes the file name. It must be valid in a Windows path, and a file

@@ -167,10 +167,12 @@ Module modMain
 
         ' Open the new file in Excel
         If Not HideUI Then
-            Dim mySCD
-            mySCD = CreateObject("shell.application")
-            ' Opens the workbook with whatever program Windows associates with its extension.
-            mySCD.shellExecute(myTargetFilepath, "", "", "open", 1)
+            ' Opens the workbook with whatever program the desktop associates with its extension. As
+            ' with the Windows shell's ShellExecute, a file that no program opens raises no error here.
+            Try
+                Process.Start(myTargetFilepath)
+            Catch ex As System.ComponentModel.Win32Exception
+            End Try
         End If
 
     End Sub

@@ -103,11 +103,11 @@ Module modMisc
         ' Don't add debug comments
     End Sub
     ''' <summary>
-    ''' Keeps everything after the last backslash up to the final dot: "C:\a\b.c.tbd" gives "b.c". A
+    ''' Keeps everything after the last directory separator up to the final dot: "C:\a\b.c.tbd" gives "b.c". A
     ''' name with no dot is returned whole.
     ''' </summary>
     Public Function FileNameFromPath(myPath As String) As String
-        Dim mySplit() As String = Split(myPath, "\")
+        Dim mySplit() As String = Split(myPath, IO.Path.DirectorySeparatorChar)
         Dim ub As Long = UBound(mySplit)
         Dim myFilename As String = ""
         Dim mySplit2() As String = Split(mySplit(ub), ".")
