@@ -1,9 +1,10 @@
-' Makes the test input: a TBD with one box zone (4 x 3 x 2.5 m: a ground floor, a flat roof, four
+' Makes the test input: a TBD with one box zone in zone group "Flat A" (4 x 3 x 2.5 m: a ground floor, a flat roof, four
 ' walls, a 1 x 1 m window in the south wall) and the tool's setup file naming its dwelling,
 ' storey, living area and element types.
 Module BoxDwelling
 
-    Function MakeBox(dir As String) As String
+    ' options: further lines of the setup file's options block (e.g. "PLAN_ASSESSOR_XML = TRUE").
+    Function MakeBox(dir As String, ParamArray options As String()) As String
         Dim path As String = IO.Path.Combine(dir, "box.tbd")
         Dim doc As New TBD.TBDDocument()
         doc.create(path)
@@ -11,6 +12,7 @@ Module BoxDwelling
         Dim wall = NewBE(b, "Ext Wall", 2), floor = NewBE(b, "Ground Floor", 11), roof = NewBE(b, "Roof", 3), pane = NewBE(b, "Window-pane", 12)
         Dim z As TBD.zone = b.AddZone()
         z.name = "Living" : z.floorArea = 12 : z.volume = 30
+        Dim g = b.AddZoneGroup() : g.name = "Flat A" : g.InsertZone(z)
         Dim r As TBD.room = z.AddRoom()
         AddSurface(z, r, floor, TBD.SurfaceType.ltUNDERGROUND_WALL, 0, 180, 0, {0, 0, 0, 4, 0, 0, 4, 3, 0, 0, 3, 0})
         AddSurface(z, r, roof, TBD.SurfaceType.ltEXTERIOR_WALL, 0, 0, 2.5, {0, 0, 2.5, 0, 3, 2.5, 4, 3, 2.5, 4, 0, 2.5})
@@ -38,7 +40,9 @@ Module BoxDwelling
         s.AppendLine("END_BUILDING_ELEMENT_DATA")
         s.AppendLine("START_STOREY_DATA").AppendLine("STOREY = Ground").AppendLine("ZONEGUID = " & z.GUID).AppendLine("END_STOREY_DATA")
         s.AppendLine("START_LIVING_AREA_DATA").AppendLine("ZONEGUID = " & z.GUID).AppendLine("END_LIVING_AREA_DATA")
-        s.AppendLine("START_OPTIONS_DATA").AppendLine("SUMMARISE_BRIDGES = FALSE").AppendLine("END_OPTIONS_DATA").AppendLine("END_SAP_DATA")
+        s.AppendLine("START_OPTIONS_DATA").AppendLine("SUMMARISE_BRIDGES = FALSE")
+        For Each o In options : s.AppendLine(o) : Next
+        s.AppendLine("END_OPTIONS_DATA").AppendLine("END_SAP_DATA")
         IO.File.WriteAllText(IO.Path.Combine(dir, "box_sapgeomtool.txt"), s.ToString(), Text.Encoding.Default)
         Return path
     End Function
