@@ -20,7 +20,7 @@ Public Class FileDetails
     Public ReadOnly Property FileName As String
         Get
             If FilePathField Is Nothing Then Return ""
-            Return FilePathField.Split("\"c).Last
+            Return FilePathField.Split(Path.DirectorySeparatorChar).Last
         End Get
     End Property
 
@@ -51,12 +51,8 @@ Public Class FileDetails
     ''' </summary>
     Public Shared ProjectDirectory As String
     Public Shared Function GetRelativePath(FullPath As String, BasePath As String) As String
-        ' Both paths are lowercased, so the results lose their original case.
-        FullPath = FullPath.ToLower
-        BasePath = BasePath.ToLower
-
-        If BasePath.EndsWith("\") Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
-        If FullPath.EndsWith("\") Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
+        If BasePath.EndsWith(Path.DirectorySeparatorChar) Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
+        If FullPath.EndsWith(Path.DirectorySeparatorChar) Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
 
         ' For example, base "c:\proj" and full path "c:\proj\a\m.tbd" give ".\a\m.tbd".
         If FullPath.IndexOf(BasePath) > -1 Then
@@ -69,21 +65,21 @@ Public Class FileDetails
             'replacement and finally handle whether or not to prepend another "up one directory" (..\) to the relative path.
             Dim Updir As String = ""
             Dim tempbase As String = BasePath
-            Dim subDirIndex As Integer = tempbase.LastIndexOf("\")
+            Dim subDirIndex As Integer = tempbase.LastIndexOf(Path.DirectorySeparatorChar)
             ' For example, base "c:\proj\sub" and full path "c:\proj\x\m.tbd" give
             ' "..\x\m.tbd". A path on another drive falls through to the full path.
             While subDirIndex > 0
                 tempbase = tempbase.Substring(0, subDirIndex)
-                Updir += "..\"
+                Updir += ".." & Path.DirectorySeparatorChar
                 If FullPath.IndexOf(tempbase) > -1 Then
                     ' When the full path is the ancestor itself, the trailing "\" is dropped,
                     ' giving "..".
                     If FullPath = tempbase Then
                         Return FullPath.Replace(tempbase, Updir.Substring(0, Updir.Length - 1))
                     End If
-                    Return FullPath.Replace(tempbase & If(FullPath = tempbase, "", "\"), Updir)
+                    Return FullPath.Replace(tempbase & If(FullPath = tempbase, "", Path.DirectorySeparatorChar), Updir)
                 Else
-                    subDirIndex = tempbase.LastIndexOf("\", tempbase.Length - 1)
+                    subDirIndex = tempbase.LastIndexOf(Path.DirectorySeparatorChar, tempbase.Length - 1)
                 End If
             End While
         End If

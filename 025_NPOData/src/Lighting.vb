@@ -161,7 +161,7 @@ Public Class SpaceTypeWrapper
     ''' </summary>
     Public Overrides Function ToString() As String
         Dim result As String = ""
-        Select Case globalRegYear
+        Select Case Project.globalRegYear
             Case regYear.reg2007
                 result = CStr(LightingSpaceTypeToString(Me.spaceType2007))
             Case regYear.reg2010
@@ -178,7 +178,7 @@ Public Class SpaceTypeWrapper
 
     Public Function isAssigned() As Boolean
         Dim result As Boolean = True
-        Select Case globalRegYear
+        Select Case Project.globalRegYear
             Case regYear.reg2007
                 If Me.spaceType2007 = LightingSpaceType.Unassigned Then
                     result = False
@@ -208,7 +208,7 @@ Public Class SpaceTypeWrapper
     ''' </summary>
     Public Function GetSpaceTypeInt() As Integer
         Dim result As Integer = 0
-        Select Case globalRegYear
+        Select Case Project.globalRegYear
             Case regYear.reg2007
                 result = spaceType2007
             Case regYear.reg2010
@@ -226,7 +226,7 @@ Public Class SpaceTypeWrapper
     ''' integer is stored without checking that it names a defined member.
     ''' </summary>
     Public Sub SetSpaceTypeInt(ByVal intVal As Integer)
-        Select Case globalRegYear
+        Select Case Project.globalRegYear
             Case regYear.reg2007
                 Me.spaceType2007 = intVal
             Case regYear.reg2010
@@ -246,7 +246,7 @@ Public Class SpaceTypeWrapper
     Public Function isEqual(ByVal Param1 As SpaceTypeWrapper, ByVal Param2 As SpaceTypeWrapper) As Boolean
         Dim result As Boolean = False
         ' A regulation year with no case here always returns False.
-        Select Case globalRegYear
+        Select Case Project.globalRegYear
             Case regYear.reg2007, regYear.reg2013
                 If Param1.GetSpaceTypeInt() = Param2.GetSpaceTypeInt() Then
                     result = True
@@ -260,7 +260,7 @@ Public Class SpaceTypeWrapper
                         ' For 2010 atria only the atrium height must match, and the RCR state is
                         ' ignored. Every other 2010 type must instead agree on the RCR exceeded
                         ' state.
-                        Case Is = LightingSpaceType2010.AtriumFirstThreeFloors, LightingSpaceType2010.AtriumEachAdditionalFloor
+                        Case Is = LightingSpaceType2010.Atrium_First40ft, LightingSpaceType2010.Atrium_Above40ft
                             ' This is an exact Single comparison, so heights that differ by
                             ' rounding count as different.
                             If Param1.AtriumHeight = Param2.AtriumHeight Then
@@ -281,7 +281,7 @@ Public Class SpaceTypeWrapper
                     Select Case spaceType
                         ' For 2016 the OSFlag must always match, and atria must also have equal
                         ' atrium heights.
-                        Case Is = LightingSpaceType2016AppendixGTable3_7.AtriumFirstThreeFloors, LightingSpaceType2016AppendixGTable3_7.AtriumEachAdditionalFloor
+                        Case Is = LightingSpaceType2016AppendixGTable3_7.Atrium_First40ft, LightingSpaceType2016AppendixGTable3_7.Atrium_Above40ft
                             If Param1.AtriumHeight = Param2.AtriumHeight And Param1.OSFlag = Param2.OSFlag Then
                                 result = True
                             End If
@@ -319,7 +319,7 @@ Public Class SpaceTypeWrapper
         ' limit" rather than as a real ratio.
         Dim result As Integer = -1
 
-        Select Case globalRegYear
+        Select Case Project.globalRegYear
             Case Is = regYear.reg2010
                 result = LightingSpaceType2010RCR(Me.spaceType2010)
         End Select

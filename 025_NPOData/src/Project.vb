@@ -84,7 +84,7 @@ Public Class Project
     ''' </summary>
     Function SetFullProjectPath(ByVal strPath As String) As Boolean
         Try
-            FileDetails.ProjectDirectory = Path.GetDirectoryName(strPath) & "\"
+            FileDetails.ProjectDirectory = Path.GetDirectoryName(strPath) & Path.DirectorySeparatorChar
             myProject.ProjectFile.FilePath = strPath
         Catch ex As Exception
             Return False

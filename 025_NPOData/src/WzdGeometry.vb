@@ -734,7 +734,7 @@ Public Class WzdGeometry
             ' ASHRAE 90.1-2010 and 2013 use a fixed 40% window cap and 5% skylight cap. Other
             ' years take the window cap from the building area type and use 3% for skylights.
             Select Case WzdGeometryRegYear
-                Case regYear.ASHRAE90_1_2013, regYear.ASHRAE90_1_2010
+                Case regYear.reg2013, regYear.reg2010
                     WWR = 0.4
                     SkyRAdv = 0.05
                 Case Else
@@ -1585,7 +1585,7 @@ Public Class WzdGeometry
                                     ' type. Other years merge all skylights into one element per
                                     ' surface-type index.
                                     Select Case WzdGeometryRegYear
-                                        Case regYear.ASHRAE90_1_2013, regYear.ASHRAE90_1_2010
+                                        Case regYear.reg2013, regYear.reg2010
                                             If baselineSkyCurbGlass(npoSF.SurfaceType) Is Nothing Then
                                                 baselineSkyCurbGlass(npoSF.SurfaceType) = tbdBuilding.AddBuildingElement()
                                                 baselineSkyCurbGlass(npoSF.SurfaceType).name =
@@ -1617,7 +1617,7 @@ Public Class WzdGeometry
 
                                 Case ComponentType.SkylightWithCurb_Plastic
                                     Select Case WzdGeometryRegYear
-                                        Case regYear.ASHRAE90_1_2013, regYear.ASHRAE90_1_2010
+                                        Case regYear.reg2013, regYear.reg2010
                                             If baselineSkyCurbPlastic(npoSF.SurfaceType) Is Nothing Then
                                                 baselineSkyCurbPlastic(npoSF.SurfaceType) = tbdBuilding.AddBuildingElement()
                                                 baselineSkyCurbPlastic(npoSF.SurfaceType).name =
@@ -1649,7 +1649,7 @@ Public Class WzdGeometry
                                 Case ComponentType.SkylightWithoutCurb_All
 
                                     Select Case WzdGeometryRegYear
-                                        Case regYear.ASHRAE90_1_2013, regYear.ASHRAE90_1_2010
+                                        Case regYear.reg2013, regYear.reg2010
                                             If baselineSkyNoCurbAll(npoSF.SurfaceType) Is Nothing Then
                                                 baselineSkyNoCurbAll(npoSF.SurfaceType) = tbdBuilding.AddBuildingElement()
                                                 baselineSkyNoCurbAll(npoSF.SurfaceType).name =

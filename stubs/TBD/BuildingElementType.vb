@@ -29,4 +29,16 @@ Public Enum BuildingElementType
     VehicleDoor = 20
     Shading_Fixed = 21
     Shading_Detached = 22
+    ' the baseline families 025 names
+    InternalCeiling = 8
+    SolarPVPanel = 18
+    betInterior = 4
+    betWall = 2
+    betRoof = 3
+    betBelowGradeWall = 6
+    betUnheatedSlab = 11
+    betVerticalGlazing = 12
+    betSkylightWithCurbMisc = 13
+    betDoorMisc = 14
+    betExposedFloor = 19
 End Enum

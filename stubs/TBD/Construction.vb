@@ -66,11 +66,13 @@ Public Class Construction
     End Function
 
     ''' <summary>Conductance of the layers alone (W/m2K).</summary>
-    Public ReadOnly Property conductance As Single
+    Public Property conductance As Single
         Get
             Dim r = LayersResistance()
             Return If(r > 0, CSng(1 / r), 0)
         End Get
+        Set(value As Single) ' worked out from the layers; a value given is not kept
+        End Set
     End Property
 
     ''' <summary>U-value with standard inside and outside surface resistances (the kind asked for is not told apart).</summary>
@@ -84,23 +86,29 @@ Public Class Construction
         End Get
     End Property
 
-    Public ReadOnly Property externalEmissivity As Single
+    Public Property externalEmissivity As Single
         Get
             Return If(Outer Is Nothing, 0, Outer.externalEmissivity)
         End Get
+        Set(value As Single) ' worked out from the layers; a value given is not kept
+        End Set
     End Property
 
-    Public ReadOnly Property externalSolarAbsorptanceExtSurf As Single
+    Public Property externalSolarAbsorptanceExtSurf As Single
         Get
             Return If(Outer Is Nothing, 0, 1 - Outer.externalSolarReflectance - Outer.solarTransmittance)
         End Get
+        Set(value As Single) ' worked out from the layers; a value given is not kept
+        End Set
     End Property
 
     ''' <summary>Light transmittance through all transparent layers, inter-reflections included.</summary>
-    Public ReadOnly Property lightTransmittance As Single
+    Public Property lightTransmittance As Single
         Get
             Return CSng(Transmit(Function(m) m.lightTransmittance, Function(m) m.externalLightReflectance, Function(m) m.internalLightReflectance))
         End Get
+        Set(value As Single) ' worked out from the layers; a value given is not kept
+        End Set
     End Property
 
     ''' <summary>

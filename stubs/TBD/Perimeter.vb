@@ -4,9 +4,10 @@ Public Class Perimeter
     <DataMember> Private faceField As Polygon
     <DataMember> Private holesField As New List(Of Polygon)
 
-    Public Sub CreateFace()
+    Public Function CreateFace() As Polygon
         faceField = New Polygon()
-    End Sub
+        Return faceField
+    End Function
 
     Public Function GetFace() As Polygon
         Return faceField

@@ -27,4 +27,10 @@ Public Enum ProfileTypes
     ifDocHourly = 7
     MonthlyChangeToKeepValue = 8
     ifDocSched = 9
+    ' the names 025 uses: a value, 24 values, 8760 values and function strings on them
+    Constant = 1
+    Annual = 3
+    Function_method = 6
+    Function_method_hourly = 7
+    Function_method_annual = 10
 End Enum

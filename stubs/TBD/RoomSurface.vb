@@ -17,9 +17,10 @@ Public Class RoomSurface
         End Set
     End Property
 
-    Public Sub CreatePerimeter()
+    Public Function CreatePerimeter() As Perimeter
         perimeterField = New Perimeter()
-    End Sub
+        Return perimeterField
+    End Function
 
     ''' <summary>Nothing until CreatePerimeter.</summary>
     Public Function GetPerimeter() As Perimeter

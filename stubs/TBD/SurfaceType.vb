@@ -6,4 +6,11 @@ Public Enum SurfaceType
     ltINTERIOR_WALL = 2
     ltROOF_CEILING = 3
     ltEXTERIOR_FLOOR = 4
+    ' the names 025 uses
+    stWall = 0
+    stSurfaceLoss = 1
+    stLink = 2
+    stCircumstance = 3
+    stInternal = 4
+    stShading = 5
 End Enum

@@ -3,7 +3,17 @@
 Public Class zoneSurface
     <DataMember> Public Property GUID As String = System.Guid.NewGuid().ToString("B").ToUpperInvariant()
     <DataMember> Public Property zone As zone
+    Private buildingElementField As buildingElement
     <DataMember> Public Property buildingElement As buildingElement
+        Get
+            Return buildingElementField
+        End Get
+        Set(value As buildingElement)
+            If buildingElementField IsNot Nothing Then buildingElementField.Track(Me, False)
+            buildingElementField = value
+            If value IsNot Nothing Then value.Track(Me, True)
+        End Set
+    End Property
     <DataMember> Public Property type As SurfaceType
     <DataMember> Public Property area As Single
     <DataMember> Public Property altitude As Single
