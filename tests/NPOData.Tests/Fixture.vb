@@ -1,5 +1,9 @@
 Imports System.ComponentModel
+Imports System.Reflection
 Imports NPOData
+
+' the jobs share the project folder, the library path and the regulation year (shared members and the user's registry)
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>Makes the proposed building (TBD stand-in API), the constructions library (TCD stand-in API) and
 ''' a project as frmMain makes one; closes any message box a job raises and records its text.</summary>
@@ -103,7 +107,10 @@ Friend Module Fixture
         AddHandler timer.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                    messages.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                    ' the message box keeps its text in a field of its own
+                    Dim texts = f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).
+                        Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
+                    messages.Add(f.Text & ": " & String.Join(" ", texts))
                     f.Close()
                 Next
             End Sub
