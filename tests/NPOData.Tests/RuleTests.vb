@@ -54,7 +54,7 @@ Public Class RuleTests
         Dim messages As New List(Of String)
         Assert.True(Run(Function() p.WzdGeometry.CreateBPRM(Worker(), False), messages))
         Assert.Single(messages)
-        Assert.Contains("Constructions Missing From Some B Es", messages(0))
+        Assert.Contains("Constructions missing from some building elements", messages(0))
         Dim doc = Baseline(p, 270)
         Assert.Null(doc.Building.GetZone(0).GetSurface(3).buildingElement.GetConstruction())
         doc.close()
