@@ -7,4 +7,5 @@ Public Enum ConstructionTypes
     tbdExternalWall = 1
     tbdConstructionTransparent = 2
     tbd_transparent = 2
+    ctBasic = 1
 End Enum
