@@ -15,6 +15,8 @@ Public MustInherit Class Base1DesignConditionReport
 
     Protected weatherData As WeatherDayForGraphs = Nothing
 
+    Protected currentCulture As CultureInfo = Nothing
+
     Protected Sub New(ByVal theBuilding As TBD.Building, theTsdFilepath As String, ByVal designConditionType As DesignConditionType, ByVal theWeatherData As WeatherDayForGraphs, ByVal theWeatherStation As String)
         MyBase.New(theTsdFilepath, theWeatherStation)
 

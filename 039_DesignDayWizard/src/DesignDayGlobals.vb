@@ -147,13 +147,13 @@ Module DesignDayGlobals
 
         ' The model path must contain a backslash. For example, "C:\Jobs\Office.tbd" is saved to
         ' "C:\Jobs\Report XMLs\OfficeDD.xml".
-        Dim lastDirIdx As Integer = TBDFilePath.LastIndexOf("\")
-        Dim xmlReportDir As String = TBDFilePath.Substring(0, lastDirIdx).Insert(lastDirIdx, "\Report XMLs")
+        Dim lastDirIdx As Integer = TBDFilePath.LastIndexOf(Path.DirectorySeparatorChar)
+        Dim xmlReportDir As String = TBDFilePath.Substring(0, lastDirIdx).Insert(lastDirIdx, Path.DirectorySeparatorChar & "Report XMLs")
         ' Splitting on both slash kinds takes the file name whichever separator the path uses.
         Dim xmlReportPath As String = (TBDFilePath.Replace("\", "/").Split("/"c)).Last.Replace(".tbd", "DD.xml")
 
         If Not My.Computer.FileSystem.DirectoryExists(xmlReportDir) Then My.Computer.FileSystem.CreateDirectory(xmlReportDir)
-        Dim xmlReportSavePath As String = xmlReportDir.Insert(xmlReportDir.Length, "\" & xmlReportPath)
+        Dim xmlReportSavePath As String = xmlReportDir.Insert(xmlReportDir.Length, Path.DirectorySeparatorChar & xmlReportPath)
         Dim myFile As New StreamWriter(xmlReportSavePath)
         ' The root element is named explicitly so that the file is read back with the same root.
         Dim mySerializer As New XmlSerializer(GetType(DesignDayXML), New XmlRootAttribute("DesignDayXML"))

@@ -37,4 +37,13 @@ Public Module Misc
 
     Public Filepath As String
 
+    ''' <summary>
+    ''' The culture name the resources are read in (the user's language, see OurLanguage).
+    ''' </summary>
+    Public ReadOnly Property RMCultureString As String
+        Get
+            Return OurLanguage()
+        End Get
+    End Property
+
 End Module

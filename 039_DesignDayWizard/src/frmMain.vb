@@ -86,13 +86,13 @@ Public Class frmMain
             ' Builds the saved report path beside the model file. Example: "C:\Jobs\Bldg.tbd"
             ' gives the folder "C:\Jobs\Report XMLs" and the file name "BldgDD.xml". A path
             ' without a backslash makes Substring throw, which ends in the Catch below.
-            Dim tbdDirectory = TBDFilePath.LastIndexOf("\")
-            Dim xmlReportDirectory As String = TBDFilePath.Substring(0, tbdDirectory).Insert(tbdDirectory, "\Report XMLs")
+            Dim tbdDirectory = TBDFilePath.LastIndexOf(Path.DirectorySeparatorChar)
+            Dim xmlReportDirectory As String = TBDFilePath.Substring(0, tbdDirectory).Insert(tbdDirectory, Path.DirectorySeparatorChar & "Report XMLs")
             Dim xmlReportFilename As String = TBDFilePath.Replace("\", "/").Split("/"c).Last.Replace(".tbd", "DD.xml")
 
-            XMLExists = File.Exists(xmlReportDirectory.Insert(xmlReportDirectory.Length, "\" + xmlReportFilename))
+            XMLExists = File.Exists(xmlReportDirectory.Insert(xmlReportDirectory.Length, Path.DirectorySeparatorChar + xmlReportFilename))
             If XMLExists Then
-                Dim xmlTextReader = New StreamReader(xmlReportDirectory.Insert(xmlReportDirectory.Length, "\" + xmlReportFilename))
+                Dim xmlTextReader = New StreamReader(xmlReportDirectory.Insert(xmlReportDirectory.Length, Path.DirectorySeparatorChar + xmlReportFilename))
                 Dim xmlFormatter As XmlSerializer = New XmlSerializer(GetType(DesignDayXML))
                 savedDataFromXML = TryCast(xmlFormatter.Deserialize(xmlTextReader), DesignDayXML)
                 xmlTextReader.Close()

@@ -532,7 +532,7 @@ Public Class pnlASHRAEWeatherSetup
             Select Case dcKVP.Value.DesignConditionType
                 ' Only these two types go to the heating tree. Every other type is cast to a
                 ' cooling condition, so a new heating type must be listed here or the cast throws.
-                Case ASHRAEEnums.DesignConditionType.Heating_99, ASHRAEEnums.DesignConditionType.Heating_99_6
+                Case ASHRAEEnums.DesignConditionType.AnnualHeatingDB99, ASHRAEEnums.DesignConditionType.AnnualHeatingDB99p6
                     If heatingTreeModel IsNot Nothing Then
                         heatingTreeModel.Nodes.Add(New ASHRAEHeatingDCNode(CType(dcKVP.Value, ASHRAEHeatingDesignCondition)))
                     End If
@@ -837,13 +837,13 @@ Public Class pnlASHRAEWeatherSetup
 
         ' country maps
         Dim layerCountry As New SharpMap.Layers.VectorLayer("Countries")
-        Dim shapeFilePath As String = IO.Path.Combine(tempFileDirectory, "CountriesMap\ne_10m_admin_0_countries.shp")
+        Dim shapeFilePath As String = IO.Path.Combine(tempFileDirectory, "CountriesMap", "ne_10m_admin_0_countries.shp")
         layerCountry.DataSource = New SharpMap.Data.Providers.ShapeFile(shapeFilePath, False)
         layerCountry.Style = CreateStyle(Color.LightYellow, True)
 
         'WaterLakes
         Dim layerLakes As New SharpMap.Layers.VectorLayer("Lakes")
-        shapeFilePath = IO.Path.Combine(tempFileDirectory, "LakesMap\ne_10m_lakes.shp")
+        shapeFilePath = IO.Path.Combine(tempFileDirectory, "LakesMap", "ne_10m_lakes.shp")
         layerLakes.DataSource = New SharpMap.Data.Providers.ShapeFile(shapeFilePath, False)
         layerLakes.Style = CreateStyle(Color.White, True)
 

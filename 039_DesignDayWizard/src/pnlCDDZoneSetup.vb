@@ -879,8 +879,8 @@ Public Class pnlCDDZoneSetup
 
         Dim noIssuesWithOutput As Boolean = True
         ' model holds a single TBDItem for the building, so First covers every zone.
-        For Each tbd In model.First.zones
-            If tbd.Value.Export = True AndAlso tbd.Value.isExportedToTSD = False Then
+        For Each tbdItem In model.First.zones
+            If tbdItem.Value.Export = True AndAlso tbdItem.Value.isExportedToTSD = False Then
                 noIssuesWithOutput = False
                 Exit For
             End If

@@ -459,7 +459,7 @@ Public Class pnlCustomWeatherSetup
     ''' no cloud, and the given humidity and wind. Defaults are wind speed 3, direction 0 and
     ''' humidity 60.
     ''' </summary>
-    Private Function GenerateHeatingDesignCondition(extDryBulb As Double, Optional windSpeed As Double = 3, Optional windDirection As Double = 0, Optional relHum As Double = 60) As Data.WeatherDayForGraphs
+    Private Function GenerateHeatingDesignCondition(extDryBulb As Double, Optional windSpeed As Double = 3, Optional windDirection As Double = 0, Optional relHum As Double = 60) As WeatherDayForGraphs
         Dim HDD As Integer = 1 'we only need one day, day 1.
         Dim currentHeatingDesignCondition As New WeatherDayForGraphs
         currentHeatingDesignCondition.Day = HDD
@@ -523,7 +523,7 @@ Public Class pnlCustomWeatherSetup
                 ' at 0, so a day with no radiation keeps 0.
                 hourMaxDB = -50
                 hourMaxRD = 0
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     If weatherDay.dryBulb(hour) > hourMaxDB Then
                         hourMaxDB = weatherDay.dryBulb(hour)
                     End If
@@ -543,7 +543,7 @@ Public Class pnlCustomWeatherSetup
                 graphDay.PeakTemp = peakDays(i, 0)
                 graphDay.Amended = False
                 graphDay.PeakCalculatedFromDB = Me.isPeakCalculatedUsingDB
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     graphDay(hour) = weatherDay.globalRadiation(hour)
                     graphDay.DiffuseRadiation(hour) = weatherDay.diffuseRadiation(hour)
                     graphDay.CloudCover(hour) = weatherDay.cloudCover(hour)
@@ -586,7 +586,7 @@ Public Class pnlCustomWeatherSetup
                 weatherDay = TBDWeatherYear.weatherDays(day)
                 hourMaxDB = -50
                 hourMaxRD = 0
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     If weatherDay.dryBulb(hour) > hourMaxDB Then
                         hourMaxDB = weatherDay.dryBulb(hour)
                     End If
@@ -605,7 +605,7 @@ Public Class pnlCustomWeatherSetup
                 graphDay.PeakTemp = peakDays(i, 0)
                 graphDay.Amended = False
                 graphDay.PeakCalculatedFromDB = Me.isPeakCalculatedUsingDB
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     graphDay(hour) = weatherDay.globalRadiation(hour)
                     graphDay.DiffuseRadiation(hour) = weatherDay.diffuseRadiation(hour)
                     graphDay.CloudCover(hour) = weatherDay.cloudCover(hour)
@@ -719,7 +719,7 @@ Public Class pnlCustomWeatherSetup
         cbxPeakDay.Enabled = False
     End Sub
 
-    Private Function AdjustTemps(currentWeatherDay As WeatherDayForGraphs, diff As Double) As Data.WeatherDayForGraphs
+    Private Function AdjustTemps(currentWeatherDay As WeatherDayForGraphs, diff As Double) As WeatherDayForGraphs
         Dim amendedWeatherDay As New WeatherDayForGraphs()
         For i = 1 To 24
             amendedWeatherDay(i) = currentWeatherDay(i)

@@ -208,7 +208,7 @@ Public Class pnlReports
             ' Case ... To covers every enum value declared between these two members, so
             ' reordering or inserting members in DesignConditionType changes which conditions get
             ' a cooling report.
-            Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB0p4 To ASHRAEEnums.DesignConditionType.AnnualCoolingMCWB1p0, ASHRAEEnums.DesignConditionType.CustomCoolingDesignDay
+            Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB0p4 To ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Dec, ASHRAEEnums.DesignConditionType.CustomCoolingDesignDay
                 Return New GenerateCoolingSizingReport(DesignDayGlobals.theTBD.Building, DesignDayGlobals.TSDFilePath, node.DesignCondition, node.WeatherData, DesignDayGlobals.CoolingDDZones, DesignDayGlobals.ASHRAEWeatherDataName)
 
             Case Else
@@ -369,7 +369,7 @@ Public Class pnlReports
         End If
         'render report
 
-        Using fs As New System.IO.FileStream(reportsFilepath & "\" & report.ReportName & "." & fileNameExtension, System.IO.FileMode.Create)
+        Using fs As New System.IO.FileStream(reportsFilepath & Path.DirectorySeparatorChar & report.ReportName & "." & fileNameExtension, System.IO.FileMode.Create)
             ' FileMode.Create replaces any existing file of the same name, which is why the folder
             ' picker warns when the folder already holds files. The extension is the one Render
             ' returned for the chosen format.

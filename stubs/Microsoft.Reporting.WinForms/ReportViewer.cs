@@ -7,7 +7,7 @@ using System.Windows.Forms;
 
 namespace Microsoft.Reporting.WinForms
 {
-    public class ReportViewer : UserControl
+    public partial class ReportViewer : UserControl
     {
         private readonly TabControl tabs = new TabControl { Dock = DockStyle.Fill };
         private LocalReport localReport = new LocalReport();

@@ -27,4 +27,10 @@ Public Enum ProfileTypes
     ifDocHourly = 7
     MonthlyChangeToKeepValue = 8
     ifDocSched = 9
+    ' the same kinds under the names of 039's callers
+    constant = 1
+    yearly = 3
+    avfile = 6
+    schedule = 7
+    yearlySchedule = 10
 End Enum

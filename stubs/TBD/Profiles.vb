@@ -16,4 +16,7 @@ Public Enum Profiles
     ifEquipSens = 12
     ticELG = 13
     ifEquipLat = 13
+    ' upper-limit set point of the thermostat, ventilation of the gains (039's names)
+    ticUL = 1
+    ticV = 8
 End Enum

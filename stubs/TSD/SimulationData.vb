@@ -28,12 +28,13 @@ Public Class SimulationData
         Return New XElement("TSD", New XAttribute("firstDay", firstDay), New XAttribute("lastDay", lastDay),
             _building.ToXml(),
             _groups.Select(Function(g) New XElement("ZoneDataGroup", New XAttribute("name", g.name),
-                g.Zones.Select(Function(z) New XElement("Member", New XAttribute("zoneGUID", z.zoneGUID))))))
+                g.Zones.Select(Function(z) New XElement("Member", New XAttribute("zoneGUID", z.zoneGUID))))), DesignXml())
     End Function
 
     Friend Shared Function FromXml(el As XElement) As SimulationData
         Dim s As New SimulationData With {.firstDay = CInt(el.Attribute("firstDay")), .lastDay = CInt(el.Attribute("lastDay"))}
         s._building.ReadXml(el.Element("BuildingData"))
+        s.ReadDesignXml(el)
         For Each g In el.Elements("ZoneDataGroup")
             Dim grp = s.AddZoneDataGroup(CStr(g.Attribute("name")))
             For Each m In g.Elements("Member")

@@ -32,7 +32,7 @@ Public Class ZoneData
         Return New XElement("ZoneData", New XAttribute("name", name), New XAttribute("zoneGUID", zoneGUID),
             New XAttribute("floorArea", floorArea.ToString("R", CultureInfo.InvariantCulture)),
             _series.Select(Function(s) New XElement("Series", New XAttribute("n", s.Key),
-                String.Join(" ", s.Value.Select(Function(v) v.ToString("R", CultureInfo.InvariantCulture))))))
+                String.Join(" ", s.Value.Select(Function(v) v.ToString("R", CultureInfo.InvariantCulture))))), DetailsXml())
     End Function
 
     Friend Shared Function FromXml(el As XElement) As ZoneData
@@ -41,6 +41,7 @@ Public Class ZoneData
         For Each s In el.Elements("Series")
             z._series(CInt(s.Attribute("n"))) = s.Value.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) Single.Parse(v, CultureInfo.InvariantCulture)).ToArray()
         Next
+        z.ReadDetails(el)
         Return z
     End Function
 End Class

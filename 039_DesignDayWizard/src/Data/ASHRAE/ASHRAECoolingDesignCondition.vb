@@ -379,16 +379,12 @@ Public Class ASHRAECoolingDesignCondition
         For i = 0 To 23
             Select Case DesignConditionType
                 Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB0p4, ASHRAEEnums.DesignConditionType.AnnualCoolingDB1,
-                     ASHRAEEnums.DesignConditionType.AnnualCoolingDB2, ASHRAEEnums.DesignConditionType.CoolingDB_MCWCoMax,
-                     ASHRAEEnums.DesignConditionType.CoolingDB_MCWV_MCDB,
-                     ASHRAEEnums.DesignConditionType.CoolingDB_DP_MCWB_MWS_MWV,
-                     ASHRAEEnums.DesignConditionType.CoolingDB_MDR_MCWD,
-                     ASHRAEEnums.DesignConditionType.CoolingDB_MDR_MCDB
+                     ASHRAEEnums.DesignConditionType.AnnualCoolingDB2,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jan To ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Dec
                     meanDailyWetBulbTemps(i) = Math.Min(meanDailyDryBulbTemps(i), meanDailyWetBulbTemps(i))
                 Case ASHRAEEnums.DesignConditionType.AnnualCoolingWB0p4, ASHRAEEnums.DesignConditionType.AnnualCoolingWB1,
-                     ASHRAEEnums.DesignConditionType.AnnualCoolingWB2, ASHRAEEnums.DesignConditionType.CoolingWB_MCDB_MCWB,
-                     ASHRAEEnums.DesignConditionType.CoolingWB_MDR_MCDB,
-                     ASHRAEEnums.DesignConditionType.CoolingWB_MDR_MCWB
+                     ASHRAEEnums.DesignConditionType.AnnualCoolingWB2,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jan To ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Dec
                     meanDailyDryBulbTemps(i) = Math.Max(meanDailyDryBulbTemps(i), meanDailyWetBulbTemps(i))
                 Case Else
                     Throw New NotImplementedException("New enum passed to the CreateDesignConditionWeatherData method")
@@ -431,12 +427,12 @@ Public Class ASHRAECoolingDesignCondition
             .Amended = False
             .PeakTemp = DrybulbTemp
 
-            ' WeatherDayForGraphs is indexed 1 to 24, so each array is read at i - 1. Item holds
+            ' WeatherDayForGraphs is indexed 1 to 24, so each array is read at i - 1. GlobalRadiation holds
             ' the total horizontal radiation, beam plus diffuse. Cloud cover is 0 because the day
             ' is clear-sky.
             For i = 1 To 24
                 'Set the hourly values
-                .Item(i) = solarBeamMHorizontal(i - 1) + solarDiffuseHorizontal(i - 1)
+                .GlobalRadiation(i) = solarBeamMHorizontal(i - 1) + solarDiffuseHorizontal(i - 1)
                 .DiffuseRadiation(i) = solarDiffuseHorizontal(i - 1)
                 .CloudCover(i) = 0.0
                 .DryBulb(i) = meanDailyDryBulbTemps(i - 1)

@@ -198,6 +198,7 @@ Public Module ASHRAEEnums
     ''' the same member can produce different strings on different machines. Compare members, not
     ''' these strings.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToFullString(theEnum As DesignConditionType) As String
         ' Cases here are grouped by percentile, with dry-bulb and wet-bulb interleaved, rather
         ' than in enum order. Order does not affect matching because each case names exactly one

@@ -168,9 +168,9 @@ Namespace Data.ASHRAE
                 ' converts it back with CInt. The constructor throws ArgumentException for a
                 ' negative WMO or an out-of-range latitude, longitude or time zone, and that ends
                 ' the whole lookup.
-                Dim nearestLocation As New ASHRAEWeatherLocation(CDouble(reader.GetInt32(0)), (CStr(reader.GetString(1))), (CDouble(reader.GetDouble(2))), _
-                                                           (CDouble(reader.GetDouble(3))), (CDouble(reader.GetDouble(4))), (CDouble(reader.GetDouble(5))), _
-                                                           (CDouble(reader.GetDouble(6))), (CStr(reader.GetString(7))))
+                Dim nearestLocation As New ASHRAEWeatherLocation(CDbl(reader.GetInt32(0)), (CStr(reader.GetString(1))), (CDbl(reader.GetDouble(2))), _
+                                                           (CDbl(reader.GetDouble(3))), (CDbl(reader.GetDouble(4))), (CDbl(reader.GetDouble(5))), _
+                                                           (CDbl(reader.GetDouble(6))), (CStr(reader.GetString(7))))
 
                 ' A repeated WMO keeps the first row read and drops later ones, so Add never meets
                 ' a duplicate key.
@@ -244,7 +244,7 @@ Namespace Data.ASHRAE
             ' Nothing.
             While reader.Read()
                 Select Case DesignDayType
-                    Case ASHRAEEnums.DesignConditionType.AnnualHeatingDB0p4, ASHRAEEnums.DesignConditionType.AnnualHeatingDB99
+                    Case ASHRAEEnums.DesignConditionType.AnnualHeatingDB99p6, ASHRAEEnums.DesignConditionType.AnnualHeatingDB99
                         Dim DBT As Integer
                         Dim DBT99, MCWS, PCWD As Double
 
@@ -264,18 +264,18 @@ Namespace Data.ASHRAE
                         End If
 
                     Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB0p4, ASHRAEEnums.DesignConditionType.AnnualCoolingDB1, ASHRAEEnums.DesignConditionType.AnnualCoolingDB2,
-                         ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.May_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.May_Cooling_DB_2, ASHRAEEnums.DesignConditionType.May_Cooling_DB_5, ASHRAEEnums.DesignConditionType.May_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_10,
-                         ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_10
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jan,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Feb,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Mar,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Apr,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4May, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2May, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5May, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10May,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jun,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jul,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Aug,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Sep,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Oct,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Nov,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Dec
 
                         Dim DBT, WBT, MeanDailyDBTR, MeanDailyWBTR, TauB, TauD, MCWSPC, PCWDSPC As Double
                         ' The positions follow the dry-bulb column lists in GetSQLColumnString:
@@ -302,18 +302,18 @@ Namespace Data.ASHRAE
                         End If
 
                     Case ASHRAEEnums.DesignConditionType.AnnualCoolingWB0p4, ASHRAEEnums.DesignConditionType.AnnualCoolingWB1, ASHRAEEnums.DesignConditionType.AnnualCoolingWB2,
-                         ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.May_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.May_Cooling_WB_2, ASHRAEEnums.DesignConditionType.May_Cooling_WB_5, ASHRAEEnums.DesignConditionType.May_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_10,
-                         ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_10
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jan,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Feb,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Mar,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Apr,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4May, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2May, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5May, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10May,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jun,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jul,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Aug,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Sep,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Oct,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Nov,
+                         ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Dec
                         'the dryBulb, wetBulb, dbtSpr, wbtSpr are interchanged becuase the design conditions are reported in order of enthaply not dry bulb.
 
 
@@ -368,56 +368,56 @@ Namespace Data.ASHRAE
             Dim shortType As String = GetSQLMonthString(month)
 
             Select Case DesignDayType
-                Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB0p4, ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_0p4,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.May_Cooling_DB_0p4,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_0p4,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_0p4,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_0p4,
-                     ASHRAEEnums.DesignConditionType.AnnualCoolingWB0p4, ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_0p4,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.May_Cooling_WB_0p4,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_0p4,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_0p4,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_0p4
+                Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB0p4, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Dec,
+                     ASHRAEEnums.DesignConditionType.AnnualCoolingWB0p4, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Dec
                     cooling0p4 = "0.4"
                 Case ASHRAEEnums.DesignConditionType.AnnualCoolingWB1, ASHRAEEnums.DesignConditionType.AnnualCoolingDB1
                     ' Only the annual types have a 1% level; monthly types offer 0.4, 2, 5 and 10.
                     cooling0p4 = "1"
-                Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB2, ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_2, ASHRAEEnums.DesignConditionType.May_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_2, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.AnnualCoolingWB2, ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_2, ASHRAEEnums.DesignConditionType.May_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_2, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_2
+                Case ASHRAEEnums.DesignConditionType.AnnualCoolingDB2, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Dec,
+                     ASHRAEEnums.DesignConditionType.AnnualCoolingWB2, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Dec
                     ' Example: Jul_Cooling_DB_2 gives "2", and month 7 gives "Jul", producing the
                     ' column "2%_Monthly_Design_Dry_Bulb_Temperature_Jul".
                     cooling0p4 = "2"
-                Case ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_5,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_5, ASHRAEEnums.DesignConditionType.May_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_5,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_5,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_5,
-                     ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_5,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_5, ASHRAEEnums.DesignConditionType.May_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_5,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_5,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_5
+                Case ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5May, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Dec,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5May, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Dec
                     cooling0p4 = "5"
-                Case ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_10, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_10, ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_10, ASHRAEEnums.DesignConditionType.May_Cooling_DB_10, ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_10, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_10, ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_10, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_10, ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_10, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_10, ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_10, ASHRAEEnums.DesignConditionType.May_Cooling_WB_10, ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_10, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_10, ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_10, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_10, ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_10
+                Case ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10May, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Dec,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10May, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Dec
                     cooling0p4 = "10"
 
             End Select
 
             Select Case DesignDayType
-                Case ASHRAEEnums.DesignConditionType.AnnualHeatingDB0p4
+                Case ASHRAEEnums.DesignConditionType.AnnualHeatingDB99p6
                     ' Both heating lists start with Coldest_Month, which the reader parses as the
                     ' month.
                     output = " ""Coldest_Month"" , ""Annual_Heating_DB_99.6%"" , ""Annual_MCWS_to_99.6%_DB"", ""Annual_PCWD_to_99.6%_DB"" "
@@ -439,30 +439,30 @@ Namespace Data.ASHRAE
                     " ""Annual_MCWS_to_0.4%_DB"" , ""Annual_PCWD_to_0.4%_DB"" "
 
 
-                Case ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Jan_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Feb_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Mar_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Apr_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.May_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.May_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.May_Cooling_DB_5, ASHRAEEnums.DesignConditionType.May_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Jun_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Jul_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Aug_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Sep_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Oct_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Nov_Cooling_DB_10,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_0p4, ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_2,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_5, ASHRAEEnums.DesignConditionType.Dec_Cooling_DB_10
+                Case ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jan,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jan,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Apr,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Apr,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4May, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5May, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Jul,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Jul,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Oct,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Oct,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB0p4Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB2Dec,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingDB5Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingDB10Dec
 
 
                     ' Same eight-column layout as the annual case, with both the percentile and
@@ -487,30 +487,30 @@ Namespace Data.ASHRAE
                     " ""Annual_MCWS_to_0.4%_DB"" , ""Annual_PCWD_to_0.4%_DB"" "
 
 
-                Case ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Jan_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Feb_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Mar_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Apr_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.May_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.May_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.May_Cooling_WB_5, ASHRAEEnums.DesignConditionType.May_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Jun_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Jul_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Aug_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Sep_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Oct_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Nov_Cooling_WB_10,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_0p4, ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_2,
-                     ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_5, ASHRAEEnums.DesignConditionType.Dec_Cooling_WB_10
+                Case ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jan,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jan, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jan,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Feb, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Feb,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Mar, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Mar,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Apr,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Apr, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Apr,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4May, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5May, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10May,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jun, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jun,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Jul,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Jul, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Jul,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Aug, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Aug,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Sep, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Sep,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Oct,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Oct, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Oct,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Nov, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Nov,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB0p4Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB2Dec,
+                     ASHRAEEnums.DesignConditionType.MonthlyCoolingWB5Dec, ASHRAEEnums.DesignConditionType.MonthlyCoolingWB10Dec
                     'the dryBulb, wetBulb, dbtSpr, wbtSpr are interchanged because the design conditions are reported in order of enthalpy not dry bulb.
                     output = String.Format(" ""{0}%_Monthly_Design_Wet_Bulb_Temperature_{1}"" ,", cooling0p4, shortType) &
                     String.Format(" ""Mean_Dry_Bulb_Coincident_with_{0}%_Monthly_Design_Wet_Bulb_Temperature_{1}"" ,", cooling0p4, shortType) &

@@ -161,7 +161,7 @@ Namespace Data.ASHRAE
             Else
                 ' The display value and unit string both come from the TasUnit; the value is
                 ' rounded to two decimals.
-                Me._m_TasUnitDistanceLarge.SetSIVal(CDouble(Me.LastCalculatedDistanceFromLocation))
+                Me._m_TasUnitDistanceLarge.SetSIVal(CDbl(Me.LastCalculatedDistanceFromLocation))
                 Return String.Format("{0} ({1} {2})", Me.StationName, Math.Round(Me._m_TasUnitDistanceLarge.GetDisplayVal(), 2),
                                  Me._m_TasUnitDistanceLarge.GetUnitString())
 
