@@ -31,7 +31,7 @@ namespace EDSL.Controls
 
         public WinMessageInterceptor()
         {
-            CreateHandle(new CreateParams());
+            CreateHandle(new CreateParams { Caption = "" });
             lock (open) open[Handle] = this;
         }
 
