@@ -63,7 +63,7 @@ Public Module Harness
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
-                ticks += 1 : If Environment.GetEnvironmentVariable("DDW_TRACE") IsNot Nothing Then Console.Error.WriteLine("tick " & ticks & " step " & stepIndex & " forms " & String.Join("/", Application.OpenForms.Cast(Of Form)().Select(Function(x) x.Text)))
+                ticks += 1
                 Dim form = Misc.theMainForm
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     If f Is form OrElse Not f.Visible Then Continue For
