@@ -33,4 +33,9 @@ Public Enum ProfileTypes
     Function_method = 6
     Function_method_hourly = 7
     Function_method_annual = 10
+    ' the same kinds under the names of 039's callers (constant is above)
+    yearly = 3
+    avfile = 6
+    schedule = 7
+    yearlySchedule = 10
 End Enum

@@ -1,0 +1,80 @@
+' Stand-in for the host's TBD type library: simulate, which does no physics: it writes the results document (TSD) that
+' the callers open next, with the building's output zones (name, GUID, floor area, volume, surfaces by building element)
+' and, for each heating and cooling design day, the same zones with plain (zero) 24-hour series; it reports its
+' progress to the window handle given, as the host does (message WM_USER + 1: 0 start, 13 per heating and 14 per
+' cooling design-day repetition, 3 simulating, 5 when done, 11 when it failed); series 1 of each zone is the weather
+' year's dry bulb over the days simulated.
+
+Partial Public Class TBDDocument
+    Public Function simulate(firstDay As Integer, lastDay As Integer, checkHours As Integer, outputAll As Integer,
+                             designDays As Integer, reserved As Integer, resultsFile As String,
+                             outputDesignDays As Integer, progressWindow As Integer) As Boolean
+        Dim messages As New List(Of Integer()) From {New Integer() {0, 0}}
+        Try
+            Dim tsd As New TSD.TSDDocument()
+            tsd.create(resultsFile)
+            tsd.SimulationData.firstDay = firstDay
+            tsd.SimulationData.lastDay = lastDay
+            Dim zones As New List(Of zone)
+            Dim i As Integer = 0
+            While buildingField.GetZone(i) IsNot Nothing
+                If buildingField.GetZone(i).output <> 0 Then zones.Add(buildingField.GetZone(i))
+                i += 1
+            End While
+            Dim wy As WeatherYear = buildingField.GetWeatherYear()
+            For Each z In zones
+                Dim zd As TSD.ZoneData = tsd.SimulationData.GetBuildingData().AddZoneData(z.name, z.GUID, z.floorArea)
+                AddZoneResults(zd, z, 8760)
+                ' series 1: the weather year's dry bulb over the days simulated
+                Dim dryBulb(8759) As Single
+                If wy IsNot Nothing Then
+                    For h = (firstDay - 1) * 24 To Math.Min(lastDay * 24, 8760) - 1
+                        dryBulb(h) = wy.Series(0)(h)
+                    Next
+                End If
+                zd.SetHourlyZoneResult(1, dryBulb)
+            Next
+            i = 0
+            While buildingField.GetHeatingDesignDay(i) IsNot Nothing
+                Dim dd As HeatingDesignDay = buildingField.GetHeatingDesignDay(i)
+                Dim data As TSD.HeatingDesignData = tsd.SimulationData.AddHeatingDesignData(dd.name)
+                For Each z In zones
+                    AddZoneResults(data.AddZoneData(z.name, z.GUID, z.floorArea), z, 24)
+                Next
+                messages.AddRange(Enumerable.Repeat(New Integer() {13, 0}, dd.GetDesignDay(0).repetitions))
+                i += 1
+            End While
+            i = 0
+            While buildingField.GetCoolingDesignDay(i) IsNot Nothing
+                Dim dd As CoolingDesignDay = buildingField.GetCoolingDesignDay(i)
+                Dim data As TSD.CoolingDesignData = tsd.SimulationData.AddCoolingDesignData(dd.name)
+                For Each z In zones
+                    AddZoneResults(data.AddZoneData(z.name, z.GUID, z.floorArea), z, 24)
+                Next
+                messages.AddRange(Enumerable.Repeat(New Integer() {14, 0}, dd.GetDesignDay(0).repetitions))
+                i += 1
+            End While
+            tsd.save()
+            tsd.close()
+            messages.Add(New Integer() {3, 100})
+            messages.Add(New Integer() {5, 0})
+        Catch
+            messages.Add(New Integer() {11, 0})
+        End Try
+        PostAll(progressWindow, messages)
+        Return messages.Last()(0) = 5
+    End Function
+
+    Private Shared Sub AddZoneResults(data As TSD.ZoneData, z As zone, hours As Integer)
+        data.volume = z.volume
+        For Each kind As Integer In [Enum].GetValues(GetType(TSD.tsdZoneArray))
+            data.SetHourlyZoneResult(kind, New Single(hours - 1) {})
+        Next
+        Dim s As Integer = 0
+        While z.GetSurface(s) IsNot Nothing
+            Dim surface As zoneSurface = z.GetSurface(s)
+            data.AddSurfaceData(If(surface.buildingElement Is Nothing, "", surface.buildingElement.name), surface.area).SetHourlySurfaceResult(9, New Single(hours - 1) {})
+            s += 1
+        End While
+    End Sub
+End Class
