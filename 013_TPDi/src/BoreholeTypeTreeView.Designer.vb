@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class BoreholeTypeTreeView
-    Inherits EDSL.Controls.Tree.TreeView
+    Inherits EDSL.Controls.Tree.TreeViewAdv
 
     'TreeView overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()>

@@ -4,7 +4,7 @@ Imports EDSL.Controls.Tree
 ''' Adds nothing yet to the EDSL tree view that the dialog hosts.
 ''' </summary>
 Friend Class BoreholeTypeTreeView
-    Inherits TreeView
+    Inherits TreeViewAdv
 
 
 End Class

@@ -56,7 +56,7 @@ Public Class Model
             ' Plant rooms get an empty GUID. Only their name and object pointer identify them.
             PlantGroup.GUID = ""
             PlantGroup.TPDObjectPointer = tpdPlantRoom
-            PlantGroup.Type = Comp.Type.EnergyCentre
+            PlantGroup.Type = ComponentType.plantRoom
             ComponentGroups.Add(PlantGroup)
 
             For Each PlantComp As TPD.PlantComponent In PlantCompCol
@@ -69,7 +69,7 @@ Public Class Model
                     PlantSubGroup.Name = tpdRG.Name
                     PlantSubGroup.GUID = tpdRG.GUID
                     PlantSubGroup.TPDObjectPointer = tpdRG
-                    PlantSubGroup.Type = Comp.Type.Refrigerant
+                    PlantSubGroup.Type = ComponentType.refrigerantGroup
                     PlantGroup.PlantSide.Add(PlantSubGroup)
                     For iRGC = 1 To tpdRG.GetComponentCount()
                         Dim tpdSysComp As TPD.SystemComponent = tpdRG.GetComponent(iRGC)
@@ -87,7 +87,7 @@ Public Class Model
                             End If
                             DXCoilComp.GUID = tpdDXCU.GUID
                             DXCoilComp.TPDObjectPointer = tpdDXCU
-                            DXCoilComp.Type = Comp.Type.DXCoilUnit
+                            DXCoilComp.Type = ComponentType.dxCoilUnit
                             ' Both capacities are gated on the cooling duty's sizing type only. A
                             ' sized value is divided by 1000, so 12500 becomes 12.5. Unset or
                             ' still-to-be-sized duties are stored as -1, which is the marker for
@@ -113,7 +113,7 @@ Public Class Model
                             DXCoilComp.Name = tpdDXC.Name
                             DXCoilComp.GUID = tpdDXC.GUID
                             DXCoilComp.TPDObjectPointer = tpdDXC
-                            DXCoilComp.Type = Comp.Type.DXCoil
+                            DXCoilComp.Type = ComponentType.dxCoil
                             Select Case tpdDXC.CoolingDuty.Type
                                 Case TPD.tpdSizedVariable.tpdSizedVariableValue,
                                      TPD.tpdSizedVariable.tpdSizedVariableSizeDone
@@ -144,7 +144,7 @@ Public Class Model
                             ASHPComp.Name = tpdASHPComp.Name
                             ASHPComp.GUID = tpdASHPComp.GUID
                             ASHPComp.TPDObjectPointer = tpdASHPComp
-                            ASHPComp.Type = Comp.Type.AirSourceHeatPump
+                            ASHPComp.Type = ComponentType.airSourceHeatPump
                             Select Case tpdASHPComp.CoolingCapacity.Type
                                 Case TPD.tpdSizedVariable.tpdSizedVariableValue,
                                      TPD.tpdSizedVariable.tpdSizedVariableSizeDone
@@ -174,7 +174,7 @@ Public Class Model
                             ASHPComp.Name = tpdASHPComp.Name
                             ASHPComp.GUID = tpdASHPComp.GUID
                             ASHPComp.TPDObjectPointer = tpdASHPComp
-                            ASHPComp.Type = Comp.Type.HeatPump
+                            ASHPComp.Type = ComponentType.waterSourceHeatPump
                             Select Case tpdASHPComp.CoolingCapacity.Type
                                 Case TPD.tpdSizedVariable.tpdSizedVariableValue,
                                      TPD.tpdSizedVariable.tpdSizedVariableSizeDone
@@ -203,7 +203,7 @@ Public Class Model
                     BoilerComp.Name = tpdBoilerPlant.Name
                     BoilerComp.GUID = tpdBoilerPlant.GUID
                     BoilerComp.TPDObjectPointer = tpdBoilerPlant
-                    BoilerComp.Type = Comp.Type.Boiler
+                    BoilerComp.Type = ComponentType.singleBoiler
                     BoilerComp.AppliedUnit = tpdBoilerPlant.ProductName
                     PlantGroup.PlantSide.Add(BoilerComp)
                 ElseIf TypeOf (PlantComp) Is TPD.MultiBoiler Then 'Takes care of Multiboiler (not refrigerant), but maybe fan coils or whatever can be downstream
@@ -214,7 +214,7 @@ Public Class Model
                     BoilerComp.Name = tpdMultiBoilerPlant.Name
                     BoilerComp.GUID = tpdMultiBoilerPlant.GUID
                     BoilerComp.TPDObjectPointer = tpdMultiBoilerPlant
-                    BoilerComp.Type = Comp.Type.MultiBoiler
+                    BoilerComp.Type = ComponentType.multiBoiler
                     BoilerComp.AppliedUnit = tpdMultiBoilerPlant.ProductName
                     PlantGroup.PlantSide.Add(BoilerComp)
                 End If
@@ -242,7 +242,7 @@ Public Class Model
                     ExchangerComp.Name = tpdExchanger.Name
                     ExchangerComp.GUID = tpdExchanger.GUID
                     ExchangerComp.TPDObjectPointer = tpdExchanger
-                    ExchangerComp.Type = Comp.Type.Exchanger
+                    ExchangerComp.Type = ComponentType.exchanger
                     ExchangerComp.AppliedUnit = tpdExchanger.ProductName
                     Dim tpdSupplyFan As TPD.Fan = Nothing
                     ' The supply fan is looked for downstream of output port 1 first, then
@@ -257,7 +257,7 @@ Public Class Model
                         ExchangerComp.SupplyFan.Name = tpdSupplyFan.Name
                         ExchangerComp.SupplyFan.GUID = tpdSupplyFan.GUID
                         ExchangerComp.SupplyFan.TPDObjectPointer = tpdSupplyFan
-                        ExchangerComp.SupplyFan.Type = Comp.Type.SupplyFan
+                        ExchangerComp.SupplyFan.Type = ComponentType.supplyfan
                         ' The flow rate is stored as read. Unlike capacities, it is not divided by
                         ' 1000.
                         ExchangerComp.SupplyFan.DesignFlowRate = tpdSupplyFan.DesignFlowRate.Value
@@ -267,7 +267,7 @@ Public Class Model
                         ExchangerComp.SupplyFan.Name = ""
                         ExchangerComp.SupplyFan.GUID = ""
                         ExchangerComp.SupplyFan.TPDObjectPointer = Nothing
-                        ExchangerComp.SupplyFan.Type = Comp.Type.SupplyFan
+                        ExchangerComp.SupplyFan.Type = ComponentType.supplyfan
                         ExchangerComp.SupplyFan.DesignFlowRate = 0
                     End If
                     Dim tpdExtractFan As TPD.Fan = Nothing
@@ -283,13 +283,13 @@ Public Class Model
                         ExchangerComp.ExtractFan.Name = tpdExtractFan.Name
                         ExchangerComp.ExtractFan.GUID = tpdExtractFan.GUID
                         ExchangerComp.ExtractFan.TPDObjectPointer = tpdExtractFan
-                        ExchangerComp.ExtractFan.Type = Comp.Type.ExtractFan
+                        ExchangerComp.ExtractFan.Type = ComponentType.extractfan
                         ExchangerComp.ExtractFan.DesignFlowRate = tpdExtractFan.DesignFlowRate.Value
                     Else
                         ExchangerComp.ExtractFan.Name = ""
                         ExchangerComp.ExtractFan.GUID = ""
                         ExchangerComp.ExtractFan.TPDObjectPointer = Nothing
-                        ExchangerComp.ExtractFan.Type = Comp.Type.ExtractFan
+                        ExchangerComp.ExtractFan.Type = ComponentType.extractfan
                         ExchangerComp.ExtractFan.DesignFlowRate = 0
                     End If
                     ' The exchanger joins the tree only when both fans were found. HasExchangers
@@ -316,7 +316,7 @@ Public Class Model
                             End If
                             ChilledBeamComp.GUID = tpdChilledBeam.GUID
                             ChilledBeamComp.TPDObjectPointer = tpdChilledBeam
-                            ChilledBeamComp.Type = Comp.Type.ChilledBeam
+                            ChilledBeamComp.Type = ComponentType.chilledbeam
 
                             Select Case tpdChilledBeam.CoolingDuty.Type
                                 Case TPD.tpdSizedVariable.tpdSizedVariableValue,
@@ -378,7 +378,7 @@ Public Class Model
                                     CompGroup.Name = tpdCoolingGroup.Name
                                     CompGroup.GUID = tpdCoolingGroup.GUID
                                     CompGroup.TPDObjectPointer = tpdCoolingGroup
-                                    CompGroup.Type = Comp.Type.CoolingGroup
+                                    CompGroup.Type = ComponentType.coolingGroup
                                     CompGroup.SystemSide.Add(ChilledBeamComp)
                                     CompGroups.Add(CompGroup.GUID, CompGroup)
                                     PlantGroup.Group.Add(CompGroup)
@@ -409,7 +409,7 @@ Public Class Model
                                     CompGroup.Name = tpdHeatingGroup.Name
                                     CompGroup.GUID = tpdHeatingGroup.GUID
                                     CompGroup.TPDObjectPointer = tpdHeatingGroup
-                                    CompGroup.Type = Comp.Type.HeatingGroup
+                                    CompGroup.Type = ComponentType.heatingGroup
                                     CompGroup.SystemSide.Add(ChilledBeamComp)
                                     CompGroups.Add(CompGroup.GUID, CompGroup)
                                     PlantGroup.Group.Add(CompGroup)

@@ -42,17 +42,17 @@ Partial Public Class frmMain
                 'Plant side
                 For Each comp As CompBase In group.PlantSide
                     Select Case comp.Type
-                        Case clsComp_Api.CompType.ctCGrp
+                        Case ComponentType.refrigerantGroup
                             Dim compg = DirectCast(comp, CompGroup)
 
                             'Check plant side components
                             For Each pComp As CompBase In compg.PlantSide
                                 Select Case pComp.Type
-                                    Case clsComp_Api.CompType.ctHP
+                                    Case ComponentType.airSourceHeatPump
                                         If Not String.IsNullOrEmpty(DirectCast(pComp, HeatPumpComp).AppliedUnit) Then
                                             totalCount += 1
                                         End If
-                                    Case clsComp_Api.CompType.ctWSH
+                                    Case ComponentType.waterSourceHeatPump
                                         If Not String.IsNullOrEmpty(DirectCast(pComp, HeatPumpComp).AppliedUnit) Then
                                             totalCount += 1
                                         End If
@@ -62,24 +62,24 @@ Partial Public Class frmMain
                             'Check system side components
                             For Each sComp As CompBase In compg.SystemSide
                                 Select Case sComp.Type
-                                    Case clsComp_Api.CompType.ctFCU
+                                    Case ComponentType.dxCoilUnit
                                         ' Each coil counts as one step even though coils are later
                                         ' imported in batches; each batch adds one step per coil
                                         ' it holds.
                                         If Not String.IsNullOrEmpty(DirectCast(sComp, DXCoilComp).AppliedUnit) Then
                                             totalCount += 1
                                         End If
-                                    Case clsComp_Api.CompType.ctPHDX
+                                    Case ComponentType.dxCoil
                                         If Not String.IsNullOrEmpty(DirectCast(sComp, DXCoilComp).AppliedUnit) Then
                                             totalCount += 1
                                         End If
                                 End Select
                             Next
-                        Case clsComp_Api.CompType.ctMB
+                        Case ComponentType.multiBoiler
                             If Not String.IsNullOrEmpty(DirectCast(comp, BoilerComp).AppliedUnit) Then
                                 totalCount += 1
                             End If
-                        Case clsComp_Api.CompType.ctSB
+                        Case ComponentType.singleBoiler
                             If Not String.IsNullOrEmpty(DirectCast(comp, BoilerComp).AppliedUnit) Then
                                 totalCount += 1
                             End If
@@ -88,11 +88,11 @@ Partial Public Class frmMain
 
                 For Each comp As CompBase In group.SystemSide
                     Select Case comp.Type
-                        Case clsComp_Api.CompType.ctRV                          'Exchanger
+                        Case ComponentType.exchanger                          'Exchanger
                             If Not String.IsNullOrEmpty(DirectCast(comp, ExchangerComp).AppliedUnit) Then
                                 totalCount += 1
                             End If
-                        Case clsComp_Api.CompType.ctCB
+                        Case ComponentType.chilledbeam
                             If Not String.IsNullOrEmpty(DirectCast(comp, ChilledBeamComp).AppliedUnit) Then
                                 totalCount += 1
                             End If
@@ -121,7 +121,7 @@ Partial Public Class frmMain
             'this unit should be assigned to the tpd asset of a fan that was gotten by matching one of them
             Dim ODDX As New Dictionary(Of String, Dictionary(Of String, List(Of DXCoilComp)))
             ' Both maps are keyed by outdoor unit name, then indoor unit name, and hold the coils
-            ' using that pair. ODDX holds ctFCU coils and ODWSHP holds ctPHDX coils; the coil type
+            ' using that pair. ODDX holds dxCoilUnit coils and ODWSHP holds dxCoil coils; the coil type
             ' chooses the map, not which kind of heat pump set currentOU.
             Dim ODWSHP As New Dictionary(Of String, Dictionary(Of String, List(Of DXCoilComp)))
 
@@ -146,7 +146,7 @@ Partial Public Class frmMain
                     End If
 
                     Select Case comp.Type
-                        Case clsComp_Api.CompType.ctCGrp
+                        Case ComponentType.refrigerantGroup
                             Dim compg = DirectCast(comp, CompGroup)
                             ' currentOU is reset for each nested group and holds the last heat
                             ' pump in its plant side that was found in the database. The plant
@@ -164,7 +164,7 @@ Partial Public Class frmMain
                                 End If
 
                                 Select Case pComp.Type
-                                    Case clsComp_Api.CompType.ctHP
+                                    Case ComponentType.airSourceHeatPump
                                         Dim hpComp = DirectCast(pComp, HeatPumpComp)
                                         ' An empty applied unit means no product is assigned; the
                                         ' component is skipped here and was not counted either.
@@ -214,7 +214,7 @@ Partial Public Class frmMain
                                     ' Water source heat pumps are looked up in the same
                                     ' OutdoorUnit table as air source ones, so either kind can
                                     ' serve as the outdoor unit for the group's coils.
-                                    Case clsComp_Api.CompType.ctWSH
+                                    Case ComponentType.waterSourceHeatPump
                                         Dim hpComp = DirectCast(pComp, HeatPumpComp)
                                         If hpComp.AppliedUnit <> "" Then
 
@@ -264,7 +264,7 @@ Partial Public Class frmMain
                                 End If
 
                                 Select Case sComp.Type
-                                    Case clsComp_Api.CompType.ctFCU
+                                    Case ComponentType.dxCoilUnit
                                         Dim dxComp = DirectCast(sComp, DXCoilComp)
                                         If dxComp.AppliedUnit <> "" Then
 
@@ -288,7 +288,7 @@ Partial Public Class frmMain
                                                 ODDX(currentOU)(dxComp.AppliedUnit).Add(dxComp)
                                             End If
                                         End If
-                                    Case clsComp_Api.CompType.ctPHDX
+                                    Case ComponentType.dxCoil
                                         Dim dxComp = DirectCast(sComp, DXCoilComp)
                                         If dxComp.AppliedUnit <> "" Then
 
@@ -307,9 +307,9 @@ Partial Public Class frmMain
                                         End If
                                 End Select
                             Next
-                        ' Both boiler kinds are read from the HeatPumpBoiler table; ctMB goes to a
-                        ' TPD.MultiBoiler and ctSB to a TPD.BoilerPlant.
-                        Case clsComp_Api.CompType.ctMB
+                        ' Both boiler kinds are read from the HeatPumpBoiler table; multiBoiler goes to a
+                        ' TPD.MultiBoiler and singleBoiler to a TPD.BoilerPlant.
+                        Case ComponentType.multiBoiler
                             Dim boComp = DirectCast(comp, BoilerComp)
                             If boComp.AppliedUnit <> "" Then
 
@@ -343,7 +343,7 @@ Partial Public Class frmMain
 
                                 End If
                             End If
-                        Case clsComp_Api.CompType.ctSB
+                        Case ComponentType.singleBoiler
                             Dim boComp = DirectCast(comp, BoilerComp)
                             If boComp.AppliedUnit <> "" Then
 
@@ -390,7 +390,7 @@ Partial Public Class frmMain
                     End If
 
                     Select Case comp.Type
-                        Case clsComp_Api.CompType.ctRV
+                        Case ComponentType.exchanger
                             Dim eComp = DirectCast(comp, ExchangerComp)
                             If eComp.AppliedUnit <> "" Then
 
@@ -428,7 +428,7 @@ Partial Public Class frmMain
 
                                 End If
                             End If
-                        Case clsComp_Api.CompType.ctCB
+                        Case ComponentType.chilledbeam
                             Dim eComp = DirectCast(comp, ChilledBeamComp)
                             If eComp.AppliedUnit <> "" Then
 

@@ -451,15 +451,15 @@ Public Class pnlAirSide
             mdlCompField.Nodes.Add(cgn)
 
             For Each bc In rg.PlantSide
-                If bc.Type <> ComponentType.refrigerationGroup Then Continue For
+                If bc.Type <> ComponentType.refrigerantGroup Then Continue For
                 Dim oc As CompGroup = bc
                 For Each ic As Comp In oc.PlantSide
                     Dim hpn As New HeatPumpCompNode(ic)
                     hpn.Tag = ic
                     Select Case ic.Type
-                        Case ComponentType.airSourceHP
+                        Case ComponentType.airSourceHeatPump
                             hpn.Image = imgTreeIcons.Images.Item("airsourceheatpump")
-                        Case ComponentType.waterSourceHP
+                        Case ComponentType.waterSourceHeatPump
                             hpn.Image = imgTreeIcons.Images.Item("watersourceheatpump")
                     End Select
                     cgn.Nodes.Add(hpn)

@@ -38,6 +38,21 @@ Public Class InternalCondition
         c.descriptionField = descriptionField
         c.gainField = gainField.Copy()
         c.thermostatField = thermostatField.Copy()
+        c.heatingEmitterField = GetHeatingEmitter().Copy()
+        c.coolingEmitterField = GetCoolingEmitter().Copy()
         Return c
+    End Function
+
+    <DataMember> Private heatingEmitterField As New Emitter()
+    <DataMember> Private coolingEmitterField As New Emitter()
+
+    Public Function GetHeatingEmitter() As Emitter
+        If heatingEmitterField Is Nothing Then heatingEmitterField = New Emitter()
+        Return heatingEmitterField
+    End Function
+
+    Public Function GetCoolingEmitter() As Emitter
+        If coolingEmitterField Is Nothing Then coolingEmitterField = New Emitter()
+        Return coolingEmitterField
     End Function
 End Class

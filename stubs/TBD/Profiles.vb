@@ -1,6 +1,8 @@
 ' Stand-in for the host's TBD type library: the kinds of profile of internal gains and thermostats, under the callers' names.
 Public Enum Profiles
     ' thermostat
+    ticUL = 3
+    ticLL = 4
     ifHumidSP = 5
     ifDehumidSP = 6
     ' internal gains

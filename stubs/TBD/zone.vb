@@ -62,4 +62,47 @@ Public Class zone
     Public Sub SetDSCData(data As Single())
         dscDataField = CType(data.Clone(), Single())
     End Sub
+
+    <DataMember> Private descriptionField As String = ""
+    <DataMember> Private assignedICsField As New List(Of InternalCondition)
+
+    Public Property description As String
+        Get
+            Return descriptionField
+        End Get
+        Set(value As String)
+            descriptionField = value
+        End Set
+    End Property
+
+    ''' <summary>Assigns the internal condition to the zone (assign True) or takes it off (False).</summary>
+    Public Function AssignIC(ic As InternalCondition, assign As Boolean) As Boolean
+        If assignedICsField Is Nothing Then assignedICsField = New List(Of InternalCondition)
+        If ic Is Nothing Then Return False
+        If assign Then
+            If Not assignedICsField.Contains(ic) Then assignedICsField.Add(ic)
+            Return True
+        End If
+        Return assignedICsField.Remove(ic)
+    End Function
+
+    ''' <summary>The internal conditions assigned to the zone, 0-based; Nothing past the last one.</summary>
+    Public Function GetIC(index As Integer) As InternalCondition
+        If assignedICsField Is Nothing OrElse index < 0 OrElse index >= assignedICsField.Count Then Return Nothing
+        Return assignedICsField(index)
+    End Function
+
+    ''' <summary>Highest value of the upper-limit thermostat profile of the zone's first internal condition.</summary>
+    Public Function GetUpperLimitForDeltaT() As Single
+        Dim ic As InternalCondition = GetIC(0)
+        If ic Is Nothing Then Return 0
+        Return ic.GetThermostat().GetProfile(Profiles.ticUL).GetExtremeValue(True)
+    End Function
+
+    ''' <summary>Lowest value of the lower-limit thermostat profile of the zone's first internal condition.</summary>
+    Public Function GetLowerLimitForDeltaT() As Single
+        Dim ic As InternalCondition = GetIC(0)
+        If ic Is Nothing Then Return 0
+        Return ic.GetThermostat().GetProfile(Profiles.ticLL).GetExtremeValue(False)
+    End Function
 End Class
