@@ -77,11 +77,11 @@ Public Class pnlBoilers
     End Function
 
     ''' <summary>
-    ''' InitCompList and InitDBList only do work while bInitialised is False, so the combos are
-    ''' filled and the first list builds happen before the flag is set here.
+    ''' bInitialised is lowered while the combos are filled, so their SelectedIndexChanged handlers
+    ''' skip the InitDBList rebuild meanwhile; it is raised again once both combos are filled.
     ''' </summary>
     Private Sub InitCombos()
-        If Not bInitialised Then
+        If bInitialised Then
             bInitialised = False
             InitManufacturerCombo()
             InitCatalogCombo()
@@ -165,7 +165,7 @@ Public Class pnlBoilers
     End Sub
 
     Private Sub InitDBList()
-        If Not bInitialised Then
+        If bInitialised Then
             tvaDatabase.SuspendLayout()
 
             ' The model is detached while its nodes are cleared and refilled, and it is reattached
@@ -372,7 +372,7 @@ Public Class pnlBoilers
     ''' HeatPumpBoiler row. One message is shown per missing name.
     ''' </summary>
     Private Sub InitCompList()
-        If Not bInitialised Then
+        If bInitialised Then
             Dim boilerlist As New Dictionary(Of String, List(Of Comp))
             mdlCompField.Nodes.Clear()
             For Each gp As CompGroup In tpdiGlobals.tpdiModel.ComponentGroups

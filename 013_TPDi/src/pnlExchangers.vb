@@ -77,10 +77,11 @@ Public Class pnlExchangers
 #End Region
 
     ''' <summary>
-    ''' Runs only while bInitialised is False, and sets it True once both combos are filled.
+    ''' Runs only once the panel is initialised; bInitialised is lowered while both combos are
+    ''' filled and raised again afterwards.
     ''' </summary>
     Private Sub InitCombos()
-        If Not bInitialised Then
+        If bInitialised Then
             bInitialised = False
             InitManufacturerCombo()
             InitCatalogCombo()
@@ -192,7 +193,7 @@ Public Class pnlExchangers
     ''' while the nodes are added and set again at the end.
     ''' </summary>
     Private Sub InitDBList()
-        If Not bInitialised Then
+        If bInitialised Then
             tvaDatabase.SuspendLayout()
             tvaDatabase.Model = Nothing
             Dim dbConString As String = "Uri=file:" & tpdiGlobals.dbPath
@@ -419,7 +420,7 @@ Public Class pnlExchangers
     ''' missing name is reported once and cleared on every component that used it.
     ''' </summary>
     Private Sub InitCompList()
-        If Not bInitialised Then
+        If bInitialised Then
             Dim colManuRVComps As New Dictionary(Of String, List(Of Comp))
             mdlCompField.Nodes.Clear()
             For Each _grp As CompGroup In tpdiGlobals.tpdiModel.ComponentGroups
