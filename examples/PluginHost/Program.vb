@@ -28,19 +28,36 @@ Module Program
         Return 0
     End Function
 
-    ' Each document kind the plug-ins take: add a Case for another stand-in (.tpd, .t3d, ...).
+    ' Each document kind the plug-ins take: add a Case for another stand-in (.t3d, ...).
     Function OpenDocument(path As String) As Object
         Select Case IO.Path.GetExtension(path).ToLowerInvariant()
             Case ".tbd"
                 Dim tbdDoc As New TBD.TBDDocument()
                 If tbdDoc.open(path) Then Return tbdDoc
+            Case ".tpd"
+                Dim tpdDoc As New TPD.TPDDoc()
+                If tpdDoc.Open(path) Then Return tpdDoc
         End Select
         Return Nothing
     End Function
 
-    ' Passes the document to a parameter of a document type and the path to a String parameter.
+    ' Passes the document to a parameter of a document type, the path to a String parameter and, to a parameter
+    ' of a component type, the document's first component of that type (a plant room's ground source ...).
     Sub Invoke(target As Object, method As MethodInfo, doc As Object, path As String)
-        Dim values = method.GetParameters().Select(Function(p) If(p.ParameterType Is GetType(String), CObj(path), doc)).ToArray()
+        Dim values = method.GetParameters().Select(Function(p) If(p.ParameterType Is GetType(String), CObj(path),
+            If(p.ParameterType.IsInstanceOfType(doc), doc, FindComponent(doc, p.ParameterType)))).ToArray()
         method.Invoke(target, values)
     End Sub
+
+    Function FindComponent(doc As Object, componentType As Type) As Object
+        Dim tpdDoc = TryCast(doc, TPD.TPDDoc)
+        If tpdDoc Is Nothing Then Return Nothing
+        For i = 1 To tpdDoc.EnergyCentre.GetPlantRoomCount()
+            Dim room = tpdDoc.EnergyCentre.GetPlantRoom(i)
+            For j = 1 To room.GetComponentCount()
+                If componentType.IsInstanceOfType(room.GetComponent(j)) Then Return room.GetComponent(j)
+            Next
+        Next
+        Return Nothing
+    End Function
 End Module

@@ -12,9 +12,9 @@ Public Class ProfileData
         Return Modifiers.Count
     End Function
 
-    ''' <summary>0-based, as the callers remove them.</summary>
+    ''' <summary>1-based, as the callers remove the table just added at index GetModifierCount().</summary>
     Public Sub RemoveModifier(index As Integer)
-        If index >= 0 AndAlso index < Modifiers.Count Then Modifiers.RemoveAt(index)
+        If index >= 1 AndAlso index <= Modifiers.Count Then Modifiers.RemoveAt(index - 1)
     End Sub
 
     Public Function AddModifierTable() As ProfileDataModifierTable

@@ -65,4 +65,33 @@ Public Class ProfileDataModifierTable
         _data.Clear()
         _size = {0, 0, 0}
     End Sub
+
+    ''' <summary>The table's variables, sizes, axis and data values, as the stand-in saves them.</summary>
+    Friend Function ToXml(path As String) As XElement
+        Dim inv = Global.System.Globalization.CultureInfo.InvariantCulture
+        Return New XElement("Table", New XAttribute("n", path), New XAttribute("name", Name), New XAttribute("multiplier", Multiplier.ToString()),
+            New XAttribute("size", String.Join(" ", _size)),
+            _variables.Select(Function(kv) New XElement("V", New XAttribute("axis", kv.Key), kv.Value.ToString())),
+            _axis.Select(Function(kv) New XElement("A", New XAttribute("axis", kv.Key.Item1), New XAttribute("i", kv.Key.Item2), kv.Value.ToString("R", inv))),
+            _data.Select(Function(kv) New XElement("D", New XAttribute("i", kv.Key.Item1 & " " & kv.Key.Item2 & " " & kv.Key.Item3), kv.Value.ToString("R", inv))))
+    End Function
+
+    Friend Sub FromXml(el As XElement)
+        Dim inv = Global.System.Globalization.CultureInfo.InvariantCulture
+        Clear()
+        _variables.Clear()
+        Name = CStr(el.Attribute("name"))
+        Multiplier = CType([Enum].Parse(GetType(tpdProfileDataModifierMultiplier), CStr(el.Attribute("multiplier"))), tpdProfileDataModifierMultiplier)
+        _size = CStr(el.Attribute("size")).Split(" "c).Select(Function(x) Integer.Parse(x, inv)).ToArray()
+        For Each v In el.Elements("V")
+            _variables(CInt(v.Attribute("axis"))) = CType([Enum].Parse(GetType(tpdProfileDataVariableType), v.Value), tpdProfileDataVariableType)
+        Next
+        For Each a In el.Elements("A")
+            _axis(Tuple.Create(CInt(a.Attribute("axis")), CInt(a.Attribute("i")))) = Double.Parse(a.Value, inv)
+        Next
+        For Each d In el.Elements("D")
+            Dim i = CStr(d.Attribute("i")).Split(" "c).Select(Function(x) Integer.Parse(x, inv)).ToArray()
+            _data(Tuple.Create(i(0), i(1), i(2))) = Double.Parse(d.Value, inv)
+        Next
+    End Sub
 End Class

@@ -24,8 +24,36 @@ Friend Module TPDXml
             ElseIf Not p.PropertyType.IsValueType AndAlso Not IsSimple(p.PropertyType) AndAlso p.PropertyType.Namespace = "TPD" AndAlso Not GetType(TPDComponentBase).IsAssignableFrom(p.PropertyType) Then
                 Dim inner = p.GetValue(target, Nothing)
                 If inner IsNot Nothing Then WriteProps(inner, prefix & p.Name & ".", el)
+                WriteTables(inner, prefix & p.Name, el)
             End If
         Next
+    End Sub
+
+    ' Table modifiers of a value, and a table held as a property, as <Table n="property path">.
+    Private Sub WriteTables(inner As Object, path As String, el As XElement)
+        Dim table = TryCast(inner, ProfileDataModifierTable)
+        If table IsNot Nothing Then el.Add(table.ToXml(path))
+        Dim data = TryCast(inner, ProfileData)
+        If data IsNot Nothing Then
+            For Each m In data.Modifiers.OfType(Of ProfileDataModifierTable)()
+                el.Add(m.ToXml(path))
+            Next
+        End If
+    End Sub
+
+    Private Sub ReadTable(target As Object, el As XElement)
+        Dim inner As Object = target
+        For Each part In CStr(el.Attribute("n")).Split("."c)
+            Dim p = inner.GetType().GetProperty(part)
+            If p Is Nothing Then Return
+            inner = p.GetValue(inner, Nothing)
+            If inner Is Nothing Then Return
+        Next
+        If TypeOf inner Is ProfileDataModifierTable Then
+            CType(inner, ProfileDataModifierTable).FromXml(el)
+        ElseIf TypeOf inner Is ProfileData Then
+            CType(inner, ProfileData).AddModifierTable().FromXml(el)
+        End If
     End Sub
 
     Private Sub ReadProp(target As Object, path As String, text As String)
@@ -105,6 +133,8 @@ Friend Module TPDXml
                 Case "Series"
                     c.Series(CInt(child.Attribute("n"))) = child.Value.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) Single.Parse(v, Inv)).ToArray()
                 Case "Link"
+                Case "Table"
+                    ReadTable(c, child)
                 Case Else
                     Dim item = FromElement(child, c, byId, pending)
                     If TypeOf item Is TPDConnectionBase Then c.Connections.Add(item) Else c.Children.Add(item)
