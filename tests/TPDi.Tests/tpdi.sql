@@ -1,0 +1,54 @@
+-- A small manufacturer-data database (.tpdi) for the tests: the tables and columns the plug-in's SQL reads,
+-- one boiler, one recovery ventilator, one chilled beam.
+CREATE TABLE Version (VersionNo INTEGER);
+CREATE TABLE Images (ImageID INTEGER PRIMARY KEY, Image BLOB);
+CREATE TABLE Manufacturer (ManufacturerID INTEGER PRIMARY KEY, Name TEXT, Images_ImageID INTEGER);
+CREATE TABLE Catalog (CatalogID INTEGER PRIMARY KEY, Name TEXT, Catalog_CatalogID INTEGER);
+CREATE TABLE OutdoorUnit (OutdoorUnitID INTEGER PRIMARY KEY, Name TEXT, Manufacturer_ManufacturerID INTEGER, Catalog_CatalogID INTEGER,
+  Images_ImageID INTEGER, OutdoorUnitType_OutdoorUnitTypeID INTEGER, NominalCoolingCapacity REAL, NominalCoolingPowerInput REAL,
+  NominalHeatingCapacity REAL, NominalHeatingPowerInput REAL, StandByPowerInput REAL, MaxNoIndoorUnits INTEGER, HeatRecovery INTEGER,
+  HVRF INTEGER, IndexValue REAL, WaterFlowRate REAL, PressureDrop REAL);
+CREATE TABLE IndoorUnit (IndoorUnitID INTEGER PRIMARY KEY, Name TEXT, Manufacturer_ManufacturerID INTEGER, Catalog_CatalogID INTEGER,
+  Images_ImageID INTEGER, NominalCoolingCapacity REAL, NominalCoolingPowerInput REAL, NominalHeatingCapacity REAL, NominalHeatingPowerInput REAL);
+CREATE TABLE OU_IU_Pair (OU_IU_PairID INTEGER PRIMARY KEY, OutdoorUnit_OutdoorUnitID INTEGER, IndoorUnit_IndoorUnitID INTEGER);
+CREATE TABLE OU_IU_Pair_CapacityLookUp (OU_IU_Pair_OU_IU_PairID INTEGER, IU_CT_IU_CTID INTEGER);
+CREATE TABLE IU_CT (IU_CTID INTEGER PRIMARY KEY, Mode_ModeID INTEGER, Variable_VariableID INTEGER, ODB REAL, OWB REAL, IDB REAL, IWB REAL, CA REAL, SHC REAL);
+CREATE TABLE IU_Fan (IndoorUnit_IndoorUnitID INTEGER, Description TEXT, FlowRate REAL, PowerInput REAL);
+CREATE TABLE OU_CT (OutdoorUnit_OutdoorUnitID INTEGER, Mode_ModeID INTEGER, Variable_VariableID INTEGER, DB REAL, WB REAL, InletWaterTemp REAL, RC REAL, RPI REAL);
+CREATE TABLE OU_CTI (OutdoorUnit_OutdoorUnitID INTEGER, Mode_ModeID INTEGER, Variable_VariableID INTEGER, TotalIndexValue REAL, RC REAL, RPI REAL);
+CREATE TABLE OU_CFD (OutdoorUnit_OutdoorUnitID INTEGER, Mode_ModeID INTEGER, Variable_VariableID INTEGER, ODB REAL, CF REAL);
+CREATE TABLE OU_CRPL (OutdoorUnit_OutdoorUnitID INTEGER, Mode_ModeID INTEGER, Variable_VariableID INTEGER, PEL REAL, TotalIndex REAL, CF REAL);
+CREATE TABLE OU_CWPL (OutdoorUnit_OutdoorUnitID INTEGER, Mode_ModeID INTEGER, Variable_VariableID INTEGER, PEL REAL, CF REAL);
+CREATE TABLE OU_CWV (OutdoorUnit_OutdoorUnitID INTEGER, Mode_ModeID INTEGER, Variable_VariableID INTEGER, WaterVolume REAL, RC REAL, RPI REAL, PressureDrop REAL);
+CREATE TABLE OU_PP (OutdoorUnit_OutdoorUnitID INTEGER, Mode_ModeID INTEGER, HPL REAL, CPL REAL, PP REAL);
+CREATE TABLE HeatPumpBoiler (HeatPumpBoilerID INTEGER PRIMARY KEY, Name TEXT, Manufacturer_ManufacturerID INTEGER, Catalog_CatalogID INTEGER,
+  Images_ImageID INTEGER, PressureDrop REAL);
+CREATE TABLE HPB_Capacity (HeatPumpBoiler_HeatPumpBoilerID INTEGER, ODB REAL, WaterTemp REAL, Capacity REAL);
+CREATE TABLE HPB_Efficiency (HeatPumpBoiler_HeatPumpBoilerID INTEGER, ODB REAL, WaterTemp REAL, PartLoad REAL, COP REAL);
+CREATE TABLE HPB_CWF (HeatPumpBoiler_HeatPumpBoilerID INTEGER, WaterFlowRate REAL, RC REAL, RPI REAL, PressureDrop REAL);
+CREATE TABLE HPB_CRH (HeatPumpBoiler_HeatPumpBoilerID INTEGER, ODB REAL, RH REAL, RC REAL);
+CREATE TABLE RecoveryVentilator (RecoveryVentilatorID INTEGER PRIMARY KEY, Name TEXT, Manufacturer_ManufacturerID INTEGER, Catalog_CatalogID INTEGER, Images_ImageID INTEGER);
+CREATE TABLE RV_Parameters (RecoveryVentilator_RecoveryVentilatorID INTEGER, Description TEXT, FlowRate REAL, PowerInput REAL,
+  SensibleEfficiency REAL, EnthalpyEfficiencyHeating REAL, EnthalpyEfficiencyCooling REAL);
+CREATE TABLE ChilledBeam (ChilledBeamID INTEGER PRIMARY KEY, Name TEXT, Description TEXT, IsActive TEXT, Manufacturer_ManufacturerID INTEGER,
+  Catalog_CatalogID INTEGER, Images_ImageID INTEGER, MinMassFlowRate REAL, MaxMassFlowRate REAL, MinMassFlowRateHeating REAL,
+  MaxMassFlowRateHeating REAL, MinBeamLength REAL, MaxBeamLength REAL, BeamLengthIncrement REAL, ConstantA REAL, ConstantB REAL,
+  ConstantC REAL, MinVOverL REAL, MaxVOverL REAL, CoolingQEquation INTEGER, HeatingQEquation INTEGER, CoolingdPEquation INTEGER,
+  HeatingdPEquation INTEGER, RadiantProportion REAL);
+
+INSERT INTO Version VALUES (2);
+INSERT INTO Images VALUES (1, NULL);
+INSERT INTO Manufacturer VALUES (1, 'Acme', 1);
+INSERT INTO Catalog VALUES (1, 'Plant', NULL);
+INSERT INTO Catalog VALUES (2, 'Boilers', 1);
+
+INSERT INTO HeatPumpBoiler VALUES (1, 'HB-25', 1, 2, 1, 12.5);
+INSERT INTO HPB_Capacity VALUES (1, -5, 35, 20), (1, -5, 45, 18), (1, 7, 35, 25), (1, 7, 45, 22);
+INSERT INTO HPB_Efficiency VALUES (1, -5, 35, 50, 3.0), (1, -5, 35, 100, 2.8), (1, 7, 35, 50, 4.2), (1, 7, 35, 100, 4.0);
+INSERT INTO HPB_CWF VALUES (1, 0.5, 0.9, 0.95, 10), (1, 1.0, 1.0, 1.0, 25);
+
+INSERT INTO RecoveryVentilator VALUES (1, 'RV-500', 1, 1, 1);
+INSERT INTO RV_Parameters VALUES (1, 'Low', 0.1, 40, 0.8, 0.7, 0.6), (1, 'High', 0.2, 90, 0.75, 0.65, 0.55);
+
+INSERT INTO ChilledBeam VALUES (1, 'CB-600', 'Active beam', 'False', 1, 1, 1, 0.02, 0.1, 0.02, 0.1, 1.2, 3.0, 0.3,
+  1.5, 2000, 300, 0, 100, 1, 1, 1, 1, 0.3);
