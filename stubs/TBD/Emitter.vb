@@ -13,7 +13,6 @@ Public Class Emitter
         End Set
     End Property
 
-    ''' <summary>The share (0 to 1) of the emitter's output given off as radiation.</summary>
     Public Property radiantProportion As Single
         Get
             Return radiantProportionField

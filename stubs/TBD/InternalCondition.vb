@@ -5,6 +5,16 @@ Public Class InternalCondition
     <DataMember> Private descriptionField As String = ""
     <DataMember> Private gainField As New InternalGain()
     <DataMember> Private thermostatField As New Thermostat()
+    <DataMember> Private heatingEmitterField As New Emitter()
+    <DataMember> Private coolingEmitterField As New Emitter()
+
+    Public Function GetHeatingEmitter() As Emitter
+        Return heatingEmitterField
+    End Function
+
+    Public Function GetCoolingEmitter() As Emitter
+        Return coolingEmitterField
+    End Function
 
     Public Property name As String
         Get
@@ -38,21 +48,22 @@ Public Class InternalCondition
         c.descriptionField = descriptionField
         c.gainField = gainField.Copy()
         c.thermostatField = thermostatField.Copy()
-        c.heatingEmitterField = GetHeatingEmitter().Copy()
-        c.coolingEmitterField = GetCoolingEmitter().Copy()
+        c.heatingEmitterField = heatingEmitterField.Copy()
+        c.coolingEmitterField = coolingEmitterField.Copy()
         Return c
     End Function
 
-    <DataMember> Private heatingEmitterField As New Emitter()
-    <DataMember> Private coolingEmitterField As New Emitter()
+    <DataMember> Private dayTypesField As New List(Of dayType)
 
-    Public Function GetHeatingEmitter() As Emitter
-        If heatingEmitterField Is Nothing Then heatingEmitterField = New Emitter()
-        Return heatingEmitterField
+    ''' <summary>The day types the condition applies on, 0-based; Nothing past the last one.</summary>
+    Public Function GetDayType(index As Integer) As dayType
+        If dayTypesField Is Nothing OrElse index < 0 OrElse index >= dayTypesField.Count Then Return Nothing
+        Return dayTypesField(index)
     End Function
 
-    Public Function GetCoolingEmitter() As Emitter
-        If coolingEmitterField Is Nothing Then coolingEmitterField = New Emitter()
-        Return coolingEmitterField
-    End Function
+    Public Sub SetDayType(dt As dayType, applies As Boolean)
+        If dayTypesField Is Nothing Then dayTypesField = New List(Of dayType)
+        dayTypesField.Remove(dt)
+        If applies Then dayTypesField.Add(dt)
+    End Sub
 End Class

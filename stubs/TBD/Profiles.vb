@@ -1,13 +1,11 @@
 ' Stand-in for the host's TBD type library: the kinds of profile of internal gains and thermostats, under the callers' names.
 Public Enum Profiles
     ' thermostat
-    ticUL = 3
-    ticLL = 4
     ifHumidSP = 5
     ifDehumidSP = 6
     ' internal gains
-    ticI = 8
-    ifInfiltration = 8
+    ticI = 7
+    ifInfiltration = 7
     ticLG = 9
     ifLights = 9
     ticOSG = 10

@@ -9,7 +9,23 @@ Public Class profile
     <DataMember> Private functionField As String = ""
     <DataMember> Private scheduleField As schedule
     ' hour values, 1-based: 1..24 for a day, 1..12 for months, 1..8760 for a year
-    <DataMember> Private valuesField As Single() = New Single(8760) {}
+    Private valuesField As Single() = New Single(8760) {}
+
+    ' saved as one line of the values up to the last non-zero one
+    <DataMember(Name:="values")>
+    Private Property ValuesText As String
+        Get
+            Dim last As Integer = Array.FindLastIndex(valuesField, Function(v) v <> 0)
+            Return String.Join(" ", valuesField.Skip(1).Take(Math.Max(last, 0)).Select(Function(v) v.ToString("R", Globalization.CultureInfo.InvariantCulture)))
+        End Get
+        Set(text As String)
+            valuesField = New Single(8760) {}
+            Dim parts As String() = If(text, "").Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+            For i As Integer = 0 To parts.Length - 1
+                valuesField(i + 1) = Single.Parse(parts(i), Globalization.CultureInfo.InvariantCulture)
+            Next
+        End Set
+    End Property
 
     Public Property type As ProfileTypes
         Get
@@ -65,7 +81,7 @@ Public Class profile
         End Set
     End Property
 
-    Public Property hourlyValues(index As Integer) As Single
+    Default Public Property hourlyValues(index As Integer) As Single
         Get
             Return valuesField(index)
         End Get
@@ -78,7 +94,7 @@ Public Class profile
     Public Function GetExtremeValue(highest As Boolean) As Single
         Dim vals As IEnumerable(Of Single)
         Select Case typeField
-            Case ProfileTypes.ifNone
+            Case ProfileTypes.ticNoProfile
                 Return 0
             Case ProfileTypes.Daily, ProfileTypes.DailyChangeToKeepValue
                 vals = valuesField.Skip(1).Take(24)
@@ -101,4 +117,16 @@ Public Class profile
         c.valuesField = CType(valuesField.Clone(), Single())
         Return c
     End Function
+
+    ''' <summary>The 8760 hour values, indexed 1 to 8760 (index 0 unused).</summary>
+    Public Function GetYearlyValues() As Single()
+        Return CType(valuesField.Clone(), Single())
+    End Function
+
+    ''' <summary>Takes hour values indexed 1 to 8760 (index 0 unused).</summary>
+    Public Sub SetYearlyValues(values As Single())
+        For h = 1 To Math.Min(8760, values.Length - 1)
+            valuesField(h) = values(h)
+        Next
+    End Sub
 End Class

@@ -7,6 +7,45 @@ Public Class zone
     <DataMember> Private maxCoolingLoadField As Single
     <DataMember> Private fixedConvectionCoefficientField As Single
     <DataMember> Private dscDataField As Single() = New Single(1) {}
+    <DataMember> Private descriptionField As String = ""
+    <DataMember> Private icsField As New List(Of InternalCondition)
+
+    Public Property description As String
+        Get
+            Return descriptionField
+        End Get
+        Set(value As String)
+            descriptionField = value
+        End Set
+    End Property
+
+    ''' <summary>Assigns (True) or unassigns (False) a building internal condition to the zone.</summary>
+    Public Sub AssignIC(ic As InternalCondition, assign As Boolean)
+        If icsField Is Nothing Then icsField = New List(Of InternalCondition)
+        If assign Then
+            If Not icsField.Contains(ic) Then icsField.Add(ic)
+        Else
+            icsField.Remove(ic)
+        End If
+    End Sub
+
+    ''' <summary>0-based over the assigned internal conditions; Nothing past the last one.</summary>
+    Public Function GetIC(index As Integer) As InternalCondition
+        If icsField Is Nothing OrElse index < 0 OrElse index >= icsField.Count Then Return Nothing
+        Return icsField(index)
+    End Function
+
+    ''' <summary>Highest upper-limit set point (thermostat profile 1) of the first assigned internal condition; 150 without one.</summary>
+    Public Function GetUpperLimitForDeltaT() As Single
+        If GetIC(0) Is Nothing Then Return 150
+        Return GetIC(0).GetThermostat().GetProfile(1).GetExtremeValue(True)
+    End Function
+
+    ''' <summary>Lowest lower-limit set point (thermostat profile 2) of the first assigned internal condition; -50 without one.</summary>
+    Public Function GetLowerLimitForDeltaT() As Single
+        If GetIC(0) Is Nothing Then Return -50
+        Return GetIC(0).GetThermostat().GetProfile(2).GetExtremeValue(False)
+    End Function
 
     Public Property name As String
         Get
@@ -63,46 +102,37 @@ Public Class zone
         dscDataField = CType(data.Clone(), Single())
     End Sub
 
-    <DataMember> Private descriptionField As String = ""
-    <DataMember> Private assignedICsField As New List(Of InternalCondition)
+    <DataMember> Public Property colour As UInteger
+    <DataMember> Public Property floorArea As Single
+    <DataMember> Public Property volume As Single
+    <DataMember> Public Property length As Single
+    <DataMember> Public Property facadeLength As Single
+    <DataMember> Public Property exposedPerimeter As Single
+    <DataMember> Public Property wallFloorAreaRatio As Single
+    <DataMember> Public Property daylightFactor As Single
+    <DataMember> Private roomsField As New List(Of room)
+    <DataMember> Private surfacesField As New List(Of zoneSurface)
 
-    Public Property description As String
-        Get
-            Return descriptionField
-        End Get
-        Set(value As String)
-            descriptionField = value
-        End Set
-    End Property
-
-    ''' <summary>Assigns the internal condition to the zone (assign True) or takes it off (False).</summary>
-    Public Function AssignIC(ic As InternalCondition, assign As Boolean) As Boolean
-        If assignedICsField Is Nothing Then assignedICsField = New List(Of InternalCondition)
-        If ic Is Nothing Then Return False
-        If assign Then
-            If Not assignedICsField.Contains(ic) Then assignedICsField.Add(ic)
-            Return True
-        End If
-        Return assignedICsField.Remove(ic)
+    Public Function AddRoom() As room
+        Dim r As New room()
+        roomsField.Add(r)
+        Return r
     End Function
 
-    ''' <summary>The internal conditions assigned to the zone, 0-based; Nothing past the last one.</summary>
-    Public Function GetIC(index As Integer) As InternalCondition
-        If assignedICsField Is Nothing OrElse index < 0 OrElse index >= assignedICsField.Count Then Return Nothing
-        Return assignedICsField(index)
+    Public Function GetRoom(index As Integer) As room
+        If index < 0 OrElse index >= roomsField.Count Then Return Nothing
+        Return roomsField(index)
     End Function
 
-    ''' <summary>Highest value of the upper-limit thermostat profile of the zone's first internal condition.</summary>
-    Public Function GetUpperLimitForDeltaT() As Single
-        Dim ic As InternalCondition = GetIC(0)
-        If ic Is Nothing Then Return 0
-        Return ic.GetThermostat().GetProfile(Profiles.ticUL).GetExtremeValue(True)
+    Public Function AddSurface() As zoneSurface
+        Dim s As New zoneSurface()
+        s.zone = Me
+        surfacesField.Add(s)
+        Return s
     End Function
 
-    ''' <summary>Lowest value of the lower-limit thermostat profile of the zone's first internal condition.</summary>
-    Public Function GetLowerLimitForDeltaT() As Single
-        Dim ic As InternalCondition = GetIC(0)
-        If ic Is Nothing Then Return 0
-        Return ic.GetThermostat().GetProfile(Profiles.ticLL).GetExtremeValue(False)
+    Public Function GetSurface(index As Integer) As zoneSurface
+        If index < 0 OrElse index >= surfacesField.Count Then Return Nothing
+        Return surfacesField(index)
     End Function
 End Class

@@ -49,14 +49,14 @@ Module TestData
 
     Public Const ZoneGuid As String = "{5B1E2C7A-0000-4000-8000-000000000001}"
 
-    ''' <summary>A building with one zone whose internal condition sets 24/20 degC limits and 0.3 radiant emitters.</summary>
+    ''' <summary>A building with one zone whose internal condition sets 24/20 degC limits (thermostat profiles 1, 2) and 0.3 radiant emitters.</summary>
     Public Function MakeBuilding(tbdPath As String) As String
         Dim doc As New TBD.TBDDocument()
         doc.create(tbdPath)
         Dim ic = doc.Building.AddIC(Nothing)
         ic.name = "Office"
-        ic.GetThermostat().GetProfile(TBD.Profiles.ticUL).value = 24
-        ic.GetThermostat().GetProfile(TBD.Profiles.ticLL).value = 20
+        ic.GetThermostat().GetProfile(1).value = 24
+        ic.GetThermostat().GetProfile(2).value = 20
         ic.GetHeatingEmitter().radiantProportion = 0.3
         ic.GetCoolingEmitter().radiantProportion = 0.3
         Dim z = doc.Building.AddZone()
