@@ -1,5 +1,5 @@
 Imports System.Runtime.InteropServices
-Imports Interop.TBD
+Imports TBD
 
 Public Class ctlAir
 

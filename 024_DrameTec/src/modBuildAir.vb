@@ -601,7 +601,7 @@ Module modBuildAir
         ' Example: model.tbd becomes model.txt.
         OutputFilePath = Left(TBDPath, Len(TBDPath) - 3) & "txt"
         'check if it already exists. If it does, delete it (so that all obsolete airscoops are removed)
-        CoeffsFileName = Dir(LCase(OutputFilePath))
+        CoeffsFileName = Dir(OutputFilePath)
         ' Dir returns an empty string when the file is missing. The old file has to be gone,
         ' because CreateNew throws if it still exists.
         If CoeffsFileName <> "" Then Kill(OutputFilePath)
@@ -621,7 +621,7 @@ Module modBuildAir
         FStream.Close()
 
         'Set the coeffs file in the TBD file (create windPressureFile in generalDetails)
-        CoeffsFileName = Dir(LCase(OutputFilePath))
+        CoeffsFileName = Dir(OutputFilePath)
         ' Only the bare file name from Dir is stored, not the full path.
         myTBDDoc.Building.GetGeneralDetails().windPressureCoeffFile = CoeffsFileName
 

@@ -116,9 +116,8 @@ Module modFileHandling
             Select Case MsgBox("Create scoop source tbd file copy?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, UtilityName)
                 Case MsgBoxResult.Yes
                     Dim SaveFileDialog1 As New SaveFileDialog()
-                    ' Removes the file name to leave the folder, e.g. "C:\m\site.tbd" gives
-                    ' "C:\m\".
-                    Dim strTempPath As String = TBDPath.Replace(TBDPath.Split("\").Last, "")
+                    ' The folder of the TBD, e.g. "C:\m\site.tbd" gives "C:\m".
+                    Dim strTempPath As String = System.IO.Path.GetDirectoryName(TBDPath)
                     SaveFileDialog1.InitialDirectory = strTempPath
                     SaveFileDialog1.Filter = "TBD Files (*.tbd)|*.tbd"
 
@@ -142,6 +141,9 @@ Module modFileHandling
             ' opened instead.
             If strAnswer <> "" Then
                 TBDPath = strAnswer
+                myTBDDoc = New TBD.TBDDocument
+                myTBDDoc.open(TBDPath)
+                itsacopy = True
             End If
             theExplorerForm.ShowProgress("Opening TBD file...")
             TBDThread = New System.ComponentModel.BackgroundWorker()
@@ -164,11 +166,13 @@ Module modFileHandling
                 MsgBox("The selected TBD file does not have a weather file assigned. Please assign one and re-run this utility", MsgBoxStyle.Exclamation, UtilityName)
                 CloseFiles()
                 ShutDown()
+                Exit Sub
             End If
             If AlreadyCreatedAir Then
                 MsgBox("Airscoops have already been created in this TBD file. " & vbCrLf & vbCrLf & "Please re-export from the T3D and re-run this utility.", MsgBoxStyle.Exclamation, UtilityName)
                 CloseFiles()
                 ShutDown()
+                Exit Sub
             End If
             ' now check if a setup file is already in existence - if so, load it
             ScoopPath = Left(TBDPath, Len(TBDPath) - 4) & ".pas"
@@ -198,6 +202,7 @@ Module modFileHandling
                             ClearCOMObject(myTBDDoc)
                             CloseFiles()
                             ShutDown()
+                            Exit Sub
                     End Select
                 Else
                     ' hasnt actually created any sunscoop objects, so it must have previously built them, aborted and retried?
@@ -212,14 +217,14 @@ Module modFileHandling
     End Sub
 
     ''' <summary>
-    ''' Returns the text after the last backslash, e.g. "C:\m\site.tbd" gives "site.tbd". Returns an
-    ''' empty string when the path has no backslash.
+    ''' Returns the text after the last directory separator, e.g. "C:\m\site.tbd" gives "site.tbd".
+    ''' Returns an empty string when the path has no separator.
     ''' </summary>
     Private Function GetFileName(ByVal FilePath As String) As String
         Dim i As Integer
         Dim strFileName As String = ""
         For i = Len(FilePath) To 1 Step -1
-            If Mid(FilePath, i, 1) = "\" Then
+            If Mid(FilePath, i, 1) = System.IO.Path.DirectorySeparatorChar Then
                 strFileName = Mid(FilePath, i + 1, Len(FilePath) - i)
                 Exit For
             End If
@@ -341,7 +346,7 @@ Module modFileHandling
     Public Sub ClearCOMObject(ByVal obj As Object)
         Dim xxx As Integer = 0
 
-        If Not obj Is Nothing Then
+        If Not obj Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(obj) Then
             ' ReleaseComObject returns the remaining reference count, so the loop repeats until it
             ' reaches zero. After this the object cannot be used through any reference.
             Do

@@ -796,6 +796,7 @@ Module modMain
             If creationFailed Then
                 CreationThread.CancelAsync()
                 ShutDown()
+                Exit Sub
             End If
         Loop
         Dim i As Long = 0

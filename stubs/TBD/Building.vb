@@ -38,7 +38,7 @@ Public Class Building
     End Function
 
     Public Function AddZone() As zone
-        Dim z As New zone()
+        Dim z As New zone() With {.number = zonesField.Count + 1}
         zonesField.Add(z)
         Return z
     End Function

@@ -2,4 +2,5 @@
 Public Enum ConstructionTypes
     ltCONSTR_OPAQUE = 1
     ltCONSTR_GLAZING = 2
+    tcdTransparentConstruction = 2
 End Enum
