@@ -149,9 +149,18 @@ Module Harness
             AddHandler Application.ThreadException, Sub(s, e) Errors.Add(e.Exception)
         End If
         Errors.Clear()
+        Dim deadline As Date = Now.AddSeconds(60)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
+                If Now > deadline Then
+                    ' a run that never gets its explorer up or never ends fails instead of hanging the test run
+                    Errors.Add(New TimeoutException("the explorer did not finish"))
+                    deadline = Date.MaxValue
+                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                        f.Close()
+                    Next
+                End If
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     If f.GetType().Name.Contains("MessageBox") Then
                         Dim text = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
@@ -160,9 +169,10 @@ Module Harness
                         f.DialogResult = If(r = 0, If(HasButton(f, DialogResult.OK), DialogResult.OK, DialogResult.No), CType(r, DialogResult))
                         f.Close()
                     ElseIf FileDialogOf(f) IsNot Nothing Then
-                        FileDialogOf(f).FileName = fileName
-                        f.DialogResult = DialogResult.OK
-                        f.Close()
+                        ' typed into the dialog's file name box and accepted with its button
+                        Dim fd = FileDialogOf(f)
+                        CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fd), ComboBox).Text = fileName
+                        CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fd), Button).PerformClick()
                     End If
                 Next
                 Dim main As frmExplorer = Application.OpenForms.OfType(Of frmExplorer)().FirstOrDefault()

@@ -82,4 +82,60 @@ Public Class JobTests
         Assert.Equal("sun-1", d.ZoneSunCol.Single().SunscoopGUID)
     End Sub
 
+    ''' <summary>The light of the default sunscoop (250 mm, 1 m, no bends, clean, single dome) into a zone, with
+    ''' diffuse radiation a quarter of global: its area times its transmittance times 100.</summary>
+    Friend Shared Function DefaultSunscoopLight() As Double
+        Dim direct = 95.02 * 0.63 / (0.63 + 1) / 100
+        Dim diffuse = 92.18 * 1.05 / (1.05 + 1) / 100
+        Dim t = direct * 0.75 + diffuse * 0.25
+        Return t * Math.PI * 0.125 * 0.125 * 100
+    End Function
+
+    <Fact>
+    Public Sub Build_InACopyOfTheTbd_SetsDaylightFactorsAddsAirscoopZonesAndWritesTheWindPressureFile()
+        Dim path As String = TempPath(".tbd")
+        Dim doc = MakeTbd(path)
+        Dim copy As String = TempPath(".tbd")
+        Dim pas = MakeSetup(copy, {Office, "A1"}, {Office, "A1"}, {Office, "S1"}, {Store, "S1"})
+        Dim summary As String = Nothing
+        Dim messages = RunPlugin(doc, path, Sub(f)
+                                                f.ToolStripButtonBuild.PerformClick()
+                                                Dim report = Application.OpenForms.OfType(Of errForm)().Single()
+                                                summary = report.lbsumErrWrn.Text
+                                                report.buttonOK.PerformClick()
+                                            End Sub,
+                                 Function(m) If(m = "Create scoop source tbd file copy?", MsgBoxResult.Yes, 0), copy)
+        Assert.Contains("Changes applied to copied TBD file.", messages)
+        Assert.Equal("Summary: 0 error(s) and 0 warning(s)", summary)
+        ' the host's document is left as it was
+        Assert.Equal(2, Zones(doc.Building).Count)
+        Assert.Equal(2, Zones(OpenTbd(path)).Count)
+
+        Dim b = OpenTbd(copy)
+        Dim zs = Zones(b)
+        Dim lt = b.GetBuildingElement(1).GetConstruction().lightTransmittance
+        Assert.Equal((WindowArea * lt * 45 + DefaultSunscoopLight()) / ((OpaqueArea + WindowArea) * 0.76), zs(0).daylightFactor, 4)
+        Assert.Equal(DefaultSunscoopLight() / (OpaqueArea * 0.76) + 2, zs(1).daylightFactor, 4)
+        Assert.Equal("Office zoneA1(x2)S1", zs(0).description)
+        Assert.Equal("Store zoneS1", zs(1).description)
+        Dim quadrants = Enumerable.Range(1, 4).Select(Function(i) "A1 - Quadrant " & i)
+        Assert.Equal(quadrants.Concat(quadrants), zs.Skip(2).Select(Function(z) z.name))
+        ' four base surfaces per airscoop on the office roof, each linked to its quadrant's floor
+        Assert.Equal(7 + 8, Enumerable.Range(0, 99).TakeWhile(Function(i) zs(0).GetSurface(i) IsNot Nothing).Count())
+        Assert.Same(zs(2).GetSurface(0), zs(0).GetSurface(7).linkSurface)
+
+        Dim txt As String = IO.Path.ChangeExtension(copy, ".txt")
+        Assert.Equal(IO.Path.GetFileName(txt), b.GetGeneralDetails().windPressureCoeffFile)
+        Dim lines = IO.File.ReadAllLines(txt)
+        Assert.Equal("8", lines(0))
+        Assert.Equal("0 45 90 135 180 225 270 315", lines(1).Trim())
+        Assert.Equal(2 + 8, lines.Length)
+        Dim nums = Function(l As String) l.Trim().Split(" "c).Select(Function(x) Math.Round(Double.Parse(x, Globalization.CultureInfo.InvariantCulture), 4))
+        ' zone 3 (the first quadrant), surface 3 (its aperture), facing north: the favourable set unshifted
+        Assert.Equal({3, 3, 0.7, 0.4, -0.7, -0.6, -0.4, -0.6, -0.7, 0.4}, nums(lines(2)))
+        ' the second quadrant faces east: the set turned by two directions
+        Assert.Equal({4, 3, -0.7, 0.4, 0.7, 0.4, -0.7, -0.6, -0.4, -0.6}, nums(lines(3)))
+        Assert.True(OpenSetup(pas).ScoopsBuilt)
+    End Sub
+
 End Class
