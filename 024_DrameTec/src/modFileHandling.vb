@@ -143,8 +143,8 @@ Module modFileHandling
                 TBDPath = strAnswer
                 myTBDDoc = New TBD.TBDDocument
                 myTBDDoc.open(TBDPath)
-                itsacopy = True
             End If
+            itsacopy = strAnswer <> ""
             theExplorerForm.ShowProgress("Opening TBD file...")
             TBDThread = New System.ComponentModel.BackgroundWorker()
             If Not CheckFileOpenable(TBDPath) Then

@@ -149,6 +149,11 @@ Module Harness
             AddHandler Application.ThreadException, Sub(s, e) Errors.Add(e.Exception)
         End If
         Errors.Clear()
+        ' a fresh host process: the module's run state as it starts
+        DrameTec.modMain.numErrors = 0
+        DrameTec.modMain.myErrorCol.Clear()
+        DrameTec.modMain.AirAdded = False
+        DrameTec.modMain.SunAdded = False
         Dim deadline As Date = Now.AddSeconds(60)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
@@ -188,8 +193,9 @@ Module Harness
         timer.Start()
         start()
         timer.Stop()
+        ' the error report only hides itself when closed
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
+            f.Dispose()
         Next
         If Errors.Count > 0 Then Throw New Exception("handler failed", Errors(0))
         Return messages

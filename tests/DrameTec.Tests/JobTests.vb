@@ -138,4 +138,38 @@ Public Class JobTests
         Assert.True(OpenSetup(pas).ScoopsBuilt)
     End Sub
 
+    <Fact>
+    Public Sub ClearDaylightFactors_ZeroesThemInTheTbdAndTheSetup()
+        Dim path As String = TempPath(".tbd")
+        Dim doc = MakeTbd(path)
+        RunPlugin(doc, path, Sub(f) f.ToolStripButtonClearDF.PerformClick())
+        Assert.All(Zones(doc.Building), Sub(z) Assert.Equal(0.0F, z.daylightFactor))
+        Dim d = OpenSetup(IO.Path.ChangeExtension(path, ".pas"))
+        Assert.All(d.ZoneCollection, Sub(z)
+                                         Assert.Equal(0.0F, z.ExistingDF)
+                                         Assert.False(z.HasExistingDF)
+                                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Reopening_AfterASunscoopBuild_RestoresTheDaylightFactorsAndDescriptions()
+        Dim path As String = TempPath(".tbd")
+        Dim doc = MakeTbd(path)
+        MakeSetup(path, {Office, "S1"}, {Store, "S1"})
+        RunPlugin(doc, path, Sub(f)
+                                 f.ToolStripButtonBuild.PerformClick()
+                                 Application.OpenForms.OfType(Of errForm)().Single().buttonOK.PerformClick()
+                             End Sub)
+        Assert.NotEqual(2.0F, Zones(doc.Building)(1).daylightFactor)
+        Assert.Equal("Store zoneS1", Zones(doc.Building)(1).description)
+
+        Dim messages = RunPlugin(doc, path, Sub(f)
+                                            End Sub, Function(m) If(m.StartsWith("Sunscoops have already been created"), MsgBoxResult.Yes, 0))
+        Assert.Contains(messages, Function(m) m.StartsWith("Sunscoops have already been created"))
+        Dim zs = Zones(doc.Building)
+        Assert.Equal({0.0F, 2.0F}, zs.Select(Function(z) z.daylightFactor))
+        Assert.Equal({"Office zone", "Store zone"}, zs.Select(Function(z) z.description))
+        Assert.False(OpenSetup(IO.Path.ChangeExtension(path, ".pas")).ScoopsBuilt)
+    End Sub
+
 End Class
