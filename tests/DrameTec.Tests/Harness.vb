@@ -1,6 +1,9 @@
 Imports System.Reflection
 Imports DrameTec
 
+' one explorer at a time: the forms of two test classes on two threads upset the display libraries
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Makes input TBDs and setup files with the stand-ins' and the library's own API, and drives the plug-in's
 ''' explorer as a user would: message boxes are answered by their text, a file dialog gets a file name.
