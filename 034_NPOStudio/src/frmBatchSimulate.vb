@@ -523,7 +523,7 @@ Public Class frmBatchSimulate
             ' Terminate clears _thread, so a message that ended the run is not forwarded and
             ' Result stays zero.
             If _thread IsNot Nothing Then
-                Result = CallWindowProc(lpPrevWndProc, hw, uMsg, wParam, lParam)
+                Result = IntPtr.Zero
             End If
 
             Return Result
@@ -638,10 +638,11 @@ Public Class frmBatchSimulate
                 Exit Sub
             End If
 
-            ' The previous window procedure is kept for the CallWindowProc call in WindowProc.
-            lpPrevWndProc = SetWindowLongPtrA(gHW, _
-                                           CType(GWL_WNDPROC, IntPtr), _
-                                           CType(myDelegate, WindowProcDelegate))
+            ' The managed equivalent of hooking the window: a message window, whose handle the engine is given,
+            ' hands its progress messages to WindowProc on the hidden form's thread.
+            Dim interceptor As New EDSL.Controls.WinMessageInterceptor()
+            AddHandler interceptor.WindowMessageReceived, Sub(m) If m.Msg = &H401 OrElse m.Msg = &H465 Then _control.BeginInvoke(myDelegate, m.HWnd, New IntPtr(m.Msg), m.WParam, m.LParam)
+            gHW = New IntPtr(interceptor.getHandle())
             IsHooked = True
         End Sub
 

@@ -171,10 +171,10 @@ Public Class frmGeometryWzd
                 ' cmbRegulation_SelectedIndexChanged, which writes the year back and refills the
                 ' climate zones.
                 cmbRegulation.Items.Clear()
-                cmbRegulation.Items.Add(New ComboItem(regYear.Y2004, Project.RegYearToString(regYear.Y2004)))
-                cmbRegulation.Items.Add(New ComboItem(regYear.Y2010, Project.RegYearToString(regYear.Y2010)))
-                cmbRegulation.Items.Add(New ComboItem(regYear.Y2013, Project.RegYearToString(regYear.Y2013)))
-                cmbRegulation.Items.Add(New ComboItem(regYear.Y2016, Project.RegYearToString(regYear.Y2016)))
+                cmbRegulation.Items.Add(New ComboItem(regYear.reg2007, Project.RegYearToString(regYear.reg2007)))
+                cmbRegulation.Items.Add(New ComboItem(regYear.reg2010, Project.RegYearToString(regYear.reg2010)))
+                cmbRegulation.Items.Add(New ComboItem(regYear.reg2013, Project.RegYearToString(regYear.reg2013)))
+                cmbRegulation.Items.Add(New ComboItem(regYear.reg2016, Project.RegYearToString(regYear.reg2016)))
 
                 For i As Integer = 0 To cmbRegulation.Items.Count - 1
                     If CType(cmbRegulation.Items(i), ComboItem).EnumValue = My.Forms.frmMain.myProject.WzdGeometry.WzdGeometryRegYear Then
@@ -326,95 +326,95 @@ Public Class frmGeometryWzd
     End Function
 
     Private Sub RoofsInsulationEntirelyAboveDeckToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RoofsInsulationEntirelyAboveDeckToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_RoofsInsulationEntirelyAboveDeck)
+        UpdateBEType(ComponentType.Roofs_InsulationEntirelyAboveDeck)
     End Sub
 
     Private Sub RoofsMetalBuildingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RoofsMetalBuildingToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_RoofsMetalBuilding)
+        UpdateBEType(ComponentType.Roofs_MetalBuilding)
     End Sub
 
     Private Sub RoofsAtticAndOtherToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RoofsAtticAndOtherToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_RoofsAtticAndOther)
+        UpdateBEType(ComponentType.Roofs_AtticAndOther)
     End Sub
 
     Private Sub WallsAboveGradeMassToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles WallsAboveGradeMassToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_WallsAboveGradeMass)
+        UpdateBEType(ComponentType.WallsAboveGrade_Mass)
     End Sub
 
     Private Sub WallsAboveGradeMetalBuildingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles WallsAboveGradeMetalBuildingToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_WallsAboveGradeMetalBuilding)
+        UpdateBEType(ComponentType.WallsAboveGrade_MetalBuilding)
     End Sub
 
     Private Sub WallsAboveGradeSteelFramedToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles WallsAboveGradeSteelFramedToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_WallsAboveGradeSteelFramed)
+        UpdateBEType(ComponentType.WallsAboveGrade_SteelFramed)
     End Sub
 
     Private Sub WallsAboveGradeWoodFramedAndOtherToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles WallsAboveGradeWoodFramedAndOtherToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_WallsAboveGradeWoodFramedAndOther)
+        UpdateBEType(ComponentType.WallsAboveGrade_WoodFramedAndOther)
     End Sub
 
     Private Sub WallsBelowGradeBelowGradeWallToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles WallsBelowGradeBelowGradeWallToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_WallsBelowGradeBelowGradeWall)
+        UpdateBEType(ComponentType.WallsBelowGrade_BelowGradeWall)
     End Sub
 
     Private Sub FloorsMassToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FloorsMassToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_FloorsMass)
+        UpdateBEType(ComponentType.Floors_Mass)
     End Sub
 
     Private Sub FloorsSteelJoistToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FloorsSteelJoistToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_FloorsSteelJoist)
+        UpdateBEType(ComponentType.Floors_SteelJoist)
     End Sub
 
     Private Sub FloorsWoodFramedAndOtherToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FloorsWoodFramedAndOtherToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_FloorsWoodFramedAndOther)
+        UpdateBEType(ComponentType.Floors_WoodFramedAndOther)
     End Sub
 
     Private Sub SlabOnGradeFloorsUnheatedToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SlabOnGradeFloorsUnheatedToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_SlabOnGradeFloorsUnheated)
+        UpdateBEType(ComponentType.SlabOnGradeFloors_Unheated)
     End Sub
 
     Private Sub SlabOnGradeFloorsHeatedToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SlabOnGradeFloorsHeatedToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_SlabOnGradeFloorsHeated)
+        UpdateBEType(ComponentType.SlabOnGradeFloors_Heated)
     End Sub
 
     Private Sub OpaqueDoorsSwingingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpaqueDoorsSwingingToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_OpaqueDoorsSwinging)
+        UpdateBEType(ComponentType.OpaqueDoors_Swinging)
     End Sub
 
     Private Sub OpaqueDoorsNonswingingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpaqueDoorsNonswingingToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_OpaqueDoorsNonswinging)
+        UpdateBEType(ComponentType.OpaqueDoors_NonSwinging)
     End Sub
 
     Private Sub VerticalGlazingNonmetalFramingallToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerticalGlazingNonmetalFramingallToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_VerticalGlazingNonmetalFramingAll)
+        UpdateBEType(ComponentType.VerticalGlazing_NonMetalFraming_All)
     End Sub
 
     Private Sub VerticalGlazingMetalFramingcurtainwallstorefrontToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerticalGlazingMetalFramingcurtainwallstorefrontToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_VerticalGlazingMetalFramingCurtainWallStoreFront)
+        UpdateBEType(ComponentType.VerticalGlazing_MetalFraming_CurtainWall_StoreFront)
     End Sub
 
     Private Sub VerticalGlazingMetalFramingentranceDoorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerticalGlazingMetalFramingentranceDoorToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_VerticalGlazingMetalFramingEntranceDoor)
+        UpdateBEType(ComponentType.VerticalGlazing_MetalFraming_EntranceDoor)
     End Sub
 
     Private Sub VerticalGlazingMetalFramingallOtherToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerticalGlazingMetalFramingallOtherToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_VerticalGlazingMetalFramingAllOther)
+        UpdateBEType(ComponentType.VerticalGlazing_MetalFraming_AllOther)
     End Sub
 
     Private Sub SkylightWithCurbGlassToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SkylightWithCurbGlassToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_SkylightWithCurbGlass)
+        UpdateBEType(ComponentType.SkylightWithCurb_Glass)
     End Sub
 
     Private Sub SkylightWithCurbPlasticToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SkylightWithCurbPlasticToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_SkylightWithCurbPlastic)
+        UpdateBEType(ComponentType.SkylightWithCurb_Plastic)
     End Sub
 
     Private Sub SkylightWithoutCurbAllToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SkylightWithoutCurbAllToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_SkylightWithoutCurbAll)
+        UpdateBEType(ComponentType.SkylightWithoutCurb_All)
     End Sub
 
     Private Sub UnassignedToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UnassignedToolStripMenuItem.Click
-        UpdateBEType(ComponentType.ComponentType_Unassigned)
+        UpdateBEType(ComponentType.Unassigned)
     End Sub
 
     ''' <summary>
@@ -978,29 +978,29 @@ Public Class frmGeometryWzd
         cmbClimateZone.Items.Clear()
 
         ' Haz3 and Haz4 are offered only for 2016, at the top of the list.
-        If My.Forms.frmMain.myProject.WzdGeometry.WzdGeometryRegYear = regYear.Y2016 Then
-            cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Haz3_Mixed, Project.ClimateZoneToString(ClimateZone.Haz3_Mixed)))
-            cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Haz4_Mixed, Project.ClimateZoneToString(ClimateZone.Haz4_Mixed)))
+        If My.Forms.frmMain.myProject.WzdGeometry.WzdGeometryRegYear = regYear.reg2016 Then
+            cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ0A, Project.ClimateZoneToString(ClimateZone.CZ0A)))
+            cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ0B, Project.ClimateZoneToString(ClimateZone.CZ0B)))
         End If
 
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone1_VeryHot, Project.ClimateZoneToString(ClimateZone.Zone1_VeryHot)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone2_Hot, Project.ClimateZoneToString(ClimateZone.Zone2_Hot)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone2a_Hot, Project.ClimateZoneToString(ClimateZone.Zone2a_Hot)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone2b_Hot, Project.ClimateZoneToString(ClimateZone.Zone2b_Hot)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone3_Warm, Project.ClimateZoneToString(ClimateZone.Zone3_Warm)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone3a_Warm, Project.ClimateZoneToString(ClimateZone.Zone3a_Warm)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone3b_Warm, Project.ClimateZoneToString(ClimateZone.Zone3b_Warm)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone3c_Warm, Project.ClimateZoneToString(ClimateZone.Zone3c_Warm)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone4_Mixed, Project.ClimateZoneToString(ClimateZone.Zone4_Mixed)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone4a_Mixed, Project.ClimateZoneToString(ClimateZone.Zone4a_Mixed)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone4b_Mixed, Project.ClimateZoneToString(ClimateZone.Zone4b_Mixed)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone4c_Mixed, Project.ClimateZoneToString(ClimateZone.Zone4c_Mixed)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone5_Cool, Project.ClimateZoneToString(ClimateZone.Zone5_Cool)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone5a_Cool, Project.ClimateZoneToString(ClimateZone.Zone5a_Cool)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone5b_Cool, Project.ClimateZoneToString(ClimateZone.Zone5b_Cool)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone6_Cold, Project.ClimateZoneToString(ClimateZone.Zone6_Cold)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.Zone7_VeryCold, Project.ClimateZoneToString(ClimateZone.Zone7_VeryCold)))
-        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.NoneApplicable, Project.ClimateZoneToString(ClimateZone.NoneApplicable)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ1A, Project.ClimateZoneToString(ClimateZone.CZ1A)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ1B, Project.ClimateZoneToString(ClimateZone.CZ1B)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ2A, Project.ClimateZoneToString(ClimateZone.CZ2A)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ2B, Project.ClimateZoneToString(ClimateZone.CZ2B)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ3A, Project.ClimateZoneToString(ClimateZone.CZ3A)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ3B, Project.ClimateZoneToString(ClimateZone.CZ3B)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ3C, Project.ClimateZoneToString(ClimateZone.CZ3C)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ4A, Project.ClimateZoneToString(ClimateZone.CZ4A)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ4B, Project.ClimateZoneToString(ClimateZone.CZ4B)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ4C, Project.ClimateZoneToString(ClimateZone.CZ4C)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ5A, Project.ClimateZoneToString(ClimateZone.CZ5A)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ5B, Project.ClimateZoneToString(ClimateZone.CZ5B)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ5C, Project.ClimateZoneToString(ClimateZone.CZ5C)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ6A, Project.ClimateZoneToString(ClimateZone.CZ6A)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ6B, Project.ClimateZoneToString(ClimateZone.CZ6B)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ7A, Project.ClimateZoneToString(ClimateZone.CZ7A)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ7B, Project.ClimateZoneToString(ClimateZone.CZ7B)))
+        cmbClimateZone.Items.Add(New ComboItem(ClimateZone.CZ8, Project.ClimateZoneToString(ClimateZone.CZ8)))
 
         ' If the stored zone is not in the rebuilt list, such as Haz3_Mixed after switching away
         ' from 2016, nothing is selected and the project keeps its old value.

@@ -68,10 +68,10 @@ Partial Public Class frmLightingWzd
                 cmbRegulation.Items.Clear()
                 ' The first argument must equal the integer value of the matching regYear, because
                 ' the saved RegYear is matched to it by CInt below.
-                cmbRegulation.Items.Add(New ComboItem(0, NPOData.Project.RegYearToString(regYear.ERI2006)))
-                cmbRegulation.Items.Add(New ComboItem(1, NPOData.Project.RegYearToString(regYear.ECB2008)))
-                cmbRegulation.Items.Add(New ComboItem(2, NPOData.Project.RegYearToString(regYear.CCB2013)))
-                cmbRegulation.Items.Add(New ComboItem(3, NPOData.Project.RegYearToString(regYear.CCB2016)))
+                cmbRegulation.Items.Add(New ComboItem(0, NPOData.Project.RegYearToString(regYear.reg2007)))
+                cmbRegulation.Items.Add(New ComboItem(1, NPOData.Project.RegYearToString(regYear.reg2010)))
+                cmbRegulation.Items.Add(New ComboItem(2, NPOData.Project.RegYearToString(regYear.reg2013)))
+                cmbRegulation.Items.Add(New ComboItem(3, NPOData.Project.RegYearToString(regYear.reg2016)))
 
                 ' Items.Clear leaves no selection, so if the saved year matches none of these keys
                 ' the combo stays blank.
@@ -83,7 +83,7 @@ Partial Public Class frmLightingWzd
                 Next
 
                 ' Any method other than Building_Area is shown as space-by-space.
-                If frmMain.myProject.WzdLighting.Method = LightingMethod.Building_Area Then
+                If frmMain.myProject.WzdLighting.Method = LightingMethod.BuildingAreaMethod Then
                     rbnBuildingArea.Checked = True
                     rbnSpaceBySpace.Checked = False
                 Else
@@ -106,13 +106,13 @@ Partial Public Class frmLightingWzd
                 ' The space-type menu follows the global regulation year, not the year saved for
                 ' this wizard. A year outside these four fills no menu.
                 Select Case NPOData.Project.globalRegYear
-                    Case regYear.ERI2006
+                    Case regYear.reg2007
                         PopulateSpaceTypeMenu()
-                    Case regYear.ECB2008
+                    Case regYear.reg2010
                         PopulateSpaceType2010Menu()
-                    Case regYear.CCB2013
+                    Case regYear.reg2013
                         PopulateSpaceType2013Menu()
-                    Case regYear.CCB2016
+                    Case regYear.reg2016
                         PopulateSpaceType2016Menu()
                 End Select
 

@@ -13,88 +13,88 @@ Partial Public Class frmLightingWzd
         mnuSpaceType.Items.Clear()
 
         'Build the 'Common' sub-menu
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Null)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Unassigned)
         ' Every sub-menu gets its own DropDownItemClicked handler because a click on a nested item
         ' is raised on the parent item's drop-down, not on mnuSpaceType. This AddHandler is what
         ' routes picks from that sub-menu to mnuSpaceType_ItemClicked. Items appear in the order
         ' they are added here.
         Dim tsiCommon As New ToolStripMenuItem(rm.GetString("LBL_Common")) : AddHandler tsiCommon.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : mnuSpaceType.Items.Add(tsiCommon)
         Dim tsiAudienceSeating As New ToolStripMenuItem(rm.GetString("LBL_AudienceSeatingArea")) : AddHandler tsiAudienceSeating.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiAudienceSeating)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingAreaPermanent, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingAreaPermanentInTheatre, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingAreaGeneral, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingAreaInTheatre, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingAreaInAuditorium, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingAreaConvention, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingAreaGymnasium, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Bank, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_Penitentiary, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_PerformingArtsTheater, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_AllOther, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_MotionPictureTheater, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_Auditorium, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_ConventionCenter, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_Gymnasium, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.BankingActivityArea, tsiAudienceSeating.DropDown)
         AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Courtroom, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Computer, tsiAudienceSeating.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ConferenceMeeting, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ComputerRoom, tsiAudienceSeating.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ConferenceMeetingMultipurpose, tsiAudienceSeating.DropDown)
         Dim tsiAtrium As New ToolStripMenuItem(rm.GetString("LBL_Atrium")) : AddHandler tsiAtrium.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiAtrium)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AtriumFirstThreeStories, tsiAtrium.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AtriumEachAdditionalStory, tsiAtrium.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Auditorium, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Atrium_First40ft, tsiAtrium.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Atrium_Above40ft, tsiAtrium.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_ExerciseCenter, tsiCommon.DropDown)
         Dim tsiClassroom As New ToolStripMenuItem(rm.GetString("LBL_ClassroomLectureTraining")) : AddHandler tsiClassroom.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiClassroom)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ClassroomLectureTraining, tsiClassroom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ClassroomLectureTrainingAndTechnology, tsiClassroom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ClassroomLectureTrainingInPenitentiary, tsiClassroom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ClassroomLectureTraining_AllOther, tsiClassroom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ClassroomLectureTraining_Preschool12thGradeLabShop, tsiClassroom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ClassroomLectureTraining_Penitentiary, tsiClassroom.DropDown)
         AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CopyPrintRoom, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.EntryElevatorLobby, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.FacultyCommon, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Lobby_Elevator, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.JudgesChambers, tsiCommon.DropDown)
         Dim tsiCorridor As New ToolStripMenuItem(rm.GetString("LBL_Corridor")) : AddHandler tsiCorridor.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiCorridor)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorFacultyCommon, tsiCorridor.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorTransition, tsiCorridor.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorGeneral, tsiCorridor.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorHospitalOrOutpatientClinic, tsiCorridor.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ElectricalMechanicalRoom, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.EqualsFloorAreaFromCeilingToFloorGreaterThanOrEqualTo50Feet2, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorTransition_VisuallyImpaired, tsiCorridor.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorTransition_AllOther, tsiCorridor.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorTransition_Manufacturing, tsiCorridor.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CorridorTransition_Hospital, tsiCorridor.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ElectricalMechanical, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ConfinementCells, tsiCommon.DropDown)
         Dim tsiDiningArea As New ToolStripMenuItem(rm.GetString("LBL_DiningArea")) : AddHandler tsiDiningArea.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiDiningArea)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningAreaBarCafeteria, tsiDiningArea.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningAreaBarServiceArea, tsiDiningArea.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningAreaGeneral, tsiDiningArea.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningAreaFamily, tsiDiningArea.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningAreaCafeteriaFastFoodDining, tsiDiningArea.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningAreaBar, tsiDiningArea.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DormitoryLivingQuarters, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.GuestRoomExceptFixedLightingMirror, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.GuestRoomFixedLightingMirror, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.HotelMotelAllOtherAreasInconsistantWithFacilityType, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Laboratory, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.FoodPreparationArea, tsiDiningArea.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningArea_VisuallyImpaired, tsiDiningArea.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningArea_AllOther, tsiDiningArea.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningArea_FamilyDining, tsiDiningArea.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningArea_CafeteriaFastFood, tsiDiningArea.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningArea_BarLoungeLeisureDining, tsiDiningArea.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Dormitory_LivingQuarters, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.FireStation_SleepingQuarters, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.GuestRoom, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.DiningArea_Penitentiary, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Laboratory_AllOther, tsiCommon.DropDown)
         Dim tsiLaboratory As New ToolStripMenuItem(rm.GetString("LBL_Laboratory")) : AddHandler tsiLaboratory.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiLaboratory)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LaboratoryClassFacility, tsiLaboratory.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Stairway, tsiLaboratory.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LoungeBreakroom, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.MenStudLoungeBoardReviewBreakroom, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Laboratory_Classrooms, tsiLaboratory.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Stairwell, tsiLaboratory.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LoungeBreakroom_AllOther, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LockerRoom, tsiCommon.DropDown)
         Dim tsiLobby As New ToolStripMenuItem(rm.GetString("LBL_Lobby")) : AddHandler tsiLobby.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiLobby)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LobbyExhibitMuseum, tsiLobby.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LobbyFacultyCommon, tsiLobby.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LobbyGeneral, tsiLobby.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LobbyPrincipalPublicEntrance, tsiLobby.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LobbyHotel, tsiLobby.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LobbyPerformingArts, tsiLobby.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.MallCorridorTransition, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_ReligousFacility, tsiLobby.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Lobby_VisuallyImpaired, tsiLobby.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Lobby_AllOther, tsiLobby.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_TransportationFacility, tsiLobby.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Lobby_Hotel, tsiLobby.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Lobby_PerformingArtsTheater, tsiLobby.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Retail_MallConcourse, tsiCommon.DropDown)
         Dim tsiLoungeBreakroom As New ToolStripMenuItem(rm.GetString("LBL_LoungeBreakroom")) : AddHandler tsiLoungeBreakroom.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiLoungeBreakroom)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LoungeBreakroomForPatients, tsiLoungeBreakroom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LoungeBreakroomForNursingStaff, tsiLoungeBreakroom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LoungeBreakroom_Healthcare, tsiLoungeBreakroom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_NursesStation, tsiLoungeBreakroom.DropDown)
         Dim tsiOffice As New ToolStripMenuItem(rm.GetString("LBL_Office")) : AddHandler tsiOffice.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiOffice)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.OfficeEnclosed, tsiOffice.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.OfficeOpenPlan, tsiOffice.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.IndoorParking, tsiOffice.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Parking, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.InteriorPhotographicPlayback, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Office_Enclosed, tsiOffice.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Office_OpenPlan, tsiOffice.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.EmergencyVehicleGarage, tsiOffice.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ParkingAreaInterior, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LoadingDockInterior, tsiCommon.DropDown)
         Dim tsiRestroom As New ToolStripMenuItem(rm.GetString("LBL_Restroom")) : AddHandler tsiRestroom.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiRestroom)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.RestroomGeneral, tsiRestroom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.RestroomInTheatreMotionPictureTheatre, tsiRestroom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ReadingRegular, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ReadingTask, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SalesImportantToTaskVisualPerformance, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Restrooms_AllOther, tsiRestroom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Restrooms_VisuallyImpaired, tsiRestroom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Library_ReadingArea, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Office_OpenPlan_WorkstationOccupancySensor, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SalesArea, tsiCommon.DropDown)
         Dim tsiStorageRoom As New ToolStripMenuItem(rm.GetString("LBL_StorageRoom")) : AddHandler tsiStorageRoom.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiCommon.DropDownItems.Add(tsiStorageRoom)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.StorageRoomLessThan50Feet2, tsiStorageRoom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.StorageRoomGreaterThanOrEqualTo50Feet2LessThan3, tsiStorageRoom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.StorageRoomGreaterThanEq3Feet, tsiStorageRoom.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.VehicularDriveway, tsiCommon.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.WorkAreaFineMaterialFabric, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.StorageRoom_LessThan50ft2, tsiStorageRoom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.StorageRoom_GreaterThanEqual50ft2, tsiStorageRoom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.StorageRoom_Hospital, tsiStorageRoom.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.VehicularMaintenanceArea, tsiCommon.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Workshop, tsiCommon.DropDown)
 
         ' The 'Specific' sub-menu sits beside 'Common' at the top level and gets its own
         ' DropDownItemClicked handler for the same reason.
@@ -102,55 +102,55 @@ Partial Public Class frmLightingWzd
         ' Nested groups inside 'Specific' also need their own handler, since their clicks are
         ' raised on their own drop-down.
         Dim tsiAssistedLiving As New ToolStripMenuItem(rm.GetString("LBL_AssistedLivingFacility")) : AddHandler tsiAssistedLiving.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiAssistedLiving)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AssemblyDining, tsiAssistedLiving.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AssemblyGeneral, tsiAssistedLiving.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AuditoriumSeatingAreaInTheatre, tsiSpecific.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AuditoriumSeatingAreaInAuditorium, tsiSpecific.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AuditoriumSeatingAreaConvention, tsiSpecific.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.PostOffice_SortingArea, tsiAssistedLiving.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AssistedLivingFacility_Recreation, tsiAssistedLiving.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AudienceSeatingArea_SportsArena, tsiSpecific.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AssistedLivingFacility_Chapel, tsiSpecific.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ConventionCenter_ExhibitSpace, tsiSpecific.DropDown)
         Dim tsiGym As New ToolStripMenuItem(rm.GetString("LBL_GymnasiumFitnessCenter")) : AddHandler tsiGym.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiGym)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.GymnasiumFitnessCenterPlayingArea, tsiGym.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.GymnasiumFitnessCenterExercise, tsiGym.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.GymnasiumFitnessCenter_PlayingArea, tsiGym.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.GymnasiumFitnessCenter_ExerciseArea, tsiGym.DropDown)
         Dim tsiHealth As New ToolStripMenuItem(rm.GetString("LBL_Healthcare")) : AddHandler tsiHealth.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiHealth)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.HealthcareClinicExamTreatment, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.HealthcareClinicWaitingArea, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.HealthcareLiftingTransferringWarmWaterPool, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.HealthcareAtRisk, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.MedicalClinicExamTreatment, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.MedicalClinicWaitingArea, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.NursingHomeMedicalExamTreatment, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.NursingHomeWaitingArea, tsiHealth.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.NursingHomeLiftingTransferringWarmWaterPool, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_OperatingRoom, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_MedicalSupplyRoom, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_PhysicalTherapy, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_Emergency, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_ExamTreatment, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_Recovery, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_PatientRoom, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.PharmacyArea, tsiHealth.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.LaundryWashingArea, tsiHealth.DropDown)
         Dim tsiLibrary As New ToolStripMenuItem(rm.GetString("LBL_Library")) : AddHandler tsiLibrary.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiLibrary)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.CardFileStacks, tsiLibrary.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ReadingAreas, tsiLibrary.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Library_Stacks, tsiLibrary.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SeatingAreaGeneral, tsiLibrary.DropDown)
         Dim tsiManufacturing As New ToolStripMenuItem(rm.GetString("LBL_Manufacturing")) : AddHandler tsiManufacturing.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiManufacturing)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AssemblyPineMechSheetMetalMetalWorkingAccurate, tsiManufacturing.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AssemblyMediumBenchWork, tsiManufacturing.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AssemblyGross, tsiManufacturing.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ExamTaskWorkVisual, tsiManufacturing.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.RegularAssemblyPhysicalPerformance, tsiManufacturing.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Manufacturing_DetailedManufacturing, tsiManufacturing.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Manufacturing_LowBay, tsiManufacturing.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Manufacturing_HighBay, tsiManufacturing.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Manufacturing_EquipmentRoom, tsiManufacturing.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Manufacturing_ExtraHighBay, tsiManufacturing.DropDown)
         Dim tsiMuseum As New ToolStripMenuItem(rm.GetString("LBL_Museum")) : AddHandler tsiMuseum.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiMuseum)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Antenna, tsiMuseum.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.MuseumGenExhibitGallery, tsiMuseum.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Nurseries, tsiSpecific.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Museum_Restoration, tsiMuseum.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Museum_GeneralExhibition, tsiMuseum.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Healthcare_Nursery, tsiSpecific.DropDown)
         Dim tsiReligious As New ToolStripMenuItem(rm.GetString("LBL_ReligiousBuildings")) : AddHandler tsiReligious.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiReligious)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ReligiousBuildingsWorshipActivity, tsiReligious.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ReligiousBuildingsPulpitPlatform, tsiReligious.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ReligiousBuildings_FellowshipHall, tsiReligious.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.ReligiousBuildings_WorshipPulpitChoir, tsiReligious.DropDown)
         Dim tsiRetail As New ToolStripMenuItem(rm.GetString("LBL_Retail")) : AddHandler tsiRetail.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiRetail)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.RetailSalesPointDisplayMerchGeneral, tsiRetail.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.RetailPointOfPurchaseVerticalSurfaceSpecificObject, tsiRetail.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Retail_DressingFittingRoom, tsiRetail.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Lobby_MotionPictureTheater, tsiRetail.DropDown)
         Dim tsiSports As New ToolStripMenuItem(rm.GetString("LBL_SportsArena")) : AddHandler tsiSports.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiSports)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArenaPlayingGymnasium, tsiSports.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArenaWithoutSpectators, tsiSports.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArenaWithSpectators, tsiSports.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArenaRing, tsiSports.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArena_CourtSportsArenaClass4, tsiSports.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArena_CourtSportsArenaClass3, tsiSports.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArena_CourtSportsArenaClass2, tsiSports.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.SportsArena_CourtSportsArenaClass1, tsiSports.DropDown)
         Dim tsiTrans As New ToolStripMenuItem(rm.GetString("LBL_Transportation")) : AddHandler tsiTrans.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiTrans)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AirportConcourse, tsiTrans.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AirportBaggageClaimArea, tsiTrans.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.AirportTicketCounter, tsiTrans.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Transportation_AirportConcourse, tsiTrans.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Transportation_BaggageArea, tsiTrans.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.Transportation_TerminalTicketCounter, tsiTrans.DropDown)
         Dim tsiWare As New ToolStripMenuItem(rm.GetString("LBL_Warehouse")) : AddHandler tsiWare.DropDownItemClicked, AddressOf mnuSpaceType_ItemClicked : tsiSpecific.DropDownItems.Add(tsiWare)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.WarehouseRaftsSeasonalStorage, tsiWare.DropDown)
-        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.WarehouseWorking, tsiWare.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.WarehouseStorage_MediumBulkyPalletized, tsiWare.DropDown)
+        AddSpaceType2016MenuItem(LightingSpaceType2016AppendixGTable3_7.WarehouseStorage_SmallerHandCarried, tsiWare.DropDown)
     End Sub
 
     ''' <summary>
@@ -209,7 +209,7 @@ Partial Public Class frmLightingWzd
         Select Case frmMain.myProject.WzdLighting.Method
             ' Whole-building uses the building-type combo and the Lighted column, and every
             ' space-by-space column is hidden.
-            Case LightingMethod.BuildingArea
+            Case LightingMethod.BuildingAreaMethod
                 cmbBuildingType.Visible = True
                 tcLighted.IsVisible = True
                 tcType.IsVisible = False
@@ -221,7 +221,7 @@ Partial Public Class frmLightingWzd
                 tcOSFlag.IsVisible = False
             ' Space-by-space replaces the building-type combo and Lighted column with the per-zone
             ' type column.
-            Case LightingMethod.SpaceByType
+            Case LightingMethod.SpaceBySpaceMethod
                 cmbBuildingType.Visible = False
                 tcLighted.IsVisible = False
                 tcType.IsVisible = True
@@ -230,7 +230,7 @@ Partial Public Class frmLightingWzd
                 Select Case frmMain.myProject.WzdLighting.RegYear
                     ' The 2009 year uses only the type column for space-by-space, so every extra
                     ' column is hidden.
-                    Case regYear.NonRes09
+                    Case regYear.reg2007
                         tcAtriumHeight.IsVisible = False
                         tcRCH.IsVisible = False
                         tcRCRCalc.IsVisible = False
@@ -239,7 +239,7 @@ Partial Public Class frmLightingWzd
                         tcOSFlag.IsVisible = False
                     ' The 2013 and 2016 years share one layout with atrium height and all RCR
                     ' columns shown and the OS flag hidden.
-                    Case regYear.NonRes13, regYear.NonRes16
+                    Case regYear.reg2010, regYear.reg2013
                         tcAtriumHeight.IsVisible = True
                         tcRCH.IsVisible = True
                         tcRCRCalc.IsVisible = True
@@ -248,7 +248,7 @@ Partial Public Class frmLightingWzd
                         tcOSFlag.IsVisible = False
                     ' The 2019 year hides the RCR columns and shows the OS flag instead, while
                     ' atrium height stays visible.
-                    Case regYear.NonRes19
+                    Case regYear.reg2016
                         tcAtriumHeight.IsVisible = True
                         tcRCH.IsVisible = False
                         tcRCRCalc.IsVisible = False
@@ -271,7 +271,7 @@ Partial Public Class frmLightingWzd
         If rbnBuildingArea.Checked Then
             ' Method is stored in the project before ShowRightStuff runs, because ShowRightStuff
             ' reads it back from there.
-            frmMain.myProject.WzdLighting.Method = LightingMethod.BuildingArea
+            frmMain.myProject.WzdLighting.Method = LightingMethod.BuildingAreaMethod
             ShowRightStuff()
         End If
     End Sub
@@ -287,7 +287,7 @@ Partial Public Class frmLightingWzd
         If rbnSpaceBySpace.Checked Then
             ' Method is stored in the project before ShowRightStuff runs, because ShowRightStuff
             ' reads it back from there.
-            frmMain.myProject.WzdLighting.Method = LightingMethod.SpaceByType
+            frmMain.myProject.WzdLighting.Method = LightingMethod.SpaceBySpaceMethod
             ShowRightStuff()
         End If
     End Sub

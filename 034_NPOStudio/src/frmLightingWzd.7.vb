@@ -180,7 +180,7 @@ Partial Public Class frmLightingWzd
         ' The building-area method offers only the lighted/unlighted menu. Space types apply
         ' only to the space-by-space method.
         If e.Button = MouseButtons.Right Then
-            If My.Forms.frmMain.myProject.WzdLighting.Method = LightingMethod.BuildingArea Then
+            If My.Forms.frmMain.myProject.WzdLighting.Method = LightingMethod.BuildingAreaMethod Then
                 mnuLightedArea.Show(tvaZones, e.Location)
                 Return
             End If
@@ -194,7 +194,7 @@ Partial Public Class frmLightingWzd
     ''' list counts as all unassigned.
     ''' </summary>
     Private Sub btnRun_Click(sender As Object, e As EventArgs) Handles btnRun.Click
-        If My.Forms.frmMain.myProject.WzdLighting.Method = LightingMethod.BuildingArea Then
+        If My.Forms.frmMain.myProject.WzdLighting.Method = LightingMethod.BuildingAreaMethod Then
             If My.Forms.frmMain.myProject.WzdLighting.Building.BuildingType = LightingBuildingType.Unassigned Then
                 MsgBox(rm.GetString("LBL_BuildingTypeSetToUnassignedNoAdjustmentsCanBeMade"), MsgBoxStyle.OkOnly)
                 Return
@@ -428,14 +428,14 @@ Partial Public Class frmLightingWzd
                 If isGroupField AndAlso lightGroup IsNot Nothing Then
                     For Each lz In lightGroup.ChildZones
                         Select Case Project.globalRegYear
-                            Case regYear.reg2004 '2007
+                            Case regYear.reg2007 '2007
                                 If previousValue = Integer.MinValue Then 'first time through
                                     previousValue = lz.SpaceType.spaceType2007
                                     lightZone.SpaceType.spaceType2007 = previousValue
                                 ElseIf previousValue = lz.SpaceType.spaceType2007 Then 'continuing
                                     'Do nothing
                                 Else 'changed, therefore, multiple selected
-                                    lightZone.SpaceType.spaceType2007 = LightingSpaceType.MultipleSelected
+                                    lightZone.SpaceType.spaceType2007 = LightingSpaceType.Various
                                 End If
                             Case regYear.reg2010 '2010
                                 If previousValue = Integer.MinValue Then 'first time through
@@ -444,7 +444,7 @@ Partial Public Class frmLightingWzd
                                 ElseIf previousValue = lz.SpaceType.spaceType2010 Then 'continuing
                                     'Do nothing
                                 Else 'changed, therefore, multiple selected
-                                    lightZone.SpaceType.spaceType2010 = LightingSpaceType2010.MultipleSelected
+                                    lightZone.SpaceType.spaceType2010 = LightingSpaceType2010.Various
                                 End If
                             Case regYear.reg2013 '2013
                                 If previousValue = Integer.MinValue Then 'first time through
@@ -453,7 +453,7 @@ Partial Public Class frmLightingWzd
                                 ElseIf previousValue = lz.SpaceType.spaceType2013 Then 'continuing
                                     'Do nothing
                                 Else 'changed, therefore, multiple selected
-                                    lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.MultipleSelected
+                                    lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.Various
                                 End If
                             Case regYear.reg2016 '2016
                                 If previousValue = Integer.MinValue Then 'first time through
@@ -462,13 +462,13 @@ Partial Public Class frmLightingWzd
                                 ElseIf previousValue = lz.SpaceType.spaceType2016 Then 'continuing
                                     'Do nothing
                                 Else 'changed, therefore, multiple selected
-                                    lightZone.SpaceType.spaceType2016 = LightingSpaceType2016AppendixGTable3_7.MultipleSelected
+                                    lightZone.SpaceType.spaceType2016 = LightingSpaceType2016AppendixGTable3_7.Various
                                 End If
                         End Select
                     Next
                 End If
                 Select Case Project.globalRegYear
-                    Case regYear.reg2004 '2007
+                    Case regYear.reg2007 '2007
                         spacename = lightZone.SpaceType.spaceType2007.ToString
                     Case regYear.reg2010 '2010
                         spacename = lightZone.SpaceType.spaceType2010.ToString
@@ -517,7 +517,7 @@ Partial Public Class frmLightingWzd
             Get
                 Dim rchText As String = "-"
                 Select Case Project.globalRegYear
-                    Case regYear.reg2004 '2007
+                    Case regYear.reg2007 '2007
                         rchText = "N/A" 'we don't support 9.0 modeling
                     Case regYear.reg2010 '2010
                         Dim objTasConverter As New TasConv.TasConverter

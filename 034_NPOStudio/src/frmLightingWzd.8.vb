@@ -21,14 +21,14 @@ Partial Public Class frmLightingWzd
                     RCRFormat = "-"
                 Else
                     Select Case Project.globalRegYear
-                        Case regYear.None
+                        Case regYear.reg2007
                             RCRFormat = "N/A"
-                        Case regYear.Year2010, regYear.Year2013
+                        Case regYear.reg2010, regYear.reg2013
                             ' Rounded to two places, so an RCR of 3.14159 shows as "3.14".
                             RCRFormat = CStr(Math.Round(CDbl(lightZone.SpaceType.RCR), 2))
                         ' Year2016 leaves the "-" default. The limit below is left as an empty
                         ' string.
-                        Case regYear.Year2016
+                        Case regYear.reg2016
                     End Select
                 End If
                 Return RCRFormat
@@ -42,9 +42,9 @@ Partial Public Class frmLightingWzd
                     RCRLimitFormat = "-"
                 Else
                     Select Case Project.globalRegYear
-                        Case regYear.None
+                        Case regYear.reg2007
                             RCRLimitFormat = "N/A"
-                        Case regYear.Year2010, regYear.Year2013
+                        Case regYear.reg2010, regYear.reg2013
                             Select Case lightZone.SpaceType.RCRLimit
                                 ' RCRLimit uses sentinels: -2 shows the corridor rule and -1 shows
                                 ' N/A. Any other value is printed as a number.
@@ -52,7 +52,7 @@ Partial Public Class frmLightingWzd
                                 Case Is = -1 : RCRLimitFormat = "N/A"
                                 Case Else : RCRLimitFormat = CStr(lightZone.SpaceType.RCRLimit)
                             End Select
-                        Case regYear.Year2016
+                        Case regYear.reg2016
                     End Select
                 End If
                 Return RCRLimitFormat
@@ -68,9 +68,9 @@ Partial Public Class frmLightingWzd
                     rcrSettingFlag = ""
                 Else
                     Select Case Project.globalRegYear
-                        Case regYear.None
+                        Case regYear.reg2007
                             rcrSettingFlag = "Default"
-                        Case regYear.Year2010, regYear.Year2013
+                        Case regYear.reg2010, regYear.reg2013
                             Select Case lightZone.SpaceType.RCRLimit
                                 ' These sentinel limits have no numeric RCR comparison, so only
                                 ' the user flag can mark them exceeded.
@@ -95,7 +95,7 @@ Partial Public Class frmLightingWzd
                                         rcrSettingFlag = "Default"
                                     End If
                             End Select
-                        Case regYear.Year2016
+                        Case regYear.reg2016
                     End Select
                 End If
                 Return rcrSettingFlag
@@ -114,21 +114,21 @@ Partial Public Class frmLightingWzd
                 Dim hgtFormat As String = "-"
                 'No override from the light Group, this is a zone only property
                 Select Case Project.globalRegYear
-                    Case regYear.None
+                    Case regYear.reg2007
                         hgtFormat = "N/A"
-                    Case regYear.Year2010
+                    Case regYear.reg2010
                         ' Height is only shown for atrium space types of the chosen year. All
                         ' other types keep "-".
-                        If (lightZone.SpaceType.spaceType2010 = LightingSpaceType2010.ZBldgAtriumLess35 Or lightZone.SpaceType.spaceType2010 = LightingSpaceType2010.ZBldgAtrium35_55) Then
+                        If (lightZone.SpaceType.spaceType2010 = LightingSpaceType2010.Atrium_First40ft Or lightZone.SpaceType.spaceType2010 = LightingSpaceType2010.Atrium_Above40ft) Then
                             hgtFormat = (New TasConverter).GetStringByValue(lightZone.SpaceType.AtriumHeight, 12, 0, -1)
                         End If
-                    Case regYear.Year2013
+                    Case regYear.reg2013
                         ' 2013 also counts VolumeAtrium as an atrium, unlike 2010 and 2016.
-                        If (lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.ZBldgAtriumLess35 Or lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.ZBldgAtrium35_55 Or lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.VolumeAtrium) Then
+                        If (lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.Atrium_First20ft Or lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.Atrium_Second20ft Or lightZone.SpaceType.spaceType2013 = LightingSpaceType2013.Atrium_Above40ft) Then
                             hgtFormat = (New TasConverter).GetStringByValue(lightZone.SpaceType.AtriumHeight, 12, 0, -1)
                         End If
-                    Case regYear.Year2016
-                        If (lightZone.SpaceType.spaceType2016 = LightingSpaceType2016AppendixGTable3_7.ZBldgATRIUMLess35 Or lightZone.SpaceType.spaceType2016 = LightingSpaceType2016AppendixGTable3_7.ZBldgATRIUM35to55) Then
+                    Case regYear.reg2016
+                        If (lightZone.SpaceType.spaceType2016 = LightingSpaceType2016AppendixGTable3_7.Atrium_First40ft Or lightZone.SpaceType.spaceType2016 = LightingSpaceType2016AppendixGTable3_7.Atrium_Above40ft) Then
                             hgtFormat = (New TasConverter).GetStringByValue(lightZone.SpaceType.AtriumHeight, 12, 0, -1)
                         End If
                 End Select
@@ -157,7 +157,7 @@ Partial Public Class frmLightingWzd
                 Select Case Project.globalRegYear
                     ' The flag is only reported for 2016. Other years show False without changing
                     ' the stored flag.
-                    Case regYear.Year2016
+                    Case regYear.reg2016
                         osFlag = lightZone.SpaceType.OSFlag
                 End Select
                 Return osFlag

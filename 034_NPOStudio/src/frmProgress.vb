@@ -92,7 +92,7 @@ Public Class frmProgress
             Dim fd As FileDetails = CType(node.Tag, FileDetails)
             ' Only baseline orientations qualify. The ".tpd" test is case-sensitive, so ".TPD"
             ' falls through to the message in the Else.
-            If fd.NPOType <> NPOType.Proposed AndAlso fd.NPOType <> NPOType.All AndAlso fd.FilePath.EndsWith(".tpd") Then
+            If fd.NPOType <> NPOType.Proposed AndAlso fd.NPOType <> NPOType.Budget AndAlso fd.FilePath.EndsWith(".tpd") Then
                 tpdPath = fd.FilePath
                 ext = ".tpd"
                 ' This is the orientation suffix of the selected file, and each sibling name is
@@ -105,7 +105,7 @@ Public Class frmProgress
                 If tpdPath.EndsWith("270.tpd") Then ext = "270.tpd"
                 If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath : Exit Sub
                 ' The selected orientation is skipped, so the file is never copied onto itself.
-                If fd.NPOType <> NPOType.Base0 Then
+                If fd.NPOType <> NPOType.Baseline0 Then
                     ' An existing target must be openable before it is overwritten. A failure at a
                     ' later orientation exits with the earlier copies already written.
                     If File.Exists(tpdPath.Replace(ext, "000.tpd")) Then
@@ -113,19 +113,19 @@ Public Class frmProgress
                     End If
                     File.Copy(tpdPath, tpdPath.Replace(ext, "000.tpd"), True)
                 End If
-                If fd.NPOType <> NPOType.Base90 Then
+                If fd.NPOType <> NPOType.Baseline90 Then
                     If File.Exists(tpdPath.Replace(ext, "090.tpd")) Then
                         If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "090.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "090.tpd") : Exit Sub
                     End If
                     File.Copy(tpdPath, tpdPath.Replace(ext, "090.tpd"), True)
                 End If
-                If fd.NPOType <> NPOType.Base180 Then
+                If fd.NPOType <> NPOType.Baseline180 Then
                     If File.Exists(tpdPath.Replace(ext, "180.tpd")) Then
                         If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "180.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "180.tpd") : Exit Sub
                     End If
                     File.Copy(tpdPath, tpdPath.Replace(ext, "180.tpd"), True)
                 End If
-                If fd.NPOType <> NPOType.Base270 Then
+                If fd.NPOType <> NPOType.Baseline270 Then
                     If File.Exists(tpdPath.Replace(ext, "270.tpd")) Then
                         If Not EDSL.Controls.FileAccess.TryOpenFile(tpdPath.Replace(ext, "270.tpd")) Then e.Result = rm.GetString("STR_CouldNotOpenFile") & ControlChars.NewLine & tpdPath.Replace(ext, "270.tpd") : Exit Sub
                     End If
@@ -136,19 +136,19 @@ Public Class frmProgress
                 ' collection only.
                 Dim tsdCount As Integer = 0
                 Select Case fd.NPOType 'Make sure that the right number of TSDs exist
-                    Case NPOType.Base0
+                    Case NPOType.Baseline0
                         For Each fDet As FileDetails In projField.Baseline0Files
                             If fDet.FileName.EndsWith(".tsd") Then tsdCount += 1
                         Next
-                    Case NPOType.Base90
+                    Case NPOType.Baseline90
                         For Each fDet As FileDetails In projField.Baseline90Files
                             If fDet.FileName.EndsWith(".tsd") Then tsdCount += 1
                         Next
-                    Case NPOType.Base180
+                    Case NPOType.Baseline180
                         For Each fDet As FileDetails In projField.Baseline180Files
                             If fDet.FileName.EndsWith(".tsd") Then tsdCount += 1
                         Next
-                    Case NPOType.Base270
+                    Case NPOType.Baseline270
                         For Each fDet As FileDetails In projField.Baseline270Files
                             If fDet.FileName.EndsWith(".tsd") Then tsdCount += 1
                         Next
@@ -211,34 +211,34 @@ Public Class frmProgress
                     ' body, because that file already points at its own TSDs and TBD.
                     Select Case i
                         Case 1
-                            If fd.NPOType <> NPOType.Base0 Then
+                            If fd.NPOType <> NPOType.Baseline0 Then
                                 currentColl = projField.Baseline0Files
                                 currentExt = "000.tpd"
-                                currentNpoType = NPOType.Base0
+                                currentNpoType = NPOType.Baseline0
                                 msgIndex = rm.GetString("LBL_Generating0degSystemFile")
                             Else : GoTo jump_over0
                             End If
                         Case 2
-                            If fd.NPOType <> NPOType.Base90 Then
+                            If fd.NPOType <> NPOType.Baseline90 Then
                                 currentColl = projField.Baseline90Files
                                 currentExt = "090.tpd"
-                                currentNpoType = NPOType.Base90
+                                currentNpoType = NPOType.Baseline90
                                 msgIndex = rm.GetString("LBL_Generating90degSystemFile")
                             Else : GoTo jump_over90
                             End If
                         Case 3
-                            If fd.NPOType <> NPOType.Base180 Then
+                            If fd.NPOType <> NPOType.Baseline180 Then
                                 currentColl = projField.Baseline180Files
                                 currentExt = "180.tpd"
-                                currentNpoType = NPOType.Base180
+                                currentNpoType = NPOType.Baseline180
                                 msgIndex = rm.GetString("LBL_Generating180degSystemFile")
                             Else : GoTo jump_over180
                             End If
                         Case 4
-                            If fd.NPOType <> NPOType.Base270 Then
+                            If fd.NPOType <> NPOType.Baseline270 Then
                                 currentColl = projField.Baseline270Files
                                 currentExt = "270.tpd"
-                                currentNpoType = NPOType.Base270
+                                currentNpoType = NPOType.Baseline270
                                 msgIndex = rm.GetString("LBL_Generating270degSystemFile")
                             Else : GoTo jump_over270
                             End If
