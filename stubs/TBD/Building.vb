@@ -57,4 +57,22 @@ Public Class Building
         If index < 0 OrElse index >= schedulesField.Count Then Return Nothing
         Return schedulesField(index)
     End Function
+
+    Public Function FindZone(zoneGuid As String) As zone
+        Return FindZoneNoCreate(zoneGuid)
+    End Function
+    <DataMember> Private calendarField As New Calendar()
+    Public Function GetCalendar() As Calendar
+        Return calendarField
+    End Function
+    <DataMember> Private zoneGroupsField As New List(Of ZoneGroup)
+    Public Function GetZoneGroup(index As Integer) As ZoneGroup
+        If index < 0 OrElse index >= zoneGroupsField.Count Then Return Nothing
+        Return zoneGroupsField(index)
+    End Function
+    Public Function AddZoneGroup() As ZoneGroup
+        Dim g As New ZoneGroup()
+        zoneGroupsField.Add(g)
+        Return g
+    End Function
 End Class

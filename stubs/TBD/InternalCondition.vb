@@ -40,4 +40,23 @@ Public Class InternalCondition
         c.thermostatField = thermostatField.Copy()
         Return c
     End Function
+
+    <DataMember> Public includeSolarInMRT As Integer
+    <DataMember> Private dayTypesField As New List(Of dayType)
+    <DataMember> Private heatingEmitterField As New Emitter()
+    <DataMember> Private coolingEmitterField As New Emitter()
+    Public Function GetDayType(index As Integer) As dayType
+        If index < 0 OrElse index >= dayTypesField.Count Then Return Nothing
+        Return dayTypesField(index)
+    End Function
+    Public Sub SetDayType(dt As dayType, apply As Boolean)
+        dayTypesField.Remove(dt)
+        If apply Then dayTypesField.Add(dt)
+    End Sub
+    Public Function GetHeatingEmitter() As Emitter
+        Return heatingEmitterField
+    End Function
+    Public Function GetCoolingEmitter() As Emitter
+        Return coolingEmitterField
+    End Function
 End Class

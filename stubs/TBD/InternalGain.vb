@@ -46,4 +46,10 @@ Public Class InternalGain
         c.profilesField = profilesField.Select(Function(p) p.Copy()).ToList()
         Return c
     End Function
+
+    <DataMember> Public freshAirRate As Single
+    <DataMember> Public domesticHotWater As Single
+    <DataMember> Public lightingViewCoefficient As Single
+    <DataMember> Public occupantViewCoefficient As Single
+    <DataMember> Public equipmentViewCoefficient As Single
 End Class

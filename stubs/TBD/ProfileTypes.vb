@@ -24,4 +24,7 @@ Public Enum ProfileTypes
     ticFunctionProfile = 6
     DailyChangeToKeepValue = 7
     MonthlyChangeToKeepValue = 8
+    functionalMonthlyWithDaytypeHourlyChoice = 9
+    functionalMonthlyWithYearlyHourlyChoice = 10
+    functionPeriodDayWeekYear = 11
 End Enum

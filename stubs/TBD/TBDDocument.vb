@@ -1,5 +1,6 @@
 ' Stand-in for the host's TBD type library: a building document, kept in memory and saved to its file as plain XML.
 Public Class TBDDocument
+    Implements ITBD
     Private buildingField As Building
     Private pathField As String
     Private readOnlyField As Boolean
@@ -50,7 +51,7 @@ Public Class TBDDocument
         pathField = Nothing
     End Sub
 
-    Public ReadOnly Property Building As Building
+    Public ReadOnly Property Building As Building Implements ITBD.Building
         Get
             Return buildingField
         End Get

@@ -11,4 +11,14 @@ Public Class schedule
             nameField = value
         End Set
     End Property
+
+    <DataMember> Private valuesField As Single() = New Single(24) {}
+    Public Property values(index As Integer) As Single
+        Get
+            Return valuesField(index)
+        End Get
+        Set(v As Single)
+            valuesField(index) = v
+        End Set
+    End Property
 End Class

@@ -62,4 +62,17 @@ Public Class zone
     Public Sub SetDSCData(data As Single())
         dscDataField = CType(data.Clone(), Single())
     End Sub
+
+    <DataMember> Public floorArea As Single
+    <DataMember> Public volume As Single
+    <DataMember> Public wallFloorAreaRatio As Single
+    <DataMember> Private assignedField As New List(Of InternalCondition)
+    Public Function GetIC(index As Integer) As InternalCondition
+        If index < 0 OrElse index >= assignedField.Count Then Return Nothing
+        Return assignedField(index)
+    End Function
+    Public Sub AssignIC(ic As InternalCondition, assign As Boolean)
+        assignedField.Remove(ic)
+        If assign Then assignedField.Add(ic)
+    End Sub
 End Class
