@@ -1,7 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports TBD
 <ComClass(ICGenApp.ClassId, ICGenApp.InterfaceId, ICGenApp.EventsId)>
-<ClassInterface(ClassInterfaceType.None)>
 Public Class ICGenApp
 
 #Region "COM GUIDs"

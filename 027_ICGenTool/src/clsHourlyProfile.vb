@@ -43,14 +43,14 @@ Public Class clsHourlyProfile
     ''' <summary>
     ''' Index must be 0 to 23, or the array access throws.
     ''' </summary>
-    Default Public Property Values(ByVal Index As Short) As Single
+    Default Public Property Value(ByVal Index As Short) As Single
         Get
             If noConvert OrElse myHPType = 1 OrElse myHPType = 3 Then   'noConvert is used to display the unit, as defined in the registry
-                Values = myValues(Index)
+                Value = myValues(Index)
             Else
                 ' Temperatures are stored in the internal unit and converted for display here
                 ' unless noConvert is set.
-                Values = CSng(Converter.GetValueByValue(myValues(Index), UnitTypeEnum.kTemperatureUnitType, 0, -1))
+                Value = CSng(Converter.GetValueByValue(myValues(Index), UnitTypeEnum.kTemperatureUnitType, 0, -1))
             End If
         End Get
         Set(ByVal value As Single)
@@ -88,149 +88,149 @@ Public Class clsHourlyProfile
     End Property
 
     ''' <summary>
-    ''' These hourly properties go through Values, so temperatures come out in the display unit.
+    ''' These hourly properties go through Value, so temperatures come out in the display unit.
     ''' </summary>
     Public ReadOnly Property ValHr0() As String
         Get
-            ValHr0 = Values(0)
+            ValHr0 = Value(0)
         End Get
     End Property
 
     Public ReadOnly Property ValHr1() As String
         Get
-            ValHr1 = Values(1)
+            ValHr1 = Value(1)
         End Get
     End Property
 
     Public ReadOnly Property ValHr2() As String
         Get
-            ValHr2 = Values(2)
+            ValHr2 = Value(2)
         End Get
     End Property
 
     Public ReadOnly Property ValHr3() As String
         Get
-            ValHr3 = Values(3)
+            ValHr3 = Value(3)
         End Get
     End Property
 
     Public ReadOnly Property ValHr4() As String
         Get
-            ValHr4 = Values(4)
+            ValHr4 = Value(4)
         End Get
     End Property
 
     Public ReadOnly Property ValHr5() As String
         Get
-            ValHr5 = Values(5)
+            ValHr5 = Value(5)
         End Get
     End Property
 
     Public ReadOnly Property ValHr6() As String
         Get
-            ValHr6 = Values(6)
+            ValHr6 = Value(6)
         End Get
     End Property
 
     Public ReadOnly Property ValHr7() As String
         Get
-            ValHr7 = Values(7)
+            ValHr7 = Value(7)
         End Get
     End Property
 
     Public ReadOnly Property ValHr8() As String
         Get
-            ValHr8 = Values(8)
+            ValHr8 = Value(8)
         End Get
     End Property
 
     Public ReadOnly Property ValHr9() As String
         Get
-            ValHr9 = Values(9)
+            ValHr9 = Value(9)
         End Get
     End Property
 
     Public ReadOnly Property ValHr10() As String
         Get
-            ValHr10 = Values(10)
+            ValHr10 = Value(10)
         End Get
     End Property
 
     Public ReadOnly Property ValHr11() As String
         Get
-            ValHr11 = Values(11)
+            ValHr11 = Value(11)
         End Get
     End Property
 
     Public ReadOnly Property ValHr12() As String
         Get
-            ValHr12 = Values(12)
+            ValHr12 = Value(12)
         End Get
     End Property
 
     Public ReadOnly Property ValHr13() As String
         Get
-            ValHr13 = Values(13)
+            ValHr13 = Value(13)
         End Get
     End Property
 
     Public ReadOnly Property ValHr14() As String
         Get
-            ValHr14 = Values(14)
+            ValHr14 = Value(14)
         End Get
     End Property
 
     Public ReadOnly Property ValHr15() As String
         Get
-            ValHr15 = Values(15)
+            ValHr15 = Value(15)
         End Get
     End Property
 
     Public ReadOnly Property ValHr16() As String
         Get
-            ValHr16 = Values(16)
+            ValHr16 = Value(16)
         End Get
     End Property
 
     Public ReadOnly Property ValHr17() As String
         Get
-            ValHr17 = Values(17)
+            ValHr17 = Value(17)
         End Get
     End Property
 
     Public ReadOnly Property ValHr18() As String
         Get
-            ValHr18 = Values(18)
+            ValHr18 = Value(18)
         End Get
     End Property
 
     Public ReadOnly Property ValHr19() As String
         Get
-            ValHr19 = Values(19)
+            ValHr19 = Value(19)
         End Get
     End Property
 
     Public ReadOnly Property ValHr20() As String
         Get
-            ValHr20 = Values(20)
+            ValHr20 = Value(20)
         End Get
     End Property
 
     Public ReadOnly Property ValHr21() As String
         Get
-            ValHr21 = Values(21)
+            ValHr21 = Value(21)
         End Get
     End Property
 
     Public ReadOnly Property ValHr22() As String
         Get
-            ValHr22 = Values(22)
+            ValHr22 = Value(22)
         End Get
     End Property
 
     Public ReadOnly Property ValHr23() As String
         Get
-            ValHr23 = Values(23)
+            ValHr23 = Value(23)
         End Get
     End Property
 
@@ -350,7 +350,7 @@ Public Class clsHourlyProfile
     Public Function IsTheSameAs(ByVal testProf As clsHourlyProfile) As Boolean
         For i As Integer = 0 To 23
             ' testProf must not be Nothing. Each hour must agree within 0.01.
-            If Not IsWithin(0.01, myValues(i), testProf.Values(CShort(i))) Then Return False
+            If Not IsWithin(0.01, myValues(i), testProf.Value(CShort(i))) Then Return False
         Next
         Return True
     End Function

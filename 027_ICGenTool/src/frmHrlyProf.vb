@@ -5,6 +5,72 @@ Public Class frmHrlyProf
     Private theMainForm As frmMain
 
     ''' <summary>
+    ''' Starts the list with the built-in profiles of this kind (the rows HideNone hides first), then
+    ''' the ones the new zone rows name by default.
+    ''' </summary>
+    Public Sub New(ByVal profType As HrlyProfType, ByVal mainForm As frmMain)
+        InitializeComponent()
+        formType = profType
+        theMainForm = mainForm
+        profileList = New Collection
+        Dim keepConvert As Boolean = noConvert
+        noConvert = True
+        Select Case profType
+            Case HrlyProfType.GainProf
+                AddProfile(FmtStr("LBL_Constant"), 1, 0, 24)
+                AddProfile(FmtStr("LBL_9to5"), 0, 1, 9, 17)
+                AddProfile(FmtStr("LBL_8to6"), 0, 1, 8, 18)
+            Case HrlyProfType.ThermoPrf
+                AddProfile(FmtStr("LBL_NoCooling"), 150, 0, 24)
+                AddProfile(FmtStr("LBL_NoHeating"), -50, 0, 24)
+                AddProfile(FmtStr("FMT_ExampleCooling", If(myUnitsSystem = 1, 75, 24)), 24, 0, 24)
+                AddProfile(FmtStr("FMT_ExampleHeating", If(myUnitsSystem = 1, 68, 20)), 20, 0, 24)
+            Case HrlyProfType.HumidPrf
+                AddProfile(FmtStr("LBL_NoDehumidification"), 100, 0, 24)
+                AddProfile(FmtStr("LBL_NoHumidification"), 0, 0, 24)
+                AddProfile(FmtStr("FMT_ExampleHumidity", 50), 50, 0, 24)
+        End Select
+        noConvert = keepConvert
+        DataGridView1.DataSource = profileList
+    End Sub
+
+    ''' <summary>
+    ''' Adds a profile holding offValue, and onValue from hour fromHr up to (not including) toHr.
+    ''' </summary>
+    Private Function AddProfile(ByVal profName As String, ByVal offValue As Single, ByVal onValue As Single, ByVal fromHr As Integer, Optional ByVal toHr As Integer = 24) As clsHourlyProfile
+        Dim prof As New clsHourlyProfile
+        prof.HPType = formType
+        prof.Name = profName
+        prof.GUID = System.Guid.NewGuid().ToString()
+        For i As Short = 0 To 23
+            prof.Value(i) = If(i >= fromHr AndAlso i < toHr, onValue, offValue)
+        Next
+        profileList.Add(prof, prof.GUID)
+        Return prof
+    End Function
+
+    Private Sub btnAdd_Click(sender As Object, e As EventArgs) Handles btnAdd.Click
+        Dim i As Integer = 1
+        While IsUsedName(FmtStr("FMT_NewProfileNum", CStr(i)))
+            i += 1
+        End While
+        AddProfile(FmtStr("FMT_NewProfileNum", CStr(i)), 0, 0, 24)
+        DataGridView1.DataSource = Nothing
+        DataGridView1.DataSource = profileList
+        HideNone()
+        DataGridView1.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Adds this kind's Section J profiles from the profile database shipped beside the assembly.
+    ''' </summary>
+    Public Sub AddSectionJProfiles()
+        ImportFromDB(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frmHrlyProf).Assembly.Location), "SectionJProfiles.txt"), Me)
+        DataGridView1.DataSource = Nothing
+        DataGridView1.DataSource = profileList
+    End Sub
+
+    ''' <summary>
     ''' Hides the leading rows per profile kind: one for gain profiles (formType 1), two for
     ''' thermostat (2) and humidistat (3). The grid must already hold at least 2 or 3 rows.
     ''' </summary>
@@ -288,7 +354,7 @@ Public Class frmHrlyProf
         PasteClipboard()
     End Sub
 
-    Private Sub frmHrlyProf_Load(sender As Object, e As EventArgs)
+    Private Sub frmHrlyProf_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         btnAdd.Text = FmtStr("LBL_Add")
         btnClose.Text = FmtStr("LBL_Close")
         CopyItem.Text = FmtStr("LBL_Copy")

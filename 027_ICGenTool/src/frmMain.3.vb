@@ -271,6 +271,66 @@ Partial Class frmMain
 
     End Function
 
+    ''' <summary>
+    ''' Turns a TBD profile into 24 hourly values of the gain (hpType 1) or thermostat (2) list and
+    ''' returns the list's profile with those values, adding it when there is none. Gain values
+    ''' become fractions of peak; thermostat values stay temperatures, and peak names the profile.
+    ''' Nothing for a zero gain peak or a profile kind without hourly values.
+    ''' </summary>
+    Private Function ImportHrData(ByVal tbdProf As profile, ByVal peak As Single, ByVal hpType As Short, ByVal invert As Boolean) As clsHourlyProfile
+        Dim profForm As frmHrlyProf = If(hpType = 2, myThermoProfForm, myGainProfForm)
+        Dim newProf As New clsHourlyProfile
+        newProf.HPType = hpType
+        If hpType = 1 AndAlso peak = 0 Then Return Nothing
+        For i As Short = 0 To 23
+            Dim hrValue As Single
+            If tbdProf.type = ProfileTypes.ticHourlyProfile Then
+                hrValue = tbdProf.hourlyValues(i + 1)
+            ElseIf tbdProf.type = ProfileTypes.ticValueProfile Then
+                hrValue = tbdProf.value
+                If tbdProf.schedule IsNot Nothing AndAlso tbdProf.schedule.values(i + 1) = 0 Then hrValue = tbdProf.setbackValue
+            Else
+                Return Nothing
+            End If
+            hrValue = hrValue * tbdProf.factor
+            If hpType = 1 Then hrValue = hrValue / peak
+            newProf.Value(i) = hrValue
+        Next
+
+        Dim existing As clsHourlyProfile = profForm.AProfileLikeThisExists(newProf)
+        If existing IsNot Nothing Then Return existing
+
+        Dim profName As String = newProf.GenerateScheduleName(invert)
+        If hpType = 2 Then
+            profName = If(newProf.AllIdentical, CStr(peak), CStr(peak) & ", " & profName)
+        End If
+        newProf.Name = profName
+        Dim n As Integer = 1
+        While profForm.IsUsedName(newProf.Name)
+            n += 1
+            newProf.Name = profName & " (" & n & ")"
+        End While
+        newProf.GUID = System.Guid.NewGuid().ToString()
+        profForm.profileList.Add(newProf, newProf.GUID)
+        Return newProf
+    End Function
+
+    ''' <summary>
+    ''' Adds a building schedule to the gain profiles as its on/off (1/0) hours under the schedule's
+    ''' name, unless a profile with those values or that name is there already.
+    ''' </summary>
+    Private Sub ImportSchedule(ByVal tbdSchedule As TBD.schedule)
+        Dim newProf As New clsHourlyProfile
+        newProf.HPType = 1
+        newProf.Name = tbdSchedule.name
+        For i As Short = 0 To 23
+            newProf.Value(i) = tbdSchedule.values(i + 1)
+        Next
+        If myGainProfForm.IsUsedName(newProf.Name) OrElse myGainProfForm.AProfileLikeThisExists(newProf) IsNot Nothing Then Exit Sub
+        newProf.GUID = System.Guid.NewGuid().ToString()
+        myGainProfForm.profileList.Add(newProf, newProf.GUID)
+    End Sub
+
 #End Region
 
 #End Region

@@ -204,7 +204,7 @@ Partial Public Class frmMain
 #Region "Running Couplers"
     Private Sub dgvZones_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvZones.CellValueChanged
         ' RowIndex -1 is the header row, which has no cells to restyle.
-        If e.RowIndex <> -1 AndAlso e.ColumnIndex = 36 Then
+        If e.RowIndex <> -1 AndAlso e.ColumnIndex = 37 Then
             RefreshRow(e.RowIndex)
         End If
     End Sub
@@ -213,9 +213,9 @@ Partial Public Class frmMain
         'Update widget colors
         Dim BackColor As Color
         Dim ForeColor As Color
-        ' Column 36 is the checkbox that greys out the row. Columns 0 to 35 are restyled below, so
+        ' Column 37 is the checkbox that greys out the row. Columns 0 to 36 are restyled below, so
         ' adding or reordering grid columns means updating these indices.
-        If CType(dgvZones.Rows.Item(RowIndex).Cells(36), DataGridViewCheckBoxCell).Value = True Then
+        If CType(dgvZones.Rows.Item(RowIndex).Cells(37), DataGridViewCheckBoxCell).Value = True Then
             BackColor = System.Drawing.Color.LightGray
             ForeColor = System.Drawing.Color.Gray
         Else
@@ -223,11 +223,11 @@ Partial Public Class frmMain
             ForeColor = System.Drawing.Color.Black
         End If
 
-        For i = 0 To 35
+        For i = 0 To 36
             Select Case i
                 ' These indices must be exactly the combo box columns. CType on a cell of any
                 ' other type throws InvalidCastException.
-                Case 8, 11, 14, 18, 21, 25, 28, 31, 32, 33
+                Case 8, 11, 14, 19, 22, 26, 29, 32, 33, 34
                     'Combo boxes are weird, treat them specially
                     With CType(dgvZones.Rows.Item(RowIndex).Cells(i), DataGridViewComboBoxCell)
                         .Style.BackColor = BackColor
@@ -393,7 +393,7 @@ Partial Public Class frmMain
                     strType = "Gain"
                     headerLine = headerLine & strType & separator & vbNewLine
                     For i As Short = 1 To 24
-                        strValue = CStr(thisHourlyProf.Item(CShort(i - 1)))
+                        strValue = CStr(thisHourlyProf.Value(CShort(i - 1)))
                         ' CStr formats with the current culture, so a decimal comma is replaced by
                         ' a point. For example, 21,5 is written as 21.5 and the file reads the
                         ' same on any locale.
@@ -413,7 +413,7 @@ Partial Public Class frmMain
                     strType = "Thermostat"
                     headerLine = headerLine & strType & separator & vbNewLine
                     For i As Short = 1 To 24
-                        strValue = CStr(thisHourlyProf.Item(CShort(i - 1)))
+                        strValue = CStr(thisHourlyProf.Value(CShort(i - 1)))
                         headerLine = headerLine & strValue.Replace(",", ".") & separator
 
                         If (i Mod 6 = 0) Then
@@ -432,7 +432,7 @@ Partial Public Class frmMain
                         strType = "Humidistat"
                         headerLine = headerLine & strType & separator & vbNewLine
                         For i As Short = 1 To 24
-                            strValue = CStr(thisHourlyProf.Item(CShort(i - 1)))
+                            strValue = CStr(thisHourlyProf.Value(CShort(i - 1)))
                             headerLine = headerLine & strValue.Replace(",", ".") & separator
 
                             If (i Mod 6 = 0) Then
@@ -503,7 +503,7 @@ Partial Public Class frmMain
         For i = 0 To 23
             ' This is an exact Single comparison, so only hours equal to the extreme value are
             ' switched on; nearby values are not.
-            If (thisHP.Item(CShort(i)) = MinMax) Then
+            If (thisHP.Value(CShort(i)) = MinMax) Then
                 myNewSchedule.values(i + 1) = 1
             Else
                 myNewSchedule.values(i + 1) = 0

@@ -112,7 +112,7 @@ Module modMisc
     ''' Day types are read by index until the first Nothing, and are matched by reference, not by
     ''' name.
     ''' </summary>
-    Public Function ICAppliedOnDayType(ByVal myIC As InternalCondition, ByVal myDT As dayType) As Boolean
+    Public Function ICAppliedOnDayType(ByVal myIC As InternalCondition, ByVal myDT As TBD.dayType) As Boolean
 
         Dim i As Integer = 0
         Do While myIC.GetDayType(i) IsNot Nothing

@@ -58,7 +58,7 @@ Module modProfileDB
 			' The 24 hourly values are written as four lines of six, each value followed by a
 			' semicolon.
 			For i = 1 To 24
-				thisline = thisline & aProfile.Item(i - 1) & delim
+				thisline = thisline & aProfile.Value(i - 1) & delim
 				If (i Mod 6) = 0 Then
 					thisline = thisline & vbCrLf
 				End If
@@ -156,5 +156,45 @@ nextProf:
 		
 		ReadFromDB = fulltext
 		
+	End Function
+	''' <summary>
+	''' Reads the profiles of thisForm's kind (Gain, Thermostat, Humidistat) from a database that
+	''' SaveToDB wrote: a profile whose name is in the list takes the read values, any other is
+	''' added. True when at least one profile of that kind was read.
+	''' </summary>
+	Public Function ImportFromDB(ByVal filepath As String, ByRef thisForm As frmHrlyProf) As Boolean
+
+		Dim fulltext As String
+		Try
+			fulltext = ReadFromDB(filepath)
+		Catch
+			Return False
+		End Try
+
+		Dim profType As String = Choose(thisForm.formType, "Gain", "Thermostat", "Humidistat")
+		Dim found As Boolean = False
+		For Each section As String In fulltext.Split(New String() {"**"}, StringSplitOptions.RemoveEmptyEntries)
+			Dim fields() As String = section.Split(";"c)
+			If fields.Length < 26 OrElse fields(1).Trim() <> profType Then Continue For
+
+			Dim aProfile As clsHourlyProfile = Nothing
+			For Each testProf As clsHourlyProfile In thisForm.profileList
+				If testProf.Name = fields(0).Trim() Then aProfile = testProf
+			Next
+			If aProfile Is Nothing Then
+				aProfile = New clsHourlyProfile
+				aProfile.HPType = thisForm.formType
+				aProfile.Name = fields(0).Trim()
+				aProfile.GUID = System.Guid.NewGuid().ToString()
+				thisForm.profileList.Add(aProfile, aProfile.GUID)
+			End If
+			For i As Short = 0 To 23
+				aProfile.Value(i) = CSng(Val(fields(i + 2).Trim().Replace(",", ".")))
+			Next i
+			found = True
+		Next
+
+		Return found
+
 	End Function
 End Module
