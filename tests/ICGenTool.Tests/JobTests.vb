@@ -1,0 +1,216 @@
+Imports ICGenTool
+
+''' <summary>Each job once, from the plug-in's start on a TBD made with the stand-in's API.</summary>
+Public Class JobTests
+
+    <Fact>
+    Public Sub Import_OneICPerZone_FillsRowsFromTheDayTypesIC_AndTurnsSchedulesIntoProfiles()
+        Dim doc = Open(MakeTbd("import"))
+        Dim rows As List(Of ZoneIC) = Nothing
+        Dim gain As frmHrlyProf = Nothing, thermo As frmHrlyProf = Nothing
+        RunPlugin(doc, "",
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), 0, False, False)
+                Dim m = TryCast(f, frmMain)
+                If m IsNot Nothing AndAlso m.Enabled AndAlso m.dgvZones.DataSource IsNot Nothing AndAlso rows Is Nothing Then
+                    rows = ZoneRows(m)
+                    gain = ProfForm(m, "myGainProfForm")
+                    thermo = ProfForm(m, "myThermoProfForm")
+                    m.Close()
+                End If
+            End Sub)
+
+        Assert.Equal({"Office", "Store"}, rows.Select(Function(r) r.ZoneName))
+        Dim office = rows(0)
+        ' (7.5 + 5.5) / 130 per m² over 100 m², split 7.5 : 5.5 of 130 W
+        Assert.Equal(10, CDbl(office.NumPeople), 3)
+        Assert.Equal(75, CDbl(office.SensibleGainPerOccupant), 3)
+        Assert.Equal(55, CDbl(office.LatentGainPerOccupant), 3)
+        ' the schedule became a gain profile, and the scheduled occupancy found it
+        Assert.Equal("Office hours", office.OccProfile)
+        Dim occ = gain.ProfFromGUID(office.OccGUID)
+        Assert.Equal(1.0F, occ(7)) : Assert.Equal(1.0F, occ(18)) : Assert.Equal(0F, occ(6)) : Assert.Equal(0F, occ(19))
+        ' heating 21 from 7 to 19, else off; cooling 150 = none
+        Assert.Equal("21, 7 to 19", office.ThermLLProfile)
+        Assert.True(thermo.IsUsedName("21, 7 to 19"))
+        Assert.Equal(FmtStr("LBL_NoCooling"), office.ThermULProfile)
+        ' a zone without an IC on that day keeps the defaults
+        Assert.Equal("0", rows(1).NumPeople)
+    End Sub
+
+    <Fact>
+    Public Sub Generate_WritesICGainsThermostatAndSchedules_AssignsThemAndReplacesTheOldIC()
+        Dim file = MakeTbd("generate")
+        Dim doc = Open(file)
+        Dim clicked As Boolean = False, finished As Boolean = False
+        RunPlugin(doc, "",
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, False)
+                If TypeOf f Is frmDayTypes Then
+                    Dim d = CType(f, frmDayTypes)
+                    d.lstDays.SetItemChecked(0, True)
+                    d.btnOK.PerformClick()
+                End If
+                Dim m = TryCast(f, frmMain)
+                If m Is Nothing OrElse Not m.Enabled OrElse m.dgvZones.DataSource Is Nothing Then Return
+                If Not clicked Then
+                    clicked = True
+                    ' edit the grid: 10 people in the office, skip the store
+                    m.dgvZones(m.NumPeopleDataGridViewTextBoxColumn.Index, 0).Value = "10"
+                    m.dgvZones(m.Ignore.Index, 1).Value = True
+                    m.checkReplaceExisting.Checked = True
+                    m.checkBoxSimpleSchedules.Checked = True
+                    ClickLater(m.btnGen)
+                ElseIf Messages.Contains(FmtStr("STR_NewICsCreated")) AndAlso Not finished Then
+                    finished = True
+                    m.Close()
+                End If
+            End Sub)
+        Assert.True(doc.save())
+
+        Dim back = Open(file)
+        Dim office = Zone(back, "Office")
+        Assert.Null(office.GetIC(1))
+        Dim ic = office.GetIC(0)
+        Assert.Equal("Office - Weekday", ic.name)
+        Assert.Equal("Weekday", ic.GetDayType(0).name)
+        Assert.Null(Zone(back, "Store").GetIC(0))
+        ' occupant sensible: 10 × 75 / 100 m² on the "9 to 5" profile, as value, setback and schedule
+        Dim occ = ic.GetInternalGain().GetProfile(10)
+        Assert.Equal(7.5F, occ.factor)
+        Assert.Equal(1.0F, occ.value)
+        Assert.Equal(0F, occ.setbackValue)
+        Assert.Equal("9 to 17", occ.schedule.name)
+        Assert.Equal(1.0F, occ.schedule.values(10)) : Assert.Equal(0F, occ.schedule.values(18))
+        Assert.Equal(130.0F, ic.GetInternalGain().personGain)
+        ' thermostat: the flat example profiles become plain values
+        Assert.Equal(20.0F, ic.GetThermostat().GetProfile(2).value)
+        Assert.Equal(24.0F, ic.GetThermostat().GetProfile(1).value)
+        ' the schedule is in the building once
+        Dim names As New List(Of String)
+        Dim i As Integer = 0
+        While back.Building.GetSchedule(i) IsNot Nothing
+            names.Add(back.Building.GetSchedule(i).name) : i += 1
+        End While
+        Assert.Equal(1, names.Where(Function(n) n = "9 to 17").Count())
+    End Sub
+
+    <Fact>
+    Public Sub SectionJ_OffersSectionJProfiles_AndWritesDomesticHotWater()
+        Dim file = MakeTbd("sectionj")
+        Dim doc = Open(file)
+        Dim clicked As Boolean = False, finished As Boolean = False
+        Dim humidButtonShown As Boolean = True
+        RunPlugin(doc, "",
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, True)
+                If TypeOf f Is frmDayTypes Then
+                    Dim d = CType(f, frmDayTypes)
+                    d.lstDays.SetItemChecked(0, True)
+                    d.btnOK.PerformClick()
+                End If
+                Dim m = TryCast(f, frmMain)
+                If m Is Nothing OrElse Not m.Enabled OrElse m.dgvZones.DataSource Is Nothing Then Return
+                If Not clicked Then
+                    clicked = True
+                    humidButtonShown = m.btn_HumidProf.Visible
+                    m.dgvZones(m.PersonsPerArea.Index, 0).Value = "0.1"
+                    m.dgvZones(m.OccProfile.Index, 0).Value = "Section J Occupancy"
+                    m.dgvZones(m.DHWPerArea.Index, 0).Value = "2"
+                    m.dgvZones(m.Ignore.Index, 1).Value = True
+                    ClickLater(m.btnGen)
+                ElseIf Messages.Contains(FmtStr("STR_NewICsCreated")) AndAlso Not finished Then
+                    finished = True
+                    m.Close()
+                End If
+            End Sub)
+        doc.save()
+
+        Assert.False(humidButtonShown)
+        Dim ic = Zone(Open(file), "Office").GetIC(1)
+        Assert.Equal(2.0F, ic.GetInternalGain().domesticHotWater)
+        Dim occ = ic.GetInternalGain().GetProfile(10)
+        Assert.Equal(7.5F, occ.factor, 3)               ' 0.1 persons/m² × 75 W
+        Assert.Equal(2, CInt(occ.type))                 ' hourly values from the Section J profile
+        Assert.Equal(0.7F, occ.hourlyValues(10))
+        Assert.Equal(0.1F, occ.hourlyValues(8))
+    End Sub
+
+    <Fact>
+    Public Sub ProfileDatabase_SavedFromTheEditor_IsReadBackOnTheNextRun()
+        Dim file = MakeTbd("profiledb")
+        Dim dbFile = Path.Combine(Dir, "profiles.txt")
+        If IO.File.Exists(dbFile) Then IO.File.Delete(dbFile)
+        Dim stage As Integer = 0
+        RunPlugin(Open(file), "",
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, False)
+                Dim m = TryCast(f, frmMain)
+                If m IsNot Nothing AndAlso stage = 0 AndAlso m.Enabled AndAlso m.dgvZones.DataSource IsNot Nothing Then
+                    stage = 1
+                    m.btnHrlyProf.PerformClick()
+                End If
+                Dim p = TryCast(f, frmHrlyProf)
+                If p IsNot Nothing AndAlso stage = 1 Then
+                    stage = 2
+                    p.btnAdd.PerformClick()
+                    ClickLater(p.btnSave)
+                ElseIf p IsNot Nothing AndAlso stage = 2 AndAlso Messages.Contains(FmtStr("STR_DBSaveSuccess")) Then
+                    stage = 3
+                    p.btnClose.PerformClick()
+                    modMisc.theMainForm.Close()
+                End If
+                If stage = 2 AndAlso Not TypeOf f Is frmHrlyProf AndAlso Not TypeOf f Is frmMain Then
+                    AnswerFileDialog(Application.OpenForms.OfType(Of frmHrlyProf).First().dlgSave, dbFile)
+                End If
+            End Sub)
+        Dim text = IO.File.ReadAllText(dbFile)
+        Assert.Contains("START_DATA", text)
+        Assert.Contains("New Profile 1;" & vbCrLf & "Gain;", text)
+        Assert.DoesNotContain(FmtStr("LBL_Constant") & ";", text)
+
+        ' the next run is handed the database as the profiles path
+        Dim gain As frmHrlyProf = Nothing
+        RunPlugin(Open(file), dbFile,
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, False)
+                Dim m = TryCast(f, frmMain)
+                If m IsNot Nothing AndAlso gain Is Nothing AndAlso Messages.Contains(FmtStr("STR_DBImportSuccess")) Then
+                    gain = ProfForm(m, "myGainProfForm")
+                    m.Close()
+                End If
+            End Sub)
+        Assert.True(gain.IsUsedName("New Profile 1"))
+        Assert.Equal(0F, gain.ProfFromGUID(gain.GUIDFromName("New Profile 1"))(12))
+    End Sub
+
+    <Fact>
+    Public Sub CsvExport_WritesTheVisibleColumnsOfEveryRow()
+        Dim file = MakeTbd("csv")
+        Dim csv = Path.Combine(Dir, "grid.csv")
+        If IO.File.Exists(csv) Then IO.File.Delete(csv)
+        Dim stage As Integer = 0
+        RunPlugin(Open(file), "",
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), 0, False, False)
+                Dim m = TryCast(modMisc.theMainForm, frmMain)
+                If TypeOf f Is frmMain AndAlso stage = 0 AndAlso m.Enabled AndAlso m.dgvZones.DataSource IsNot Nothing Then
+                    stage = 1
+                    ClickLater(m.btnExcelOutput)
+                ElseIf stage = 1 AndAlso IsFileDialogOf(f, m.dlgCSVOutput) Then
+                    stage = 2
+                    AnswerFileDialog(m.dlgCSVOutput, csv)
+                ElseIf stage = 2 AndAlso TypeOf f Is frmMain Then
+                    stage = 3
+                    m.Close()
+                End If
+            End Sub)
+        Dim lines = IO.File.ReadAllLines(csv)
+        Dim sep = Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator
+        Assert.Equal(3, lines.Length)
+        Assert.StartsWith(FmtStr("LBL_Zone") & sep & FmtStr("LBL_AreaM2") & sep, lines(0))
+        Assert.StartsWith("Office" & sep & "100.00" & sep, lines(1))
+        Assert.Contains(sep & "Office hours" & sep, lines(1))
+        Assert.StartsWith("Store" & sep, lines(2))
+    End Sub
+End Class
