@@ -65,7 +65,7 @@ Public Class frmHrlyProf
     ''' Adds this kind's Section J profiles from the profile database shipped beside the assembly.
     ''' </summary>
     Public Sub AddSectionJProfiles()
-        ImportFromDB(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frmHrlyProf).Assembly.Location), "SectionJProfiles.txt"), Me)
+        ImportFromDB(IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(frmHrlyProf).Assembly.CodeBase).LocalPath), "SectionJProfiles.txt"), Me)
         DataGridView1.DataSource = Nothing
         DataGridView1.DataSource = profileList
     End Sub

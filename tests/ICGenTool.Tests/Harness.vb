@@ -1,3 +1,4 @@
+Imports System.Collections
 Imports System.Reflection
 Imports ICGenTool
 
@@ -59,6 +60,37 @@ Friend Module Harness
     ''' message boxes are answered (first button); it returns nothing and acts once per window as it wants.
     ''' </summary>
     Public Sub RunPlugin(doc As TBD.TBDDocument, profilesPath As String, onForm As Action(Of Form))
+        Dim failure As Exception = Nothing
+        Dim done As New Threading.ManualResetEvent(False)
+        uiWork.Add(Sub()
+                       Try
+                           RunOnUiThread(doc, profilesPath, onForm)
+                       Catch ex As Exception
+                           failure = ex
+                       End Try
+                       done.Set()
+                   End Sub)
+        done.WaitOne()
+        If failure IsNot Nothing Then Throw New Exception("plug-in run failed", failure)
+    End Sub
+
+    ' One STA thread runs every plug-in window of the test run, as the host's UI thread would.
+    Private ReadOnly uiWork As New Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly uiThread As Threading.Thread = StartUiThread()
+
+    Private Function StartUiThread() As Threading.Thread
+        Dim t As New Threading.Thread(Sub()
+                                          For Each work As Action In uiWork.GetConsumingEnumerable()
+                                              work()
+                                          Next
+                                      End Sub)
+        t.IsBackground = True
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.Start()
+        Return t
+    End Function
+
+    Private Sub RunOnUiThread(doc As TBD.TBDDocument, profilesPath As String, onForm As Action(Of Form))
         Messages.Clear()
         Dim failure As Exception = Nothing
         Dim started As DateTime = DateTime.Now
