@@ -1,7 +1,8 @@
 ' The host's part for the plug-ins:
-'   PluginHost <PluginAssembly.dll> <Namespace.ClassName> <document> [RunMethodName]
+'   PluginHost <PluginAssembly.dll> <Namespace.ClassName> <document> [RunMethodName [SetPointer arguments after the document ...]]
 ' opens the stand-in document (chosen by its extension), creates the plug-in class, calls its SetPointer(doc[, path])
-' and then its run method (the first public Run* method when none is named), passing the path where the method takes one.
+' and then its run method (the first public Run* method when none is named), passing the path where the method takes one;
+' afterwards it saves the document, as the host keeps the plug-in's changes.
 Imports System.Reflection
 
 Module Program
@@ -9,7 +10,7 @@ Module Program
     <STAThread>
     Function Main(args As String()) As Integer
         If args.Length < 3 Then
-            Console.Error.WriteLine("usage: PluginHost <PluginAssembly.dll> <Namespace.ClassName> <document> [RunMethodName]")
+            Console.Error.WriteLine("usage: PluginHost <PluginAssembly.dll> <Namespace.ClassName> <document> [RunMethodName [SetPointer arguments after the document ...]]")
             Return 2
         End If
         Dim docPath As String = IO.Path.GetFullPath(args(2))
@@ -21,10 +22,12 @@ Module Program
 
         Dim pluginType As Type = Assembly.LoadFrom(IO.Path.GetFullPath(args(0))).GetType(args(1), True, True)
         Dim plugin As Object = Activator.CreateInstance(pluginType)
-        Invoke(plugin, pluginType.GetMethod("SetPointer"), doc, docPath)
+        Invoke(plugin, pluginType.GetMethod("SetPointer"), doc, docPath, args.Skip(4).ToArray())
         Dim run As MethodInfo = If(args.Length > 3, pluginType.GetMethod(args(3)),
             pluginType.GetMethods().First(Function(m) m.Name.StartsWith("Run")))
         Invoke(plugin, run, doc, docPath)
+        ' the host keeps what the plug-in changed in its open document
+        CallByName(doc, "save", CallType.Method)
         Return 0
     End Function
 
@@ -38,9 +41,12 @@ Module Program
         Return Nothing
     End Function
 
-    ' Passes the document to a parameter of a document type and the path to a String parameter.
-    Sub Invoke(target As Object, method As MethodInfo, doc As Object, path As String)
-        Dim values = method.GetParameters().Select(Function(p) If(p.ParameterType Is GetType(String), CObj(path), doc)).ToArray()
+    ' Passes the document to a parameter of a document type and the path to a String parameter;
+    ' extra command-line arguments go, in order, to the parameters after the document (then their defaults).
+    Sub Invoke(target As Object, method As MethodInfo, doc As Object, path As String, Optional extras As String() = Nothing)
+        Dim values = method.GetParameters().Select(Function(p, i) If(extras Is Nothing OrElse extras.Length = 0 OrElse i = 0,
+            If(p.ParameterType Is GetType(String), CObj(path), doc),
+            If(i <= extras.Length, Convert.ChangeType(extras(i - 1), p.ParameterType, Globalization.CultureInfo.InvariantCulture), p.DefaultValue))).ToArray()
         method.Invoke(target, values)
     End Sub
 End Module

@@ -5,6 +5,16 @@ Public Class InternalCondition
     <DataMember> Private descriptionField As String = ""
     <DataMember> Private gainField As New InternalGain()
     <DataMember> Private thermostatField As New Thermostat()
+    <DataMember> Private heatingEmitterField As New Emitter()
+    <DataMember> Private coolingEmitterField As New Emitter()
+
+    Public Function GetHeatingEmitter() As Emitter
+        Return heatingEmitterField
+    End Function
+
+    Public Function GetCoolingEmitter() As Emitter
+        Return coolingEmitterField
+    End Function
 
     Public Property name As String
         Get
@@ -38,13 +48,13 @@ Public Class InternalCondition
         c.descriptionField = descriptionField
         c.gainField = gainField.Copy()
         c.thermostatField = thermostatField.Copy()
+        c.heatingEmitterField = heatingEmitterField.Copy()
+        c.coolingEmitterField = coolingEmitterField.Copy()
         Return c
     End Function
 
     <DataMember> Public includeSolarInMRT As Integer
     <DataMember> Private dayTypesField As New List(Of dayType)
-    <DataMember> Private heatingEmitterField As New Emitter()
-    <DataMember> Private coolingEmitterField As New Emitter()
     Public Function GetDayType(index As Integer) As dayType
         If index < 0 OrElse index >= dayTypesField.Count Then Return Nothing
         Return dayTypesField(index)
@@ -53,10 +63,4 @@ Public Class InternalCondition
         dayTypesField.Remove(dt)
         If apply Then dayTypesField.Add(dt)
     End Sub
-    Public Function GetHeatingEmitter() As Emitter
-        Return heatingEmitterField
-    End Function
-    Public Function GetCoolingEmitter() As Emitter
-        Return coolingEmitterField
-    End Function
 End Class
