@@ -74,6 +74,22 @@ Friend Module Harness
         If failure IsNot Nothing Then Throw New Exception("plug-in run failed", failure)
     End Sub
 
+    ''' <summary>Runs work on the UI thread (forms made outside a plug-in run).</summary>
+    Public Sub OnUi(work As Action)
+        Dim failure As Exception = Nothing
+        Dim done As New Threading.ManualResetEvent(False)
+        uiWork.Add(Sub()
+                       Try
+                           work()
+                       Catch ex As Exception
+                           failure = ex
+                       End Try
+                       done.Set()
+                   End Sub)
+        done.WaitOne()
+        If failure IsNot Nothing Then Throw New Exception("UI work failed", failure)
+    End Sub
+
     ' One STA thread runs every plug-in window of the test run, as the host's UI thread would.
     Private ReadOnly uiWork As New Concurrent.BlockingCollection(Of Action)
     Private ReadOnly uiThread As Threading.Thread = StartUiThread()
