@@ -38,4 +38,8 @@ Public Enum ProfileTypes
     avfile = 6
     schedule = 7
     yearlySchedule = 10
+    ' the function kinds under the names of 027's callers
+    functionalMonthlyWithDaytypeHourlyChoice = 9
+    functionalMonthlyWithYearlyHourlyChoice = 10
+    functionPeriodDayWeekYear = 11
 End Enum
