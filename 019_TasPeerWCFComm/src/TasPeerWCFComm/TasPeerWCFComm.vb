@@ -11,6 +11,14 @@ Public Enum WorkType
     CBDM
     Daylight
     Shading
+    Config
+    CalcDistribution
+    SingleBuilding
+    Solar
+    Daylight6
+    CBDMCalculation = CBDM
+    Daylighting = CBDM
+    DistributedCalculation = CBDM
 End Enum
 
 ''' <summary>
@@ -28,6 +36,19 @@ Public Enum WorkerState
     BuildNumberMismatch = 64
     LicensingError = 128
     Validating = 256
+    Idle = 512
+    RegError = 1024
+    Queued = 2048
+    Unavailable = 4096
+    Quit = 8192
+    AbortedByUser = 16384
+    Available = Ready
+    Working = Busy
+    Disabled = Excluded
+    OutOfDate = BuildNumberMismatch
+    UnableToAccessFile = CannotAccessUNCDirectory
+    Note = RegError
+    validationFailed = CannotAccessUNCDirectory Or BuildNumberMismatch Or LicensingError
 End Enum
 End Namespace
 

@@ -6,6 +6,7 @@ Namespace TasPeerWCFComm
 ''' One simulation job sent between peers. Encryption covers the two file paths and the zone names.
 ''' Everything else travels as it is.
 ''' </summary>
+<DataContract>
 Public Class WorkItem
     Inherits EDSL.Controls.Security.Encryptable
 
@@ -330,6 +331,7 @@ End Class
 ''' Zone with its measuring points. Only Name is encrypted. GUID stays readable, so GetZoneFromGUID
 ''' still matches while the zone is encrypted.
 ''' </summary>
+<DataContract>
 Public Class Zone
     Inherits EDSL.Controls.Security.Encryptable
 
@@ -480,6 +482,7 @@ End Class
 ''' One measuring point. luxValueOverGroundLux is stored as given and is never computed here from
 ''' LuxValue and the zone's GroundLux.
 ''' </summary>
+<DataContract>
 Public Class LuxResult
     Implements IDisposable
 
@@ -583,6 +586,7 @@ Public Class LuxResult
 #End Region
 End Class
 
+<DataContract>
 Public Class JobSenderIdentity
     Private computerNameField As String = Environment.MachineName
     Private userNameField As String = System.Security.Principal.WindowsIdentity.GetCurrent().Name
