@@ -202,7 +202,7 @@ Public Class CBDMModel
     Public Shared Sub SaveT3DCBDMResults(actDoc As T3DDocument, Zones As List(Of CBDMZone))
         If actDoc Is Nothing = False Then
             Dim cbdmData As IWrCBDM_Data = actDoc.GetCBDMData(-1)
-            Dim actBuild As IBuilding = actDoc.Building
+            Dim actBuild As Building = actDoc.Building
             Dim cbdmCalc As WrCBDM_Calc
 
             cbdmCalc = cbdmData.AddCBDM_Calc()

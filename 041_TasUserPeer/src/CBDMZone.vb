@@ -39,7 +39,7 @@ Public MustInherit Class CBDMZone
     Public Sub New(ByVal SampleDays() As Integer)
         sampleDaysArray = SampleDays
         For Each day In SampleDays
-            For hour = 1 To 24
+            For hour As Integer = 1 To 24
                 SamplePointResults.Add(New DayHour(day, hour), Nothing)
             Next
         Next
@@ -230,7 +230,7 @@ Partial Public MustInherit Class CBDMZone
             For Each day In sampleDaysArray
                 sldoc.AddWorksheet("Day " & day.ToString)
 
-                For hour = 1 To 24
+                For hour As Integer = 1 To 24
                     colCnt = 1
                     ' An hour without results leaves its column empty. After Load that hour holds
                     ' an empty array, not Nothing.

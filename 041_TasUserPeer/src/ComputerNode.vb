@@ -28,7 +28,7 @@ Public Class computerNode
         Me.NameField = name
         workerNodeCollection = New Collection
         If ProgListField.Count = 0 Then
-            For index = 0 To prog.Images.Count - 1     ' copy 17 progress bitmaps into local list
+            For index As Integer = 0 To prog.Images.Count - 1     ' copy 17 progress bitmaps into local list
                 ProgListField.Add(prog.Images(index))
             Next
         End If

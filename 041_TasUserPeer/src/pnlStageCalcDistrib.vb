@@ -962,7 +962,7 @@ TerminateLoops:
                 End If
                 'check the version number.
                 Dim key As Microsoft.Win32.RegistryKey
-                key = My.Computer.Registry.LocalMachine.OpenSubKey("Software\CYDAFEN\TasManager")
+                key = My.Computer.Registry.LocalMachine.OpenSubKey("Software\EDSL\TasManager")
                 Dim myVersion As String = "-1"
 
                 If Not key Is Nothing Then

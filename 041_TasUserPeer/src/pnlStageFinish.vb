@@ -79,7 +79,7 @@ Public Class pnlStageFinish
         cal = calcList.Last
         Dim lr As New objLEEDCBDMCalc(CType(cal, TAS3D.WrLW_GroupCalculation), T3dActiveDoc)
         Dim t As objCBDMSettings = objCBDMSettings.GetSettings
-        t.t3dDoc = Me.T3dActiveDoc
+        t.t3dDoc = T3dActiveDoc
         For Each c As objLEEDCBDMResult In lr.results
             t.addResult(c)
         Next
@@ -109,7 +109,7 @@ Public Class pnlStageFinish
             Dim currentCalc As TAS3D.WrCBDM_Calc = getCalcs(CBDMData).Last
             Dim lr As New objNormalCBDMCalc(currentCalc, T3dActiveDoc)
             Dim t As objCBDMSettings = objCBDMSettings.GetSettings
-            t.t3dDoc = Me.T3dActiveDoc
+            t.t3dDoc = T3dActiveDoc
             For Each c As objNormalCBDMResult In lr.results
                 t.addResult(c)
             Next

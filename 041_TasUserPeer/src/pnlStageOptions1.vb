@@ -150,7 +150,7 @@ Public Class pnlStageOptions1
         Me.txtWorkingDirectory.Text = TasUserPeerGlobals.theApp.WzdData.UNCDirectory
 
         'If key value exists use it
-        Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\CYDAFEN\TasManager\Directories")
+        Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\EDSL\TasManager\Directories")
         ' When the key exists, its value replaces the UNC directory loaded above. If the
         ' SharedUNCDirectory value is missing, GetValue gives Nothing.
         If key IsNot Nothing Then
@@ -284,7 +284,7 @@ Public Class pnlStageOptions1
             txtWorkingDirectory.Text = MappedDriveResolver.ResolveToUNC(selectedPath)
 
             'Store today's dir so it will be default next time
-            Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Directories")
+            Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Directories")
             key.SetValue("SharedUNCDirectory", txtWorkingDirectory.Text)
         End If
     End Sub

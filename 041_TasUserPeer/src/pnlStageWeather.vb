@@ -219,9 +219,9 @@ Public Class pnlStageWeather
                             End If
                             chkbxShowCalibration.Checked = False
                             theApp.WzdData.Weather.SetDirectMapped(weatherMaps.Direct)
-                            theApp.WzdData.Weather.SetDiffuseMapped(weatherMaps.Direct)
+                            theApp.WzdData.Weather.SetDiffuseMapped(weatherMaps.Diffuse)
                             txtMapDirectEff.Value = weatherMaps.Direct.ToString
-                            txtMapDiffuseEff.Value = weatherMaps.Direct.ToString
+                            txtMapDiffuseEff.Value = weatherMaps.Diffuse.ToString
 
                         End If
 
@@ -302,17 +302,17 @@ Public Class pnlStageWeather
                 Next j
             Next i
 
-            .PePlot.DataShadows = Enums.DataShadows.None ' 3D effect
+            .PePlot.DataShadows = Gigasoft.ProEssentials.Enums.DataShadows.None ' 3D effect
 
             .PeUserInterface.Allow.FocalRect = False
 
-            .PePlot.Method = Enums.GraphPlottingMethod.Point
-            .PeGrid.LineControl = Enums.GridLineControl.None
-            .PeGrid.Style = Enums.GridStyle.Dot
+            .PePlot.Method = Gigasoft.ProEssentials.Enums.GraphPlottingMethod.Point
+            .PeGrid.LineControl = Gigasoft.ProEssentials.Enums.GridLineControl.None
+            .PeGrid.Style = Gigasoft.ProEssentials.Enums.GridStyle.Dot
             .PePlot.Allow.Ribbon = False
-            .PeUserInterface.Allow.Zooming = Enums.AllowZooming.HorzAndVert
+            .PeUserInterface.Allow.Zooming = Gigasoft.ProEssentials.Enums.AllowZooming.HorzAndVert
 
-            .PeUserInterface.Allow.ZoomStyle = Enums.ZoomStyle.FramedRect
+            .PeUserInterface.Allow.ZoomStyle = Gigasoft.ProEssentials.Enums.ZoomStyle.FramedRect
 
             ' Set graph titles and labels
             .PeString.MainTitle = ""
@@ -329,11 +329,11 @@ Public Class pnlStageWeather
             .PeColor.SubsetColors(1) = Color.FromArgb(128, 0, 198, 198)
             .PeFont.Fixed = True
             .PeColor.BitmapGradientMode = False
-            .PeColor.QuickStyle = Enums.QuickStyle.None
+            .PeColor.QuickStyle = Gigasoft.ProEssentials.Enums.QuickStyle.None
             .PeFont.MainTitle.Bold = False
-            .PeFont.FontSize = Enums.FontSize.Medium
-            .PeData.Precision = Enums.DataPrecision.OneDecimal
-            .PeTable.Show = Enums.GraphPlusTable.Graph
+            .PeFont.FontSize = Gigasoft.ProEssentials.Enums.FontSize.Medium
+            .PeData.Precision = Gigasoft.ProEssentials.Enums.DataPrecision.OneDecimal
+            .PeTable.Show = Gigasoft.ProEssentials.Enums.GraphPlusTable.Graph
 
             .PePlot.MarkDataPoints = True
 

@@ -48,6 +48,7 @@ Friend Module T3DFile
             Next
             x.Add(ze)
         Next
+        doc.SaveExtras(x)
         x.Save(path)
     End Sub
 
@@ -89,6 +90,7 @@ Friend Module T3DFile
                 b.Zones(i).Faces.Add(f)
             Next
         Next
+        doc.LoadExtras(x, b)
         Return b
     End Function
 
