@@ -260,7 +260,7 @@ Public Class validationResult
         Try
             ' Attempt to get a list of security permissions from the folder.  
             ' This will raise an exception if the path is read only or do not have access to view the permissions.  
-            Directory.GetAccessControl(folderPath)
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then Directory.GetAccessControl(folderPath)
 
             ' A GUID name avoids clashing with existing files. Writing 1024 bytes checks that
             ' space can really be allocated, not just that a handle opens.

@@ -244,7 +244,6 @@ Public Class WorkItem
     ''' <summary>
     ''' Always the same value as WorkItemId. Setting WorkItemId changes it.
     ''' </summary>
-    <DataMember>
     Public ReadOnly Property guid As Guid
         Get
             Return Me.privateWorkItemId
