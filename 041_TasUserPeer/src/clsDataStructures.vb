@@ -233,7 +233,7 @@ Public Class WeatherData
         Dim fullT3DPath As String = IO.Path.Combine(uncPath, calibrationT3D)
 
         Using s As IO.Stream = System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("TasUserPeer.calibration.t3d")
-            Dim buffer As Byte() = New Byte(CInt(s.Length)) {}
+            Dim buffer As Byte() = New Byte(CInt(s.Length) - 1) {}
             s.Read(buffer, 0, buffer.Length)
             IO.File.WriteAllBytes(fullT3DPath, buffer)
         End Using

@@ -406,7 +406,10 @@ Namespace LocalCBDM
             ' extract from every file
             Parallel.ForEach(Of SimulationJob)(_SimulationJobs, Sub(job)
                                                                     Trace.WriteLine($"Gathering day {job.TempT3DFile.Day}, hour {job.TempT3DFile.Hour}, path {job.TempT3DFile.FilePath}")
-                                                                    extractResultsFromFile(job, fileResultsCBDM, _args.SampleDays)
+                                                                    ' The zones' dictionaries are shared by every job, so one job fills them at a time.
+                                                                    SyncLock fileResultsCBDM
+                                                                        extractResultsFromFile(job, fileResultsCBDM, _args.SampleDays)
+                                                                    End SyncLock
                                                                     ' Each job's file is closed once its results have
                                                                     ' been read.
                                                                     job.TempT3DFile.closeT3D(False)
