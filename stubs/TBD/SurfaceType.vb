@@ -6,7 +6,7 @@ Public Enum SurfaceType
     ltINTERIOR_WALL = 2
     ltROOF_CEILING = 3
     ltEXTERIOR_FLOOR = 4
-    SurfaceType_INTERIOR = 2
+    SurfaceType_INTERIOR = 8
     SurfaceType_OPENING = 5
     SurfaceTypeOpaque = 6
     SurfaceTypeSurfaceComposite = 7
