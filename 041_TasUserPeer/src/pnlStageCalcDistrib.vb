@@ -657,7 +657,7 @@ TerminateLoops:
                     myUNCDirectory = theApp.cbdmData.WzdData.UNCDirectory
 
                 Else
-                    myUNCDirectory = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CYDAFEN\TAS\ServerRepository")
+                    myUNCDirectory = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CYDAFEN", "TAS", "ServerRepository")
                 End If
                 theApp.cbdmData.WrkDir = IO.Path.Combine(myUNCDirectory, foldername)
 
