@@ -4,4 +4,8 @@ Public Enum ConstructionTypes
     ltCONSTR_GLAZING = 2
     tcdOpaqueConstruction = 1
     tcdTransparentConstruction = 2
+    tbdExternalWall = 1
+    tbdConstructionTransparent = 2
+    tbd_transparent = 2
+    ctBasic = 1
 End Enum

@@ -6,8 +6,16 @@ Public Enum SurfaceType
     ltINTERIOR_WALL = 2
     ltROOF_CEILING = 3
     ltEXTERIOR_FLOOR = 4
+    ' the names 025 uses
+    stWall = 0
+    stSurfaceLoss = 1
+    stLink = 2
+    stCircumstance = 3
+    stInternal = 4
+    stShading = 5
+    ' the names 041 uses
     SurfaceType_INTERIOR = 8
-    SurfaceType_OPENING = 5
-    SurfaceTypeOpaque = 6
-    SurfaceTypeSurfaceComposite = 7
+    SurfaceType_OPENING = 9
+    SurfaceTypeOpaque = 10
+    SurfaceTypeSurfaceComposite = 11
 End Enum
