@@ -13,4 +13,9 @@ Public Enum SurfaceType
     stCircumstance = 3
     stInternal = 4
     stShading = 5
+    ' the names 041 uses
+    SurfaceType_INTERIOR = 8
+    SurfaceType_OPENING = 9
+    SurfaceTypeOpaque = 10
+    SurfaceTypeSurfaceComposite = 11
 End Enum
