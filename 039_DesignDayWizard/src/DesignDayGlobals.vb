@@ -175,6 +175,7 @@ Module DesignDayGlobals
     End Sub
 
     Public Sub removeDesignDays(ByRef theBuilding As TBD.Building)
+        theBuilding.ClearDesignDays()
         Dim theCalendar As TBD.Calendar = theBuilding.GetCalendar
         Dim numDayTypes As Integer = theCalendar.GetDayTypeCount
         For ddId As Integer = numDayTypes To 1 Step -1

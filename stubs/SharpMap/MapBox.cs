@@ -113,6 +113,7 @@ namespace SharpMap.Forms
             for (int i = Map.Layers.Count - 1; i >= 0; i--)
             {
                 Layer layer = Map.Layers[i];
+                if (layer is LabelLayer) continue;
                 if (MapQueryMode == MapQueryType.LayerByIndex && i != QueryLayerIndex) continue;
                 IPoint best = null;
                 double bestD = QueryGrowFactor * QueryGrowFactor;

@@ -78,6 +78,7 @@ Public Module Harness
                 Next
                 If busy OrElse form Is Nothing OrElse Not form.Visible Then Return
                 If stepIndex >= steps.Count OrElse ticks > 600 Then
+                    If ticks > 600 Then messages.Add("timed out on page " & form.wzdDesignDay.PageIndex & ": " & form.lblProgress.Text)
                     form.Close() : Return
                 End If
                 busy = True

@@ -1,3 +1,4 @@
+Imports Microsoft.Win32
 Imports DesignDayWizard
 
 ''' <summary>Each job once through the plug-in's own start, on a TBD made here; the results read back.</summary>
@@ -47,5 +48,84 @@ Public Class JobTests
         Assert.Equal(2, tsd.SimulationData.GetBuildingData().zoneCount)
         ' the two reports, as PDF
         Assert.Equal({"Custom cooling design day.pdf", "Custom heating design day.pdf"}, Directory.GetFiles(reports).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AshraeWeather_StationPickedOnTheMap_DesignConditionsGenerateAndExportToExcel()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        MakeAshraeDb(dir, {37720, "Near station", 51.6, -0.2, -3.0}, {37760, "Second station", 52.3, 0.6, -7.5},
+                     {16240, "Far station", 41.8, 12.6, 1.0})
+        Dim reports = Directory.CreateDirectory(Path.Combine(dir, "reports")).FullName
+        Dim messages As New List(Of String)
+        Dim listed As String() = Nothing
+        RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(True, True, True),
+            Act(Sub(form)
+                    ' the user clicks the second station's marker on the map
+                    Dim p = Panel(Of pnlASHRAEWeatherSetup)(form, 102)
+                    listed = p.cbxWeatherStations.Items.Cast(Of Object).Select(Function(x) x.ToString()).ToArray()
+                    p.MapBox1.Map.Center = New GeoAPI.Geometries.Coordinate(0.6, 52.3)
+                    p.MapBox1.Query(New Drawing.Point(p.MapBox1.Width \ 2, p.MapBox1.Height \ 2))
+                    form.wzdDesignDay.PerformNext()
+                End Sub),
+            SetHeatingZones("21", "0.25", "1", "1.2"),
+            SetCoolingZones("Office", "1.1"),
+            AddressOf ReportsShown,
+            ExportAll(False),
+            WaitFor(Function() Directory.GetFiles(reports).Length = 2),
+            Finish}, messages, reports)
+
+        Assert.Empty(messages)
+        ' stations within reach, nearest first
+        Assert.Equal(3, listed.Length)
+        Assert.StartsWith("Near station", listed(0)) : Assert.StartsWith("Second station", listed(1))
+        Dim doc As New TBD.TBDDocument : doc.open(tbd)
+        Dim b = doc.Building
+        Dim hdd = b.GetHeatingDesignDay(0)
+        Assert.Equal(-7.5, hdd.GetDesignDay(0).GetWeatherDay().dryBulb(1), 3)
+        Dim cdd = b.GetCoolingDesignDay(0)
+        Assert.Equal(28, Enumerable.Range(1, 24).Max(Function(h) cdd.GetDesignDay(0).GetWeatherDay().dryBulb(h)), 1)
+        ' the saved run names the station
+        Assert.Contains("<WeatherStationNumber>37760</WeatherStationNumber>", File.ReadAllText(Path.Combine(dir, "Report XMLs", "officeDD.xml")))
+        ' the two reports, as spreadsheets (CSV from the viewer stand-in)
+        Dim files = Directory.GetFiles(reports).OrderBy(Function(f) f).ToArray()
+        Assert.Equal({hdd.name & ".csv", cdd.name & ".csv"}.OrderBy(Function(f) f), files.Select(Function(f) Path.GetFileName(f)))
+        Assert.True(files.All(Function(f) New FileInfo(f).Length > 0))
+    End Sub
+
+    <Fact>
+    Public Sub CustomWeatherFromGaldavia_ThenFromTheLastRunsXml()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        MakeGaldavia(dir, 51.55F, -0.05F, 200)
+        Dim messages As New List(Of String)
+        Dim coolingOnly = Function(source As Action(Of pnlCustomWeatherSetup)) New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(False, True, False),
+            Act(Sub(form)
+                    Dim p = Panel(Of pnlCustomWeatherSetup)(form, 2)
+                    source(p)
+                    p.TabControl1.SelectedTab = p.tpgCoolingDesignCondition
+                    form.wzdDesignDay.PerformNext()
+                End Sub),
+            SetCoolingZones("Office", "1.1"),
+            AddressOf ReportsShown,
+            Finish}
+        ' first run: the peak days of the GALDAVIA year named in the registry
+        RunWizard(tbd, coolingOnly(Sub(p) p.radGALDAVIAAsSource.Checked = True), messages)
+        Assert.Empty(messages)
+        Dim doc As New TBD.TBDDocument : doc.open(tbd)
+        Assert.Equal(200, doc.Building.GetCoolingDesignDay(0).GetDesignDay(0).yearDay)
+        doc.close()
+        ' second run: the saved XML is the source (chosen by the page itself); the TBD's own peak is day 172
+        Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TBD\Paths").DeleteValue("WeatherFile")
+        RunWizard(tbd, coolingOnly(Sub(p) Assert.True(p.radXMLAsSource.Checked)), messages)
+        Assert.Empty(messages)
+        doc = New TBD.TBDDocument : doc.open(tbd)
+        Dim dd = doc.Building.GetCoolingDesignDay(0).GetDesignDay(0)
+        Assert.Equal(200, dd.yearDay)
+        Assert.Equal(32, Enumerable.Range(1, 24).Max(Function(h) dd.GetWeatherDay().dryBulb(h)), 0)
     End Sub
 End Class
