@@ -52,9 +52,13 @@ Public Module TestData
         If column.Contains("PCWD") Then Return "270"
         If column.Contains("taub") Then Return "0.45"
         If column.Contains("taud") Then Return "2.1"
-        If column.Contains("Range") Then Return "8"
-        If column.Contains("Wet_Bulb") OrElse column.Contains("WB") Then Return "19"
-        Return "28"
+        ' daily ranges: dry bulb 8 / wet bulb 3 with the design dry bulb, 7 / 2 with the design wet bulb
+        If column.Contains("Range") Then Return CStr(If(column.StartsWith("Mean_Daily_Dry"), 8, 3) - If(column.Contains("Design_Wet_Bulb"), 1, 0))
+        ' design dry bulb 30 with coincident wet bulb 20; design wet bulb 22 with coincident dry bulb 27
+        If column.StartsWith("Mean_Wet_Bulb") OrElse column.EndsWith("MCWB") Then Return "20"
+        If column.StartsWith("Mean_Dry_Bulb") OrElse column.EndsWith("MCDB") Then Return "27"
+        If column.Contains("Wet_Bulb") OrElse column.EndsWith("_WB") Then Return "22"
+        Return "30"
     End Function
 
     ''' <summary>A GALDAVIA file with one weather year at the given place, its dry bulb and radiation peaking on

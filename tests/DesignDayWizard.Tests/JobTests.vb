@@ -86,7 +86,7 @@ Public Class JobTests
         Dim hdd = b.GetHeatingDesignDay(0)
         Assert.Equal(-7.5, hdd.GetDesignDay(0).GetWeatherDay().dryBulb(1), 3)
         Dim cdd = b.GetCoolingDesignDay(0)
-        Assert.Equal(28, Enumerable.Range(1, 24).Max(Function(h) cdd.GetDesignDay(0).GetWeatherDay().dryBulb(h)), 1)
+        Assert.Equal(30, Enumerable.Range(1, 24).Max(Function(h) cdd.GetDesignDay(0).GetWeatherDay().dryBulb(h)), 1)
         ' the saved run names the station
         Assert.Contains("<WeatherStationNumber>37760</WeatherStationNumber>", File.ReadAllText(Path.Combine(dir, "Report XMLs", "officeDD.xml")))
         ' the two reports, as spreadsheets (CSV from the viewer stand-in)
