@@ -100,9 +100,9 @@ Module DesignDayGlobals
         Dim zoneGroups As New Dictionary(Of String, Collection)
         For Each sizeFactor In zonesSizeFactorDict
             ' Zones with the same heating and cooling factor pair share one group; for example,
-            ' factors 1.2 and 1 give the key "1.2,1". A zone exported only for cooling keeps
+            ' factors 1.2 and 1 give the key "1.2;1". A zone exported only for cooling keeps
             ' heating factor 1, and the reverse for heating only.
-            Dim key As String = sizeFactor.Value(0) & "," & sizeFactor.Value(1)
+            Dim key As String = sizeFactor.Value(0) & ";" & sizeFactor.Value(1)
             If zoneGroups.ContainsKey(key) Then
                 zoneGroups.Item(key).Add(sizeFactor.Key)
             Else
@@ -115,7 +115,7 @@ Module DesignDayGlobals
         For Each zoneGroup In zoneGroups
             Dim newHVACzoneGroup As TBD.ZoneGroup = Building.AddZoneGroup
             newHVACzoneGroup.type = 1
-            Dim sfacts() As String = zoneGroup.Key.Split(","c)
+            Dim sfacts() As String = zoneGroup.Key.Split(";"c)
             newHVACzoneGroup.heatingDesignFactor = CDbl(sfacts(0))
             newHVACzoneGroup.coolingDesignFactor = CDbl(sfacts(1))
             ' removeDesignDays recognises these groups by type 1 and the TBD_HVACName prefix.

@@ -128,4 +128,35 @@ Public Class JobTests
         Assert.Equal(200, dd.yearDay)
         Assert.Equal(32, Enumerable.Range(1, 24).Max(Function(h) dd.GetWeatherDay().dryBulb(h)), 0)
     End Sub
+
+    ''' <summary>Zones sharing a heating and cooling size factor go into one HVAC group that carries both factors,
+    ''' also where the decimal separator is a comma.</summary>
+    <Fact>
+    Public Sub ZoneGroupKeys_KeepBothSizeFactors_InACommaDecimalCulture()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        Dim messages As New List(Of String)
+        Dim before = Threading.Thread.CurrentThread.CurrentCulture
+        Dim german = Globalization.CultureInfo.GetCultureInfo("de-DE")
+        Threading.Thread.CurrentThread.CurrentCulture = german
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = german
+        Try
+            RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+                NextPage,
+                Choose(True, True, False),
+                NextPage,
+                SetHeatingZones("21", "0,25", "1", "1,2"),
+                SetCoolingZones("Office", "1,1"),
+                AddressOf ReportsShown,
+                Finish}, messages)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = before
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
+        End Try
+        Assert.Empty(messages)
+        Dim doc As New TBD.TBDDocument : doc.open(tbd)
+        Dim grp = doc.Building.GetZoneGroup(0)
+        Assert.Equal(1.2, grp.heatingDesignFactor, 3) : Assert.Equal(1.1, grp.coolingDesignFactor, 3)
+        Assert.Null(doc.Building.GetZoneGroup(1))
+    End Sub
 End Class
