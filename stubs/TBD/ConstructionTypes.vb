@@ -8,4 +8,5 @@ Public Enum ConstructionTypes
     tbdConstructionTransparent = 2
     tbd_transparent = 2
     ctBasic = 1
+    ConstructionType_Transparent = 2
 End Enum
