@@ -11,6 +11,8 @@ Public Class frmExplorer
 
     Private Sub frmExplorer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = UtilityName
+        ' a new explorer has a new, empty product picker (the plug-in may be started again in the host's session)
+        ComboBoxDrawn = False
         AddHandler CtlTBDBE1.ListView1.ItemDrag, AddressOf ListView1_ItemDrag
         EnableButtons()
     End Sub
