@@ -753,7 +753,7 @@ Module modMain
             Dim listviewItemCol As ListView.ListViewItemCollection
             listviewItemCol = .ListView2.Items
             Dim lvItem As ListViewItem
-            For Each lvItem In listviewItemCol
+            For Each lvItem In listviewItemCol.Cast(Of ListViewItem)().ToArray()
                 lvItem.Remove()
             Next
             Dim aConstruction As TBD.IConstruction = CType(selectBE, TBD.IBuildingElement).GetConstruction

@@ -100,6 +100,7 @@ Module Harness
     Function RunUi(start As Action, act As Action(Of frmExplorer), Optional answer As Func(Of String, DialogResult?) = Nothing) As RunLog
         Dim log As New RunLog
         Dim done As Boolean = False
+        Dim failure As Exception = Nothing
         Dim ticks As Integer = 0
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
@@ -124,7 +125,11 @@ Module Harness
                     done = True
                     ' run outside the tick, so that the timer goes on answering the dialogs the action opens
                     main.BeginInvoke(Sub()
-                                         act(main)
+                                         Try
+                                             act(main)
+                                         Catch ex As Exception
+                                             failure = ex
+                                         End Try
                                          If main.Visible AndAlso Not main.isClosing AndAlso Not Application.OpenForms.OfType(Of errForm)().Any(Function(r) r.Visible) Then main.Close()
                                      End Sub)
                 End If
@@ -132,6 +137,8 @@ Module Harness
         timer.Start()
         start()
         timer.Stop()
+        ' a step that failed inside the window fails the test instead of leaving the window open
+        If failure IsNot Nothing Then Throw New Exception("step failed", failure)
         Return log
     End Function
 
