@@ -25,4 +25,6 @@ Public Class Emitter
     Friend Function Copy() As Emitter
         Return CType(MemberwiseClone(), Emitter)
     End Function
+
+    <DataMember> Public viewCoefficient As Single
 End Class

@@ -33,4 +33,13 @@ Public Enum ProfileTypes
     Function_method = 6
     Function_method_hourly = 7
     Function_method_annual = 10
+    ' the same kinds under the names of 039's callers (constant is above)
+    yearly = 3
+    avfile = 6
+    schedule = 7
+    yearlySchedule = 10
+    ' the function kinds under the names of 027's callers
+    functionalMonthlyWithDaytypeHourlyChoice = 9
+    functionalMonthlyWithYearlyHourlyChoice = 10
+    functionPeriodDayWeekYear = 11
 End Enum

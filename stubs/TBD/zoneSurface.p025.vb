@@ -1,6 +1,5 @@
 ' Stand-in for the host's TBD type library: the rest of zoneSurface as 025 uses it (number, internal area, child surfaces).
 Partial Public Class zoneSurface
-    <DataMember> Public Property number As Integer
     <DataMember> Public Property internalArea As Single
 
     ''' <summary>A new surface of the same zone, element and placing that takes area from this one.</summary>

@@ -11,6 +11,14 @@ Public Enum WorkType
     CBDM
     Daylight
     Shading
+    Config
+    CalcDistribution
+    SingleBuilding
+    Solar
+    Daylight6
+    CBDMCalculation = CBDM
+    Daylighting = CBDM
+    DistributedCalculation = CBDM
 End Enum
 
 ''' <summary>
@@ -28,6 +36,19 @@ Public Enum WorkerState
     BuildNumberMismatch = 64
     LicensingError = 128
     Validating = 256
+    Idle = 512
+    RegError = 1024
+    Queued = 2048
+    Unavailable = 4096
+    Quit = 8192
+    AbortedByUser = 16384
+    Available = Ready
+    Working = Busy
+    Disabled = Excluded
+    OutOfDate = BuildNumberMismatch
+    UnableToAccessFile = CannotAccessUNCDirectory
+    Note = RegError
+    validationFailed = CannotAccessUNCDirectory Or BuildNumberMismatch Or LicensingError
 End Enum
 End Namespace
 
@@ -239,7 +260,7 @@ Public Class validationResult
         Try
             ' Attempt to get a list of security permissions from the folder.  
             ' This will raise an exception if the path is read only or do not have access to view the permissions.  
-            Directory.GetAccessControl(folderPath)
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then Directory.GetAccessControl(folderPath)
 
             ' A GUID name avoids clashing with existing files. Writing 1024 bytes checks that
             ' space can really be allocated, not just that a handle opens.
