@@ -139,7 +139,8 @@ namespace DaylightAnalysis
         DaylightDistribution=2,
         permanentOvershadowing = 3,
         VerticalSkyComponent = 4,
-        AnnualProbableSunlightHours = 5
+        AnnualProbableSunlightHours = 5,
+        Custom = 6
         
     }
 

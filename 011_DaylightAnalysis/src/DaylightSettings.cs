@@ -151,7 +151,7 @@ namespace DaylightAnalysis
         /// them still see the old value.
         /// </summary>
         public event PropertyChangedEventHandler PropertyChanged;
-        public delegate void PropertyChangedEventHandler(object sender, EventArgs e);
+        public delegate void PropertyChangedEventHandler(object sender, System.EventArgs e);
 
 
         public DaylightSkyType SkyType
@@ -160,7 +160,7 @@ namespace DaylightAnalysis
             set {
                 if (PropertyChanged != null)
                 {
-                    PropertyChanged(this, new EventArgs());
+                    PropertyChanged(this, new System.EventArgs());
                 }
                 this.SkyTypeField = value;
             }
@@ -177,7 +177,7 @@ namespace DaylightAnalysis
                 this.calculationDateField = value;
                 if (PropertyChanged != null)
                 {
-                    PropertyChanged(this, new EventArgs());
+                    PropertyChanged(this, new System.EventArgs());
                 }
             }
         }
@@ -186,7 +186,7 @@ namespace DaylightAnalysis
         {
             if (PropertyChanged != null)
             {
-                PropertyChanged(this, new EventArgs());
+                PropertyChanged(this, new System.EventArgs());
             }
         }
 
@@ -264,7 +264,7 @@ namespace DaylightAnalysis
             set {
                 if (PropertyChanged != null)
                 {
-                    PropertyChanged(this, new EventArgs());
+                    PropertyChanged(this, new System.EventArgs());
                 }
                 this.OmitExternalSurfacesField = value;
             }

@@ -4,9 +4,9 @@ namespace DaylightAnalysis.EventArgs
 {
     public enum DaylightEventType
     {
-        error,
-        progress,
-        finished
+        Error,
+        ProgressReport,
+        Complete
     }
 
 
