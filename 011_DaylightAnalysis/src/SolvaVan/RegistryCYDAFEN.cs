@@ -6,13 +6,13 @@ namespace SolvaVan
     /// <summary>
     /// Gives access to per-user values stored under a key named after the application.
     /// </summary>
-    public class RegistryCYDAFEN
+    public class RegistryEDSL
     {
         private SolvaVan.CurrentUser currentUser;
 
         private string applicationName;
 
-        public RegistryCYDAFEN(string ApplicationName)
+        public RegistryEDSL(string ApplicationName)
         {
             applicationName = ApplicationName;
             currentUser = new CurrentUser(this);
@@ -25,11 +25,11 @@ namespace SolvaVan
 
     public class CurrentUser
     {
-        private RegistryCYDAFEN parent;
+        private RegistryEDSL parent;
         
         private string currentUserBase = @"HKEY_CURRENT_USER\SOFTWARE\CYDAFEN\";
 
-        public CurrentUser(RegistryCYDAFEN Parent)
+        public CurrentUser(RegistryEDSL Parent)
         {
             parent = Parent;
         }
