@@ -81,6 +81,9 @@ namespace DaylightAnalysis
 
         public string FilePath { get { return nativeField.FilePath; } }
 
+        /// <summary>The model's building name.</summary>
+        public string Description { get { return nativeField.Building.name; } }
+
         public T3DType ModelType { get { return modelTypeField; } }
 
         public double Latitude { get { return nativeField.Building.latitude; } }

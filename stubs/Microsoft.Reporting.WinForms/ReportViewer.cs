@@ -72,6 +72,7 @@ namespace Microsoft.Reporting.WinForms
                         grid.Rows.Add(cols.Cast<PropertyDescriptor>().Select(c => (object)PlainRenderer.Cell(c.GetValue(row))).ToArray());
                 AddTab(ds.Name ?? "", grid);
             }
+            OnRenderingComplete();
         }
 
         private static DataGridView NewGrid()

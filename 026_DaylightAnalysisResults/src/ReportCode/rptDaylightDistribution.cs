@@ -5,6 +5,7 @@ using EDSL.Controls.TasDrawZones;
 using Microsoft.Reporting.WinForms;
 using System.Collections.Generic;
 using System.Drawing;
+using ZoneData = DaylightAnalysisResults.data.ZoneData;
 
 namespace DaylightAnalysisResults.ReportCode
 {

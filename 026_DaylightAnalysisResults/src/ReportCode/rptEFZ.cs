@@ -6,6 +6,7 @@ using EDSL.Controls.TasDrawZones;
 using Microsoft.Reporting.WinForms;
 using System;
 using System.Collections.Generic;
+using ZoneData = DaylightAnalysisResults.data.ZoneData;
 
 namespace DaylightAnalysisResults.ReportCode
 {

@@ -6,6 +6,7 @@ using EDSL.Controls.TasDrawZones;
 using DaylightAnalysisResults.data;
 using DaylightAnalysisResults.Extensions;
 using DaylightAnalysisResults.ReportCode.ReportSettings;
+using ZoneData = DaylightAnalysisResults.data.ZoneData;
 
 namespace DaylightAnalysisResults.ReportCode
 {
@@ -152,7 +153,7 @@ namespace DaylightAnalysisResults.ReportCode
             }
 
             
-            rds.Value.Add(res);
+            ((System.Collections.IList)rds.Value).Add(res);
         }
     }
 }

@@ -6,6 +6,7 @@ using EDSL.Controls.TasDrawZones;
 using DaylightAnalysisResults.data;
 using DaylightAnalysisResults.Extensions;
 using DaylightAnalysisResults.ReportCode.ReportSettings;
+using ZoneData = DaylightAnalysisResults.data.ZoneData;
 
 namespace DaylightAnalysisResults.ReportCode
 {
@@ -183,7 +184,7 @@ namespace DaylightAnalysisResults.ReportCode
 
             currentRes.SetJpegCompression(85);
             foreach (resVSC res in zdRes.Value)
-                rds.Value.Add(res);
+                ((System.Collections.IList)rds.Value).Add(res);
         }
     }
 }

@@ -6,6 +6,7 @@ using EDSL.Controls.TasDrawZones;
 using DaylightAnalysisResults.data;
 using DaylightAnalysisResults.Extensions;
 using DaylightAnalysisResults.ReportCode.ReportSettings;
+using ZoneData = DaylightAnalysisResults.data.ZoneData;
 
 namespace DaylightAnalysisResults.ReportCode
 {
@@ -54,7 +55,7 @@ namespace DaylightAnalysisResults.ReportCode
 
                     zonePlan.DisplaySettings.Edgeoffset = 0;
                     z.setCurrentReportImage(zonePlan.DrawToImageFile(510, 510));
-                    RD.Value.Add(z);
+                    ((System.Collections.IList)RD.Value).Add(z);
                     i++;
 
                     if (i % update == 0)

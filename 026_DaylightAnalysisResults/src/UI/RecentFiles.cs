@@ -33,7 +33,7 @@ namespace DaylightAnalysisResults.UI
 			}
 		}
 
-		static string storagePathField = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), @"CYDAFEN\TAS\DaylightAnalysisWizardResults");
+		static string storagePathField = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Path.Combine("CYDAFEN", "TAS", "DaylightAnalysisWizardResults"));
 		static string storageFileName = "RecentFilesList.xml";
 		static string storageFilePathFull = Path.Combine(storagePathField, storageFileName);
 

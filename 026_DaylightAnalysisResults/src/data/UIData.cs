@@ -1,8 +1,9 @@
 using System;
 using TAS3D;
+using T3DDocument = DaylightAnalysis.T3DDocument;
+using Zone = DaylightAnalysis.Zone;
 using EDSL.Controls.TasDrawZones;
 using DaylightAnalysis;
-using CYDAFEN.Control.Win;
 using System.Windows.Forms;
 
 namespace DaylightAnalysisResults.data

@@ -6,7 +6,6 @@ using System.Linq;
 using System.Drawing;
 using System.IO;
 using System.Drawing.Imaging;
-using DaylightAnalysis.Helpers;
 
 namespace DaylightAnalysisResults.data
 {

@@ -211,7 +211,7 @@ namespace DaylightAnalysisResults.data.persistence
         /// <typeparam name="T">The base type of the database objects to retrieve</typeparam>
         /// <param name="sessionAction">The action that the calling method will perform</param>
         /// <returns>a list of DA database objects in the opened session, or matching the type given...</returns>
-        public IList<T> RetrieveAll<T>(SessionAction sessionAction)
+        public IList<T> RetrieveAll<T>(SessionAction sessionAction = SessionAction.BeginOrContinue)
         {
             // Begin and BeginAndEnd always open a new session and replace any session already
             // held, without closing it.
@@ -256,7 +256,7 @@ namespace DaylightAnalysisResults.data.persistence
         /// <typeparam name="T">The type of the item to save</typeparam>
         /// <param name="item">The item to save</param>
         /// <param name="sessionAction">The action being performed</param>
-        public void Save<T>(T item, SessionAction sessionAction)
+        public void Save<T>(T item, SessionAction sessionAction = SessionAction.BeginOrContinue)
         {
             // BeginOrContinue opens a session only when none is open, so the first call in a run
             // creates the session and the later calls reuse it.
