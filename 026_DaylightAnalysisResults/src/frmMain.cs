@@ -29,7 +29,7 @@ namespace DaylightAnalysisResults
             Icon = Resources.tas_sun;
             Width = 1000; Height = 700;
             treevNav.NodeControls.Add(new NodeIcon { DataPropertyName = "Icon" });
-            treevNav.NodeControls.Add(new NodeTextBox { DataPropertyName = "Text" });
+            treevNav.NodeControls.Add(new NodeTextBox { DataPropertyName = "strName" });
             var split = new SplitContainer { Dock = DockStyle.Fill, SplitterDistance = 250 };
             split.Panel1.Controls.Add(treevNav);
             split.Panel2.Controls.Add(pnlPage);

@@ -11,7 +11,7 @@ namespace DaylightAnalysisResults.Tests
     {
         /// <summary>Results of the Office zone of a model made with the stand-in, put into the open results document
         /// as the wizard hands them over: its zone data, a daylight factor result and a VSC result.</summary>
-        static void FillDocument()
+        internal static void FillDocument()
         {
             DAResultDocument.ForceClose();
             T3DDocument model = T3DDocument.open(Model.Make(), T3DType.Existing);
@@ -31,7 +31,11 @@ namespace DaylightAnalysisResults.Tests
             dfSet.Results.Add(office.Name, df);
             DAResultDocument.data.setResultsSet(CalculationType.DaylightFactor, dfSet);
             var vscSet = new resVSCSet();
-            vscSet.Results.Add(new resVSC(office.Name) { VSCExisting = 39.6f, VSCProposed = 27f, ExistingWindowReference = "1.2.1" });
+            foreach (Window win in office.Windows.Values)
+            {
+                zd.Windows.Add(new wrWindow(win));
+                vscSet.Results.Add(new resVSC(office.Name) { VSCExisting = 39.6f, VSCProposed = 27f, ExistingWindowReference = win.WindowReference });
+            }
             DAResultDocument.data.setResultsSet(CalculationType.VSC, vscSet);
             DAResultDocument.data.FileInfo.ExistingT3D = new t3dFileInfo(model);
             DAResultDocument.data.FileInfo.Notes = "first run";
@@ -58,8 +62,10 @@ namespace DaylightAnalysisResults.Tests
             Assert.Equal(2, df.ExistingDaylightFactor, 3);
             Assert.Equal(0.85f, df.WorkingPlaneHeight, 3);
             Assert.Equal("RU_Office", df.RoomUse);
-            var vsc = ((resVSCSet)doc.getResultSet(CalculationType.VSC)).Results.Single();
-            Assert.Equal(27f, vsc.VSCProposed);
+            var vsc = ((resVSCSet)doc.getResultSet(CalculationType.VSC)).Results;
+            Assert.Equal(2, vsc.Count);
+            Assert.Equal(27f, vsc[0].VSCProposed);
+            Assert.Equal(180, doc.getWindow("1.2.1").Orientation);
             Assert.Null(doc.getResultSet(CalculationType.APSH));
         }
     }

@@ -26,7 +26,7 @@ namespace DaylightAnalysisResults.tvNavigation
         public string strName;
         public System.Drawing.Bitmap Icon = null;
         public ctrlBase AssociatedControl = null;
-        public nNavItem(string name) : base(name) { strName = name; }
+        public nNavItem(string name) { strName = name; }
         public nNavItem(string name, ctrlBase AssociatedCtrl) { strName = name; AssociatedControl = AssociatedCtrl; }
         public nNavItem(string Name, ctrlBase AssociatedCtrl, Icon NodeIcon) : this(Name, AssociatedCtrl) { Icon = NodeIcon.ToBitmap(); }
 

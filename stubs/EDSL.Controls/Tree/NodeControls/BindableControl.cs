@@ -19,10 +19,12 @@ namespace EDSL.Controls.Tree.NodeControls
             return tag.GetType().GetProperty(DataPropertyName, BindingFlags.Public | BindingFlags.Instance | BindingFlags.FlattenHierarchy | BindingFlags.IgnoreCase);
         }
 
-        /// <summary>The bound property's value on the row's model node (Nothing when the node has no such property).</summary>
+        /// <summary>The bound property's (or public field's) value on the row's model node (Nothing when the node has no such member).</summary>
         public virtual object GetValue(TreeNodeAdv node)
         {
             var p = GetProperty(node?.Tag);
+            if (p == null && node?.Tag != null && !string.IsNullOrEmpty(DataPropertyName))
+                return node.Tag.GetType().GetField(DataPropertyName, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase)?.GetValue(node.Tag);
             return p != null && p.CanRead && p.GetIndexParameters().Length == 0 ? p.GetValue(node.Tag, null) : null;
         }
 
