@@ -68,5 +68,25 @@ namespace DaylightAnalysisResults.Tests
             Assert.Equal(180, doc.getWindow("1.2.1").Orientation);
             Assert.Null(doc.getResultSet(CalculationType.APSH));
         }
+    
+        [Fact]
+        public void SaveAsCopiesTheOpenFileAndKeepsItOpenUnderTheNewName()
+        {
+            FillDocument();
+            string first = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + DAResultDocument.docExtension);
+            string second = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + DAResultDocument.docExtension);
+            DAResultDocument.data.Save(first);
+            DAResultDocument.ForceClose();
+            DAResultDocument.data.Load(first);
+
+            DAResultDocument.data.SaveAs(second);
+
+            Assert.Equal(second, DAResultDocument.data.FileInfo.FullPath);
+            Assert.True(DAResultDocument.data.ZoneData.ContainsKey("Office"));
+            DAResultDocument.ForceClose();
+            DAResultDocument.data.Load(second);
+            Assert.Equal(2, ((resVSCSet)DAResultDocument.data.getResultSet(CalculationType.VSC)).Results.Count);
+            Assert.Equal("first run", DAResultDocument.data.FileInfo.Notes);
+        }
     }
 }

@@ -93,8 +93,7 @@ namespace DaylightAnalysisResults.data
 
         }
         /// <summary>
-        /// Copies the database, then drops this instance and reloads. Load runs on the old object
-        /// after doc is set to null, so callers reading data afterwards get a new empty document.
+        /// Copies the database, then closes the session and reloads this document from the copy.
         /// </summary>
         public void SaveAs(string FilePath)
         {
@@ -102,7 +101,7 @@ namespace DaylightAnalysisResults.data
 
             persitenceManager.CopyDatabase(FilePath, this);
 
-            ForceClose();
+            persitenceManager.Close();
             clearData();
             Load(FilePath);
         }

@@ -129,9 +129,9 @@ namespace DaylightAnalysisResults.data.persistence
                     //Then each of the zone data objects
                     if (doc.ZoneData != null)
                     {
-                        // Zone data is replicated without being evicted or force-loaded first.
                         foreach (ZoneData zoneData in doc.ZoneData.Values)
                         {
+                            m_Session.Evict(zoneData);
                             // Overwrite replaces any row with the same Id that already exists in
                             // the destination file.
                             session.Replicate(zoneData, ReplicationMode.Overwrite);
