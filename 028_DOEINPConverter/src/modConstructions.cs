@@ -572,7 +572,7 @@ namespace DOE_INP_Converter
             for (i = 0; i < ub; i++)
             {
                 surf = PM.INP.Surfaces[i];
-                if (surf.IntWallType == modEnums.IntWallType.Undefined)
+                if (surf.IntWallType == modEnums.IntWallType.Unspecified)
                 {
                     if (string.IsNullOrEmpty(surf.ConstructionName))
                     {

@@ -114,7 +114,7 @@ namespace DOE_INP_Converter
                             case "RESISTANCE":
                                 // An explicit TYPE keeps priority: a RESISTANCE value sets the
                                 // type only while it is still Undefined.
-                                if (NewMaterial.MType == modEnums.MaterialType.Undefined)
+                                if (NewMaterial.MType == modEnums.MaterialType.Unspecified)
                                 {
                                     NewMaterial.MType = modEnums.MaterialType.Resistance;
                                 }

@@ -91,7 +91,10 @@ namespace DOE_INP_Converter
             Standard = 1,
             Air = 2,
             Adiabatic = 3,
-            AdiabaticMerged = 4
+            AdiabaticMerged = 4,
+            Interzone = 5,
+            Partition = 6,
+            Virtual = 7
         }
 
         public enum ConstructionType

@@ -1485,7 +1485,7 @@ namespace DOE_INP_Converter
                     if (surfRef.SType != modEnums.SurfaceType.InteriorWall) continue;
                     if (surfRef.IntWallType != modEnums.IntWallType.Standard &&
                         surfRef.IntWallType != modEnums.IntWallType.Air &&
-                        surfRef.IntWallType != modEnums.IntWallType.IntWallTypeUndefined) continue;
+                        surfRef.IntWallType != modEnums.IntWallType.Unspecified) continue;
 
                     if (surfRef.Tilt != 0) continue;
                     if (!surfRef.LinkSpace(PM).IsPlenum) continue;

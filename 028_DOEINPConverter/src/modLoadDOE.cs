@@ -1246,7 +1246,7 @@ namespace DOE_INP_Converter
                             G.ShadingCoef = Convert.ToSingle(cString);
                             // A shading coefficient sets the type only when no type has been set
                             // yet, so an earlier code keeps precedence.
-                            if (G.GTType == modEnums.GlassTypeType.None)
+                            if (G.GTType == modEnums.GlassTypeType.Unspecified)
                             {
                                 G.GTType = modEnums.GlassTypeType.ShadingCoef;
                             }
@@ -1276,7 +1276,7 @@ namespace DOE_INP_Converter
 
             // A glass type with neither a code nor a shading coefficient stops the import, and so
             // does any other type.
-            if (G.GTType == modEnums.GlassTypeType.None)
+            if (G.GTType == modEnums.GlassTypeType.Unspecified)
             {
                 modMisc.ErrorAndExit(PM, Strings.STR_UnexpectedError, "1041");
             }

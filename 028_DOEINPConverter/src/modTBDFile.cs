@@ -182,7 +182,7 @@ namespace DOE_INP_Converter
                     if (CurZS.type == TBD.SurfaceType.stExternal)
                     {
                         TBD.buildingElement BE = CurZS.buildingElement;
-                        if (BE.ghost == 0)
+                        if (!BE.ghost)
                         {
                             TBD.Construction Cons = BE.GetConstruction();
                             if (Cons.type == TBD.ConstructionTypes.ctGlazing)
@@ -308,7 +308,7 @@ namespace DOE_INP_Converter
                     WYear.weatherDays(d).set_cloudCover(h, CC[(d - 1) * 24 + (h - 1)]);
                     WYear.weatherDays(d).set_diffuseRadiation(h, DHR[(d - 1) * 24 + (h - 1)]);
                     WYear.weatherDays(d).set_dryBulb(h, DryBulb[(d - 1) * 24 + (h - 1)]);
-                    WYear.weatherDays(d).set_globalRadiation(h, GHR[(d - 1) * 24 + (h - 1)]);
+                    WYear.weatherDays(d)[h] = GHR[(d - 1) * 24 + (h - 1)];
                     WYear.weatherDays(d).set_humidity(h, Hum[(d - 1) * 24 + (h - 1)]);
                     WYear.weatherDays(d).set_windDirection(h, WD[(d - 1) * 24 + (h - 1)]);
                     WYear.weatherDays(d).set_windSpeed(h, WS[(d - 1) * 24 + (h - 1)]);
@@ -349,29 +349,29 @@ namespace DOE_INP_Converter
 
             // Day types 1 to 3 are named before any is added, so they are taken as already
             // present. Types 4 to 7 are each added first.
-            tbdCalender.dayTypes(1).name = Properties.Strings.LBL_Monday;
-            tbdCalender.dayTypes(2).name = Properties.Strings.LBL_Tuesday;
-            tbdCalender.dayTypes(3).name = Properties.Strings.LBL_Wednesday;
+            tbdCalender.get_dayTypes(1).name = Properties.Strings.LBL_Monday;
+            tbdCalender.get_dayTypes(2).name = Properties.Strings.LBL_Tuesday;
+            tbdCalender.get_dayTypes(3).name = Properties.Strings.LBL_Wednesday;
             tbdCalender.AddDayType();
-            tbdCalender.dayTypes(4).name = Properties.Strings.LBL_Thursday;
+            tbdCalender.get_dayTypes(4).name = Properties.Strings.LBL_Thursday;
             tbdCalender.AddDayType();
-            tbdCalender.dayTypes(5).name = Properties.Strings.LBL_Friday;
+            tbdCalender.get_dayTypes(5).name = Properties.Strings.LBL_Friday;
             tbdCalender.AddDayType();
-            tbdCalender.dayTypes(6).name = Properties.Strings.LBL_Saturday;
+            tbdCalender.get_dayTypes(6).name = Properties.Strings.LBL_Saturday;
             tbdCalender.AddDayType();
-            tbdCalender.dayTypes(7).name = Properties.Strings.LBL_Sunday;
-            tbdCalender.dayTypes(1).color = modMisc.ColourToUInt(System.Drawing.Color.Red);
-            tbdCalender.dayTypes(2).color = modMisc.ColourToUInt(System.Drawing.Color.Yellow);
-            tbdCalender.dayTypes(3).color = modMisc.ColourToUInt(System.Drawing.Color.Cyan);
-            tbdCalender.dayTypes(4).color = modMisc.ColourToUInt(System.Drawing.Color.LightGreen);
-            tbdCalender.dayTypes(5).color = modMisc.ColourToUInt(System.Drawing.Color.Orange);
-            tbdCalender.dayTypes(6).color = modMisc.ColourToUInt(System.Drawing.Color.Magenta);
-            tbdCalender.dayTypes(7).color = modMisc.ColourToUInt(System.Drawing.Color.Green);
+            tbdCalender.get_dayTypes(7).name = Properties.Strings.LBL_Sunday;
+            tbdCalender.get_dayTypes(1).color = modMisc.ColourToUInt(System.Drawing.Color.Red);
+            tbdCalender.get_dayTypes(2).color = modMisc.ColourToUInt(System.Drawing.Color.Yellow);
+            tbdCalender.get_dayTypes(3).color = modMisc.ColourToUInt(System.Drawing.Color.Cyan);
+            tbdCalender.get_dayTypes(4).color = modMisc.ColourToUInt(System.Drawing.Color.LightGreen);
+            tbdCalender.get_dayTypes(5).color = modMisc.ColourToUInt(System.Drawing.Color.Orange);
+            tbdCalender.get_dayTypes(6).color = modMisc.ColourToUInt(System.Drawing.Color.Magenta);
+            tbdCalender.get_dayTypes(7).color = modMisc.ColourToUInt(System.Drawing.Color.Green);
             if (holidays)
             {
                 tbdCalender.AddDayType();
-                tbdCalender.dayTypes(8).name = Properties.Strings.LBL_Holiday;
-                tbdCalender.dayTypes(8).color = modMisc.ColourToUInt(System.Drawing.Color.MediumBlue);
+                tbdCalender.get_dayTypes(8).name = Properties.Strings.LBL_Holiday;
+                tbdCalender.get_dayTypes(8).color = modMisc.ColourToUInt(System.Drawing.Color.MediumBlue);
             }
             // Day 1 gets type 1, and the types repeat every seven days: day 8 is type 1 again, and
             // day 365 is type 1.
@@ -402,11 +402,11 @@ namespace DOE_INP_Converter
                     }
                     if (h)
                     {
-                        tbdCalender.days(d).dayType = tbdCalender.dayTypes(8);
+                        tbdCalender.get_days(d).dayType = tbdCalender.get_dayTypes(8);
                     }
                     else
                     {
-                        tbdCalender.days(d).dayType = tbdCalender.dayTypes(currentDayType);
+                        tbdCalender.get_days(d).dayType = tbdCalender.get_dayTypes(currentDayType);
                     }
                 }
             }
@@ -455,7 +455,7 @@ namespace DOE_INP_Converter
             TBD.buildingElement nullBE = PM.Bldg().AddBuildingElement();
             nullBE.name = Properties.Strings.LBL_Null;
             // Ghost elements are skipped by the daylight calculation.
-            nullBE.ghost = 1;
+            nullBE.ghost = true;
             PM.INP.TBDBENames.Add(nullBE.name);
         }
         /// <summary>
@@ -571,11 +571,11 @@ namespace DOE_INP_Converter
             // A flat surface at the bottom of a space faces down, so it is marked reversed.
             if (myDS.Tilt == 0 && myDS.LocationName == "BOTTOM")
             {
-                myZS.reversed = 1;
+                myZS.reversed = true;
             }
             else
             {
-                myZS.reversed = 0;
+                myZS.reversed = false;
             }
             // Horizontal surfaces (tilt 0 or 180) get no altitude range.
             if (myDS.Tilt == 180)
@@ -661,7 +661,7 @@ namespace DOE_INP_Converter
                         tempSurf2.orientation = tempSurf2.orientation + 180f;
                     }
                     tempSurf2.inclination = tempSurf2.inclination - 180f;
-                    tempSurf2.reversed = 1 - tempSurf2.reversed;
+                    tempSurf2.reversed = !tempSurf2.reversed;
                 }
                 else
                 {
@@ -901,7 +901,7 @@ namespace DOE_INP_Converter
             // 1 to 3 gives altitude 2 and range 2.
             Pane.altitude = (myWindow.Z[1] + myWindow.Z[0]) / 2 + ZOffset;
             Pane.altitudeRange = myWindow.Z[1] - myWindow.Z[0];
-            Pane.reversed = 0;
+            Pane.reversed = false;
             Pane.area = myWindow.PaneArea;
             PaneRS.area = Pane.area;
             PaneRS.zoneSurface = Pane;
@@ -917,7 +917,7 @@ namespace DOE_INP_Converter
                 Frame.inclination = Pane.inclination;
                 Frame.altitude = Pane.altitude;
                 Frame.altitudeRange = Pane.altitudeRange;
-                Frame.reversed = 0;
+                Frame.reversed = false;
                 // The frame area is whatever the total opening leaves after the pane. 2.0 - 1.6
                 // gives 0.4.
                 Frame.area = myWindow.TotalArea - myWindow.PaneArea;
@@ -984,13 +984,13 @@ namespace DOE_INP_Converter
                     newSurf.orientation = OldSurf.orientation + 180;
                 }
                 newSurf.inclination = 180 - OldSurf.inclination;
-                if (OldSurf.reversed != 0)
+                if (OldSurf.reversed)
                 {
-                    newSurf.reversed = 0;
+                    newSurf.reversed = false;
                 }
                 else
                 {
-                    newSurf.reversed = 1;
+                    newSurf.reversed = true;
                 }
             }
             else
@@ -1022,9 +1022,9 @@ namespace DOE_INP_Converter
                 tFS.surfaceHeight = inpFS.SurfaceHeight;
                 tFS.surfaceWidth = inpFS.SurfaceWidth;
                 // Shades are enabled on every day type. Shade names count from 1.
-                for (int k = 1; PM.Bldg().GetCalendar().dayTypes(k) != null; k++)
+                for (int k = 1; PM.Bldg().GetCalendar().get_dayTypes(k) != null; k++)
                 {
-                    TBD.dayType tDType = PM.Bldg().GetCalendar().dayTypes(k);
+                    TBD.dayType tDType = PM.Bldg().GetCalendar().get_dayTypes(k);
                     tFS.SetDayType(tDType, true);
                 }
             }
@@ -1782,8 +1782,8 @@ namespace DOE_INP_Converter
             j = 0;
             // Materials are 1-based. Material 1 is the inner pane, 2 is the gap, and 3 is the
             // outer pane, as added by CreateNewDG.
-            TopSheet = myCons.materials(1);
-            BottomSheet = myCons.materials(3);
+            TopSheet = myCons.get_materials(1);
+            BottomSheet = myCons.get_materials(3);
             // Glazing values are computed before the loop starts, and again after every change, so
             // that conductance is read fresh.
             myCons.GetGlazingValues();
@@ -1840,8 +1840,8 @@ namespace DOE_INP_Converter
             TBD.material TopSheet;
             TBD.material BottomSheet;
             j = 0;
-            TopSheet = myCons.materials(1);
-            BottomSheet = myCons.materials(3);
+            TopSheet = myCons.get_materials(1);
+            BottomSheet = myCons.get_materials(3);
             float currentTrans;
             float currentRefl;
             float myShadCoef;
@@ -1906,8 +1906,8 @@ namespace DOE_INP_Converter
             TBD.material TopSheet;
             TBD.material BottomSheet;
             j = 0;
-            TopSheet = myCons.materials(1);
-            BottomSheet = myCons.materials(3);
+            TopSheet = myCons.get_materials(1);
+            BottomSheet = myCons.get_materials(3);
             float currentTrans;
             float currentRefl;
             float myTrans;
@@ -2035,7 +2035,7 @@ namespace DOE_INP_Converter
             int j;
             TBD.material TopSheet;
             j = 0;
-            TopSheet = myCons.materials(1);
+            TopSheet = myCons.get_materials(1);
             float currentTrans;
             float currentRefl;
             float myShadCoef;
@@ -2183,9 +2183,9 @@ namespace DOE_INP_Converter
                 int a = 1;
                 // The internal condition is switched on for every day type, including the holiday
                 // type when it exists.
-                for (; PM.Bldg().GetCalendar().dayTypes(a) != null; a++)
+                for (; PM.Bldg().GetCalendar().get_dayTypes(a) != null; a++)
                 {
-                    tDayType = PM.Bldg().GetCalendar().dayTypes(a);
+                    tDayType = PM.Bldg().GetCalendar().get_dayTypes(a);
                     myIC.SetDayType(tDayType, true);
                 }
             }

@@ -1,32 +1,32 @@
-' Stand-in for the host's TBD type library: building element types, under both families of names the callers use (VB names are case-insensitive).
+' Stand-in for the host's TBD type library: building element types, under both families of names the callers use (VB names are case-insensitive; upper case for the C# callers).
 Public Enum BuildingElementType
     NoType = 0
     NOBETYPE = 0
-    InternalWall = 1
-    ExternalWall = 2
+    INTERNALWALL = 1
+    EXTERNALWALL = 2
     Roof = 3
     ROOFELEMENT = 3
-    InternalFloor = 4
+    INTERNALFLOOR = 4
     Shade = 5
     SHADEELEMENT = 5
-    UndergroundWall = 6
-    UndergroundSlab = 7
-    Ceiling = 8
-    UndergroundCeiling = 9
-    RaisedFloor = 10
-    SlabOnGrade = 11
-    Glazing = 12
-    RoofLight = 13
+    UNDERGROUNDWALL = 6
+    UNDERGROUNDSLAB = 7
+    CEILING = 8
+    UNDERGROUNDCEILING = 9
+    RAISEDFLOOR = 10
+    SLABONGRADE = 11
+    GLAZING = 12
+    ROOFLIGHT = 13
     Door = 14
     DOORELEMENT = 14
     Frame = 15
     FRAMEELEMENT = 15
-    CurtainWall = 16
+    CURTAINWALL = 16
     Null = 17
     NULLELEMENT = 17
-    SolarPanel = 18
-    ExposedFloor = 19
-    VehicleDoor = 20
+    SOLARPANEL = 18
+    EXPOSEDFLOOR = 19
+    VEHICLEDOOR = 20
     Shading_Fixed = 21
     Shading_Detached = 22
     ' the baseline families 025 names

@@ -8,4 +8,6 @@ Public Enum ConstructionTypes
     tbdConstructionTransparent = 2
     tbd_transparent = 2
     ctBasic = 1
+    ctOpaque = 1
+    ctGlazing = 2
 End Enum

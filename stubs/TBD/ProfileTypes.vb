@@ -42,4 +42,7 @@ Public Enum ProfileTypes
     functionalMonthlyWithDaytypeHourlyChoice = 9
     functionalMonthlyWithYearlyHourlyChoice = 10
     functionPeriodDayWeekYear = 11
+    ' the names 028 uses
+    ptConstant = 1
+    ptYearly = 3
 End Enum

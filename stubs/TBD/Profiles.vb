@@ -19,4 +19,13 @@ Public Enum Profiles
     ' upper-limit set point of the thermostat, ventilation of the gains (039's names)
     ticUL = 1
     ticV = 8
+    ' the names 028 uses (heating set point the lower limit, cooling the upper)
+    ptHeatingSetpoint = 0
+    ptCoolingSetpoint = 1
+    ptInfiltration = 7
+    ptLighting = 9
+    ptOccSensible = 10
+    ptOccLatent = 11
+    ptEquipmentSensible = 12
+    ptEquipmentLatent = 13
 End Enum

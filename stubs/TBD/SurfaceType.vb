@@ -18,4 +18,8 @@ Public Enum SurfaceType
     SurfaceType_OPENING = 9
     SurfaceTypeOpaque = 10
     SurfaceTypeSurfaceComposite = 11
+    ' the names 028 uses
+    stExternal = 0
+    stGround = 1
+    stPartition = 2
 End Enum

@@ -2,5 +2,5 @@
 <DataContract(IsReference:=True)>
 Public Class dayType
     <DataMember> Public Property name As String = ""
-    <DataMember> Public Property color As Integer
+    <DataMember> Public Property color As UInteger
 End Class

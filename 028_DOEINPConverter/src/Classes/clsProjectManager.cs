@@ -1,5 +1,6 @@
 using TBD;
 using GALDAVIA;
+using WeatherYear = GALDAVIA.WeatherYear;
 
 namespace DOE_INP_Converter.Classes
 {
