@@ -168,7 +168,7 @@ namespace DOE_INP_Converter
                 {
                     // The object has already been saved and closed, so here only the COM reference
                     // is released. In this branch PM.TBD keeps pointing at the released object.
-                    Marshal.ReleaseComObject(PM.TBD);
+                    EDSL.Controls.FileAccess.ClearCOMObject(PM.TBD);
                 }
                 else
                 {
@@ -210,7 +210,7 @@ namespace DOE_INP_Converter
                 modMisc.MsgBox(Strings.STR_FileImportCompletedSuccessfully, MessageBoxIcon.Asterisk, Strings.LBL_INPConversionWizard);
                 // When the converter is hosted by App, only the progress form is closed and the
                 // host process keeps running.
-                if (theMainForm.App != null)
+                if (HostedByApp())
                 {
                     theProgForm.Close();
                 }
@@ -218,7 +218,7 @@ namespace DOE_INP_Converter
                 {
                     if (openTasFile)
                     {
-                        if (theMainForm.RunFromTas3D)
+                        if (LaunchedFromTas3D())
                         {
                             // By closing TBD in Tas3D before finishing the process and opening our file via Process.Start, we can be sure the file is not still open and cause sharing violations
                             // Now we open the file ourselves, but should get a message box to physically warn the user about the fact TBD will open
@@ -240,6 +240,11 @@ namespace DOE_INP_Converter
                 }
             }
         }
+
+        // The window is read in methods of their own: a method naming its members is compiled only
+        // where the WPF assemblies load, and the import itself must compile without them (Mono).
+        static bool HostedByApp() { return theMainForm.App != null; }
+        static bool LaunchedFromTas3D() { return theMainForm.RunFromTas3D; }
 
         public static void OutputLogFile(string FilePathTBD, string LogString)
         {
@@ -275,7 +280,7 @@ namespace DOE_INP_Converter
         {
             // The COM reference is released before Environment.Exit so that the document is not
             // left held by this process.
-            if (PM?.TBD != null) { Marshal.ReleaseComObject(PM.TBD); }
+            if (PM?.TBD != null) { EDSL.Controls.FileAccess.ClearCOMObject(PM.TBD); }
             MsgBox(Strings.STR_ImportCancelledByUser, MessageBoxIcon.Asterisk, Strings.LBL_INPConversionWizard);
             Environment.Exit(-1);
         }
@@ -437,12 +442,12 @@ namespace DOE_INP_Converter
         }
 
         /// <summary>
-        /// Returns everything before the last backslash, with no trailing separator, e.g.
-        /// "C:\a\b.inp" gives "C:\a". A path with no backslash gives "".
+        /// Returns everything before the last separator, with no trailing separator, e.g.
+        /// "C:\a\b.inp" gives "C:\a". A path with no separator gives "".
         /// </summary>
         public static string FolderPathFromPath(string myPath)
         {
-            string[] split = myPath.Split('\\');
+            string[] split = myPath.Split(Path.DirectorySeparatorChar);
             string folder = "";
 
             for (int i = 0; i < split.Length - 1; i++)
@@ -450,7 +455,7 @@ namespace DOE_INP_Converter
                 folder = folder + split[i];
                 if (i < (split.Length - 2))
                 { // If it's not the last one.
-                    folder = folder + "\\";
+                    folder = folder + Path.DirectorySeparatorChar;
                 }
             }
             return folder;
@@ -481,11 +486,11 @@ namespace DOE_INP_Converter
         }
 
         /// <summary>
-        /// Only backslashes are treated as separators. A path without one is returned unchanged.
+        /// Only the directory separator is treated as a separator. A path without one is returned unchanged.
         /// </summary>
         public static string FileNameFromPath(string myPath)
         {
-            string[] subPath = myPath.Split('\\');
+            string[] subPath = myPath.Split(Path.DirectorySeparatorChar);
             return subPath[subPath.Length - 1];
         }
 

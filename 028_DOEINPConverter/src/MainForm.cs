@@ -451,7 +451,7 @@ namespace DOE_INP_Converter
 			{
                 tbdFileName += ".tbd";
 			}
-            string tbdDestPath = this.ucMain1.tbDestinationFolder.Text + "\\" + tbdFileName;
+            string tbdDestPath = Path.Combine(this.ucMain1.tbDestinationFolder.Text, tbdFileName);
 
             if (! (sourcePath.ToLowerInvariant().EndsWith(".inp") || sourcePath.ToLowerInvariant().EndsWith(".in")))
 			{

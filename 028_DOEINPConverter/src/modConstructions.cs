@@ -1071,7 +1071,7 @@ namespace DOE_INP_Converter
                             GTi.GTType = modEnums.GlassTypeType.Placeholder;
                             continue;
                     }
-                    myLibPath = PM.INP.LibFolderPath + myLibPath;
+                    myLibPath = Path.Combine(PM.INP.LibFolderPath, myLibPath.TrimStart('\\'));
                     if (!File.Exists(myLibPath))
                     {
                         modMisc.ErrorAndExit(PM, DOE_INP_Converter.Properties.Strings.FMT_CouldNotLocateLibraryFile, myLibPath, "1006");
@@ -1157,7 +1157,7 @@ namespace DOE_INP_Converter
             int lastPane;
 
 
-            myLibPath = PM.INP.LibFolderPath + "\\pane library.txt";
+            myLibPath = Path.Combine(PM.INP.LibFolderPath, "pane library.txt");
             if (!File.Exists(myLibPath))
             {
                 modMisc.ErrorAndExit(PM, DOE_INP_Converter.Properties.Strings.FMT_CouldNotLocateLibraryFile, myLibPath, "1007");

@@ -92,9 +92,7 @@ namespace DOE_INP_Converter
             Air = 2,
             Adiabatic = 3,
             AdiabaticMerged = 4,
-            Interzone = 5,
-            Partition = 6,
-            Virtual = 7
+            Partition = 5
         }
 
         public enum ConstructionType

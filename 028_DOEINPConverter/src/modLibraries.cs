@@ -18,7 +18,7 @@ namespace DOE_INP_Converter
             int i;
             string[] thisLine, libArr;
 
-            tmpStr = PM.INP.LibFolderPath + "\\material library.txt";
+            tmpStr = Path.Combine(PM.INP.LibFolderPath, "material library.txt");
             // ErrorAndExit is expected to end the run, since the file is read right after this
             // check.
             if (!File.Exists(tmpStr))

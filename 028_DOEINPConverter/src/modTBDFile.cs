@@ -508,11 +508,11 @@ namespace DOE_INP_Converter
                 switch (myDS.IntWallType)
                 {
                     case modEnums.IntWallType.Adiabatic:
-                    case modEnums.IntWallType.Interzone:
+                    case modEnums.IntWallType.Standard:
                         myZS.type = TBD.SurfaceType.stInternal;
                         break;
                     case modEnums.IntWallType.Partition:
-                    case modEnums.IntWallType.Virtual:
+                    case modEnums.IntWallType.Air:
                         myZS.type = TBD.SurfaceType.stPartition;
                         break;
                     default:
