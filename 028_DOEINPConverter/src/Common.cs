@@ -308,7 +308,7 @@ namespace DOE_INP_Converter
         /// </summary>
         public static void ErrorAndExit(clsProjectManager PM, string errorDetails, string errorCode)
         {
-            if (PM?.TBD != null) { Marshal.ReleaseComObject(PM.TBD); }
+            if (PM?.TBD != null) { EDSL.Controls.FileAccess.ClearCOMObject(PM.TBD); }
             if (modMain.RunningAsReference)
             {
                 // The error code gets the prefix "17", e.g. "1124" is shown as "171124".

@@ -2286,7 +2286,7 @@ namespace DOE_INP_Converter
             }
             PM.TBD.save();
             PM.TBD.close();
-            Marshal.ReleaseComObject(PM.TBD);
+            EDSL.Controls.FileAccess.ClearCOMObject(PM.TBD);
         }
 
     }

@@ -168,7 +168,7 @@ namespace DOE_INP_Converter
 
             // The COM document is released explicitly so the Tas3D object does not linger until
             // finalisation.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(TheDoc);
+            EDSL.Controls.FileAccess.ClearCOMObject(TheDoc);
         }
 
         /// <summary>
@@ -313,7 +313,7 @@ namespace DOE_INP_Converter
 
             TheDoc.Save(tas3Dpath);
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(TheDoc);
+            EDSL.Controls.FileAccess.ClearCOMObject(TheDoc);
         }
     }
 }
