@@ -73,6 +73,21 @@ namespace DOEINPConverter.Tests
             Assert.Equal(0.8f, wall.OutsideEmiss);
         }
 
+        [Fact]
+        public void InteriorWallsWithoutATypeAreStandardUnlessTheirUValueIsHigh()
+        {
+            var pm = Parse("\"Layered\" = CONSTRUCTION TYPE = LAYERS ..\n" +
+                           "\"Glass-like\" = CONSTRUCTION TYPE = U-VALUE U-VALUE = 1.5 ..\n" +
+                           "\"S1\" = SPACE ..\n" +
+                           "\"Solid\" = INTERIOR-WALL CONSTRUCTION = \"Layered\" ..\n" +
+                           "\"Open\" = INTERIOR-WALL CONSTRUCTION = \"Glass-like\" ..\n" +
+                           "\"Kept\" = INTERIOR-WALL INT-WALL-TYPE = ADIABATIC CONSTRUCTION = \"Layered\" ..\nEND ..\n");
+            modConstructions.SurfaceConstructionNamesToIndices(pm);
+            modConstructions.NonNullIWsToStandard(pm);
+            Assert.Equal(new[] { modEnums.IntWallType.Standard, modEnums.IntWallType.Air, modEnums.IntWallType.Adiabatic },
+                         pm.INP.Surfaces.Select(w => w.IntWallType).ToArray());
+        }
+
         [Theory]
         [InlineData("Brick (BK05)", "BK05")]
         [InlineData("\"Foam (AB-12)\"", "AB12")]
