@@ -10,4 +10,5 @@ Public Enum ConstructionTypes
     ctBasic = 1
     ctOpaque = 1
     ctGlazing = 2
+    ConstructionType_Transparent = 2
 End Enum
