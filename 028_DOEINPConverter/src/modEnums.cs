@@ -91,7 +91,8 @@ namespace DOE_INP_Converter
             Standard = 1,
             Air = 2,
             Adiabatic = 3,
-            AdiabaticMerged = 4
+            AdiabaticMerged = 4,
+            Partition = 5
         }
 
         public enum ConstructionType
