@@ -554,7 +554,7 @@ Public Class SCImport
         options.Automation = False
         options.DaylightFactorsBRE = CheckBoxBREDF.Checked
         options.WeatherEPW = useEPWYear
-        options.SurfaceShadingEP = tasCreate AndAlso CheckBoxEPSS.Checked
+        options.SurfaceShadingEP = Not tasCreate AndAlso CheckBoxEPSS.Checked
         options.OpenTasFile = cbAutoOpen.Checked
         If CheckBoxBridging.Checked Then
             options.AdditionalHeatTransfer = HandleDecimal(textAddHtTrans.Text)
