@@ -2060,6 +2060,7 @@ hell:
             tmpSchedAnn.Item(Index) = tmpSingle
         Next Index
         tmpSchedAnn.AllValuesIdentical = True
+        tmpSchedAnn.MaxValue = tmpSingle
 
         tmpSchedAnn.Identifiers.Add(0) 'to provide at least one Identifier
         tmpSchedAnn.ASType = 4
