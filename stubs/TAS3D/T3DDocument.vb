@@ -60,7 +60,8 @@ Public Class T3DDocument
     ''' <summary>
     ''' Writes the model into the TBD file at tbdPath (opened, or created when absent): building elements
     ''' (window types as "name-pane" and "name-frame"), zones, their surfaces and room surfaces with
-    ''' perimeters and holes. The option flags are taken as given; the whole model is written.
+    ''' perimeters and holes. The option flags are taken as given; the whole model is written. Elements of the same
+    ''' name and zones of the same GUID already in the TBD are kept (their constructions and ICs), the zones' geometry anew.
     ''' </summary>
     Public Function Export(p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, p5 As Integer, p6 As Integer, tbdPath As String, p8 As Integer) As Boolean
         Return TBDExport.Write(Me, tbdPath)

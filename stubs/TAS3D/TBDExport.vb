@@ -22,7 +22,7 @@ Friend Module TBDExport
 
         Dim bes As New Dictionary(Of Element, Object)
         For Each el In model.Elements
-            Dim be As Object = b.AddBuildingElement()
+            Dim be As Object = If(b.GetBuildingElementByName(el.name), b.AddBuildingElement())
             be.name = el.name
             be.colour = el.colour
             be.BEType = el.BEType
@@ -31,12 +31,12 @@ Friend Module TBDExport
         Next
         Dim panes As New Dictionary(Of window, Object)
         For Each w In model.Windows
-            Dim pane As Object = b.AddBuildingElement()
+            Dim pane As Object = If(b.GetBuildingElementByName(w.name & "-pane"), b.AddBuildingElement())
             pane.name = w.name & "-pane"
             pane.colour = w.colour
             pane.BEType = GlazingBEType
             panes(w) = pane
-            Dim frame As Object = b.AddBuildingElement()
+            Dim frame As Object = If(b.GetBuildingElementByName(w.name & "-frame"), b.AddBuildingElement())
             frame.name = w.name & "-frame"
             frame.colour = w.colour
             frame.BEType = FrameBEType
@@ -44,7 +44,9 @@ Friend Module TBDExport
 
         Dim zones As New Dictionary(Of Zone, Object)
         For Each z In model.Zones
-            Dim tz As Object = b.AddZone()
+            Dim tz As Object = b.FindZoneNoCreate(z.GUID)
+            If tz Is Nothing Then tz = b.AddZone() Else tz.ClearGeometry()
+            tz.GUID = z.GUID
             tz.name = z.name
             tz.colour = z.colour
             Dim room As Object = tz.AddRoom()
