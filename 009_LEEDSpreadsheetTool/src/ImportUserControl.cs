@@ -1,6 +1,4 @@
 using EDSL;
-using EnergyModels.NPO;
-using EnergyModels.TAS;
 using System;
 using System.Collections.Generic;
 using System.IO;

@@ -140,476 +140,474 @@ namespace LEEDSpreadsheetTool
             {
                 // NONE and INVALID are listed explicitly to return "", leaving the template cell
                 // blank rather than holding a label.
-                case LightingSpaceType.NONE:
+                case LightingSpaceType.Unassigned:
                     {
                         output = "";
                         break;
                     }
-                case LightingSpaceType.INVALID:
+                case LightingSpaceType.Various:
                     {
                         output = "";
                         break;
                     }
-                case LightingSpaceType.OFFICE_ENCLOSED:
+                case LightingSpaceType.Office_Enclosed:
                     {
                         output = "Office-Enclosed";
                         break;
                     }
-                case LightingSpaceType.OFFICE_OPENPLAN:
+                case LightingSpaceType.Office_OpenPlan:
                     {
                         output = "Office-Open Plan";
                         break;
                     }
-                case LightingSpaceType.CONFERENCE_MULTIPURPOSE:
+                case LightingSpaceType.ConferenceMeetingMultipurpose:
                     {
                         output = "Conference/Meeting/Multipurpose";
                         break;
                     }
-                case LightingSpaceType.CLASS_LECTURE:
+                case LightingSpaceType.ClassroomLectureTraining_Default:
                     {
                         output = "Classroom/Lecture/Training";
                         break;
                     }
-                case LightingSpaceType.CLASS_LECTURE_PENITENTIARY:
+                case LightingSpaceType.ClassroomLectureTraining_Penitentiary:
                     {
                         output = "Classroom/Lecture/Training-Penitentiary";
                         break;
                     }
-                case LightingSpaceType.LOBBY:
+                case LightingSpaceType.Lobby_Default:
                     {
                         output = "Lobby";
                         break;
                     }
-                case LightingSpaceType.LOBBY_HOTEL:
+                case LightingSpaceType.Lobby_Hotel:
                     {
                         output = "Lobby-Hotel";
                         break;
                     }
-                case LightingSpaceType.LOBBY_PERFORMINGARTSTHEATER:
+                case LightingSpaceType.Lobby_PerformingArtsTheater:
                     {
                         output = "Lobby-Performing Arts Theater";
                         break;
                     }
-                case LightingSpaceType.LOBBY_THEATER:
+                case LightingSpaceType.Lobby_MotionPictureTheater:
                     {
                         output = "Lobby-Motion Picture Theater";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING:
+                case LightingSpaceType.AudienceSeatingArea_Default:
                     {
                         output = "Audience/Seating Area";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_GYMNASIUM:
+                case LightingSpaceType.AudienceSeatingArea_Gymnasium:
                     {
                         output = "Audience/Seating-Gymnasium";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_GYMEXERCISE:
+                case LightingSpaceType.AudienceSeatingArea_ExerciseCenter:
                     {
                         output = "Audience/Seating-Exercise Center";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_CONVENTIONCENTER:
+                case LightingSpaceType.AudienceSeatingArea_ConventionCenter:
                     {
                         output = "Audience/Seating-Convention Center";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_PENITENTIARY:
+                case LightingSpaceType.AudienceSeatingArea_Penitentiary:
                     {
                         output = "Audience/Seating-Penitentiary";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_RELIGIOUS:
+                case LightingSpaceType.AudienceSeatingArea_ReligiousBuilding:
                     {
                         output = "Audience/Seating-Religious Buildings";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_SPORTSARENA:
+                case LightingSpaceType.AudienceSeatingArea_SportsArena:
                     {
                         output = "Audience/Seating-Sports Arena";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_PERFORMINGARTSTHEATER:
+                case LightingSpaceType.AudienceSeatingArea_PerformingArtsTheater:
                     {
                         output = "Audience/Seating-Performing Arts Theater";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_THEATER:
+                case LightingSpaceType.AudienceSeatingArea_MotionPictureTheater:
                     {
                         output = "Audience/Seating-Motion Picture Theater";
                         break;
                     }
-                case LightingSpaceType.AUDIENCESEATING_TRANSPORTATION:
+                case LightingSpaceType.AudienceSeatingArea_Transportation:
                     {
                         output = "Audience/Seating-Transportation";
                         break;
                     }
-                case LightingSpaceType.ATRIUM_FIRST3FLOORS:
+                case LightingSpaceType.Atrium_FirstThree:
                     {
                         output = "Atrium-First Three Floors";
                         break;
                     }
-                case LightingSpaceType.ATRIUM_EACHADDITIONALFLOOR:
+                case LightingSpaceType.Atrium_Additional:
                     {
                         output = "Atrium-Each Additional Floor";
                         break;
                     }
-                case LightingSpaceType.LOUNGE_RECREATION:
+                case LightingSpaceType.LoungeRecreation_Default:
                     {
                         output = "Lounge/Recreation";
                         break;
                     }
-                case LightingSpaceType.LOUNGE_RECREATION_HOSPITAL:
+                case LightingSpaceType.LoungeRecreation_Hospital:
                     {
                         output = "Lounge/Recreation-Hospital";
                         break;
                     }
-                case LightingSpaceType.DININGAREA:
+                case LightingSpaceType.DiningArea_Default:
                     {
                         output = "Dining Area";
                         break;
                     }
-                case LightingSpaceType.DININGAREA_PENITENTIARY:
+                case LightingSpaceType.DiningArea_Penitentiary:
                     {
                         output = "Dining Area-Penitentiary";
                         break;
                     }
-                case LightingSpaceType.DINING_HOTEL:
+                case LightingSpaceType.DiningArea_Hotel:
                     {
                         output = "Dining Area-Hotel";
                         break;
                     }
-                case LightingSpaceType.DINING_MOTEL:
+                case LightingSpaceType.DiningArea_Motel:
                     {
                         output = "Dining Area-Motel";
                         break;
                     }
-                case LightingSpaceType.DINING_BAR_LOUNGELEISUREDINING:
+                case LightingSpaceType.DiningArea_BarLoungeLeisure:
                     {
                         output = "Dining Area-Bar Lounge/Leisure Dining";
                         break;
                     }
-                case LightingSpaceType.DINING_FAMILY:
+                case LightingSpaceType.DiningArea_Family:
                     {
                         output = "Dining Area-Family Dining";
                         break;
                     }
-                case LightingSpaceType.FOOD_PREPARATION:
+                case LightingSpaceType.FoodPreparation:
                     {
                         output = "Food Preparation";
                         break;
                     }
-                case LightingSpaceType.LAB:
+                case LightingSpaceType.Laboratory:
                     {
                         output = "Laboratory";
                         break;
                     }
-                case LightingSpaceType.RESTROOMS:
+                case LightingSpaceType.Restrooms:
                     {
                         output = "Restrooms";
                         break;
                     }
-                case LightingSpaceType.DRESSING_LOCKER_FITTING:
+                case LightingSpaceType.DressingLockerFitting:
                     {
                         output = "Dressing/Locker/Fitting Room";
                         break;
                     }
-                case LightingSpaceType.CORRIDOR_TRANSITION:
+                case LightingSpaceType.CorridorTransition_Default:
                     {
                         output = "Corridor/Transition";
                         break;
                     }
-                case LightingSpaceType.CORRIDOR_TRANSITION_HOSPITAL:
+                case LightingSpaceType.CorridorTransition_Hospital:
                     {
                         output = "Corridor/Transition-Hospital";
                         break;
                     }
-                case LightingSpaceType.CORRIDOR_TRANSITION_MANUFACTURING:
+                case LightingSpaceType.CorridorTransition_Manufacturing:
                     {
                         output = "Corridor/Transition-Manufacturing Facility";
                         break;
                     }
-                case LightingSpaceType.STAIRS_ACTIVE:
+                case LightingSpaceType.Stairs_Active:
                     {
                         output = "Stairs-Active";
                         break;
                     }
-                case LightingSpaceType.STORAGE_ACTIVE:
+                case LightingSpaceType.StorageActive_Default:
                     {
                         output = "Active Storage";
                         break;
                     }
-                case LightingSpaceType.STORAGE_ACTIVE_HOSPITAL:
+                case LightingSpaceType.StorageActive_Hospital:
                     {
                         output = "Active Storage-Hospital";
                         break;
                     }
-                case LightingSpaceType.STORAGE_INACTIVE:
+                case LightingSpaceType.StorageInactive_Default:
                     {
                         output = "Inactive Storage";
                         break;
                     }
-                case LightingSpaceType.STORAGE_INACTIVE_MUSEUM:
+                case LightingSpaceType.StorageInactive_Museum:
                     {
                         output = "Inactive Storage-Museum";
                         break;
                     }
-                case LightingSpaceType.ELEC_MECH:
+                case LightingSpaceType.ElectricalMechanical:
                     {
                         output = "Electrical/Mechanical";
                         break;
                     }
-                case LightingSpaceType.WORKSHOP:
+                case LightingSpaceType.Workshop:
                     {
                         output = "Workshop";
                         break;
                     }
-                case LightingSpaceType.SALES:
+                case LightingSpaceType.SalesArea:
                     {
                         output = "Sales Area";
                         break;
                     }
-                case LightingSpaceType.GYM_PLAYINGAREA:
+                case LightingSpaceType.GymnasiumExercise_PlayingArea:
                     {
                         output = "Gymnasium/Exercise Center-Playing Area";
                         break;
                     }
-                case LightingSpaceType.GYM_EXERCISEAREA:
+                case LightingSpaceType.GymnasiumExercise_ExerciseArea:
                     {
                         output = "Gymnasium/Exercise Center-Exercise Area";
                         break;
                     }
-                case LightingSpaceType.COURTROOM:
+                case LightingSpaceType.CourthousePolicePenitentiary_Courtroom:
                     {
                         output = "Courtroom";
                         break;
                     }
-                case LightingSpaceType.CONFINEMENTCELLS:
+                case LightingSpaceType.CourthousePolicePenitentiary_ConfinementCells:
                     {
                         output = "Confinement Cells";
                         break;
                     }
-                case LightingSpaceType.JUDGESCHAMBERS:
+                case LightingSpaceType.CourthousePolicePenitentiary_JudgesChambers:
                     {
                         output = "Judges' Chambers";
                         break;
                     }
-                case LightingSpaceType.FIRESTATION_ENGINEROOM:
+                case LightingSpaceType.FireStation_EngineRoom:
                     {
                         output = "Fire Stations-Engine Room";
                         break;
                     }
-                case LightingSpaceType.FIRESTATION_SLEEPINGQUARTERS:
+                case LightingSpaceType.FireStation_SleepingQuarters:
                     {
                         output = "Fire Stations-Sleeping Quarters";
                         break;
                     }
-                case LightingSpaceType.POSTOFFICE_SORTINGAREA:
+                case LightingSpaceType.PostOffice_SortingArea:
                     {
                         output = "Post Office-Sorting Area";
                         break;
                     }
-                case LightingSpaceType.CONVENTIONCENTER_EXHIBITSPACE:
+                case LightingSpaceType.ConventionCenter_ExhibitSpace:
                     {
                         output = "Convention Center-Exhibit Space";
                         break;
                     }
-                case LightingSpaceType.LIBRARY_CARDFILE_CATALOGING:
+                case LightingSpaceType.Library_CardFileCataloging:
                     {
                         output = "Library-Card File and Cataloging";
                         break;
                     }
-                case LightingSpaceType.LIBRARY_STACKS:
+                case LightingSpaceType.Library_Stacks:
                     {
                         output = "Library-Stacks";
                         break;
                     }
-                case LightingSpaceType.LIBRARY_READINGAREA:
+                case LightingSpaceType.Library_ReadingArea:
                     {
                         output = "Library-Reading Area";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_EMERGENCY:
+                case LightingSpaceType.Hospital_Emergency:
                     {
                         output = "Hospital-Emergency";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_RECOVERY:
+                case LightingSpaceType.Hospital_Recovery:
                     {
                         output = "Hospital-Recovery";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_NURSERSTATION:
+                case LightingSpaceType.Hospital_NursesStation:
                     {
                         output = "Hospital-Nurses' Station";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_EXAMTREATMENT:
+                case LightingSpaceType.Hospital_ExamTreatment:
                     {
                         output = "Hospital-Exam/Treatment";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_PHARMACY:
+                case LightingSpaceType.Hospital_Pharmacy:
                     {
                         output = "Hospital-Pharmacy";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_PATIENTROOM:
+                case LightingSpaceType.Hospital_PatientRoom:
                     {
                         output = "Hospital-Patient Room";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_OPERATINGROOM:
+                case LightingSpaceType.Hospital_OperatingRoom:
                     {
                         output = "Hospital-Operating Room";
                         break;
                     }
-                // The member name and the label text differ here; the template receives
-                // "Hospital-Nursery" for this member.
-                case LightingSpaceType.HOSPITAL_AUDIENCESEATING:
+                case LightingSpaceType.Hospital_Nursery:
                     {
                         output = "Hospital-Nursery";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_MEDICALSUPPLY:
+                case LightingSpaceType.Hospital_MedicalSupply:
                     {
                         output = "Hospital-Medical Supply";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_PHYSICALTHERAPY:
+                case LightingSpaceType.Hospital_PhysicalTherapy:
                     {
                         output = "Hospital-Physical Therapy";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_RADIOLOGY:
+                case LightingSpaceType.Hospital_Radiology:
                     {
                         output = "Hospital-Radiology";
                         break;
                     }
-                case LightingSpaceType.HOSPITAL_LAUNDRYWASHING:
+                case LightingSpaceType.Hospital_LaundryWashing:
                     {
                         output = "Hospital-Laundry Washing";
                         break;
                     }
-                case LightingSpaceType.AUTOMOTIVE_SERVICEREPAIR:
+                case LightingSpaceType.Automotive_ServiceRepair:
                     {
                         output = "Automotive-Service/Repair";
                         break;
                     }
                 // This label carries a trailing space, and it has to stay so the text still equals
                 // the template's own entry.
-                case LightingSpaceType.MANUFACTURING_LOWBAY:
+                case LightingSpaceType.Manufacturing_LowBay:
                     {
                         output = "Manufacturing-Low Bay ";
                         break;
                     }
-                case LightingSpaceType.MANUFACTURING_HIGHBAY:
+                case LightingSpaceType.Manufacturing_HighBay:
                     {
                         output = "Manufacturing-High Bay";
                         break;
                     }
-                case LightingSpaceType.MANUFACTURING_DETAILEDMANUFACTURING:
+                case LightingSpaceType.Manufacturing_DetailedManufacturing:
                     {
                         output = "Manufacturing-Detailed Manufacturing";
                         break;
                     }
-                case LightingSpaceType.MANUFACTURING_EQUIPMENTROOM:
+                case LightingSpaceType.Manufacturing_EquipmentRoom:
                     {
                         output = "Manufacturing-Equipment Room";
                         break;
                     }
-                case LightingSpaceType.MANUFACTURING_CONTROLROOM:
+                case LightingSpaceType.Manufacturing_ControlRoom:
                     {
                         output = "Manufacturing-Control Room";
                         break;
                     }
-                case LightingSpaceType.HOTEL_MOTEL_GUESTROOMS:
+                case LightingSpaceType.HotelMotel_GuestRooms:
                     {
                         output = "Hotel/Motel Guest Rooms";
                         break;
                     }
-                case LightingSpaceType.DORM_LIVINGQUARTERS:
+                case LightingSpaceType.Dormitory_LivingQuarters:
                     {
                         output = "Dormitory-Living Quarters";
                         break;
                     }
-                case LightingSpaceType.MUSEUM_GENERALEXHIBITION:
+                case LightingSpaceType.Museum_GeneralExhibition:
                     {
                         output = "Museum-General Exhibition";
                         break;
                     }
-                case LightingSpaceType.MUSEUM_RESTORATION:
+                case LightingSpaceType.Museum_Restoration:
                     {
                         output = "Museum-Restoration";
                         break;
                     }
-                case LightingSpaceType.BANK_BANKINGACTIVITYAREA:
+                case LightingSpaceType.BankOffice_BankingActivityArea:
                     {
                         output = "Bank/Office-Banking Activity Area";
                         break;
                     }
-                case LightingSpaceType.RELIGIOUS_WORSHIPPULPITCHOIR:
+                case LightingSpaceType.Religious_WorshipPulpitChoir:
                     {
                         output = "Religious Buildings-Worship Pulpit, Choir";
                         break;
                     }
-                case LightingSpaceType.RELIGIOUS_FELLOWSHIPHALL:
+                case LightingSpaceType.Religious_FellowshipHall:
                     {
                         output = "Religious Buildings-Fellowship Hall";
                         break;
                     }
-                case LightingSpaceType.RETAIL_SALESAREA:
+                case LightingSpaceType.Retail_SalesArea:
                     {
                         output = "Retail-Sales Area";
                         break;
                     }
-                case LightingSpaceType.RETAIL_MALLCONCOURSE:
+                case LightingSpaceType.Retail_MallConcourse:
                     {
                         output = "Retail-Mall Concourse";
                         break;
                     }
-                case LightingSpaceType.SPORTSARENA_RINGSPORTSARENA:
+                case LightingSpaceType.SportsArena_RingSports:
                     {
                         output = "Sports Arena-Ring Sports Area";
                         break;
                     }
-                case LightingSpaceType.SPORTSARENA_COURTSPORTSARENA:
+                case LightingSpaceType.SportsArena_CourtSports:
                     {
                         output = "Sports Arena-Court Sports Area";
                         break;
                     }
-                case LightingSpaceType.SPORTSARENA_INDOORPLAYINGFIELDAREA:
+                case LightingSpaceType.SportsArena_IndoorPlayingField:
                     {
                         output = "Sports Arena-Indoor Playing Field Area";
                         break;
                     }
-                case LightingSpaceType.WAREHOUSE_FINEMATERIALSTORAGE:
+                case LightingSpaceType.Warehouse_FineMaterialStorage:
                     {
                         output = "Warehouse-Fine Material Storage";
                         break;
                     }
-                case LightingSpaceType.WAREHOUSE_MEDIUMBULKYSTORAGE:
+                case LightingSpaceType.Warehouse_MediumBulkyMaterialStorage:
                     {
                         output = "Warehouse-Medium/Bulky Material Storage";
                         break;
                     }
-                case LightingSpaceType.PARKINGAREA_GARAGEAREA:
+                case LightingSpaceType.ParkingGarage_GarageArea:
                     {
                         output = "Parking Garage-Garage Area";
                         break;
                     }
-                case LightingSpaceType.TRANSPORTATION_AIRPORTCONCOURSE:
+                case LightingSpaceType.Transportation_AirportConcourse:
                     {
                         output = "Transportation-Airport-Concourse";
                         break;
                     }
-                case LightingSpaceType.TRANSPORTATION_AIRTRAINBUSBAGGAGE:
+                case LightingSpaceType.Transportation_AirTrainBusBaggageArea:
                     {
                         output = "Transportation-Air/Train/Bus-Baggage Area";
                         break;
                     }
-                case LightingSpaceType.TRANSPORT_TERMINAL_TICKETCOUNTER:
+                case LightingSpaceType.Transportation_TerminalTicketCounter:
                     {
                         output = "Transportation-Terminal-Ticket Counter";
                         break;
@@ -633,304 +631,302 @@ namespace LEEDSpreadsheetTool
             // as the template holds it when editing.
             switch (type)
             {
-                case LightingSpaceType2010.NONE:
+                case LightingSpaceType2010.Unassigned:
                     output = "";
                     break;
-                case LightingSpaceType2010.INVALID:
+                case LightingSpaceType2010.Various:
                     output = "";
                     break;
-                case LightingSpaceType2010.ATRIUM_FIRST40FT:
+                case LightingSpaceType2010.Atrium_First40ft:
                     output = "Atrium - first 40 ft (13 m) in height";
                     break;
-                case LightingSpaceType2010.ATRIUM_ABOVE40FT:
+                case LightingSpaceType2010.Atrium_Above40ft:
                     output = "Atirum - height above 40 ft (13 m)";
                     break;
-                case LightingSpaceType2010.AUDIENCE_AUDITORIUM:
+                case LightingSpaceType2010.AudienceSeatingAreaPerm_Auditorium:
                     output = "Audience/seating  - auditorium";
                     break;
-                case LightingSpaceType2010.AUDIENCE_PERFORMING:
+                case LightingSpaceType2010.AudienceSeatingAreaPerm_PerformingArtsTheater:
                     output = "Audience/seating  - performing arts theater";
                     break;
-                case LightingSpaceType2010.AUDIENCE_MOTIONPICTURE:
+                case LightingSpaceType2010.AudienceSeatingAreaPerm_MotionPictureTheater:
                     output = "Audience/seating  - motion picture theater";
                     break;
-                case LightingSpaceType2010.CLASSROOM:
+                case LightingSpaceType2010.ClassroomLectureTraining:
                     output = "Classroom/lecture/training";
                     break;
-                case LightingSpaceType2010.CONFERENCE:
+                case LightingSpaceType2010.ConferenceMeetingMultipurpose:
                     output = "Conference/meeting/multipurpose";
                     break;
-                case LightingSpaceType2010.CORRIDOR:
+                case LightingSpaceType2010.CorridorTransition:
                     output = "Corridor/transition";
                     break;
                 // DINING maps to "", so a plain dining zone leaves the template cell blank, just
                 // like NONE does.
-                case LightingSpaceType2010.DINING:
+                case LightingSpaceType2010.DiningArea:
                     output = "";
                     break;
-                case LightingSpaceType2010.DINING_BAR:
+                case LightingSpaceType2010.DiningArea_BarLoungeLeisureDining:
                     output = "Dining area - bar lounge/leisure dining";
                     break;
-                case LightingSpaceType2010.DINING_FAMILY:
+                case LightingSpaceType2010.DiningArea_FamilyDining:
                     output = "Dining area - family dining";
                     break;
-                case LightingSpaceType2010.DRESSROOM:
+                case LightingSpaceType2010.DressingFittingRoomPerformingArtsTheater:
                     output = "Dressing/fitting room: performing arts theater";
                     break;
-                case LightingSpaceType2010.ELEC_MECH:
+                case LightingSpaceType2010.ElectricalMechanical:
                     output = "Electrical/mechanical";
                     break;
-                case LightingSpaceType2010.FOOD:
+                case LightingSpaceType2010.FoodPreparation:
                     output = "Food preparation";
                     break;
-                case LightingSpaceType2010.LAB_CLASSROOM:
+                case LightingSpaceType2010.Laboratory_Classrooms:
                     output = "Laboratory - classroom";
                     break;
-                case LightingSpaceType2010.LAB_MEDICAL:
+                case LightingSpaceType2010.Laboratory_MedicalIndustrialResearch:
                     output = "Laboratory - medical/industrial/research";
                     break;
-                case LightingSpaceType2010.LOBBY:
+                case LightingSpaceType2010.Lobby:
                     output = "Lobby";
                     break;
-                case LightingSpaceType2010.LOBBY_ELEVATOR:
+                case LightingSpaceType2010.Lobby_Elevator:
                     output = "Lobby- elevator";
                     break;
-                case LightingSpaceType2010.LOBBY_PERFORMING:
+                case LightingSpaceType2010.Lobby_PerformingArtsTheater:
                     output = "Lobby - performing arts theater";
                     break;
-                case LightingSpaceType2010.LOBBY_MOTIONPICTURE:
+                case LightingSpaceType2010.Lobby_MotionPictureTheater:
                     output = "Lobby - motion picture theater";
                     break;
-                case LightingSpaceType2010.LOCKERROOM:
+                case LightingSpaceType2010.LockerRoom:
                     output = "Locker room";
                     break;
-                case LightingSpaceType2010.LOUNGE:
+                case LightingSpaceType2010.LoungeRecreation:
                     output = "Lounge/recreation";
                     break;
-                case LightingSpaceType2010.OFFICE_ENCLOSED:
+                case LightingSpaceType2010.Office_Enclosed:
                     output = "Office - enclosed";
                     break;
-                case LightingSpaceType2010.OFFICE_OPENPLAN:
+                case LightingSpaceType2010.Office_OpenPlan:
                     output = "Office - open plan";
                     break;
-                case LightingSpaceType2010.RESTROOM:
+                case LightingSpaceType2010.Restrooms:
                     output = "Restrooms";
                     break;
-                case LightingSpaceType2010.SALES:
+                case LightingSpaceType2010.SalesArea:
                     output = "Sales area";
                     break;
-                case LightingSpaceType2010.STAIRWAY:
+                case LightingSpaceType2010.Stairway:
                     output = "Stairway";
                     break;
-                case LightingSpaceType2010.STORAGE:
+                case LightingSpaceType2010.Storage:
                     output = "Storage";
                     break;
-                case LightingSpaceType2010.WORKSHOP:
+                case LightingSpaceType2010.Workshop:
                     output = "Workshop";
                     break;
-                case LightingSpaceType2010.AUTOMOTIVE:
+                case LightingSpaceType2010.Automotive_ServiceRepair:
                     output = "Automotive - service/repair";
                     break;
-                case LightingSpaceType2010.BANK:
+                case LightingSpaceType2010.BankOffice_BankingActivityArea:
                     output = "Bank/office - banking activity area";
                     break;
-                case LightingSpaceType2010.CONVENTION_AUDIENCE:
+                case LightingSpaceType2010.ConventionCenter_AudienceSeating:
                     output = "Convention center - audience seating";
                     break;
-                case LightingSpaceType2010.CONVENTION_EXHIBIT:
+                case LightingSpaceType2010.ConventionCenter_ExhibitSpace:
                     output = "Convention center - exhibit space";
                     break;
-                case LightingSpaceType2010.POLICE_COURTROOM:
+                case LightingSpaceType2010.CourthousePoliceStationPenitentiary_Courtroom:
                     output = "Court/police/penitentiary - courtroom";
                     break;
-                case LightingSpaceType2010.POLICE_CELLS:
+                case LightingSpaceType2010.CourthousePoliceStationPenitentiary_ConfinementCells:
                     output = "Court/police/penitentiary -  confinement cells";
                     break;
-                case LightingSpaceType2010.POLICE_JUDGE:
+                case LightingSpaceType2010.CourthousePoliceStationPenitentiary_JudgesChambers:
                     output = "Court/police/penitentiary -  judges' chambers";
                     break;
-                case LightingSpaceType2010.PENITENTIARY_AUDIENCE:
+                case LightingSpaceType2010.CourthousePoliceStationPenitentiary_PenitentiaryAudienceSeating:
                     output = "Penitentiary audience seating";
                     break;
-                case LightingSpaceType2010.PENITENTIARY_CLASSROOM:
+                case LightingSpaceType2010.CourthousePoliceStationPenitentiary_PenitentiaryClassroom:
                     output = "Penitentiary classroom";
                     break;
-                case LightingSpaceType2010.PENITENTIARY_DINING:
+                case LightingSpaceType2010.CourthousePoliceStationPenitentiary_PenitentiaryDining:
                     output = "Penitentiary dining";
                     break;
-                case LightingSpaceType2010.DORMITORY:
+                case LightingSpaceType2010.Dormitory_LivingQuarters:
                     output = "Dormitory - living quarters";
                     break;
-                case LightingSpaceType2010.FIRE_ENGINE:
+                case LightingSpaceType2010.FireStation_EngineRoom:
                     output = "Fire station - engine room";
                     break;
-                case LightingSpaceType2010.FIRE_SLEEPING:
+                case LightingSpaceType2010.FireStation_SleepingQuarters:
                     output = "Fire station - sleeping quarters";
                     break;
-                case LightingSpaceType2010.FITNESS_FITNESS:
+                case LightingSpaceType2010.GymnasiumFitnessCenter_FitnessArea:
                     output = "Gym/fitness center - fitness area";
                     break;
-                case LightingSpaceType2010.GYMNASIUM_FITNESS_AUDIENCE:
+                case LightingSpaceType2010.GymnasiumFitnessCenter_GymnasiumAudienceSeating:
                     output = "Gymnasium audience seating";
                     break;
-                case LightingSpaceType2010.GYMNASIUM_FITNESS_PLAYING:
+                case LightingSpaceType2010.GymnasiumFitnessCenter_PlayingArea:
                     output = "Gymnasium/fitness center - playing area";
                     break;
-                case LightingSpaceType2010.HOSPITAL_CORRIDOR:
+                case LightingSpaceType2010.Hospital_CorridorTransition:
                     output = "Hospital - corridor/transition";
                     break;
-                case LightingSpaceType2010.HOSPITAL_EMERGENCY:
+                case LightingSpaceType2010.Hospital_Emergency:
                     output = "Hospital - emergency";
                     break;
-                case LightingSpaceType2010.HOSPITAL_EXAM:
+                case LightingSpaceType2010.Hospital_ExamTreatment:
                     output = "Hospital - exam/treatment";
                     break;
-                case LightingSpaceType2010.HOSPITAL_LAUNDRY:
+                case LightingSpaceType2010.Hospital_LaundryWashing:
                     output = "Hospital - laundry/washing";
                     break;
-                case LightingSpaceType2010.HOSPITAL_LOUNGE:
+                case LightingSpaceType2010.Hospital_LoungeRecreation:
                     output = "Hospital - lounge/recreation";
                     break;
-                case LightingSpaceType2010.HOSPITAL_MEDICAL:
+                case LightingSpaceType2010.Hospital_MedicalSupply:
                     output = "Hospital - medical supply";
                     break;
-                case LightingSpaceType2010.HOSPITAL_NURSERY:
+                case LightingSpaceType2010.Hospital_Nursery:
                     output = "Hospital - nursery";
                     break;
-                case LightingSpaceType2010.HOSPITAL_NURSESSTATION:
+                case LightingSpaceType2010.Hospital_NursesStation:
                     output = "Hospital - nurses' station";
                     break;
-                case LightingSpaceType2010.HOSPITAL_OPERATING:
+                case LightingSpaceType2010.Hospital_OperatingRoom:
                     output = "Hospital - operating room";
                     break;
-                case LightingSpaceType2010.HOSPITAL_PATIENT:
+                case LightingSpaceType2010.Hospital_PatientRoom:
                     output = "Hospital - patient room";
                     break;
-                case LightingSpaceType2010.HOSPITAL_PHARMACY:
+                case LightingSpaceType2010.Hospital_Pharmacy:
                     output = "Hospital - pharmacy";
                     break;
-                case LightingSpaceType2010.HOSPITAL_PHYTHERAPY:
+                case LightingSpaceType2010.Hospital_PhysicalTherapy:
                     output = "Hospital - physical therapy";
                     break;
-                case LightingSpaceType2010.HOSPITAL_RADIOLOGY:
+                case LightingSpaceType2010.Hospital_RadiologyImaging:
                     output = "Hospital - radiology/imaging";
                     break;
-                case LightingSpaceType2010.HOSPITAL_RECOVERY:
+                case LightingSpaceType2010.Hospital_Recovery:
                     output = "Hospital - recovery";
                     break;
-                case LightingSpaceType2010.HOTEL_DINING:
+                case LightingSpaceType2010.HotelHighwayLodging_HotelDining:
                     output = "Hotel dining";
                     break;
-                case LightingSpaceType2010.HOTEL_GUESTROOM:
+                case LightingSpaceType2010.HotelHighwayLodging_HotelGuestRooms:
                     output = "Hotel guest rooms";
                     break;
-                case LightingSpaceType2010.HOTEL_LOBBY:
+                case LightingSpaceType2010.HotelHighwayLodging_HotelLobby:
                     output = "Hotel lobby";
                     break;
-                case LightingSpaceType2010.MOTEL_DINING:
+                case LightingSpaceType2010.HotelHighwayLodging_HighwayLodgingDining:
                     output = "Highway lodging dining";
                     break;
-                case LightingSpaceType2010.MOTEL_GUESTROOM:
+                case LightingSpaceType2010.HotelHighwayLodging_HighwayLodgingGuestRooms:
                     output = "Highway lodging guest rooms";
                     break;
-                case LightingSpaceType2010.LIBRARY_CARD:
+                case LightingSpaceType2010.Library_CardFileCataloging:
                     output = "Library - card file and cataloging";
                     break;
-                case LightingSpaceType2010.LIBRARY_READING:
+                case LightingSpaceType2010.Library_ReadingArea:
                     output = "Library - reading area";
                     break;
-                case LightingSpaceType2010.LIBRARY_STACK:
+                case LightingSpaceType2010.Library_Stacks:
                     output = "Library - stacks";
                     // Several of the manufacturing, museum, religious, retail, sports and
                     // transportation labels end in a space, which is part of the text being
                     // matched.
                     break;
-                case LightingSpaceType2010.MANUFACTURING_CORRIDOR:
+                case LightingSpaceType2010.Manufacturing_CorridorTransition:
                     output = "Manufacturing - corridor/transition ";
                     break;
-                case LightingSpaceType2010.MANUFACTURING_DETAILED:
+                case LightingSpaceType2010.Manufacturing_DetailedManufacturing:
                     output = "Manufacturing - detailed manufacturing ";
                     break;
-                case LightingSpaceType2010.MANUFACTURING_EQUIPMENT:
+                case LightingSpaceType2010.Manufacturing_EquipmentRoom:
                     output = "Manufacturing - equipment room ";
                     break;
-                case LightingSpaceType2010.MANUFACTURING_XHIGH:
+                case LightingSpaceType2010.Manufacturing_ExtraHighBay:
                     output = "Manufacturing - extra high bay ";
                     break;
-                case LightingSpaceType2010.MANUFACTURING_HIGH:
+                case LightingSpaceType2010.Manufacturing_HighBay:
                     output = "Manufacturing - high bay ";
                     break;
-                case LightingSpaceType2010.MANUFACTURING_LOW:
+                case LightingSpaceType2010.Manufacturing_LowBay:
                     output = "Manufacturing - low bay ";
                     break;
-                case LightingSpaceType2010.MUSEUM_GENERAL:
+                case LightingSpaceType2010.Museum_GeneralExhibition:
                     output = "Museum - general exhibition ";
                     break;
-                case LightingSpaceType2010.MUSEUM_RESTORATION:
+                case LightingSpaceType2010.Museum_Restoration:
                     output = "Museum - restoration";
                     break;
-                case LightingSpaceType2010.PARKING_GARAGE:
+                case LightingSpaceType2010.ParkingGarage_GarageArea:
                     output = "Parking garage - garage area";
                     break;
-                case LightingSpaceType2010.POST_OFFICE:
+                case LightingSpaceType2010.PostOffice_SortingArea:
                     output = "Post office - sorting area";
                     break;
-                case LightingSpaceType2010.RELIGIOUS_AUDIANCE:
+                case LightingSpaceType2010.ReligiousBuildings_AudienceSeating:
                     output = "Religious buildings - audience seating ";
                     break;
-                case LightingSpaceType2010.RELIGIOUS_FELLOWSHIP:
+                case LightingSpaceType2010.ReligiousBuildings_FellowshipHall:
                     output = "Religious buildings - fellowship hall ";
                     break;
-                case LightingSpaceType2010.RELIGOIUS_WORSHIP_PULPIT_CHOIR:
+                case LightingSpaceType2010.ReligiousBuildings_WorshipPulpitChoir:
                     output = "Religious buildings - worship pulpit, choir";
                     break;
-                case LightingSpaceType2010.RETAIL_DRESSINGROOM:
+                case LightingSpaceType2010.Retail_DressingFittingRoom:
                     output = "Retail - dressing/fitting room ";
                     break;
-                case LightingSpaceType2010.RETAIL_MALL:
+                case LightingSpaceType2010.Retail_MallConcourse:
                     output = "Retail - mall concourse ";
                     break;
-                case LightingSpaceType2010.RETAIL_SALESAREA:
+                case LightingSpaceType2010.Retail_SalesArea:
                     // The section reference is part of the template's own label, so it stays
                     // inside the string.
                     output = "Retail - sales area (see 9.6.3(c) for accent ltg)";
                     break;
-                case LightingSpaceType2010.SPORTS_RING_AUDIANCE:
+                case LightingSpaceType2010.SportsArena_AudienceSeating:
                     output = "Sports arena - audience seating ";
                     break;
-                case LightingSpaceType2010.SPORTS_RING_COURTSPORT_4:
+                case LightingSpaceType2010.SportsArena_CourtSportsArenaClass4:
                     output = "Sports arena - court sports arena—class 4 ";
                     break;
-                case LightingSpaceType2010.SPORTS_RING_COURTSPORT_3:
+                case LightingSpaceType2010.SportsArena_CourtSportsArenaClass3:
                     output = "Sports arena - court sports arena—class 3 ";
                     break;
-                case LightingSpaceType2010.SPORTS_RING_COURTSPORT_2:
+                case LightingSpaceType2010.SportsArena_CourtSportsArenaClass2:
                     output = "Sports arena - court sports arena—class 2 ";
                     break;
-                case LightingSpaceType2010.SPORTS_RING_COURTSPORT_1:
+                case LightingSpaceType2010.SportsArena_CourtSportsArenaClass1:
                     output = "Sports arena - court sports arena—class 1 ";
                     break;
-                case LightingSpaceType2010.SPORTS_RING_RINGSPORT:
+                case LightingSpaceType2010.SportsArena_RingSportsArena:
                     output = "Sports arena - ring sports arena";
                     break;
-                case LightingSpaceType2010.TRANSPORT_AIR_BAGGAGE:
+                case LightingSpaceType2010.Transportation_AirTrainBusBaggageArea:
                     output = "Transportation - air/train/bus—baggage area ";
                     break;
-                case LightingSpaceType2010.TRANSPORT_AIR_CONCOURSE:
+                case LightingSpaceType2010.Transportation_AirportConcourse:
                     output = "Transportation - airport—concourse ";
                     break;
-                case LightingSpaceType2010.TRANSPORT_AUDIENCE:
+                case LightingSpaceType2010.Transportation_AudienceSeating:
                     output = "Transportation - audience seating ";
                     break;
-                case LightingSpaceType2010.TRANSPORT_TERMINAL_TICKET:
+                case LightingSpaceType2010.Transportation_TerminalTicketCounter:
                     output = "Transportation - terminal—ticket counter";
                     break;
-                // The member name and the label text differ here; WAREHOUSE_BULKY produces the
-                // fine-material storage label.
-                case LightingSpaceType2010.WAREHOUSE_BULKY:
+                case LightingSpaceType2010.Warehouse_FineMaterialStorage:
                     output = "Warehouse - fine material storage";
                     break;
-                case LightingSpaceType2010.WAREHOUSE_MEDIUM:
+                case LightingSpaceType2010.Warehouse_MediumBulkyMaterialStorage:
                     output = "Warehouse - medium/bulky material storage";
                     break;
             }

@@ -116,10 +116,10 @@ namespace LEEDSpreadsheetTool
             // Material indices start at 1. Material 1 must exist because it is read without a null
             // check. Further layers are appended until the first null. Two layers give text such
             // as "13mm Plaster, 100mm Brick".
-            string details = DetailsFromMaterial(con.materials(1));
-            for(int i = 2; con.materials(i) != null; i++)
+            string details = DetailsFromMaterial(con.get_materials(1));
+            for(int i = 2; con.get_materials(i) != null; i++)
             {
-                details = details + ", " + DetailsFromMaterial(con.materials(i));
+                details = details + ", " + DetailsFromMaterial(con.get_materials(i));
             }
             return details;
         }
@@ -524,7 +524,7 @@ namespace LEEDSpreadsheetTool
             // The result is the set of day types the calendar uses.
             for (int i = 1; i < 366; i++)
             {
-                TBD.dayType tempDayType = buildingCalendar.days(i).dayType;
+                TBD.dayType tempDayType = buildingCalendar.get_days(i).dayType;
                 if (!dayTypeList.Contains(tempDayType))
                     dayTypeList.Add(tempDayType);
             }
@@ -602,7 +602,7 @@ namespace LEEDSpreadsheetTool
 
             for (int i = 1; i < 366; i++)
             {
-                TBD.dayType tempDayType = buildingCalendar.days(i).dayType;
+                TBD.dayType tempDayType = buildingCalendar.get_days(i).dayType;
                 if (!dayTypeList.Contains(tempDayType))
                     dayTypeList.Add(tempDayType);
             }
@@ -733,7 +733,7 @@ namespace LEEDSpreadsheetTool
         {
             // Releasing the COM object makes the document and the objects read from it unusable.
             // Calling any reader after this will fail.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(tbdDoc);
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc);
         }
     }
 }

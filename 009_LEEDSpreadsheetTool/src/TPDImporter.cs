@@ -54,8 +54,7 @@ namespace LEEDSpreadsheetTool
             // fails and returns false.
             Retry.RetryAction(delegate
             {
-                Type TPDType = Type.GetTypeFromCLSID(new Guid("49C41EA2-E21E-4709-8D5B-502808B2237E"));
-                tpdDoc = (TPDDoc)Activator.CreateInstance(TPDType);
+                tpdDoc = new TPDDocClass();
             }, 5, 100);
 
             try
@@ -79,7 +78,7 @@ namespace LEEDSpreadsheetTool
             { 
                 // Releases the COM document so the server process can exit; the field is not
                 // cleared, so tpdDoc must not be used after close.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(tpdDoc);
+                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc);
             }
         }
         public void getDHWcircuit()
@@ -786,23 +785,23 @@ namespace LEEDSpreadsheetTool
                 switch (controller.ClimateZone)
                 {
                     // for 75 DegF High Limit shutoff
-                    case NPOData.ClimateZone.ClimateZone_1B:
-                    case NPOData.ClimateZone.ClimateZone_2B:
-                    case NPOData.ClimateZone.ClimateZone_3B:
-                    case NPOData.ClimateZone.ClimateZone_3C:
-                    case NPOData.ClimateZone.ClimateZone_4B:
-                    case NPOData.ClimateZone.ClimateZone_4C:
-                    case NPOData.ClimateZone.ClimateZone_5B:
-                    case NPOData.ClimateZone.ClimateZone_5C:
-                    case NPOData.ClimateZone.ClimateZone_6B:
-                    case NPOData.ClimateZone.ClimateZone_7B:
-                    case NPOData.ClimateZone.ClimateZone_8B:
+                    case NPOData.ClimateZone.CZ1B:
+                    case NPOData.ClimateZone.CZ2B:
+                    case NPOData.ClimateZone.CZ3B:
+                    case NPOData.ClimateZone.CZ3C:
+                    case NPOData.ClimateZone.CZ4B:
+                    case NPOData.ClimateZone.CZ4C:
+                    case NPOData.ClimateZone.CZ5B:
+                    case NPOData.ClimateZone.CZ5C:
+                    case NPOData.ClimateZone.CZ6B:
+                    case NPOData.ClimateZone.CZ7B:
+                    case NPOData.ClimateZone.CZ8:
                         BLhighlimitShutOff = "75";
                         break;
                     // for 70 DegF High Limit shutoff
-                    case NPOData.ClimateZone.ClimateZone_5A:
-                    case NPOData.ClimateZone.ClimateZone_6A:
-                    case NPOData.ClimateZone.ClimateZone_7A:
+                    case NPOData.ClimateZone.CZ5A:
+                    case NPOData.ClimateZone.CZ6A:
+                    case NPOData.ClimateZone.CZ7A:
                         BLhighlimitShutOff = "70";
                         break;
                     default:

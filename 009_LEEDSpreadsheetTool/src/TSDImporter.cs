@@ -247,7 +247,7 @@ namespace LEEDSpreadsheetTool
         /// </summary>
         public void close()
         {
-            Marshal.ReleaseComObject(tsdDoc);
+            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc);
         }
 
         #endregion Methods

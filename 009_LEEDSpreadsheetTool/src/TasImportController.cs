@@ -248,9 +248,9 @@ namespace LEEDSpreadsheetTool
 
             // These documents are released here rather than through filestoclose, because they are
             // never added to that list.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(doc90);
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(doc180);
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(doc270);
+            EDSL.Controls.FileAccess.ClearCOMObject(doc90);
+            EDSL.Controls.FileAccess.ClearCOMObject(doc180);
+            EDSL.Controls.FileAccess.ClearCOMObject(doc270);
 
             iuc.UpdateProgress(100, "Progress: Complete");
 
@@ -436,26 +436,26 @@ namespace LEEDSpreadsheetTool
 
             foreach (string guid in this.zoneNames.Keys)
             {
-                Zone z = geom.Building.ZoneByGUID[guid];
+                Zone z = geom.Building.get_ZoneByGUID(guid);
                 if (z != null)
                 {
-                    if (z.SpaceType == SpaceType.spaceHeated)
+                    if (z.SpaceType == SpaceType.Conditioned)
                     {
                         // zoneAreas must hold every key of zoneNames, or this lookup throws.
                         conditionedArea += this.zoneAreas[guid];
                         conditionedZones++;
                     }
-                    else if (z.SpaceType == SpaceType.spaceNoLoadsSemi)
+                    else if (z.SpaceType == SpaceType.Semiheated)
                     {
                         semiheatedArea += this.zoneAreas[guid];
                         semiheatedZones++;
                     }
-                    else if (z.SpaceType == SpaceType.spaceUnconditioned)
+                    else if (z.SpaceType == SpaceType.Unconditioned)
                     {
                         unconditionedArea += this.zoneAreas[guid];
                         unconditionedZones++;
                     }
-                    else if (z.SpaceType == SpaceType.spaceVentilated)
+                    else if (z.SpaceType == SpaceType.Ventilated)
                     {
                         this.ventilatedArea += this.zoneAreas[guid];
                         ventilatedZones++;
@@ -771,23 +771,23 @@ namespace LEEDSpreadsheetTool
                 {
                     addProposedRoofElement(construction);
                 }
-                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.EXTERNALWALL)
+                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.ExternalWall)
                 {
                     addProposedExternalWall(construction);
                 }
-                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.UNDERGROUNDWALL)
+                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.UndergroundWall)
                 {
                     addProposedUndergroundWall(construction);
                 }
-                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.EXPOSEDFLOOR)
+                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.ExposedFloor)
                 {
                     addProposedExposedFloor(construction);
                 }
-                else if (construction.buildingElementTypeEnum ==(int)TBD.BuildingElementType.SLABONGRADE)
+                else if (construction.buildingElementTypeEnum ==(int)TBD.BuildingElementType.SlabOnGrade)
                 {
                     addProposedSlabOnGrade(construction);
                 }
-                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.DOORELEMENT || construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.VEHICLEDOOR)
+                else if (construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.DOORELEMENT || construction.buildingElementTypeEnum == (int)TBD.BuildingElementType.VehicleDoor)
                 {
                     addProposedDoorElement(construction);
                 }
@@ -862,13 +862,13 @@ namespace LEEDSpreadsheetTool
         {
             if (construction.buildingElementTypeEnum == (int)bet) return true;
 
-            if (bet == TBD.BuildingElementType.EXTERNALWALL)
+            if (bet == TBD.BuildingElementType.ExternalWall)
             {
                 return construction.BENameContains("baseline wall");
             } else if (bet == TBD.BuildingElementType.ROOFELEMENT)
             {
                 return construction.BENameContains("baseline roof");
-            } else if (bet == TBD.BuildingElementType.SLABONGRADE)
+            } else if (bet == TBD.BuildingElementType.SlabOnGrade)
             {
                 return construction.BENameContains("baseline ground floor");
             }
@@ -888,22 +888,22 @@ namespace LEEDSpreadsheetTool
                 if (isBaselineBEtype(construction, TBD.BuildingElementType.ROOFELEMENT))
                 {
                     addBaselineRoofElement(construction);
-                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.EXTERNALWALL))
+                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.ExternalWall))
                 {
                     addBaselineExternalWall(construction);
-                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.UNDERGROUNDWALL))
+                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.UndergroundWall))
                 {
                     addBaselineUndergroundWall(construction);
-                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.EXPOSEDFLOOR))
+                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.ExposedFloor))
                 {
                     addBaselineExposedFloor(construction);
-                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.SLABONGRADE))
+                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.SlabOnGrade))
                 {
                     addBaselineSlabOnGrade(construction);
                 } else if (isBaselineBEtype(construction, TBD.BuildingElementType.DOORELEMENT))
                 {
                     addBaselineDoorElement(construction);
-                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.VEHICLEDOOR))
+                } else if (isBaselineBEtype(construction, TBD.BuildingElementType.VehicleDoor))
                 {
                     addBaselineDoorElement(construction);
                 }

@@ -25,7 +25,7 @@ namespace LEEDSpreadsheetTool
             // The option cell sits on a different row in the two workbook versions. Writing 2
             // selects space-by-type; writing 1 selects the other lighting method.
             int miscRow = controller.isV4() ? 24 : 21;
-            if (controller.lightingCalculationmethod == NPOData.LightingMethod.SpaceByTypeMethod)
+            if (controller.lightingCalculationmethod == NPOData.LightingMethod.SpaceBySpaceMethod)
             {
                 this.wkBook.Worksheets["Lighting"].Cells[miscRow, 26] = 2;
             }
@@ -158,41 +158,41 @@ namespace LEEDSpreadsheetTool
         {
             switch (cz)
             {
-                case NPOData.ClimateZone.AU1A:
+                case NPOData.ClimateZone.CZ1A:
                     return ("1A");
-                case NPOData.ClimateZone.AU1B:
+                case NPOData.ClimateZone.CZ1B:
                     return ("1B");
-                case NPOData.ClimateZone.AU2A:
+                case NPOData.ClimateZone.CZ2A:
                     return ("2A");
-                case NPOData.ClimateZone.AU2B:
+                case NPOData.ClimateZone.CZ2B:
                     return ("2B");
-                case NPOData.ClimateZone.AU3A:
+                case NPOData.ClimateZone.CZ3A:
                     return ("3A");
-                case NPOData.ClimateZone.AU3B:
+                case NPOData.ClimateZone.CZ3B:
                     return ("3B");
-                case NPOData.ClimateZone.AU3C:
+                case NPOData.ClimateZone.CZ3C:
                     return ("3C");
-                case NPOData.ClimateZone.AU4A:
+                case NPOData.ClimateZone.CZ4A:
                     return ("4A");
-                case NPOData.ClimateZone.AU4B:
+                case NPOData.ClimateZone.CZ4B:
                     return ("4B");
-                case NPOData.ClimateZone.AU4C:
+                case NPOData.ClimateZone.CZ4C:
                     return ("4C");
-                case NPOData.ClimateZone.AU5A:
+                case NPOData.ClimateZone.CZ5A:
                     return ("5A");
-                case NPOData.ClimateZone.AU5B:
+                case NPOData.ClimateZone.CZ5B:
                     return ("5B");
-                case NPOData.ClimateZone.AU5C:
+                case NPOData.ClimateZone.CZ5C:
                     return ("5C");
-                case NPOData.ClimateZone.AU6A:
+                case NPOData.ClimateZone.CZ6A:
                     return ("6A");
-                case NPOData.ClimateZone.AU6B:
+                case NPOData.ClimateZone.CZ6B:
                     return ("6B");
-                case NPOData.ClimateZone.AU7A:
+                case NPOData.ClimateZone.CZ7A:
                     return ("7A");
-                case NPOData.ClimateZone.AU7B:
+                case NPOData.ClimateZone.CZ7B:
                     return ("7B");
-                case NPOData.ClimateZone.AU8:
+                case NPOData.ClimateZone.CZ8:
                     return ("8");
                 default:
                     // A zone not listed here gives an empty string, which is written to the cell

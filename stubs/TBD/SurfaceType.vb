@@ -13,4 +13,6 @@ Public Enum SurfaceType
     stCircumstance = 3
     stInternal = 4
     stShading = 5
+    ' the name 009 uses
+    tbdExposed = 0
 End Enum
