@@ -1,0 +1,14 @@
+' Stand-in for the host's TPD type library: one member of a domestic hot water group, the demand of the zone load it serves.
+Public Class DHWDemand
+    Inherits TPDComponentBase
+    Implements PlantComponent
+
+    Public Function GetZoneLoad(index As Integer) As ZoneLoad
+        Return Children.OfType(Of ZoneLoad)().ElementAtOrDefault(index - 1)
+    End Function
+
+    ' ---- stand-in's own API ----
+    Public Function AddZoneLoad(name As String, zoneGuid As String) As ZoneLoad
+        Return AddChild(New ZoneLoad With {.Name = name, .GUID = zoneGuid})
+    End Function
+End Class
