@@ -22,8 +22,7 @@ namespace LEEDSpreadsheetTool
 		/// used. If that component is not registered, every use of Conversion fails.
 		/// </summary>
 		static public TasConv.TasConverter tasConverter =
-			(TasConv.TasConverter)Activator.CreateInstance(
-				Marshal.GetTypeFromCLSID(new Guid("D0D16D22-E8E1-49BB-B804-0C5C30A49599")));
+			new TasConv.TasConverterClass();
 		
 		/// <summary>
 		/// Btu/h per W, so 1000 W gives about 3412.14 Btu/h.

@@ -12,7 +12,10 @@ Friend Module Units
         {111, Tuple.Create("lux", "fc", 0.09290304)},
         {112, Tuple.Create("lm/W", "lm/W", 1.0)},
         {113, Tuple.Create("W/m²/100lux", "W/ft²/100fc", 1.0)},
-        {121, Tuple.Create("g/h", "lb/h", 0.00220462262)}}
+        {121, Tuple.Create("g/h", "lb/h", 0.00220462262)},
+        {131, Tuple.Create("W/m²K", "Btu/h·ft²·°F", 0.176110176)},
+        {132, Tuple.Create("W/m·K", "Btu/h·ft·°F", 0.577789317)},
+        {153, Tuple.Create("l/s/m²", "cfm/ft²", 0.196850394)}}
 
     Function ToIP(value As Double, unitType As Integer) As Double
         If unitType = Temperature.TC_C Then Return value * 9 / 5 + 32
