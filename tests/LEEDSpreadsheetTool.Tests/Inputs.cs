@@ -49,15 +49,16 @@ namespace LEEDSpreadsheetTool.Tests
             return be;
         }
 
-        private static void Surface(TBD.zone z, TBD.buildingElement be, float inclination, float orientation, float area)
+        private static void Surface(TBD.zone z, TBD.buildingElement be, float inclination, float orientation, float area,
+            TBD.SurfaceType type = TBD.SurfaceType.tbdExposed)
         {
             var s = z.AddSurface();
-            s.buildingElement = be; s.type = TBD.SurfaceType.tbdExposed;
+            s.buildingElement = be; s.type = type;
             s.inclination = inclination; s.orientation = orientation; s.area = area;
         }
 
         /// <summary>A TBD: weather "Test year"; elements roof (0), south wall, window (glazing, 10 m2) and slab;
-        /// zone "Office" of 100 m2 with the wall (30 m2), the window and the roof (100 m2); a second zone "Store"
+        /// zone "Office" of 100 m2 with the slab (internal), the wall (30 m2), the window and the roof (100 m2); a second zone "Store"
         /// of 50 m2 when asked; one internal condition "Office IC" on every day, heating 21, cooling 24.</summary>
         internal static string MakeTbd(string file, bool twoZones = false)
         {
@@ -70,7 +71,7 @@ namespace LEEDSpreadsheetTool.Tests
             var glass = Construction(b, "Glass con", 0.01f, 1f);
             glass.type = TBD.ConstructionTypes.tcdTransparentConstruction;
             var win = Element(b, "Window-pane", TBD.BuildingElementType.Glazing, glass);
-            Element(b, "Slab", TBD.BuildingElementType.SlabOnGrade, Construction(b, "Slab con", 0.15f, 1.5f));
+            var slab = Element(b, "Slab", TBD.BuildingElementType.SlabOnGrade, Construction(b, "Slab con", 0.15f, 1.5f));
             var ic = b.AddIC(null);
             ic.name = "Office IC";
             ic.SetDayType(b.GetCalendar().get_dayTypes(1), true);
@@ -80,6 +81,7 @@ namespace LEEDSpreadsheetTool.Tests
             cool.type = TBD.ProfileTypes.Constant; cool.value = 24;
             var z = b.AddZone();
             z.name = "Office"; z.GUID = ZoneGuid; z.floorArea = 100;
+            Surface(z, slab, 180, 0, 100, TBD.SurfaceType.stLink);
             Surface(z, wall, 90, 180, 30);
             Surface(z, win, 90, 180, 10);
             Surface(z, b.GetBuildingElement(0), 0, 0, 100);
@@ -264,7 +266,7 @@ namespace LEEDSpreadsheetTool.Tests
                 Application.DoEvents();
                 Thread.Sleep(20);
             }
-            if (!done()) System.Console.WriteLine("DEBUG timed out");
+            Assert.True(done(), "timed out");
         }
 
         /// <summary>The wizard on its import page with the project, the template and the new workbook's path typed
@@ -287,8 +289,14 @@ namespace LEEDSpreadsheetTool.Tests
                 Wait(() => !button.Enabled);
                 Wait(() => button.Enabled);
             }, messages);
-            System.Console.WriteLine("DEBUG " + Field<Label>(iuc, "progressLabel").Text + " | " + string.Join(" / ", messages));
             return wizard;
+        }
+
+        /// <summary>Next on the output page (every output ticked): the workbook is written, saved and closed.</summary>
+        internal static void Write(Wizard wizard, List<string> messages)
+        {
+            wizard.wizardForm1.PerformNext();
+            Run(() => wizard.wizardForm1.PerformNext(), messages);
         }
     }
 }
