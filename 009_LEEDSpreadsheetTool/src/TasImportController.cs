@@ -248,9 +248,9 @@ namespace LEEDSpreadsheetTool
 
             // These documents are released here rather than through filestoclose, because they are
             // never added to that list.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(doc90);
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(doc180);
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(doc270);
+            EDSL.Controls.FileAccess.ClearCOMObject(doc90);
+            EDSL.Controls.FileAccess.ClearCOMObject(doc180);
+            EDSL.Controls.FileAccess.ClearCOMObject(doc270);
 
             iuc.UpdateProgress(100, "Progress: Complete");
 
@@ -436,26 +436,26 @@ namespace LEEDSpreadsheetTool
 
             foreach (string guid in this.zoneNames.Keys)
             {
-                Zone z = geom.Building.ZoneByGUID[guid];
+                Zone z = geom.Building.get_ZoneByGUID(guid);
                 if (z != null)
                 {
-                    if (z.SpaceType == SpaceType.spaceHeated)
+                    if (z.SpaceType == SpaceType.Conditioned)
                     {
                         // zoneAreas must hold every key of zoneNames, or this lookup throws.
                         conditionedArea += this.zoneAreas[guid];
                         conditionedZones++;
                     }
-                    else if (z.SpaceType == SpaceType.spaceNoLoadsSemi)
+                    else if (z.SpaceType == SpaceType.Semiheated)
                     {
                         semiheatedArea += this.zoneAreas[guid];
                         semiheatedZones++;
                     }
-                    else if (z.SpaceType == SpaceType.spaceUnconditioned)
+                    else if (z.SpaceType == SpaceType.Unconditioned)
                     {
                         unconditionedArea += this.zoneAreas[guid];
                         unconditionedZones++;
                     }
-                    else if (z.SpaceType == SpaceType.spaceVentilated)
+                    else if (z.SpaceType == SpaceType.Ventilated)
                     {
                         this.ventilatedArea += this.zoneAreas[guid];
                         ventilatedZones++;

@@ -22,4 +22,6 @@ Public Enum SurfaceType
     stExternal = 0
     stGround = 1
     stPartition = 2
+    ' the name 009 uses
+    tbdExposed = 0
 End Enum
