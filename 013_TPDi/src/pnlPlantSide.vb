@@ -388,7 +388,7 @@ Public Class pnlPlantSide
                 ' walk through plant side
                 For Each p As CompBase In cg.PlantSide
                     ' check if plant room
-                    If p.Type = tpdiEnums.ComponentType.plantRoom Then
+                    If p.Type = tpdiEnums.ComponentType.refrigerantGroup Then
                         Dim pr As CompGroup = p
 
                         ' walk through plant room

@@ -1,13 +1,13 @@
 -- A small manufacturer-data database (.tpdi) for the tests: the tables and columns the plug-in's SQL reads,
--- one boiler, one recovery ventilator, one chilled beam.
+-- one boiler, one recovery ventilator, one chilled beam, an air- and a water-source outdoor unit with an indoor unit each.
 CREATE TABLE Version (VersionNo INTEGER);
 CREATE TABLE Images (ImageID INTEGER PRIMARY KEY, Image BLOB);
 CREATE TABLE Manufacturer (ManufacturerID INTEGER PRIMARY KEY, Name TEXT, Images_ImageID INTEGER);
 CREATE TABLE Catalog (CatalogID INTEGER PRIMARY KEY, Name TEXT, Catalog_CatalogID INTEGER);
 CREATE TABLE OutdoorUnit (OutdoorUnitID INTEGER PRIMARY KEY, Name TEXT, Manufacturer_ManufacturerID INTEGER, Catalog_CatalogID INTEGER,
   Images_ImageID INTEGER, OutdoorUnitType_OutdoorUnitTypeID INTEGER, NominalCoolingCapacity REAL, NominalCoolingPowerInput REAL,
-  NominalHeatingCapacity REAL, NominalHeatingPowerInput REAL, StandByPowerInput REAL, MaxNoIndoorUnits INTEGER, HeatRecovery INTEGER,
-  HVRF INTEGER, IndexValue REAL, WaterFlowRate REAL, PressureDrop REAL);
+  NominalHeatingCapacity REAL, NominalHeatingPowerInput REAL, StandByPowerInput REAL, MaxNoIndoorUnits INTEGER, HeatRecovery TEXT,
+  HVRF TEXT, IndexValue REAL, WaterFlowRate REAL, PressureDrop REAL);
 CREATE TABLE IndoorUnit (IndoorUnitID INTEGER PRIMARY KEY, Name TEXT, Manufacturer_ManufacturerID INTEGER, Catalog_CatalogID INTEGER,
   Images_ImageID INTEGER, NominalCoolingCapacity REAL, NominalCoolingPowerInput REAL, NominalHeatingCapacity REAL, NominalHeatingPowerInput REAL);
 CREATE TABLE OU_IU_Pair (OU_IU_PairID INTEGER PRIMARY KEY, OutdoorUnit_OutdoorUnitID INTEGER, IndoorUnit_IndoorUnitID INTEGER);
@@ -52,3 +52,29 @@ INSERT INTO RV_Parameters VALUES (1, 'Low', 0.1, 40, 0.8, 0.7, 0.6), (1, 'High',
 
 INSERT INTO ChilledBeam VALUES (1, 'CB-600', 'Active beam', 'False', 1, 1, 1, 0.02, 0.1, 0.02, 0.1, 1.2, 3.0, 0.3,
   1.5, 2000, 300, 0, 100, 1, 1, 1, 1, 0.3);
+
+-- Heat pumps (type 1 air source, 2 water source; mode 1 heating, 2 cooling; variable 1 capacity, 2 power input).
+INSERT INTO Catalog VALUES (3, 'Heat pumps', 1);
+INSERT INTO OutdoorUnit VALUES (1, 'AO-14', 1, 3, 1, 1, 14.0, 4.0, 16.0, 4.2, 0.025, 4, 'false', 'false', 100, NULL, NULL),
+  (2, 'WO-22', 1, 3, 1, 2, 22.4, 5.0, 25.0, 5.2, 0.03, 4, 'false', 'false', 200, 1.2, 15);
+INSERT INTO OU_CT VALUES (1, 2, 1, 25, 19, NULL, 1.05, 0.9), (1, 2, 1, 35, 19, NULL, 1.0, 1.0),
+  (1, 2, 2, 25, 19, NULL, 1.05, 0.9), (1, 2, 2, 35, 19, NULL, 1.0, 1.0),
+  (1, 1, 1, -5, -6, NULL, 0.7, 0.9), (1, 1, 1, 7, 6, NULL, 1.0, 1.0),
+  (1, 1, 2, -5, -6, NULL, 0.7, 0.9), (1, 1, 2, 7, 6, NULL, 1.0, 1.0),
+  (2, 2, 1, NULL, NULL, 20, 1.05, 0.9), (2, 2, 1, NULL, NULL, 30, 0.95, 1.1),
+  (2, 2, 2, NULL, NULL, 20, 1.05, 0.9), (2, 2, 2, NULL, NULL, 30, 0.95, 1.1),
+  (2, 1, 1, NULL, NULL, 10, 0.9, 1.0), (2, 1, 1, NULL, NULL, 20, 1.0, 1.0),
+  (2, 1, 2, NULL, NULL, 10, 0.9, 1.0), (2, 1, 2, NULL, NULL, 20, 1.0, 1.0);
+INSERT INTO OU_CTI VALUES (1, 2, 1, 50, 0.6, 0.5), (1, 2, 1, 100, 1.0, 1.0), (1, 2, 2, 50, 0.6, 0.5), (1, 2, 2, 100, 1.0, 1.0),
+  (1, 1, 1, 50, 0.6, 0.5), (1, 1, 1, 100, 1.0, 1.0), (1, 1, 2, 50, 0.6, 0.5), (1, 1, 2, 100, 1.0, 1.0);
+INSERT INTO OU_CWV VALUES (2, 2, 1, 0.8, 0.95, 1.0, 10), (2, 2, 1, 1.2, 1.0, 1.0, 15),
+  (2, 1, 1, 0.8, 0.95, 1.0, 10), (2, 1, 1, 1.2, 1.0, 1.0, 15);
+INSERT INTO IndoorUnit VALUES (1, 'IU-28', 1, 3, 1, 2.8, 0.05, 3.2, 0.05), (2, 'IW-36', 1, 3, 1, 3.6, 0.06, 4.0, 0.06);
+INSERT INTO OU_IU_Pair VALUES (1, 1, 1), (2, 2, 2);
+INSERT INTO IU_CT VALUES (1, 2, 1, 25, NULL, 27, 19, 1.0, 0.7), (2, 2, 1, 35, NULL, 27, 19, 0.9, 0.7),
+  (3, 1, 1, NULL, 6, 20, NULL, 1.0, 1.0), (4, 1, 1, NULL, -5, 20, NULL, 0.8, 0.8);
+INSERT INTO OU_IU_Pair_CapacityLookUp VALUES (1, 1), (1, 2), (1, 3), (1, 4), (2, 1), (2, 2), (2, 3), (2, 4);
+INSERT INTO IU_Fan VALUES (1, 'Low', 0.1, 20), (1, 'High', 0.15, 30), (2, 'Low', 0.1, 20), (2, 'High', 0.15, 30);
+INSERT INTO OU_CRPL VALUES (1, 2, 1, 7.5, NULL, 1.0), (1, 2, 1, 50, NULL, 0.9), (1, 1, 1, 7.5, NULL, 1.0), (1, 1, 1, 50, NULL, 0.95),
+  (2, 2, 1, 7.5, NULL, 1.0), (2, 2, 1, 50, NULL, 0.9), (2, 1, 1, 7.5, NULL, 1.0), (2, 1, 1, 50, NULL, 0.95);
+INSERT INTO OU_CFD VALUES (1, 1, 1, -5, 0.9), (1, 1, 1, 7, 1.0);
