@@ -387,11 +387,11 @@ Public Class pnlPlantSide
 
                 ' walk through plant side
                 For Each p As CompBase In cg.PlantSide
-                    ' check if plant room
+                    ' check if refrigerant group
                     If p.Type = tpdiEnums.ComponentType.refrigerantGroup Then
                         Dim pr As CompGroup = p
 
-                        ' walk through plant room
+                        ' walk through refrigerant group
                         For Each prc As HeatPumpComp In pr.PlantSide
 
                             Dim prcNode As New HeatPumpCompNode(prc)
