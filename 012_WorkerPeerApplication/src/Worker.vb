@@ -45,7 +45,7 @@ Public Class Worker
 
 
     Public Shared adminMessageDisplayed As Boolean = False
-    Private WithEvents myMessage As t3dmessage
+    Private WithEvents myMessage As TasMessage
     Public delegates As New Collection
     Public tasEventLog As logger = Nothing
 
@@ -587,6 +587,9 @@ Public Class Worker
     Private Sub BackupItem(ByVal request As WorkItemBackupRequest) Implements IWorkBackup.BackupItem
         request.BackupRequestTimeStamp = DateTime.Now
         request.RestoreAt = DateTime.MaxValue
+        SyncLock _workItemBackups
+            _workItemBackups(request.Item.WorkItemId) = request
+        End SyncLock
     End Sub
 
 

@@ -32,7 +32,7 @@ Public Class dlwork
  ByVal Msg As IntPtr, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
 
     Public myDelegate As WindowProcDelegate = AddressOf WindowProc
-    Private msgCtrl As Windows.Forms.Form
+    Private msgCtrl As WinMessageInterceptor
     Dim IsHooked As Boolean = False
     Dim lastUpdate As DateTime = Now
 
@@ -51,13 +51,12 @@ Public Class dlwork
     Public Function Hook() As WindowProcDelegate
         ' Send is synchronous, so msgCtrl exists before its Handle is read. The form belongs to
         ' the UI thread, so its messages, and ProgressUpdate, run there.
-        LaunchApp.SyncContext.Send(Sub() msgCtrl = New Windows.Forms.Form, Nothing)
+        LaunchApp.SyncContext.Send(Sub() msgCtrl = New WinMessageInterceptor, Nothing)
         gHW = msgCtrl.Handle
         If IsHooked = False Then
             Try
-                ' -4 replaces the window procedure. myDelegate is kept in a field so the garbage
-                ' collector cannot collect it while native code still calls it.
-                lpPrevWndProc = SetWindowLongPtrA(gHW, -4, myDelegate)
+                ' The message window hands every message it receives to WindowProc.
+                AddHandler msgCtrl.WindowMessageReceived, Sub(m) myDelegate(m.HWnd, New IntPtr(m.Msg), m.WParam, m.LParam)
             Catch e As Exception
                 MsgBox(e.Message)
             End Try
@@ -92,9 +91,8 @@ Public Class dlwork
                     Case Else
                         Exit Select
                 End Select
-                ' Every message for this window, handled or not, is passed to the previous
-                ' procedure so the form keeps its normal behaviour.
-                Return CInt(CallWindowProc(lpPrevWndProc, hw, uMsg, wParam, lParam))
+                ' The message window itself passes every message on to its default procedure.
+                Return IntPtr.Zero
             Else
                 ' Messages for any other window return zero without being forwarded.
                 Return Nothing
