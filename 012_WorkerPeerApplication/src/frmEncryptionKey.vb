@@ -41,7 +41,6 @@ Public Class frmEncryptionKey
         If (tbxKey.Text.Length < 5) Or (tbxKey.Text.Contains(" ")) Then
             MessageBox.Show(My.Resources.strKeyRequirements, My.Resources.str_UnsuitableKey, MessageBoxButtons.OK,
                 MessageBoxIcon.Exclamation)
-            Me.DialogResult = DialogResult.None
             Exit Sub
         End If
 
