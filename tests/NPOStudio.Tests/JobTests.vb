@@ -47,4 +47,60 @@ Public Class JobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NewThenSave_WritesTheProjectThatOpensAgain()
+        Dim file = Path.Combine(NewDir(), "new.npo")
+        Using f As New NPOStudio.frmMain()
+            Click(f, "NewToolStripMenuItem_Click", file)
+            f.myProject.Name = "Tower"
+            Click(f, "SaveToolStripMenuItem_Click")
+            f.myProject.CloseProject()
+        End Using
+        Using f As New NPOStudio.frmMain()
+            Run(f, "OpenProject", {file})
+            Assert.Equal("Tower", f.myProject.Name)
+            f.myProject.CloseProject()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddThenRemove_PutsTheFileInTheSelectedListAndTakesItOut()
+        Dim dir = NewDir()
+        Dim tbd = Path.Combine(dir, "b90.tbd")
+        IO.File.WriteAllText(tbd, "")
+        Using f As New NPOStudio.frmMain()
+            Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "add.npo"))
+            SelectNode(f, f.myProject.Baseline90Files)
+            Click(f, "AddToolStripMenuItem_Click", tbd)
+            Assert.Equal("b90.tbd", f.myProject.Baseline90Files.Single().FileName)
+            Assert.Equal(NPOType.Baseline90, f.myProject.Baseline90Files(0).NPOType)
+            Assert.Empty(f.myProject.ProposedFiles)
+            SelectNode(f, f.myProject.Baseline90Files(0))
+            Click(f, "RemoveToolStripMenuItem_Click")
+            Assert.Empty(f.myProject.Baseline90Files)
+            f.myProject.CloseProject()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Details_OK_SetsTheProjectAndTheUsersDetails()
+        Dim dir = NewDir()
+        Using f As New NPOStudio.frmMain()
+            Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "det.npo"))
+            Click(f, "SetProjectDetailsToolStripMenuItem_Click", respond:=
+                Function(d)
+                    If Not TypeOf d Is NPOStudio.frmDetails Then Return False
+                    Dim fd = CType(d, NPOStudio.frmDetails)
+                    fd.txtBuilding.Text = "Tower" : fd.txtClient.Text = "Client A"
+                    fd.txtCompany.Text = "Firm" : fd.txtEngineer.Text = "Eng"
+                    fd.Button1.PerformClick()
+                    Return True
+                End Function)
+            Assert.Equal("Tower", f.myProject.Name)
+            Assert.Equal("Client A", f.myProject.Client)
+            Assert.Equal("Eng", GetSetting("NPOStudio", "Details", "Engineer", ""))
+            f.myProject.CloseProject()
+        End Using
+    End Sub
+
 End Class
