@@ -661,6 +661,7 @@ Public Class frmGeometryWzd
 
         lstOutput.Items.Clear()
 
+        Me.Enabled = True ' Mono drops Close on a disabled form
         Me.Close()
     End Sub
 

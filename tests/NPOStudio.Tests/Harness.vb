@@ -11,7 +11,7 @@ Friend Module Harness
     ''' <summary>Calls method on target while a timer answers the windows that open: a file dialog gets fileName
     ''' typed and accepted (Nothing: cancelled); a form respond returns True for is left to it; any other window
     ''' is a message, whose title and text are added to messages, and closed.</summary>
-    Friend Sub Run(target As Object, method As String, args As Object(), Optional fileName As String = Nothing,
+    Friend Sub Drive(target As Object, method As String, args As Object(), Optional fileName As String = Nothing,
                    Optional messages As List(Of String) = Nothing, Optional respond As Func(Of Form, Boolean) = Nothing)
         Dim timer As New Timer With {.Interval = 150}
         AddHandler timer.Tick,
@@ -52,12 +52,26 @@ Friend Module Harness
     ''' <summary>Clicks a menu item or button handler of frmMain.</summary>
     Friend Sub Click(f As NPOStudio.frmMain, handler As String, Optional fileName As String = Nothing,
                      Optional messages As List(Of String) = Nothing, Optional respond As Func(Of Form, Boolean) = Nothing)
-        Run(f, handler, {Nothing, EventArgs.Empty}, fileName, messages, respond)
+        Drive(f, handler, {Nothing, EventArgs.Empty}, fileName, messages, respond)
     End Sub
 
     ''' <summary>Selects the project tree's node whose model node is tagged with tag.</summary>
     Friend Sub SelectNode(f As NPOStudio.frmMain, tag As Object)
         f.tvaProject.SelectedNode = f.tvaProject.AllNodes.First(Function(n) CType(n.Tag, Node).Tag Is tag)
     End Sub
+
+    ''' <summary>The program's own frmMain (My.Forms.frmMain), which the wizards and batch forms read the project from.</summary>
+    Friend Function MainForm() As NPOStudio.frmMain
+        Dim forms = GetType(NPOStudio.frmMain).Assembly.GetType("NPOStudio.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Return CType(forms.GetType().GetProperty("frmMain").GetValue(forms), NPOStudio.frmMain)
+    End Function
+
+    ''' <summary>My.Forms.frmMain with a new project job.npo in dir holding the proposed TBD (Fixture.MakeTbd).</summary>
+    Friend Function MainWithProposed(dir As String) As NPOStudio.frmMain
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "job.npo"))
+        f.myProject.ProposedFiles.Add(New FileDetails(MakeTbd(dir)) With {.NPOType = NPOType.Proposed})
+        Return f
+    End Function
 
 End Module

@@ -1,6 +1,5 @@
 Imports NPOData
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>The jobs of NPOStudio run through its own forms on projects made with NPOData's API.</summary>
 Public Class JobTests
@@ -57,7 +56,7 @@ Public Class JobTests
             f.myProject.CloseProject()
         End Using
         Using f As New NPOStudio.frmMain()
-            Run(f, "OpenProject", {file})
+            Drive(f, "OpenProject", {file})
             Assert.Equal("Tower", f.myProject.Name)
             f.myProject.CloseProject()
         End Using
@@ -101,6 +100,38 @@ Public Class JobTests
             Assert.Equal("Eng", GetSetting("NPOStudio", "Details", "Engineer", ""))
             f.myProject.CloseProject()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub GeometryWizard_ImportThenRun_WritesFourBaselineTbds()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim messages As New List(Of String)
+        Dim stage = 0
+        Click(f, "CreateBaselineBuildingWizardToolStripMenuItem_Click", messages:=messages, respond:=
+            Function(w)
+                If Not TypeOf w Is NPOStudio.frmGeometryWzd Then Return False
+                Dim g = CType(w, NPOStudio.frmGeometryWzd)
+                If stage = 0 Then
+                    stage = 1 : g.BeginInvoke(New Action(AddressOf g.TheWizard.PerformNext))      ' the TBD page imports the proposed building
+                ElseIf stage = 1 AndAlso g.Enabled Then
+                    stage = 2
+                    Dim b = f.myProject.WzdGeometry.Building
+                    b.TCDPath = MakeTcd(dir, "Table 5.5-4-Climate Zone 4", "Wall, Above-Grade.Steel Framed",
+                        "Roof.Insulation Entirely above Deck", "Slab-On-Grade Floors.Unheated", "Vertical Glazing.Metal framing (all other)")
+                    b.BEByName("Window-pane").ComponentType = ComponentType.VerticalGlazing_MetalFraming_AllOther
+                    g.TheWizard.PageIndex = g.TheWizard.Pages.Count - 1
+                    g.BeginInvoke(New Action(Sub() GetType(NPOStudio.frmGeometryWzd).GetMethod("btnRun_Click", Flags).Invoke(g, {Nothing, EventArgs.Empty})))
+                End If
+                Return True
+            End Function)
+        Assert.Equal(2, stage)
+        For Each l In {f.myProject.Baseline0Files, f.myProject.Baseline90Files, f.myProject.Baseline180Files, f.myProject.Baseline270Files}
+            Assert.True(IO.File.Exists(l.Single().FilePath))
+        Next
+        Assert.Equal("proposedBaseline_180.tbd", f.myProject.Baseline180Files(0).FileName)
+        f.myProject.CloseProject()
+        f.Dispose()
     End Sub
 
 End Class
