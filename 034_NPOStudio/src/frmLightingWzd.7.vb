@@ -284,6 +284,7 @@ Partial Public Class frmLightingWzd
         MsgBox(rm.GetString("STR_LightingAdjustmentsComplete"), MsgBoxStyle.Information, rm.GetString("LBL_LightingWizard"))
         lstOutput.Items.Clear()
         My.Forms.frmMain.Enabled = True
+        Me.Enabled = True ' Mono drops Close on a disabled form
         Close()
     End Sub
 

@@ -134,4 +134,43 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub LightingWizard_BuildingArea_GivesEveryBaselineTheBuildingTypesLighting()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim p = f.myProject
+        Dim lists = {p.Baseline0Files, p.Baseline90Files, p.Baseline180Files, p.Baseline270Files}
+        For i = 0 To 3
+            IO.File.Copy(p.ProposedFiles(0).FilePath, Path.Combine(dir, "b" & i & ".tbd"))     ' a baseline keeps the proposed zones
+            lists(i).Add(New FileDetails(Path.Combine(dir, "b" & i & ".tbd")) With {.NPOType = NPOType.Baseline0 + i})
+        Next
+        p.WzdLighting.RegYear = regYear.reg2013
+        Dim stage = 0
+        Dim messages As New List(Of String)
+        Click(f, "AdjustBaselineLightingToolStripMenuItem_Click", messages:=messages, respond:=
+            Function(w)
+                If Not TypeOf w Is NPOStudio.frmLightingWzd Then Return False
+                Dim g = CType(w, NPOStudio.frmLightingWzd)
+                If stage = 0 Then
+                    stage = 1 : g.BeginInvoke(New Action(AddressOf g.TheWizard.PerformNext))      ' the import page reads the proposed TBD
+                ElseIf stage = 1 AndAlso g.Enabled Then
+                    stage = 2
+                    p.WzdLighting.Method = LightingMethod.BuildingAreaMethod
+                    p.WzdLighting.Building.BuildingType = LightingBuildingType.Office
+                    g.BeginInvoke(New Action(Sub() GetType(NPOStudio.frmLightingWzd).GetMethod("btnRun_Click", Flags).Invoke(g, {Nothing, EventArgs.Empty})))
+                End If
+                Return True
+            End Function)
+        Assert.Equal(2, stage)
+        Assert.Equal({"Lighting Wizard: OK"}, messages)
+        For Each l In lists
+            Dim doc As New TBD.TBDDocument
+            doc.openReadOnly(l.Single().FilePath)
+            Assert.Equal("Office IC : " & LightingEnums.LightingBuildingTypeToString(LightingBuildingType.Office), doc.Building.GetZone(0).GetIC(0).name)
+            doc.close()
+        Next
+        p.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
