@@ -173,4 +173,35 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
+    ''' <summary>Opens the batch form through handler, presses Simulate and, once it offers Exit, closes it.</summary>
+    Private Shared Sub BatchSimulate(f As NPOStudio.frmMain, handler As String)
+        Dim stage = 0
+        Click(f, handler, respond:=
+            Function(w)
+                If Not TypeOf w Is NPOStudio.frmBatchSimulate Then Return False
+                Dim b = CType(w, NPOStudio.frmBatchSimulate)
+                Dim sim = CType(b.Controls.Find("btnSimulate", True).Single(), Button)
+                Dim cancel = CType(b.Controls.Find("btnCancel", True).Single(), Button)
+                If stage = 0 AndAlso sim.Enabled Then
+                    stage = 1 : b.BeginInvoke(New Action(AddressOf sim.PerformClick))
+                ElseIf stage = 1 AndAlso cancel.Text = "Exit" Then
+                    stage = 2 : b.Close()
+                End If
+                Return True
+            End Function)
+        Assert.Equal(2, stage)
+    End Sub
+
+    <Fact>
+    Public Sub BatchSimulateTbds_WritesTheResultsAndListsThem()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        BatchSimulate(f, "BatchSimulateToolStripMenuItem_Click")
+        Dim tsd = Path.Combine(dir, "proposed.tsd")
+        Assert.True(IO.File.Exists(tsd))
+        Assert.Equal(tsd, f.myProject.ProposedFiles.Single(Function(x) x.FileName.EndsWith(".tsd")).FilePath)
+        f.myProject.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
