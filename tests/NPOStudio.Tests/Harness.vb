@@ -74,4 +74,15 @@ Friend Module Harness
         Return f
     End Function
 
+    ''' <summary>A systems file at path (TPD stand-in API): one plant room with an air system holding a supply fan.</summary>
+    Friend Function MakeTpd(path As String) As String
+        Dim doc As TPD.TPDDoc = New TPD.TPDDocClass
+        doc.Create(path)
+        Dim sys = doc.EnergyCentre.AddPlantRoom("Plant Room").AddSystem("AHU 1")
+        sys.AddComponent(New TPD.Fan With {.Name = "Supply fan"}).DesignFlowRate.Value = 2400
+        doc.Save()
+        doc.Close()
+        Return path
+    End Function
+
 End Module

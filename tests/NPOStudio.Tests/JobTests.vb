@@ -204,4 +204,19 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub BatchSimulateTpds_SimulatesThePlantRoomAndSavesTheFile()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim tpdFile = MakeTpd(Path.Combine(dir, "proposed.tpd"))
+        f.myProject.ProposedFiles.Add(New FileDetails(tpdFile) With {.NPOType = NPOType.Proposed})
+        BatchSimulate(f, "BatchSimulateSystemsToolStripMenuItem_Click")
+        Dim doc As TPD.TPDDoc = New TPD.TPDDocClass
+        doc.Open(tpdFile)
+        Assert.Equal(TPD.tpdEnergyCentreFlags.tpdECPrTank, CType(doc.EnergyCentre.Flags, TPD.tpdEnergyCentreFlags) And TPD.tpdEnergyCentreFlags.tpdECPrTank)
+        doc.Close()
+        f.myProject.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
