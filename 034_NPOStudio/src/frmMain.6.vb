@@ -162,7 +162,7 @@ Partial Public Class frmMain
         Next
 
         'Release the TPD automation object
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(myTPDDoc)
+        EDSL.Controls.FileAccess.ClearCOMObject(myTPDDoc) ' the stand-in is no COM object
 
         ' This is only reached when every file has been opened, processed and saved without an
         ' exception.

@@ -117,7 +117,7 @@ Module modCopyFAR
         End If
 
         ' Released once, after the last Close. The document object cannot be used after this.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(myTPDDoc)
+        EDSL.Controls.FileAccess.ClearCOMObject(myTPDDoc) ' the stand-in is no COM object
     End Sub
 
     ''' <summary>

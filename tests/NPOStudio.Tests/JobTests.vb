@@ -219,4 +219,24 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub UpdateAllLua_RunsTheFanToolOnEveryTpdAndSavesIt()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim files = {MakeTpd(Path.Combine(dir, "proposed.tpd")), MakeTpd(Path.Combine(dir, "proposedBaseline_000.tpd"))}
+        f.myProject.ProposedFiles.Add(New FileDetails(files(0)) With {.NPOType = NPOType.Proposed})
+        f.myProject.Baseline0Files.Add(New FileDetails(files(1)) With {.NPOType = NPOType.Baseline0})
+        Dim messages As New List(Of String)
+        Click(f, "UpdateAllLuaToolStripMenuItem_Click", messages:=messages)
+        Assert.Equal({"NPOStudio: OK"}, messages)      ' the update-complete box
+        For Each file In files
+            Dim doc As TPD.TPDDoc = New TPD.TPDDocClass
+            doc.Open(file)
+            Assert.NotEqual("", doc.EnergyCentre.DataStore.GetString("LastRunLuaVersion"))
+            doc.Close()
+        Next
+        f.myProject.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
