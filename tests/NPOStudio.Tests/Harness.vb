@@ -74,12 +74,16 @@ Friend Module Harness
         Return f
     End Function
 
-    ''' <summary>A systems file at path (TPD stand-in API): one plant room with an air system holding a supply fan.</summary>
-    Friend Function MakeTpd(path As String) As String
+    ''' <summary>A systems file at path (TPD stand-in API): one plant room with an air system holding a supply fan and
+    ''' the zone "Office" (zone load GUID {Z1}) with the given fresh-air rate.</summary>
+    Friend Function MakeTpd(path As String, Optional freshAir As Double = 0) As String
         Dim doc As TPD.TPDDoc = New TPD.TPDDocClass
         doc.Create(path)
         Dim sys = doc.EnergyCentre.AddPlantRoom("Plant Room").AddSystem("AHU 1")
         sys.AddComponent(New TPD.Fan With {.Name = "Supply fan"}).DesignFlowRate.Value = 2400
+        Dim zone = sys.AddComponent(New TPD.SystemZone With {.Name = "Office"})
+        zone.AddZoneLoad("Office", "{Z1}")
+        zone.FreshAir.Value = freshAir
         doc.Save()
         doc.Close()
         Return path

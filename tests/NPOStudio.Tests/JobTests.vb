@@ -239,4 +239,39 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub CopyFreshAirRates_ProposedToBaselines_WritesTheProposedRatesIntoEveryBaselineTpd()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim p = f.myProject
+        p.ProposedFiles.Add(New FileDetails(MakeTpd(Path.Combine(dir, "proposed.tpd"), 0.5)) With {.NPOType = NPOType.Proposed})
+        Dim lists = {p.Baseline0Files, p.Baseline90Files, p.Baseline180Files, p.Baseline270Files}
+        For i = 0 To 3
+            lists(i).Add(New FileDetails(MakeTpd(Path.Combine(dir, "b" & i & ".tpd"))) With {.NPOType = NPOType.Baseline0 + i})
+        Next
+        Dim messages As New List(Of String)
+        Dim stage = 0
+        Click(f, "CopyFreshAirRatesToolStripMenuItem_Click", messages:=messages, respond:=
+            Function(w)
+                If Not TypeOf w Is NPOStudio.frmFAR Then Return False
+                Dim far = CType(w, NPOStudio.frmFAR)
+                If stage = 0 Then
+                    stage = 1
+                    far.radbutPropBase.Checked = True
+                    far.BeginInvoke(New Action(AddressOf far.Button1.PerformClick))
+                End If
+                Return True
+            End Function)
+        Assert.Equal(1, stage)
+        Assert.Equal({"Tas901 Studio: OK"}, messages)      ' the copy-success box
+        For Each l In lists
+            Dim doc As TPD.TPDDoc = New TPD.TPDDocClass
+            doc.Open(l.Single().FilePath)
+            Assert.Equal(0.5, CType(doc.EnergyCentre.GetPlantRoom(1).GetSystem(1).GetComponent(2), TPD.SystemZone).FreshAir.Value, 3)
+            doc.Close()
+        Next
+        p.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
