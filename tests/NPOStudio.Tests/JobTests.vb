@@ -274,4 +274,45 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub BaselineSystems_CopiesTheSelectedTpdToTheOtherBaselinesLinkedToTheirResults()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim p = f.myProject
+        Dim lists = {p.Baseline0Files, p.Baseline90Files, p.Baseline180Files, p.Baseline270Files}
+        Dim degs = {"000", "090", "180", "270"}
+        For i = 0 To 3
+            Dim tbd = Path.Combine(dir, "bl" & degs(i) & ".tbd")
+            IO.File.WriteAllText(tbd, "")
+            Dim tsd = Path.Combine(dir, "bl" & degs(i) & ".tsd")
+            Dim doc As New TSD.TSDDocumentClass
+            doc.create(tsd)
+            Dim z = doc.SimulationData.GetBuildingData.AddZoneData("Office", "{Z1}", 100.0F)
+            doc.SimulationData.AddZoneDataGroup("Floor 1").AddZoneData(z)
+            doc.save() : doc.close()
+            lists(i).Add(New FileDetails(tbd) With {.NPOType = NPOType.Baseline0 + i})
+            lists(i).Add(New FileDetails(tsd) With {.NPOType = NPOType.Baseline0 + i})
+        Next
+        Dim tpdFile = MakeTpd(Path.Combine(dir, "sys_000.tpd"))
+        Dim tpdDoc As TPD.TPDDoc = New TPD.TPDDocClass
+        tpdDoc.Open(tpdFile)
+        tpdDoc.EnergyCentre.AddTSDData(Path.Combine(dir, "bl000.tsd"), Path.Combine(dir, "bl000.tbd")).AddZoneLoad("Office", "{Z1}")
+        tpdDoc.Save() : tpdDoc.Close()
+        p.Baseline0Files.Add(New FileDetails(tpdFile) With {.NPOType = NPOType.Baseline0})
+        Drive(f, "PopulateFileList", {})
+        SelectNode(f, p.Baseline0Files(2))
+        Dim messages As New List(Of String)
+        Click(f, "UseForBaselineSystemsToolStripMenuItem_Click", messages:=messages, respond:=Function(w) TypeOf w Is NPOStudio.frmProgress)
+        Assert.Equal({"Tas901 Studio: OK"}, messages)      ' the update-complete box
+        Dim copy = p.Baseline180Files.Single(Function(x) x.FileName.EndsWith(".tpd"))
+        Assert.Equal(Path.Combine(dir, "sys_180.tpd"), copy.FilePath)
+        Dim again As TPD.TPDDoc = New TPD.TPDDocClass
+        again.Open(copy.FilePath)
+        Assert.Equal(Path.Combine(dir, "bl180.tsd"), again.EnergyCentre.GetTSDData(1).TSDPath)
+        Assert.Equal(Path.Combine(dir, "bl180.tbd"), again.EnergyCentre.GetTSDData(1).TBDPath)
+        again.Close()
+        p.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
