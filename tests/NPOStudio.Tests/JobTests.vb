@@ -315,4 +315,30 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub GenerateDocumentation_WritesTheReportsAndListsThem()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim p = f.myProject
+        p.Name = "Tower" : p.Client = "Client A"
+        SaveSetting("NPOStudio", "Details", "Company", "Firm")
+        SaveSetting("NPOStudio", "Details", "Engineer", "Eng")
+        Dim lists = {p.ProposedFiles, p.Baseline0Files, p.Baseline90Files, p.Baseline180Files, p.Baseline270Files}
+        For i = 0 To 4
+            For Each ext In If(i = 0, {".t3d", ".tsd", ".tpd"}, {".tbd", ".tsd", ".tpd"})
+                Dim file = Path.Combine(dir, "m" & i & ext)
+                If ext = ".tpd" Then MakeTpd(file) Else IO.File.WriteAllText(file, "")
+                lists(i).Add(New FileDetails(file) With {.NPOType = NPOType.Proposed + i})
+            Next
+        Next
+        Dim messages As New List(Of String)
+        Click(f, "GenerateDocumentationToolStripMenuItem_Click", messages:=messages, respond:=Function(w) TypeOf w Is NPOStudio.frmProgress)
+        Assert.Equal({"Tas901 Studio: OK"}, messages)      ' the documents-generated box
+        Assert.Equal(8, p.ReportFiles.Count)
+        Assert.All(p.ReportFiles, Sub(r) Assert.True(IO.File.Exists(r.FilePath), r.FilePath))
+        Assert.Contains(p.ReportFiles, Function(r) r.FileName = "job_Unmet Hours.pdf")
+        p.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
