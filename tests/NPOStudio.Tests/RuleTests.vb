@@ -44,4 +44,25 @@ Public Class RuleTests
         f.Dispose()
     End Sub
 
+    <Theory>
+    <InlineData("AdjustBaselineLightingToolStripMenuItem_Click")>
+    <InlineData("CopyFreshAirRatesToolStripMenuItem_Click")>
+    <InlineData("UpdateAllLuaToolStripMenuItem_Click")>
+    Public Sub Tools_WithoutTheFilesTheyNeed_SayWhyAndOpenNothing(handler As String)
+        Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "npostudio-" & Guid.NewGuid().ToString("N"))).FullName
+        FileDetails.ProjectDirectory = dir
+        Dim f = MainWithProposed(dir)     ' a proposed TBD only: no baselines, no TPD
+        Dim opened As New List(Of Form)
+        Dim messages As New List(Of String)
+        Click(f, handler, messages:=messages, respond:=
+            Function(w)
+                If TypeOf w Is NPOStudio.frmLightingWzd OrElse TypeOf w Is NPOStudio.frmFAR Then opened.Add(w) : w.Close() : Return True
+                Return False
+            End Function)
+        Assert.Single(messages)
+        Assert.Empty(opened)
+        f.myProject.CloseProject()
+        f.Dispose()
+    End Sub
+
 End Class
