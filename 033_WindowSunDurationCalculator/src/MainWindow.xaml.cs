@@ -7,7 +7,6 @@ namespace WindowSunDurationCalculator
   using WindowSunDurationCalculator.Com;
   using WindowSunDurationCalculator.ViewModel;
   using WindowSunDurationCalculator.Properties;
-  using WindowSunDurationCalculator.EnergyPlus;
 
   public partial class MainWindow : Window
   {

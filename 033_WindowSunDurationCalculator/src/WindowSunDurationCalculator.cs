@@ -172,7 +172,7 @@ namespace WindowSunDurationCalculator
     /// <summary>
     /// ResourceString may use only the {0} placeholder. Any higher index throws FormatException.
     /// </summary>
-    public static string FmtStr(string ResourceString, string InsertString)
+    public static string FmtStr(this string ResourceString, string InsertString)
     {
       return string.Format(ResourceString, InsertString);
     }
@@ -242,10 +242,7 @@ namespace WindowSunDurationCalculator
         }
 
         //Attempt to open the file then show the dialog.
-        Type type = Marshal.GetTypeFromCLSID(new Guid("C65A02B9-C991-483C-B8C7-6436F5A324FB"));
-        // GetTypeFromCLSID does not check that the class is registered. A missing registration
-        // shows up here as a COMException.
-        T3DDocument document = (T3DDocument)Activator.CreateInstance(type);
+        T3DDocument document = new T3DDocument();
         if (!document.Open(filePath))
         {
           MessageBox.Show(modStrings.FmtStr(Strings.FMT_CouldntOpenFile, filePath));

@@ -30,7 +30,7 @@ Partial Public Class T3DDocument
 
     ''' <summary>The opening's zone, window type, area (m2), orientation (degrees clockwise from north of its outward
     ''' normal) and first four corners as a (4, 3) array of x, y, z.</summary>
-    Public Sub GetWindowData(windowRef As String, <Out> ByRef zone As Zone, <Out> ByRef win As window, <Out> ByRef area As Double, <Out> ByRef orientation As Double, <Out> ByRef vertices As Object)
+    Public Function GetWindowData(windowRef As String, <Out> ByRef zone As Zone, <Out> ByRef win As window, <Out> ByRef area As Double, <Out> ByRef orientation As Double, <Out> ByRef vertices As Object) As Boolean
         Dim face As Face = Nothing
         Dim o = OpeningOf(windowRef, zone, face)
         win = o.Key
@@ -45,7 +45,8 @@ Partial Public Class T3DDocument
             Next
         Next
         vertices = v
-    End Sub
+        Return True
+    End Function
 
     ' Newell's normal; its length is twice the polygon's area.
     Private Shared Function Normal(pts As List(Of Double())) As Double()

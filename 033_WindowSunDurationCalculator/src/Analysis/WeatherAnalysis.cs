@@ -12,6 +12,7 @@ using LiveCharts;
 using LiveCharts.Wpf;
 using LiveCharts.Defaults;
 using DaylightAnalysis;
+using WeatherYear = GALDAVIA.WeatherYear;
 
 namespace WindowSunDurationCalculator.Analysis
 {
@@ -112,8 +113,8 @@ namespace WindowSunDurationCalculator.Analysis
             OnUpdateStatus?.Invoke(this, new ProgressEventArgs(Strings.STR_ExtractingDataFromWeatherFile, -1));
 
             //Extract data from weather file (2 = global radiation, 3 = diffuse radiation)
-            global = ConvertArrayToFloatArray(_weather.GetAnnualParameter(2));
-            diffuse = ConvertArrayToFloatArray(_weather.GetAnnualParameter(3));
+            global = ConvertArrayToFloatArray((Array)_weather.GetAnnualParameter(2));
+            diffuse = ConvertArrayToFloatArray((Array)_weather.GetAnnualParameter(3));
 
             Stopwatch sw = Stopwatch.StartNew();
 
@@ -228,7 +229,7 @@ namespace WindowSunDurationCalculator.Analysis
         public bool IsSunny(DateTime time)
         {
             // Both radiation values are interpolated at the same moment before the sunshine test.
-            return SunnyTest.isSunny((float)GetWeatherValue(WeatherDataType.Global, time), (float)GetWeatherValue(WeatherDataType.Diffuse, time), time, (double)latitude, (double)longitude, (double)timeZone);
+            return SunnyTest.isSunny((float)GetWeatherValue(WeatherDataType.Global, time), (float)GetWeatherValue(WeatherDataType.Diffuse, time), time, (double)latitude, (double)longitude, timeZone);
         }
     }
 }

@@ -1,11 +1,8 @@
 using System.Windows;
 using System.Windows.Controls;
-using EDSL.Helpers;
-using NineDigit.SpreadSheetLightExtensions;
 using SpreadsheetLight;
 using WindowSunDurationCalculator.Report;
 using WindowSunDurationCalculator.ViewModel;
-using EDSLHelpers = EDSL.Helpers;
 
 namespace WindowSunDurationCalculator.Pages
 {

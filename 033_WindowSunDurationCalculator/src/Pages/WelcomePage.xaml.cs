@@ -1,7 +1,5 @@
 using System.Windows;
 using System.Windows.Controls;
-using EDSL.Helpers;
-using EDSL.Enums;
 
 namespace WindowSunDurationCalculator.Pages
 {

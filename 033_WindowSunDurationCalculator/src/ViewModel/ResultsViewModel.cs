@@ -7,7 +7,6 @@ namespace WindowSunDurationCalculator.ViewModel
   using System.Windows.Input;
   using TAS3D;
   using WindowSunDurationCalculator.Analysis;
-  using WindowSunDurationCalculator.EnergyPlus;
   using WindowSunDurationCalculator.Model;
   using WindowSunDurationCalculator.Report;
   using GalaSoft.MvvmLight.Command;
@@ -206,8 +205,8 @@ namespace WindowSunDurationCalculator.ViewModel
       List<Microsoft.Reporting.WinForms.ReportParameter> listofFields = new List<Microsoft.Reporting.WinForms.ReportParameter>();
       // These names must match the parameters declared in rptSunnyTime.rdlc.
       listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("ReportName", "Window Sun Duration Report"));
-      listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("FileName", System.IO.Path.GetFileName(_parent.Document.filePath)));
-      listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("FilePath", _parent.Document.filePath));
+      listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("FileName", System.IO.Path.GetFileName(_parent.Document.FilePath)));
+      listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("FilePath", _parent.Document.FilePath));
       listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("WeatherYearName", _parent.Weather.WeatherYearName));
       listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("WeatherLongitude", _parent.Weather.Longitude));
       listofFields.Add(new Microsoft.Reporting.WinForms.ReportParameter("WeatherLatitude", _parent.Weather.Latitude));

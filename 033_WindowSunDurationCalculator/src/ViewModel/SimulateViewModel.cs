@@ -1,6 +1,5 @@
 namespace WindowSunDurationCalculator.ViewModel
 {
-  using EnergyPlus;
   using GalaSoft.MvvmLight.Command;
   using System.Collections.ObjectModel;
   using System.ComponentModel;

@@ -199,9 +199,9 @@ namespace WindowSunDurationCalculator.ViewModel
 
             var LoadDocTask = Task.Run(() =>
             {
-                // Creates the weather document through COM by its class id, on a worker thread so
+                // Creates the weather document on a worker thread so
                 // the dialog stays responsive while the file opens.
-                WeatherDocument = (GALDAVIA.Document)Activator.CreateInstance(Marshal.GetTypeFromCLSID(new Guid("301A35CE-1B72-4173-858F-1F534786168A")));
+                WeatherDocument = new GALDAVIA.Document();
                 return WeatherDocument.openReadOnly(Path);
             });
 
