@@ -53,6 +53,7 @@ namespace WindowSunDurationCalculator.Pages
         private void SubscribeDataChange()
         {
             if (Model == null) return;
+            _tree.Model = Model.Windows;
             Model.ModelInfo.Finished += ModelInfo_Finished;
         }
 
