@@ -2,6 +2,7 @@ using System;
 using System.Linq;
 using System.Threading;
 using WindowSunDurationCalculator.Analysis;
+using WindowSunDurationCalculator.Report;
 using Xunit;
 
 namespace WindowSunDurationCalculator.Tests
@@ -45,8 +46,8 @@ namespace WindowSunDurationCalculator.Tests
             return c;
         }
 
-        [Fact]
-        public void WindowsOfTheModelGetTheirSunnyTimesOfTheDay()
+        /// <summary>The analysis of 21 June, hourly, for the model's zone as the wizard runs it.</summary>
+        static SunnyTimeAnalysis Analyse()
         {
             var doc = Model();
             // The zones and windows as Tas3DModelInfoExtractor reads them (it can't run here: it ends on the WPF dispatcher).
@@ -59,15 +60,39 @@ namespace WindowSunDurationCalculator.Tests
             }
             var weather = new WeatherAnalysis(Weather(600, 100));
             weather.WeatherAnalysisTask.Wait();
-
             var analysis = new SunnyTimeAnalysis(doc);
             analysis.Analyse(weather, false, new[] { zone }, new DateTime(2005, 6, 21), TimeSpan.FromHours(1), new CancellationTokenSource()).Wait();
+            return analysis;
+        }
 
+        [Fact]
+        public void WindowsOfTheModelGetTheirSunnyTimesOfTheDay()
+        {
+            var analysis = Analyse();
             Assert.False(analysis.IsErrored, analysis.LastError);
             var noon = analysis.Results[new DateTime(2005, 6, 21, 12, 0, 0)].Single().Windows;
             Assert.True(noon.Single(w => Math.Abs(w.window.Orientation - 180) < 1).Sunny);
             Assert.False(noon.Single(w => Math.Abs(w.window.Orientation) < 1).Sunny);
             Assert.DoesNotContain(new DateTime(2005, 6, 21, 1, 0, 0), analysis.Results.Keys); // sun below the horizon
+        }
+
+        [Fact]
+        public void ResultsAreExportedToASpreadsheet()
+        {
+            var results = Analyse().Results;
+            var windows = results.Values.SelectMany(z => z.SelectMany(r => r.Windows)).GroupBy(w => w.window.Reference)
+                .Select(g => new rptWindowResult(g.ToList(), TimeSpan.FromHours(1))).ToList();
+            var zones = new[] { new rptZoneResult(results.ToDictionary(r => r.Key, r => r.Value.Single())) };
+            string path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".xlsx");
+
+            Export.ExcelExporter.WriteToSpreadsheet(path, windows, zones);
+
+            var xlsx = new SpreadsheetLight.SLDocument(path);
+            Assert.Equal(new[] { "Zone Results", "Window Results" }, xlsx.GetSheetNames());
+            xlsx.SelectWorksheet("Window Results");
+            Assert.Equal("Sunny Hours", xlsx.GetCellValueAsString(1, 9));
+            var sunny = Enumerable.Range(2, 2).ToDictionary(r => xlsx.GetCellValueAsString(r, 1), r => double.Parse(xlsx.GetCellValueAsString(r, 9), System.Globalization.CultureInfo.InvariantCulture));
+            Assert.True(sunny["1.1.1"] > 0 ^ sunny["1.2.1"] > 0); // one of the two faces the sun
         }
 
         [Fact]
