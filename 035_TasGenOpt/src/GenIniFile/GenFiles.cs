@@ -40,9 +40,9 @@ namespace TasGenOpt.GenIniFile
                 case GenFileType.Log:
                     // Log and output file names come from message type names, so renaming those
                     // enum members changes the files the optimiser reads.
-                    return OutputMessageType.TasMessage.ToString() + ".txt";
+                    return OutputMessageType.Error.ToString() + ".txt";
                 case GenFileType.Output:
-                    return OutputMessageType.TasOutput.ToString() + ".txt";
+                    return OutputMessageType.Output.ToString() + ".txt";
                 case GenFileType.Configuration:
                     return _settings.ConfigFileName;
                 default:

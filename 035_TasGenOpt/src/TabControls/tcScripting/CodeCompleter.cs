@@ -40,9 +40,9 @@ namespace TasGenOpt.TabControls.tcScripting
                 {
                      MetadataReference.CreateFromFile(typeof(object).Assembly.Location),
 
-                     MetadataReference.CreateFromFile(Path.Combine(TasTypeLibraries.GetTasDLLPath(TasExtension.tas),"Interop.TAS3D.dll")),
-                     MetadataReference.CreateFromFile(Path.Combine(TasTypeLibraries.GetTasDLLPath(TasExtension.tbd),"Interop.TBD.dll")),
-                     MetadataReference.CreateFromFile(Path.Combine(TasTypeLibraries.GetTasDLLPath(TasExtension.tbd),"Interop.TSD.dll")),
+                     MetadataReference.CreateFromFile(Path.Combine(TasTypeLibraries.GetTasDLLPath(TasExtension.T3D),"Interop.TAS3D.dll")),
+                     MetadataReference.CreateFromFile(Path.Combine(TasTypeLibraries.GetTasDLLPath(TasExtension.TBD),"Interop.TBD.dll")),
+                     MetadataReference.CreateFromFile(Path.Combine(TasTypeLibraries.GetTasDLLPath(TasExtension.TBD),"Interop.TSD.dll")),
 
 
                     MetadataReference.CreateFromFile(Path.Combine(AssemblyDirectory.ToString(),"TasGenComm.dll")),

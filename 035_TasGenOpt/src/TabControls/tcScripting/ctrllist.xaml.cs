@@ -88,17 +88,17 @@ namespace TasGenOpt.TabControls.tcScripting
                 if (String.Compare(System.IO.Path.GetDirectoryName(path), System.IO.Path.GetDirectoryName(_fileManager.DirectoryPath)) == 0)
                 {
                     var filename = System.IO.Path.GetFileName(path);
-                    var lstItemRelative = new ListViewItem(filename, filename);
+                    var lstItemRelative = new ListViewItem { Content = filename };
                     this._ListView.Items.Add(lstItemRelative);
-                    RaiseAddedEvent(filename,RefImportType.Relative);
+                    RaiseAddedEvent(filename,RefImportType.LibNamesCurFolder);
 
 
                 }
                 else
                 {
-                    var lstItem = new ListViewItem(path, path);
+                    var lstItem = new ListViewItem { Content = path };
                     this._ListView.Items.Add(lstItem);
-                    RaiseAddedEvent(path, RefImportType.Absolute);
+                    RaiseAddedEvent(path, RefImportType.AdditionalFromFile);
                 }
 
             }

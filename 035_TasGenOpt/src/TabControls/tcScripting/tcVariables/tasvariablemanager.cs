@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.IO;
 using TasGenComm;
-using TasGenComm.Interfaces;
 using TasGenComm.TasFiles;
 using System.Windows.Controls;
 using System.Windows.Shapes;
