@@ -1,0 +1,60 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using TasGenComm;
+using TasGenOpt.GenConfigFile;
+using TasGenOpt.GenIniFile;
+using Xunit;
+
+namespace TasGenOpt.Tests
+{
+    public class GenOptFileTests
+    {
+        static string TempFile() => Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".txt");
+
+        [Fact]
+        public void CommandFileHoldsTheVariablesSettingsAndAlgorithm()
+        {
+            var file = new CommandFileWriter();
+            file.AlgorithmSettings = AlgorithmType.NelderMeadONeill.GetAlgorithmInstance();
+            file.OptimisationSettings.MaxIterations = 2000;
+            file.AddVariable(new TasVariable("Glazing", 2, 1, 3, 0.5));
+            string path = TempFile();
+
+            file.WriteToFile(path);
+
+            string text = File.ReadAllText(path);
+            Assert.Contains("Name = Glazing;", text);
+            Assert.Contains("Max =  3;", text);
+            Assert.Contains("2000", text);
+            Assert.Contains("Main = NelderMeadONeill;", text);
+            Assert.True(text.IndexOf("Vary {") < text.IndexOf("Algorithm{"));
+        }
+
+        [Fact]
+        public void IniFileNamesTheFilesTasGenExecuteWrites()
+        {
+            string path = TempFile();
+
+            IniWriter.WriteContent(path, new List<string> { "Energy" });
+
+            string text = File.ReadAllText(path);
+            Assert.Contains("Error.txt", text);  // the log GenOpt searches for its error message
+            Assert.Contains("Output.txt", text); // the script's result
+            Assert.Contains("Energy", text);
+        }
+
+        [Fact]
+        public void ConfigFileStartsTasGenExecuteOnTheProject()
+        {
+            string path = TempFile();
+
+            ConfigFile.WriteFile(path, "proj");
+
+            string text = File.ReadAllText(path);
+            Assert.Contains("ErrorMessage = \"Error\";", text);
+            Assert.Contains("TasGenExecute.exe", text);
+            Assert.Contains("proj", text);
+        }
+    }
+}
