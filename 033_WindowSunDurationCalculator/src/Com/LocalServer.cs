@@ -35,11 +35,9 @@ namespace WindowSunDurationCalculator.Com
 
     public static void Register(Guid clsid, string exePath, string tlbPath)
     {
-      using (var key = Registry.CurrentUser.CreateSubKey(@"Software\Classes\CLSID\" + clsid.ToString("B")))
-      {
-        key.CreateSubKey("LocalServer32").SetValue("", "\"" + exePath + "\"");
-        key.CreateSubKey("TypeLib").SetValue("", tlbPath);
-      }
+      // The type library (tlbPath) is not registered: that needs oleaut32's RegisterTypeLib.
+      using (var key = Registry.CurrentUser.CreateSubKey(@"Software\Classes\CLSID\" + clsid.ToString("B") + @"\LocalServer32"))
+        key.SetValue("", "\"" + exePath + "\"");
     }
 
     public static void Unregister(Guid clsid, string tlbPath)
