@@ -232,7 +232,7 @@ Public Class Turbine
         Return res
     End Function
 
-    Public Overrides Function Export(plnt As PlantRoom, offset As Point) As PlantComponent
+    Public Overrides Function Export(plnt As TPD.PlantRoom, offset As Point) As PlantComponent
         Dim tpdT As WindTurbine = plnt.AddWindTurbine
         tpdT.SetPosition(offset.X, offset.Y)
 

@@ -153,7 +153,7 @@ Public Class hcircOneBoiler
         End Set
     End Property
 
-    Public Overrides Sub Export(plnt As PlantRoom, offset As Point)
+    Public Overrides Sub Export(plnt As TPD.PlantRoom, offset As Point)
         HeatGroup.Name = String.Format(rm.GetString("FMT_NameHeatingCollection"), Name)
         Pump.Name = String.Format(rm.GetString("FMT_NamePump"), Name)
         Boiler.Name = String.Format(rm.GetString("FMT_NameBoiler"), Name)

@@ -5,7 +5,7 @@ Imports System.ComponentModel
 ''' Common base for systems and system members. It holds components, identifiers and monthly
 ''' operable hours.
 ''' </summary>
-<System.ComponentModel.TypeConverter(GetType(TPDTypeConverters.SystemConverter))>
+<System.ComponentModel.TypeConverter(GetType(SystemConverter))>
 Public Class HVACBase
     Implements IXmlSerialise
     Private GUIDField As String = ""

@@ -130,7 +130,7 @@ Public Class sysVRF
     ''' UKBRStudio gets one plant system per member. Other clients get a single system whose zone is
     ''' a multiplied component group.
     ''' </summary>
-    Public Overrides Sub Export(doc As TPDDoc, plant As PlantRoom)
+    Public Overrides Sub Export(doc As TPDDoc, plant As TPD.PlantRoom)
         If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
             ExportUKBR(doc, plant)
         Else

@@ -205,7 +205,7 @@ Public Class trigenCHPAbs
     ''' Export dereferences all three groups, so heating, DHW and cooling groups must all be
     ''' assigned first.
     ''' </summary>
-    Public Overrides Sub Export(plnt As PlantRoom, offset As Drawing.Point)
+    Public Overrides Sub Export(plnt As TPD.PlantRoom, offset As Drawing.Point)
 
         'Assign names to circuit components
         HeatingCircuit.CHP.Name = String.Format(rm.GetString("FMT_NameCHP"), Me.Name)
