@@ -113,7 +113,7 @@ Public Class TPDCreationObject
             ReportProgress(MSG_STARTING, 0)
             ' Standalone runs work on the host's active document. Other clients get a new
             ' document object.
-            If (LaunchClient = LaunchClientType.Standalone) Then
+            If (LaunchClient = LaunchClientType.Systems) Then
                 tpdDoc = activeDoc
             Else
                 tpdDoc = New TPD.TPDDocClass
@@ -399,7 +399,7 @@ Public Class TPDCreationObject
             For Each z As Zone In modelfield.Zones
                 'Find zone groups that correspond to systems that were created solely for the single zone
                 If z.ZoneGroups.Count = 1 Then
-                    If z.ZoneGroups.First.IsSystem AndAlso z.System IsNot Nothing AndAlso z.System.Type <> SystemType.None Then
+                    If z.ZoneGroups.First.IsSystem AndAlso z.System IsNot Nothing AndAlso z.System.Type <> SystemType.sysUnassigned Then
                         For cntr As Integer = 1 To plantRoom.GetSystemCount
                             Dim s As TPD.System = plantRoom.GetSystem(cntr)
                             If s.GUID = z.ZoneGroups.First.GUID Then
@@ -799,7 +799,7 @@ Public Class TPDCreationObject
             End If
             ' In standalone mode the document is the host's active document, so its COM object
             ' is not released here. Only a document created by this object is released.
-            If LaunchClient <> LaunchClientType.Standalone Then
+            If LaunchClient <> LaunchClientType.Systems Then
                 EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
             End If
             tpdDoc = Nothing

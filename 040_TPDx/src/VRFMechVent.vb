@@ -103,7 +103,7 @@ Public Class sysVRFMechVentMember
     ''' </summary>
     Public Overrides Sub InitBRUKL()
 
-        Me.HVACType.Type = hvacType.Smss
+        Me.HVACType.Type = TPDx.hvacType.Smss
         Me.PumpConfigType.Type = enumPumpConfig.CSP
         Me.DemandControlType.Type = TPDx.DemandControlType.None
         Me.CoolingConfigType.Type = hvacTypeCooling.SmsaciVRF
@@ -343,7 +343,7 @@ Public Class sysVRFMechVentMember
         ' before members load.
         node.SerialiseIndex(Of Zone)("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = XmlWrapper.SerialisationType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Loading replaces the component fields, so Components is rebuilt to point at the
             ' loaded objects.
             InitComponents()

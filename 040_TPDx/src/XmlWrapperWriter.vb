@@ -16,7 +16,7 @@
         Return newwr._node
     End Function
 
-    Private Sub New(ByVal d As System.Xml.XmlDocument, ByVal n As System.Xml.XmlNode)
+    Public Sub New(ByVal d As System.Xml.XmlDocument, ByVal n As System.Xml.XmlNode)
         _node = n
         _doc = d
     End Sub

@@ -190,7 +190,7 @@ Public Class ccircAbs
         node.SerialiseIndex("CoolGroup", TheProject.Plantroom.CoolGroups, CoolGroupField, AddressOf SetCoolGroup)
         ' On read, the group is linked back to this circuit, which needs the index to have
         ' resolved a group.
-        If node.Type = XmlWrapper.Direction.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             CoolGroupField.Circuit = Me
         End If
     End Sub

@@ -267,7 +267,7 @@ Public Class ccircOneChiller
         ' The group is stored as its index in the plant room's cooling groups and restored through
         ' SetGroup. On read, the back-reference is relinked.
         node.SerialiseIndex("Group", TheProject.Plantroom.CoolGroups, GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.XmlAction.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

@@ -377,7 +377,7 @@ Public Class compBoiler
         ' The design condition is stored as its index in the project's list and restored through
         ' SetDesignCondition.
         node.SerialiseIndex(Of DesignCondition)("DesignCondition", TheProject.Plantroom.DesignConditions, DesignConditionField, AddressOf SetDesignCondition)
-        If node.Type = SerialiserNodeType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Re-points every loaded profile, including custom ones, at this boiler instance.
             For Each prof In ProfileField
                 prof.Parent = Me

@@ -102,7 +102,7 @@ Public Class compFanCoilUnit
                     ' Fan size types other than Normal and MinFreshAir leave the sizing method
                     ' unchanged.
                     Select Case fanField.TerminalFanSizeType
-                        Case FanSizeMethod.Normal
+                        Case FanSizeMethod.DeltaT
                             ' normal sizing for TU Fans
                             aDXFanCoilUnit.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
                             aDXFanCoilUnit.DesignFlowRate.SizeValue1 = fanField.SizingDeltaT
@@ -114,7 +114,7 @@ Public Class compFanCoilUnit
                 Else
                     aFanCoilUnit.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
                     Select Case fanField.TerminalFanSizeType
-                        Case FanSizeMethod.Normal
+                        Case FanSizeMethod.DeltaT
                             ' normal sizing for TU Fans
                             aFanCoilUnit.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
                             aFanCoilUnit.DesignFlowRate.SizeValue1 = fanField.SizingDeltaT

@@ -321,7 +321,7 @@ Partial Public Class dcircBoilerNoTank
         node.SerialiseIndex("Group", TheProject.Plantroom.DHWGroups, GroupField, AddressOf SetGroup)
         ' After loading, the group's back-link to this circuit is restored. GroupField must be
         ' non-null at this point.
-        If node.Type = SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

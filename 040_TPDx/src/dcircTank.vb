@@ -184,7 +184,7 @@ Public Class dcircTank
         ' through SetDHWGroup, so it must be in that list.
         node.SerialiseIndex("DHWGroup", TheProject.Plantroom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
         ' On read, the group's back-reference to this circuit is restored.
-        If node.Type = XmlWrapper.XmlAction.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             DHWGroupField.Circuit = Me
         End If
     End Sub

@@ -187,7 +187,7 @@ Public Class dcirc2Tank
         node.SerialiseIndex("DHWGroup", TheProject.Plantroom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
 
         ' On writing, the group's back-link is pointed at this circuit.
-        If node.Type = tpdxEnums.XmlAction.Writing Then
+        If node.Type = XmlWrapper.WRType.Write Then
             DHWGroupField.Circuit = Me
         End If
 

@@ -79,7 +79,7 @@ Public Class frmHost
                 'instead of checking the project type (all being "") we check if they are all new.
                 Dim NewFile As Boolean = True
                 For Each sys In TheProject.Systems
-                    If sys.Type <> SystemType.None Then
+                    If sys.Type <> SystemType.sysUnassigned Then
                         NewFile = False
                         Exit For
                     End If
@@ -260,7 +260,7 @@ Public Class frmHost
             Case 6
                 Dim NewFile As Boolean = True
                 For Each sys In TheProject.Systems
-                    If sys.Type <> SystemType.None Then
+                    If sys.Type <> SystemType.sysUnassigned Then
                         NewFile = False
                         Exit For
                     End If

@@ -76,7 +76,7 @@ Public Class hcGSHeatPump
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes() As Integer
         Get
-            Return tpdxEnums.GroupType.ChilledWater + tpdxEnums.GroupType.CondenserWater + tpdxEnums.GroupType.Refrigerant
+            Return 0 + tpdxEnums.GroupType.Heating + tpdxEnums.GroupType.Refrigerant
         End Get
     End Property
 
@@ -206,7 +206,7 @@ Public Class hcGSHeatPump
         node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
         node.Serialise(Of compVerticalBorehole)("Borehole", BoreholeField)
         ' Restores the group's back-reference on load. This needs the group to have resolved.
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

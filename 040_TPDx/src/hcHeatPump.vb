@@ -71,7 +71,7 @@ Public Class hcHeatPump
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes() As Integer
         Get
-            Return tpdxEnums.GroupType.ChilledWater + tpdxEnums.GroupType.CondenserWater + tpdxEnums.GroupType.Refrigerant
+            Return 0 + tpdxEnums.GroupType.Heating + tpdxEnums.GroupType.Refrigerant
         End Get
     End Property
 
@@ -168,7 +168,7 @@ Public Class hcHeatPump
         ' The group is resolved against the plant room's refrigerant groups, so that list must be
         ' filled before this circuit loads.
         node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

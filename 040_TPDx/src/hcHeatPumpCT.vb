@@ -75,7 +75,7 @@ Public Class hcHeatPumpCT
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes() As Integer
         Get
-            Return tpdxEnums.GroupType.ChilledWater + tpdxEnums.GroupType.CondenserWater + tpdxEnums.GroupType.Refrigerant
+            Return 0 + tpdxEnums.GroupType.Heating + tpdxEnums.GroupType.Refrigerant
         End Get
     End Property
 
@@ -202,7 +202,7 @@ Public Class hcHeatPumpCT
         ' filled before this circuit loads.
         node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
         ' Restores the group's back-reference on load. This needs the group to have resolved.
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

@@ -199,6 +199,6 @@ Public Class hcHeatPumpDC
           node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
           ' Restores the back-link on load. The saved index must resolve to a group, or GroupField
           ' is Nothing here.
-          If node.Type = XmlWrapper.SerialisationType.Read Then GroupField.Circuit = Me
+          If node.Type = XmlWrapper.WRType.Read Then GroupField.Circuit = Me
      End Sub
 End Class

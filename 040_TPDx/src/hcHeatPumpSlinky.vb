@@ -200,7 +200,7 @@ Public Class hcHeatPumpSlinky
           node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
           ' Reconnects the group to this circuit on load. The saved index must resolve, or
           ' GroupField is Nothing.
-          If node.Type = XmlWrapper.SerialisationType.Read Then
+          If node.Type = XmlWrapper.WRType.Read Then
                GroupField.Circuit = Me
           End If
      End Sub

@@ -84,7 +84,7 @@ Public Class hcircBoilerCHP2Port
         Get
             ' Reading CHP always retags it as CHP2Port, so a CHP taken from another circuit type
             ' is corrected on first access.
-            If MyBase.CHP.GroupType <> GroupType.CHP2Port Then MyBase.CHP.GroupType = GroupType.CHP2Port
+            If MyBase.CHP.GroupType <> GroupType.Heating Then MyBase.CHP.GroupType = GroupType.Heating
             Return MyBase.CHP
         End Get
         Set(v As compCHP)

@@ -304,7 +304,7 @@ Public Overridable Property CHP() As compCHP
         node.Serialise("Priority", PriorityField)
 
         ' The group's back link to this circuit is not stored, so it is restored after reading.
-        If node.Type = XmlDamper.SerType.read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             HeatGroupField.Circuit = Me
         End If
     End Sub

@@ -59,9 +59,9 @@ Public Class hdcircBoiler1TankSHW
 
         ' GroupType is first set with "=" and then extended with "+=". Adding works as combining
         ' flags only while each value is added once.
-        Me.dcircField.Pump.GroupType = tpdxEnums.GroupType.Hot
-        Me.hcircField.Boiler.GroupType = tpdxEnums.GroupType.Hot
-        Me.hcircField.Pump.GroupType = tpdxEnums.GroupType.Hot
+        Me.dcircField.Pump.GroupType = 0
+        Me.hcircField.Boiler.GroupType = 0
+        Me.hcircField.Pump.GroupType = 0
 
         Me.dcircField.Pump.GroupType += tpdxEnums.GroupType.DHW
         Me.hcircField.Boiler.GroupType += tpdxEnums.GroupType.Heating
@@ -116,7 +116,7 @@ Public Class hdcircBoiler1TankSHW
         Get
             ' This returns the same Heating, Hot and DHW combination that Init assigns across the
             ' parts.
-            Return tpdxEnums.GroupType.Heating + tpdxEnums.GroupType.Hot + tpdxEnums.GroupType.DHW
+            Return tpdxEnums.GroupType.Heating + 0 + tpdxEnums.GroupType.DHW
         End Get
     End Property
 

@@ -68,15 +68,15 @@ Public Class hdcircBoiler2TankSHW
         hcircField.Pump.Name = rm.GetString("LBL_HeatSidePump")
         dcircField.Pump.Name = rm.GetString("LBL_DHWSidePump")
         shwCircField.Pump.Name = rm.GetString("LBL_SHWPump")
-        dcircField.Pump.GroupType = tpdxEnums.GroupType.Plant_HeatGeneration
-        hcircField.Boiler.GroupType = tpdxEnums.GroupType.Plant_HeatGeneration
-        hcircField.Pump.GroupType = tpdxEnums.GroupType.Plant_HeatGeneration
+        dcircField.Pump.GroupType = 0
+        hcircField.Boiler.GroupType = 0
+        hcircField.Pump.GroupType = 0
         ' GroupType flags are combined with +, not Or. Each flag must be added only once, or the
         ' value changes instead of staying the same.
-        dcircField.Pump.GroupType += tpdxEnums.GroupType.Plant_Other
-        hcircField.Boiler.GroupType += tpdxEnums.GroupType.Plant_DHWGeneration
-        hcircField.Boiler.GroupType += tpdxEnums.GroupType.Plant_Other
-        hcircField.Pump.GroupType += tpdxEnums.GroupType.Plant_DHWGeneration
+        dcircField.Pump.GroupType += tpdxEnums.GroupType.DHW
+        hcircField.Boiler.GroupType += tpdxEnums.GroupType.Heating
+        hcircField.Boiler.GroupType += tpdxEnums.GroupType.DHW
+        hcircField.Pump.GroupType += tpdxEnums.GroupType.Heating
         InitComponents()
     End Sub
 
@@ -141,7 +141,7 @@ Public Class hdcircBoiler2TankSHW
     <System.ComponentModel.Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return tpdxEnums.GroupType.Plant_HeatGeneration + 4 + tpdxEnums.GroupType.Plant_DHWGeneration
+            Return 0 + 4 + tpdxEnums.GroupType.Heating
         End Get
     End Property
 

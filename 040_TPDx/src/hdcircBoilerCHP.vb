@@ -38,11 +38,11 @@ Public Class hdcircBoilerCHP
         ' GroupTypes below uses the same sum.
         hcircField.CHP.GroupType = tpdxEnums.GroupType.Heating
         hcircField.CHP.GroupType += tpdxEnums.GroupType.DHW
-        hcircField.CHP.GroupType += tpdxEnums.GroupType.Electricity
+        hcircField.CHP.GroupType += tpdxEnums.GroupType.Electrical
         hcircField.CHP.SizeMethod = tpdxEnums.CHPSizeMethod.DHW
         hcircField.CHP.SizeFraction = 1
         hcircField.Boiler.GroupType = tpdxEnums.GroupType.Heating
-        hcircField.Boiler.GroupType += tpdxEnums.GroupType.Electricity
+        hcircField.Boiler.GroupType += tpdxEnums.GroupType.Electrical
         ' The heating backup boiler and the heating exchanger both use 71; keep them in step.
         hcircField.Boiler.Setpoint = 71
         dcircField.Boiler.GroupType = tpdxEnums.GroupType.Heating
@@ -101,7 +101,7 @@ Public Class hdcircBoilerCHP
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return (tpdxEnums.GroupType.Heating + tpdxEnums.GroupType.DHW + tpdxEnums.GroupType.Electricity)
+            Return (tpdxEnums.GroupType.Heating + tpdxEnums.GroupType.DHW + tpdxEnums.GroupType.Electrical)
         End Get
     End Property
     Public Property HeatingCircuit As hcircBoilerCHPPort

@@ -420,7 +420,7 @@ Public Class npoCooling
 
         ' The back-link is restored after reading. This needs the group index to have
         ' resolved, or GroupField is Nothing here.
-        If node.Type = XmlWrapper.Direction.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

@@ -200,7 +200,7 @@ Public Overrides Sub Serialise(ByVal node As XmlWrapper)
 
     ' Loading replaces DamperField and ZoneHeatingField with new objects, so Components is rebuilt
     ' to point at them.
-    If node.Type = tpdxEnums.XmlType.Input Then
+    If node.Type = XmlWrapper.WRType.Read Then
         InitComponents()
     End If
 End Sub

@@ -690,7 +690,7 @@ Public Class npoHeatingVentilation
 
         ' After a read, the component list is rebuilt so it refers to the field objects just
         ' loaded.
-        If node.Type = XmlWrapper.XmlNodeType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

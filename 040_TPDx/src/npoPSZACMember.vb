@@ -212,7 +212,7 @@ Public Class npoPSZACMember
 
 		' Reading replaces the component fields, so the list is rebuilt to hold the loaded objects
 		' rather than the ones made by the constructor.
-		If node.Type = XmlWrapper.WrapperType.Read Then
+		If node.Type = XmlWrapper.WRType.Read Then
 			InitComponents()
 		End If
 	End Sub

@@ -525,7 +525,7 @@ Public Class npoPSZHP
 		' The circuit is stored as its index in the project's circuit list and restored through
 		' SetCirc on read.
 		node.SerialiseIndex(Of BaseCircuit)("circ", tpdxGlobals.TheProject.Plantroom.Circuits, circField, AddressOf SetCirc)
-		If node.Type = XmlWrapper.SerialiseType.ReadFromNode Then 'which in fact means the node now exists coz it was read-in
+		If node.Type = XmlWrapper.WRType.Read Then 'which in fact means the node now exists coz it was read-in
 			InitComponents()
 		End If
 	End Sub

@@ -33,7 +33,7 @@ Public Class npoPTAC
             coolCircField.HeatPump.CoolingSizeFraction = 1.15
             coolCircField.HeatPump.HeatingSizeFraction = 1.25
             hgrp = New HeatGroup
-            heatCircField = New npoHeating(hgrp, tpdxEnums.FuelType.gasFuel)
+            heatCircField = New npoHeating(hgrp, tpdxEnums.FuelType.NaturalGas)
             heatCircField.Locked = True ' Cannot be removed
             proj.Plantroom.Circuits.Add(heatCircField)
         End If
@@ -435,6 +435,6 @@ Public Class npoPTAC
         node.SerialiseIndex(Of BaseCircuit)("coolCirc", tpdxGlobals.TheProject.Plantroom.Circuits, coolCircField, AddressOf SetCoolCirc)
         node.SerialiseIndex(Of BaseCircuit)("heatCirc", tpdxGlobals.TheProject.Plantroom.Circuits, heatCircField, AddressOf SetHeatCirc)
         ' Components are rebuilt only when loading.
-        If node.Type = SerialiseType.SerialiseInput Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 End Class

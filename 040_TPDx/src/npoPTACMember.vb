@@ -205,7 +205,7 @@ Public Class npoPTACMember
         node.SerialiseIndex(Of Zone)("Zone", tpdxGlobals.TheProject.Zones, ZoneField, AddressOf SetZone)
         ' Loading replaces the component fields with new instances, so Components must be rebuilt
         ' or it would still point at the old objects.
-        If node.Type = XmlWrapper.SType.XmlLoad Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

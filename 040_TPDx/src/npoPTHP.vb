@@ -451,7 +451,7 @@ Public Class npoPTHP
     ' already be loaded when this is read.
     node.SerialiseIndex("circ", tpdxGlobals.TheProject.Plantroom.Circuits, circField, AddressOf SetCirc)
 
-    If node.Type = XmlWrapper.NodeType.Read Then
+    If node.Type = XmlWrapper.WRType.Read Then
       InitComponents()
     End If
 

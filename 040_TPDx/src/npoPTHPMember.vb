@@ -22,7 +22,7 @@ Public Class npoPTHPMember
   End Sub
 
   Sub New(parent As npoPTHP, Optional bNotional As Boolean = False)
-    _Parent = parent
+    ParentField = parent
     Init(bNotional)
   End Sub
 
@@ -194,7 +194,7 @@ Public Class npoPTHPMember
                                  AddressOf SetZone)
     ' After a read the fields refer to the newly loaded objects, so Components is rebuilt to
     ' point at them. The setpoint flags are set again on the new coils.
-    If node.Type = XmlWrapper.XmlWrapperType.Reader Then
+    If node.Type = XmlWrapper.WRType.Read Then
       InitComponents()
     End If
   End Sub

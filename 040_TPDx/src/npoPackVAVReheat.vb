@@ -195,7 +195,7 @@ Public Class npoPackVAVReheat
     End Sub
 
     Public Overrides Sub UpdatePropertyTransferStore()
-        PropertyTransferStore = New Utility.PropertyTransferStore
+        PropertyTransferStore = New PropertyTransferStore
 
     End Sub
 
@@ -223,7 +223,7 @@ Public Class npoPackVAVReheat
         node.SerialiseIndex(Of BaseCircuit)("coolCirc", TheProject.Plantroom.Circuits, coolCircField, AddressOf SetCoolCirc)
         node.SerialiseIndex(Of BaseCircuit)("heatCirc", TheProject.Plantroom.Circuits, heatCircField, AddressOf SetHeatCirc)
 
-        If node.Type = XmlWrapperType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -250,7 +250,7 @@ Public Class npoPackVAVReheatMember
         ' member.
         node.SerialiseIndex(Of Zone)("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = XmlWrapperType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

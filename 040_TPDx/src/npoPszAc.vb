@@ -586,7 +586,7 @@ Partial Public Class npoPSZAC
 
         ' Components are rebuilt only when reading, after the base members and shared groups have
         ' been restored.
-        If node.Type = XmlWrapper.nodeType.tIn Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -223,7 +223,7 @@ Public Class npoVAVReheat
     Public Overrides Sub UpdatePropertyTransferStore()
         ' Nothing is carried across a type change. The store is left empty, and Apply only
         ' discards it.
-        PropertyTransferStore = New Utility.PropertyTransferStore
+        PropertyTransferStore = New PropertyTransferStore
 
     End Sub
 
@@ -250,7 +250,7 @@ Public Class npoVAVReheat
         node.SerialiseIndex(Of BaseCircuit)("coolCirc", TheProject.Plantroom.Circuits, coolCircField, AddressOf SetCoolCirc)
         node.SerialiseIndex(Of BaseCircuit)("heatCirc", TheProject.Plantroom.Circuits, heatCircField, AddressOf SetHeatCirc)
 
-        If node.Type = XmlWrapperType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -340,7 +340,7 @@ Public Class pnlStageDHWCircs
                             End If
                             ' The setpoint matters only when a bypass is fitted, so it is not
                             ' checked when the bypass type is None.
-                            If .Exchanger.Bypass <> compExchanger.BypassType.None Then
+                            If .Exchanger.Bypass <> HeatExchangerBypassType.None Then
                                 If CDbl(.Exchanger.Setpoint) <= 0 Then
                                     MsgBox(String.Format(rm.GetString("FMT_ExchangerSetpointForNameShouldBeGreaterThan0"), c.Name))
                                     Return False

@@ -213,7 +213,7 @@ Partial Public Class pnlStageDesignConds
                                     End If
                                     ' Marks nodes from imported systems. Only these can be
                                     ' assigned to a multi condition.
-                                    If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                    If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                     ' A component with no condition and none of the groups tested
                                     ' below gets a node but is added nowhere, so it is not shown.
                                     If cc.DesignCondition IsNot Nothing Then
@@ -242,7 +242,7 @@ Partial Public Class pnlStageDesignConds
                                 Dim zh As compZoneHeating = comp
                                 If zh.Duty = rm.GetString("LBL_Sized") Then
                                     Dim n As New DesNode(False, s.Name & ": " & zh.Name, imgs.Images("zh"), zh)
-                                    If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                    If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                     If zh.DesignCondition IsNot Nothing Then
                                         Try
                                             dcNodes(zh.DesignCondition).Nodes.Add(n)
@@ -267,7 +267,7 @@ Partial Public Class pnlStageDesignConds
                                 End Try
                                 If hc.Duty = rm.GetString("LBL_Sized") Then
                                     Dim n As New DesNode(False, s.Name & ": " & hc.Name, imgs.Images("hc"), hc)
-                                    If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                    If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                     If hc.DesignCondition IsNot Nothing Then
                                         Try
                                             dcNodes(hc.DesignCondition).Nodes.Add(n)
@@ -289,7 +289,7 @@ Partial Public Class pnlStageDesignConds
                                 Dim cb As compChilledBeam = comp
                                 If cb.Duty = rm.GetString("LBL_Sized") Then
                                     Dim n As New DesNode(False, s.Name & ": " & cb.Name, imgs.Images("cc"), cb)
-                                    If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                    If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                     If cb.DesignCondition IsNot Nothing Then
                                         Try
                                             dcNodes(cb.DesignCondition).Nodes.Add(n)
@@ -318,7 +318,7 @@ Partial Public Class pnlStageDesignConds
                                         Else
                                             n = New DesNode(False, mini.Zone.Name & ": " & cc.Name, imgs.Images("cc"), cc)
                                         End If
-                                        If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                        If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                         If cc.DesignCondition IsNot Nothing Then
                                             Try
                                                 dcNodes(cc.DesignCondition).Nodes.Add(n)
@@ -341,7 +341,7 @@ Partial Public Class pnlStageDesignConds
                                     Dim zh As compZoneHeating = comp
                                     If zh.Duty = rm.GetString("LBL_Sized") Then
                                         Dim n As New DesNode(False, mini.Zone.Name & ": " & zh.Name, imgs.Images("zh"), zh)
-                                        If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                        If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                         If zh.DesignCondition IsNot Nothing Then
                                             Try
                                                 dcNodes(zh.DesignCondition).Nodes.Add(n)
@@ -368,7 +368,7 @@ Partial Public Class pnlStageDesignConds
                                         Else
                                             n = New DesNode(False, mini.Zone.Name & ": " & hc.Name, imgs.Images("hc"), hc)
                                         End If
-                                        If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                        If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                         If hc.DesignCondition IsNot Nothing Then
                                             Try
                                                 dcNodes(hc.DesignCondition).Nodes.Add(n)
@@ -395,7 +395,7 @@ Partial Public Class pnlStageDesignConds
                                     Dim cb As compChilledBeam = comp
                                     If cb.Duty = rm.GetString("LBL_Sized") Then
                                         Dim n As New DesNode(False, mini.Zone.Name & ": " & cb.Name, imgs.Images("cc"), cb)
-                                        If s.Type = HVACTemplate.Imported Then n.Imported = True
+                                        If s.Type = SystemType.sysUnassigned Then n.Imported = True
                                         If cb.DesignCondition IsNot Nothing Then
                                             Try
                                                 dcNodes(cb.DesignCondition).Nodes.Add(n)

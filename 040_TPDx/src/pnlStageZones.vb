@@ -135,6 +135,7 @@ Partial Public Class pnlStageZones
         tscAddBy.Items.AddRange(New Object() {RM.GetString("LBL_Default"), RM.GetString("LBL_SystemPerGroup"), RM.GetString("LBL_SystemPerZone")})
     End Sub
 
+    Private RM As System.Resources.ResourceManager = My.Resources.ResourceManager
     Private zoneModelField As New TreeModel
     Private systemModelField As New TreeModel
 
@@ -426,7 +427,7 @@ Partial Public Class pnlStageZones
 
     Private Sub btnNewSys_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewSys.Click
         ' New systems are always occupied-and-unheated with a multiplicity of 1.
-        Dim system As New sysOccupiedUnheated(TheProject)
+        Dim system As New sysOccupiedUnheated()
         system.Name = RM.GetString("LBL_NewHVACSystem")
         system.Multiplicity = 1
         TheProject.Systems.Add(system)
@@ -545,7 +546,7 @@ Partial Public Class pnlStageZones
                 ' per-zone pass below runs.
                 If Me.tscAddBy.SelectedIndex = 0 Then
                     ' create a system & add the zonenode to the system tag & child nodes for the zone
-                    Dim system As New sysOccupiedUnheated(TheProject)
+                    Dim system As New sysOccupiedUnheated()
                     system.Name = RM.GetString("LBL_NewHVACSystem")
                     system.Multiplicity = 1
                     TheProject.Systems.Add(system)
@@ -673,7 +674,7 @@ Partial Public Class pnlStageZones
                 ' In per-group mode, a plain zone outside a system-flagged group creates nothing.
                 If zoneNode.IsGroup OrElse zoneNode.TPDSystem Then
                     ' Create a new system for the group
-                    Dim system As New sysOccupiedUnheated(TheProject)
+                    Dim system As New sysOccupiedUnheated()
                     system.Name = zoneNode.Name
                     system.Multiplicity = 1
                     TheProject.Systems.Add(system)
@@ -724,7 +725,7 @@ Partial Public Class pnlStageZones
                             zone.System.RemoveZone(zone)
                         End If
                         ' One new system per zone in the group, each named after its zone.
-                        Dim system As New sysOccupiedUnheated(TheProject)
+                        Dim system As New sysOccupiedUnheated()
                         system.Name = zone.Name
                         system.Multiplicity = 1
                         TheProject.Systems.Add(system)
@@ -755,7 +756,7 @@ Partial Public Class pnlStageZones
                 Else
                     Dim zone As Zone = DirectCast(zoneNode.Tag, Zone)
                     If zone.System Is Nothing Then
-                        Dim system As New sysOccupiedUnheated(TheProject)
+                        Dim system As New sysOccupiedUnheated()
                         system.Name = zone.Name
                         system.Multiplicity = 1
                         TheProject.Systems.Add(system)
@@ -791,7 +792,7 @@ Partial Public Class pnlStageZones
                         If system IsNot Nothing Then
                             system.RemoveZone(zone)
                             ' A zone already in a system is moved into a new system of its own.
-                            Dim newSystem As New sysOccupiedUnheated(TheProject)
+                            Dim newSystem As New sysOccupiedUnheated()
                             newSystem.Name = zone.Name
                             newSystem.Multiplicity = 1
                             TheProject.Systems.Add(newSystem)

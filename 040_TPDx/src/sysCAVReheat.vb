@@ -746,7 +746,7 @@ Public Class sysCAVReheat
 
         ' After loading, Components and the coil setpoints and parents are rebuilt from the
         ' loaded fields.
-        If node.Type = XmlWrapper.SerialiseType.Deserialise Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

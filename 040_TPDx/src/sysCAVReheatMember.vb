@@ -213,7 +213,7 @@ Public Class sysCAVReheatMember
         ' Components holds the component objects present when it was built. After loading, it must
         ' be rebuilt so it lists the loaded zone heating and damper rather than the ones made
         ' earlier.
-        If node.Type = XmlWrapper.wrapperType.WT_LOADING Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

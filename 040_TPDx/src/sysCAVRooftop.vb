@@ -838,7 +838,7 @@ Public Class sysCAVRooftop
 
     Public Overrides Sub Serialise(ByVal node As TPDx.XmlWrapper)
         MyBase.Serialise(node)
-        If node.Type = tpdxEnums.XmlNodeType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' After a read, InitComponents rebuilds the component references that serialisation
             ' does not restore.
             InitComponents()

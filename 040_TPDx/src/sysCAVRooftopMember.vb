@@ -222,7 +222,7 @@ Public Class sysCAVRooftopMember
 
         ' On read, the fields now hold newly deserialised objects. Components still refers to the
         ' old instances, so it has to be rebuilt.
-        If node.Type = XmlWrapper.SerialisationType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -731,7 +731,7 @@ Public Class sysCAVTerminal
 
         ' Loading replaces the component fields with new objects, so Components is rebuilt to
         ' refer to them.
-        If node.Type = XmlWrapper.NodeType.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

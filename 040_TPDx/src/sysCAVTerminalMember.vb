@@ -227,7 +227,7 @@ Public Class sysCAVTerminalMember
 
         ' Rebuilds the Components list from the fields as they stand once loading finishes, so the
         ' list matches what was loaded.
-        If node.Type = XmlWrapper.SerialiseType.Loading Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
 
     End Sub
 

@@ -547,7 +547,7 @@ Public Class sysChilledBeamGrp
         node.Serialise(Of compPreHeat)("PreHeatCoil", PreHeatCoilField)
         ' Reading replaces the component objects, so the Components list is rebuilt to point at
         ' them.
-        If node.Type = XmlWrapper.ReadWrite.XmlRead Then
+        If node.Type = XmlWrapper.WRType.Write Then
             InitComponents()
         End If
     End Sub

@@ -184,7 +184,7 @@ Public Class sysChilledBeamGrpMember
         node.Serialise("ZoneChilledBeam", ZoneChilledBeamField)
         ' After loading, the Components list is rebuilt so it holds the damper, zone heating
         ' and beam that were just read, not the ones set up before loading.
-        If node.Type = XmlWrapper.SerialiseType.Reading Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
 End Class

@@ -606,7 +606,7 @@ Public Class sysChilledCeilingChilledBeam
 
         ' The components are rebuilt only after the base has read the data in; writing leaves them
         ' as they are.
-        If node.Type = XmlWrapper.XmlNodeType.In Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

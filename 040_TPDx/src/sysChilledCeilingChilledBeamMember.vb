@@ -55,7 +55,7 @@ Partial Public Class sysChilledCeilingChilledBeamMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = hvacType.Acb
+        HVACType.Type = TPDx.hvacType.Acb
         PumpConfigType.Type = enumPumpConfig.VSPMultipleSensorsInSystem
         Me.DemandControlType.Type = Global.TPDx.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.VCccac
@@ -220,7 +220,7 @@ Partial Public Class sysChilledCeilingChilledBeamMember
 
         ' Reading replaces the component fields with new objects, so the component list is rebuilt
         ' to point at them rather than at the ones made in Init.
-        If node.Type = XmlWrapper.SerialiseType.Reading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

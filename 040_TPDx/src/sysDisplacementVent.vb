@@ -486,7 +486,7 @@ Public Class sysDisplacementVent
 
     Public Overrides Sub Serialise(node As XmlWrapper)
         MyBase.Serialise(node)
-        If node.Type = XmlWrapper.EncodeType.Decode Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' On decode, components are initialised after the base has read the stored data, so
             ' they see the loaded values.
             InitComponents()

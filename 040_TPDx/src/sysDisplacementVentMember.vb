@@ -74,7 +74,7 @@ Public Class sysDisplacementVentMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = hvacType.Ccpcbdv
+        HVACType.Type = TPDx.hvacType.Ccpcbdv
         PumpConfigType.Type = enumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.VCccwc

@@ -384,7 +384,7 @@ Public Class sysExtractOnly
         node.Serialise("RemoteFan", RemoteFanField)
 
         ' Components is rebuilt after the remote flag and base data have been read.
-        If node.Type = XmlWrapperType.Reading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Me.InitComponents()
         End If
 

@@ -45,11 +45,11 @@ Public Class sysExtractOnlyMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = hvacType.Chuwr
+        HVACType.Type = TPDx.hvacType.Chuwr
 
         PumpConfigType.Type = enumPumpConfig.VSPMultipleSensorsInSystem
 
-        DemandControlType.Type = DemandControlType.None
+        DemandControlType.Type = TPDx.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.Pacsdt
         DHWConfigType.Type = hvacTypeDHW.DFng
         HeatingConfigType.Type = hvacTypeHeating.BNBNG
@@ -140,7 +140,7 @@ Public Class sysExtractOnlyMember
 
         ' Components is rebuilt after the fan and heating fields have been read, so it refers to
         ' the loaded objects.
-        If node.Type = XmlWrapperType.Reading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Me.InitComponents()
         End If
 

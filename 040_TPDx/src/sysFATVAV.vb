@@ -1032,7 +1032,7 @@ Public Class sysFATVAV
             oNCCNotCool.AddDayType(dt)
             oNCCNotHeat.AddDayType(dt)
             oNCCConstant.AddDayType(dt)
-            If Optimiser.Behaviour <> tpdxEnums.MixingBoxType.OpenLoop Then oNCCPassOp.AddDayType(dt)
+            If Optimiser.Behaviour <> tpdxEnums.MixingBoxType.MixingBox Then oNCCPassOp.AddDayType(dt)
         Next i
 
         ' Set up Groups
@@ -1278,7 +1278,7 @@ Public Class sysFATVAV
         node.Serialise("PreHeatCoil", PreHeatCoilField)
 
         ' Reading replaced the component fields, so the component list is rebuilt to match.
-        If node.Type = XmlWrapper.SerialiseType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

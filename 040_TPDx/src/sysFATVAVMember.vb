@@ -218,7 +218,7 @@ Public Class sysFATVAVMember
 
         ' Reading assigns the component fields afresh, so Components is rebuilt; without this it
         ' would keep references to the previous objects.
-        If node.Type = XmlWrapper.XmlDirection.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

@@ -1039,7 +1039,7 @@ Public Class sysFancoil
         ' are initialised only once all fields are loaded.
         MyBase.Serialise(node)
         node.Serialise("ECVAV", ECVAVField)
-        If node.Type = xmlMode.toClass Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Need to call subsequent to this the initialisation of components and generation of groups 
             Me.InitComponents()
         End If

@@ -618,6 +618,6 @@ Public Class sysFancoilGrp
         node.Serialise(Of compCoolCoil)("CoolCoil", CoolCoilField)
         node.Serialise(Of compHeatCoil)("HeatCoil", HeatCoilField)
         'add after deserialising
-        If node.Type = XmlWrapper.SerialiseType.Read Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 End Class

@@ -66,7 +66,7 @@ Public Class sysFancoilGrpMember : Inherits HVACSystemMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = hvacType.Fcs
+        HVACType.Type = TPDx.hvacType.Fcs
         PumpConfigType.Type = enumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx.DemandControlType.None
 
@@ -250,7 +250,7 @@ Public Class sysFancoilGrpMember : Inherits HVACSystemMember
 
         ' Loading can replace the owned component objects, so the list is rebuilt to point at the
         ' loaded ones.
-        If node.Type = XMLType.Loading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -677,7 +677,7 @@ Public Class sysFancoilHeatingOnly
         MyBase.Serialise(node)
         node.Serialise("ECVAV", ECVAVField)
         ' After loading, components are initialised again from the loaded values.
-        If node.Type = WrapperType.Loading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

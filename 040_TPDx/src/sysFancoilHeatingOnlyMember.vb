@@ -239,6 +239,6 @@ Public Class sysFancoilHeatingOnlyMember
     node.SerialiseIndex(Of Zone)("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
 
     ' Reading replaces the component objects, so Components is rebuilt to point at the new ones.
-    If node.Type = sxtType.Reading Then InitComponents()
+    If node.Type = XmlWrapper.WRType.Read Then InitComponents()
   End Sub
 End Class

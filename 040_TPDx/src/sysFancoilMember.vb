@@ -236,7 +236,7 @@ Public Class sysFancoilMember
 
 		' Loading replaces the component fields with new objects, so Components is rebuilt to
 		' point at the loaded ones rather than those made by Init.
-		If (node.Type = tpdxEnums.XMLIOType.XmlDeserialise) Then
+		If (node.Type = XmlWrapper.WRType.Read) Then
 			'pickup any wierd leftover permanent components
             'or any obsolete ones (like the preheat for example)
 			InitComponents()

@@ -405,7 +405,7 @@ Public Class sysMechVent
         ' The enum is stored as its integer value, so the saved number must stay a valid
         ' ExtractFanType.
         node.Serialise("ExtractFanType", ExtractFanTypeField)
-        If node.Type = XmlWrapper.XmlMode.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Components are rebuilt only after a read, once the base class and these fields have
             ' been loaded.
             InitComponents()

@@ -219,7 +219,7 @@ Public Class sysMechVentMember
 
         ' Loading replaces the component objects, so Components is rebuilt to point at the
         ' loaded instances.
-        If node.Type = XmlWrapper.enumNodeType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Me.InitComponents()
         End If
     End Sub

@@ -671,7 +671,7 @@ Public Class sysMechVentRecirc : Inherits HVACSystem
         node.Serialise("PreHeatCoil", _OurPreHeatCoil)
 
         ' After loading, rebuild Components from the fields as they now stand.
-        If node.Type = tpdxEnums.SerialiseType.LoadXml Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
     Private _OurExchanger As compExchanger = Nothing

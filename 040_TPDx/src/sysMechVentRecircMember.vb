@@ -48,10 +48,10 @@ Public Class sysMechVentRecircMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = hvacType.Chuad
+        HVACType.Type = TPDx.hvacType.Chuad
         PumpConfigType.Type = enumPumpConfig.VSPMultipleSensorsInSystem
 
-        DemandControlType.Type = DemandControlType.None
+        DemandControlType.Type = TPDx.DemandControlType.None
 
         CoolingConfigType.Type = hvacTypeCooling.VCccac
         DHWConfigType.Type = hvacTypeDHW.DFng
@@ -215,7 +215,7 @@ Public Class sysMechVentRecircMember
 
         ' Components is rebuilt only after the heating and damper fields have been read, so it
         ' holds the loaded objects.
-        If node.Type = XmlWrapperType.Reading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Me.InitComponents()
         End If
 

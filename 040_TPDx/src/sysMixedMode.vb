@@ -510,7 +510,7 @@ Public Class sysMixedMode
         MyBase.Serialise(node)
 
         Select Case node.Type
-            Case XmlWrapper.XmlWrapperType.Read
+            Case XmlWrapper.WRType.Read
                 ' Components are rebuilt only after the base class has read the saved state.
                 InitComponents()
         End Select

@@ -72,7 +72,7 @@ Public Class sysMixedModeMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = hvacType.Fcs
+        HVACType.Type = TPDx.hvacType.Fcs
         PumpConfigType.Type = enumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.Pacsdt
@@ -236,7 +236,7 @@ Public Class sysMixedModeMember
 
         ' Loading replaces every component field with a new object, so the component list is
         ' rebuilt to point at the loaded instances instead of the old ones.
-        If node.Type = XmlWrapper.enumSerialiseType.IntoWrapper Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Call Me.InitComponents()
         End If
     End Sub

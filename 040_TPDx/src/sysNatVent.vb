@@ -234,7 +234,7 @@ Public Class sysNatVent
         MyBase.Serialise(node)
 
         'Initialise components on deserialisation.
-        If node.Type = SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -136,7 +136,7 @@ Public Class sysNatVentMember
         node.SerialiseIndex("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
 
         'Initialise components on deserialisation.
-        If node.Type = SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' This runs after ZoneHeating is read, so Components lists the loaded object.
             InitComponents()
         End If

@@ -149,6 +149,6 @@ Public Class sysOccupiedUnheated
   Public Overrides Sub Serialise(node As XmlWrapper)
     MyBase.Serialise(node)
 
-    If node.Type = sxtType.Reading Then InitComponents()
+    If node.Type = XmlWrapper.WRType.Read Then InitComponents()
   End Sub
 End Class

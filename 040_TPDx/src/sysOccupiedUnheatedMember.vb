@@ -59,6 +59,6 @@ Public Class sysOccupiedUnheatedMember
   Public Overrides Sub Serialise(node As XmlWrapper)
     MyBase.Serialise(node)
     node.SerialiseIndex(Of Zone)("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
-    If node.Type = sxtType.Reading Then InitComponents()
+    If node.Type = XmlWrapper.WRType.Read Then InitComponents()
   End Sub
 End Class

@@ -685,7 +685,7 @@ Public Class sysPFPVAV
             THeatSetbackOptAshrae.SensorArc1 = ECtrlHeatSensor
             ' With Min equal to Max, the high-limit controller's output is pinned, so only the
             ' switching controller varies the optimiser.
-            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.SeasonalOptimise Then
+            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then
                 THeatSetbackOptAshrae.Min = 1
             End If
 
@@ -1334,7 +1334,7 @@ Public Class sysPFPVAV
             THeatSetbackOptAshrae.SensorArc1 = ECtrlHeatSensor
             ' With Min forced to 1, the high-limit controller's output is pinned for the seasonal
             ' optimiser.
-            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.SeasonalOptimise Then
+            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then
                 THeatSetbackOptAshrae.Min = 1
             End If
 
@@ -1394,7 +1394,7 @@ Public Class sysPFPVAV
                 TCoolSetbackOptAshrae.AddDayType(ESch)
                 TCoolSetbackMinOptAshrae.AddDayType(ESch)
 
-            ElseIf Optimiser.Behaviour <> tpdxEnums.MixingBoxType.SeasonalOptimise Then
+            ElseIf Optimiser.Behaviour <> tpdxEnums.MixingBoxType.Optimiser Then
                 TFlowTerminalFlowCtrl.AddDayType(ESch)
             End If
 
@@ -1653,7 +1653,7 @@ Public Class sysPFPVAV
 
         ' After reading, the fields hold the loaded objects, so InitComponents rebuilds the
         ' component list and coil setpoint flags from them.
-        If node.Type = XmlWrapper.Direction.DirectionRead Then
+        If node.Type = XmlWrapper.WRType.Read Then
             'We should call init components if we have loaded a file to configure it properly
             InitComponents()
         End If

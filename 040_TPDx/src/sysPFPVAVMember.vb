@@ -241,7 +241,7 @@ Public Class sysPFPVAVMember
         node.SerialiseIndex(Of Zone)("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
         ' Loading replaces the three component fields, so the Components list is rebuilt to hold
         ' the loaded objects and not the ones from Init.
-        If node.Type = XmlNodeType.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -1654,7 +1654,7 @@ Public Class sysVAV
         node.Serialise(Of compCoolCoil)("CoolingCoil", CoolingCoilField)
         node.Serialise(Of compPreHeat)("PreHeatCoil", PreHeatCoilField)
         ' After reading, the component list is rebuilt against the fields as read.
-        If node.Type = XMLWrapperMode.Read Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
 #End Region

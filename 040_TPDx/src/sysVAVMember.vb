@@ -269,7 +269,7 @@ Public Class sysVAVMember
         node.SerialiseIndex("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
 
         'Initialise components on deserialisation.
-        If node.Type = SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' This runs after all fields are read. The Radiator getter then converts a loaded
             ' legacy coil, and Components lists the loaded objects.
             InitComponents()

@@ -478,7 +478,7 @@ Public Class sysVRF
         MyBase.Serialise(node)
 
         ' After a read, the component list is rebuilt from the loaded members.
-        If node.Type = XmlNodeType.xntRead Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Project Specific Fans, et. IVF Only
             InitComponents()
         End If
@@ -549,7 +549,7 @@ Public Class sysVRFMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = hvacType.Smss
+        HVACType.Type = TPDx.hvacType.Smss
         PumpConfigType.Type = enumPumpConfig.CSP
         DemandControlType.Type = TPDx.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.SmsaciVRF
@@ -680,7 +680,7 @@ Public Class sysVRFMember
         node.SerialiseIndex(Of Zone)("Zone", TheProject.Zones, ZoneField, AddressOf SetZone)
 
         ' Reading replaces the coil and fan fields, so Components is rebuilt to match.
-        If node.Type = XmlNodeType.xntRead Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -590,7 +590,7 @@ Public Class sysVRFGrpMechVent
         node.Serialise(Of compFan)("ExtractFan", ExtractFanField)
         node.Serialise(Of compPreHeat)("PreHeatCoil", PreHeatCoilField)
 
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Loading replaces the component fields, so Components must be rebuilt to point at
             ' the loaded objects.
             InitComponents()

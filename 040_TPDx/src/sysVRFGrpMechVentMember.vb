@@ -74,7 +74,7 @@ Public Class sysVRFGrpMechVentMember
     Public Overrides Sub InitBRUKL()
         ' Overwrites all eight type settings with fixed values, so any earlier choice on this
         ' member is lost.
-        HVACType.Type = hvacType.Chuad
+        HVACType.Type = TPDx.hvacType.Chuad
         PumpConfigType.Type = enumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx.DemandControlType.None ' don't edit demand control for VRF
         CoolingConfigType.Type = hvacTypeCooling.VCccac

@@ -843,7 +843,7 @@ Public Class sysVRFMechVent
         MyBase.Serialise(node)
         node.Serialise("ExtractFanType", ExtractFanTypeField)
         ' The members' components are rebuilt only after reading. Writing leaves them as they are.
-        If node.Type = XmlWrapper.SerialiseMode.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -67,20 +67,20 @@ Public Class trigenCHPAbs
 
         ' GroupType flags are combined with +, which counts a flag twice if it is added twice,
         ' unlike Or.
-        Me.hcircField.CHP.GroupType = GroupType.Lower
-        Me.hcircField.CHP.GroupType += GroupType.Primary
-        Me.hcircField.CHP.GroupType += GroupType.Secondary
-        Me.hcircField.CHP.GroupType += GroupType.Upper
+        Me.hcircField.CHP.GroupType = 0
+        Me.hcircField.CHP.GroupType += GroupType.DHW
+        Me.hcircField.CHP.GroupType += GroupType.Heating
+        Me.hcircField.CHP.GroupType += GroupType.Cooling
         ' The CHP is sized on the cooling load at its full fraction.
         hcircField.CHP.SizeMethod = CHPSizeMethod.Cooling
         hcircField.CHP.SizeFraction = 1.0
 
-        hcircField.Boiler.GroupType = GroupType.Lower
-        hcircField.Boiler.GroupType += GroupType.Secondary
+        hcircField.Boiler.GroupType = 0
+        hcircField.Boiler.GroupType += GroupType.Heating
         ' The backup heating boiler and the heating exchanger both use a setpoint of 71.
         hcircField.Boiler.Setpoint = 71
-        dcircField.Boiler.GroupType = GroupType.Lower
-        dcircField.Boiler.GroupType += GroupType.Primary
+        dcircField.Boiler.GroupType = 0
+        dcircField.Boiler.GroupType += GroupType.DHW
         dcircField.Boiler.MinTemp = 60
 
         Me.hcircField.HeatExchanger.Bypass = HeatExchangerBypassType.Left
@@ -91,11 +91,11 @@ Public Class trigenCHPAbs
         dcircField.Exchanger.Setpoint = 60
         dcircField.Exchanger.SetpointPosition = HeatExchangerBypassType.Right
 
-        Me.ccircField.Chiller.GroupType = GroupType.Lower
-        Me.ccircField.Chiller.GroupType += GroupType.Upper
+        Me.ccircField.Chiller.GroupType = 0
+        Me.ccircField.Chiller.GroupType += GroupType.Cooling
 
-        Me.ccircField.BackupChiller.GroupType = GroupType.Lower
-        Me.ccircField.BackupChiller.GroupType += GroupType.Upper
+        Me.ccircField.BackupChiller.GroupType = 0
+        Me.ccircField.BackupChiller.GroupType += GroupType.Cooling
 
         Call InitComponents()
 
@@ -170,7 +170,7 @@ Public Class trigenCHPAbs
         Get
             ' The circuit reports all four group types because its components between them
             ' cover Lower, Upper, Primary and Secondary.
-            Return (GroupType.Lower + GroupType.Upper + GroupType.Primary + GroupType.Secondary)
+            Return (0 + GroupType.Cooling + GroupType.DHW + GroupType.Heating)
         End Get
     End Property
 
