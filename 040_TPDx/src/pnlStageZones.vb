@@ -135,7 +135,6 @@ Partial Public Class pnlStageZones
         tscAddBy.Items.AddRange(New Object() {RM.GetString("LBL_Default"), RM.GetString("LBL_SystemPerGroup"), RM.GetString("LBL_SystemPerZone")})
     End Sub
 
-    Private RM As System.Resources.ResourceManager = My.Resources.ResourceManager
     Private zoneModelField As New TreeModel
     Private systemModelField As New TreeModel
 

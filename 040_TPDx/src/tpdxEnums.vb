@@ -428,7 +428,7 @@ Public Module tpdxEnums
     ''' CircuitTypeToString can use it even though it is declared further down. Both functions share
     ''' this one instance.
     ''' </summary>
-    Dim rm As System.Resources.ResourceManager = My.Resources.Resources.ResourceManager
+    Friend rm As System.Resources.ResourceManager = My.Resources.Resources.ResourceManager
     ' UPWIN40
     Public Function SystemTypeStrToEnum(ByVal type As String) As SystemType
         Dim result As SystemType = SystemType.sysUnassigned
