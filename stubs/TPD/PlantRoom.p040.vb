@@ -1,0 +1,7 @@
+' Stand-in for the host's TPD type library: a plant room (plant components, pipes and air-side systems).
+Partial Public Class PlantRoom
+    ''' <summary>Adds a new air-side system; the caller names it.</summary>
+    Public Function AddSystem() As System
+        Return AddSystem("System")
+    End Function
+End Class
