@@ -4,4 +4,9 @@ Partial Public Class PlantRoom
     Public Function AddSystem() As System
         Return AddSystem("System")
     End Function
+
+    ''' <summary>Adds a new controller to the plant room.</summary>
+    Public Function AddController() As Controller
+        Return AddChild(New Controller)
+    End Function
 End Class
