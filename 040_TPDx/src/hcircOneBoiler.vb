@@ -153,7 +153,7 @@ Public Class hcircOneBoiler
         End Set
     End Property
 
-    Public Overrides Sub Export(plnt As PlantRoom, offset As Point)
+    Public Overrides Sub Export(plnt As TPD.PlantRoom, offset As Point)
         HeatGroup.Name = String.Format(rm.GetString("FMT_NameHeatingCollection"), Name)
         Pump.Name = String.Format(rm.GetString("FMT_NamePump"), Name)
         Boiler.Name = String.Format(rm.GetString("FMT_NameBoiler"), Name)
@@ -293,7 +293,7 @@ Public Class hcircOneBoiler
         ' The group is stored as an index into the plant room's HeatGroups; on load SetGroup
         ' assigns it.
         node.SerialiseIndex(Of HeatGroup)("Group", TheProject.Plantroom.HeatGroups, Me.GroupField, AddressOf SetGroup)
-        If node.Type = SerialisationType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Re-links the loaded group to this circuit.
             Me.GroupField.Circuit = Me
         End If
