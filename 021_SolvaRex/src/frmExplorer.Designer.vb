@@ -39,8 +39,8 @@ Partial Class frmExplorer
         Me.ToolStripProgressBar = New System.Windows.Forms.ToolStripProgressBar()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.TreeView = New System.Windows.Forms.TreeView()
-        Me.CtlTBDBE1 = New SolvaRex.ctlTBDBE()
-        Me.CtlPCMBE1 = New SolvaRex.ctlPCMBE()
+        Me.CtlTBDBE1 = New ctlTBDBE()
+        Me.CtlPCMBE1 = New ctlPCMBE()
         Me.MenuStrip1.SuspendLayout()
         Me.ToolStrip1.SuspendLayout()
         Me.StatusStrip1.SuspendLayout()
@@ -220,6 +220,6 @@ Partial Class frmExplorer
     Friend WithEvents ToolStripProgressBar As System.Windows.Forms.ToolStripProgressBar
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents TreeView As System.Windows.Forms.TreeView
-    Friend WithEvents CtlTBDBE1 As SolvaRex.ctlTBDBE
-    Friend WithEvents CtlPCMBE1 As SolvaRex.ctlPCMBE
+    Friend WithEvents CtlTBDBE1 As ctlTBDBE
+    Friend WithEvents CtlPCMBE1 As ctlPCMBE
 End Class
