@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Linq;
 using DaylightAnalysis;
+using DaylightAnalysis.Tests;
 using DaylightAnalysisResults.data;
 using Xunit;
 
