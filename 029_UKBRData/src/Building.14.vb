@@ -92,7 +92,7 @@ Partial Public Class Building
                             Return False
                         End If
                         'attempt to open the tbd file
-                        If Not FileAccess.TryOpenFile(newSS.NotionalTBD.FilePath) Then
+                        If Not EDSL.Controls.FileAccess.TryOpenFile(newSS.NotionalTBD.FilePath) Then
                             Return False
                         End If
 
@@ -135,7 +135,7 @@ Partial Public Class Building
                             Return False
                         End If
                         'attempt to open the tbd file
-                        If Not FileAccess.TryOpenFile(NewRunNotionalTbdFilePath) Then
+                        If Not EDSL.Controls.FileAccess.TryOpenFile(NewRunNotionalTbdFilePath) Then
                             Return False
                         End If
 
@@ -145,9 +145,9 @@ Partial Public Class Building
                         ' calls.
                         Dim tbdApp2 As Object
                         tbdApp2 = Nothing
-                        FileAccess.Retry_ComObjectCreation(tbdApp2, ProgID.TBD)
+                        EDSL.Controls.FileAccess.Retry_ComObjectCreation(tbdApp2, ProgID.TBD)
                         If tbdApp2.open(NewRunNotionalTbdFilePath) = False Then
-                            FileAccess.ClearCOMObject(tbdApp2)
+                            EDSL.Controls.FileAccess.ClearCOMObject(tbdApp2)
                             tbdApp2 = Nothing
                             MsgBox("Unable to open notional tbd file.", MsgBoxStyle.OkOnly, "Error")
                             ' Leaving here returns False and skips the final progress report.
@@ -338,7 +338,7 @@ Partial Public Class Building
                         ' The file is saved only after every step has finished, and the COM object
                         ' is then released.
                         tbdApp2.save()
-                        FileAccess.ClearCOMObject(tbdApp2)
+                        EDSL.Controls.FileAccess.ClearCOMObject(tbdApp2)
                         tbdApp2 = Nothing
 
                     End If

@@ -30,7 +30,21 @@ namespace CYDAFEN.ReportGenerator
             rtAnnualConsumptionComparison,
             rtAuxCalc,
             rtCategoryUsage,
-            rtPrimaryEnergy
+            rtPrimaryEnergy,
+            CaseReport,
+            EPCAnnualReport,
+            EPCAuxCalc,
+            EPCConsumptionComparison,
+            EPCEmissionsComparison,
+            EPCFuelComparison,
+            EPCMonthlyReport,
+            EPCSystemSummary,
+            EPCTabularComparison,
+            EPCsytheticFuelReport,
+            EnergeiaSBEM1_2Renewables,
+            PlantSummary,
+            SolarGainReport,
+            ZoneAssignment
         }
 
         public enum OutputType
