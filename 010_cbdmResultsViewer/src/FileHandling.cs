@@ -244,11 +244,7 @@ namespace cbdmResultsViewer
 
 		private ViewerData loadWeatherData(String path, string WeatherYearName, ViewerData data)
 		{
-			// Get the type of the class we want to instantiate.
-			var t = Type.GetTypeFromCLSID(new Guid("301A35CE-1B72-4173-858F-1F534786168A"));
-
-			// The weather document is created through COM from a fixed class ID.
-			GALDAVIA.Document doc = (GALDAVIA.Document)Activator.CreateInstance(t);
+			GALDAVIA.Document doc = new GALDAVIA.Document();
 			if (!doc.openReadOnly(path))
 			{
 				throw new Exception("Couldn't open galdavia file");

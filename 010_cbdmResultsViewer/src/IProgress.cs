@@ -3,9 +3,7 @@ using System.ComponentModel;
 using System.Windows.Forms;
 
 using Ionic.Zip;
-using PEGraphNET;
 using SpreadsheetLight;
-using TasUserPeer.XML;
 using TasUserPeer;
 
 namespace cbdmResultsViewer
