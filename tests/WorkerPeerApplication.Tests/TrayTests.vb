@@ -26,7 +26,7 @@ Public Class TrayTests
         AddHandler timer.Tick,
             Sub()
                 Dim forms = Application.OpenForms.Cast(Of Form)().ToList()
-                Dim messages = forms.Where(Function(f) Not (TypeOf f Is frmSetNumWorkers OrElse TypeOf f Is frmEncryptionKey OrElse TypeOf f Is PopupForm)).ToList()
+                Dim messages = forms.Where(Function(f) f.GetType().DeclaringType Is GetType(MessageBox)).ToList()
                 For Each f In messages
                     seen.Add(f.Text)
                     Dim b = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = messageAnswer)
@@ -34,7 +34,7 @@ Public Class TrayTests
                 Next
                 If messages.Count = 0 Then
                     ' answered after this tick returns, so a message the answer raises is seen by the next tick
-                    For Each f In forms
+                    For Each f In forms.Where(Function(x) TypeOf x Is frmSetNumWorkers OrElse TypeOf x Is frmEncryptionKey OrElse TypeOf x Is PopupForm)
                         f.BeginInvoke(Sub() answer(f))
                     Next
                 End If
