@@ -7,6 +7,6 @@ Partial Public Class PlantRoom
 
     ''' <summary>Adds a new controller to the plant room.</summary>
     Public Function AddController() As Controller
-        Return AddChild(New Controller)
+        Return AddChild(New PlantController)
     End Function
 End Class

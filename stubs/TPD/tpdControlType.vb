@@ -74,4 +74,42 @@ Public Enum tpdControlType
     tpdWCH
     tpd_ON_OFF_WITH_PROPORTIONAL
     tpd_PID
+    CHAINED_OPTIMISED_ENABLE
+    CTRL_TYPE_TEMP_DIFF
+    CONT_CAPACITY
+    CONT_LOAD
+    tpdControlTimer
+    tpdControlOptimum
+    ctr_AND
+    ctr_NTimeControl
+    ctHeating
+    ctCooling
+    tpd_CT_PercentOpen
+    tpdCtrlReverseActing
+    tpdCtrlDirectActing
+    tpdControlArcBoiler
+    tpdControlArcPump
+    tpdOptimum
+    tpdIntOnly
+    CONTROL_RETURN_SATISFY
+    CONTROL_COMMS_3
+    tpdControlTypeSensorGreaterThanSetpoint
+    tpdControlTypeLowLimitWithBand
+    CtrlMinSignalWithLL
+    CtrlMinSignalNoLL
+    tpdControlType4
+    tpdControlType3
+    tpdControlTypeIntegral
+    tpdControlTypeMinMaxControl
+    tpdControlTypeMultiState
+    tpdControlGreater
+    tpdControlEqual
+    tpdControlSwitch
+    tpdControlMaxBandWithSum
+    tpdControlPassThroughInstructionProfile
+    tpdTempSense
+    ctLowAlarm
+    tpdControlSensor
+    TPD_CTL_ON
+    contOnOff
 End Enum

@@ -19,4 +19,13 @@ Public Enum tpdHeatPumpType
     tpdSingleSplit = 16
     tpdVRF = 17
     tpdVRFBC = 18
+    MultiSplit = 19
+    SingleSplit = 20
+    VRF = 21
+    kMultiSplit = 22
+    kSingleSplit = 23
+    kVariableRefrigerantFlow = 24
+    tpdHTMultiSplit = 25
+    tpdHTSingleSplit = 26
+    tpdHTVRF = 27
 End Enum

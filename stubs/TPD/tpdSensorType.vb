@@ -53,4 +53,9 @@ Public Enum tpdSensorType
     tpdZoneProportional
     tpdZoneTemp
     tpd_SEN_Differential
+    CONTROL_LOAD
+    tpdDewpointProfile
+    tpdSensorTypeFlowRate
+    tpdSensorVAVDampers
+    tpdOptimiserResults
 End Enum

@@ -17,6 +17,6 @@ Partial Public Class TasConverter
 
     ''' <summary>The unit's name in the user's general system.</summary>
     Public Function GetUnitString(unitType As Integer) As String
-        Return Units.Name(unitType, GetGeneralSystem())
+        Return UnitTable.Name(unitType, GetGeneralSystem())
     End Function
 End Class

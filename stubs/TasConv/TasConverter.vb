@@ -14,8 +14,8 @@ Public Class TasConverter
         Dim fromSys As Integer = If(fromSystem = -1, GetGeneralSystem(), fromSystem)
         Dim toSys As Integer = If(toSystem = -1, GetGeneralSystem(), toSystem)
         If fromSys = toSys Then Return value
-        If toSys = 1 Then Return Units.ToIP(value, unitType)
-        Return Units.FromIP(value, unitType)
+        If toSys = 1 Then Return UnitTable.ToIP(value, unitType)
+        Return UnitTable.FromIP(value, unitType)
     End Function
 
     Public Function GetValueByString(value As String, unitType As Integer, fromSystem As Integer, toSystem As Integer) As Double Implements ITasConverter.GetValueByString

@@ -9,7 +9,7 @@ Public Class TasUnit
     End Sub
 
     Public Function GetUnitString() As String
-        Return Units.Name(unitTypeField, If(systemField = -1, New TasConverter().GetGeneralSystem(), systemField))
+        Return UnitTable.Name(unitTypeField, If(systemField = -1, New TasConverter().GetGeneralSystem(), systemField))
     End Function
 
     Private siValueField As Double

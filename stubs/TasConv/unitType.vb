@@ -2,4 +2,7 @@
 Public Enum unitType
     temperature = 21
     irradiation = 71
+    uPower = 101
+    uEfficiency = 0
+    tdPercentage = 0
 End Enum

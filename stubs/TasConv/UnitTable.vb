@@ -1,5 +1,5 @@
 ' Stand-in for the host's TasConv type library: the unit codes the callers convert, their SI -> IP factors and names (internal table).
-Friend Module Units
+Friend Module UnitTable
     ' code: (SI name, IP name, factor SI -> IP); temperature is handled apart
     Private ReadOnly table As New Dictionary(Of Integer, Tuple(Of String, String, Double)) From {
         {32, Tuple.Create("m/s", "mph", 2.23693629)},
