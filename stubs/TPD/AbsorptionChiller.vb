@@ -2,6 +2,7 @@
 Public Class AbsorptionChiller
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property Duty As New SizedVariable
     Public Property Efficiency As New ProfileData
     Public Property Setpoint As New ProfileData

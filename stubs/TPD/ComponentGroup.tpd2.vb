@@ -1,7 +1,9 @@
 ' Stand-in for the host's TPD type library: a group of system components (e.g. repeated zones).
 Partial Public Class ComponentGroup
     Implements IComponentGroup
+
     Public Property Multiplicity As Integer = 1
+
     ''' <summary>The group stands count times: its first members are copied until the group holds count sets of them.</summary>
     Public Sub SetMultiplicity(count As Integer)
         Dim size = Children.Count \ Math.Max(Multiplicity, 1)
@@ -18,9 +20,11 @@ Partial Public Class ComponentGroup
         Next
         Multiplicity = count
     End Sub
+
     Private Function IComponentGroup_GetComponent(index As Integer) As SystemComponent Implements IComponentGroup.GetComponent
         Return Me.GetComponent(index)
     End Function
+
     Private Sub IComponentGroup_SetMultiplicity(count As Integer) Implements IComponentGroup.SetMultiplicity
         Me.SetMultiplicity(count)
     End Sub

@@ -1,12 +1,20 @@
 ' Stand-in for the host's TPD type library: a controller of a system or plant room (its settings, the arcs to what it senses and drives, the day types it runs on).
 Partial Public Class Controller
     Implements IController
+
+    ' A plant controller's sensor arcs are plant sensor arcs.
+    Private Function NewSensorArc() As SensorArc
+        Return If(TypeOf Me Is PlantController, New PlantSensorArc, New SensorArc)
+    End Function
+
     Private Sub IController_AddDayType(dayType As Object) Implements IController.AddDayType
         Me.AddDayType(dayType)
     End Sub
+
     Private Sub IController_SetPosition(x As Integer, y As Integer) Implements IController.SetPosition
         Me.SetPosition(x, y)
     End Sub
+
     Private Property IController_SensorArc1 As SensorArc Implements IController.SensorArc1
         Get
             Return Me.SensorArc1
@@ -15,6 +23,7 @@ Partial Public Class Controller
             Me.SensorArc1 = value
         End Set
     End Property
+
     Private Property IController_SensorArc2 As SensorArc Implements IController.SensorArc2
         Get
             Return Me.SensorArc2
@@ -23,18 +32,23 @@ Partial Public Class Controller
             Me.SensorArc2 = value
         End Set
     End Property
+
     Private Function IController_AddChainArc(controller As Object) As ControlArc Implements IController.AddChainArc
         Return Me.AddChainArc(controller)
     End Function
+
     Private Function IController_AddControlArc(component As Object) As ControlArc Implements IController.AddControlArc
         Return Me.AddControlArc(component)
     End Function
+
     Private Function IController_AddSensorArc(connection As Object) As SensorArc Implements IController.AddSensorArc
         Return Me.AddSensorArc(connection)
     End Function
+
     Private Function IController_AddSensorArcToComponent(component As Object, port As Integer) As SensorArc Implements IController.AddSensorArcToComponent
         Return Me.AddSensorArcToComponent(component, port)
     End Function
+
     Private Property IController_ControlType As tpdControlType Implements IController.ControlType
         Get
             Return Me.ControlType
@@ -43,6 +57,7 @@ Partial Public Class Controller
             Me.ControlType = value
         End Set
     End Property
+
     Private Property IController_SensorType As tpdSensorType Implements IController.SensorType
         Get
             Return Me.SensorType
@@ -51,6 +66,7 @@ Partial Public Class Controller
             Me.SensorType = value
         End Set
     End Property
+
     Private Property IController_Setpoint As Double Implements IController.Setpoint
         Get
             Return Me.Setpoint
@@ -59,6 +75,7 @@ Partial Public Class Controller
             Me.Setpoint = value
         End Set
     End Property
+
     Private Property IController_Band As Double Implements IController.Band
         Get
             Return Me.Band
@@ -67,6 +84,7 @@ Partial Public Class Controller
             Me.Band = value
         End Set
     End Property
+
     Private Property IController_Gradient As Double Implements IController.Gradient
         Get
             Return Me.Gradient
@@ -75,6 +93,7 @@ Partial Public Class Controller
             Me.Gradient = value
         End Set
     End Property
+
     Private Property IController_Min As Double Implements IController.Min
         Get
             Return Me.Min
@@ -83,6 +102,7 @@ Partial Public Class Controller
             Me.Min = value
         End Set
     End Property
+
     Private Property IController_Max As Double Implements IController.Max
         Get
             Return Me.Max

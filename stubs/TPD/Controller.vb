@@ -37,12 +37,12 @@ Public Class Controller
 
     ''' <summary>An arc from this controller to the duct or pipe it senses.</summary>
     Public Function AddSensorArc(connection As Object) As SensorArc
-        Return AddArc(New SensorArc, connection, 1)
+        Return AddArc(NewSensorArc(), connection, 1)
     End Function
 
     ''' <summary>An arc from this controller to a port of the component it senses.</summary>
     Public Function AddSensorArcToComponent(component As Object, port As Integer) As SensorArc
-        Return AddArc(New SensorArc, component, port)
+        Return AddArc(NewSensorArc(), component, port)
     End Function
 
     Private Function AddArc(Of T As TPDConnectionBase)(arc As T, target As Object, port As Integer) As T

@@ -2,6 +2,7 @@
 Public Class CoolingTower
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property MaxAirFlowRate As New SizedVariable
     Public Property HeatTransSurfArea As New SizedVariable
     Public Property DesignPressureDrop As Double

@@ -8,6 +8,7 @@ Partial Public Class DHWGroup
     Public Property MinimumReturnTemp As Double
     Public Property LoadDistribution As tpdLoadDistribution
     Public Property UseDistributionHeatLossProfile As Integer
+
     ''' <summary>A new schedule of the energy centre for the group's occupancy (named after it).</summary>
     Public Function GenerateScheduleOccupancy(flags As Integer) As PlantSchedule
         Dim schedule = GetPlantRoom().GetEnergyCentre().AddSchedule(tpdScheduleType.tpdSchedOccupancy)

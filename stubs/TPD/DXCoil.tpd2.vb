@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: DXCoil (system component).
 Partial Public Class DXCoil
     Implements IDXCoil
+
     Public Property MinimumOffcoil As New ProfileData
     Public Property HeatingSetpoint As New ProfileData
     Public Property CoolingSetpoint As New ProfileData

@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: Damper (system component).
 Partial Public Class Damper
     Implements IDamper
+
     Public Property Capacity As Double
     Public Property DesignFlowType As tpdFlowRateType
     Public Property MinimumFlowType As tpdFlowRateType
@@ -14,6 +15,7 @@ Partial Public Class Damper
             Me.DesignPressureDrop = value
         End Set
     End Property
+
     Private Property IDamper_Capacity As Double Implements IDamper.Capacity
         Get
             Return Me.Capacity
@@ -22,6 +24,7 @@ Partial Public Class Damper
             Me.Capacity = value
         End Set
     End Property
+
     Private Property IDamper_DesignFlowType As tpdFlowRateType Implements IDamper.DesignFlowType
         Get
             Return Me.DesignFlowType
@@ -30,6 +33,7 @@ Partial Public Class Damper
             Me.DesignFlowType = value
         End Set
     End Property
+
     Private Property IDamper_MinimumFlowType As tpdFlowRateType Implements IDamper.MinimumFlowType
         Get
             Return Me.MinimumFlowType
@@ -38,11 +42,13 @@ Partial Public Class Damper
             Me.MinimumFlowType = value
         End Set
     End Property
+
     Private ReadOnly Property IDamper_DesignFlowRate As SizedVariable Implements IDamper.DesignFlowRate
         Get
             Return Me.DesignFlowRate
         End Get
     End Property
+
     Private ReadOnly Property IDamper_MinimumFlowRate As SizedVariable Implements IDamper.MinimumFlowRate
         Get
             Return Me.MinimumFlowRate

@@ -2,6 +2,7 @@
 Public Class DryCooler
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property MaxFlowRate As New SizedVariable
     Public Property Efficiency As New ProfileData
     Public Property FanSFP As New ProfileData

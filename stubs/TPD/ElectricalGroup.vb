@@ -2,5 +2,6 @@
 Public Class ElectricalGroup
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property ElectricalGroupType As tpdElectricalGroupType
 End Class

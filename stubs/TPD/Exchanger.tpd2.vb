@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: Exchanger (system component).
 Partial Public Class Exchanger
     Implements IExchanger
+
     Public Property Flags As Integer
     Public Property Setpoint As New ProfileData
     Public Property SetpointMethod As tpdSetpointMethod

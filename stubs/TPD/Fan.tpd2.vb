@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: Fan (system component).
 Partial Public Class Fan
     Implements IFan
+
     Public Property MinimumFlowType As tpdFlowRateType
     Public Property MinimumFlowFraction As Double
     Private Property IFan_DesignFlowType As tpdFlowRateType Implements IFan.DesignFlowType
@@ -11,6 +12,7 @@ Partial Public Class Fan
             Me.DesignFlowType = value
         End Set
     End Property
+
     Private Property IFan_MinimumFlowType As tpdFlowRateType Implements IFan.MinimumFlowType
         Get
             Return Me.MinimumFlowType
@@ -19,11 +21,13 @@ Partial Public Class Fan
             Me.MinimumFlowType = value
         End Set
     End Property
+
     Private ReadOnly Property IFan_DesignFlowRate As SizedVariable Implements IFan.DesignFlowRate
         Get
             Return Me.DesignFlowRate
         End Get
     End Property
+
     Private ReadOnly Property IFan_MinimumFlowRate As SizedVariable Implements IFan.MinimumFlowRate
         Get
             Return Me.MinimumFlowRate

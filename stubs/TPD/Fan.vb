@@ -3,7 +3,7 @@ Public Class Fan
     Inherits TPDComponentBase
     Implements SystemComponent
 
-    Public Property DesignFlowRate As New SizedVariable
+    Public Property DesignFlowRate As SizedVariable = New SizedFlowVariable
     Public Property MinimumFlowRate As New SizedVariable
     Public Property OverallEfficiency As New ProfileData
     Public Property PartLoad As New ProfileData

@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: ground source (borehole field) plant component with its g-function curve.
 Partial Public Class GroundSource
     Implements IGroundSource
+
     Public Property Bhdiameter As Double
     Public Property Bhlength As Double
     Public Property GroundConductivity As Double
@@ -19,6 +20,7 @@ Partial Public Class GroundSource
             Me.Bhdiameter = value
         End Set
     End Property
+
     Private Property IGroundSource_Bhlength As Double Implements IGroundSource.Bhlength
         Get
             Return Me.Bhlength
@@ -27,6 +29,7 @@ Partial Public Class GroundSource
             Me.Bhlength = value
         End Set
     End Property
+
     Private Property IGroundSource_GfunctionReferenceRatio As Double Implements IGroundSource.GfunctionReferenceRatio
         Get
             Return Me.GfunctionReferenceRatio
@@ -35,6 +38,7 @@ Partial Public Class GroundSource
             Me.GfunctionReferenceRatio = value
         End Set
     End Property
+
     Private Property IGroundSource_GroundConductivity As Double Implements IGroundSource.GroundConductivity
         Get
             Return Me.GroundConductivity
@@ -43,6 +47,7 @@ Partial Public Class GroundSource
             Me.GroundConductivity = value
         End Set
     End Property
+
     Private Property IGroundSource_GroundDensity As Double Implements IGroundSource.GroundDensity
         Get
             Return Me.GroundDensity
@@ -51,6 +56,7 @@ Partial Public Class GroundSource
             Me.GroundDensity = value
         End Set
     End Property
+
     Private Property IGroundSource_GroundHeatCapacity As Double Implements IGroundSource.GroundHeatCapacity
         Get
             Return Me.GroundHeatCapacity
@@ -59,6 +65,7 @@ Partial Public Class GroundSource
             Me.GroundHeatCapacity = value
         End Set
     End Property
+
     Private Property IGroundSource_GroutConductivity As Double Implements IGroundSource.GroutConductivity
         Get
             Return Me.GroutConductivity
@@ -67,6 +74,7 @@ Partial Public Class GroundSource
             Me.GroutConductivity = value
         End Set
     End Property
+
     Private Property IGroundSource_NumBoreholes As Integer Implements IGroundSource.NumBoreholes
         Get
             Return Me.NumBoreholes
@@ -75,6 +83,7 @@ Partial Public Class GroundSource
             Me.NumBoreholes = value
         End Set
     End Property
+
     Private Property IGroundSource_PipeConductivity As Double Implements IGroundSource.PipeConductivity
         Get
             Return Me.PipeConductivity
@@ -83,6 +92,7 @@ Partial Public Class GroundSource
             Me.PipeConductivity = value
         End Set
     End Property
+
     Private Property IGroundSource_PipeInDiameter As Double Implements IGroundSource.PipeInDiameter
         Get
             Return Me.PipeInDiameter
@@ -91,6 +101,7 @@ Partial Public Class GroundSource
             Me.PipeInDiameter = value
         End Set
     End Property
+
     Private Property IGroundSource_PipeOutDiameter As Double Implements IGroundSource.PipeOutDiameter
         Get
             Return Me.PipeOutDiameter
@@ -99,6 +110,7 @@ Partial Public Class GroundSource
             Me.PipeOutDiameter = value
         End Set
     End Property
+
     Private Property IGroundSource_GroundTemp As Double Implements IGroundSource.GroundTemp
         Get
             Return Me.GroundTemp

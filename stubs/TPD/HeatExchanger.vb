@@ -2,6 +2,7 @@
 Public Class HeatExchanger
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property SetpointPosition As tpdExchangerPosition
     Public Property BypassPosition As tpdExchangerPosition
     Public Property Setpoint As New ProfileData

@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: HeatPump (plant component).
 Partial Public Class HeatPump
     Implements IHeatPump
+
     Public Property HeatCoolDutyRatio As Double
     Public Property CoolCapPowRatio As Double
     Public Property HeatCapPowRatio As Double
@@ -11,21 +12,25 @@ Partial Public Class HeatPump
             Return Me.HeatingCapacity
         End Get
     End Property
+
     Private ReadOnly Property IHeatPump_CoolingCapacity As SizedVariable Implements IHeatPump.CoolingCapacity
         Get
             Return Me.CoolingCapacity
         End Get
     End Property
+
     Private ReadOnly Property IHeatPump_HeatingPower As ProfileData Implements IHeatPump.HeatingPower
         Get
             Return Me.HeatingPower
         End Get
     End Property
+
     Private ReadOnly Property IHeatPump_CoolingPower As ProfileData Implements IHeatPump.CoolingPower
         Get
             Return Me.CoolingPower
         End Get
     End Property
+
     Private Property IHeatPump_Type As tpdHeatPumpType Implements IHeatPump.Type
         Get
             Return Me.Type
@@ -34,6 +39,7 @@ Partial Public Class HeatPump
             Me.Type = value
         End Set
     End Property
+
     Private Property IHeatPump_StandbyPower As Double Implements IHeatPump.StandbyPower
         Get
             Return Me.StandbyPower
@@ -42,6 +48,7 @@ Partial Public Class HeatPump
             Me.StandbyPower = value
         End Set
     End Property
+
     Private Property IHeatPump_HeatCoolDutyRatio As Double Implements IHeatPump.HeatCoolDutyRatio
         Get
             Return Me.HeatCoolDutyRatio
@@ -50,6 +57,7 @@ Partial Public Class HeatPump
             Me.HeatCoolDutyRatio = value
         End Set
     End Property
+
     Private Property IHeatPump_CoolCapPowRatio As Double Implements IHeatPump.CoolCapPowRatio
         Get
             Return Me.CoolCapPowRatio
@@ -58,6 +66,7 @@ Partial Public Class HeatPump
             Me.CoolCapPowRatio = value
         End Set
     End Property
+
     Private Property IHeatPump_HeatCapPowRatio As Double Implements IHeatPump.HeatCapPowRatio
         Get
             Return Me.HeatCapPowRatio
@@ -66,6 +75,7 @@ Partial Public Class HeatPump
             Me.HeatCapPowRatio = value
         End Set
     End Property
+
     Private Property IHeatPump_HeatSizeFraction As Double Implements IHeatPump.HeatSizeFraction
         Get
             Return Me.HeatSizeFraction
@@ -74,6 +84,7 @@ Partial Public Class HeatPump
             Me.HeatSizeFraction = value
         End Set
     End Property
+
     Private Property IHeatPump_DesignDeltaT As Double Implements IHeatPump.DesignDeltaT
         Get
             Return Me.DesignDeltaT

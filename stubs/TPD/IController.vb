@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: the interface of Controller (members as the callers use them).
 Public Interface IController
     Inherits ITPDComponent
+
     Sub AddDayType(dayType As Object)
     Sub SetPosition(x As Integer, y As Integer)
     Property SensorArc1 As SensorArc

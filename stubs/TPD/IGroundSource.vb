@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: the interface of GroundSource (members as the callers use them).
 Public Interface IGroundSource
     Inherits PlantComponent
+
     Property Bhdiameter As Double
     Property Bhlength As Double
     Property GfunctionReferenceRatio As Double

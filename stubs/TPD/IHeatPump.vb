@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: the interface of HeatPump (members as the callers use them).
 Public Interface IHeatPump
     Inherits PlantComponent
+
     ReadOnly Property HeatingCapacity As SizedVariable
     ReadOnly Property CoolingCapacity As SizedVariable
     ReadOnly Property HeatingPower As ProfileData

@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: the interface of System (members as the callers use them).
 Public Interface ISystem
     Inherits ITPDComponent
+
     Function AddController() As Controller
     Function AddDuct(upstream As SystemComponent, upstreamPort As Integer, downstream As SystemComponent, downstreamPort As Integer) As Duct
     Function GetComponentByGUID(guid As String) As SystemComponent

@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: the interface of Tank (members as the callers use them).
 Public Interface ITank
     Inherits PlantComponent
+
     ReadOnly Property AmbTemp As ProfileData
     ReadOnly Property Setpoint As ProfileData
     Property Height As Double

@@ -5,6 +5,7 @@ Partial Public Class MultiBoiler
     Public Property DesignDeltaT As Double
     Public Property Setpoint As New ProfileData
     Public Property Sequence As tpdBoilerSequence
+
     Public Sub SetBoilerThreshold(index As Integer, value As Double)
         Thresholds(index) = value
     End Sub

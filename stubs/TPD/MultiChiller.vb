@@ -2,6 +2,7 @@
 Public Class MultiChiller
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Friend ReadOnly Efficiencies As New SortedDictionary(Of Integer, ProfileData)
     Friend ReadOnly Percentages As New SortedDictionary(Of Integer, Double)
     Friend ReadOnly Thresholds As New SortedDictionary(Of Integer, Double)
@@ -11,14 +12,17 @@ Public Class MultiChiller
     Public Property DesignPressureDrop As Double
     Public Property Setpoint As New ProfileData
     Public Property Multiplicity As Integer = 1
+
     ''' <summary>The efficiency of chiller index (1-based), made on first use.</summary>
     Public Function GetChillerEfficiency(index As Integer) As ProfileData
         If Not Efficiencies.ContainsKey(index) Then Efficiencies(index) = New ProfileData
         Return Efficiencies(index)
     End Function
+
     Public Sub SetChillerPercentage(index As Integer, value As Double)
         Percentages(index) = value
     End Sub
+
     Public Sub SetChillerThreshold(index As Integer, value As Double)
         Thresholds(index) = value
     End Sub

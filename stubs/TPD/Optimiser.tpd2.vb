@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: Optimiser (system component).
 Partial Public Class Optimiser
     Implements IOptimiser
+
     Public Property MinFreshAirType As tpdFlowRateType
     Public Property DesignFlowType As tpdFlowRateType
     Public Property Setpoint As New ProfileData
@@ -13,6 +14,7 @@ Partial Public Class Optimiser
             Me.DesignPressureDrop = value
         End Set
     End Property
+
     Private Property IOptimiser_MinFreshAirType As tpdFlowRateType Implements IOptimiser.MinFreshAirType
         Get
             Return Me.MinFreshAirType
@@ -21,6 +23,7 @@ Partial Public Class Optimiser
             Me.MinFreshAirType = value
         End Set
     End Property
+
     Private Property IOptimiser_DesignFlowType As tpdFlowRateType Implements IOptimiser.DesignFlowType
         Get
             Return Me.DesignFlowType

@@ -2,6 +2,7 @@
 Public Class PVPanel
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property InverterSize As New SizedVariable
     Public Property PanelEfficiency As New ProfileData
     Public Property Orientation As New ProfileData

@@ -4,9 +4,11 @@ Public Class ProfileDataModifierCurve
     Friend ReadOnly Variables As New SortedDictionary(Of Integer, tpdProfileDataVariableType)
     Public Property Multiplier As tpdProfileDataModifierMultiplier
     Public Property CurveType As tpdProfileDataCurveType
+
     Public Sub SetParameter(index As Integer, value As Double)
         Parameters(index) = value
     End Sub
+
     Public Sub SetVariable(index As Integer, variable As tpdProfileDataVariableType)
         Variables(index) = variable
     End Sub

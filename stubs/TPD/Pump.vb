@@ -2,6 +2,7 @@
 Public Class Pump
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property Pressure As Double
     Public Property Capacity As Double
     Public Property DesignFlowRate As Double

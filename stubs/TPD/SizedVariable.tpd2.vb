@@ -2,23 +2,29 @@
 Partial Public Class SizedVariable
     Implements ISizedVariable
     Implements ISizedFlowVariable
+
     Friend ReadOnly DesignConditions As New List(Of DesignConditionLoad)
     Public Property SizeValue1 As Double
     Public Property SizeValue2 As Double
     Public Property Method As Integer
+
     Public Sub AddDesignCondition(condition As Object)
         Dim d = CType(condition, DesignConditionLoad)
         If d IsNot Nothing AndAlso Not DesignConditions.Contains(d) Then DesignConditions.Add(d)
     End Sub
+
     Public Sub RemoveDesignCondition(condition As Object)
         DesignConditions.Remove(TryCast(condition, DesignConditionLoad))
     End Sub
+
     Public Function GetDesignConditionCount() As Integer
         Return DesignConditions.Count
     End Function
+
     Public Function GetDesignCondition(index As Integer) As DesignConditionLoad
         Return DesignConditions.ElementAtOrDefault(index - 1)
     End Function
+
     Private Property ISizedVariable_Type As tpdSizedVariable Implements ISizedVariable.Type
         Get
             Return Me.Type
@@ -27,6 +33,7 @@ Partial Public Class SizedVariable
             Me.Type = value
         End Set
     End Property
+
     Private Property ISizedVariable_SizeFraction As Double Implements ISizedVariable.SizeFraction
         Get
             Return Me.SizeFraction
@@ -35,9 +42,11 @@ Partial Public Class SizedVariable
             Me.SizeFraction = value
         End Set
     End Property
+
     Private Sub ISizedVariable_AddDesignCondition(condition As Object) Implements ISizedVariable.AddDesignCondition
         Me.AddDesignCondition(condition)
     End Sub
+
     Private Property ISizedFlowVariable_SizeValue1 As Double Implements ISizedFlowVariable.SizeValue1
         Get
             Return Me.SizeValue1
@@ -46,6 +55,7 @@ Partial Public Class SizedVariable
             Me.SizeValue1 = value
         End Set
     End Property
+
     Private Property ISizedFlowVariable_SizeValue2 As Double Implements ISizedFlowVariable.SizeValue2
         Get
             Return Me.SizeValue2
@@ -54,6 +64,7 @@ Partial Public Class SizedVariable
             Me.SizeValue2 = value
         End Set
     End Property
+
     Private Sub ISizedVariable_RemoveDesignCondition(condition As Object) Implements ISizedVariable.RemoveDesignCondition
         Me.RemoveDesignCondition(condition)
     End Sub

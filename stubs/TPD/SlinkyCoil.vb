@@ -2,6 +2,7 @@
 Public Class SlinkyCoil
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property GroundConductivity As Double
     Public Property GroundDensity As Double
     Public Property GroundHeatCap As Double

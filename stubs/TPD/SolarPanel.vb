@@ -2,6 +2,7 @@
 Public Class SolarPanel
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property AlphaOne As Double
     Public Property AlphaTwo As Double
     Public Property Capacity As Double

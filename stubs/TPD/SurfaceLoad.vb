@@ -1,6 +1,7 @@
 ' Stand-in for the host's TPD type library: a surface of a zone load.
 Public Class SurfaceLoad
     Inherits TPDComponentBase
+
     Public Property Marked As Integer
     Public Property SurfaceNumber As Integer
     Public Property OutputSpec As Integer

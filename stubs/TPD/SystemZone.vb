@@ -4,7 +4,7 @@ Public Class SystemZone
     Implements SystemComponent
 
     Public Property FreshAir As New SizedVariable
-    Public Property FlowRate As New SizedVariable
+    Public Property FlowRate As SizedVariable = New SizedFlowVariable
 
     Public Function GetZoneComponentCount() As Integer
         Return Children.OfType(Of ZoneComponent)().Count()

@@ -89,6 +89,7 @@ Partial Public MustInherit Class TPDComponentBase
                         visit(child)
                     Next
                 End Sub
+
         visit(root)
         Return found
     End Function

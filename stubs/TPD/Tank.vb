@@ -3,6 +3,7 @@ Public Class Tank
     Inherits TPDComponentBase
     Implements PlantComponent
     Implements ITank
+
     Public Property AmbTemp As New ProfileData
     Public Property Setpoint As New ProfileData
     Public Property Height As Double
@@ -21,11 +22,13 @@ Public Class Tank
             Return Me.AmbTemp
         End Get
     End Property
+
     Private ReadOnly Property ITank_Setpoint As ProfileData Implements ITank.Setpoint
         Get
             Return Me.Setpoint
         End Get
     End Property
+
     Private Property ITank_Height As Double Implements ITank.Height
         Get
             Return Me.Height
@@ -34,6 +37,7 @@ Public Class Tank
             Me.Height = value
         End Set
     End Property
+
     Private Property ITank_InsConductivity As Double Implements ITank.InsConductivity
         Get
             Return Me.InsConductivity
@@ -42,6 +46,7 @@ Public Class Tank
             Me.InsConductivity = value
         End Set
     End Property
+
     Private Property ITank_InsThickness As Double Implements ITank.InsThickness
         Get
             Return Me.InsThickness
@@ -50,6 +55,7 @@ Public Class Tank
             Me.InsThickness = value
         End Set
     End Property
+
     Private Property ITank_Volume As Double Implements ITank.Volume
         Get
             Return Me.Volume
@@ -58,6 +64,7 @@ Public Class Tank
             Me.Volume = value
         End Set
     End Property
+
     Private Property ITank_DesignPressureDrop1 As Double Implements ITank.DesignPressureDrop1
         Get
             Return Me.DesignPressureDrop1
@@ -66,6 +73,7 @@ Public Class Tank
             Me.DesignPressureDrop1 = value
         End Set
     End Property
+
     Private Property ITank_DesignPressureDrop2 As Double Implements ITank.DesignPressureDrop2
         Get
             Return Me.DesignPressureDrop2
@@ -74,6 +82,7 @@ Public Class Tank
             Me.DesignPressureDrop2 = value
         End Set
     End Property
+
     Private Property ITank_DesignPressureDrop3 As Double Implements ITank.DesignPressureDrop3
         Get
             Return Me.DesignPressureDrop3
@@ -82,6 +91,7 @@ Public Class Tank
             Me.DesignPressureDrop3 = value
         End Set
     End Property
+
     Private Property ITank_HeatExEff1 As Double Implements ITank.HeatExEff1
         Get
             Return Me.HeatExEff1
@@ -90,6 +100,7 @@ Public Class Tank
             Me.HeatExEff1 = value
         End Set
     End Property
+
     Private Property ITank_HeatExEff2 As Double Implements ITank.HeatExEff2
         Get
             Return Me.HeatExEff2
@@ -98,6 +109,7 @@ Public Class Tank
             Me.HeatExEff2 = value
         End Set
     End Property
+
     Private Property ITank_DefinedHeatLoss As Double Implements ITank.DefinedHeatLoss
         Get
             Return Me.DefinedHeatLoss
@@ -106,6 +118,7 @@ Public Class Tank
             Me.DefinedHeatLoss = value
         End Set
     End Property
+
     Private Property ITank_Flags As Integer Implements ITank.Flags
         Get
             Return Me.Flags

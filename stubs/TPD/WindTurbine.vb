@@ -2,6 +2,7 @@
 Public Class WindTurbine
     Inherits TPDComponentBase
     Implements PlantComponent
+
     Public Property Efficiency As New ProfileData
     Public Property CutOffSpeed As Double
     Public Property HubHeight As Double

@@ -4,4 +4,9 @@ Partial Public Class TasConverter
     Public Function GetStringByValue(value As Double, unitType As Integer, fromSystem As Integer) As String
         Return GetStringByValue(value, unitType, fromSystem, -1)
     End Function
+
+    ''' <summary>The unit code of a quantity in that system (-1: the user's general system); the codes name the quantity.</summary>
+    Public Function GetUnitMeasure(unitType As Integer, system As Integer) As Integer
+        Return unitType
+    End Function
 End Class
