@@ -4,6 +4,7 @@ Partial Public Class CoolingCoil
 
     Public Property MinimumOffcoil As New ProfileData
     Public Property BypassFactor As New ProfileData
+
     Private ReadOnly Property ICoolingCoil_MinimumOffcoil As ProfileData Implements ICoolingCoil.MinimumOffcoil
         Get
             Return Me.MinimumOffcoil

@@ -6,6 +6,7 @@ Partial Public Class DXCoil
     Public Property HeatingSetpoint As New ProfileData
     Public Property CoolingSetpoint As New ProfileData
     Public Property MaximumOffcoil As New ProfileData
+
     Private ReadOnly Property IDXCoil_MinimumOffcoil As ProfileData Implements IDXCoil.MinimumOffcoil
         Get
             Return Me.MinimumOffcoil

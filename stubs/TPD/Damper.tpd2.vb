@@ -7,6 +7,7 @@ Partial Public Class Damper
     Public Property MinimumFlowType As tpdFlowRateType
     Public Property DesignFlowRate As New SizedVariable
     Public Property MinimumFlowRate As New SizedVariable
+
     Private Property IDamper_DesignPressureDrop As Double Implements IDamper.DesignPressureDrop
         Get
             Return Me.DesignPressureDrop

@@ -2,6 +2,16 @@
 Public Class ElectricalGroup
     Inherits TPDComponentBase
     Implements PlantComponent
+    Implements IElectricalGroup
 
     Public Property ElectricalGroupType As tpdElectricalGroupType
+
+    Private Property IElectricalGroup_ElectricalGroupType As tpdElectricalGroupType Implements IElectricalGroup.ElectricalGroupType
+        Get
+            Return Me.ElectricalGroupType
+        End Get
+        Set(value As tpdElectricalGroupType)
+            Me.ElectricalGroupType = value
+        End Set
+    End Property
 End Class

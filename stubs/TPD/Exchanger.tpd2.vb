@@ -5,6 +5,7 @@ Partial Public Class Exchanger
     Public Property Flags As Integer
     Public Property Setpoint As New ProfileData
     Public Property SetpointMethod As tpdSetpointMethod
+
     Private Property IExchanger_Flags As Integer Implements IExchanger.Flags
         Get
             Return Me.Flags

@@ -4,6 +4,7 @@ Partial Public Class Fan
 
     Public Property MinimumFlowType As tpdFlowRateType
     Public Property MinimumFlowFraction As Double
+
     Private Property IFan_DesignFlowType As tpdFlowRateType Implements IFan.DesignFlowType
         Get
             Return Me.DesignFlowType

@@ -12,6 +12,7 @@ Partial Public Class GroundSource
     Public Property PipeInDiameter As Double
     Public Property PipeOutDiameter As Double
     Public Property GroundTemp As Double
+
     Private Property IGroundSource_Bhdiameter As Double Implements IGroundSource.Bhdiameter
         Get
             Return Me.Bhdiameter

@@ -7,6 +7,7 @@ Partial Public Class HeatPump
     Public Property HeatCapPowRatio As Double
     Public Property HeatSizeFraction As Double
     Public Property DesignDeltaT As Double
+
     Private ReadOnly Property IHeatPump_HeatingCapacity As SizedVariable Implements IHeatPump.HeatingCapacity
         Get
             Return Me.HeatingCapacity

@@ -4,6 +4,7 @@ Partial Public Class HeatingCoil
 
     Public Property MaximumOffcoil As New ProfileData
     Public Property Setpoint As New ProfileData
+
     Private ReadOnly Property IHeatingCoil_MaximumOffcoil As ProfileData Implements IHeatingCoil.MaximumOffcoil
         Get
             Return Me.MaximumOffcoil

@@ -6,6 +6,7 @@ Partial Public Class Optimiser
     Public Property DesignFlowType As tpdFlowRateType
     Public Property Setpoint As New ProfileData
     Public Property Capacity As Double
+
     Private Property IOptimiser_DesignPressureDrop As Double Implements IOptimiser.DesignPressureDrop
         Get
             Return Me.DesignPressureDrop

@@ -17,6 +17,7 @@ Public Class Tank
     Public Property HeatExEff2 As Double
     Public Property DefinedHeatLoss As Double
     Public Property Flags As Integer
+
     Private ReadOnly Property ITank_AmbTemp As ProfileData Implements ITank.AmbTemp
         Get
             Return Me.AmbTemp
