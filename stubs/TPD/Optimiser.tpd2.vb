@@ -33,4 +33,5 @@ Partial Public Class Optimiser
             Me.DesignFlowType = value
         End Set
     End Property
+    Public Property ScheduleMode As tpdOptimiserScheduleMode
 End Class

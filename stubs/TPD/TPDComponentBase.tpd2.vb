@@ -138,6 +138,10 @@ Partial Public MustInherit Class TPDComponentBase
         SetRef("Schedule", schedule)
     End Sub
 
+    Public Sub RemoveSchedule()
+        SetRef("Schedule", Nothing)
+    End Sub
+
     ''' <summary>The fuel source of one of the component's fuel inputs (1-based).</summary>
     Public Sub SetFuelSource(index As Integer, source As Object)
         SetRef("FuelSource" & index, source)
