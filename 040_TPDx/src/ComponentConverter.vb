@@ -205,7 +205,7 @@ Public Class ComponentConverter
                                 Not LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio AndAlso
                                 (fan.ShowFlow Or
                                 Not fan.IsStaticSizing) AndAlso
-                                fan.TerminalFanSizeType = tpdxEnums.TerminalFanSizeOptions.None Then
+                                fan.TerminalFanSizeType = tpdxEnums.FanSizeMethod.DeltaT Then
 
                                 arrayList.Add(propertyDescriptor)
                             End If

@@ -92,11 +92,11 @@ Public Class compHeatCoil
         Get
             ' DeltaT uses the DeltaTemp unit, as it is a temperature difference, while the
             ' setpoint uses ratioTemp.
-            Return Converter.GetStringByValue(DeltaTField, tpdxEnums.units.DeltaTemp)
+            Return Converter.GetStringByValue(DeltaTField, 22)
         End Get
         Set(ByVal value As String)
             Dim d As Double
-            d = Converter.GetValueByString(value, tpdxEnums.units.DeltaTemp)
+            d = Converter.GetValueByString(value, 22)
             DeltaTField = d
         End Set
     End Property
@@ -115,11 +115,11 @@ Public Class compHeatCoil
     <OurDisplayName("LBL_Setpoint")>
     Public Property TargetTempConv As String
         Get
-            Return Converter.GetStringByValue(TargetTempField, tpdxEnums.units.ratioTemp)
+            Return Converter.GetStringByValue(TargetTempField, 21)
         End Get
         Set(ByVal value As String)
             Dim d As Double
-            d = Converter.GetValueByString(value, tpdxEnums.units.ratioTemp)
+            d = Converter.GetValueByString(value, 21)
             TargetTempField = d
         End Set
     End Property
@@ -134,7 +134,7 @@ Public Class compHeatCoil
             If DutyField = -1 Then
                 S = rm.GetString("LBL_Sized")
             Else
-                S = Converter.GetStringByValue(DutyField, tpdxEnums.units.Power)
+                S = Converter.GetStringByValue(DutyField, 51)
             End If
             Return S
         End Get
@@ -152,7 +152,7 @@ Public Class compHeatCoil
                             ' in stored power units, which the user then edits.
                             DutyField = 5000
                         Else
-                            d = Converter.GetValueByString(value, tpdxEnums.units.Power)
+                            d = Converter.GetValueByString(value, 51)
                             DutyField = d
                         End If
                     End If
@@ -239,10 +239,10 @@ Public Class compHeatCoil
     <OurDisplayName("LBL_SizeFraction")>
     Public Property SizeFractionEx As String
         Get
-            Return Converter.GetStringByValue(SizeFractionField, TasConv.units.percentage)
+            Return Converter.GetStringByValue(SizeFractionField, 213)
         End Get
         Set(ByVal value As String)
-            SizeFractionField = Converter.GetValueByString(value, TasConv.units.percentage)
+            SizeFractionField = Converter.GetValueByString(value, 213)
         End Set
     End Property
     <ComponentModel.Browsable(False)>
@@ -524,7 +524,7 @@ Public Class compOptimiser
                     s = rm.GetString("LBL_Sized")
 
                 Case tpdxEnums.FanType.LitrePerSec
-                    s = Converter.GetStringByValue(MinFreshAir, tpdxEnums.units.VolumeFlow1)
+                    s = Converter.GetStringByValue(MinFreshAir, 153)
 
                 Case tpdxEnums.FanType.LitrePerSecPerMetreSq
                     ' Per-area display divides the stored l/s by the zone area, or by the
@@ -542,7 +542,7 @@ Public Class compOptimiser
                             a += m.Zone.Area
                         Next
                     End If
-                    s = Converter.GetStringByValue(MinFreshAir / a, tpdxEnums.units.VolumeFlowPerArea)
+                    s = Converter.GetStringByValue(MinFreshAir / a, 104)
 
                 Case tpdxEnums.FanType.AirChangesPerHour
                     ' l/s divided by 1000 gives m³/s, and dividing by volume and multiplying
@@ -559,7 +559,7 @@ Public Class compOptimiser
                         Next
                     End If
                     'convert to litre per sec, 1m3/s=1000l/s
-                    s = Converter.GetStringByValue(MinFreshAir / 1000 / vol * 3600, tpdxEnums.units.AirChangeRate)
+                    s = Converter.GetStringByValue(MinFreshAir / 1000 / vol * 3600, 212)
             End Select
             Return s
         End Get
@@ -578,7 +578,7 @@ Public Class compOptimiser
                     End If
                     Exit Property
                 Case tpdxEnums.FanType.LitrePerSec, tpdxEnums.FanType.LitrePerSecForced
-                    d = Converter.GetValueByString(Value, tpdxEnums.units.VolumeFlow1)
+                    d = Converter.GetValueByString(Value, 153)
                 Case tpdxEnums.FanType.LitrePerSecPerMetreSq
                     Dim a As Double = 0.0
                     If ParentObject.Zone IsNot Nothing Then
@@ -592,7 +592,7 @@ Public Class compOptimiser
                     End If
                     ' This reverses the per-area display: 2 l/s/m² over 100 m² is stored as
                     ' 200 l/s.
-                    d = Converter.GetValueByString(value, tpdxEnums.units.VolumeFlowPerArea) * a
+                    d = Converter.GetValueByString(value, 104) * a
                 Case tpdxEnums.FanType.AirChangesPerHour
                     Dim vol As Double = 0.0
                     If ParentObject.Zone IsNot Nothing Then
@@ -605,7 +605,7 @@ Public Class compOptimiser
                         Next
                     End If
                     'convert to litre per sec, 1m3/s=1000l/s
-                    d = Converter.GetValueByString(value, tpdxEnums.units.AirChangeRate) * vol * 1000 / 3600
+                    d = Converter.GetValueByString(value, 212) * vol * 1000 / 3600
             End Select
             ' Choosing the Sized label from any other mode switches the flow type to Sized
             ' before the converted value is stored.
@@ -631,11 +631,11 @@ Public Class compOptimiser
     OurDisplayName("LBL_MaxFreshAir")>
     Public Property MaxFreshAirConv As String
         Get
-            Return Converter.GetStringByValue(MaxFreshAirField, tpdxEnums.units.VolumeFlow1)
+            Return Converter.GetStringByValue(MaxFreshAirField, 153)
         End Get
         Set(ByVal value As String)
             Dim d As Double
-            d = Converter.GetValueByString(value, tpdxEnums.units.VolumeFlow1)
+            d = Converter.GetValueByString(value, 153)
             MaxFreshAirField = d
         End Set
     End Property
@@ -707,7 +707,7 @@ Public Class compOptimiser
             If HighLimitShutoffField = -1000 Then
                 Return rm.GetString("LBL_NotUsed")
             Else
-                Return Converter.GetStringByValue(HighLimitShutoffField, tpdxEnums.units.ratioTemp)
+                Return Converter.GetStringByValue(HighLimitShutoffField, 21)
             End If
         End Get
         Set(ByVal value As String)
@@ -715,7 +715,7 @@ Public Class compOptimiser
             ' temperature.
             Dim d As Double = -1000
             If value <> rm.GetString("LBL_NotUsed") Then
-                d = Converter.GetValueByString(value, tpdxEnums.units.ratioTemp)
+                d = Converter.GetValueByString(value, 21)
             End If
             HighLimitShutoffField = d
         End Set

@@ -76,10 +76,10 @@ Public Class PVPanel
     <OurDisplayName("LBL_SolarConversionFactor"), OurCategory("LBL_Renewable")>
     Public Property SolarConversionEfficiencyConv As String
         Get
-            Return Converter.GetStringByValue(SolarConversionEfficiencyField, tpdEnums.tpdConversionType.cnvEngineering, 0)
+            Return Converter.GetStringByValue(SolarConversionEfficiencyField, 213, 0, -1)
         End Get
         Set(value As String)
-            Dim newVal As Double = Converter.GetValueByString(value, tpdEnums.tpdConversionType.cnvEngineering)
+            Dim newVal As Double = Converter.GetValueByString(value, 213)
             SolarConversionEfficiencyField = newVal
         End Set
     End Property
@@ -99,7 +99,7 @@ Public Class PVPanel
             Dim res As String = ""
             ' Under UKBRStudio the grid always shows the sized label, even when the field holds a
             ' number.
-            If ACInverterSizeField = -1.0 Or tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then res = rm.GetString("LBL_Sized") Else res = Converter.GetStringByValue(ACInverterSizeField, tpdEnums.tpdConversionType.cnvPower, 0)
+            If ACInverterSizeField = -1.0 Or tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then res = rm.GetString("LBL_Sized") Else res = Converter.GetStringByValue(ACInverterSizeField, 51, 0, -1)
             Return res
         End Get
         Set(value As String)
@@ -112,7 +112,7 @@ Public Class PVPanel
             ElseIf value = rm.GetString("LBL_Value") Then
                 ACInverterSizeField = 5000.0 ' 5KW default
             Else
-                ACInverterSizeField = Converter.GetValueByString(value, tpdEnums.tpdConversionType.cnvPower)
+                ACInverterSizeField = Converter.GetValueByString(value, 51)
             End If
         End Set
     End Property
@@ -223,7 +223,7 @@ Public Class PVPanel
             If OrientationField = -1000.0 And Not tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
                 res = rm.GetString("LBL_SunTracking")
             Else
-                res = Converter.GetStringByValue(OrientationField, tpdEnums.tpdConversionType.cnvAngle, 0)
+                res = Converter.GetStringByValue(OrientationField, 221, 0, -1)
             End If
             Return res
         End Get
@@ -239,7 +239,7 @@ Public Class PVPanel
                 If OrientationField = -1000.0 Then OrientationField = 0.0
                 'otherwise don't change the value previously set
             Else 'new value
-                OrientationField = Converter.GetValueByString(value, tpdEnums.tpdConversionType.cnvAngle)
+                OrientationField = Converter.GetValueByString(value, 221)
             End If
 
         End Set
@@ -260,7 +260,7 @@ Public Class PVPanel
             If InclinationField = -1000.0 And Not tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
                 res = rm.GetString("LBL_SunTracking")
             Else
-                res = Converter.GetStringByValue(InclinationField, tpdEnums.tpdConversionType.cnvAngle, 0)
+                res = Converter.GetStringByValue(InclinationField, 221, 0, -1)
             End If
 
             Return res
@@ -278,7 +278,7 @@ Public Class PVPanel
                 If InclinationField = -1000.0 Then InclinationField = 0.0
                 'otherwise don't change the value previously set
             Else
-                InclinationField = Converter.GetValueByString(value, tpdEnums.tpdConversionType.cnvAngle)
+                InclinationField = Converter.GetValueByString(value, 221)
             End If
 
         End Set
@@ -295,10 +295,10 @@ Public Class PVPanel
     <OurDisplayName("LBL_SurfaceArea"), OurCategory("LBL_PanelProperties")>
     Public Property SurfaceAreaConv As String
         Get
-            Return Converter.GetStringByValue(SurfaceAreaField, tpdEnums.tpdConversionType.cnvArea, 0)
+            Return Converter.GetStringByValue(SurfaceAreaField, 81, 0, -1)
         End Get
         Set(value As String)
-            SurfaceAreaField = Converter.GetValueByString(value, tpdEnums.tpdConversionType.cnvArea)
+            SurfaceAreaField = Converter.GetValueByString(value, 81)
         End Set
     End Property
     <Browsable(False)> Public Property SolarReflectance As Double
@@ -313,10 +313,10 @@ Public Class PVPanel
     <OurDisplayName("LBL_SolarReflectance"), OurCategory("LBL_PanelProperties")>
     Public Property SolarReflectanceConv As String
         Get
-            Return Converter.GetStringByValue(SolarReflectanceField, tpdEnums.tpdConversionType.cnvUnitless, 0)
+            Return Converter.GetStringByValue(SolarReflectanceField, 201, 0, -1)
         End Get
         Set(value As String)
-            SolarReflectanceField = Converter.GetValueByString(value, tpdEnums.tpdConversionType.cnvUnitless)
+            SolarReflectanceField = Converter.GetValueByString(value, 201)
         End Set
     End Property
 

@@ -85,10 +85,10 @@ Public Class SHWPanel
     <OurCategory("LBL_Renewable")>
     Public Property MaximumEfficiencyConv As String
         Get
-            Return Converter.GetStringByValue(Me.MaximumEfficiency, TasConv.UnitsOfMeasure.utilNone, 0, -1)
+            Return Converter.GetStringByValue(Me.MaximumEfficiency, 213, 0, -1)
         End Get
         Set(value As String)
-            Dim n As Double = Converter.GetValueByString(value, TasConv.UnitsOfMeasure.utilNone, -1, 0)
+            Dim n As Double = Converter.GetValueByString(value, 213, -1, 0)
             Me.MaximumEfficiency = n
         End Set
     End Property
@@ -107,10 +107,10 @@ Public Class SHWPanel
     <OurCategory("LBL_Renewable")>
     Public Property AlphaOneConv As String
         Get
-            Return Converter.GetStringByValue(Me.AlphaOne, TasConv.UnitsOfMeasure.utilThermalTransmittanceSI, 0, -1)
+            Return Converter.GetStringByValue(Me.AlphaOne, 131, 0, -1)
         End Get
         Set(value As String)
-            Dim n As Double = Converter.GetValueByString(value, TasConv.UnitsOfMeasure.utilThermalTransmittanceSI, -1, 0)
+            Dim n As Double = Converter.GetValueByString(value, 131, -1, 0)
             Me.AlphaOne = n
         End Set
     End Property
@@ -129,10 +129,10 @@ Public Class SHWPanel
     <OurCategory("LBL_Renewable")>
     Public Property AlphaTwoConv As String
         Get
-            Return Converter.GetStringByValue(Me.AlphaTwo, TasConv.UnitsOfMeasure.utilSolarCoeffSI, 0, -1)
+            Return Converter.GetStringByValue(Me.AlphaTwo, 135, 0, -1)
         End Get
         Set(value As String)
-            Dim n As Double = Converter.GetValueByString(value, TasConv.UnitsOfMeasure.utilSolarCoeffSI, -1, 0)
+            Dim n As Double = Converter.GetValueByString(value, 135, -1, 0)
             Me.AlphaTwo = n
         End Set
     End Property
@@ -230,7 +230,7 @@ Public Class SHWPanel
             If Me.Orientation = -1000 And LaunchClient <> tpdxEnums.LaunchClientType.UKBRStudio Then
                 Return rm.GetString("LBL_SunTracking")
             Else
-                Return Converter.GetStringByValue(Me.Orientation, TasConv.UnitsOfMeasure.utilAngle, 0, -1)
+                Return Converter.GetStringByValue(Me.Orientation, 221, 0, -1)
             End If
         End Get
         Set(ByVal Value As String)
@@ -244,7 +244,7 @@ Public Class SHWPanel
                     Me.Orientation = 0
                 End If
             Else
-                Me.Orientation = Converter.GetValueByString(Value, TasConv.UnitsOfMeasure.utilAngle, -1, 0)
+                Me.Orientation = Converter.GetValueByString(Value, 221, -1, 0)
             End If
         End Set
     End Property
@@ -268,7 +268,7 @@ Public Class SHWPanel
             If Me.Inclination = -1000 And LaunchClient <> tpdxEnums.LaunchClientType.UKBRStudio Then
                 Return rm.GetString("LBL_SunTracking")
             Else
-                Return Converter.GetStringByValue(Me.Inclination, TasConv.UnitsOfMeasure.utilAngle, 0, -1)
+                Return Converter.GetStringByValue(Me.Inclination, 221, 0, -1)
             End If
         End Get
         Set(ByVal Value As String)
@@ -282,7 +282,7 @@ Public Class SHWPanel
                     Me.Inclination = 0
                 End If
             Else
-                Me.Inclination = Converter.GetValueByString(Value, TasConv.UnitsOfMeasure.utilAngle, -1, 0)
+                Me.Inclination = Converter.GetValueByString(Value, 221, -1, 0)
             End If
         End Set
     End Property
@@ -301,10 +301,10 @@ Public Class SHWPanel
     <OurCategory("LBL_PanelProperties")>
     Public Property SurfaceAreaConv() As String
         Get
-            Return Converter.GetStringByValue(Me.SurfaceArea, TasConv.UnitsOfMeasure.utilArea, 0, -1)
+            Return Converter.GetStringByValue(Me.SurfaceArea, 81, 0, -1)
         End Get
         Set(ByVal Value As String)
-            Me.SurfaceArea = Converter.GetValueByString(Value, TasConv.UnitsOfMeasure.utilArea, -1, 0)
+            Me.SurfaceArea = Converter.GetValueByString(Value, 81, -1, 0)
         End Set
     End Property
 
@@ -322,10 +322,10 @@ Public Class SHWPanel
     <OurCategory("LBL_PanelProperties")>
     Public Property SolarReflectanceConv() As String
         Get
-            Return Converter.GetStringByValue(Me.SolarReflectance, TasConv.UnitsOfMeasure.utilSolarReflectance, 0, -1)
+            Return Converter.GetStringByValue(Me.SolarReflectance, 201, 0, -1)
         End Get
         Set(ByVal Value As String)
-            Me.SolarReflectance = Converter.GetValueByString(Value, TasConv.UnitsOfMeasure.utilSolarReflectance, -1, 0)
+            Me.SolarReflectance = Converter.GetValueByString(Value, 201, -1, 0)
         End Set
     End Property
 

@@ -270,7 +270,7 @@ Public Class Turbine
     End Function
 
     Public Overrides Function RetrieveResults(doc As TPD.TPDDoc) As ResultContainer
-        Dim tpdPR As PlantRoom = doc.EnergyCentre.GetPlantRoom(1)
+        Dim tpdPR As TPD.PlantRoom = doc.EnergyCentre.GetPlantRoom(1)
         For i As Integer = 1 To tpdPR.GetComponentCount
             Dim comp As PlantComponent = tpdPR.GetComponent(i)
             Dim compguid As String = ""

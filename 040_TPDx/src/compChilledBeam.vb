@@ -94,10 +94,10 @@ Public Class compChilledBeam
     <OurDisplayName("LBL_BypassFactor")>
     Public Property BypassFactorConv() As String
         Get
-            Return tpdxGlobals.Converter.GetStringByValue(Me.BypassFactorField, TasConv.CONV_DI.TCV_QTY_NONE, 0, -1)
+            Return tpdxGlobals.Converter.GetStringByValue(Me.BypassFactorField, 201, 0, -1)
         End Get
         Set(ByVal value As String)
-            Dim dVal As Double = tpdxGlobals.Converter.GetValueByString(value, TasConv.CONV_DI.TCV_QTY_NONE, -1, 0)
+            Dim dVal As Double = tpdxGlobals.Converter.GetValueByString(value, 201, -1, 0)
             Me.BypassFactorField = dVal
         End Set
     End Property
@@ -112,7 +112,7 @@ Public Class compChilledBeam
             If Me.DutyField = -1 Then
                 cDescr = rm.GetString("LBL_Sized")
             Else
-                cDescr = tpdxGlobals.Converter.GetStringByValue(DutyField, TasConv.CONV_DI.TCV_QTY_LOAD, 0, -1)
+                cDescr = tpdxGlobals.Converter.GetStringByValue(DutyField, 51, 0, -1)
             End If
 
             Return cDescr
@@ -131,7 +131,7 @@ Public Class compChilledBeam
                         ' Choosing the value label switches to a fixed duty, starting at 5000.
                         Me.DutyField = 5000
                     Else
-                        Me.DutyField = tpdxGlobals.Converter.GetValueByString(value, TasConv.CONV_DI.TCV_QTY_LOAD, -1, 0)
+                        Me.DutyField = tpdxGlobals.Converter.GetValueByString(value, 51, -1, 0)
                     End If
 
                 Case tpdxEnums.LaunchClientType.UKBRStudio
@@ -152,10 +152,10 @@ Public Class compChilledBeam
     <OurDisplayName("LBL_SizeFraction")>
     Public Property SizeFractionEx() As String
         Get
-            Return tpdxGlobals.Converter.GetStringByValue(Me.sizeFractionField, TasConv.CONV_DI.TCV_QTY_RATIO, 0, -1)
+            Return tpdxGlobals.Converter.GetStringByValue(Me.sizeFractionField, 213, 0, -1)
         End Get
         Set(ByVal value As String)
-            Me.sizeFractionField = tpdxGlobals.Converter.GetValueByString(value, TasConv.CONV_DI.TCV_QTY_RATIO, -1, 0)
+            Me.sizeFractionField = tpdxGlobals.Converter.GetValueByString(value, 213, -1, 0)
         End Set
     End Property
 
@@ -193,7 +193,7 @@ Public Class compChilledBeam
             If Me.HeatingDutyField = -1 Then
                 cDescr = rm.GetString("LBL_Sized")
             Else
-                cDescr = tpdxGlobals.Converter.GetStringByValue(HeatingDutyField, TasConv.CONV_DI.TCV_QTY_LOAD, 0, -1)
+                cDescr = tpdxGlobals.Converter.GetStringByValue(HeatingDutyField, 51, 0, -1)
             End If
 
             Return cDescr
@@ -210,7 +210,7 @@ Public Class compChilledBeam
                     ElseIf value = rm.GetString("LBL_Value") Then
                         Me.HeatingDutyField = 5000
                     Else
-                        Me.HeatingDutyField = tpdxGlobals.Converter.GetValueByString(value, TasConv.CONV_DI.TCV_QTY_LOAD, -1, 0)
+                        Me.HeatingDutyField = tpdxGlobals.Converter.GetValueByString(value, 51, -1, 0)
                     End If
 
                 Case tpdxEnums.LaunchClientType.UKBRStudio

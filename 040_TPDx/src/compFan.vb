@@ -95,10 +95,10 @@ Public Class compFan
     <OurDisplayName("LBL_SizeFraction")>
     Public Property SizeFractionEx As String
         Get
-            Return tpdxGlobals.Converter.GetStringByValue(SizeFractionField, tasConv.tpdProfileDataType.tpdProfileDataNdp213, 0, -1)
+            Return tpdxGlobals.Converter.GetStringByValue(SizeFractionField, 213, 0, -1)
         End Get
         Set(ByVal value As String)
-            SizeFractionField = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp213)
+            SizeFractionField = tpdxGlobals.Converter.GetValueByString(value, 213)
         End Set
     End Property
     <Browsable(False)>
@@ -183,7 +183,7 @@ Public Class compFan
                     myString = rm.GetString("LBL_Sized") ' "Sized"
                 Case tpdxEnums.FanType.LitrePerSec, tpdxEnums.FanType.LitrePerSecForced
                     ' Forced flow shows the stored value unchanged, like LitrePerSec.
-                    myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField, tasConv.tpdProfileDataType.tpdProfileDataNdp153, 0, -1)
+                    myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField, 153, 0, -1)
                 Case tpdxEnums.FanType.LitrePerSecPerMetreSq
                     If TypeOf (ParentObject) Is HVACSystem Then
                         Dim mysys As HVACSystem = ParentObject
@@ -194,9 +194,9 @@ Public Class compFan
                         ' Divides by the summed area of all system zones. With no zones or zero
                         ' area, the Double division gives Infinity or NaN rather than an
                         ' exception.
-                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / tempArea, tasConv.tpdProfileDataType.tpdProfileDataNdp104, 0, -1)
+                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / tempArea, 104, 0, -1)
                     Else
-                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / ParentObject.Zone.Area, tasConv.tpdProfileDataType.tpdProfileDataNdp104, 0, -1)
+                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / ParentObject.Zone.Area, 104, 0, -1)
                     End If
                 Case tpdxEnums.FanType.AirChangesPerHour
                     If TypeOf (ParentObject) Is HVACSystem Then
@@ -208,9 +208,9 @@ Public Class compFan
                         ' Stored flow over volume: divide by 1000 for cubic metres per second, by
                         ' the volume for changes per second, then times 3600 for changes per hour.
                         ' A stored 100 over 360 m³ gives 100 / 1000 / 360 * 3600 = 1.
-                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / 1000 / tempVolume * 3600, tasConv.tpdProfileDataType.tpdProfileDataNdp212, 0, -1)    'l/m^3 to l/s.m^3
+                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / 1000 / tempVolume * 3600, 212, 0, -1)    'l/m^3 to l/s.m^3
                     Else
-                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / 1000 / ParentObject.Zone.Volume * 3600, tasConv.tpdProfileDataType.tpdProfileDataNdp212, 0, -1)    'l/m^3 to l/s.m^3
+                        myString = tpdxGlobals.Converter.GetStringByValue(FlowRateField / 1000 / ParentObject.Zone.Volume * 3600, 212, 0, -1)    'l/m^3 to l/s.m^3
                     End If
             End Select
 
@@ -231,7 +231,7 @@ Public Class compFan
                     End If
                     Exit Property
                 Case tpdxEnums.FanType.LitrePerSec, tpdxEnums.FanType.LitrePerSecForced
-                    newValue = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp153)
+                    newValue = tpdxGlobals.Converter.GetValueByString(value, 153)
                 Case tpdxEnums.FanType.LitrePerSecPerMetreSq
                     If TypeOf (ParentObject) Is HVACSystem Then
                         Dim mysys As HVACSystem = ParentObject
@@ -241,9 +241,9 @@ Public Class compFan
                         Next
                         ' The per-area entry times the summed zone area gives the stored flow,
                         ' e.g. 2 per m² over 50 m² stores 100.
-                        newValue = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp104) * tempArea
+                        newValue = tpdxGlobals.Converter.GetValueByString(value, 104) * tempArea
                     Else
-                        newValue = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp104) * ParentObject.Zone.Area
+                        newValue = tpdxGlobals.Converter.GetValueByString(value, 104) * ParentObject.Zone.Area
                     End If
                 Case tpdxEnums.FanType.AirChangesPerHour
                     If TypeOf (ParentObject) Is HVACSystem Then
@@ -254,9 +254,9 @@ Public Class compFan
                         Next
                         ' This inverts the getter. 1 change per hour over 360 m³ stores 1 * 360 *
                         ' 1000 / 3600 = 100.
-                        newValue = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp212) * tempVolume * 1000 / 3600    'l/s.m^3 to l/m^3
+                        newValue = tpdxGlobals.Converter.GetValueByString(value, 212) * tempVolume * 1000 / 3600    'l/s.m^3 to l/m^3
                     Else
-                        newValue = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp212) * ParentObject.Zone.Volume * 1000 / 3600   'l/s.m^3 to l/m^3
+                        newValue = tpdxGlobals.Converter.GetValueByString(value, 212) * ParentObject.Zone.Volume * 1000 / 3600   'l/s.m^3 to l/m^3
                     End If
             End Select
 
@@ -347,10 +347,10 @@ Public Class compFan
     <OurDisplayName("LBL_Efficiency")>
     Public Property EfficiencyConv As String
         Get
-            Return tpdxGlobals.Converter.GetStringByValue(EfficiencyField, tasConv.tpdProfileDataType.tpdProfileDataNdp213, 0, -1)
+            Return tpdxGlobals.Converter.GetStringByValue(EfficiencyField, 213, 0, -1)
         End Get
         Set(ByVal value As String)
-            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp213)
+            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, 213)
             EfficiencyField = newValue
         End Set
     End Property
@@ -372,10 +372,10 @@ Public Class compFan
     <DefaultValue(GetType(Double), "0.0")>
     Public Property HeatGainFactorConv As String
         Get
-            Return tpdxGlobals.Converter.GetStringByValue(HeatGainFactorField, tasConv.tpdProfileDataType.tpdProfileDataNdp201, 0, -1)
+            Return tpdxGlobals.Converter.GetStringByValue(HeatGainFactorField, 201, 0, -1)
         End Get
         Set(ByVal value As String)
-            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp201)
+            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, 201)
             HeatGainFactorField = newValue
         End Set
     End Property
@@ -398,10 +398,10 @@ Public Class compFan
     <OurDisplayName("LBL_DeltaT")>
     Public Property SizingDeltaTConv As String
         Get
-            Return tpdxGlobals.Converter.GetStringByValue(SizingDeltaTField, tasConv.tpdProfileDataType.tpdProfileDataNdp22, 0, -1)
+            Return tpdxGlobals.Converter.GetStringByValue(SizingDeltaTField, 22, 0, -1)
         End Get
         Set(ByVal value As String)
-            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp22)
+            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, 22)
             SizingDeltaTField = newValue
         End Set
     End Property
@@ -436,10 +436,10 @@ Public Class compFan
     <OurDisplayName("LBL_SFP")>
     Public Property SFPConv As String
         Get
-            Return tpdxGlobals.Converter.GetStringByValue(SFP, tasConv.tpdProfileDataType.tpdProfileDataNdp151, 0, -1)
+            Return tpdxGlobals.Converter.GetStringByValue(SFP, 151, 0, -1)
         End Get
         Set(ByVal value As String)
-            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, tasConv.tpdProfileDataType.tpdProfileDataNdp151)
+            Dim newValue As Double = tpdxGlobals.Converter.GetValueByString(value, 151)
             SFP = newValue
         End Set
     End Property
@@ -602,11 +602,11 @@ Public Class FanTypeItem
         Dim ReturnValue As String = rm.GetString("LBL_Error") ' "Error"
         Select Case valueField
             Case 1
-                ReturnValue = String.Format(rm.GetString("FMT_FlowRateNum"), tpdxGlobals.Converter.GetUnitString(tpdxGlobals.Converter.GetUnitMeasure(tasConv.tpdProfileDataType.tpdProfileDataNdp153)))
+                ReturnValue = String.Format(rm.GetString("FMT_FlowRateNum"), tpdxGlobals.Converter.GetUnitString(tpdxGlobals.Converter.GetUnitMeasure(153)))
             Case 2
-                ReturnValue = String.Format(rm.GetString("FMT_FlowRatePerFloorAreaNum"), tpdxGlobals.Converter.GetUnitString(tpdxGlobals.Converter.GetUnitMeasure(tasConv.tpdProfileDataType.tpdProfileDataNdp104)))
+                ReturnValue = String.Format(rm.GetString("FMT_FlowRatePerFloorAreaNum"), tpdxGlobals.Converter.GetUnitString(tpdxGlobals.Converter.GetUnitMeasure(104)))
             Case 3
-                ReturnValue = String.Format(rm.GetString("FMT_AirChangesNum"), tpdxGlobals.Converter.GetUnitString(tpdxGlobals.Converter.GetUnitMeasure(tasConv.tpdProfileDataType.tpdProfileDataNdp212)))
+                ReturnValue = String.Format(rm.GetString("FMT_AirChangesNum"), tpdxGlobals.Converter.GetUnitString(tpdxGlobals.Converter.GetUnitMeasure(212)))
             Case Else
                 ReturnValue = rm.GetString("LBL_Error") ' "Error"
         End Select

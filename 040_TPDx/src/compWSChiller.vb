@@ -180,7 +180,7 @@ Public Class compWSChiller
             If DutyField = -1 Then
                 s = rm.GetString("LBL_Sized")
             Else
-                s = Converter.GetStringByValue(DutyField, UnitType.uPower)
+                s = Converter.GetStringByValue(DutyField, 51)
             End If
             Return s
         End Get
@@ -192,7 +192,7 @@ Public Class compWSChiller
                     ElseIf value = rm.GetString("LBL_Value") Then 'MAGIC_STRING
                         DutyField = 5000
                     Else
-                        DutyField = Converter.GetValueByString(value, UnitType.uPower)
+                        DutyField = Converter.GetValueByString(value, 51)
                     End If
                 Case LaunchClientType.UKBRStudio
                     DutyField = -1
@@ -229,11 +229,11 @@ Public Class compWSChiller
     <OurDisplayName("LBL_MotorEfficiency")>
     Public Property MotorEfficiencyConv As String
         Get
-            Return Converter.GetStringByValue(MotorEfficiencyField, UnitType.uEfficiency)
+            Return Converter.GetStringByValue(MotorEfficiencyField, 202)
         End Get
         Set(value As String)
             Dim d As Double
-            d = Converter.GetValueByString(value, UnitType.uEfficiency)
+            d = Converter.GetValueByString(value, 202)
             MotorEfficiencyField = d
         End Set
     End Property

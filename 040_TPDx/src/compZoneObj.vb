@@ -35,7 +35,7 @@ Public Class compZoneObj
             If DutyField = -1 Then
                 s = rm.GetString("LBL_Sized")
             Else
-                s = Converter.GetStringByValue(DutyField, UnitType.uPower)
+                s = Converter.GetStringByValue(DutyField, 51)
             End If
             Return s
         End Get
@@ -49,7 +49,7 @@ Public Class compZoneObj
                     ElseIf value = rm.GetString("LBL_Value") Then 'MAGIC_STRING
                         DutyField = 5000
                     Else
-                        DutyField = Converter.GetValueByString(value, UnitType.uPower)
+                        DutyField = Converter.GetValueByString(value, 51)
                     End If
                 Case LaunchClientType.UKBRStudio
                     DutyField = -1
@@ -105,10 +105,10 @@ Public Class compZoneObj
     <OurDisplayName("LBL_SizeFraction")>
     Public Property SizeFractionEx As String
         Get
-            Return Converter.GetStringByValue(SizeFractionField, UnitType.tdPercentage)
+            Return Converter.GetStringByValue(SizeFractionField, 213)
         End Get
         Set(value As String)
-            SizeFractionField = Converter.GetValueByString(value, UnitType.tdPercentage)
+            SizeFractionField = Converter.GetValueByString(value, 213)
         End Set
     End Property
 

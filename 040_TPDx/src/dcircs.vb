@@ -333,7 +333,7 @@ Public Class shwcircPort
         Node.Serialise("Pump", PumpField)
         Node.Serialise("Port", PortField)
 
-        If Node.Type = tpdxEnums.XmlAction.Writing Then
+        If Node.Type = XmlWrapper.WRType.Write Then
             SHWField.Circuit = Me
         End If
     End Sub

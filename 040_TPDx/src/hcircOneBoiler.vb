@@ -229,7 +229,7 @@ Public Class hcircOneBoiler
     Public Overrides Function RetrieveResults(doc As TPD.TPDDoc) As ObjectModel.Collection(Of ResultContainer)
         ' Only the first plant room is searched; components are re-bound by GUID before results
         ' are read.
-        Dim tpdPR As PlantRoom = doc.EnergyCentre.GetPlantRoom(1)
+        Dim tpdPR As TPD.PlantRoom = doc.EnergyCentre.GetPlantRoom(1)
         For i As Integer = 1 To tpdPR.GetComponentCount
             Dim comp As PlantComponent = tpdPR.GetComponent(i)
             Dim compguid As String = GetComponentGUID(comp)

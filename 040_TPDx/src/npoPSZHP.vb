@@ -398,7 +398,7 @@ Public Class npoPSZHP
 				.Band = 0.01
 				.Gradient = 1
 				.SensorArc1 = snsArc_RA
-				If mem.Optimiser.Behaviour = tpdxEnums.ScheduleType.LoadSched Then
+				If mem.Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then
 					.Min = 1.0	'coz don't shut BH ever
 				ElseIf mem.Optimiser.HighLimitShutoff = -1000.0 Then
 					.Setpoint = 0

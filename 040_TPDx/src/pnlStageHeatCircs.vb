@@ -784,7 +784,7 @@ lbl_MakeNode:
                     Case tpdxEnums.ComponentType.PlantExchanger
                         Dim _plate As compPlantExchanger = _comp
                         ' The setpoint is only checked when a bypass is set.
-                        If _plate.Bypass <> tpdxEnums.BypassType.None Then
+                        If _plate.Bypass <> tpdxEnums.HeatExchangerBypassType.None Then
                             If _plate.Setpoint <= 0 Then
                                 MsgBox(String.Format(rm.GetString("FMT_HeatExchangerSetpointForNameShouldBeGreaterThan0"), circ.Name))
                                 Return False
@@ -949,7 +949,7 @@ lbl_Next:
             Dim bc As BaseCircuit = n.Tag.Circuit
 
             'set datagrid to show BaseCircuit in terms of units/siunits
-            If bc.GroupTypes And tpdxEnums.GroupTypes.Heating Then
+            If bc.GroupTypes And tpdxEnums.GroupType.Heating Then
                 ' GroupTypes is a flag set; the grid only shows circuits that include heating.
                 pgCircuit.SelectedObject = bc
             Else

@@ -172,7 +172,7 @@ Public Class sysFancoilGrp
                 ' are not shared, but the heating and cooling groups are the same objects. With no
                 ' members, the new one keeps its defaults.
                 If Members.Count > 0 Then
-                    Dim mbr As sysFancoilGrpMember = Members.First(Of HVACSystemMember)() 'use first member as a template
+                    Dim mbr As sysFancoilGrpMember = Members.First() 'use first member as a template
                     'new zone gets same as first one
                     mbr2.Description = mbr.Description
                     mbr2.Damper = mbr.Damper.Clone(Me, Nothing, Nothing, Nothing) : mbr2.CoolingCoil = mbr.CoolingCoil.Clone(Me, Nothing, Nothing, Nothing)

@@ -139,7 +139,7 @@ Public Class sysVRF
 
     End Sub
 
-    Public Sub ExportUKBR(doc As TPDDoc, plant As PlantRoom)
+    Public Sub ExportUKBR(doc As TPDDoc, plant As TPD.PlantRoom)
         Dim sys As TPD.System = Nothing
         Dim y As Integer = 50
         Dim x As Integer = 0
@@ -316,7 +316,7 @@ Public Class sysVRF
     ''' All members share one system zone inside a component group whose multiplicity equals the
     ''' member count.
     ''' </summary>
-    Public Sub ExportOther(doc As TPDDoc, plant As PlantRoom)
+    Public Sub ExportOther(doc As TPDDoc, plant As TPD.PlantRoom)
 
         Dim sys As TPD.System = Nothing
         sys = plant.AddSystem()

@@ -294,6 +294,7 @@ Public Module tpdxEnums
         Systems = 0
         UKBRStudio = 1
         NPOStudio = 2
+        IESVE = 3
     End Enum
 
     '----------------------------------------------------

@@ -401,7 +401,7 @@ Public Class trigenCHPAbs
 
 
         ' Only the first plant room of the document is searched for this circuit's components.
-        Dim plntrm As PlantRoom = doc.EnergyCentre.GetPlantRoom(1)
+        Dim plntrm As TPD.PlantRoom = doc.EnergyCentre.GetPlantRoom(1)
 
         Dim i As Integer
 
