@@ -361,7 +361,7 @@ Public Class hdcircBoilerTank : Inherits BaseCircuit
                 ' 300 and 100 give 75 and 25. With no demand, every capacity is 0.
                 cap = heatdemands(prof) / total * 100
             End If
-            Dim fst As FuelSourceType = prof.FuelSource.Type
+            Dim fst As tpdxEnums.FuelType = prof.FuelSource.Type
             Dim newprof As compBoilerProfile = prof.Copy()
             newprof.Capacity = cap
             Me.HeatingCircuit.Boiler.CustomBoilerProfiles.Add(newprof)

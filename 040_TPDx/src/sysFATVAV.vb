@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports TPD
 
 ''' <summary>
 ''' Supply and extract fans with heat recovery, an optimiser or mixing box, and central cooling then
