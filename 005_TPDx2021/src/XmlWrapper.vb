@@ -29,12 +29,12 @@ Public MustInherit Class XmlWrapper
     Public MustOverride Sub Serialise(name As String, ByRef val As Collection(Of Double))
     Public MustOverride Sub Serialise(name As String, ByRef val As List(Of Single))
 
-    Public MustOverride Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As T, Optional ByRef newargs As Object() = Nothing)
-    Public MustOverride Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), Optional ByRef newargs As Object() = Nothing)
-    Public MustOverride Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), Optional ByRef newargs As Object() = Nothing)
-    Public MustOverride Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As T, Optional ByRef newargs As Object() = Nothing)
-    Public MustOverride Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), Optional ByRef newargs As Object() = Nothing)
-    Public MustOverride Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public MustOverride Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As T, ParamArray newargs As Object())
+    Public MustOverride Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), ParamArray newargs As Object())
+    Public MustOverride Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), ParamArray newargs As Object())
+    Public MustOverride Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As T, ParamArray newargs As Object())
+    Public MustOverride Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), ParamArray newargs As Object())
+    Public MustOverride Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), ParamArray newargs As Object())
 
     ''' <summary>
     ''' Writes a reference as its position in the list instead of a copy of the object.

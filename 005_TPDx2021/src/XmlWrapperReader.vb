@@ -201,9 +201,9 @@ Public Class XmlWrapperReader
     ''' <summary>
     ''' Loads one nested object from the child element called name. An existing val is loaded in
     ''' place. Otherwise a new T is built with the constructor matching newargs, or the
-    ''' parameterless one when newargs is Nothing.
+    ''' parameterless one when newargs is empty.
     ''' </summary>
-    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As T, Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As T, ParamArray newargs As Object())
         Dim node As XmlNode
         node = _node.SelectSingleNode(name)
         If node Is Nothing Then
@@ -221,7 +221,7 @@ Public Class XmlWrapperReader
     '''      any entries already in val are removed before loading from the file.
     '''      if val is Nothing, a new collection is created when the file holds entries.
     ''' </summary>
-    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), ParamArray newargs As Object())
         Dim node As XmlNode
         Dim ch As XmlNode
         ' Objects already in the collection are discarded, not reused.
@@ -250,7 +250,7 @@ Public Class XmlWrapperReader
     '''      any entries already in val are removed before loading from the file.
     '''      if val is Nothing, a new list is created when the file holds entries.
     ''' </summary>
-    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), ParamArray newargs As Object())
         Dim node As XmlNode
         Dim ch As XmlNode
         If val IsNot Nothing Then
@@ -276,7 +276,7 @@ Public Class XmlWrapperReader
     ''' Handles a field whose runtime type may be any subtype of T. The element's __TYPE__
     ''' attribute holds the full type name, a comma and space, then the assembly name.
     ''' </summary>
-    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As T, Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As T, ParamArray newargs As Object())
         Dim node As XmlNode
         Dim a As XmlNode
         node = _node.SelectSingleNode(name)
@@ -299,7 +299,7 @@ Public Class XmlWrapperReader
         End If
     End Sub
 
-    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), ParamArray newargs As Object())
         Dim node As XmlNode
         Dim ch As XmlElement
         If val IsNot Nothing Then
@@ -331,7 +331,7 @@ Public Class XmlWrapperReader
         End If
     End Sub
 
-    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), ParamArray newargs As Object())
         Dim node As XmlNode
         Dim ch As XmlElement
         If val IsNot Nothing Then

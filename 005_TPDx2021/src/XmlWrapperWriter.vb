@@ -145,7 +145,7 @@ Public Class XmlWrapperWriter
         End If
     End Sub
 
-    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As T, Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As T, ParamArray newargs As Object())
         If val IsNot Nothing Then
             ' newargs is not used when writing.
             Dim w As New XmlWrapperWriter(_doc, _doc.CreateElement(name))
@@ -154,7 +154,7 @@ Public Class XmlWrapperWriter
         End If
     End Sub
 
-    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), ParamArray newargs As Object())
         If val IsNot Nothing Then
             TasAssert(Right(name, 1) <> "s")        ' Singular name, let the code do the rest
             Dim node As XmlElement = _doc.CreateElement(name & "s")
@@ -167,7 +167,7 @@ Public Class XmlWrapperWriter
         End If
     End Sub
 
-    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub Serialise(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), ParamArray newargs As Object())
         If val IsNot Nothing Then
             TasAssert(Right(name, 1) <> "s")        ' Singular name, let the code do the rest
             Dim node As XmlElement = _doc.CreateElement(name & "s")
@@ -180,7 +180,7 @@ Public Class XmlWrapperWriter
         End If
     End Sub
 
-    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As T, Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As T, ParamArray newargs As Object())
         If val IsNot Nothing Then
             Dim w As New XmlWrapperWriter(_doc, _doc.CreateElement(name))
             _node.AppendChild(w._node)
@@ -197,7 +197,7 @@ Public Class XmlWrapperWriter
         End If
     End Sub
 
-    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As Collection(Of T), ParamArray newargs As Object())
         If val IsNot Nothing Then
             TasAssert(Right(name, 1) <> "s")        ' Singular name, let the code do the rest
             Dim node As XmlElement = _doc.CreateElement(name & "s")
@@ -216,7 +216,7 @@ Public Class XmlWrapperWriter
         End If
     End Sub
 
-    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), Optional ByRef newargs As Object() = Nothing)
+    Public Overrides Sub SerialiseGeneric(Of T As IXmlSerialise)(name As String, ByRef val As List(Of T), ParamArray newargs As Object())
         If val IsNot Nothing Then
             TasAssert(Right(name, 1) <> "s")        ' Singular name, let the code do the rest
             Dim node As XmlElement = _doc.CreateElement(name & "s")
