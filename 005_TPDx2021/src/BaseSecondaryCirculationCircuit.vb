@@ -132,9 +132,9 @@ Public MustInherit Class BaseSecondaryCirculationCircuit
         node.Serialise("GroupPump", GroupPump, Me)
         node.Serialise("SecondaryCirculationTimerSwitch", SecondaryCirculationTimerSwitch)
         node.Serialise("BRUKLGroupPumpPeakPower", BRUKLGroupPumpPeakPower)
-        ' For the Serialise node type, the group is linked back to this circuit so that each
+        ' On read, the group is linked back to this circuit so that each
         ' refers to the other.
-        If node.Type = XmlWrapper.XmlType.Serialise Then
+        If node.Type = XmlWrapper.WRType.Read Then
             DHWGroup.Circuit = Me
         End If
     End Sub

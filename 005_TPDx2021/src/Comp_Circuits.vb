@@ -383,8 +383,8 @@ Public Class ccircAbs
         ' written as its own node.
         node.SerialiseIndex("CoolGroup", PlantRoom.CoolGroups, CoolGroupField, AddressOf SetCoolGroup)
 
-        If node.Type = XmlType.XmlOutput Then
-            ' The back-link is only set for XmlOutput, and CoolGroupField must be non-Nothing
+        If node.Type = XmlWrapper.WRType.Read Then
+            ' The back-link is only set on read, and CoolGroupField must be non-Nothing
             ' by then.
             CoolGroupField.Circuit = Me
         End If

@@ -92,7 +92,7 @@ restart:
         node.Serialise("AlreadyExported", Me.AlreadyExported)
         ' When reading, a type of 0 is filled in from the name: the fans label gives 1 and the
         ' direct-electric label gives 4. A group whose name differs from those labels keeps 0.
-        If node.Type = XmlWrapper.NodeType.InputNode Then
+        If node.Type = XmlWrapper.WRType.Read Then
             If Me.ElectricalGroupTypeField = 0 AndAlso Name = RM.GetString("LBL_ElectricalGroupFans") Then
                 ElectricalGroupType = 1
             ElseIf Me.ElectricalGroupTypeField = 0 AndAlso Name = RM.GetString("LBL_ElectricalGroupDirectElectric") Then

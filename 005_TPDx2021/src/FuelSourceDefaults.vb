@@ -224,7 +224,7 @@ Public Class FuelSourceDefaults
         node.Serialise("CustomPEFactor", _CustomPEFactor)
         ' Fields are read directly without going through the Type setter, so the lookups are
         ' rebuilt here. Setting Type instead would wipe the loaded custom factors.
-        If node.Type = dotNetXmlWrapper.XmlNodeType.Deserialise Then
+        If node.Type = XmlWrapper.WRType.Read Then
             _co2Lookup.FuelType = _TypeField
             _peLookup.FuelType = _TypeField
             _co2Lookup.SetCustomCO2Factor(_CustomCO2FactorField)

@@ -316,7 +316,7 @@ Public Class hcircOneBoiler
         node.SerialiseIndex("Group", PlantRoom.HeatGroups, GroupField, AddressOf SetGroup)
         ' On load, SetGroup leaves Circuit unset, so the back-reference is restored here to keep
         ' the HeatGroup assertion true. This throws if no group was resolved.
-        If node.Type = xmlType.xtInput Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

@@ -476,7 +476,7 @@ Public Class npoHeatingVentilation
         node.Serialise(Of compOptimiser)("Optimiser", Me.OptimiserField, New Object() {Me})
 
         ' Loading replaces the component fields, so the Components list must be rebuilt to match.
-        If node.Type = XmlWrapper.Direction.In Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub
@@ -731,7 +731,7 @@ Public Class npoHeatingVentilationMember
         ' The zone link is stored against Project.Zones and restored through SetZone on load.
         node.SerialiseIndex(Of Zone)("Zone", Me.Project.Zones, Me.ZoneField, AddressOf SetZone)
 
-        If node.Type = XmlWrapper.Direction.In Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -424,7 +424,7 @@ Public Class compBoiler
         ' with SetDesignCondition assigning the field back.
         node.SerialiseIndex(Of DesignCondition)("DesignCondition", ParentCircuit.PlantRoom.DesignConditions, DesignConditionField, AddressOf SetDesignCondition)
         ' Deserialised profiles get Parent set to this group, as in SetBoilerProfiles and Clone.
-        If node.Type = XmlWrapperType.FromXml Then
+        If node.Type = XmlWrapper.WRType.Read Then
             For Each bp In ProfileField
                 bp.Parent = Me
             Next

@@ -326,7 +326,7 @@ Public Class compChiller
         node.Serialise(Of compChillerProfile)("ChillerProfile", ChillerProfilesField, Me)      ' cant call it collection as thats the old design dia stuff
         node.Serialise("Sequence", SequenceField)
         ' After import each loaded profile is pointed back at this chiller so Parent is correct.
-        If node.Type = XmlWrapper.SerialisationType.Import Then
+        If node.Type = XmlWrapper.WRType.Read Then
             For Each cprofile As compChillerProfile In ChillerProfilesField
                 cprofile.Parent = Me
             Next

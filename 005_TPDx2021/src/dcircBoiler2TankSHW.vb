@@ -523,7 +523,7 @@ Public Class dcircBoiler2TankSHW
         node.Serialise(Of shwcircPort)("shwCirc", SHWCircuit, Me)
 
         ' After loading, the group's back-reference is restored to this circuit.
-        If node.Type = XmlWrapper.NodeType.eRead Then
+        If node.Type = XmlWrapper.WRType.Read Then
             DHWGroup.Circuit = Me
         End If
     End Sub

@@ -258,7 +258,7 @@ Public Overrides ReadOnly Property GroupTypes() As Integer
         ' The group index is read after the components. On read, the back-reference below fails if
         ' the index found no group.
         node.SerialiseIndex(Of DHWGroup)("DHWGroup", PlantRoom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
-        If node.Type = XmlWrapper.SerialiseType.Read_Node Then
+        If node.Type = XmlWrapper.WRType.Read Then
             DHWGroupField.Circuit = Me
         End If
     End Sub

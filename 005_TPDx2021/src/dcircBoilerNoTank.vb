@@ -264,7 +264,7 @@ Public Class dcircBoilerNoTank
         ' before this circuit. After loading, the back-link is restored because SetGroup only
         ' assigns the field.
         node.SerialiseIndex(Of DHWGroup)("Group", PlantRoom.DHWGroups, GroupField, AddressOf SetGroup)
-        If node.Type = dotNetXmlWrapper.XmlNodeType.Deserialise Then GroupField.Circuit = Me
+        If node.Type = XmlWrapper.WRType.Read Then GroupField.Circuit = Me
     End Sub
 
     Public Overrides Sub ApplyPropertyTransferStorePlant(ptsp As PropertyTransferStorePlant)

@@ -225,7 +225,7 @@ Public Class hcHeatPump
         node.Serialise("HeatPump", HeatPumpField, Me)
         node.SerialiseIndex(Of RefGroup)("Group", PlantRoom.RefrigerantGroups, GroupField, AddressOf SetGroup)
 
-        If node.Type = XmlWrapper.SerialiseType.Reading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

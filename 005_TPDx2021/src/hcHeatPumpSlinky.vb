@@ -220,7 +220,7 @@ Public Class hcHeatPumpSlinky
         node.Serialise(Of compWaterSourceHeatPump)("HeatPump", HeatPumpField, Me)
         node.Serialise(Of compSlinky)("Slinky", SlinkyField, Me)
         node.SerialiseIndex("Group", PlantRoom.RefrigerantGroups, GroupField, AddressOf SetGroup)
-        If node.Type = PropertyTransferType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' On read, the saved index must resolve to a group, or this dereferences Nothing.
             GroupField.Circuit = Me
         End If

@@ -427,7 +427,7 @@ Public Class hcircBoilerCHPPort
         node.Serialise("Port", PortField)
         node.Serialise("Priority", PriorityField)
         ' On read, restores the group's back-reference. This throws if no group was resolved.
-        If node.Type = XmlWrapper.SerialiseType.Read_Node Then
+        If node.Type = XmlWrapper.WRType.Read Then
             HeatGroupField.Circuit = Me
         End If
     End Sub

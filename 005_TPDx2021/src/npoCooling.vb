@@ -476,7 +476,7 @@ Public Class npoCooling
 
         ' SetGroup only stores the field. The back-link from the group to this circuit is
         ' restored here, after loading.
-        If node.Type = tpdxEnums.XmlWrapperTypes.xwtLoad Then
+        If node.Type = XmlWrapper.WRType.Read Then
             GroupField.Circuit = Me
         End If
     End Sub

@@ -521,9 +521,9 @@ Public Class npoHeatingVentilationMulti
         node.Serialise("PreHeatCoil", PreHeatCoilField, New Object() {Me})
         node.Serialise("Optimiser", OptimiserField, New Object() {Me})
 
-        ' When node.Type is None, InitComponents rebuilds Components so that it holds the
+        ' On read, InitComponents rebuilds Components so that it holds the
         ' serialised field objects and not the ones made in the constructor.
-        If node.Type = Xml.XmlNodeType.None Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Me.InitComponents()
         End If
     End Sub

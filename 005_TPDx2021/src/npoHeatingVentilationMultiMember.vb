@@ -178,7 +178,7 @@ Public Class npoHeatingVentilationMultiMember
         ' when reading.
         node.SerialiseIndex("Zone", Project.Zones, _zone, AddressOf SetZone)
         ' Rebuilt after loading because the damper and zone heating fields may have been replaced.
-        If (node.Type = XmlWrapper.SerialiseType.FromXML) Then
+        If (node.Type = XmlWrapper.WRType.Read) Then
             InitComponents()
         End If
     End Sub

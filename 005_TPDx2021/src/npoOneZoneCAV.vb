@@ -421,7 +421,7 @@ Public Class npoOneZoneCAV
 
 	Public Overrides Sub Serialise(node As XmlWrapper)
 		MyBase.Serialise(node)
-		If node.Type = XmlWrapper.SerialiseType.FromXML Then
+		If node.Type = XmlWrapper.WRType.Read Then
 			' After loading, the component list is rebuilt from the deserialised fields.
 			InitComponents()
 		End If

@@ -271,7 +271,7 @@ Public Class npoPSZAC
         node.SerialiseIndex("heatCirc", Project.Plantroom.FuelGroups, heatCircField, AddressOf SetHeatCirc)
 
         'Init Components
-        If node.Type = XmlWrapper.XmlType.xmlInput Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Runs only on load, after both circuit links have been restored.
             InitComponents()
         End If

@@ -268,7 +268,7 @@ Public Class npoPTAC
         node.SerialiseIndex("heatCirc", Project.Plantroom.Circuits, heatCircField, AddressOf SetHeatCirc)
 
         'Init Components
-        If node.Type = XmlWrapper.XmlType.xmlInput Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Runs only on load, after both links have been restored.
             InitComponents()
         End If

@@ -239,7 +239,7 @@ Public Class npoPTHP
         node.SerialiseIndex("circ", Project.Plantroom.Circuits, circField, AddressOf SetCirc)
 
         'Init Components
-        If node.Type = XmlWrapper.XmlType.xmlInput Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Runs only on load, after the circuit link has been restored.
             InitComponents()
         End If

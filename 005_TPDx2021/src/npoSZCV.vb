@@ -179,7 +179,7 @@ Public Class npoOneZoneCAVMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' Loading replaces the component fields, so the Components list is rebuilt to point at the
         ' loaded objects.
-        If node.Type = NodeType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
 End Class
@@ -434,7 +434,7 @@ Public Class npoSZCV
         node.SerialiseIndex(Of ElecGroup)("elecCirc", Project.Plantroom.ElectricGroups, heatElecField, AddressOf SetElecCirc)
 
         ' Rebuilds the component list after loading, as in the member's Serialise.
-        If node.Type = NodeType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 End Class
 

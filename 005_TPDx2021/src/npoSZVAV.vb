@@ -509,7 +509,7 @@ Public Class npoSZVAV
             End Sub)
 
         ' Components are initialised only after both circuits are restored on load.
-        If node.Type = NodeType.ntLoad Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -191,7 +191,7 @@ Public Class npoSZVAVMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' When loading, the component fields may now hold the loaded objects, so the list and
         ' setpoint flags are rebuilt to point at them rather than at the defaults made in Init.
-        If (node.Type = XmlWrapper.NodeType.input) Then
+        If (node.Type = XmlWrapper.WRType.Read) Then
             InitComponents()
         End If
     End Sub

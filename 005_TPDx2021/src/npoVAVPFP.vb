@@ -164,7 +164,7 @@ Public Class npoVAVPFP
         ' reading.
         node.SerialiseIndex(Of BaseCircuit)("coolCirc", Project.Plantroom.Circuits, coolCircField, AddressOf SetCoolCirc)
         node.SerialiseIndex("heatCirc", Project.Plantroom.ElectricGroups, heatCircField, AddressOf SetHeatCirc)
-        If node.Type = XmlWrapper.XmlType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -162,7 +162,7 @@ Public Class npoVAVReheat
         ' already hold them.
         node.SerialiseIndex(Of BaseCircuit)("coolCirc", Project.Plantroom.Circuits, coolCircField, AddressOf SetCoolCirc)
         node.SerialiseIndex(Of BaseCircuit)("heatCirc", Project.Plantroom.Circuits, heatCircField, AddressOf SetHeatCirc)
-        If node.Type = XmlWrapper.XmlType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -216,7 +216,7 @@ Public Class sysOccupiedUnheated
     Public Overrides Sub Serialise(ByVal node As XmlWrapper)
         MyBase.Serialise(node)
         ' Rebuilds the member component lists after loading.
-        If node.Type = XmlWrapper.XmlNodeType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub
@@ -288,7 +288,7 @@ Public Class sysOccupiedUnheatedMember
         ' load.
         node.SerialiseIndex(Of Zone)("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = XmlWrapper.XmlNodeType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

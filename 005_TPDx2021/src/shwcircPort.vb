@@ -139,7 +139,7 @@ Public Class shwcircPort
         node.Serialise(Of compPump)(NameOf(Pump), PumpField, Me)
         node.Serialise(Of compPort)(NameOf(Port), PortField, Me)
         ' On load, restore the panel's back-reference that serialisation does not carry.
-        If node.Type = XmlWrapper.XmlMode.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             SHWField.Circuit = Me
         End If
     End Sub

@@ -631,7 +631,7 @@ Public Class sysCAVReheat
         node.Serialise("CoolingCoil", m_CoolingCoil, Me)
         node.Serialise("PreHeatCoil", m_PreHeatCoil, Me)
         'Check we are reading in, reset references to subcomponents
-        If node.Type = XmlWrapper.SerialisationType.Loading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' After loading, Components is rebuilt from the deserialised fields. Without this it
             ' would still hold the objects created by the constructor.
             InitComponents()

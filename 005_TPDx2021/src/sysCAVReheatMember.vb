@@ -248,7 +248,7 @@ Public Class sysCAVReheatMember
 
         ' After loading, Components is rebuilt so it refers to the heater and damper fields as
         ' they now stand.
-        If node.Type = XmlWrapper.NodeType.Loading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

@@ -564,7 +564,7 @@ Public Class sysCAVRooftop : Inherits HVACSystem
    Public Overrides Sub Serialise(node As XmlWrapper)
       MyBase.Serialise(node)
 
-      If node.Type = XmlWrapper.Direction.Read Then
+      If node.Type = XmlWrapper.WRType.Read Then
          ' Components are rebuilt only after reading, once the members have been loaded.
          InitComponents()
       End If

@@ -216,7 +216,7 @@ Public Class sysCAVRooftopMember
         AddressOf SetZone)
         ' After a read, the Components list is rebuilt from the component fields as they stand
         ' once loading has finished.
-        If node.Type = XmlWrapper.ReadWrite.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Call InitComponents() 'create from file
         End If
     End Sub

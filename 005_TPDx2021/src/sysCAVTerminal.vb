@@ -663,8 +663,8 @@ Public Class sysCAVTerminal
         node.Serialise("CoolingCoil", CoolingCoilField, New Object() {Me})
         node.Serialise("PreHeatCoil", PreHeatCoilField, New Object() {Me})
 
-        ' For Arg nodes the component list is rebuilt so it refers to the fields just handled.
-        If node.Type = XmlWrapper.NodeTypes.Arg Then
+        ' On read the component list is rebuilt so it refers to the fields just handled.
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -568,7 +568,7 @@ Public Class sysChilledBeamGrp : Inherits HVACSystem
 
 		' When reading, Components is rebuilt so that it points at the loaded fields and not
 		' the constructor defaults.
-		If node.Type = XmlWrapper.nodeType.nodeIn Then
+		If node.Type = XmlWrapper.WRType.Read Then
 			InitComponents()
 		End If
 	End Sub

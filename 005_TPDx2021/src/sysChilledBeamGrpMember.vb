@@ -168,7 +168,7 @@ Public Class sysChilledBeamGrpMember
 
         ' Loading replaces the component fields with new objects, so the Components list is
         ' rebuilt to point at them instead of the instances created in Init.
-        If node.Type = XmlWrapper.NodeType.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -443,7 +443,7 @@ Public Class sysChilledCeilingChilledBeam
 
     Public Overrides Sub Serialise(node As XmlWrapper)
         MyBase.Serialise(node)
-        If node.Type = XmlWrapper.XmlNodeType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Components are rebuilt only after the base class has read the stored data, and never
             ' on write.
             InitComponents()

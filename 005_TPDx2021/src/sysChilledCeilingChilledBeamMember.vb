@@ -216,7 +216,7 @@ Public Class sysChilledCeilingChilledBeamMember
         node.SerialiseIndex(Of Zone)("Zone", Project.Zones, m_Zone, AddressOf SetZone)
         ' After reading, the list is rebuilt so it refers to the component fields as they
         ' stand after loading.
-        If node.Type = X.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

@@ -458,7 +458,7 @@ Public Class sysDisplacementVent
 
   Public Overrides Sub Serialise(node As XmlWrapper)
     MyBase.Serialise(node)
-    If node.Type = XmlNodeType.Deserialise Then
+    If node.Type = XmlWrapper.WRType.Read Then
       ' Components are rebuilt only after loading, not after saving.
       InitComponents()
     End If

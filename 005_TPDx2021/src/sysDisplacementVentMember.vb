@@ -204,7 +204,7 @@ Public Class sysDisplacementVentMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
 
-        If node.Type = Serialisers.Deserialise Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' On load the component fields are replaced, so the component list is rebuilt to hold
             ' the loaded objects rather than the ones Init created.
             InitComponents()

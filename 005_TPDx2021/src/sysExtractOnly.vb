@@ -328,7 +328,7 @@ Public Class sysExtractOnly
 
     Public Overrides Sub Serialise(ByVal node As XmlWrapper)
         MyBase.Serialise(node)
-        If node.Type = XmlWrapper.SerialiseType.Deserialise Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' After loading, rebuilds Components from the loaded fields.
             InitComponents()
         End If

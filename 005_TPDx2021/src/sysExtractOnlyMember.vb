@@ -115,7 +115,7 @@ Public Class sysExtractOnlyMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
         ' The fan and heating objects may be replaced by loading, so Components is rebuilt.
-        If node.Type = XmlWrapper.SerialiseType.Deserialise Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
     Public Overrides Sub RetreieveHeatingDemandResults(ByVal tpdComp As TPD.SystemComponent)

@@ -330,7 +330,7 @@ Public Class sysExtractOnly_v1
         node.Serialise("RemoteFan", RemoteFanField)
 
         ' On load, the component lists are rebuilt from the fields that were just read.
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub
@@ -474,7 +474,7 @@ Public Class sysExtractOnlyMember_v1
         ' The zone is stored as its index in Project.Zones, not as a copy.
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

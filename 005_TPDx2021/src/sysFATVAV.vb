@@ -815,7 +815,7 @@ Public Class sysFATVAV
         node.Serialise("HeatingCoil", HeatingCoilField, Me)
         node.Serialise("CoolingCoil", CoolingCoilField, Me)
         node.Serialise("PreHeatCoil", PreHeatCoilField, Me)
-        If node.Type = XmlWrapper.enumStype.load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

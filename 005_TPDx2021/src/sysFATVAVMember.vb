@@ -214,7 +214,7 @@ Public Class sysFATVAVMember
         ' The zone is saved as its position in Project.Zones and restored through SetZone, so
         ' that list must hold the zone when saving and be loaded first when reading.
         node.SerialiseIndex(NameOf(Zone), Project.Zones, ZoneField, AddressOf SetZone)
-        If node.Type = XmlWrapper.XWType.XWRead Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' After reading, the list is rebuilt from the fields so it holds the loaded
             ' components rather than those made in Init.
             InitComponents()

@@ -743,7 +743,7 @@ Public Overrides Sub Serialise(ByVal node As XmlWrapper)
     node.Serialise("ECVAV", ECVAVField)
 
     ' Components are initialised only on read, after the base has loaded the members.
-    If node.Type = XmlWrapper.Types.Read Then
+    If node.Type = XmlWrapper.WRType.Read Then
         InitComponents()
     End If
 

@@ -520,7 +520,7 @@ Public Class sysFancoilGrp
         node.Serialise(Of compPreHeat)("PreHeatCoil", PreHeatCoilField, Me)
         node.Serialise(Of compCoolCoil)("CoolCoil", CoolCoilField, Me)
         node.Serialise(Of compHeatCoil)("HeatCoil", HeatCoilField, Me)
-        If node.Type = XmlNodeType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -214,7 +214,7 @@ Public Class sysFancoilGrpMember
         ' components, and on load SetZone receives the matching zone.
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = NodeType.[In] Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Deserialising replaces the component fields with new objects, so the list is rebuilt
             ' here; otherwise Components would still hold the objects made in Init.
             InitComponents()

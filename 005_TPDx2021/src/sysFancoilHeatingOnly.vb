@@ -527,7 +527,7 @@ Public Class sysFancoilHeatingOnly
         MyBase.Serialise(node)
         node.Serialise("ECVAV", Me.ECVAVField)
         ' Components are rebuilt only when loading, after the fields have been read.
-        If node.Type = XmlWrapper.XmlNodeTransferType.In Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

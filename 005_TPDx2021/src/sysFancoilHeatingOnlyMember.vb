@@ -273,7 +273,7 @@ Public Class sysFancoilHeatingOnlyMember
 
         ' Loading replaces the component fields, so Components is rebuilt to point at the
         ' loaded objects.
-        If node.Type = XmlWrapper.XmlNodeType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

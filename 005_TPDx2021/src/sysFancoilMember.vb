@@ -261,7 +261,7 @@ Public Class sysFancoilMember
 
         ' Deserialising replaces the component fields, so the Components list is rebuilt to hold
         ' the new objects rather than the ones created in Init.
-        If node.Type = XmlWrapper.SerType.Deserialise Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

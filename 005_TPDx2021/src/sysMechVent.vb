@@ -358,7 +358,7 @@ Public Class sysMechVent
         MyBase.Serialise(node)
         node.Serialise("FreshAirIsHeated", FreshAirIsHeatedField)
         ' Components are rebuilt only after loading, once the base state and flag have been read.
-        If node.Type = xmlInterface.XmlNodeType.xntLoading Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
     Public Overrides Sub RetreieveResults(tpdSystem As TPD.System)

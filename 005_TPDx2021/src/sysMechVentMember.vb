@@ -178,7 +178,7 @@ Public Class sysMechVentMember
         node.SerialiseIndex(Of Zone)("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' Reading replaces the component fields with new objects, so the Components list is
         ' rebuilt here; without it, it would still hold the defaults created in Init.
-        If node.Type = XmlDirect.Read Then Call InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then Call InitComponents()
 
     End Sub
 

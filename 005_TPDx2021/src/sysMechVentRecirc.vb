@@ -639,7 +639,7 @@ Public Class sysMechVentRecirc
         node.Serialise(Of compPreHeat)("PreHeatCoil", mPreHeatCoil, Me)
         ' After a read, the fields hold the loaded components, so Components must be rebuilt
         ' from them.
-        If node.Type = xmlNodeType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
 

@@ -187,7 +187,7 @@ Public Class sysMechVentRecircMember
         node.SerialiseIndex("Zone", Parent.Project.Zones, ZoneField, AddressOf SetZone)
 
         ' Loading may replace the heating and damper objects, so Components is rebuilt.
-        If node.Type = XmlWrapper.SerialiseType.Deserialise Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
     Public Overrides Sub RetreieveHeatingDemandResults(ByVal tpdComp As TPD.SystemComponent)

@@ -562,7 +562,7 @@ Public Class sysMixedMode
        Public Overrides Sub Serialise(ByVal node As XmlWrapper)
            MyBase.Serialise(node)
            ' Components are rebuilt only when reading XML. Writing leaves them as they are.
-           If node.Type = XmlWrapper.WrapperType.XmlNodeReader Then
+           If node.Type = XmlWrapper.WRType.Read Then
                InitComponents()
            End If
        End Sub

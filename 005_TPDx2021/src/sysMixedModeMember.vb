@@ -234,7 +234,7 @@ Public Class sysMixedModeMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' Reading replaces the component fields with new objects, so the Components list is
         ' rebuilt here; otherwise it would still hold the instances created in Init.
-        If node.Type = XmlWrapper.WrapperType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

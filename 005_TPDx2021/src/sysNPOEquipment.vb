@@ -193,7 +193,7 @@ Public Class npoPackVAVReheat
 		node.SerialiseIndex(Of BaseCircuit)("coolCirc", Project.Plantroom.Circuits, coolCircField, AddressOf SetCoolCirc)
 		node.SerialiseIndex(Of BaseCircuit)("heatCirc", Project.Plantroom.Circuits, heatCircField, AddressOf SetHeatCirc)
 
-		If node.Type = XmlWrapper.XmlType.Read Then
+		If node.Type = XmlWrapper.WRType.Read Then
 			' Rebuilds the component list after the loaded references are in place.
 			InitComponents()
 		End If
@@ -367,7 +367,7 @@ Public Class npoPackVAVReheatMember
 		' keep its order.
 		node.SerialiseIndex(Of Zone)("Zone", Parent.Project.Zones, ZoneField, AddressOf SetZone)
 
-		If node.Type = XmlWrapper.XmlType.Read Then
+		If node.Type = XmlWrapper.WRType.Read Then
 			InitComponents()
 		End If
 	End Sub
@@ -597,7 +597,7 @@ Public Class npoPSZHP
 		MyBase.Serialise(node)
 		node.SerialiseIndex(Of BaseCircuit)("circ", Project.Plantroom.Circuits, circField, AddressOf SetCirc)
 
-		If node.Type = XmlWrapper.XmlType.Read Then
+		If node.Type = XmlWrapper.WRType.Read Then
 			InitComponents()
 		End If
 	End Sub

@@ -223,7 +223,7 @@ Public Class sysNatVent
     Public Overrides Sub Serialise(node As XmlWrapper)
         MyBase.Serialise(node)
         'This call will initialise the components based on the isLoading property of node. So it needs to be last.
-        If node.Type = XmlWrapper.OpType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
     Public Overrides Sub RetreieveResults(tpdSystem As TPD.System)
         ' GUID is set by Export, so the results must come from the system this instance last

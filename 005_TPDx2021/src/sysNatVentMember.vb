@@ -91,7 +91,7 @@ Public Class sysNatVentMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
         'This call will initialise the components based on the isLoading property of node. So it needs to be last.
-        If node.Type = XmlWrapper.OpType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
 
     End Sub
 

@@ -863,7 +863,7 @@ Public Class sysPFPVAV
         node.Serialise("CoolingCoil", CoolingCoilField, Me)
         node.Serialise("PreHeatCoil", PreHeatCoilField, Me)
 
-        If node.Type = XmlWrapper.nodeType.intake Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -219,7 +219,7 @@ Public Class sysPFPVAVMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' After reading, the list is rebuilt so it holds whatever the three fields refer to once
         ' loaded.
-        If node.Type = SerialisationType.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents
         End If
     End Sub

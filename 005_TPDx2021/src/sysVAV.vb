@@ -981,7 +981,7 @@ Public Class sysVAV
         node.Serialise(Of compPreHeat)("PreHeatCoil", Me._preHeat, New Object() {Me})
         ' After reading, the fields hold new objects, so the Components list is rebuilt to point
         ' at them.
-        If node.Type = NodeTypeEnum.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Me.InitComponents()
         End If
     End Sub

@@ -386,7 +386,7 @@ Public Class sysVRF
     Public Overrides Sub Serialise(node As XmlWrapper)
         MyBase.Serialise(node)
         ' After reading, components are rebuilt from the loaded members.
-        If node.Type = Xml.XmlWrapperType.Reading Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
 
     End Sub
 
@@ -559,7 +559,7 @@ Public Class sysVRFMember
         ' on reading.
         node.SerialiseIndex(Of Zone)("Zone", Parent.Project.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = Xml.XmlWrapperType.Reading Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Makes sure Fan is not Nothing after reading, before components are rebuilt.
             If FanField Is Nothing Then
                 FanField = New compFan(Me, True, True, False)

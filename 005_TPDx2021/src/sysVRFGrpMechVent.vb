@@ -604,7 +604,7 @@ Public Class sysVRFGrpMechVent
 
         ' On load the fields are replaced by deserialised objects, so the component list is
         ' rebuilt from them.
-        If node.Type = XmlWrapper.XmlNodeType.Input Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
 

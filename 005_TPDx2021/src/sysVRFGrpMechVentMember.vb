@@ -216,7 +216,7 @@ Public Class sysVRFGrpMechVentMember
         node.Serialise("Fan", FanField, Me)
         node.Serialise("Damper", DamperField, Me)
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
-        If node.Type = XmlWrapper.XmlType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

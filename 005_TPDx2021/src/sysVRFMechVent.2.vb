@@ -257,7 +257,7 @@ Public Class sysVRFMechVentMember
         ' SetZone. Reordering the project's zones changes which zone a saved file points to.
         node.SerialiseIndex("Zone", Parent.Project.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = XmlNodeType.Reader Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' If loading leaves the terminal fan unset, a new default fan is created.
             ' Otherwise InitComponents would add Nothing to the list outside the UK mode.
             If FanField Is Nothing Then

@@ -607,7 +607,7 @@ Public Class sysVRFMechVent
 
     Public Overrides Sub Serialise(node As XmlWrapper)
         MyBase.Serialise(node)
-        If node.Type = tpdxEnums.XmlNodeType.xmlRead Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' After reading, the components are rebuilt from the loaded data. On write, nothing
             ' extra is done.
             InitComponents()
