@@ -227,7 +227,7 @@ Public Class HVACSystemMember
 
     <Category("BRUKL Details")>
     <DisplayName("Part L Cooling Type")>
-    <Editor(GetType(BRUKLCoolingTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
+    <Editor(GetType(BRUKLHVACCoolingTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
     Public Property CoolingConfigType() As BRUKL_ENUMS.BRUKLCoolingType
         Get
             If Not LCUKBR() Then
