@@ -106,7 +106,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("HVAC Type")>
     <Editor(GetType(BRUKLHVACTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property HVACType() As BRUKL_ENUMS.BRUKLHVACType
+    Public Property HVACType() As BRUKLHVACType
         Get
             ' Returning Nothing gives the type's default value when LCUKBR() is false, so the
             ' getter does not read the regulation object.
@@ -116,7 +116,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).HVACType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLHVACType)
+        Set(value As BRUKLHVACType)
             ' The grid is refreshed after the change so that other rows show the updated state.
             CType(RegsObject, BRUKL_System).HVACType = value
             If ActiveGrid IsNot Nothing Then
@@ -128,7 +128,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Pump Config")>
     <Editor(GetType(BRUKLPumpConfigCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property PumpConfigType() As BRUKL_ENUMS.BRUKLPumpConfigType
+    Public Property PumpConfigType() As BRUKLPumpConfigType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -136,7 +136,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).PumpConfigType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLPumpConfigType)
+        Set(value As BRUKLPumpConfigType)
             CType(RegsObject, BRUKL_System).PumpConfigType = value
         End Set
     End Property
@@ -163,14 +163,14 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Air Flow Regulation")>
     <Editor(GetType(BRUKLAirFlowRegulationTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property AirFlowRegulationType() As BRUKL_ENUMS.BRUKLAirFlowRegulationType
+    Public Property AirFlowRegulationType() As BRUKLAirFlowRegulationType
         Get
             If Not LCUKBR() Then
                 Return Nothing
             End If
             Return CType(RegsObject, BRUKL_System).AirFlowRegulationType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLAirFlowRegulationType)
+        Set(value As BRUKLAirFlowRegulationType)
             CType(RegsObject, BRUKL_System).AirFlowRegulationType = value
         End Set
     End Property
@@ -178,7 +178,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("DHW Type")>
     <Editor(GetType(BRUKLHVACDHWTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property DHWConfigType() As BRUKL_ENUMS.BRUKLDHWType
+    Public Property DHWConfigType() As BRUKLDHWType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -188,7 +188,7 @@ Public Class HVACSystemMember
             ' on it directly.
             Return CType(RegsObject, BRUKL_System).BRUKL_DHWCirc.DHWType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLDHWType)
+        Set(value As BRUKLDHWType)
             CType(RegsObject, BRUKL_System).BRUKL_DHWCirc.DHWType = value
         End Set
     End Property
@@ -196,7 +196,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Part L Heating Type")>
     <Editor(GetType(BRUKLHeatingTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property HeatingConfigType() As BRUKL_ENUMS.BRUKLHeatingType
+    Public Property HeatingConfigType() As BRUKLHeatingType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -204,7 +204,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).BRUKL_HeatCirc.HeatingType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLHeatingType)
+        Set(value As BRUKLHeatingType)
             CType(RegsObject, BRUKL_System).BRUKL_HeatCirc.HeatingType = value
         End Set
     End Property
@@ -212,7 +212,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Heat Source Type")>
     <Editor(GetType(BRUKLHeatSourceCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property HeatSourceConfigType() As BRUKL_ENUMS.BRUKLHeatSource
+    Public Property HeatSourceConfigType() As BRUKLHeatSource
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -220,7 +220,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).BRUKL_HeatCirc.HeatSource
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLHeatSource)
+        Set(value As BRUKLHeatSource)
             CType(RegsObject, BRUKL_System).BRUKL_HeatCirc.HeatSource = value
         End Set
     End Property
@@ -228,7 +228,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Part L Cooling Type")>
     <Editor(GetType(BRUKLHVACCoolingTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property CoolingConfigType() As BRUKL_ENUMS.BRUKLCoolingType
+    Public Property CoolingConfigType() As BRUKLCoolingType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -236,7 +236,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).BRUKL_CoolCirc.CoolingType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLCoolingType)
+        Set(value As BRUKLCoolingType)
             CType(RegsObject, BRUKL_System).BRUKL_CoolCirc.CoolingType = value
         End Set
     End Property
@@ -244,7 +244,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Part L SFP Type")>
     <Editor(GetType(BRUKLFanTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property FanType() As BRUKL_ENUMS.BRUKLFanType
+    Public Property FanType() As BRUKLFanType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -252,7 +252,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).FanType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLFanType)
+        Set(value As BRUKLFanType)
             CType(RegsObject, BRUKL_System).FanType = value
         End Set
     End Property
@@ -261,7 +261,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Part L Zone SFP Type (Supply/Extract)")>
     <Editor(GetType(BRUKLZoneFanTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property ZoneFanTypeSupplyExtract() As BRUKL_ENUMS.BRUKLZoneFanType
+    Public Property ZoneFanTypeSupplyExtract() As BRUKLZoneFanType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -269,7 +269,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).ZoneFanTypeSupplyExtract
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLZoneFanType)
+        Set(value As BRUKLZoneFanType)
             CType(RegsObject, BRUKL_System).ZoneFanTypeSupplyExtract = value
         End Set
     End Property
@@ -277,7 +277,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Part L Zone SFP Type (Terminal)")>
     <Editor(GetType(BRUKLZoneFanTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property ZoneFanTypeTerminal() As BRUKL_ENUMS.BRUKLZoneFanType
+    Public Property ZoneFanTypeTerminal() As BRUKLZoneFanType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -285,7 +285,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).ZoneFanTypeTerminal
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLZoneFanType)
+        Set(value As BRUKLZoneFanType)
             CType(RegsObject, BRUKL_System).ZoneFanTypeTerminal = value
         End Set
     End Property
@@ -293,7 +293,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Part L Zone SFP Type (Additional Extract)")>
     <Editor(GetType(BRUKLZoneFanTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property ZoneFanTypeAdditionalExtract() As BRUKL_ENUMS.BRUKLZoneFanType
+    Public Property ZoneFanTypeAdditionalExtract() As BRUKLZoneFanType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -301,7 +301,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).ZoneFanTypeAdditionalExtract
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLZoneFanType)
+        Set(value As BRUKLZoneFanType)
             CType(RegsObject, BRUKL_System).ZoneFanTypeAdditionalExtract = value
         End Set
     End Property
@@ -309,7 +309,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Part L Heat Recovery Type")>
     <Editor(GetType(BRUKLHeatRecTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property HeatRecType() As BRUKL_ENUMS.BRUKLHeatRecType
+    Public Property HeatRecType() As BRUKLHeatRecType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -317,7 +317,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).HeatRecType
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLHeatRecType)
+        Set(value As BRUKLHeatRecType)
             CType(RegsObject, BRUKL_System).HeatRecType = value
         End Set
     End Property
@@ -325,7 +325,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Shell or core?")>
     <Editor(GetType(BRUKLShellAssumedTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property ShellAssumedType() As BRUKL_ENUMS.BRUKLShellAssumedType
+    Public Property ShellAssumedType() As BRUKLShellAssumedType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -333,7 +333,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).ShellAssumed
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLShellAssumedType)
+        Set(value As BRUKLShellAssumedType)
             CType(RegsObject, BRUKL_System).ShellAssumed = value
         End Set
     End Property
@@ -356,7 +356,7 @@ Public Class HVACSystemMember
     <Category("BRUKL Details")>
     <DisplayName("Does the system have a HEPA Filter?")>
     <Editor(GetType(HEPAFilterTypeCombo), GetType(System.Drawing.Design.UITypeEditor))>
-    Public Property HEPAFilterType() As BRUKL_ENUMS.BRUKLHEPAFilterType
+    Public Property HEPAFilterType() As BRUKLHEPAFilterType
         Get
             If Not LCUKBR() Then
                 Return Nothing
@@ -364,7 +364,7 @@ Public Class HVACSystemMember
 
             Return CType(RegsObject, BRUKL_System).HEPAFilter
         End Get
-        Set(value As BRUKL_ENUMS.BRUKLHEPAFilterType)
+        Set(value As BRUKLHEPAFilterType)
             CType(RegsObject, BRUKL_System).HEPAFilter = value
         End Set
     End Property
@@ -533,8 +533,8 @@ Public Class HVACSystemMember
     ''' </summary>
     Public Function CalculateAnnualIntegralFanEnergy() As Double
         Dim iFanEnergy = 0
-        If Me.HVACType.Type = BRUKL_ENUMS.HvacType.CentralHeatingUsingWaterConvectors _
-            Or Me.HVACType.Type = BRUKL_ENUMS.HvacType.OtherLocalRoomHeaterFanned Then
+        If Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterConvectors _
+            Or Me.HVACType.Type = TPDx2021.HvacType.OtherLocalRoomHeaterFanned Then
             iFanEnergy = CInt(CDbl(IntegralFanRatioField) * GetAnnualHeatingDemand() / 1000.0)
         End If
         Return iFanEnergy
@@ -551,8 +551,8 @@ Public Class HVACSystemMember
             Return iFanEnergy
         End If
 
-        If Me.HVACType.Type = BRUKL_ENUMS.HvacType.CentralHeatingUsingWaterConvectors _
-            Or Me.HVACType.Type = BRUKL_ENUMS.HvacType.OtherLocalRoomHeaterFanned Then
+        If Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterConvectors _
+            Or Me.HVACType.Type = TPDx2021.HvacType.OtherLocalRoomHeaterFanned Then
             iFanEnergy = CInt(CDbl(IntegralFanRatioField) * GetMonthlyHeatingDemand(month) / 1000.0)
         End If
         Return iFanEnergy
