@@ -95,8 +95,8 @@ Public Class hcircBoilerCHP2Port
             ' place. A value of Nothing fails on the check below.
             MyBase.CHP = value
 
-            If MyBase.CHP.GroupType <> GroupType.CHP4PortSingleReverse Then
-                MyBase.CHP.GroupType = GroupType.CHP4PortSingleReverse
+            If MyBase.CHP.GroupType <> GroupType.Heating Then
+                MyBase.CHP.GroupType = GroupType.Heating
             End If
         End Set
     End Property
@@ -246,7 +246,7 @@ Public Class ccircAbs
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return GroupType.CoolingGroup
+            Return GroupType.Cooling
         End Get
     End Property
 

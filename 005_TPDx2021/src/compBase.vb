@@ -16,7 +16,7 @@ Public Class compBase
     ''' </summary>
     Private NameField As String = ""
     Private GUIDField As String = ""
-    Private GroupTypeField As Integer = tpdxEnums.GroupType.Air
+    Private GroupTypeField As Integer = 0
     Private SpecialOptionsField As Integer = 0
     Private TPDObjectPointer As Object = Nothing
 #End Region

@@ -72,10 +72,10 @@ Inherits BaseSecondaryCirculationCircuit
         Else
             Name = tpdxGlobals.RM.GetString("LBL_NewDHWCircuit")
         End If
-        Boiler.GroupType = GroupType.PrimaryOld
-        BoilerPump.GroupType = GroupType.PrimaryOld
-        Tank.GroupType = GroupType.PrimaryOld
-        GroupPump.GroupType = GroupType.PrimaryOld
+        Boiler.GroupType = 0
+        BoilerPump.GroupType = 0
+        Tank.GroupType = 0
+        GroupPump.GroupType = 0
         ' Must be created before InitComponents, which adds SHWCircuit.Pump to Components.
         SHWCircuit = New shwcircPort(Me)
         SHWCircuit.Port = Tank.BottomPort
@@ -86,12 +86,12 @@ Inherits BaseSecondaryCirculationCircuit
         Boiler.DesignDeltaT = 11
         Boiler.MinTemp = 60
         Boiler.Setpoint = 71
-        ' Every component ends up with PrimaryOld + SecondaryOld, which matches the GroupTypes
+        ' Every component ends up with DHW, which matches the GroupTypes
         ' property.
-        Boiler.GroupType += GroupType.SecondaryOld
-        BoilerPump.GroupType += GroupType.SecondaryOld
-        Tank.GroupType += GroupType.SecondaryOld
-        GroupPump.GroupType += GroupType.SecondaryOld
+        Boiler.GroupType += GroupType.DHW
+        BoilerPump.GroupType += GroupType.DHW
+        Tank.GroupType += GroupType.DHW
+        GroupPump.GroupType += GroupType.DHW
         InitComponents()
     End Sub
 
@@ -137,7 +137,7 @@ Inherits BaseSecondaryCirculationCircuit
 
     <System.ComponentModel.Browsable(False)> Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return GroupType.PrimaryOld + GroupType.SecondaryOld
+            Return 0 + GroupType.DHW
         End Get
     End Property
 

@@ -98,11 +98,11 @@ Public Class dcircBoiler2TankSHW
             Name = RM.GetString("LBL_NewDHWCircuit")
         End If
 
-        Boiler.GroupType = GroupType.HTHW
-        BoilerPump.GroupType = GroupType.HTHW
-        BoilerTank.GroupType = GroupType.HTHW
-        shwTank.GroupType = GroupType.HTHW
-        GroupPump.GroupType = GroupType.HTHW
+        Boiler.GroupType = 0
+        BoilerPump.GroupType = 0
+        BoilerTank.GroupType = 0
+        shwTank.GroupType = 0
+        GroupPump.GroupType = 0
 
         SHWCircuit = New shwcircPort(Me)
         ' The solar circuit takes its flow from the secondary tank's bottom port, numbered 2.
@@ -115,13 +115,13 @@ Public Class dcircBoiler2TankSHW
         Boiler.MinTemp = 60
         Boiler.Setpoint = 71
 
-        ' Adds a flag to the HTHW value set above, giving HTHW + ColdWaterSupply to match
+        ' Adds the DHW flag to the 0 set above, to match
         ' GroupTypes.
-        Boiler.GroupType += GroupType.ColdWaterSupply
-        BoilerPump.GroupType += GroupType.ColdWaterSupply
-        BoilerTank.GroupType += GroupType.ColdWaterSupply
-        shwTank.GroupType += GroupType.ColdWaterSupply
-        GroupPump.GroupType += GroupType.ColdWaterSupply
+        Boiler.GroupType += GroupType.DHW
+        BoilerPump.GroupType += GroupType.DHW
+        BoilerTank.GroupType += GroupType.DHW
+        shwTank.GroupType += GroupType.DHW
+        GroupPump.GroupType += GroupType.DHW
 
 
         InitComponents()
@@ -180,7 +180,7 @@ Public Class dcircBoiler2TankSHW
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return GroupType.HTHW + GroupType.ColdWaterSupply
+            Return 0 + GroupType.DHW
         End Get
     End Property
 

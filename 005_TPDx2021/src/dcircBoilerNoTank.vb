@@ -28,14 +28,14 @@ Public Class dcircBoilerNoTank
         Else
             Name = RM.GetString("LBL_NewDHWCircuit")
         End If
-        ' The types are reset to Unspec before H is added, so the result is always Unspec + H and
+        ' The types are reset to 0 before DHW is added, so the result is always DHW and
         ' matches GroupTypes instead of accumulating.
-        BoilerField.GroupType = GroupType.Unspec
-        PumpField.GroupType = GroupType.Unspec
+        BoilerField.GroupType = 0
+        PumpField.GroupType = 0
         Boiler.DesignDeltaT = 0
         Boiler.MinTemp = 60
-        BoilerField.GroupType += GroupType.H
-        PumpField.GroupType += GroupType.H
+        BoilerField.GroupType += GroupType.DHW
+        PumpField.GroupType += GroupType.DHW
         InitComponents()
     End Sub
     Public Overrides Sub InitComponents()
@@ -64,7 +64,7 @@ Public Class dcircBoilerNoTank
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return GroupType.Unspec + GroupType.H
+            Return 0 + GroupType.DHW
         End Get
     End Property
     <Browsable(False)>

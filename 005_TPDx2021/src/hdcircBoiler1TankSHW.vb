@@ -88,13 +88,13 @@ Public Class hdcircBoiler1TankSHW
         SHWCircuit.Pump.Name = tpdxGlobals.RM.GetString("LBL_SHWPump")
 
         ' Each GroupType is reset before flags are added with +=, so running this again cannot add
-        ' a flag twice. The boiler carries both Heating and Domestic because it serves both loops.
-        DHWCircuit.GroupPump.GroupType = tpdxEnums.GroupType.None
-        HeatingCircuit.Boiler.GroupType = tpdxEnums.GroupType.None
-        HeatingCircuit.Pump.GroupType = tpdxEnums.GroupType.None
-        DHWCircuit.GroupPump.GroupType += tpdxEnums.GroupType.Domestic
+        ' a flag twice. The boiler carries both Heating and DHW because it serves both loops.
+        DHWCircuit.GroupPump.GroupType = 0
+        HeatingCircuit.Boiler.GroupType = 0
+        HeatingCircuit.Pump.GroupType = 0
+        DHWCircuit.GroupPump.GroupType += tpdxEnums.GroupType.DHW
         HeatingCircuit.Boiler.GroupType += tpdxEnums.GroupType.Heating
-        HeatingCircuit.Boiler.GroupType += tpdxEnums.GroupType.Domestic
+        HeatingCircuit.Boiler.GroupType += tpdxEnums.GroupType.DHW
         HeatingCircuit.Pump.GroupType += tpdxEnums.GroupType.Heating
 
         InitComponents()
@@ -163,7 +163,7 @@ Public Class hdcircBoiler1TankSHW
     <System.ComponentModel.Browsable(False)> Public Overrides ReadOnly Property GroupTypes() As Integer
         Get
             ' Hidden from property grids; this is the combined set of flags the circuit serves.
-            Return tpdxEnums.GroupType.None + tpdxEnums.GroupType.Domestic + tpdxEnums.GroupType.Heating
+            Return 0 + tpdxEnums.GroupType.DHW + tpdxEnums.GroupType.Heating
         End Get
     End Property
 

@@ -42,17 +42,17 @@ Public Class hdcircBoiler2TankSHW
 		shwCircField.Pump.Name = RM.GetString("LBL_SHWPump")
 
 		'	get rid of all except modelling?
-		dcircField.GroupPump.GroupType = tpdxEnums.GroupType.Modelling
-		hcircField.Boiler.GroupType = tpdxEnums.GroupType.Modelling
-		hcircField.Pump.GroupType = tpdxEnums.GroupType.Modelling
+		dcircField.GroupPump.GroupType = 0
+		hcircField.Boiler.GroupType = 0
+		hcircField.Pump.GroupType = 0
 
 		'	pump modelling and UCKBR
-		dcircField.GroupPump.GroupType += tpdxEnums.GroupType.UKBR
+		dcircField.GroupPump.GroupType += tpdxEnums.GroupType.DHW
 		'	boiler modelling, UK13 and UKBR
-		hcircField.Boiler.GroupType += tpdxEnums.GroupType.SimpleEfficiency
-		hcircField.Boiler.GroupType += tpdxEnums.GroupType.UKBR
+		hcircField.Boiler.GroupType += tpdxEnums.GroupType.Heating
+		hcircField.Boiler.GroupType += tpdxEnums.GroupType.DHW
 		'	Pump modelling and UK13
-		hcircField.Pump.GroupType += tpdxEnums.GroupType.SimpleEfficiency
+		hcircField.Pump.GroupType += tpdxEnums.GroupType.Heating
 
 		InitComponents()
 	End Sub
@@ -110,7 +110,7 @@ Public Class hdcircBoiler2TankSHW
 	Overrides ReadOnly Property GroupTypes As Integer
 		Get
 			' The union of the flags given to the boiler and pumps in Init.
-			Return tpdxEnums.GroupType.Modelling + tpdxEnums.GroupType.UKBR + tpdxEnums.GroupType.SimpleEfficiency
+			Return 0 + tpdxEnums.GroupType.DHW + tpdxEnums.GroupType.Heating
 		End Get
 	End Property
 	Private hcircField As hcircBoilerPort = Nothing

@@ -40,15 +40,15 @@ Public Class hdcircBoilerCHPTank
         dcircField.SecondaryPump.Name = RM.GetString("LBL_DHWGroupPump")
         ' GroupType is reset to None before the flags are added, so running Init again does not
         ' add them twice. The CHP serves both DHW and heating.
-        hcircField.CHP.GroupType = tpdxEnums.GroupType.None
+        hcircField.CHP.GroupType = 0
         hcircField.CHP.GroupType += tpdxEnums.GroupType.DHW
         hcircField.CHP.GroupType += tpdxEnums.GroupType.Heating
         hcircField.CHP.SizeMethod = tpdxEnums.CHPSizeMethod.DHW
         hcircField.CHP.SizeFraction = 1.0
-        hcircField.Boiler.GroupType = tpdxEnums.GroupType.None
+        hcircField.Boiler.GroupType = 0
         hcircField.Boiler.GroupType += tpdxEnums.GroupType.Heating
         hcircField.Boiler.Setpoint = 71.0
-        dcircField.Boiler.GroupType = tpdxEnums.GroupType.None
+        dcircField.Boiler.GroupType = 0
         dcircField.Boiler.GroupType += tpdxEnums.GroupType.DHW
         dcircField.Boiler.Setpoint = 71.0
         dcircField.Boiler.MinTemp = 60.0
@@ -105,7 +105,7 @@ Public Class hdcircBoilerCHPTank
     <System.ComponentModel.Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes() As Integer
         Get
-            Return tpdxEnums.GroupType.None + tpdxEnums.GroupType.DHW + tpdxEnums.GroupType.Heating
+            Return 0 + tpdxEnums.GroupType.DHW + tpdxEnums.GroupType.Heating
         End Get
     End Property
 

@@ -71,20 +71,20 @@ Inherits BaseCircuit
 		HeatingCircuit.Pump.Name = RM.GetString("LBL_HeatSidePump")
 		DHWCircuit.GroupPump.Name = RM.GetString("LBL_DHWSidePump")
 
-		DHWCircuit.GroupPump.GroupType = GroupType.Primary
+		DHWCircuit.GroupPump.GroupType = 0
 
-		HeatingCircuit.Boiler.GroupType = GroupType.Primary
-		HeatingCircuit.Pump.GroupType = GroupType.Primary
+		HeatingCircuit.Boiler.GroupType = 0
+		HeatingCircuit.Pump.GroupType = 0
 
 		HeatingCircuit.Boiler.MinTemp = 60
 		HeatingCircuit.Boiler.Setpoint = 71
 
 		' Flags are combined by addition, so each may be added only once. Init runs only from the
 		' constructors.
-		DHWCircuit.GroupPump.GroupType += GroupType.PrimaryBoilerS
-		HeatingCircuit.Boiler.GroupType += GroupType.PrimaryBoilerW
-		HeatingCircuit.Boiler.GroupType += GroupType.PrimaryBoilerS
-		HeatingCircuit.Pump.GroupType += GroupType.PrimaryBoilerW
+		DHWCircuit.GroupPump.GroupType += GroupType.DHW
+		HeatingCircuit.Boiler.GroupType += GroupType.Heating
+		HeatingCircuit.Boiler.GroupType += GroupType.DHW
+		HeatingCircuit.Pump.GroupType += GroupType.Heating
 
 		InitComponents()
 	End Sub
@@ -141,7 +141,7 @@ Inherits BaseCircuit
 Public Overrides ReadOnly Property GroupTypes As Integer
 		Get
 			' Must equal the sum of the flags given to the components in Init.
-			Return (GroupType.Primary + GroupType.PrimaryBoilerS + GroupType.PrimaryBoilerW)
+			Return (0 + GroupType.DHW + GroupType.Heating)
 		End Get
 	End Property
 
