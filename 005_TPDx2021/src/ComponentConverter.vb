@@ -108,14 +108,14 @@ Public Class ComponentConverter
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_SupplyTemperatureReset")
-                                If tpdxGlobals.LaunchClient = vendorIDs.TG AndAlso coolc.UsesExtraOption(2) Then
+                                If tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.Systems AndAlso coolc.UsesExtraOption(2) Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_ResetTemperatureIncrease")
                                 ' This needs option 2 as well as option 1, so the reset increase
                                 ' appears only together with Supply Temperature Reset above, and
-                                ' only for the TG launch client.
-                                If tpdxGlobals.LaunchClient = vendorIDs.TG AndAlso coolc.UsesExtraOption(1) AndAlso coolc.UsesExtraOption(2) Then
+                                ' only for the Systems launch client.
+                                If tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.Systems AndAlso coolc.UsesExtraOption(1) AndAlso coolc.UsesExtraOption(2) Then
                                     list.Add(pd)
                                 End If
                         End Select
@@ -183,11 +183,11 @@ Public Class ComponentConverter
                             Case tpdxGlobals.RM.GetString("LBL_HeatGainFactor")
                                 If Not LCUKBR() Then list.Add(pd)
                             Case tpdxGlobals.RM.GetString("LBL_DeltaT")
-                                ' The temperature difference needs a Sized fan with static
+                                ' The temperature difference needs a Sized fan with Delta-T
                                 ' terminal sizing, plus either ShowFlow or non-static sizing, and
                                 ' it is hidden under LCUKBR().
                                 If fType = tpdxEnums.FanType.Sized AndAlso
-                               Not LCUKBR() AndAlso (fn.ShowFlow OrElse Not fn.IsStaticSizing) AndAlso fn.TerminalFanSizeType = tpdxEnums.TerminalFanSizeType.Static Then
+                               Not LCUKBR() AndAlso (fn.ShowFlow OrElse Not fn.IsStaticSizing) AndAlso fn.TerminalFanSizeType = tpdxEnums.FanSizeMethod.DeltaT Then
 
                                     list.Add(pd)
                                 End If
@@ -202,7 +202,7 @@ Public Class ComponentConverter
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_SupplyPressureReset")
-                                If tpdxGlobals.LaunchClient = vendorIDs.TG AndAlso fn.UsesExtraOption(2) Then
+                                If tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.Systems AndAlso fn.UsesExtraOption(2) Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_ExtractFanIsRemote")
@@ -335,10 +335,10 @@ Public Class ComponentConverter
                             Case tpdxGlobals.RM.GetString("LBL_HeatLossMethod")
                                 list.Add(pd)
                             Case tpdxGlobals.RM.GetString("LBL_DesignHeatLoss")
-                                ' Static insulation shows Design Heat Loss, and Value shows
+                                ' Sized insulation shows Design Heat Loss, and Value shows
                                 ' conductivity and thickness instead. Any other size type shows
                                 ' none of the three.
-                                If ts.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Static Then
+                                If ts.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_InsulationConductivity")
@@ -470,7 +470,7 @@ Public Class ComponentConverter
                             Case tpdxGlobals.RM.GetString("LBL_AirFlowWaterFlowRatio")
                                 ' The AshraeNPO-only fields appear only for that tower type.
                                 ' Setpoint, wet bulb, range, version and approach always show.
-                                If npo.NPOTowerType = tpdxEnums.NPOTowerType.AshraeNPO Then
+                                If npo.NPOTowerType <> tpdxEnums.NPOVersion.NotAshrae Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_CoolingSetpoint")
@@ -480,7 +480,7 @@ Public Class ComponentConverter
                             Case tpdxGlobals.RM.GetString("LBL_DesignRange")
                                 list.Add(pd)
                             Case tpdxGlobals.RM.GetString("LBL_DesignWaterFlowRate")
-                                If npo.NPOTowerType = tpdxEnums.NPOTowerType.AshraeNPO Then
+                                If npo.NPOTowerType <> tpdxEnums.NPOVersion.NotAshrae Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_FanModeTwoAirFlowRate")
@@ -489,23 +489,23 @@ Public Class ComponentConverter
                                 ' appears for any other value. An NPO tower therefore always shows
                                 ' one side or the other. The test is an exact Double comparison,
                                 ' so the stored value must be exactly -2000.0.
-                                If npo.NPOTowerType = tpdxEnums.NPOTowerType.AshraeNPO AndAlso npo.AirWaterFlowRatio = -2000.0 Then
+                                If npo.NPOTowerType <> tpdxEnums.NPOVersion.NotAshrae AndAlso npo.AirWaterFlowRatio = -2000.0 Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_FanModeTwoRatio")
-                                If npo.NPOTowerType = tpdxEnums.NPOTowerType.AshraeNPO AndAlso npo.AirWaterFlowRatio <> -2000.0 Then
+                                If npo.NPOTowerType <> tpdxEnums.NPOVersion.NotAshrae AndAlso npo.AirWaterFlowRatio <> -2000.0 Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_MaxAirFlowRate")
-                                If npo.NPOTowerType = tpdxEnums.NPOTowerType.AshraeNPO AndAlso npo.AirWaterFlowRatio = -2000.0 Then
+                                If npo.NPOTowerType <> tpdxEnums.NPOVersion.NotAshrae AndAlso npo.AirWaterFlowRatio = -2000.0 Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_MinimumApproach")
-                                If npo.NPOTowerType = tpdxEnums.NPOTowerType.AshraeNPO Then
+                                If npo.NPOTowerType <> tpdxEnums.NPOVersion.NotAshrae Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_SFP")
-                                If npo.NPOTowerType = tpdxEnums.NPOTowerType.AshraeNPO Then
+                                If npo.NPOTowerType <> tpdxEnums.NPOVersion.NotAshrae Then
                                     list.Add(pd)
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_AshraeNPOVersion")

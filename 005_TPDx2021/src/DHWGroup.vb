@@ -14,7 +14,7 @@ Public Class DHWGroup
     Public Sub New(ByVal pl As Plantroom)
         MyBase.New(pl)
         Name = RM.GetString("LBL_NewDHWGroup")
-        TypeField = tpdxEnums.CircuitType.DHW_CIRCUIT
+        TypeField = tpdxEnums.GroupType.DHW
         RegsObject = New BRUKL_DHWCirc
         DesignDeltaT = 50
 
@@ -41,7 +41,7 @@ restart:
     Public Sub New(ByVal circ As BaseCircuit)
         MyBase.New(circ)
         Name = RM.GetString("LBL_NewDHWGroup")
-        TypeField = tpdxEnums.CircuitType.DHW_CIRCUIT
+        TypeField = tpdxEnums.GroupType.DHW
         RegsObject = New BRUKL_DHWCirc
         DesignDeltaT = 50
 

@@ -12,7 +12,7 @@ Public Class ElecGroup
         MyBase.New(pl)
         FuelSource = Nothing
         Name = RM.GetString("LBL_NewElectricalGroup")
-        TypeField = tpdxEnums.CircuitType.ELECTRIC_CIRCUIT
+        TypeField = tpdxEnums.GroupType.Electrical
         ' Each clash increases the counter and restarts the scan, so the final name is checked
         ' against every group.
         Dim nc As Integer = 0

@@ -10,7 +10,7 @@ Public Class FuelGroup
         MyBase.New(pl)
         FuelSource = Nothing
         Name = RM.GetString("LBL_NewFuelGroup")
-        TypeField = tpdxEnums.CircuitType.FUEL_CIRCUIT
+        TypeField = tpdxEnums.GroupType.Fuel
         Dim nc As Integer = 0
 restart:
         For Each g As FuelGroup In pl.FuelGroups

@@ -37,7 +37,7 @@ Implements IXmlSerialise
     <Browsable(False)>
     Public Overridable ReadOnly Property TypeStr As String
         Get
-            If LaunchClient = TPDClient.TPDImporter Then
+            If LaunchClient = LaunchClientType.Systems Then
                 Return RM.GetString("LBL_Imported")
             Else        'This allows desc to work in export 
                 Return RM.GetString("LBL_UnassignedNoGaps")

@@ -114,11 +114,11 @@ Public Class HVACSystem
     Protected ZonesField As New Collections.ObjectModel.Collection(Of Zone)
 
     ''' <summary>
-    ''' Only runs for the importer client and only when the system has zones; otherwise the plant
+    ''' Only runs for the Systems client and only when the system has zones; otherwise the plant
     ''' objects are left as they are.
     ''' </summary>
     Public Overridable Sub Export(plant As TPD.PlantRoom)
-        If LaunchClient = TPDClient.TPDImporter Then
+        If LaunchClient = LaunchClientType.Systems Then
             ' Count is used as a Boolean, so any non-zero count passes.
             If Zones.Count Then
                 For Each com In Components

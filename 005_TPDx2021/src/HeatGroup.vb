@@ -15,7 +15,7 @@ Public Class HeatGroup
     Public Sub New(ByVal pl As Plantroom)
         MyBase.New(pl)
         Name = RM.GetString("LBL_NewHeatingGroup")
-        TypeField = tpdxEnums.CircuitType.HEATING_CIRCUIT
+        TypeField = tpdxEnums.GroupType.Heating
         RegsObject = New BRUKL_HeatCirc
         ' Same search as the other groups: each clash increases the counter and restarts the scan,
         ' so with "X" and "X 1" taken the result is "X 2".
@@ -38,7 +38,7 @@ restart:
     Public Sub New(ByVal circ As BaseCircuit)
         MyBase.New(circ)
         Name = RM.GetString("LBL_NewHeatingGroup")
-        TypeField = tpdxEnums.CircuitType.HEATING_CIRCUIT
+        TypeField = tpdxEnums.GroupType.Heating
         RegsObject = New BRUKL_HeatCirc
     End Sub
 

@@ -112,9 +112,9 @@ Imports EDSL.Controls
             ' tell the form we have started
             ReportProgress(MSG_STARTING, 0)
 
-            ' In standalone mode the host's document is reused. It is only released after saving
+            ' In the Systems client the host's document is reused. It is only released after saving
             ' when it was created here.
-            If LaunchClient = clientType.ctStandalone Then
+            If LaunchClient = LaunchClientType.Systems Then
                 tpdDoc = activeDoc
             Else
                 tpdDoc = Nothing
@@ -415,7 +415,7 @@ Imports EDSL.Controls
                 'Zones inc. foam systems
                 If theZone.ZoneGroups.Count = 1 AndAlso theZone.ZoneGroups.First.IsSystem Then
                     If theZone.System IsNot Nothing Then
-                        If theZone.System.Type <> sysNone Then
+                        If theZone.System.Type <> sysUnassigned Then
                             ' Plant room system and component indexes are 1-based.
                             For i As Integer = 1 To pRoom.GetSystemCount
                                 Dim sys = pRoom.GetSystem(i)
@@ -776,9 +776,9 @@ Imports EDSL.Controls
                 tpdDoc.Save()
             End If
 
-            ' activeDoc belongs to the host, so it is only detached in standalone mode, not
+            ' activeDoc belongs to the host, so it is only detached in the Systems client, not
             ' released.
-            If LaunchClient <> clientType.ctStandalone Then FileAccess.ClearCOMObject(tpdDoc)
+            If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
             tpdDoc = Nothing
 
             ' A cancel that arrives after saving still reports -1, even though the file has been

@@ -66,7 +66,7 @@ Public Class ccircOneChiller : Inherits BaseCircuit
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return tpdxEnums.GroupTypeMasks.Cooling
+            Return tpdxEnums.GroupType.Cooling
         End Get
     End Property
 

@@ -80,7 +80,7 @@ Public Class compOptimiser
         Get
             Dim desc As String = ""
             Select Case BehaviourField
-                Case tpdxEnums.MixingBoxType.FreshAirOnly
+                Case tpdxEnums.MixingBoxType.MixingBox
                     desc = RM.GetString("LBL_FreshAirOnly")
                 Case tpdxEnums.MixingBoxType.Optimiser
                     desc = RM.GetString("LBL_Optimiser")
@@ -91,7 +91,7 @@ Public Class compOptimiser
             ' A string that matches neither label leaves BehaviourField unchanged.
             Dim bTp As String = value
             If bTp = RM.GetString("LBL_FreshAirOnly") Then
-                BehaviourField = tpdxEnums.MixingBoxType.FreshAirOnly
+                BehaviourField = tpdxEnums.MixingBoxType.MixingBox
             ElseIf bTp = RM.GetString("LBL_Optimiser") Then
                 BehaviourField = tpdxEnums.MixingBoxType.Optimiser
             End If
@@ -371,18 +371,18 @@ Public Class compOptimiser
             Dim val As String = ""
             ' SpecialOptions is compared with exact equality rather than UsesExtraOption. If any
             ' other bit is also set, the getter returns "" and the setter stores 0.
-            If SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffDryBulb Then
+            If SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffDryBulb Then
                 val = Converter.GetStringByValue(HighLimitShutoffField, 21, 0, -1)
-            ElseIf SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffEnthalpy Then
+            ElseIf SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffEnthalpy Then
                 val = Converter.GetStringByValue(HighLimitShutoffField, 161, 0, -1)
             End If
             Return val
         End Get
         Set(value As String)
             Dim val As Double = 0
-            If SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffDryBulb Then
+            If SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffDryBulb Then
                 val = Converter.GetValueByString(value, 21, -1, 0)
-            ElseIf SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffEnthalpy Then
+            ElseIf SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffEnthalpy Then
                 val = Converter.GetValueByString(value, 161, -1, 0)
             End If
             HighLimitShutoffField = val
@@ -392,9 +392,9 @@ Public Class compOptimiser
     Public Property ShutoffTypeSelect() As String
         Get
             Dim desc As String = ""
-            If SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffDryBulb Then
+            If SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffDryBulb Then
                 desc = RM.GetString("LBL_Drybulb")
-            ElseIf SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffEnthalpy Then
+            ElseIf SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffEnthalpy Then
                 desc = RM.GetString("LBL_Enthalpy")
             End If
             Return desc
@@ -403,9 +403,9 @@ Public Class compOptimiser
             ' Assigning SpecialOptions outright replaces every other bit in the mask with the
             ' chosen shutoff type.
             If value = RM.GetString("LBL_Drybulb") Then
-                SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffDryBulb
+                SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffDryBulb
             ElseIf value = RM.GetString("LBL_Enthalpy") Then
-                SpecialOptions = tpdxEnums.MixingBoxSpecial.HighLimitShutoffEnthalpy
+                SpecialOptions = tpdxEnums.ExtraMixingBoxOption.ShutoffEnthalpy
             End If
         End Set
     End Property

@@ -52,7 +52,7 @@ Public Class hcircBoilerPort : Inherits hcircOneBoiler
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return tpdxEnums.GroupTypeMasks.Heating
+            Return tpdxEnums.GroupType.Heating
         End Get
     End Property
 

@@ -325,8 +325,8 @@ Public Class npoSZVAV
                 SetupASCtrl(ctrlExLow, tpdxEnums.CtrlSetup.TempLowZero, Member.Optimiser.HighLimitShutoff, 0.01)
             End If
             ' The default behaviour set in SetupMember is MixingBox, so this minimum applies only
-            ' when Behaviour has been changed to Ret.
-            If Member.Optimiser.Behaviour = tpdxEnums.MixingBoxType.Ret Then
+            ' when Behaviour has been changed to Optimiser.
+            If Member.Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then
                 ctrlExLow.Min = 1
             End If
 
@@ -348,7 +348,7 @@ Public Class npoSZVAV
             SetupASCtrl(ctrlCoolCoil, tpdxEnums.CtrlSetup.ThermUL, -0.25, 0.25)
 
             'define max warm air for extra options set 2
-            If Member.CoolingCoil.UsesExtraOption(tpdxEnums.CoolingCoilExtraOption.DehumidifyDewpoint) Then
+            If Member.CoolingCoil.UsesExtraOption(tpdxEnums.ExtraCoolCoilOption.SupplyTempReset) Then
                 cc.MinimumOffcoil.ClearModifiers()
                 Dim mmt As TPD.ProfileDataModifierTable = cc.MinimumOffcoil.AddModifierTable()
                 mmt.Multiplier = TPD.tpdProfileDataModifierMultiplier.tpd_PDM_Addition

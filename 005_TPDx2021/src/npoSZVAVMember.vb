@@ -10,8 +10,8 @@ Public Class npoSZVAVMember
         Init()
         ' Init must run first, because the coil field stays Nothing until it has been created
         ' there.
-        CoolingCoil.SetExtraOption(tpdxEnums.CoolingCoilOptions.AllowHumidification, True)
-        CoolingCoil.SetExtraOption(tpdxEnums.CoolingCoilOptions.AllowDehumidification, False)
+        CoolingCoil.SetExtraOption(tpdxEnums.ExtraCoolCoilOption.SupplyTempReset, True)
+        CoolingCoil.SetExtraOption(tpdxEnums.ExtraCoolCoilOption.SupplyTempReset_Visible, False)
         CoolingCoil.DehumDewpoint = tpdxMisc.DeltaT_CfromF(5)
     End Sub
 

@@ -796,7 +796,7 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
 
     ''' <summary>
     ''' bInit stays set for the whole handler, including ExpandAllGridItems, so grid item changes
-    ''' made here open no editor. Only circuits whose GroupTypes is not GroupNone go to the grid.
+    ''' made here open no editor. Only circuits whose GroupTypes is not 0 go to the grid.
     ''' </summary>
     Private Sub tvwCircuits_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tvwCircuits.SelectionChanged
         bInit = True
@@ -807,7 +807,7 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
                     testNode = DirectCast(testNode.Parent, CircuitNode)
                 End If
                 Dim testCircuit As BaseCircuit = testNode.Tag.Circuit
-                If testCircuit.GroupTypes <> tpdxEnums.eGroupType.GroupNone Then
+                If testCircuit.GroupTypes <> 0 Then
                     pgCircuit.SelectedObject = testCircuit
                 Else
                     pgCircuit.SelectedObject = Nothing
@@ -842,9 +842,9 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
             End If
         Next
 
-        ' In the local client, VRF member cooling coils still pointing at a removed group are
+        ' In the Systems client, VRF member cooling coils still pointing at a removed group are
         ' detached here too, since they never appear as rows.
-        If tpdxGlobals.LaunchClient = Tools.Server_Type.local Then
+        If tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.Systems Then
             For Each node As TreeNodeAdv In nodelist
                 Dim cnode As CircuitNode = DirectCast(node.Tag, CircuitNode)
 

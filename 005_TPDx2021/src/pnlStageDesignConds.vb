@@ -321,7 +321,7 @@ Public Class pnlStageDesignConds
                                     End If
                                     ' Marks central-system components as imported, for the IsMulti
                                     ' rule applied on drop.
-                                    If sys.Type = SystemType.Central Then
+                                    If sys.Type = SystemType.sysUnassigned Then
                                         dxc.Imported = True
                                     End If
                                     If dxcls.DesignCondition IsNot Nothing Then
@@ -362,7 +362,7 @@ Public Class pnlStageDesignConds
                                 Dim htcls As compZoneHeating = DirectCast(comp, compZoneHeating)
                                 If htcls.Duty = RM.GetString("LBL_Sized") Then
                                     Dim htc As New DesNode(False, sys.Name & ": " & htcls.Name, imgs.Images("zh"), htcls)
-                                    If sys.Type = SystemType.Central Then
+                                    If sys.Type = SystemType.sysUnassigned Then
                                         htc.Imported = True
                                     End If
                                     If htcls.DesignCondition IsNot Nothing Then
@@ -387,7 +387,7 @@ Public Class pnlStageDesignConds
                                 If TypeOf (comp) IsNot compPreHeat OrElse DirectCast(comp, compPreHeat).Enabled Then
                                     If htcls.Duty = RM.GetString("LBL_Sized") Then
                                         Dim htc As New DesNode(False, sys.Name & ": " & htcls.Name, imgs.Images("hc"), htcls)
-                                        If sys.Type = SystemType.Central Then
+                                        If sys.Type = SystemType.sysUnassigned Then
                                             htc.Imported = True
                                         End If
                                         If htcls.DesignCondition IsNot Nothing Then
@@ -423,7 +423,7 @@ Public Class pnlStageDesignConds
                                 Dim cbcls As compChilledBeam = DirectCast(comp, compChilledBeam)
                                 If cbcls.Duty = RM.GetString("LBL_Sized") Then
                                     Dim cbc As New DesNode(False, sys.Name & ": " & cbcls.Name, imgs.Images("cc"), cbcls)
-                                    If sys.Type = SystemType.Central Then
+                                    If sys.Type = SystemType.sysUnassigned Then
                                         cbc.Imported = True
                                     End If
                                     If cbcls.DesignCondition IsNot Nothing Then
@@ -458,7 +458,7 @@ Public Class pnlStageDesignConds
                                         Else
                                             dxc = New DesNode(False, memb.Zone.Name & ": " & dxcls.Name, imgs.Images("cc"), dxcls)
                                         End If
-                                        If sys.Type = SystemType.Central Then
+                                        If sys.Type = SystemType.sysUnassigned Then
                                             dxc.Imported = True
                                         End If
                                         If dxcls.DesignCondition IsNot Nothing Then
@@ -490,7 +490,7 @@ Public Class pnlStageDesignConds
                                     Dim htcls As compZoneHeating = DirectCast(comp, compZoneHeating)
                                     If htcls.Duty = RM.GetString("LBL_Sized") Then
                                         Dim htc As New DesNode(False, memb.Zone.Name & ": " & htcls.Name, imgs.Images("zh"), htcls)
-                                        If sys.Type = SystemType.Central Then
+                                        If sys.Type = SystemType.sysUnassigned Then
                                             htc.Imported = True
                                         End If
                                         If htcls.DesignCondition IsNot Nothing Then
@@ -521,7 +521,7 @@ Public Class pnlStageDesignConds
                                             Else
                                                 htc = New DesNode(False, memb.Zone.Name & ": " & htcls.Name, imgs.Images("hc"), htcls)
                                             End If
-                                            If sys.Type = SystemType.Central Then
+                                            If sys.Type = SystemType.sysUnassigned Then
                                                 htc.Imported = True
                                             End If
                                             If htcls.DesignCondition IsNot Nothing Then
@@ -560,7 +560,7 @@ Public Class pnlStageDesignConds
                                     Dim cbcls As compChilledBeam = DirectCast(comp, compChilledBeam)
                                     If cbcls.Duty = RM.GetString("LBL_Sized") Then
                                         Dim cbc As New DesNode(False, memb.Zone.Name & ": " & cbcls.Name, imgs.Images("cc"), cbcls)
-                                        If sys.Type = SystemType.Central Then
+                                        If sys.Type = SystemType.sysUnassigned Then
                                             cbc.Imported = True
                                         End If
                                         If cbcls.DesignCondition IsNot Nothing Then

@@ -10,12 +10,12 @@ Partial Public Class pnlStageFuelSources
 #Region "Form Functions"
 
     ''' <summary>
-    ''' In Model launch, re-links imported fuel sources to the custom fuel sources by GUID, then
+    ''' In UKBRStudio launch, re-links imported fuel sources to the custom fuel sources by GUID, then
     ''' builds the custom menu. Otherwise the fixed fuel source menu is used. Always returns True.
     ''' </summary>
     Public Overrides Function Initialise(ByVal proj As Model) As Boolean
         TheProject = proj
-        If LaunchClient = tpdxEnums.LaunchType.Model Then
+        If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
             'Check all fuel sources are  defined custom fuelsources or not 
             For Each fs In TheProject.Plantroom.FuelSources
                 ' Only imported sources that are not yet linked and have a GUID are matched. The

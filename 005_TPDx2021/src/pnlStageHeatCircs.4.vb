@@ -99,7 +99,7 @@ Partial Public Class pnlStageHeatCircs
                 Dim bc As BaseCircuit = aNode.Tag.Circuit
                 ' With no circuit, the comparison is Nothing, which If treats as False. Both
                 ' heating-only and missing circuits leave the property grid empty.
-                If bc?.GroupTypes <> tpdxEnums.CircuitGroupSet.HeatingOnly Then
+                If bc?.GroupTypes <> tpdxEnums.GroupType.Heating Then
                     pgCircuit.SelectedObject = bc
                 Else
                     pgCircuit.SelectedObject = Nothing
@@ -134,9 +134,9 @@ Partial Public Class pnlStageHeatCircs
                 Exit Sub
             End If
         Next
-        ' Only the project client holds systems. VRF heating and pre-heat coils linked to a group
+        ' Only the Systems client holds systems. VRF heating and pre-heat coils linked to a group
         ' being deleted are unlinked by reference.
-        If LaunchClient = tpdxEnums.ProgramType.ptProject Then
+        If LaunchClient = tpdxEnums.LaunchClientType.Systems Then
             For Each tn As EDSL.Controls.Tree.TreeNodeAdv In alNodes
                 aNode = CType(tn.Tag, CircuitNode)
                 If aNode.IsGroup = False Then aNode = CType(aNode.Parent, CircuitNode)

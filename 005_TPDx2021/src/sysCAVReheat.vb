@@ -435,9 +435,9 @@ Public Class sysCAVReheat
             CoolingGroupCombiner.AddDayType(dt)
             CoolGroup.AddDayType(dt)
             ExchangerCtrl.AddDayType(dt)
-            ' Under LCUKBR, an on/off mixing box gets no day types on its controller. Every other
+            ' Under LCUKBR, a plain mixing box gets no day types on its controller. Every other
             ' controller always gets all of them.
-            If Not (LCUKBR() AndAlso Optimiser.Behaviour = MixingBoxType.OnOff) Then
+            If Not (LCUKBR() AndAlso Optimiser.Behaviour = MixingBoxType.MixingBox) Then
                 TPDOptimiserCtrl.AddDayType(dt)
             End If
         Next
@@ -513,7 +513,7 @@ Public Class sysCAVReheat
         Optimiser.TPDObject.ScheduleMode = TPD.tpdOptimiserScheduleMode.tpdOptimiserOccValue1
         ' The schedule is set first and then removed for an on/off mixing box, so that box ends
         ' with no schedule but keeps the schedule mode set above.
-        If Optimiser.Behaviour = MixingBoxType.OnOff Then
+        If Optimiser.Behaviour = MixingBoxType.MixingBox Then
             Optimiser.TPDObject.RemoveSchedule()
         End If
     End Sub

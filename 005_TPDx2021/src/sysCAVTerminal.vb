@@ -443,8 +443,8 @@ Public Class sysCAVTerminal
             exchangerOnOffControl.AddDayType(_daytype)
 
             ' The mixing box controller gets no day types when LCUKBR is set and the behaviour is
-            ' MinFreshAir. In every other case it gets all of them.
-            If Not LCUKBR() OrElse Not Optimiser.Behaviour = tpdxEnums.MixingBoxType.MinFreshAir Then
+            ' MixingBox. In every other case it gets all of them.
+            If Not LCUKBR() OrElse Not Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then
                 mixingBoxArc.AddDayType(_daytype)
             End If
         Next

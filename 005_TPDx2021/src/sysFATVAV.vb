@@ -562,7 +562,7 @@ Public Class sysFATVAV
                 ctrlNotCooling.AddDayType(dayType)
                 ctrlMinman.AddDayType(dayType)
                 ctrlMax.AddDayType(dayType)
-                If Not Optimiser.Behaviour = MixingBoxType.None Then
+                If Not Optimiser.Behaviour = MixingBoxType.MixingBox Then
                     filterTemp.AddDayType(dayType)
                 End If
                 If FreshAirFan.UsesExtraOption(1) Then
@@ -660,12 +660,12 @@ Public Class sysFATVAV
 
         ''' <summary>
         ''' The schedule is always attached in on/off mode and then removed again when the mixing
-        ''' box behaviour is None.
+        ''' box behaviour is MixingBox.
         ''' </summary>
         Public Overrides Sub ApplyOccupancySchedule(sched As TPD.PlantSchedule)
             Optimiser.TPDObject.SetSchedule(sched)
             Optimiser.TPDObject.ScheduleMode = TPD.tpdOptimiserScheduleMode.tpdOptimiserScheduleModeOnOff
-            If Optimiser.Behaviour = MixingBoxType.None Then
+            If Optimiser.Behaviour = MixingBoxType.MixingBox Then
                 Optimiser.TPDObject.RemoveSchedule()
             End If
         End Sub

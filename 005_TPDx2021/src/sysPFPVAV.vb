@@ -566,8 +566,8 @@ Public Class sysPFPVAV
             Else
                 SetupASCtrl(c2, tpdxEnums.CtrlSetup.TempLowZero, Optimiser.HighLimitShutoff, 0.01)
             End If
-            ' For AsPerDayType the outdoor controller output never drops below 1.
-            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.AsPerDayType Then
+            ' For Optimiser the outdoor controller output never drops below 1.
+            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then
                 c2.Min = 1.0
             End If
             Dim s3 As TPD.SensorArc = cr2.AddSensorArc(eMBr)
@@ -618,7 +618,7 @@ Public Class sysPFPVAV
                 cr1.AddDayType(dt)
             Else
                 ' The mixing box controller gets no day types for AsPerDayType.
-                If Not Optimiser.Behaviour = tpdxEnums.MixingBoxType.AsPerDayType Then
+                If Not Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then
                     ctrmb.AddDayType(dt)
                 End If
             End If
@@ -717,7 +717,7 @@ Public Class sysPFPVAV
         If IsAshrae = True Then
             Optimiser.TPDObject.ScheduleMode = TPD.tpdOptimiserScheduleMode.tpdOptimiserScheduleModeEnthalpy
         End If
-        If Optimiser.Behaviour = tpdxEnums.MixingBoxType.AsPerDayType Then
+        If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then
             Optimiser.TPDObject.RemoveSchedule()
         End If
     End Sub

@@ -662,8 +662,8 @@ Public Class sysVAV
                 SetupASCtrl(asVavController, tpdxEnums.CtrlSetup.TempLowZero, Optimiser.HighLimitShutoff, 0.01)
             End If
 
-            ' A minimum of 1 on this controller applies only to the ASHRAE mixing box behaviour.
-            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Ashrae Then CType(asVavController, TPD.IController).Min = 1
+            ' A minimum of 1 on this controller applies only to the optimiser mixing box behaviour.
+            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then CType(asVavController, TPD.IController).Min = 1
 
             Dim actTrhEx As TPD.SensorArc = CType(asSysController, TPD.IController).AddSensorArc(ductExFan)
             CType(asSysController, TPD.IController).SensorArc1 = actTrhEx
@@ -718,7 +718,7 @@ Public Class sysVAV
             Else
                 ' controller is created only when the system is not ASHRAE. The Behaviour check
                 ' further limits which of those controllers get day types.
-                If Optimiser.Behaviour <> tpdxEnums.MixingBoxType.Ashrae Then CType(controller, TPD.IController).AddDayType(tpdDayType)
+                If Optimiser.Behaviour <> tpdxEnums.MixingBoxType.Optimiser Then CType(controller, TPD.IController).AddDayType(tpdDayType)
             End If
         Next i
 
@@ -905,7 +905,7 @@ Public Class sysVAV
 
         If Me.IsAshrae Then Optimiser.TPDObject.ScheduleMode = TPD.tpdOptimiserScheduleMode.tpdOptimiserFollowScheduleMass
 
-        If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Ashrae Then Optimiser.TPDObject.RemoveSchedule()
+        If Optimiser.Behaviour = tpdxEnums.MixingBoxType.Optimiser Then Optimiser.TPDObject.RemoveSchedule()
 
     End Sub
 
