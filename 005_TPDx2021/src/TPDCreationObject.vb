@@ -576,7 +576,7 @@ Imports EDSL.Controls
                     If Not hvacSys.ExcludeFromExport Then
 
                         Select Case hvacSys.Type
-                            Case sysCAVRooftop, sysChilledCeilingChilledBeam, sysDisplacementVent, sysFancoil, sysMechVent, sysMixedMode, sysVRF, sysVRFMechVent, sysFancoilHeatingOnly
+                            Case SystemType.sysCAVRooftop, SystemType.sysChilledCeilingChilledBeam, SystemType.sysDisplacementVent, SystemType.sysFancoil, SystemType.sysMechVent, SystemType.sysMixedMode, SystemType.sysVRF, SystemType.sysVRFMechVent, SystemType.sysFancoilHeatingOnly
 
                                 For Each member In hvacSys.Members
                                     OccupancySchedule = tpdDoc.EnergyCentre.GetSchedule(member.TypeStr & " - " & member.Zone.Name & " - Occupancy Schedule")
@@ -588,7 +588,7 @@ Imports EDSL.Controls
                                     member.SetOperableHours(SystemSchedule)
                                 Next
 
-                            Case sysNatVent, sysVRFGrpMechVent, sysExtractOnly
+                            Case SystemType.sysNatVent, SystemType.sysVRFGrpMechVent, SystemType.sysExtractOnly
                                 OccupancySchedule = tpdDoc.EnergyCentre.GetSchedule(hvacSys.TypeStr & " - " & hvacSys.Name & " - Occupancy Schedule")
                                 tasAssert(OccupancySchedule IsNot Nothing)
                                 hvacSys.ApplyOccupancySchedule(OccupancySchedule)
@@ -597,7 +597,7 @@ Imports EDSL.Controls
                                 tasAssert(SystemSchedule IsNot Nothing)
                                 hvacSys.SetOperableHours(SystemSchedule)
 
-                            Case sysFATVAV, sysVAV, sysCAVTerminal
+                            Case SystemType.sysFATVAV, SystemType.sysVAV, SystemType.sysCAVTerminal
                                 '// Terminal systems apply the occupancy and operable hours from within the parent system. The zone schedule will 
                                 '// handle control of the terminals and so the terminals will not have custom schedules applied.
 
@@ -618,7 +618,7 @@ Imports EDSL.Controls
                                     member.ApplyOccupancySchedule(ZoneSchedule)
                                 Next
 
-                            Case sysCAVReheat, sysMechVentRecirc
+                            Case SystemType.sysCAVReheat, SystemType.sysMechVentRecirc
                                 OccupancySchedule = tpdDoc.EnergyCentre.GetSchedule(hvacSys.TypeStr & " - " & hvacSys.Name & " - Occupancy Schedule")
                                 tasAssert(OccupancySchedule IsNot Nothing)
                                 hvacSys.ApplyOccupancySchedule(OccupancySchedule)
@@ -634,7 +634,7 @@ Imports EDSL.Controls
 
                         End Select
 
-                        If hvacSys.Type = sysDisplacementVent Then
+                        If hvacSys.Type = SystemType.sysDisplacementVent Then
                             ' The heating and cooling coil schedules are created once, for the
                             ' first displacement vent system, and shared by every later one.
                             If DV_Heating_Schedule Is Nothing AndAlso DV_Cooling_Schedule Is Nothing Then
@@ -691,11 +691,11 @@ Imports EDSL.Controls
 
                 For Each hvacSys In modelfield.Systems
                     Select Case hvacSys.Type
-                        Case sysCAVRooftop, sysChilledCeilingChilledBeam, sysFancoil, sysMechVent, sysMixedMode, sysVRF, sysVRFMechVent, sysFancoilHeatingOnly, sysChilledBeamGrp, sysBaseline1, sysBaseline2, sysBaseline3, sysBaseline4, sysBaseline9, sysBaseline10, sysBaseline11, sysBaseline12, sysBaseline13
+                        Case SystemType.sysCAVRooftop, SystemType.sysChilledCeilingChilledBeam, SystemType.sysFancoil, SystemType.sysMechVent, SystemType.sysMixedMode, SystemType.sysVRF, SystemType.sysVRFMechVent, SystemType.sysFancoilHeatingOnly, SystemType.sysChilledBeamGrp, sysBaseline1, sysBaseline2, sysBaseline3, sysBaseline4, sysBaseline9, sysBaseline10, sysBaseline11, sysBaseline12, sysBaseline13
                             For Each member In hvacSys.Members
                                 member.ApplyOccupancySchedule(OccupancySchedule)
                             Next
-                        Case sysDisplacementVent
+                        Case SystemType.sysDisplacementVent
                             ' The fan schedule is created once and shared by all displacement vent
                             ' systems.
                             If DV_Fan_Schedule Is Nothing Then
@@ -707,24 +707,24 @@ Imports EDSL.Controls
                             For Each member In hvacSys.Members
                                 CType(member, sysDisplacementVentMember).ApplyOccupancySchedule(DV_Fan_Schedule)
                             Next
-                        Case sysNatVent, sysExtractOnly
+                        Case SystemType.sysNatVent, SystemType.sysExtractOnly
                             hvacSys.ApplyOccupancySchedule(OccupancySchedule)
-                        Case sysFATVAV, sysPFPVAV, sysCAVTerminal, sysVRFGrpMechVent, sysBaseline6, sysBaseline8
+                        Case SystemType.sysFATVAV, SystemType.sysPFPVAV, SystemType.sysCAVTerminal, SystemType.sysVRFGrpMechVent, sysBaseline6, sysBaseline8
                             hvacSys.ApplyOccupancySchedule(OccupancySchedule)
                             For Each member In hvacSys.Members
                                 member.ApplyOccupancySchedule(ZoneSchedule)
                             Next
-                        Case sysCAVReheat, sysMechVentRecirc
+                        Case SystemType.sysCAVReheat, SystemType.sysMechVentRecirc
                             hvacSys.ApplyOccupancySchedule(OccupancySchedule)
                             For Each member In hvacSys.Members
                                 member.ApplyOccupancySchedule(OccupancySchedule)
                             Next
-                        Case sysVAV, sysBaseline5, sysBaseline7, sysBaseline9Multi, sysBaseline10Multi
+                        Case SystemType.sysVAV, sysBaseline5, sysBaseline7, sysBaseline9Multi, sysBaseline10Multi
                             hvacSys.ApplyOccupancySchedule(OccupancySchedule)
                             For Each member In hvacSys.Members
                                 member.ApplyOccupancySchedule(ZoneSchedule)
                             Next
-                        Case sysFancoilGrp
+                        Case SystemType.sysFancoilGrp
                             hvacSys.ApplyOccupancySchedule(OccupancySchedule)
                             For Each member In hvacSys.Members
                                 member.ApplyOccupancySchedule(ZoneSchedule)
