@@ -5,7 +5,7 @@ Public Module EnumPumpConfigHelperMethods
 	''' <summary>
 	''' Converts the enum value to its full display name.
 	''' </summary>
-	Public Function ToFullString(ByVal value As EnumPumpConfig) As String
+	<System.Runtime.CompilerServices.Extension> Public Function ToFullString(ByVal value As EnumPumpConfig) As String
 		' A value with no Case below, such as an integer cast to the enum, yields an empty string.
 		Dim result As String = ""
 		' A new enum member needs a Case here, or its label shows blank.

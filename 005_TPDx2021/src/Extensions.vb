@@ -1,9 +1,9 @@
 ''' <summary>
 ''' Each helper sits in its own module but shares the name ToFullString, so a bare
-''' ToFullString(value) call resolves by the argument's enum type.
+''' ToFullString(value) call or value.ToFullString resolves by the enum type.
 ''' </summary>
 Public Module PanelEfficiencyMethodHelperMethods
-    Public Function ToFullString(value As PanelEfficiencyMethod) As String
+    <System.Runtime.CompilerServices.Extension> Public Function ToFullString(value As PanelEfficiencyMethod) As String
         ' Members without a Case return this empty string.
         ToFullString = ""
 
@@ -17,7 +17,7 @@ Public Module PanelEfficiencyMethodHelperMethods
 End Module
 
 Public Module PanelCalcTypeHelperMethods
-    Public Function ToFullString(value As PanelCalcType) As String
+    <System.Runtime.CompilerServices.Extension> Public Function ToFullString(value As PanelCalcType) As String
         ToFullString = ""
 
         Select Case value
@@ -37,7 +37,7 @@ Public Module PVOverShadingHelperMethods
     ''' Labels come from resources and follow the current UI language. Unlisted values return the
     ''' empty string.
     ''' </summary>
-    Public Function ToFullString(value As PVOverShading) As String
+    <System.Runtime.CompilerServices.Extension> Public Function ToFullString(value As PVOverShading) As String
         ToFullString = ""
 
         Select Case value
@@ -58,7 +58,7 @@ Public Module PVVentStrategyHelperMethods
     ''' Labels come from resources and follow the current UI language. Unlisted values return the
     ''' empty string.
     ''' </summary>
-    Public Function ToFullString(value As PVVentStrategy) As String
+    <System.Runtime.CompilerServices.Extension> Public Function ToFullString(value As PVVentStrategy) As String
         ToFullString = ""
 
         Select Case value
@@ -73,7 +73,7 @@ Public Module PVVentStrategyHelperMethods
 End Module
 
 Public Module PVModuleTypeHelperMethods
-    Public Function ToFullString(value As PVModuleType) As String
+    <System.Runtime.CompilerServices.Extension> Public Function ToFullString(value As PVModuleType) As String
         ToFullString = ""
 
         Select Case value
@@ -100,7 +100,7 @@ Public Module TankInsulationHelperMethods
     ''' Labels here are fixed English literals, not resource lookups, so they do not change with the
     ''' UI language. Unlisted values return the empty string.
     ''' </summary>
-    Public Function ToFullString(value As TankInsulation) As String
+    <System.Runtime.CompilerServices.Extension> Public Function ToFullString(value As TankInsulation) As String
 
         Select Case value
             Case TankInsulation.UninsulatedVessel

@@ -93,7 +93,7 @@ Public Class FuelSourceDefaults
             End If
         End Get
     End Property
-    <Category("Fuel Source"), Browsable(True)> Public Overridable Property Type As FuelType
+    <Category("Fuel Source"), Browsable(True)> Public Overridable Property Type As FuelType Implements IFuelSource.Type
         Get
             Return _TypeField
         End Get

@@ -72,7 +72,7 @@ Public Class FuelSourceTPDImport
         End Get
     End Property
 
-    Public ReadOnly Property Type() As tpdxEnums.FuelType
+    Public ReadOnly Property Type() As tpdxEnums.FuelType Implements TPDx2021.IFuelSource.Type
         Get
             Return tpdxEnums.FuelType.Imported
         End Get
@@ -103,6 +103,13 @@ Public Class FuelSourceTPDImport
         Get
             ' All twelve monthly factors are fixed at 1.0, whatever AnnualPEFactor returns.
             Return New Double() {1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0}
+        End Get
+    End Property
+
+    Public ReadOnly Property MonthlyCO2Factors() As Double() Implements TPDx2021.IFuelSource.MonthlyCO2Factors
+        Get
+            ' The TPD fuel source holds one factor, so every month takes it.
+            Return Enumerable.Repeat(CO2Factor, 12).ToArray()
         End Get
     End Property
 

@@ -5,7 +5,7 @@ Public Module HvacTypeHelperMethods
 	''' <summary>
 	''' Converts the enum value to its full display name.
 	''' </summary>
-	Public Function ToFullString(ByVal value As HvacType) As String
+	<System.Runtime.CompilerServices.Extension> Public Function ToFullString(ByVal value As HvacType) As String
 		' Any value without a Case below returns an empty string rather than throwing.
 		Dim result As String = ""
 		' These names are fixed English text, not looked up through RM like the grid labels, so

@@ -299,6 +299,7 @@ Public Interface IFuelSource
     ReadOnly Property MonthlyPEFactors() As Double()
     ReadOnly Property GUID() As String
     ReadOnly Property Name() As String
+    ReadOnly Property Type() As tpdxEnums.FuelType
     Property TPDObject() As TPD.FuelSource
     Property PowerFactorCorrection() As Double
     Sub Export(ByVal ec As TPD.EnergyCentre)
