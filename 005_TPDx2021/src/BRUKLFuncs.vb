@@ -98,7 +98,7 @@ Public Module BRUKLFuncs
         Select Case value
             Case hvacTypeFan.NoCentralMechVentAssociated : hvacTypeFanToString = "No central mechanical ventilation associated with the system"
             Case hvacTypeFan.NoEquivalentSystem : hvacTypeFanToString = "No equivalent system in the Building Services Guide"
-            Case hvacTypeFan.NoCMVnPTiAD : hvacTypeFanToString = "No central mechanical ventilation or there may be some other problem with finding the equivalent system type in Approved Document L - Volume 2"
+            Case hvacTypeFan.NoCentralMechVentNoEquivalentSystem : hvacTypeFanToString = "No central mechanical ventilation or there may be some other problem with finding the equivalent system type in Approved Document L - Volume 2"
             Case hvacTypeFan.NBcmvhc : hvacTypeFanToString = "New Buildings - central balanced mechanical ventilation with heating and cooling"
             Case hvacTypeFan.NBaocs : hvacTypeFanToString = "New Buildings - all other central mechanical ventilation systems"
             Case hvacTypeFan.NBcmvho : hvacTypeFanToString = "New Buildings - central mechanical ventilation including heating only"

@@ -51,7 +51,7 @@ Public Class BRUKL_System
         Get
             ' Reading this getter never returns Nothing. When unset, it creates a default with no
             ' heating or cooling and keeps it, so later reads return that same object.
-            If HVACTypeField Is Nothing Then HVACTypeField = New BRUKLHVACType(HvacType.NoHeatingOrCooling)
+            If HVACTypeField Is Nothing Then HVACTypeField = New BRUKLHVACType(TPDx2021.HvacType.NoHeatingOrCooling)
             Return HVACTypeField
         End Get
         Set(value As BRUKLHVACType)

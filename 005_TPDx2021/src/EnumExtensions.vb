@@ -3,7 +3,7 @@
 ''' </summary>
 Public Module EnumExtensions
     <Runtime.CompilerServices.Extension>
-    <System.Runtime.CompilerServices.Extension> Public Function ToFullString(type As tpdxEnums.FuelType) As String
+    Public Function ToFullString(type As tpdxEnums.FuelType) As String
 
         ' Every enum member needs its own Case here. A member added to FuelType without one throws
         ' NotImplementedException at display time, not at build time.

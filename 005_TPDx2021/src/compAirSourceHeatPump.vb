@@ -425,7 +425,7 @@ Public Class compAirSourceHeatPump
             ashp = CType(obj, PlantRoom).AddAirSourceHeatPump()
         Else
             ashp = CType(obj, AirSourceHeatPump)
-            Dim p As PlantRoom = ashp.GetPlantRoom()
+            Dim p As TPD.PlantRoom = ashp.GetPlantRoom()
         End If
 
         ashp.Name = Name

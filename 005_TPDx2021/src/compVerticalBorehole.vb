@@ -325,7 +325,7 @@ End Property
 	Public Overrides Function Export(ByVal obj As Object, ByVal bAdd As Boolean) As Object
 
 		Dim gr As GroundSource
-		Dim j As PlantRoom
+		Dim j As TPD.PlantRoom
 
 		If bAdd Then
 			gr = CType(obj, PlantRoom).AddGroundSource()

@@ -32,7 +32,7 @@ Public Class npoOneZoneCAVMember
         Optimiser.Name = RM.GetString("LBL_MixingBox")
         PreHeatCoil.Name = RM.GetString("LBL_PreHeatCoil")
 
-        FreshAirFan.FanType = FanType.Sized
+        FreshAirFan.FanType = tpdxEnums.FanType.Sized
         ExtractFan.FanType = FanType.Sized
 
         Optimiser.HighLimitShutoff = -1000.0

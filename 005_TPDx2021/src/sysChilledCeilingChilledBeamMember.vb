@@ -43,7 +43,7 @@ Public Class sysChilledCeilingChilledBeamMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = HvacType.ActiveChilledBeams
+        HVACType.Type = TPDx2021.HvacType.ActiveChilledBeams
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         Me.DemandControlType.Type = TPDx2021.DemandControlType.None
 

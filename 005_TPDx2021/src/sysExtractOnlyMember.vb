@@ -35,7 +35,7 @@ Public Class sysExtractOnlyMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        Me.HVACType.Type = HvacType.CentralHeatingUsingWaterRadiators
+        Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx2021.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.Pacsdt

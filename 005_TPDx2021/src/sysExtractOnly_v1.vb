@@ -114,7 +114,7 @@ Public Class sysExtractOnly_v1
         End If
     End Sub
 
-    Public Overrides Sub Export(plant As PlantRoom)
+    Public Overrides Sub Export(plant As TPD.PlantRoom)
         ' Under UKBR, each member gets its own zone, fan and junction chain. Otherwise, one zone,
         ' fan and junction template is grouped and repeated once per member.
         If LCUKBR() = True Then
@@ -124,7 +124,7 @@ Public Class sysExtractOnly_v1
         End If
     End Sub
 
-    Sub ExportUKBR(plant As PlantRoom)
+    Sub ExportUKBR(plant As TPD.PlantRoom)
         Dim sys = plant.AddSystem()
         ' Recording the exported system's GUID lets RetreieveResults check it is reading the
         ' matching system later.
@@ -172,7 +172,7 @@ Public Class sysExtractOnly_v1
         Next
     End Sub
 
-    Sub ExportOther(plant As PlantRoom)
+    Sub ExportOther(plant As TPD.PlantRoom)
         Dim sys = plant.AddSystem()
         GUID = sys.GUID
 
@@ -385,7 +385,7 @@ Public Class sysExtractOnlyMember_v1
 
     Public Overrides Sub InitBRUKL()
 
-        Me.HVACType.Type = HvacType.CentralHeatingUsingWaterRadiators
+        Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         Me.PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         Me.DemandControlType.Type = TPDx2021.DemandControlType.None
         Me.CoolingConfigType.Type = hvacTypeCooling.Pacsdt

@@ -195,7 +195,7 @@ Public Class sysFancoilGrp
         End If
     End Sub
 
-    Public Overrides Sub Export(ByVal plant As PlantRoom)
+    Public Overrides Sub Export(ByVal plant As TPD.PlantRoom)
         'flow rate is shared
         ExtractFan.FlowRate = FreshAirFan.FlowRate
         ' The band starts wide: the coolest upper limit and the warmest lower limit across all

@@ -38,7 +38,7 @@ Public Class sysFancoilGrpMember
     Public Overrides Sub InitBRUKL()
         ' Default compliance-report categories for a fan-coil member; these can be changed
         ' afterwards.
-        HVACType.Type = HvacType.Fancoil
+        HVACType.Type = TPDx2021.HvacType.Fancoil
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
 
         Me.DemandControlType.Type = TPDx2021.DemandControlType.None

@@ -82,11 +82,11 @@ Public Class sysMechVent
                 If Members.Count > 0 Then
                     Dim FirstMember As sysMechVentMember = Members.First
                     zmem.Description = FirstMember.Description
-                    zmem.ExtractFan = FirstMember.ExtractFan.Clone(zmem)
-                    zmem.FreshAirFan = FirstMember.FreshAirFan.Clone(zmem)
-                    zmem.Exchanger = FirstMember.Exchanger.Clone(zmem)
-                    zmem.ZoneHeating = FirstMember.ZoneHeating.Clone(zmem)
-                    zmem.PreHeatCoil = FirstMember.PreHeatCoil.Clone(zmem)
+                    zmem.ExtractFan = FirstMember.ExtractFan.Clone(zmem, Nothing, Nothing)
+                    zmem.FreshAirFan = FirstMember.FreshAirFan.Clone(zmem, Nothing, Nothing)
+                    zmem.Exchanger = FirstMember.Exchanger.Clone(zmem, Nothing, Nothing)
+                    zmem.ZoneHeating = FirstMember.ZoneHeating.Clone(zmem, Nothing, Nothing)
+                    zmem.PreHeatCoil = FirstMember.PreHeatCoil.Clone(zmem, Nothing, Nothing)
                     If FirstMember.ExtractFan.ElecGroup IsNot Nothing Then zmem.ExtractFan.ElecGroup = FirstMember.ExtractFan.ElecGroup
                     If FirstMember.FreshAirFan.ElecGroup IsNot Nothing Then zmem.FreshAirFan.ElecGroup = FirstMember.FreshAirFan.ElecGroup
                     If FirstMember.PreHeatCoil.HeatingGroup IsNot Nothing Then zmem.PreHeatCoil.HeatingGroup = FirstMember.PreHeatCoil.HeatingGroup
@@ -141,10 +141,10 @@ Public Class sysMechVent
             tpdSystem.Name = TypeStr + " - " + zmem.Zone.Name
             Dim JunIn As TPD.Junction = tpdSystem.AddJunction()
             Dim JunOut As TPD.Junction = tpdSystem.AddJunction()
-            Dim tpdExchanger As TPD.Exchanger = zmem.Exchanger.Export(tpdSystem)
-            Dim FreshAirFan As TPD.Fan = zmem.FreshAirFan.Export(tpdSystem)
-            Dim ExtractFan As TPD.Fan = zmem.ExtractFan.Export(tpdSystem)
-            Dim Zone As TPD.SystemZone = zmem.Zone.Export(tpdSystem)
+            Dim tpdExchanger As TPD.Exchanger = zmem.Exchanger.Export(tpdSystem, True)
+            Dim FreshAirFan As TPD.Fan = zmem.FreshAirFan.Export(tpdSystem, True)
+            Dim ExtractFan As TPD.Fan = zmem.ExtractFan.Export(tpdSystem, True)
+            Dim Zone As TPD.SystemZone = zmem.Zone.Export(tpdSystem, True)
             tpdExchanger.Flags = tpdExchanger.Flags Or TPD.tpdExchangerFlags.bmHasCasing
             JunIn.SetPosition(100, 110)
             JunOut.SetPosition(100, 190)
@@ -158,7 +158,7 @@ Public Class sysMechVent
             JunOut.SetDirection(TPD.tpdDirection.tpdDirectionDown)
             Dim preheat As TPD.HeatingCoil = Nothing
             If zmem.PreHeatCoil.Enabled Then
-                preheat = zmem.PreHeatCoil.Export(tpdSystem)
+                preheat = zmem.PreHeatCoil.Export(tpdSystem, True)
                 preheat.SetPosition(130, 100)
                 ' Preheat sits between the inlet junction and exchanger port 1, so it warms
                 ' outdoor air before heat recovery.
@@ -176,7 +176,7 @@ Public Class sysMechVent
             tpdSystem.AddDuct(tpdExchanger, 2, JunOut, 1)
             retduct.AddNode(730, 110)
             retduct.AddNode(730, 210)
-            zmem.ZoneHeating.Export(Zone)
+            zmem.ZoneHeating.Export(Zone, True)
             CType(zmem.ZoneHeating.TPDObject, TPD.Radiator).Duty.RemoveDesignCondition(plant.GetEnergyCentre.GetNullDesignCondition)
         Next
 
@@ -191,7 +191,7 @@ Public Class sysMechVent
         Dim zmem As sysMechVentMember = Members(0)
         Dim JunIn As TPD.Junction = tpdSystem.AddJunction()
         Dim JunOut As TPD.Junction = tpdSystem.AddJunction()
-        Dim tpdExchanger As TPD.Exchanger = zmem.Exchanger.Export(tpdSystem)
+        Dim tpdExchanger As TPD.Exchanger = zmem.Exchanger.Export(tpdSystem, True)
         Dim FreshAirFan As TPD.Fan = tpdSystem.AddFan()
         Dim ExtractFan As TPD.Fan = tpdSystem.AddFan()
         Dim Zone As TPD.SystemZone = tpdSystem.AddSystemZone()
@@ -204,7 +204,7 @@ Public Class sysMechVent
         ExtractFan.SetDirection(TPD.tpdDirection.tpdDirectionDown)
         JunOut.SetDirection(TPD.tpdDirection.tpdDirectionDown)
         If zmem.PreHeatCoil.Enabled Then
-            preheat = zmem.PreHeatCoil.Export(tpdSystem)
+            preheat = zmem.PreHeatCoil.Export(tpdSystem, True)
             preheat.SetPosition(130, 100)
             tpdSystem.AddDuct(JunIn, 1, preheat, 1)
             tpdSystem.AddDuct(preheat, 1, tpdExchanger, 1)

@@ -42,7 +42,7 @@ Public Class sysMechVentMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.type = HvacType.CentralHeatingUsingWaterRadiators
+        HVACType.type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         PumpConfigType.type = EnumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.type = TPDx2021.DemandControlType.None
         CoolingConfigType.type = hvacTypeCooling.VCCCACLessEqual750

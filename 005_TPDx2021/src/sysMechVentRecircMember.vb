@@ -34,7 +34,7 @@ Public Class sysMechVentRecircMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        Me.HVACType.Type = HvacType.CentralHeatingUsingAirDistribution
+        Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingAirDistribution
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx2021.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.VCCCACLessEqual750

@@ -110,7 +110,7 @@ Public Class sysNatVent
             End If
         End If
     End Sub
-    Public Overrides Sub Export(plant As PlantRoom)
+    Public Overrides Sub Export(plant As TPD.PlantRoom)
         If LCUKBR() Then
             ExportUKBR(plant)
         Else
@@ -121,7 +121,7 @@ Public Class sysNatVent
     ''' Exports one system zone per member, stacked at x = 220 and 100 apart from y = 50. For
     ''' example, the third member is placed at y = 250.
     ''' </summary>
-    Public Sub ExportUKBR(plant As PlantRoom)
+    Public Sub ExportUKBR(plant As TPD.PlantRoom)
         Dim sys As TPD.System = plant.AddSystem
         sys.Name = TypeStr & " - " & Name
         GUID = sys.GUID
@@ -133,7 +133,7 @@ Public Class sysNatVent
 
         For Each mem As sysNatVentMember In Members
             tpdZone = mem.Zone.Export(sys, True)
-            mem.ZoneHeating.Export(tpdZone)
+            mem.ZoneHeating.Export(tpdZone, True)
 
             CType(mem.ZoneHeating.TPDObject, TPD.Radiator).Duty.RemoveDesignCondition(plant.GetEnergyCentre.GetNullDesignCondition)
 
@@ -152,7 +152,7 @@ Public Class sysNatVent
     ''' <summary>
     ''' Exports a single template zone inside a group whose multiplicity equals the member count.
     ''' </summary>
-    Public Sub ExportOther(plant As PlantRoom)
+    Public Sub ExportOther(plant As TPD.PlantRoom)
         Dim sys As TPD.System = plant.AddSystem
         sys.Name = TypeStr & " - " & Name
         GUID = sys.GUID
@@ -168,7 +168,7 @@ Public Class sysNatVent
             ' Group components are addressed from 1, so members 0, 1 and 2 map to components 1, 2
             ' and 3.
             Dim sysZone = mem.Zone.Export(grp.GetComponent(Members.IndexOf(mem) * 1 + 1), False)
-            Dim tpdHeater As TPD.Radiator = mem.ZoneHeating.Export(sysZone)
+            Dim tpdHeater As TPD.Radiator = mem.ZoneHeating.Export(sysZone, True)
             tpdHeater.Duty.RemoveDesignCondition(plant.GetEnergyCentre.GetNullDesignCondition)
             tpdZone.Flags = tpdZone.Flags And (Not 4)
         Next

@@ -27,7 +27,7 @@ Public Class sysNatVentMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = HvacType.CentralHeatingUsingWaterRadiators
+        HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx2021.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.Pacsdt

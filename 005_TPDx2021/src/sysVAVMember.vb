@@ -38,7 +38,7 @@ Public Class sysVAVMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = HvacType.SingleDuctVAV
+        HVACType.Type = TPDx2021.HvacType.SingleDuctVAV
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
 
         DemandControlType.Type = TPDx2021.DemandControlType.None

@@ -44,7 +44,7 @@ Public Class sysVRFGrpMechVentMember
         End If
     End Sub
     Public Overrides Sub InitBRUKL()
-        Me.HVACType.Type = HvacType.CentralHeatingUsingAirDistribution
+        Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingAirDistribution
         Me.PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         Me.DemandControlType.Type = TPDx2021.DemandControlType.None
         Me.CoolingConfigType.Type = hvacTypeCooling.VCCCACLessEqual750

@@ -80,7 +80,7 @@ Public Class sysVRFMechVentMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = HvacType.SplitOrMultiSplitSystem
+        HVACType.Type = TPDx2021.HvacType.SplitOrMultiSplitSystem
         PumpConfigType.Type = EnumPumpConfig.CSP
         Me.DemandControlType.Type = TPDx2021.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.VRFS
