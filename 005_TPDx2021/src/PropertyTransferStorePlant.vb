@@ -30,8 +30,8 @@ Public Class PropertyTransferStorePlant
     Public Property BoilerSet As Boolean = False
     Public Property BoilerSupplyTempReset As Boolean
     Public Property BoilerControlStrategy As BoilerControlStrategy
-    Public Property BoilerProfiles As BoilerProfilesObject
-    Public Property BoilerCustomProfiles As BoilerProfilesObject
+    Public Property BoilerProfiles As compBoiler.BoilerProfilesObject
+    Public Property BoilerCustomProfiles As compBoiler.BoilerProfilesObject
     Public Property BoilerNewDistrictHeating As Boolean
 
     ' Solar Hot Water

@@ -160,7 +160,7 @@ Inherits BaseSecondaryCirculationCircuit
         End Set
     End Property
 
-    <tpdxAttributes.OurCategory("LBL_Circuit")> <tpdxAttributes.OurDisplayName("LBL_CircuitLength")> Public Property CircuitLengthConv As String
+    <OurCategory("LBL_Circuit")> <OurDisplayName("LBL_CircuitLength")> Public Property CircuitLengthConv As String
         Get
             Return tpdxGlobals.Converter.GetStringByValue(CircuitLength, TasConv.TasConvMeasurements.UnitsLength, 0, -1)
         End Get

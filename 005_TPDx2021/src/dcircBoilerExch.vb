@@ -212,7 +212,7 @@ Public Overrides ReadOnly Property GroupTypes() As Integer
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Overrides Function Clone(ByVal parent As BaseCircuit, ByVal srcs As Dictionary(Of IFuelSource, IFuelSource), ByVal renews As Dictionary(Of Renewables.Renewable, Renewables.Renewable), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As BaseCircuit
+    Public Overrides Function Clone(ByVal parent As BaseCircuit, ByVal srcs As Dictionary(Of IFuelSource, IFuelSource), ByVal renews As Dictionary(Of Renewable, Renewable), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As BaseCircuit
         Dim res As New dcircBoilerExch(parent)
         res.BRUKL_HVACMonitoring = BRUKL_HVACMonitoring
         res.Name = Name

@@ -357,7 +357,7 @@ Public Class hcircBoilerCHPPort
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Overrides Function Clone(ByVal parent As BaseCircuit, ByVal srcs As Dictionary(Of IFuelSource, IFuelSource), ByVal renews As Dictionary(Of Renewables.Renewable, Renewables.Renewable), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As BaseCircuit
+    Public Overrides Function Clone(ByVal parent As BaseCircuit, ByVal srcs As Dictionary(Of IFuelSource, IFuelSource), ByVal renews As Dictionary(Of Renewable, Renewable), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As BaseCircuit
         ' The heat group is mapped through grps, not copied, and grps must contain the current
         ' group or the lookup throws. Components are cloned with the new circuit as their parent.
         Dim res As New hcircBoilerCHPPort(parent)

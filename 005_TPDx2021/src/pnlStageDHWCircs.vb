@@ -858,7 +858,7 @@ Public Class pnlStageDHWCircs
             ' constructed.
             DHWG = New DHWGroup(TheProject.Plantroom)
 
-            Dim SysCirc As New compInterface.dcircBoilerNoTank(TheProject.Plantroom, DHWG)
+            Dim SysCirc As New dcircBoilerNoTank(TheProject.Plantroom, DHWG)
 
             TheProject.Plantroom.Circuits.Add(SysCirc)
 
@@ -1553,16 +1553,16 @@ Public Class pnlStageDHWCircs
         bInit = True
         For Each g As BaseGroup In grps
             Dim circ As BaseCircuit = Nothing
-            If g.GetType Is GetType(compInterface.DHWGroup) Then
+            If g.GetType Is GetType(DHWGroup) Then
                 Select Case type
                     Case CircuitType.D_OneBoiler
-                        circ = New compInterface.dcircBoilerNoTank(TheProject.Plantroom, CType(g, compInterface.DHWGroup))
+                        circ = New dcircBoilerNoTank(TheProject.Plantroom, CType(g, DHWGroup))
                     Case CircuitType.D_BoilerTank
-                        circ = New compInterface.dcircBoilerTank(TheProject.Plantroom, CType(g, compInterface.DHWGroup))
+                        circ = New dcircBoilerTank(TheProject.Plantroom, CType(g, DHWGroup))
                     Case CircuitType.D_BoilerTankSHW
-                        circ = New compInterface.dcircBoiler1TankSHW(TheProject.Plantroom, CType(g, compInterface.DHWGroup), New compInterface.SHWPanel(TheProject.Plantroom))
+                        circ = New dcircBoiler1TankSHW(TheProject.Plantroom, CType(g, DHWGroup), New SHWPanel(TheProject.Plantroom))
                     Case CircuitType.D_Boiler2TankSHW
-                        circ = New compInterface.dcircBoiler2TankSHW(TheProject.Plantroom, CType(g, compInterface.DHWGroup), New compInterface.SHWPanel(TheProject.Plantroom))
+                        circ = New dcircBoiler2TankSHW(TheProject.Plantroom, CType(g, DHWGroup), New SHWPanel(TheProject.Plantroom))
                 End Select
             End If
 
