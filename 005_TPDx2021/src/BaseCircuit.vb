@@ -95,12 +95,12 @@ Public Class BaseCircuit
     <Browsable(False)> <OurCategory("LBL_Circuit")> <OurDisplayName("LBL_CircuitLength")> _
     Public Property CircuitLengthConv As String
         Get
-            Return Converter.GetStringByValue(CircuitLength, eUnitType.ut_Circulation_Pipe_Length, 0, -1)
+            Return Converter.GetStringByValue(CircuitLength, 12, 0, -1)
         End Get
         Set(ByVal value As String)
             ' Text entered in the grid is parsed in the pipe-length unit and stored as the raw
             ' CircuitLength value.
-            Dim d As Double = Converter.GetValueByString(value, eUnitType.ut_Circulation_Pipe_Length, -1, 0)
+            Dim d As Double = Converter.GetValueByString(value, 12, -1, 0)
             CircuitLength = d
         End Set
     End Property

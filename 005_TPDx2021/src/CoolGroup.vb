@@ -96,10 +96,10 @@ Public Class CoolGroup
     <OurDisplayName("LBL_DistributionHeatGain")> _
     Public Property DistributionHeatGainConv() As String
         Get
-            Return Converter.GetStringByValue(Me.DistributionHeatGain, eUnitType.ut_Power_Heat_Gain_Profile, 0, -1)
+            Return Converter.GetStringByValue(Me.DistributionHeatGain, 51, 0, -1)
         End Get
         Set(ByVal value As String)
-            Dim d As Double = Converter.GetValueByString(value, eUnitType.ut_Power_Heat_Gain_Profile, -1, 0)
+            Dim d As Double = Converter.GetValueByString(value, 51, -1, 0)
             Me.DistributionHeatGain = d
         End Set
     End Property

@@ -85,10 +85,10 @@ Public Class dcircBoilerNoTank
     <OurCategory("LBL_Circuit"), OurDisplayName("LBL_CircuitLength")>
     Public Property CircuitLengthConv As String
         Get
-            Return Converter.GetStringByValue(CircuitLength, UnitsType.Pipeworklength, 0, -1)
+            Return Converter.GetStringByValue(CircuitLength, 12, 0, -1)
         End Get
         Set(ByVal Value As String)
-            Dim val As Double = Converter.GetValueByString(Value, UnitsType.Pipeworklength, -1, 0)
+            Dim val As Double = Converter.GetValueByString(Value, 12, -1, 0)
             CircuitLength = val
         End Set
     End Property

@@ -28,12 +28,12 @@ Public Class frmPVEditor
 
         SortPoints()
 
-        tvwEfficiency.Columns(0).Header = FmtStr("FMT_IrradianceUnit", Converter.GetUnitString(Converter.GetUnitMeasure(BaseUnit.Irradiance, -1)))
+        tvwEfficiency.Columns(0).Header = FmtStr("FMT_IrradianceUnit", Converter.GetUnitString(Converter.GetUnitMeasure(71, -1)))
 
         For Each pnt As PVPoint In ParentField
             ' PVPoint stores irradiance in the base unit. The node shows it converted to the
             ' user's unit, while efficiency is shown as stored.
-            Dim nd As New PVNode(Converter.GetValueByValue(pnt.X, BaseUnit.Irradiance, 0, -1), pnt.Y, pnt, Me)
+            Dim nd As New PVNode(Converter.GetValueByValue(pnt.X, 71, 0, -1), pnt.Y, pnt, Me)
             ModelField.Nodes.Add(nd)
         Next
 
@@ -59,14 +59,14 @@ Public Class frmPVEditor
         Dim lstPV As New Collection
         'Add zero irradiance point so graph looks nice
 
-        If ParentField.Count > 0 Then lstPV.Add(New ProfilePoint(Converter.GetValueByValue(0, BaseUnit.Irradiance, 0, -1), ParentField(0).Y))
+        If ParentField.Count > 0 Then lstPV.Add(New ProfilePoint(Converter.GetValueByValue(0, 71, 0, -1), ParentField(0).Y))
         ' A single point would draw as a dot, so it is plotted at 0 and 1000 base units as a flat
         ' line. With no points, nothing is plotted.
         If ParentField.Count = 1 Then
-            lstPV.Add(New ProfilePoint(Converter.GetValueByValue(1000, BaseUnit.Irradiance, 0, -1), ParentField(0).Y))  'Add second point so graph looks like step change
+            lstPV.Add(New ProfilePoint(Converter.GetValueByValue(1000, 71, 0, -1), ParentField(0).Y))  'Add second point so graph looks like step change
         Else
             For Each p In ParentField
-                lstPV.Add(New ProfilePoint(Converter.GetValueByValue(p.X, BaseUnit.Irradiance, 0, -1), p.Y))
+                lstPV.Add(New ProfilePoint(Converter.GetValueByValue(p.X, 71, 0, -1), p.Y))
             Next
         End If
 
@@ -74,7 +74,7 @@ Public Class frmPVEditor
         rptGraph.LocalReport.DataSources.Add(rdsPVProfile)
 
         'Add units to tooltip
-        Dim p1 As New ReportParameter("IrradianceUnits", Converter.GetUnitString(Converter.GetUnitMeasure(BaseUnit.Irradiance, -1)))
+        Dim p1 As New ReportParameter("IrradianceUnits", Converter.GetUnitString(Converter.GetUnitMeasure(71, -1)))
         Dim lstParams As New List(Of ReportParameter)
         lstParams.Add(p1)
 
@@ -147,7 +147,7 @@ Public Class frmPVEditor
                 If Double.TryParse(value, dbl) Then
                     ' Convert the typed value back to the base unit before storing it. Input that
                     ' doesn't parse is ignored and leaves the point unchanged.
-                    PVPointField.X = Converter.GetValueByValue(dbl, BaseUnit.Irradiance, -1, 0)
+                    PVPointField.X = Converter.GetValueByValue(dbl, 71, -1, 0)
                     irrField = dbl
                     ' InitTree rebuilds every node, re-sorting the list and redrawing the graph.
                     FormField.InitTree()

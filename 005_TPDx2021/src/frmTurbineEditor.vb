@@ -41,7 +41,7 @@ Public Class frmTurbineEditor
                 If Double.TryParse(value, d) Then
                     ' The typed value is in display units, so it is converted with the arguments
                     ' reversed from InitTree before it is stored in X.
-                    TurbinePointField.X = Converter.GetValueByValue(d, UnitMeasure.Velocity, -1, 0)
+                    TurbinePointField.X = Converter.GetValueByValue(d, 32, -1, 0)
                     wsField = d
                     ' InitTree re-sorts and rebuilds every node, so this node is dropped after the
                     ' edit.
@@ -105,9 +105,9 @@ Public Class frmTurbineEditor
     Private Sub InitTree()
         ModelField.Nodes.Clear()
         SortPoints()
-        tvwEfficiency.Columns(0).Header = FmtStr("FMT_WindSpeedUnit", Converter.GetUnitString(Converter.GetUnitMeasure(UnitMeasure.Velocity, -1)))
+        tvwEfficiency.Columns(0).Header = FmtStr("FMT_WindSpeedUnit", Converter.GetUnitString(Converter.GetUnitMeasure(32, -1)))
         For Each tp As TurbinePoint In ParentField
-            Dim n As New TurbineNode(Converter.GetValueByValue(tp.X, UnitMeasure.Velocity, 0, -1), tp.Y, tp, Me)
+            Dim n As New TurbineNode(Converter.GetValueByValue(tp.X, 32, 0, -1), tp.Y, tp, Me)
             ModelField.Nodes.Add(n)
         Next
 
@@ -130,20 +130,20 @@ Public Class frmTurbineEditor
             ' The chart always starts at wind speed 0 with the first point's efficiency. A single
             ' point at 30% plots as (0, 30) and (10, 30), with 10 converted like the stored
             ' speeds.
-            col.Add(New ProfilePoint(Converter.GetValueByValue(0, UnitMeasure.Velocity, 0, -1), ParentField(0).Y))
+            col.Add(New ProfilePoint(Converter.GetValueByValue(0, 32, 0, -1), ParentField(0).Y))
         End If
         If ParentField.Count = 1 Then
-            col.Add(New ProfilePoint(Converter.GetValueByValue(10, UnitMeasure.Velocity, 0, -1), ParentField(0).Y))
+            col.Add(New ProfilePoint(Converter.GetValueByValue(10, 32, 0, -1), ParentField(0).Y))
         Else
             For Each tp As TurbinePoint In ParentField
-                col.Add(New ProfilePoint(Converter.GetValueByValue(tp.X, UnitMeasure.Velocity, 0, -1), tp.Y))
+                col.Add(New ProfilePoint(Converter.GetValueByValue(tp.X, 32, 0, -1), tp.Y))
             Next
         End If
         rd.Value = col
 
         rptGraph.LocalReport.DataSources.Add(rd)
 
-        Dim param As New Microsoft.Reporting.WinForms.ReportParameter("WindSpeedUnits", Converter.GetUnitString(Converter.GetUnitMeasure(UnitMeasure.Velocity, -1)))
+        Dim param As New Microsoft.Reporting.WinForms.ReportParameter("WindSpeedUnits", Converter.GetUnitString(Converter.GetUnitMeasure(32, -1)))
         Dim prms As New List(Of Microsoft.Reporting.WinForms.ReportParameter)
         prms.Add(param)
         rptGraph.LocalReport.SetParameters(prms)
