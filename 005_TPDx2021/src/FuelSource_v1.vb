@@ -218,7 +218,7 @@ Public Class FuelSource_v1
 
         'From version 6848+ FuelSource type is set as DistrictHeating for adjustable FuelSource. To have previous TPD file compatible with the current code to avoid
         'data loss from adjustable changing to custom gains imported
-        If ((node.type = XmlWrapper.enmType.enmInput) AndAlso (Type <> tpdxEnums.FuelType.DistrictHeating)) Then
+        If ((node.type = XmlWrapper.WRType.Read) AndAlso (Type <> tpdxEnums.FuelType.DistrictHeating)) Then
             ' Reassigning Type reruns the defaults, so every source read here except
             ' DistrictHeating has its loaded Name, CO2Factor and IsElectric replaced by the table
             ' values.

@@ -73,12 +73,12 @@ Public Class frmHost
                 Else
                     e.Step = 1
                 End If
-            ' With no systems, or only Air systems, a step of 2 skips page 5 and lands on page 6.
+            ' With no systems, or only unassigned (imported) systems, a step of 2 skips page 5 and lands on page 6.
             ' Back from page 6 applies the same rule.
             Case 4
                 Dim aircon As Boolean = True
                 For Each sys As HVACSystem In TheProject.Systems
-                    If sys.Type <> HVACTypes.Air Then
+                    If sys.Type <> tpdxEnums.SystemType.sysUnassigned Then
                         aircon = False
                         Exit For
                     End If
@@ -234,7 +234,7 @@ Public Class frmHost
             Case 6
                 Dim aircon As Boolean = True
                 For Each sys As HVACSystem In TheProject.Systems
-                    If sys.Type <> HVACTypes.Air Then
+                    If sys.Type <> tpdxEnums.SystemType.sysUnassigned Then
                         aircon = False
                         Exit For
                     End If

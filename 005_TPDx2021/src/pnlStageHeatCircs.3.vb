@@ -534,7 +534,7 @@ Partial Public Class pnlStageHeatCircs
                         Case tpdxEnums.ComponentType.PlantExchanger
                             With CType(comp, compPlantExchanger)
                                 ' The setpoint only matters when the exchanger has a bypass.
-                                If Not .Bypass = enumHeatExchBypass.None Then
+                                If Not .Bypass = tpdxEnums.HeatExchangerBypassType.None Then
                                     If .Setpoint <= 0 Then
                                         MsgBox(FmtStr("FMT_HeatExchangerSetpointForNameShouldBeGreaterThan0", circ.Name))
                                         Return False

@@ -550,7 +550,7 @@ Public Class pnlStageRenewables
         Next
 
         ' Only one PV panel / SHW panel can be applied to each Surface
-        Dim haveParents As New List(Of Circuit)
+        Dim haveParents As New List(Of BaseCircuit)
         ' Two different renewables of the same type may not serve surfaces in the same zone. Zones
         ' are matched by GUID, not by reference. Surface 1 on PV A and surface 2 on PV B in one
         ' zone fails, while PV A with SHW C in that zone passes. Every pair is compared, so the

@@ -188,7 +188,7 @@ Public Class sysCAVRooftopMember
         Optimiser.TPDObject.SetSchedule(sched)
         Optimiser.TPDObject.ScheduleMode = CType(1, TPD.tpdOptimiserScheduleMode)
         'if no schedule reference
-        If Optimiser.Behaviour = HVACHelper.HVACHelper.enumOptimiserBehaviour.PrimaryTempConstant Then _
+        If Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then _
             Optimiser.TPDObject.RemoveSchedule()
     End Sub
 

@@ -512,9 +512,9 @@ Public Class sysCAVTerminal
         Optimiser.TPDObject.SetSchedule(sched)
         Optimiser.TPDObject.ScheduleMode = TPD.tpdOptimiserScheduleMode.tpdOptimiserScheduleModeOn
 
-        ' The schedule is attached first and then removed for MinFreshAir. That behaviour ends
+        ' The schedule is attached first and then removed for MixingBox. That behaviour ends
         ' with no schedule while the mode stays On.
-        If Optimiser.Behaviour = MixingBoxType.MinFreshAir Then Optimiser.TPDObject.RemoveSchedule()
+        If Optimiser.Behaviour = MixingBoxType.MixingBox Then Optimiser.TPDObject.RemoveSchedule()
     End Sub
 
 

@@ -216,7 +216,7 @@ Public Class sysDisplacementVent
     oTPDSys.Name = TypeStr & " - " & Name
     ' Only the first member sets the shared layout: its exchanger and its pre-heat setting apply
     ' to every copy. This throws if the system has no members.
-    Dim btu = Members(0)
+    Dim btu = CType(Members(0), sysDisplacementVentMember)
     Dim oTPDJunc1 As TPD.Junction = oTPDSys.AddJunction
     Dim oTPDJunc2 As TPD.Junction = oTPDSys.AddJunction
     ' These coils, fans and zone are added blank here. Each member's own settings are exported

@@ -26,7 +26,7 @@ Public Class sysExtractOnlyMember
 
         InitComponents()
         If LCUKBR() Then
-            ExtractFan.SetExtraOption(ExtractFan.Category.VSP, True)
+            ExtractFan.SetExtraOption(4, True)
             ' The zone count is read at construction. AddZone and the Zones setter add the zone
             ' before creating the member, so this applies to a system with one zone.
             If Me.Parent.Zones.Count = 1 Then InitBRUKL()

@@ -27,7 +27,7 @@ Public Class sysFATVAVMember
     ''' </summary>
     Private Sub Init()
         RadiatorField = New compHeatCoil(Me)
-        TerminalFanField = New compFan(Me, True)
+        TerminalFanField = New compFan(Me, True, False, False)
         DamperField = New compDamper(Me)
         Radiator.Name = RM.GetString("LBL_ZoneHeating")
         Damper.Name = RM.GetString("LBL_Damper")

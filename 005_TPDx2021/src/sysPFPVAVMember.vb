@@ -25,7 +25,7 @@ Public Class sysPFPVAVMember
     ''' </summary>
     Private Sub Init
         RadiatorField = New compHeatCoil(Me)
-        TerminalFanField = New compFan(Me, True)
+        TerminalFanField = New compFan(Me, True, False, False)
         DamperField = New compDamper(Me)
         ' Name
         Radiator.Name = RM.GetString("LBL_ZoneHeating")

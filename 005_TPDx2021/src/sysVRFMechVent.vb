@@ -485,7 +485,7 @@ Public Class sysVRFMechVent
 
         Dim newZones As New ObjectModel.Collection(Of Zone)
 
-        For Each zone In Me.Zones
+        For Each zone As Zone In Me.Zones
             newZones.Add(zones.Item(zone.GUID))
         Next
 

@@ -271,10 +271,10 @@ Public Class trigenCHPAbs
         dwh.Name = FmtStr("FMT_NameDHWCollection", DHWCircuit.Name)
 
         'Setup Controllers
-        hewh.SetpointPosition = Utils.tpdExchangerPosition.SecondaryLeg
+        hewh.SetpointPosition = TPD.tpdExchangerPosition.SecondaryLeg
         hewh.Setpoint2.Value = 189
 
-        hexh.SetpointPosition = Utils.tpdExchangerPosition.PrimaryLeg
+        hexh.SetpointPosition = TPD.tpdExchangerPosition.PrimaryLeg
         hexh.Setpoint2.Value = 189
 
         ac.MinOutTempSource.Value = 189
