@@ -39,28 +39,28 @@ Public Class RenewableConverter
                                 End If
                             Case tpdxGlobals.RM.GetString("LBL_SurfaceArea") ' "Surface Area"
                                 If .PanelCalcType = tpdxEnums.PanelCalcType.SpecifyValues Then propertyDescriptorList.Add(pd)
-                            ' The next five properties belong to the Simple efficiency method and
+                            ' The next five properties belong to the StandardTestConditions efficiency method and
                             ' are hidden under Detailed.
                             Case tpdxGlobals.RM.GetString("LBL_OutputAtSTC") ' "Output At STC (kW)"
-                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.Simple Then propertyDescriptorList.Add(pd)
+                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.StandardTestConditions Then propertyDescriptorList.Add(pd)
 
                             Case tpdxGlobals.RM.GetString("LBL_DeratingFactor") ' "Derating Factor (%)"
-                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.Simple Then propertyDescriptorList.Add(pd)
+                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.StandardTestConditions Then propertyDescriptorList.Add(pd)
 
                             Case tpdxGlobals.RM.GetString("LBL_PVModuleType") ' "PV Module Type"
-                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.Simple Then
+                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.StandardTestConditions Then
                                     ' Module type, ventilation strategy and overshading also need
                                     ' LCUKBR() to be true.
                                     If LCUKBR() Then propertyDescriptorList.Add(pd)
                                 End If
 
                             Case tpdxGlobals.RM.GetString("LBL_PVVentilationStrategy") ' "PV Ventilation Strategy"
-                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.Simple Then
+                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.StandardTestConditions Then
                                     If LCUKBR() Then propertyDescriptorList.Add(pd)
                                 End If
 
                             Case tpdxGlobals.RM.GetString("LBL_PVOverShading") ' "PV Overshading"
-                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.Simple Then
+                                If .EfficiencyMethod = tpdxEnums.PanelEfficiencyMethod.StandardTestConditions Then
                                     If LCUKBR() Then propertyDescriptorList.Add(pd)
                                 End If
 

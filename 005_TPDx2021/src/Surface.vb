@@ -37,8 +37,8 @@ Public Class Surface
     Public Sub Export(ByVal doc As TPDDoc)
         ' Get best match zone load
         Dim thezl As ZoneLoad = Nothing
-        For tsd = 1 To doc.EnergyCentre.GetTSDDataCount()
-            Dim tsda = doc.EnergyCentre.GetTSDData(tsd)
+        For tsdIndex = 1 To doc.EnergyCentre.GetTSDDataCount()
+            Dim tsda = doc.EnergyCentre.GetTSDData(tsdIndex)
             For zl = 1 To tsda.GetZoneLoadCount()
                 Dim zoneLoad = tsda.GetZoneLoad(zl)
                 If zoneLoad.GUID = Zone.GUID Then

@@ -422,7 +422,7 @@ Public Class compAirSourceHeatPump
         ' or just get the existing one
 
         If bAdd Then
-            ashp = CType(obj, PlantRoom).AddAirSourceHeatPump()
+            ashp = CType(obj, TPD.PlantRoom).AddAirSourceHeatPump()
         Else
             ashp = CType(obj, AirSourceHeatPump)
             Dim p As TPD.PlantRoom = ashp.GetPlantRoom()

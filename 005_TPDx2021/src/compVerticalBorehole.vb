@@ -328,10 +328,10 @@ End Property
 		Dim j As TPD.PlantRoom
 
 		If bAdd Then
-			gr = CType(obj, PlantRoom).AddGroundSource()
+			gr = CType(obj, TPD.PlantRoom).AddGroundSource()
 		Else
 			gr = CType(obj, GroundSource)
-			j = CType(gr.GetPlantRoom, PlantRoom)
+			j = CType(gr.GetPlantRoom, TPD.PlantRoom)
 
 		End If
 

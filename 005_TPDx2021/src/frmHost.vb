@@ -791,9 +791,9 @@ Public Class frmHost
                         TheProject.TBDFilePaths(i) = newDlgOpen.FileName
                         ' The new TBD path is written into each TSD that pointed at the old one,
                         ' and then into the TPD's TSD entries.
-                        For Each tsd In TheProject.TSDs
+                        For Each tsdPath In TheProject.TSDs
                             Dim TSDInt As New TSD.TSDDocumentClass
-                            If TSDInt.open(tsd) Then
+                            If TSDInt.open(tsdPath) Then
                                 If TSDInt.SimulationData.buildingPath = curPath Then
                                     TSDInt.SimulationData.buildingPath = newDlgOpen.FileName
                                     TSDInt.save()

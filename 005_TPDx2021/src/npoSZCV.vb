@@ -33,7 +33,7 @@ Public Class npoOneZoneCAVMember
         PreHeatCoil.Name = RM.GetString("LBL_PreHeatCoil")
 
         FreshAirFan.FanType = tpdxEnums.FanType.Sized
-        ExtractFan.FanType = FanType.Sized
+        ExtractFan.FanType = tpdxEnums.FanType.Sized
 
         Optimiser.HighLimitShutoff = -1000.0
 

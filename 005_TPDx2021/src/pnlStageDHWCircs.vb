@@ -162,10 +162,10 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        ' When insulation is sized to tioTo1xBS, only the heat loss figure must be
+                        ' When insulation is Sized, only the heat loss figure must be
                         ' positive. Otherwise both conductivity and thickness must be positive,
                         ' and the heat loss is not checked.
-                        If N.Tank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -232,7 +232,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.Tank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -299,7 +299,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.BoilerTank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.BoilerTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.BoilerTank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -328,7 +328,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.shwTank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.shwTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.shwTank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -387,7 +387,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.Tank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -444,7 +444,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.Tank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -504,7 +504,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.PrimaryTank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.PrimaryTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.PrimaryTank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -533,7 +533,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.SecondaryTank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.SecondaryTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.SecondaryTank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -585,9 +585,9 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        ' The setpoint is checked only when the exchanger is not Standard; with
-                        ' Standard any setpoint passes.
-                        If N.Exchanger.Bypass <> compExch.dhwExchangerOptions.Standard Then
+                        ' The setpoint is checked only when the exchanger has a bypass; without
+                        ' one any setpoint passes.
+                        If N.Exchanger.Bypass <> tpdxEnums.HeatExchangerBypassType.None Then
                             If N.Exchanger.Setpoint <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_ExchangerSetpointForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -632,7 +632,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.Exchanger.Bypass <> compExch.dhwExchangerOptions.Standard Then
+                        If N.Exchanger.Bypass <> tpdxEnums.HeatExchangerBypassType.None Then
                             If N.Exchanger.Setpoint <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_ExchangerSetpointForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)
@@ -644,7 +644,7 @@ Public Class pnlStageDHWCircs
                             MsgBox(sdummy)
                             Return False
                         End If
-                        If N.Tank.InsulationSizeType = Tank.TankInsulationOptions.tioTo1xBS Then
+                        If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
                                 Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
                                 MsgBox(sdummy)

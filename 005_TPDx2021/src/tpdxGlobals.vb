@@ -465,6 +465,8 @@ Friend Module tpdxGlobals
     End Function
 
     Private LangString As String
+    ' Primary language ids of the Windows language codes stored in the Language key.
+    Private Const LANG_CHINESE As Integer = &H4, LANG_ENGLISH As Integer = &H9, LANG_GERMAN As Integer = &H7, LANG_RUSSIAN As Integer = &H19, LANG_ITALIAN As Integer = &H10
     Public Function OurLanguage() As String
         ' The language is worked out once and then cached for the rest of the session.
         If String.IsNullOrEmpty(LangString) Then
