@@ -25,14 +25,14 @@ Public Class SimulationData
     End Function
 
     Friend Function ToXml() As XElement
-        Return New XElement("TSD", New XAttribute("firstDay", firstDay), New XAttribute("lastDay", lastDay),
+        Return New XElement("TSD", New XAttribute("firstDay", firstDay), New XAttribute("lastDay", lastDay), New XAttribute("buildingPath", buildingPath),
             _building.ToXml(),
             _groups.Select(Function(g) New XElement("ZoneDataGroup", New XAttribute("name", g.name),
                 g.Zones.Select(Function(z) New XElement("Member", New XAttribute("zoneGUID", z.zoneGUID))))), DesignXml())
     End Function
 
     Friend Shared Function FromXml(el As XElement) As SimulationData
-        Dim s As New SimulationData With {.firstDay = CInt(el.Attribute("firstDay")), .lastDay = CInt(el.Attribute("lastDay"))}
+        Dim s As New SimulationData With {.firstDay = CInt(el.Attribute("firstDay")), .lastDay = CInt(el.Attribute("lastDay")), .buildingPath = If(CStr(el.Attribute("buildingPath")), "")}
         s._building.ReadXml(el.Element("BuildingData"))
         s.ReadDesignXml(el)
         For Each g In el.Elements("ZoneDataGroup")
