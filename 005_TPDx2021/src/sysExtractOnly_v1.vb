@@ -166,7 +166,7 @@ Public Class sysExtractOnly_v1
 
         ' Runs after the loop, once every member is in the system. The one generated schedule is
         ' then applied to every extract fan.
-        Dim sched = sys.GenerateSchedule
+        Dim sched = sys.GenerateSchedule(-1)
         For Each mbr In Members
             CType(mbr, sysExtractOnlyMember).ExtractFan.TPDObject.SetSchedule(sched)
         Next
@@ -195,7 +195,7 @@ Public Class sysExtractOnly_v1
         sched.FunctionLoads = TPD.tpdScheduleLoadFlags.slHeat
 
         ' The group repeats the junction, fan and zone template once per member.
-        Dim grp = sys.AddGroup(New TPD.SystemComponent() {j, fan, ez})
+        Dim grp = sys.AddGroup(New TPD.SystemComponent() {j, fan, ez}, Nothing)
         grp.SetMultiplicity(Members.Count)
 
         For Each mbr In Members
