@@ -12,7 +12,7 @@ Public Class ElecGroup
         MyBase.New(pl)
         FuelSource = Nothing
         Name = RM.GetString("LBL_NewElectricalGroup")
-        TypeField = tpdxEnums.CircuitType.ELECTRIC_CIRCUIT
+        TypeField = tpdxEnums.GroupType.Electrical
         ' Each clash increases the counter and restarts the scan, so the final name is checked
         ' against every group.
         Dim nc As Integer = 0
@@ -92,7 +92,7 @@ restart:
         node.Serialise("AlreadyExported", Me.AlreadyExported)
         ' When reading, a type of 0 is filled in from the name: the fans label gives 1 and the
         ' direct-electric label gives 4. A group whose name differs from those labels keeps 0.
-        If node.Type = XmlWrapper.NodeType.InputNode Then
+        If node.Type = XmlWrapper.WRType.Read Then
             If Me.ElectricalGroupTypeField = 0 AndAlso Name = RM.GetString("LBL_ElectricalGroupFans") Then
                 ElectricalGroupType = 1
             ElseIf Me.ElectricalGroupTypeField = 0 AndAlso Name = RM.GetString("LBL_ElectricalGroupDirectElectric") Then

@@ -325,13 +325,13 @@ End Property
 	Public Overrides Function Export(ByVal obj As Object, ByVal bAdd As Boolean) As Object
 
 		Dim gr As GroundSource
-		Dim j As PlantRoom
+		Dim j As TPD.PlantRoom
 
 		If bAdd Then
-			gr = CType(obj, PlantRoom).AddGroundSource()
+			gr = CType(obj, TPD.PlantRoom).AddGroundSource()
 		Else
 			gr = CType(obj, GroundSource)
-			j = CType(gr.GetPlantRoom, PlantRoom)
+			j = CType(gr.GetPlantRoom, TPD.PlantRoom)
 
 		End If
 

@@ -443,8 +443,8 @@ Public Class sysCAVTerminal
             exchangerOnOffControl.AddDayType(_daytype)
 
             ' The mixing box controller gets no day types when LCUKBR is set and the behaviour is
-            ' MinFreshAir. In every other case it gets all of them.
-            If Not LCUKBR() OrElse Not Optimiser.Behaviour = tpdxEnums.MixingBoxType.MinFreshAir Then
+            ' MixingBox. In every other case it gets all of them.
+            If Not LCUKBR() OrElse Not Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then
                 mixingBoxArc.AddDayType(_daytype)
             End If
         Next
@@ -512,9 +512,9 @@ Public Class sysCAVTerminal
         Optimiser.TPDObject.SetSchedule(sched)
         Optimiser.TPDObject.ScheduleMode = TPD.tpdOptimiserScheduleMode.tpdOptimiserScheduleModeOn
 
-        ' The schedule is attached first and then removed for MinFreshAir. That behaviour ends
+        ' The schedule is attached first and then removed for MixingBox. That behaviour ends
         ' with no schedule while the mode stays On.
-        If Optimiser.Behaviour = MixingBoxType.MinFreshAir Then Optimiser.TPDObject.RemoveSchedule()
+        If Optimiser.Behaviour = MixingBoxType.MixingBox Then Optimiser.TPDObject.RemoveSchedule()
     End Sub
 
 
@@ -663,8 +663,8 @@ Public Class sysCAVTerminal
         node.Serialise("CoolingCoil", CoolingCoilField, New Object() {Me})
         node.Serialise("PreHeatCoil", PreHeatCoilField, New Object() {Me})
 
-        ' For Arg nodes the component list is rebuilt so it refers to the fields just handled.
-        If node.Type = XmlWrapper.NodeTypes.Arg Then
+        ' On read the component list is rebuilt so it refers to the fields just handled.
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

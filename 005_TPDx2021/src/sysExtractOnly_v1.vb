@@ -114,7 +114,7 @@ Public Class sysExtractOnly_v1
         End If
     End Sub
 
-    Public Overrides Sub Export(plant As PlantRoom)
+    Public Overrides Sub Export(plant As TPD.PlantRoom)
         ' Under UKBR, each member gets its own zone, fan and junction chain. Otherwise, one zone,
         ' fan and junction template is grouped and repeated once per member.
         If LCUKBR() = True Then
@@ -124,7 +124,7 @@ Public Class sysExtractOnly_v1
         End If
     End Sub
 
-    Sub ExportUKBR(plant As PlantRoom)
+    Sub ExportUKBR(plant As TPD.PlantRoom)
         Dim sys = plant.AddSystem()
         ' Recording the exported system's GUID lets RetreieveResults check it is reading the
         ' matching system later.
@@ -166,13 +166,13 @@ Public Class sysExtractOnly_v1
 
         ' Runs after the loop, once every member is in the system. The one generated schedule is
         ' then applied to every extract fan.
-        Dim sched = sys.GenerateSchedule
+        Dim sched = sys.GenerateSchedule(-1)
         For Each mbr In Members
             CType(mbr, sysExtractOnlyMember).ExtractFan.TPDObject.SetSchedule(sched)
         Next
     End Sub
 
-    Sub ExportOther(plant As PlantRoom)
+    Sub ExportOther(plant As TPD.PlantRoom)
         Dim sys = plant.AddSystem()
         GUID = sys.GUID
 
@@ -195,7 +195,7 @@ Public Class sysExtractOnly_v1
         sched.FunctionLoads = TPD.tpdScheduleLoadFlags.slHeat
 
         ' The group repeats the junction, fan and zone template once per member.
-        Dim grp = sys.AddGroup(New TPD.SystemComponent() {j, fan, ez})
+        Dim grp = sys.AddGroup(New TPD.SystemComponent() {j, fan, ez}, Nothing)
         grp.SetMultiplicity(Members.Count)
 
         For Each mbr In Members
@@ -330,7 +330,7 @@ Public Class sysExtractOnly_v1
         node.Serialise("RemoteFan", RemoteFanField)
 
         ' On load, the component lists are rebuilt from the fields that were just read.
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub
@@ -385,7 +385,7 @@ Public Class sysExtractOnlyMember_v1
 
     Public Overrides Sub InitBRUKL()
 
-        Me.HVACType.Type = HvacType.CentralHeatingUsingWaterRadiators
+        Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         Me.PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         Me.DemandControlType.Type = TPDx2021.DemandControlType.None
         Me.CoolingConfigType.Type = hvacTypeCooling.Pacsdt
@@ -474,7 +474,7 @@ Public Class sysExtractOnlyMember_v1
         ' The zone is stored as its index in Project.Zones, not as a copy.
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
-        If node.Type = XmlWrapper.SerialiseType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

@@ -195,7 +195,7 @@ Public Class sysFancoilGrp
         End If
     End Sub
 
-    Public Overrides Sub Export(ByVal plant As PlantRoom)
+    Public Overrides Sub Export(ByVal plant As TPD.PlantRoom)
         'flow rate is shared
         ExtractFan.FlowRate = FreshAirFan.FlowRate
         ' The band starts wide: the coolest upper limit and the warmest lower limit across all
@@ -520,7 +520,7 @@ Public Class sysFancoilGrp
         node.Serialise(Of compPreHeat)("PreHeatCoil", PreHeatCoilField, Me)
         node.Serialise(Of compCoolCoil)("CoolCoil", CoolCoilField, Me)
         node.Serialise(Of compHeatCoil)("HeatCoil", HeatCoilField, Me)
-        If node.Type = XmlNodeType.Load Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub

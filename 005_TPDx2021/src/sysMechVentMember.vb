@@ -42,7 +42,7 @@ Public Class sysMechVentMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.type = HvacType.CentralHeatingUsingWaterRadiators
+        HVACType.type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         PumpConfigType.type = EnumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.type = TPDx2021.DemandControlType.None
         CoolingConfigType.type = hvacTypeCooling.VCCCACLessEqual750
@@ -178,7 +178,7 @@ Public Class sysMechVentMember
         node.SerialiseIndex(Of Zone)("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' Reading replaces the component fields with new objects, so the Components list is
         ' rebuilt here; without it, it would still hold the defaults created in Init.
-        If node.Type = XmlDirect.Read Then Call InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then Call InitComponents()
 
     End Sub
 

@@ -27,7 +27,7 @@ Public Class sysNatVentMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = HvacType.CentralHeatingUsingWaterRadiators
+        HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx2021.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.Pacsdt
@@ -91,7 +91,7 @@ Public Class sysNatVentMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
         'This call will initialise the components based on the isLoading property of node. So it needs to be last.
-        If node.Type = XmlWrapper.OpType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
 
     End Sub
 

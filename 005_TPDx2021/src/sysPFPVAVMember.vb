@@ -25,7 +25,7 @@ Public Class sysPFPVAVMember
     ''' </summary>
     Private Sub Init
         RadiatorField = New compHeatCoil(Me)
-        TerminalFanField = New compFan(Me, True)
+        TerminalFanField = New compFan(Me, True, False, False)
         DamperField = New compDamper(Me)
         ' Name
         Radiator.Name = RM.GetString("LBL_ZoneHeating")
@@ -219,7 +219,7 @@ Public Class sysPFPVAVMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' After reading, the list is rebuilt so it holds whatever the three fields refer to once
         ' loaded.
-        If node.Type = SerialisationType.Input Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents
         End If
     End Sub

@@ -38,7 +38,7 @@ Public Class sysVAVMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        HVACType.Type = HvacType.SingleDuctVAV
+        HVACType.Type = TPDx2021.HvacType.SingleDuctVAV
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
 
         DemandControlType.Type = TPDx2021.DemandControlType.None
@@ -212,7 +212,7 @@ Public Class sysVAVMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
         'This call will initialise the components based on the isLoading property of node. So it needs to be last.
-        If node.Type = XmlWrapper.OpType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
     ''' <summary>

@@ -44,7 +44,7 @@ Public Class sysVRFGrpMechVentMember
         End If
     End Sub
     Public Overrides Sub InitBRUKL()
-        Me.HVACType.Type = HvacType.CentralHeatingUsingAirDistribution
+        Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingAirDistribution
         Me.PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         Me.DemandControlType.Type = TPDx2021.DemandControlType.None
         Me.CoolingConfigType.Type = hvacTypeCooling.VCCCACLessEqual750
@@ -216,7 +216,7 @@ Public Class sysVRFGrpMechVentMember
         node.Serialise("Fan", FanField, Me)
         node.Serialise("Damper", DamperField, Me)
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
-        If node.Type = XmlWrapper.XmlType.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             InitComponents()
         End If
     End Sub
