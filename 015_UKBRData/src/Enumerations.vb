@@ -272,6 +272,225 @@ Public Enum epcAirConInstalled
     UNKNOWN
 End Enum
 
+Public Enum epcType
+    EnglandandWales
+    Scottish
+    NorthernIreland
+
+End Enum
+
+Public Enum epcLanguage
+    ENGLISH
+    WELSH
+End Enum
+
+Public Enum epcYesNo
+    ''' <summary>
+    ''' YES is 0, so an unset field reads as YES.
+    ''' </summary>
+    YES
+    NO
+End Enum
+
+Public Enum epcNOSLevel
+    Undefined
+    Level3
+    Level4
+    Level5
+End Enum
+
+Public Enum epcQualifications
+    NOS3
+    NOS4
+    NOS5
+End Enum
+
+Public Enum epcRestrictedAccessXml
+    NoRestriction
+    NoAccessAllowed
+End Enum
+
+Public Enum epcPayBack
+    epcLONG
+    MEDIUM
+    epcSHORT
+    UNKNOWN
+End Enum
+
+Public Enum epcStandard
+    Good
+    Fair
+    Poor
+    NotApplicable
+End Enum
+
+Public Enum epcSC
+    USER
+    CALC
+End Enum
+
+Public Enum epcSave
+    GOOD
+    FAIR
+    POOR
+    UNKNOWN
+End Enum
+
+Public Enum epcTransactionType
+    ''' <summary>
+    ''' An unset field reads as MandatoryIssueMarketedSale.
+    ''' </summary>
+    MandatoryIssueMarketedSale = 0
+    MandatoryIssueNonMarketedSale = 1
+    MandatoryIssuePropertyOnConstruction = 2
+    MandatoryIssuePropertyToLet = 3
+    VoluntaryReIssue = 4
+    Voluntary = 5
+    MandatoryIssueDisplayInPublicBuilding = 6
+End Enum
+
+Public Enum epcRelPartDisc
+    NOT_RELATED
+    RELATIVE_OF_OWNER
+    RELATIVE_OF_PROFESSIONAL
+    INDIRECT_RELATION
+    OCCUPIER
+    OWNER_OR_DIRECTOR
+    EMPLOYED_BY_ORG
+    FINANCIAL_INTEREST
+    EMPLOYED_BY_OWNER
+    CONTRACTED_FOR_ENERGY_ASSESSMENT
+    CONTRACTED_FOR_OTHER
+    PREVIOUS_RELATION
+End Enum
+
+Public Enum epcIndexType
+    AssetRating
+    OperationalRating
+End Enum
+
+Public Enum epcFuelType
+    OTHER
+    NATURAL_GAS
+    LPG
+    BIOGAS
+    OIL
+    COAL
+    ANTHRACITE
+    SMOKELESS_FUEL
+    DUAL_FUEL
+    BIOMASS
+    GRID_SUPPLIED_ELEC
+    GRID_DISPLACED_ELEC
+    WASTE_HEAT
+    DISTRICT_HEATING
+End Enum
+
+Public Enum epcRenewableMain
+    FROM_CALC
+    OTHER_NON_CALC
+End Enum
+
+Public Enum epcRecSource
+    CALC_IN
+    USER_IN
+    USER_OUT
+End Enum
+
+Public Enum epcImpact
+    HIGH
+    MEDIUM
+    LOW
+    UNKNOWN
+End Enum
+
+Public Enum epcRecommendationType
+
+    Heating = 0
+    Cooling = 1
+    HotWater = 2
+    Lighting = 3
+    Renewables = 4
+    Overheating = 5
+    Envelope = 6
+    FuelSwitching = 7
+    Auxiliary = 8
+    Other = 9
+
+End Enum
+
+Public Enum epcRecommendationCode
+    ''' <summary>
+    ''' User is 0 and the rest are implicit. The group comments do not affect numbering, so inserting
+    ''' a code renumbers every later one.
+    ''' </summary>
+    User
+
+    'Lighting
+    EPC_C1
+    EPC_C2
+    EPC_C3
+
+    'heating
+    EPC_W1
+    EPC_W2
+    EPC_W3
+    EPC_W4
+
+    'electricity
+    EPC_E1
+    EPC_E2
+    EPC_E3
+    EPC_E4
+    EPC_E5
+    EPC_E6
+    EPC_E7
+    EPC_E8
+
+    'Further work
+    EPC_F1
+    EPC_F2
+    EPC_F3
+    EPC_F4
+    EPC_F5
+    EPC_F6
+
+    'Policy
+    EPC_H1
+    EPC_H2
+    EPC_H3
+    EPC_H4
+    EPC_H5
+    EPC_H6
+    EPC_H7
+    EPC_H8
+
+    'low carbon
+    EPC_L1
+    EPC_L2
+    EPC_L3
+    EPC_L4
+    EPC_L5
+    EPC_L6
+    EPC_L7
+
+    EPC_V1
+
+    'Renewables
+    EPC_R1
+    EPC_R2
+    EPC_R3
+    EPC_R4
+    EPC_R5
+
+End Enum
+
+Public Enum epcRefObjectType
+    WHOLE_BUILDING
+    HVAC_SYSTEM
+    DHW_GENERATOR
+End Enum
+
 Public Enum circuitType
 
     Heating
