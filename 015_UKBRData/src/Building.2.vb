@@ -582,7 +582,7 @@ Partial Public Class Building
 
 
             ' With no weather file there is no benchmark to look up, so the limit is 0.
-            If WeatherFile <> enumWeatherFile.NA Then
+            If WeatherFile <> WeatherFileEnum.Unknown Then
 
 
                 solarLimitData = Project.SolarLimitDataLookup(WeatherFile)
@@ -590,7 +590,7 @@ Partial Public Class Building
 
                 ' Lit types not listed here leave SolarLimit at whatever value it already had.
                 Select Case myZone.TopLitSideLit
-                    Case LitType.Top_Lit, LitType.Side_Lit
+                    Case LitType.Roof_Lit, LitType.Side_Lit
                         'Solar Limit (W/m2) 
 
                         'Benchmark for column 1 (W/m2) Facade with toplight or sidelight

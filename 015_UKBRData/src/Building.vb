@@ -341,28 +341,28 @@ Partial Public Class Building
                 ' windows, and 5 for internal floors. Unassigned elements are left unchanged.
                 For Each element As BuildingElement In srcSet.BuildingElements
                     Select Case element.BEType
-                        Case Functions.BuildingElementType.ExternalWalls, Functions.BuildingElementType.CurtainWalling, _
-                             Functions.BuildingElementType.Windows, Functions.BuildingElementType.PedestrianDoors, _
-                             Functions.BuildingElementType.DisplayWindows, Functions.BuildingElementType.VehicleAccessDoors, _
-                             Functions.BuildingElementType.HighUsageEntranceDoors
+                        Case BuildingElementType.ExternalWalls, BuildingElementType.CurtainWalling, _
+                             BuildingElementType.Windows, BuildingElementType.PedestrianDoors, _
+                             BuildingElementType.DisplayWindows, BuildingElementType.VehicleAccessDoors, _
+                             BuildingElementType.HighUsageEntranceDoors
                             CalcUValueBE(bes, 1, element)
 
-                        Case Functions.BuildingElementType.Roof, Functions.BuildingElementType.Rooflights, _
-                             Functions.BuildingElementType.RoofWindows
+                        Case BuildingElementType.Roof, BuildingElementType.Rooflights, _
+                             BuildingElementType.RoofWindows
                             CalcUValueBE(bes, 2, element)
 
-                        Case Functions.BuildingElementType.ExposedAndGroundFloors
+                        Case BuildingElementType.ExposedAndGroundFloors
                             CalcUValueBE(bes, 3, element)
 
 
-                        Case Functions.BuildingElementType.InternalFloors
+                        Case BuildingElementType.InternalFloors
                             CalcUValueBE(bes, 5, element)
 
 
-                        Case Functions.BuildingElementType.InternalWalls, Functions.BuildingElementType.InternalWindows
+                        Case BuildingElementType.InternalWalls, BuildingElementType.InternalWindows
                             CalcUValueBE(bes, 4, element)
 
-                        Case Functions.BuildingElementType.Unassigned
+                        Case BuildingElementType.Unassigned
                             'nothing
                     End Select
                 Next

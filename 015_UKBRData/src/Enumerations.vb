@@ -4,6 +4,11 @@
 Public Enum FileVersionEnum
 
     ''' <summary>
+    ''' Files older than 9.2.0; -1 keeps the stored numbers of the members below.
+    ''' </summary>
+    v9_0_0 = -1
+
+    ''' <summary>
     ''' References as 9.2.0
     ''' </summary>
     v9_2_0

@@ -13,7 +13,7 @@ Partial Public Class Project
     ''' </summary>
     Sub UpdateReferenceRegsData(ByVal fs As FileSet)
 
-        Dim buildingRef As HelperClasses.BRUKL_BUILDING_DATA = EPCData.Building_DataReference
+        Dim buildingRef As BRUKL_BUILDING_DATA = EPCData.Building_DataReference
 
         ' Slot index is ActivityID − 1000, so the 317 slots cover IDs 1000 to 1316. Zones with
         ' other IDs are ignored.

@@ -39,7 +39,7 @@ Partial Public Class Project
         End If
         ' The loop runs backwards so that RemoveAt does not shift the indices still to be visited.
         For i = hvaccol.Count - 1 To 0 Step -1
-            If hvaccol(i).buildingType = epcAnalysis.DESIGN Then
+            If hvaccol(i).buildingType = epcAnalysis.ACTUAL Then
                 hvaccol.RemoveAt(i)
             End If
         Next
