@@ -7,7 +7,6 @@ Imports TPDx
 ''' March 2012
 ''' </summary>
 <ClassInterface(ClassInterfaceType.None)> _
-<ComClass()> _
 Public Class FileDetails : Implements IXmlSerialise
 
 #Region "Public Fields"

@@ -7,7 +7,6 @@ Imports EDSL.Controls
 ''' has a constructor allowing partial completion.
 ''' </summary>
 <ClassInterface(ClassInterfaceType.None)> _
-<ComClass()> _
 Public Class FileSet : Implements IXmlSerialise
 
 #Region "Private fields"

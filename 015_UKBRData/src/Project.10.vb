@@ -9,20 +9,6 @@ Imports Ionic.Zip
 Partial Class Project
     Implements TPDx.IXmlSerialise
 
-    ''' <summary>
-    ''' Two fields count as equal when their names match.
-    ''' </summary>
-    Class insCompare
-        Implements IEqualityComparer(Of FieldInfo)
-
-        Public Overloads Function Equals(ByVal x As System.Reflection.FieldInfo, ByVal y As System.Reflection.FieldInfo) As Boolean Implements System.Collections.Generic.IEqualityComparer(Of System.Reflection.FieldInfo).Equals
-            Return (x.Name = y.Name)
-        End Function
-        Public Overloads Function GetHashCode(ByVal x As System.Reflection.FieldInfo) As Integer Implements System.Collections.Generic.IEqualityComparer(Of System.Reflection.FieldInfo).GetHashCode
-            Return x.GetHashCode
-        End Function
-    End Class
-
     Private Structure AirPermPair
         Public AP As Double
         Public AIR As Double

@@ -6,7 +6,6 @@ Imports TPDx
 ''' Represents the data structures necessary for an assessment run: Building, FileSets and ResultSets
 ''' </summary>
 <ClassInterface(ClassInterfaceType.None)> _
-<ComClass()> _
 Public Class Run : Implements IXmlSerialise
 
 #Region "Private fields"

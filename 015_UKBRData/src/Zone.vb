@@ -2,8 +2,8 @@ Imports System.Runtime.InteropServices
 Imports TPDx
 
 ''' <summary>Represents a DesignSpace Zone Object</summary>
-<ComClass()> Public Class Zone
-    Implements IXmlSerialise
+Public Class Zone
+    Implements IXmlSerialise, _Zone
 
 #Region "General Serialised Fields"
 

@@ -4,8 +4,8 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' Represents a DesignSpace Zone Group Object
 ''' </summary>
-<ComClass()> Public Class ZoneGroup
-    Implements TPDx.IXmlSerialise
+Public Class ZoneGroup
+    Implements TPDx.IXmlSerialise, _ZoneGroup
 
     ''' <summary>Group Name</summary>
     ''' <value>String</value>
