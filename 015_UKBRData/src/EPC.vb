@@ -68,7 +68,7 @@ Public Class EPC
         End Set
     End Property
 
-    Public Property bm As EPC_EPC
+    Public Property EPC As EPC_EPC
         Get
             Return EPCField
         End Get
@@ -161,7 +161,7 @@ Public Class EPC
             ' Block order in the input file follows the order of these calls; each block ends with
             ' a " .." line.
             GENERAL.WriteComponent(oWrite)
-            bm.WriteComponent(oWrite)
+            EPC.WriteComponent(oWrite)
             REC_PROJECT.WriteComponent(oWrite)
 
 
@@ -309,7 +309,7 @@ Public Class EPC
         End If
 
         ' The Welsh certificate is only cleared when the certificate language is Welsh.
-        If (bm.EPC_LANGUAGE = epcLanguage.WELSH) AndAlso (File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath)) Then
+        If (EPC.EPC_LANGUAGE = epcLanguage.WELSH) AndAlso (File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath)) Then
             While EDSL.Controls.FileAccess.IsFileOpen(fs.ResultSet.EPCEPCWPDF.FilePath)
                 Threading.Thread.Sleep(1000)
                 iRetry = iRetry + 1
@@ -345,7 +345,7 @@ Public Class EPC
 
                 ' Automated test runs skip opening a viewer.
                 If Not (myProj.AutomatedTest) Then
-                    If bm.EPC_LANGUAGE = epcLanguage.WELSH Then
+                    If EPC.EPC_LANGUAGE = epcLanguage.WELSH Then
                         If EDSL.Controls.FileAccess.TryOpenFile(fs.ResultSet.EPCEPCWPDF.FilePath) Then
                             Process.Start(fs.ResultSet.EPCEPCWPDF.FilePath)
                         End If

@@ -673,9 +673,9 @@ Partial Public Class Project
         Else
 
             EPCData.Building_DataNotional.KGPerM2_CO2 = notionalCO2
-            EPCData.bm.TER = notionalCO2 * terMultiplier
+            EPCData.EPC.TER = notionalCO2 * terMultiplier
             ' The TYR follows from the TER. For example, a TER of 30 gives 30 × 2 / 0.75 = 80.
-            EPCData.bm.TYR = EPCData.bm.TER * 2 / 0.75
+            EPCData.EPC.TYR = EPCData.EPC.TER * 2 / 0.75
 
         End If
 

@@ -352,7 +352,7 @@ Partial Public Class Project
         Dim notionalSerValue As Single = c02Tonnes
         ' The emission rate is the reference CO2 per m² scaled by 0.765. For example, 40 gives
         ' 30.6.
-        EPCData.bm.SER = notionalSerValue * 0.765
+        EPCData.EPC.SER = notionalSerValue * 0.765
 
     End Sub
 

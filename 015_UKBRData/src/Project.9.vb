@@ -556,7 +556,7 @@ Partial Public Class Project
         End If
 
         If EPCData.GENERAL Is Nothing Then Return False
-        If EPCData.bm Is Nothing Then Return False
+        If EPCData.EPC Is Nothing Then Return False
 
         ' Data set?
         LastError.strMessage = "Address data not completed." & vbNewLine & _

@@ -1297,9 +1297,9 @@ gotsys:
         Else
             ' The EPC path sets only the type and the CO2 figures, and leaves the BRUKL check
             ' lists untouched.
-            EPCData.bm.TYPE = Functions.CountryToEPCType(Building.Country)
+            EPCData.EPC.TYPE = Functions.CountryToEPCType(Building.Country)
             EPCData.Building_DataActual.KGPerM2_CO2 = result_co2
-            EPCData.bm.BER = result_co2
+            EPCData.EPC.BER = result_co2
         End If
 
     End Sub
