@@ -71,8 +71,8 @@ Partial Public Class Building
                             ' so EQ12 works from the heating value alone.
                             Dim G633Value As Double = 0
 
-                            Dim FreshAirFan As sysFanLevels = member.FreshAirFan
-                            Dim ExtractFan As sysFanLevels = member.ExtractFan
+                            Dim FreshAirFan As compFan = member.FreshAirFan
+                            Dim ExtractFan As compFan = member.ExtractFan
                             ' Both supply and extract fans are sized to the zone's maximum fresh
                             ' air rate.
                             FreshAirFan.FlowRate = thisZone.FARmax
