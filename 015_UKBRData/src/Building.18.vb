@@ -77,7 +77,7 @@ Partial Public Class Building
                         pscDict.Add(zone.GUID, 1000)
                         pshDict.Add(zone.GUID, 1000)
                     Next
-                    For Each system In model.Systems
+                    For Each system As HVACSystem In model.Systems
                         ' A system's default grows with its zone count, so a system serving 3
                         ' zones gets 3000.
                         pgcDict.Add(system.TPDxGUID, 1000.0 * system.Zones.Count)
@@ -222,7 +222,7 @@ Partial Public Class Building
             Dim bldgData As TSD.BuildingData = tsddoc.SimulationData.GetBuildingData()
 
             Dim ZoneNames As New Collection(Of String)
-            For Each system In model.Systems
+            For Each system As HVACSystem In model.Systems
                 ' An early return here skips the query, and the caller sees the same cancellation
                 ' flag and releases the document.
                 If Me._thread.CancellationPending Then
@@ -276,7 +276,7 @@ Partial Public Class Building
             End While
 
             Dim ZoneNames As New Collection(Of String)
-            For Each system In model.Systems
+            For Each system As HVACSystem In model.Systems
                 If Me._thread.CancellationPending Then
                     Return
                 End If
