@@ -121,7 +121,7 @@ Partial Public Class Building
                     Dim targetSystemNum As Integer = templateSystem.Multiplicity
                     Dim targetSystemExcl As Boolean = templateSystem.ExcludeFromExport
 
-                    Dim srczonedhwgroup As DHWGroup = srczone.dhw
+                    Dim srczonedhwgroup As DHWGroup = tpdxzone.DHWGroup
 
                     Dim targetPair As ICHVACPair = Nothing
                     For Each pair As ICHVACPair In coilPairs

@@ -19,7 +19,7 @@ Partial Public Class Building
         Private Sub NotionalBE(ByVal tbdBuilding As TBD.Building, ByVal mySourceSet As SourceSet, ByVal bgw As System.ComponentModel.BackgroundWorker)
             Dim i As Integer
             Dim errorStep As Integer = 2029 'reported with the progress if the generation fails
-            Dim tcdFile As TCD.ITCD = Nothing 'the tcd file to be used for the loading of construction information
+            Dim tcdFile As TCD.Document = Nothing 'the tcd file to be used for the loading of construction information
 
             Dim notionalGroundFloor As TBD.buildingElement
             Dim notionalExposedFloor As TBD.buildingElement
@@ -544,7 +544,7 @@ Partial Public Class Building
                 If Project.Building.TCDThreads > 1 Then Project.Building.TCDAccess.WaitOne()
                 tcdFile = Nothing
 
-                Retry.RetryAction(Sub() tcdFile = CType(CreateObject(CstProgIDTCD), TCD.ITCD), 5, 100)
+                Retry.RetryAction(Sub() tcdFile = New TCD.Document, 5, 100)
                 'right now assume nothing opened
                 If FileAccess.TryOpenFileReadOnly(Project.Building.TCDPath, False) = False Then
                     tcdFile.close()

@@ -428,11 +428,11 @@ Partial Public Class Building
             Me.Project.Building.TCDAccess.WaitOne()
         End If
 
-        Dim iTCD As TCD.TCD
+        Dim iTCD As TCD.Document
         iTCD = Nothing
         ' The database object is created through RetryAction rather than directly.
         Retry.RetryAction(Sub()
-                              iTCD = New TCD.TCD
+                              iTCD = New TCD.Document
                           End Sub, 5, 100)
         ' If the file cannot be opened read-only, the method exits without a message. The
         ' reference elements then keep no construction.
