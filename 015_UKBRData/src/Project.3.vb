@@ -256,13 +256,13 @@ Partial Public Class Project
         If hg Is Nothing Then Return FuelType.tpd_FUEL_None
         Dim c As BaseCircuit = hg.Circuit
         Select Case c.Type
-            Case CircuitType.tpd_CIRC_BoilerPort
+            Case tpdxEnums.CircuitType.tpd_CIRC_BoilerPort
                 ' Only the first boiler profile is read. Later profiles on the same boiler are
                 ' ignored.
                 rd = DirectCast(c, hcircBoilerPort).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case CircuitType.tpd_CIRC_OneBoiler
+            Case tpdxEnums.CircuitType.tpd_CIRC_OneBoiler
                 rd = DirectCast(c, hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case CircuitType.tpd_CIRC_BoilerCHPPort
+            Case tpdxEnums.CircuitType.tpd_CIRC_BoilerCHPPort
                 ' For a boiler/CHP port the CHP's fuel is reported, not the boiler's.
                 rd = DirectCast(c, hcircBoilerCHPPort).CHP.FuelSource.Type
             Case Else
@@ -323,7 +323,7 @@ Partial Public Class Project
         Select Case c.Type
             ' A one-compressor circuit is read as ccircOneChiller. Every other circuit type
             ' reports FuelType.tpd_FUEL_None.
-            Case CircuitType.tpd_CIRC_OneCompressor
+            Case tpdxEnums.CircuitType.tpd_CIRC_OneCompressor
                 ft = DirectCast(c, ccircOneChiller).Chiller.ChillerProfiles(0).FuelSource.Type
             Case Else
                 Return FuelType.tpd_FUEL_None
