@@ -654,6 +654,30 @@ Partial Public Class Project
         End Select
     End Function
 
+    Private Shared SysHeatTHoursv4_1d As Dictionary(Of Integer, Sys_Heat_T_Hours)
+
+    ''' <summary>
+    ''' Monthly hours of system heating operation for one activity code (NCM 4.1d table), or
+    ''' Nothing when the code has no row. The table is read once from Sys_Heat_T_Hoursv4_1d.csv
+    ''' beside this assembly: a header line, then one line per code "ActivityID,Jan,...,Dec".
+    ''' </summary>
+    Public Function Sys_Heat_T_HoursLookupv4_1d(ByVal ActivityID As Integer) As Sys_Heat_T_Hours
+        If SysHeatTHoursv4_1d Is Nothing Then
+            Dim table As New Dictionary(Of Integer, Sys_Heat_T_Hours)
+            Dim path As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Project).Assembly.Location), "Sys_Heat_T_Hoursv4_1d.csv")
+            If IO.File.Exists(path) Then
+                For Each line As String In IO.File.ReadAllLines(path).Skip(1)
+                    Dim h() As Integer = line.Split(","c).Select(Function(v) CInt(v)).ToArray()
+                    If h.Length = 13 Then table(h(0)) = New Sys_Heat_T_Hours(h(1), h(2), h(3), h(4), h(5), h(6), h(7), h(8), h(9), h(10), h(11), h(12))
+                Next
+            End If
+            SysHeatTHoursv4_1d = table
+        End If
+        Dim row As Sys_Heat_T_Hours = Nothing
+        SysHeatTHoursv4_1d.TryGetValue(ActivityID, row)
+        Return row
+    End Function
+
 #End Region
 
 End Class
