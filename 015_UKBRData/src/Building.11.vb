@@ -251,7 +251,7 @@ Partial Public Class Building
                                     For Each boilerComponent As compBase In heatCircuit.Components
                                         ' The boiler must carry the heat-group flag, so boilers
                                         ' that serve only DHW are skipped here.
-                                        If (boilerComponent.ComponentType = ComponentType.ccBoiler And (boilerComponent.GroupType And ccGroupType.ccHeatGroup)) Then
+                                        If (boilerComponent.ComponentType = ComponentType.ccBoiler And (boilerComponent.GroupType And tpdxEnums.GroupType.Heating)) Then
                                             templateBoiler = DirectCast(boilerComponent, compBoiler)
                                             ' With several heat boilers on the circuit, the last
                                             ' one's GUID is the one kept.
@@ -339,7 +339,7 @@ Partial Public Class Building
                                         heatCircuit = DirectCast(bc, compZoneHeating).Group.Circuit
                                     End If
                                     For Each boilerComponent As compBase In heatCircuit.Components
-                                        If (boilerComponent.ComponentType = ComponentType.ccBoiler And (boilerComponent.GroupType And ccGroupType.ccHeatGroup)) Then
+                                        If (boilerComponent.ComponentType = ComponentType.ccBoiler And (boilerComponent.GroupType And tpdxEnums.GroupType.Heating)) Then
                                             templateBoiler = DirectCast(boilerComponent, compBoiler)
 
                                             notHeat.GUID = templateBoiler.GUID
@@ -391,7 +391,7 @@ Partial Public Class Building
                     ' Setup plantroom description ready to create groups etc on templateTPDx
                     For Each bc As compBase In tpdxzone.DHWGroup.Circuit.Components
                         ' Only boilers flagged for the DHW group count here.
-                        If (bc.ComponentType = ComponentType.ccBoiler And (bc.GroupType And ccGroupType.ccDHWGroup)) Then
+                        If (bc.ComponentType = ComponentType.ccBoiler And (bc.GroupType And tpdxEnums.GroupType.DHW)) Then
 
                             Dim templateBoiler As compBoiler = DirectCast(bc, compBoiler)
 
