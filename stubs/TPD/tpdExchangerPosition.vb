@@ -10,4 +10,6 @@ Public Enum tpdExchangerPosition
     tpdEXCHANGERAUTO
     tpdEXCHANGERLEFT
     tpdEXCHANGERRIGHT
+    PrimaryLeg
+    SecondaryLeg
 End Enum
