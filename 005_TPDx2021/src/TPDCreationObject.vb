@@ -91,8 +91,15 @@ Imports EDSL.Controls
         End If
     End Sub
 
-    <DllImport("user32", EntryPoint:="PostMessageA", SetLastError:=True, CharSet:=CharSet.Ansi, ExactSpelling:=True)>
+    ''' <summary>Queues the message to the window's own target on its thread (no user32 here).</summary>
     Private Shared Function PostMessage(ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Dim target As Control = Control.FromHandle(New IntPtr(hwnd))
+        If target Is Nothing Then Return 0
+        target.BeginInvoke(Sub()
+                               Dim m = Message.Create(target.Handle, wMsg, New IntPtr(wParam), New IntPtr(lParam))
+                               target.WindowTarget.OnMessage(m)
+                           End Sub)
+        Return 1
     End Function
 
 #End Region

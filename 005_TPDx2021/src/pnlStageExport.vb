@@ -12,16 +12,23 @@ Public Class pnlStageExport
     Private nodeIndex As Integer
     Private tpdxGenObject As TPDCreationObject
 
-    Declare Function CallWindowProc Lib "user32" Alias "CallWindowProcA" (ByVal lpPrevWndFunc As IntPtr, ByVal hwnd As IntPtr, ByVal Msg As IntPtr, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
-    Declare Function SetWindowLongPtrA Lib "user32" (ByVal hwnd As IntPtr, ByVal nIndex As IntPtr, ByVal dwNewLong As WindowProcDelegate) As IntPtr
-
-    Const GWL_WNDPROC As Integer = (-4)
-    Private lpPrevWndProc As IntPtr 'address of original function
+    ''' <summary>The hidden window's message procedure replaced by WindowProc, as the window's own target (no user32 here).</summary>
+    Private Class WindowHook
+        Implements IWindowTarget
+        Public Prev As IWindowTarget, Proc As WindowProcDelegate
+        Public Sub OnHandleChange(newHandle As IntPtr) Implements IWindowTarget.OnHandleChange
+            Prev.OnHandleChange(newHandle)
+        End Sub
+        Public Sub OnMessage(ByRef m As Message) Implements IWindowTarget.OnMessage
+            m.Result = Proc(m.HWnd, New IntPtr(m.Msg), m.WParam, m.LParam)
+        End Sub
+    End Class
+    Private lpPrevWndProc As IWindowTarget 'the original procedure
     Private gHW As IntPtr 'window handle of subclassed window
     Private IsHooked As Boolean 'flag to check if already hooked
     ''' <summary>
     ''' Held in a field so the delegate stays alive while native code calls it; a delegate that is
-    ''' only local could be collected after SetWindowLongPtrA returns.
+    ''' only local could be collected after Hook returns.
     ''' </summary>
     Dim myDelegate As WindowProcDelegate = AddressOf WindowProc 'new delegate
     Public Delegate Function WindowProcDelegate(ByVal hw As IntPtr, ByVal uMsg As IntPtr, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
@@ -297,7 +304,9 @@ Public Class pnlStageExport
 
         ' Every message, handled or not, is passed on to the original window procedure so the
         ' hidden form keeps working normally.
-        WindowProc = CallWindowProc(lpPrevWndProc, hw, uMsg, wParam, lParam)
+        Dim m As Message = Message.Create(hw, CInt(uMsg), wParam, lParam)
+        lpPrevWndProc.OnMessage(m)
+        WindowProc = m.Result
     End Function
 
     Public Sub Hook()
@@ -307,7 +316,8 @@ Public Class pnlStageExport
             Exit Sub
         End If
         ' The returned previous procedure is kept so WindowProc can forward messages to it.
-        lpPrevWndProc = SetWindowLongPtrA(gHW, New IntPtr(GWL_WNDPROC), myDelegate)
+        lpPrevWndProc = _control.WindowTarget
+        _control.WindowTarget = New WindowHook With {.Prev = lpPrevWndProc, .Proc = myDelegate}
 
         'set flag
         IsHooked = True

@@ -1,0 +1,104 @@
+Imports System.Reflection
+
+''' <summary>Input made with the stand-ins' own API, and the host's part: the plug-in's modal wizard driven as a user would.</summary>
+Module TestData
+
+    Function NewDir() As String
+        Dim d = Path.Combine(Path.GetTempPath(), "tpdx2021_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    ''' <summary>A building (two zones, a heating and a cooling design day) and its results file b.tsd; returns the TSD path.</summary>
+    Function MakeTsd(dir As String) As String
+        Dim tbdPath = Path.Combine(dir, "b.tbd")
+        Dim tbd As New TBD.TBDDocument()
+        tbd.create(tbdPath)
+        Dim tsd As New TSD.TSDDocument()
+        Dim tsdPath = Path.Combine(dir, "b.tsd")
+        tsd.create(tsdPath)
+        tsd.SimulationData.buildingPath = tbdPath
+        For Each zoneName In {"Office", "Hall"}
+            Dim z = tbd.Building.AddZone()
+            z.name = zoneName
+            z.floorArea = 20
+            z.volume = 60
+            tsd.SimulationData.GetBuildingData().AddZoneData(zoneName, z.GUID, 20)
+        Next
+        tbd.Building.AddHeatingDesignDay().name = "Winter"
+        tbd.Building.AddCoolingDesignDay().name = "Summer"
+        tbd.save()
+        tbd.close()
+        tsd.save()
+        Return tsdPath
+    End Function
+
+    Function MakeTpd(dir As String) As TPD.TPDDoc
+        Dim doc As New TPD.TPDDocClass()
+        doc.Create(Path.Combine(dir, "host.tpd"))
+        doc.Save()
+        Return doc
+    End Function
+
+    Function Field(Of T)(target As Object, name As String) As T
+        Return CType(target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(target), T)
+    End Function
+
+    Function Wizard(host As TPDx2021.frmHost) As EDSL.Controls.Wizard.WizardForm
+        Return Field(Of EDSL.Controls.Wizard.WizardForm)(host, "_WizardForm1")
+    End Function
+
+    ''' <summary>Closes every message box (keeping its text) and answers a file dialog with Open (the step that opens it set its FileName first).</summary>
+    Sub AnswerDialogs(messages As List(Of String))
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If TypeOf f Is TPDx2021.frmHost OrElse Not f.Visible Then Continue For
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                messages.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
+                Console.WriteLine("message: " & messages.Last())
+                f.Close()
+            ElseIf f.GetType().Name = "DialogForm" Then
+                ' Mono's file dialog takes its file (already set in FileName) only through its own Open/Save button
+                AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+            End If
+        Next
+    End Sub
+
+    Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    ''' <summary>The host's part: SetPointer then Launch (modal). A UI timer answers the dialogs and runs the
+    ''' steps in turn once the wizard is up; each step returns True when done (it is tried again on the next tick
+    ''' until then). The wizard is closed after the last step, or after 60 s.</summary>
+    Function RunWizard(doc As TPD.TPDDoc, docPath As String, ParamArray steps As Func(Of TPDx2021.frmHost, Boolean)()) As List(Of String)
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim messages As New List(Of String)
+        Dim host As New TPDx2021.frmHost()
+        Dim index = 0, busy = False
+        Dim started = DateTime.Now
+        ' Mono fires no timer's tick again while it runs: dialogs a step opens are answered by a second timer.
+        Using t As New Timer With {.Interval = 100}, answer As New Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub() AnswerDialogs(messages)
+            AddHandler t.Tick,
+                Sub()
+                    If busy OrElse Not host.Visible Then Return
+                    busy = True
+                    Try
+                        If index < steps.Length AndAlso steps(index)(host) Then index += 1
+                        If index >= steps.Length OrElse (DateTime.Now - started).TotalSeconds > 60 Then
+                            t.Stop()
+                            If host.Visible Then host.Close()
+                        End If
+                    Finally
+                        busy = False
+                    End Try
+                End Sub
+            t.Start()
+            answer.Start()
+            host.SetPointer(doc, docPath)
+            host.Launch()
+        End Using
+        Return messages
+    End Function
+End Module
