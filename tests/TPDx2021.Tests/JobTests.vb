@@ -36,4 +36,48 @@ Public Class JobTests
         Assert.Equal({"Winter", "Summer"}, project.Plantroom.DesignConditions.Select(Function(d) d.Name))
         Assert.Equal({tsdPath}, project.TSDs)
     End Sub
+
+    ''' <summary>Welcome, new project, one TSD imported: the steps a user takes to reach the zones page.</summary>
+    Private Shared Function NewProjectSteps(tsdPath As String) As List(Of Func(Of frmHost, Boolean))
+        Return New List(Of Func(Of frmHost, Boolean)) From {
+            Function(h)
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h)
+                Field(Of RadioButton)(h, "_radNew").Checked = True
+                Dialog(h, "dlgOpen").FileName = tsdPath
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h) Field(Of ListView)(h, "_lvwTSD").Items.Count = 1}
+    End Function
+
+    <Fact>
+    Public Sub GenerateTpd_ExportPageBuildsTheDocumentFromTheProject()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        Dim steps = NewProjectSteps(tsdPath)
+        ' Next through every page to the export page (one press a tick), then Generate; the wizard closes itself
+        ' on the last progress message
+        steps.Add(Function(h)
+                      Wizard(h).PerformNext()
+                      Return Wizard(h).PageIndex = 12
+                  End Function)
+        steps.Add(Function(h)
+                      Field(Of Button)(Field(Of pnlStageExport)(h, "_PnlStage31"), "_btnGenerate").PerformClick()
+                      Return True
+                  End Function)
+        steps.Add(Function(h) False)
+        Dim messages = RunWizard(doc, doc.FilePath, steps.ToArray())
+        Assert.Empty(messages)
+        Dim tpd As New TPD.TPDDocClass()
+        Assert.True(tpd.Open(Path.Combine(dir, "b.tpd")))
+        Assert.Equal(1, tpd.EnergyCentre.GetPlantRoomCount())
+        Dim results = tpd.EnergyCentre.GetTSDData(1)
+        Assert.Equal(tsdPath, results.TSDPath)
+        Assert.Equal(2, results.GetZoneLoadCount())
+        Assert.Equal({"Winter", "Summer"}, Enumerable.Range(1, tpd.EnergyCentre.GetDesignConditionCount()).Select(Function(i) tpd.EnergyCentre.GetDesignCondition(i).Name))
+    End Sub
 End Class

@@ -27,6 +27,8 @@ Module TestData
         Next
         tbd.Building.AddHeatingDesignDay().name = "Winter"
         tbd.Building.AddCoolingDesignDay().name = "Summer"
+        tsd.SimulationData.AddHeatingDesignData("Winter")
+        tsd.SimulationData.AddCoolingDesignData("Summer")
         tbd.save()
         tbd.close()
         tsd.save()
