@@ -758,7 +758,7 @@ Public Class frmHost
             OpenProject(TheProject, dlgTPDx.FileName)
             txtImport.Text = dlgTPDx.FileName
             Dim newDlgOpen As New OpenFileDialog
-            newDlgOpen.InitialDirectory = TheProject.Path.Substring(0, TheProject.Path.LastIndexOf("\"))
+            newDlgOpen.InitialDirectory = IO.Path.GetDirectoryName(TheProject.Path)
             newDlgOpen.CheckFileExists = True
             newDlgOpen.Multiselect = False
             ' The project is tied to the TPD document currently open in the host.
@@ -782,9 +782,8 @@ Public Class frmHost
                 If Not TryOpenFile(curPath) Then
                     If MsgBox(FmtStr("FMT_TBDFilePathCannotBeAccessedLocateFile", vbNewLine, curPath), MsgBoxStyle.OkCancel) <> MsgBoxResult.Ok Then Exit Sub
                     newDlgOpen.Filter = FmtStr("FMT_TBDFileFilterShort", "|*.tbd")
-                    ' The substring keeps the leading backslash. Example: folder C:\p and
-                    ' D:\old\b.tbd give C:\p\b.tbd.
-                    newDlgOpen.FileName = newDlgOpen.InitialDirectory & curPath.Substring(curPath.LastIndexOf("\"))
+                    ' Example: folder C:\p and D:\old\b.tbd give C:\p\b.tbd.
+                    newDlgOpen.FileName = IO.Path.Combine(newDlgOpen.InitialDirectory, IO.Path.GetFileName(curPath))
                     If newDlgOpen.ShowDialog <> DialogResult.OK Then
                         Exit Sub
                     Else
@@ -835,15 +834,15 @@ Public Class frmHost
     Private Sub TestChangeProjectTSDPath(i As Integer)
         Dim curPath As String = TheProject.TSDs(i)
         Using newDlgOpen As New OpenFileDialog
-            newDlgOpen.InitialDirectory = TheProject.Path.Substring(0, TheProject.Path.LastIndexOf("\"))
+            newDlgOpen.InitialDirectory = IO.Path.GetDirectoryName(TheProject.Path)
             newDlgOpen.CheckFileExists = True
             newDlgOpen.Multiselect = False
             newDlgOpen.Filter = FmtStr("FMT_TSDFilesFilterShort", "|*.tsd")
-            newDlgOpen.FileName = newDlgOpen.InitialDirectory & curPath.Substring(curPath.LastIndexOf("\"))
+            newDlgOpen.FileName = IO.Path.Combine(newDlgOpen.InitialDirectory, IO.Path.GetFileName(curPath))
             If newDlgOpen.ShowDialog = DialogResult.OK Then
                 ' Names are compared case-insensitively. Cancelling on a mismatch keeps the old
                 ' path.
-                If (curPath.Substring(curPath.LastIndexOf("\") + 1).ToLower() <> newDlgOpen.FileName.Substring(newDlgOpen.FileName.LastIndexOf("\") + 1).ToLower()) Then
+                If (IO.Path.GetFileName(curPath).ToLower() <> IO.Path.GetFileName(newDlgOpen.FileName).ToLower()) Then
                     If MsgBox(RM.GetString("LBL_FileNameDoesNotMatchPreviousFile"), MsgBoxStyle.OkCancel) <> MsgBoxResult.Ok Then Exit Sub
                 End If
                 TheProject.TSDs(i) = newDlgOpen.FileName

@@ -80,4 +80,49 @@ Public Class JobTests
         Assert.Equal(2, results.GetZoneLoadCount())
         Assert.Equal({"Winter", "Summer"}, Enumerable.Range(1, tpd.EnergyCentre.GetDesignConditionCount()).Select(Function(i) tpd.EnergyCentre.GetDesignCondition(i).Name))
     End Sub
+
+    <Fact>
+    Public Sub OpenProject_RelocatesTheMissingTbdAndTiesTheProjectToTheActiveTpd()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        ' the project and its results were made where the building file was dir/old/b.tbd; it now lies in dir
+        Dim oldTbd = Path.Combine(dir, "old", "b.tbd")
+        Dim tsd As New TSD.TSDDocument()
+        tsd.open(tsdPath)
+        tsd.SimulationData.buildingPath = oldTbd
+        tsd.save()
+        Dim projectPath = Path.Combine(dir, "p.tpdx2021")
+        Dim project As New Model With {.Path = projectPath}
+        project.TSDs.Add(tsdPath)
+        project.TBDFilePaths.Add(oldTbd)
+        SaveProject(project, projectPath)
+        Dim doc = MakeTpd(dir)
+        doc.EnergyCentre.AddTSDData(tsdPath, oldTbd)
+        Dim messages = RunWizard(doc, doc.FilePath,
+            Function(h)
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h)
+                Field(Of RadioButton)(h, "_radOld").Checked = True
+                Dialog(h, "dlgTPDx").FileName = projectPath
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h) Field(Of Label)(h, "_lblImportDone").Visible,
+            Function(h)
+                Wizard(h).PerformNext()
+                Return Wizard(h).PageIndex = 4
+            End Function)
+        ' asked to keep the TSD, told the TBD is missing (then the file dialog in the project folder)
+        Assert.Equal(2, messages.Count)
+        Dim reopened As Model = Nothing
+        OpenProject(reopened, projectPath)
+        Dim newTbd = Path.Combine(dir, "b.tbd")
+        Assert.Equal({newTbd}, reopened.TBDFilePaths)
+        Assert.Equal(doc.FilePath, reopened.TPDFilePath)
+        tsd.open(tsdPath)
+        Assert.Equal(newTbd, tsd.SimulationData.buildingPath)
+        Assert.Equal(newTbd, doc.EnergyCentre.GetTSDData(1).TBDPath)
+    End Sub
 End Class

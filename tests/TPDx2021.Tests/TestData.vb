@@ -57,7 +57,7 @@ Module TestData
             If f.GetType().Name = "MessageBoxForm" Then
                 Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 messages.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
-                Console.WriteLine("message: " & messages.Last())
+                f.DialogResult = DialogResult.OK
                 f.Close()
             ElseIf f.GetType().Name = "DialogForm" Then
                 ' Mono's file dialog takes its file (already set in FileName) only through its own Open/Save button
