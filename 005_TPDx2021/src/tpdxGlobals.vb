@@ -425,6 +425,8 @@ Friend Module tpdxGlobals
         If strFileName Is Nothing Then Exit Sub
         If strFileName = "" Then Exit Sub
 
+        ' The wizard saves on the UI thread while the TSD import saves on its worker: one save at a time.
+        SyncLock SaveLock
         Try
             Dim databaseDocument As New XmlDocument
 
@@ -454,7 +456,9 @@ Friend Module tpdxGlobals
         Catch ex As Exception
             MsgBox("Error saving file: " & ex.Message)
         End Try
+        End SyncLock
     End Sub
+    Private ReadOnly SaveLock As New Object
 
     Public Function FileNameFromPath(ByVal strPath As String) As String
         ' Splits only on "/", so "a/b/c.tpd" gives "c.tpd", but a path using backslashes is

@@ -4,7 +4,7 @@ Public Enum tpdDesignConditionType
     tpdCoolingDesignDay
     tpdHeatingDesignDay
     tpdDCLTypeNormal
-    tpdDCLTypeDesignDayCooling
-    tpdDCLTypeDesignDayHeating
-    DCT_DHW
+    tpdDCLTypeDesignDayCooling = tpdCoolingDesignDay ' one kind under the later name (005) and the earlier one (040)
+    tpdDCLTypeDesignDayHeating = tpdHeatingDesignDay
+    DCT_DHW = 6
 End Enum

@@ -29,7 +29,7 @@ Public Class JobTests
                 Wizard(h).PerformNext()
                 Return Wizard(h).PageIndex = 4
             End Function)
-        Assert.Empty(messages)
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
         Dim project As Model = Nothing
         OpenProject(project, Path.Combine(dir, "b.tpdx2021"))
         Assert.Equal({"Office", "Hall"}, project.Zones.Select(Function(z) z.Name))
@@ -71,7 +71,7 @@ Public Class JobTests
                   End Function)
         steps.Add(Function(h) False)
         Dim messages = RunWizard(doc, doc.FilePath, steps.ToArray())
-        Assert.Empty(messages)
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
         Dim tpd As New TPD.TPDDocClass()
         Assert.True(tpd.Open(Path.Combine(dir, "b.tpd")))
         Assert.Equal(1, tpd.EnergyCentre.GetPlantRoomCount())
@@ -124,5 +124,41 @@ Public Class JobTests
         tsd.open(tsdPath)
         Assert.Equal(newTbd, tsd.SimulationData.buildingPath)
         Assert.Equal(newTbd, doc.EnergyCentre.GetTSDData(1).TBDPath)
+    End Sub
+
+    <Fact>
+    Public Sub AddPlantroomToActiveTpd_ImportsItsZonesAndExportsANewPlantroom()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        doc.EnergyCentre.AddTSDData(tsdPath, 0)
+        doc.EnergyCentre.AddPlantRoom("Existing")
+        Dim zones As String() = Nothing
+        Dim messages = RunWizard(doc, doc.FilePath,
+            Function(h)
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h)
+                Field(Of RadioButton)(h, "_radCurrent").Checked = True
+                Wizard(h).PerformNext()
+                zones = Field(Of Model)(h, "TheProject").Zones.Select(Function(z) z.Name).ToArray()
+                Return True
+            End Function,
+            Function(h)
+                Wizard(h).PerformNext()
+                Return Wizard(h).PageIndex = 12
+            End Function,
+            Function(h)
+                Field(Of Button)(Field(Of pnlStageExport)(h, "_PnlStage31"), "_btnGenerate").PerformClick()
+                Return True
+            End Function,
+            Function(h) False)
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Assert.Equal({"Office", "Hall"}, zones)
+        ' a plant room beside the existing one; the design days already there are not exported again
+        Assert.Equal(2, doc.EnergyCentre.GetPlantRoomCount())
+        Assert.Equal("Existing", doc.EnergyCentre.GetPlantRoom(1).Name)
+        Assert.Equal(2, doc.EnergyCentre.GetDesignConditionCount())
     End Sub
 End Class

@@ -27,8 +27,6 @@ Module TestData
         Next
         tbd.Building.AddHeatingDesignDay().name = "Winter"
         tbd.Building.AddCoolingDesignDay().name = "Summer"
-        tsd.SimulationData.AddHeatingDesignData("Winter")
-        tsd.SimulationData.AddCoolingDesignData("Summer")
         tbd.save()
         tbd.close()
         tsd.save()
