@@ -161,4 +161,41 @@ Public Class JobTests
         Assert.Equal("Existing", doc.EnergyCentre.GetPlantRoom(1).Name)
         Assert.Equal(2, doc.EnergyCentre.GetDesignConditionCount())
     End Sub
+
+    <Fact>
+    Public Sub OpenTpdx2013_EvolvesItToTpdx2021AndOpensIt()
+        Dim dir = NewDir()
+        Dim oldPath = MakeTpdx2013(dir)
+        Dim doc = MakeTpd(dir)
+        Dim messages = RunWizard(doc, doc.FilePath,
+            Function(h)
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h)
+                Field(Of RadioButton)(h, "_radOld").Checked = True
+                Dialog(h, "dlgTPDx").FileName = oldPath
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h) Field(Of Label)(h, "_lblImportDone").Visible,
+            Function(h)
+                Wizard(h).PerformNext()
+                Return Wizard(h).PageIndex = 4
+            End Function)
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Dim project As Model = Nothing
+        OpenProject(project, Path.Combine(dir, "old.tpdx2021"))
+        Assert.Equal({"Office"}, project.Zones.Select(Function(z) z.Name))
+        ' the 2013 fuel source (class FuelSource) comes in as FuelSource_v1 and is turned into the defaults of its type
+        Dim fuel = Assert.IsType(Of FuelSourceDefaults)(project.Plantroom.FuelSources.Single())
+        Assert.Equal(tpdxEnums.FuelType.NaturalGas, fuel.Type)
+        Assert.Equal(doc.FilePath, project.TPDFilePath)
+        ' the 2013 file is left as it was
+        Using zip = Ionic.Zip.ZipFile.Read(oldPath)
+            Using reader As New StreamReader(zip("database").OpenReader())
+                Assert.Contains("<FuelSource Name=""Gas""", reader.ReadToEnd())
+            End Using
+        End Using
+    End Sub
 End Class

@@ -101,4 +101,45 @@ Module TestData
         End Using
         Return messages
     End Function
+
+    ''' <summary>A project in the 2013 layout (root TPDx, version 1, classes under the TPDx. prefix and their 2013 names),
+    ''' zipped as the "database" entry. 005 writes only .tpdx2021; 040's 2013 writer needs its own project store.</summary>
+    Function MakeTpdx2013(dir As String) As String
+        Dim xml = "<?xml version=""1.0"" encoding=""UTF-8""?>" & vbCrLf &
+            "<TPDx>" & vbCrLf &
+            "  <Version>1</Version>" & vbCrLf &
+            "  <Project Name=""Old"" Description="""" HasSimulated=""false"" TPDPath="""" TBD="""" ProjectDirectory="""">" & vbCrLf &
+            "    <ZoneGroups />" & vbCrLf &
+            "    <Zones>" & vbCrLf &
+            "      <Zone Name=""Office"" GUID=""{A}"" Area=""20"" Volume=""60"" ShowZone=""true"" UpperLimit=""150"" LowerLimit=""-50"">" & vbCrLf &
+            "        <ZoneGroups />" & vbCrLf &
+            "      </Zone>" & vbCrLf &
+            "    </Zones>" & vbCrLf &
+            "    <Surfaces />" & vbCrLf &
+            "    <Plantroom>" & vbCrLf &
+            "      <FuelSources>" & vbCrLf &
+            "        <FuelSource Name=""Gas"" GUID=""{F}"" Description="""" PowerFactorCorrection=""1"" CO2Factor=""0.2"" Type=""4"" IsElectric=""false"" AlreadyExported=""false"" CustomFuelSource=""false"" ExportGUID="""" />" & vbCrLf &
+            "      </FuelSources>" & vbCrLf &
+            "      <DesignConditions />" & vbCrLf &
+            "      <Renewables />" & vbCrLf &
+            "      <ElecGroups />" & vbCrLf &
+            "      <HeatGroups />" & vbCrLf &
+            "      <CoolGroups />" & vbCrLf &
+            "      <DHWGroups />" & vbCrLf &
+            "      <RefGroups />" & vbCrLf &
+            "      <FuelGroups />" & vbCrLf &
+            "      <Circuits />" & vbCrLf &
+            "    </Plantroom>" & vbCrLf &
+            "    <Systems />" & vbCrLf &
+            "    <TBDses />" & vbCrLf &
+            "    <TSDses />" & vbCrLf &
+            "  </Project>" & vbCrLf &
+            "</TPDx>"
+        Dim oldPath = Path.Combine(dir, "old.tpdx2013")
+        Using zip As New Ionic.Zip.ZipFile()
+            zip.AddEntry("database", xml)
+            zip.Save(oldPath)
+        End Using
+        Return oldPath
+    End Function
 End Module
