@@ -198,4 +198,26 @@ Public Class JobTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub BoilerEditor_AddsBoilersAndSharesTheCapacityEqually()
+        Dim project As New Model()
+        Dim boiler As New compBoiler(New BaseCircuit(project.Plantroom))
+        Dim profiles = boiler.Profiles.profiles
+        Dim messages = RunModal(New frmBoilerEditor(project, profiles),
+            Sub(f)
+                Click(f, "btnAdd")
+                Click(f, "btnAdd")
+                Click(f, "btnEqualCap")
+                Click(f, "btnOK")
+            End Sub)
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Assert.Equal(3, profiles.Count)
+        Assert.All(profiles, Sub(p)
+                                 Assert.Equal(100 / 3, p.Capacity, 6)
+                                 ' every profile is padded to span 0 to 100 % part load on closing
+                                 Assert.Equal(0, p.EfficiencyProfile.First.X)
+                                 Assert.Equal(100, p.EfficiencyProfile.Last.X)
+                             End Sub)
+    End Sub
 End Class

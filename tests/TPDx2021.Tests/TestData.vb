@@ -51,7 +51,7 @@ Module TestData
     ''' <summary>Closes every message box (keeping its text) and answers a file dialog with Open (the step that opens it set its FileName first).</summary>
     Sub AnswerDialogs(messages As List(Of String))
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If TypeOf f Is TPDx2021.frmHost OrElse Not f.Visible Then Continue For
+            If Not f.Visible Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
                 Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 messages.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
@@ -142,4 +142,28 @@ Module TestData
         End Using
         Return oldPath
     End Function
+
+    ''' <summary>Shows the form modally as the circuit pages do; the timer answers dialogs and runs act once it is up.</summary>
+    Function RunModal(form As Form, act As Action(Of Form)) As List(Of String)
+        Dim messages As New List(Of String)
+        Dim done = False
+        Using t As New Timer With {.Interval = 100}, answer As New Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub() AnswerDialogs(messages)
+            AddHandler t.Tick,
+                Sub()
+                    If done OrElse Not form.Visible Then Return
+                    done = True
+                    t.Stop()
+                    act(form)
+                End Sub
+            t.Start()
+            answer.Start()
+            form.ShowDialog()
+        End Using
+        Return messages
+    End Function
+
+    Sub Click(target As Object, buttonName As String)
+        Field(Of Button)(target, "_" & buttonName).PerformClick()
+    End Sub
 End Module
