@@ -220,4 +220,30 @@ Public Class JobTests
                                  Assert.Equal(100, p.EfficiencyProfile.Last.X)
                              End Sub)
     End Sub
+
+    <Fact>
+    Public Sub WizardPages_NewDesignConditionIsKeptInTheProject()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        Dim steps = NewProjectSteps(tsdPath)
+        ' zones, heating, cooling, DHW, renewables, fuel sources pages as they come, then the design conditions page
+        steps.Add(Function(h)
+                      Wizard(h).PerformNext()
+                      Return Wizard(h).PageIndex = 11
+                  End Function)
+        steps.Add(Function(h)
+                      Field(Of ToolStripButton)(Field(Of pnlStageDesignConds)(h, "_PnlStageDesignConds1"), "_btnNewCirc").PerformClick()
+                      Wizard(h).PerformNext()
+                      Return True
+                  End Function)
+        Dim messages = RunWizard(doc, doc.FilePath, steps.ToArray())
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Dim project As Model = Nothing
+        OpenProject(project, Path.Combine(dir, "b.tpdx2021"))
+        Dim added = project.Plantroom.DesignConditions.Last()
+        Assert.Equal(3, project.Plantroom.DesignConditions.Count)
+        Assert.Equal(tpdxEnums.DesignConditionType.Standard, added.TypeEnum)
+        Assert.Equal({1, 8760}, {added.StartHour, added.EndHour})
+    End Sub
 End Class
