@@ -115,7 +115,7 @@ Public Class pnlStageExport
             If Not File.Exists(tsdfilename) Then
                 'see if it exists in the project directory and fix the project if it does
                 Dim othertsdfilename As String = Path.GetFileName(tsdfilename)
-                Dim curtsdfilename As String = Model.ProjectDirectory & "\" & othertsdfilename
+                Dim curtsdfilename As String = Path.Combine(Model.ProjectDirectory, othertsdfilename)
                 If File.Exists(curtsdfilename) Then
                     TheProject.TSDs(i) = curtsdfilename
                     tsdfilename = curtsdfilename
@@ -211,13 +211,13 @@ Public Class pnlStageExport
 
     Private Sub btnFile_Click(sender As Object, e As EventArgs) Handles btnFile.Click
         'select default directory and just the filename not including extension
-        Dim delimiterString As String = "\"
+        Dim delimiterString As String = Path.DirectorySeparatorChar
 
         Dim myString() As String
         myString = Split(TheProject.TPDFilePath, delimiterString)
 
         Dim tempString As String
-        ' Keeps only the last part after "\" and drops four characters for ".tpd". For example,
+        ' Keeps only the last part after the separator and drops four characters for ".tpd". For example,
         ' "C:\jobs\site.tpd" gives "site". A name of four characters or fewer is kept whole.
         tempString = myString(UBound(myString))
         'remove the last four characters (the .tpd extension)
