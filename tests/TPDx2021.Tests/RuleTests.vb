@@ -54,4 +54,25 @@ Public Class RuleTests
         Assert.Equal(1, page)
         Assert.Contains("File not found: " & Path.Combine(dir, "gone.tbd"), Assert.Single(messages))
     End Sub
+
+    <Fact>
+    Public Sub ChillerEditor_RefusesToCloseOnAnEmptyOrDuplicatedProfile()
+        Dim points As New List(Of COPPoint) From {New COPPoint(100, 3)}
+        Dim stayedOpen As New List(Of Boolean)
+        Dim messages = RunModal(New frmChillerEditor(points),
+            Sub(f)
+                Click(f, "btnClear")
+                Click(f, "btnOK")
+                stayedOpen.Add(f.Visible)
+                Click(f, "btnAdd")
+                Click(f, "btnAdd")
+                Click(f, "btnOK")
+                stayedOpen.Add(f.Visible)
+                points(0).X = 40
+                Click(f, "btnOK")
+            End Sub)
+        Assert.Equal({True, True}, stayedOpen)
+        Assert.Equal(2, messages.Count)
+        Assert.Equal({40.0, 100.0}, points.Select(Function(p) p.X))
+    End Sub
 End Class
