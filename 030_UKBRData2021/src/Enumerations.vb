@@ -56,6 +56,27 @@ Public Enum WeatherFile
 End Enum
 
 ''' <summary>
+''' The weather files by their BRUKL codes, in the order of WeatherFile
+''' </summary>
+Public Enum WeatherFileEnum
+  Unknown = 0
+  BEL = 1
+  BIR = 2
+  CAR = 3
+  EDI = 4
+  GLA = 5
+  LEE = 6
+  LON = 7
+  MAN = 8
+  NEW = 9
+  NOR = 10
+  [NOT] = 11
+  PLY = 12
+  SOU = 13
+  SWI = 14
+End Enum
+
+''' <summary>
 ''' The type of the timing interval to report on
 ''' </summary>
 Public Enum ResultTimeStepType

@@ -1,26 +1,3 @@
-''' <summary>
-''' ActivityData casts an integer code to this enum, so the codes follow this order: A1A2 = 0
-''' through Other = 15.
-''' </summary>
-Public Enum RefBuildType
-    A1A2
-    A3A4
-    B1
-    B2
-    B8
-    C1
-    C2Res
-    C2Hos
-    C2Uni
-    C2A
-    Rs
-    D1Com
-    D1Lib
-    D1Edu
-    D2
-    Other
-End Enum
-
 Public Enum BRUKLSystemType
     LowrisePassiveVentilation
     HighrisePassiveVentilation
@@ -93,20 +70,6 @@ Public Enum NoclimVersionType
     Threeclass1996
     GoodPractice1999
     UKCP02
-End Enum
-
-Public Enum ResultTimeStepType
-    Annual
-    Monthly
-End Enum
-
-''' <summary>
-''' ActivityData casts an integer code to this enum: NotLit = 0, SideLit = 1, SideAndTopLit = 2.
-''' </summary>
-Public Enum LitType
-    NotLit
-    SideLit
-    SideAndTopLit
 End Enum
 
 

@@ -81,7 +81,7 @@ Public Module Evolution
                                   If WY Is Nothing Then Throw New NoWeatherException()
                                   ' Weather counts as new only when its data checksum maps to a
                                   ' known WeatherFileEnum value.
-                                  EI.HasNewWeather = Functions.GetWeatherFromChecksum(WY.CalculateDataChecksum()) <> WeatherFileEnum.NAN
+                                  EI.HasNewWeather = Functions.GetWeatherFromChecksum(WY.CalculateDataChecksum()) <> WeatherFileEnum.Unknown
                                   EI.WeatherName = WY.name
                                   TBD.close()
                                   Runtime.InteropServices.Marshal.ReleaseComObject(TBD)

@@ -56,6 +56,48 @@ Public Enum CIBSEBuildingUseType
     Dwelling
 End Enum
 
+' sizes within each CIBSEBuildingUseType
+Public Enum CIBSEBuildingSizeType
+    OfficeType1_1Storey_250m2
+    OfficeType1_2Storey_500m2
+    OfficeType1_4Storey_2000m2
+    OfficeType1_6Storey_3000m2
+    OfficeType2_2Storey_500m2
+    OfficeType2_2Storey_1000m2
+    OfficeType2_4Storey_2000m2
+    OfficeType2_8Storey_4000m2
+    OfficeType3_2Storey_2000m2
+    OfficeType3_4Storey_4000m2
+    OfficeType3_6Storey_6000m2
+    OfficeType3_8Storey_8000m2
+    OfficeType4_lt2Storey_1000m2pfl
+    OfficeType4_lt4Storey_1000m2pfl
+    OfficeType4_lt8Storey_1000m2pfl
+    OfficeType4_lt12Storey_1000m2pfl
+    OfficeType4_lt16Storey_1000m2pfl
+    OfficeType4_lt20Storey_1000m2pfl
+    Factory_500m2
+    Factory_1500m2
+    Factory_5000m2
+    Factory_10000m2
+    School_1Storey_500m2
+    School_1Storey_1000m2
+    School_2Storey_1000m2pfl
+    School_3Storey_1000m2pfl
+    Hospital_lt2Storey_500m2pfl
+    Hospital_lt4Storey_1000m2pfl
+    Hospital_lt8Storey_1000m2pfl
+    Hospital_lt12Storey_1000m2pfl
+    Hotel_1Storey_600m2pfl
+    Hotel_2Storey_600m2pfl
+    Hotel_5Storey_600m2pfl
+    Hotel_10Storey_600m2pfl
+    Dwelling_1Storey_80m2pfl
+    Dwelling_2Storey_80m2pfl
+    Dwelling_AptmtsStoreys1to5_80m2pfl
+    Dwelling_AptmtsStoreys6to10_80m2pfl
+End Enum
+
 Public Enum BuildingCategoryType
     Other
     ShellFitOut

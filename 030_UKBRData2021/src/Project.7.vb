@@ -31,7 +31,6 @@ Partial Public Class Project
 
     Private S63APDataField As New S63APData
 
-    Public Shared ReadOnly Property NoOfActivites As Object
 
     Private fileWarningShown As Boolean = False
 

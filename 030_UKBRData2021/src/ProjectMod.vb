@@ -10,7 +10,6 @@ Partial Public Class Project
 
 
 #Region "SBEM Shared Variables"
-    Public Shared ReadOnly Property NoOfActivites As Object
 #End Region
 
 #End Region
