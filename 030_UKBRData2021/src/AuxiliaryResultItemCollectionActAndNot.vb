@@ -184,7 +184,7 @@ Public Class AuxiliaryResultItemCollectionActAndNot : Inherits AuxiliaryResultIt
   ''' <summary>
   ''' The fields of this class are written before the base class data.
   ''' </summary>
-  Public Sub Serialise(ByVal node As XmlWrapper)
+  Public Overrides Sub Serialise(ByVal node As XmlWrapper)
     node.Serialise("SBEMAuxFan", SBEMAuxFanField)
     node.Serialise("SBEMAuxPump", SBEMAuxPumpField)
     node.Serialise("AdditionalExtract", AdditionalExtractField)

@@ -189,7 +189,7 @@ Public Class AuxiliaryResultItemCollectionRef : Inherits AuxiliaryResultItemColl
 
   End Function
 
-  Public Sub Serialise(ByVal node As XmlWrapper)
+  Public Overrides Sub Serialise(ByVal node As XmlWrapper)
     node.Serialise("SBEMAuxRef", SBEMAuxRefField)
     node.Serialise("AdditionalExtract", AdditionalExtractField)
     MyBase.Serialise(node)

@@ -68,7 +68,7 @@ Public Enum WeatherFileEnum
   LEE = 6
   LON = 7
   MAN = 8
-  NEW = 9
+  [NEW] = 9
   NOR = 10
   [NOT] = 11
   PLY = 12

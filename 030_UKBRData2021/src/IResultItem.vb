@@ -10,5 +10,13 @@ Public Interface IResultItem
     ''' Returns Single, while the collection sums return Double.
     ''' </summary>
     Function GetMonthlyNonZeroResults() As Single()
+    Property HourlyValues As Single()
+    ReadOnly Property DailyValues As Single()
+    ReadOnly Property WeeklyValues As Single()
+    ReadOnly Property MonthlyValues As Single()
+    ReadOnly Property AnnualValue As Single
+    Default Property MonthlySum(m As Integer) As Double
+    Property FuelSource As tpdx.IFuelSource
+    Property ComponentType As ResultComponentType
 
 End Interface

@@ -1,6 +1,8 @@
 Public Interface IResultItemCollection
     Inherits TPDx2021.IXmlSerialise
 
+    ReadOnly Property Collection As Collections.ObjectModel.Collection(Of IResultItem)
+    ReadOnly Property Count As Integer
     Sub Add(ByVal resultItem As IResultItem)
     Sub Clear()
     ''' <summary>

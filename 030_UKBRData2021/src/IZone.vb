@@ -10,5 +10,8 @@ Public Interface IZone
   ''' </summary>
   ''' <param name="node">the node to add the information to (the XMLWrapepr node)</param>
   Sub Serialise(ByVal node As XmlWrapper)
+  Property CurrentLights As ZoneLightingDetails
+  Property TopLitSideLit As LitType
+  Property IsOfficeStorageSpace As Boolean
 
 End Interface

@@ -42,7 +42,7 @@ Public Class ResultItem
     ''' Stored values are kept unscaled. With HVACMonitoring set, each read returns a new array
     ''' scaled by 0.95, and every total below is built from that scaled copy.
     ''' </summary>
-    Public Property HourlyValues As Single()
+    Public Property HourlyValues As Single() Implements IResultItem.HourlyValues
         Get
             Dim vals() As Single = HourlyValuesField.ToArray
             If HVACMonitoring Then
@@ -85,7 +85,7 @@ Public Class ResultItem
         End If
     End Function
 
-    Public ReadOnly Property DailyValues As Single()
+    Public ReadOnly Property DailyValues As Single() Implements IResultItem.DailyValues
         Get
             'creates an array of daily value totals from the hourly value array, assuming 24 hours per day.
             Dim hrlyVals() As Single = Me.HourlyValues
@@ -107,7 +107,7 @@ Public Class ResultItem
         End Get
     End Property
 
-    Public ReadOnly Property WeeklyValues As Single()
+    Public ReadOnly Property WeeklyValues As Single() Implements IResultItem.WeeklyValues
         Get
             'creates an array of week value totals from the hourly value array, assuming we use an extra week at the end to capture the full year
             Dim hrlyVals() As Single = Me.HourlyValues
@@ -130,7 +130,7 @@ Public Class ResultItem
     End Property
 
 
-    Public ReadOnly Property MonthlyValues As Single()
+    Public ReadOnly Property MonthlyValues As Single() Implements IResultItem.MonthlyValues
         Get
             'creates an array of month total values, note assumes the UK year - NOT SUITABLE FOR OTHER LOCATIONS
             Dim monthsArr(0 To 11) As Single
@@ -156,7 +156,7 @@ Public Class ResultItem
         End Get
     End Property
 
-    Public ReadOnly Property AnnualValue As Single
+    Public ReadOnly Property AnnualValue As Single Implements IResultItem.AnnualValue
         Get
             'evaluates the total for all results
             Dim total As Single = 0
@@ -437,7 +437,7 @@ Public Class ResultItem
     ''' cached", so a month whose real total is 0 is recalculated on every read, and setting 0
     ''' forces a recalculation. Cached months are not reset when HourlyValues is assigned.
     ''' </summary>
-    Public Property MonthlySum(m As Integer) As Double
+    Public Property MonthlySum(m As Integer) As Double Implements IResultItem.MonthlySum
         Get
             If Me.MonthlySumsField(m) = 0 Then
                 Me.MonthlySumsField(m) = Me.MonthlyValues(m)
@@ -463,9 +463,9 @@ Public Class ResultItem
         End Get
     End Property
 
-    Public Property FuelSource As IFuelSource
+    Public Property FuelSource As IFuelSource Implements IResultItem.FuelSource
 
-    Public Property ComponentType As ResultComponentType
+    Public Property ComponentType As ResultComponentType Implements IResultItem.ComponentType
 
     Public Property HVACMonitoring As Boolean
 End Class

@@ -1,13 +1,13 @@
 Public Class ResultItemCollection
     Implements IResultItemCollection
 
-    Public Overridable ReadOnly Property Collection As Collections.ObjectModel.Collection(Of IResultItem)
+    Public Overridable ReadOnly Property Collection As Collections.ObjectModel.Collection(Of IResultItem) Implements IResultItemCollection.Collection
 
     Public Sub New()
         _Collection = New Collections.ObjectModel.Collection(Of IResultItem)
     End Sub
 
-    Public Overridable ReadOnly Property Count As Integer
+    Public Overridable ReadOnly Property Count As Integer Implements IResultItemCollection.Count
         Get
             Return Collection.Count
         End Get
@@ -317,7 +317,7 @@ Public Class ResultItemCollection
             Collection.Add(newitem)
         Next
     End Sub
-    Public Sub Serialise(node As TPDx2021.XmlWrapper) Implements TPDx2021.IXmlSerialise.Serialise
+    Public Overridable Sub Serialise(node As TPDx2021.XmlWrapper) Implements TPDx2021.IXmlSerialise.Serialise
         node.SerialiseGeneric("Results", Me.Collection, Nothing)
     End Sub
 

@@ -42,7 +42,7 @@
 
     Public Property WallFloorAreaRatio As Double
 
-    Public Property CurrentLights As ZoneLightingDetails
+    Public Property CurrentLights As ZoneLightingDetails Implements IZone.CurrentLights
 
     Public Property dhw As Double
 
@@ -180,12 +180,12 @@
     Public Property FARmax As Double
     Public Property FARmin As Double
 
-    Public Property TopLitSideLit As LitType
+    Public Property TopLitSideLit As LitType Implements IZone.TopLitSideLit
 
     Public Property Name As String
     Public Property GUID As String
     Public Property bRemove As Boolean
-    Public Property IsOfficeStorageSpace As Boolean
+    Public Property IsOfficeStorageSpace As Boolean Implements IZone.IsOfficeStorageSpace
     Public Property IsCorridorCirculationArea As Boolean
     Public Property IsExternal As Boolean
     Public Property bSolarGainCheck As Boolean
