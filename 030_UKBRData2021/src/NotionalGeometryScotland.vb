@@ -8,20 +8,20 @@ Imports TBD
 Public Class NotionalGeometryScotland
     Implements INotionalGeometry
     ' Notional building elements
-    Private _notionRoof As buildingElement = Nothing
-    Private _notionMetalCladRoof As buildingElement = Nothing
-    Private _notionExtWall As buildingElement = Nothing
-    Private _notionMetalCladWall As buildingElement = Nothing
-    Private _notionGroundFloor As buildingElement = Nothing
-    Private _notionExposedFloor As buildingElement = Nothing
-    Private _notionIntFloorCeiling As buildingElement = Nothing
-    Private _notionIntWall As buildingElement = Nothing
-    Private _notionHighUsageDoor As buildingElement = Nothing
-    Private _notionVehicleAccessDoor As buildingElement = Nothing
-    Private _notionPedestrianDoor As buildingElement = Nothing
-    Private _notionSideLitGlazing As buildingElement = Nothing
-    Private _notionRoofLitGlazing As buildingElement = Nothing
-    Private _notionFrame As buildingElement = Nothing
+    Private _notionRoof As TBD.buildingElement = Nothing
+    Private _notionMetalCladRoof As TBD.buildingElement = Nothing
+    Private _notionExtWall As TBD.buildingElement = Nothing
+    Private _notionMetalCladWall As TBD.buildingElement = Nothing
+    Private _notionGroundFloor As TBD.buildingElement = Nothing
+    Private _notionExposedFloor As TBD.buildingElement = Nothing
+    Private _notionIntFloorCeiling As TBD.buildingElement = Nothing
+    Private _notionIntWall As TBD.buildingElement = Nothing
+    Private _notionHighUsageDoor As TBD.buildingElement = Nothing
+    Private _notionVehicleAccessDoor As TBD.buildingElement = Nothing
+    Private _notionPedestrianDoor As TBD.buildingElement = Nothing
+    Private _notionSideLitGlazing As TBD.buildingElement = Nothing
+    Private _notionRoofLitGlazing As TBD.buildingElement = Nothing
+    Private _notionFrame As TBD.buildingElement = Nothing
 
     ''' <summary>
     ''' Each name must match a key in the constructions dictionary and a name passed to
@@ -63,7 +63,7 @@ Public Class NotionalGeometryScotland
         'Removes old window surfaces adds parent and updates wall and roof construction to be metal or not
         LoopThroughZonesAndRemoveGlazingAndChangeWallAndRoofConstructions(theBuilding, theProject)
 
-        Dim tbdbe As buildingElement
+        Dim tbdbe As TBD.buildingElement
         Dim theTBDZone As zone
         Dim zSurf As zoneSurface
         Dim newZoneSurfaceGlazing As zoneSurface
@@ -366,7 +366,7 @@ Public Class NotionalGeometryScotland
         Dim zsCounter As Integer = 0
         Dim theTBDZone As zone
         Dim zSurf As zoneSurface
-        Dim tbdbe As buildingElement
+        Dim tbdbe As TBD.buildingElement
 
         While theBuilding.GetZone(zCounter) IsNot Nothing
             theTBDZone = theBuilding.GetZone(zCounter)
@@ -399,7 +399,7 @@ Public Class NotionalGeometryScotland
         Dim zsCounter As Integer = 0
         Dim theTBDZone As zone
         Dim zSurf As zoneSurface
-        Dim tbdbe As buildingElement
+        Dim tbdbe As TBD.buildingElement
 
         Dim tbdDoorFrameParentSurface As RoomSurface = Nothing
 
@@ -507,7 +507,7 @@ Public Class NotionalGeometryScotland
     Private Sub MakeGlobalBuildingElementChangesToGeometry(ByRef theBuilding As Building, theProject As Project, theSourceSet As SourceSet)
 
         Dim tbdbeCounter As Integer = 0
-        Dim theTBDBuildElement As buildingElement
+        Dim theTBDBuildElement As TBD.buildingElement
 
         ' Only type-level swaps happen here: doors, floors, internal elements and curtain walling.
         ' External walls and roofs are reassigned per surface in the zone pass, where metal
@@ -515,7 +515,7 @@ Public Class NotionalGeometryScotland
         While theBuilding.GetBuildingElement(tbdbeCounter) IsNot Nothing
             theTBDBuildElement = theBuilding.GetBuildingElement(tbdbeCounter)
 
-            Dim tbdBE As IBEWrapper = theSourceSet.BEByGUID(theTBDBuildElement.GUID)
+            Dim tbdBE As BuildingElement = theSourceSet.BEByGUID(theTBDBuildElement.GUID)
 
             If tbdBE Is Nothing Then
                 'Number of excluded building elements (ignored zones) can be 0,1,N
@@ -571,7 +571,7 @@ NextBuildingElement:
     ''' Metal cladding and top lighting are decided per surface from its activity, so one curtain
     ''' walling element can map to different walls.
     ''' </summary>
-    Private Sub RemoveCurtainWallingFromExposedSurfaces(theProject As Project, tbdBE As buildingElement, replacementMetalCladWall As buildingElement, replacementTopLitMetalCladWall As buildingElement, replacementWall As buildingElement, replacementTopLitWall As buildingElement)
+    Private Sub RemoveCurtainWallingFromExposedSurfaces(theProject As Project, tbdBE As TBD.buildingElement, replacementMetalCladWall As TBD.buildingElement, replacementTopLitMetalCladWall As TBD.buildingElement, replacementWall As TBD.buildingElement, replacementTopLitWall As TBD.buildingElement)
 
         Dim surf As zoneSurface
         Dim surfCount As Integer = 1

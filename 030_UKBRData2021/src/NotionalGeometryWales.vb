@@ -24,20 +24,20 @@ Public Class NotionalGeometryWales
     End Sub
 
 
-    Private _notionRoof As buildingElement = Nothing 'Roof
-    Private _notionMetalCladRoof As buildingElement = Nothing 'Roof Metal
-    Private _notionExtWall026 As buildingElement = Nothing 'External Wall 0.26
-    Private _notionExtWall022 As buildingElement = Nothing 'External Wall 0.22
-    Private _notionMetalCladWall As buildingElement = Nothing 'External Wall Metal
-    Private _notionGroundFloor As buildingElement = Nothing 'Ground Floor
-    Private _notionExposedFloor As buildingElement = Nothing 'Exposed Floor
-    Private _notionIntFloorCeiling As buildingElement = Nothing 'Internal Floor/Ceiling
-    Private _notionIntWall As buildingElement = Nothing 'Internal Wall
-    Private _notionVehicleDoor As buildingElement = Nothing 'Vehicle Door
-    Private _notionEntranceDoor As buildingElement = Nothing 'Entrance Door
-    Private _notionSideLitGlazing As buildingElement = Nothing 'Side Lit Glazing
-    Private _notionRoofLitGlazing As buildingElement = Nothing 'Top Lit Glazing
-    Private _notionFrame As buildingElement = Nothing 'Frame
+    Private _notionRoof As TBD.buildingElement = Nothing 'Roof
+    Private _notionMetalCladRoof As TBD.buildingElement = Nothing 'Roof Metal
+    Private _notionExtWall026 As TBD.buildingElement = Nothing 'External Wall 0.26
+    Private _notionExtWall022 As TBD.buildingElement = Nothing 'External Wall 0.22
+    Private _notionMetalCladWall As TBD.buildingElement = Nothing 'External Wall Metal
+    Private _notionGroundFloor As TBD.buildingElement = Nothing 'Ground Floor
+    Private _notionExposedFloor As TBD.buildingElement = Nothing 'Exposed Floor
+    Private _notionIntFloorCeiling As TBD.buildingElement = Nothing 'Internal Floor/Ceiling
+    Private _notionIntWall As TBD.buildingElement = Nothing 'Internal Wall
+    Private _notionVehicleDoor As TBD.buildingElement = Nothing 'Vehicle Door
+    Private _notionEntranceDoor As TBD.buildingElement = Nothing 'Entrance Door
+    Private _notionSideLitGlazing As TBD.buildingElement = Nothing 'Side Lit Glazing
+    Private _notionRoofLitGlazing As TBD.buildingElement = Nothing 'Top Lit Glazing
+    Private _notionFrame As TBD.buildingElement = Nothing 'Frame
 
 
     Private _ConstructionList As List(Of String)
@@ -74,7 +74,7 @@ Public Class NotionalGeometryWales
         LoopThroughZonesAndRemoveGlazingAndChangeWallAndRoofConstructions(theBuilding,
                                                                           theProject)
 
-        Dim tbdBE As buildingElement
+        Dim tbdBE As TBD.buildingElement
         Dim tbdZone As zone
         Dim surface As zoneSurface
         Dim childSurface As zoneSurface
@@ -472,7 +472,7 @@ Public Class NotionalGeometryWales
             While Not tbdZone.GetSurface(Exposedloop) Is Nothing
 
                 Dim tbdSurface As zoneSurface = tbdZone.GetSurface(Exposedloop)
-                Dim tbdBE As buildingElement = tbdSurface.buildingElement
+                Dim tbdBE As TBD.buildingElement = tbdSurface.buildingElement
                 Dim name As String = tbdBE.name
 
                 'Loop through all the surfaces checking if they are windows (they have -pane)
@@ -606,7 +606,7 @@ Public Class NotionalGeometryWales
         'depending on what the user has set them as in the EE sourceset.
 
         Dim buildingElementLoop As Integer = 0
-        Dim tbdBe As buildingElement
+        Dim tbdBe As TBD.buildingElement
 
         While Not theBuilding.GetBuildingElement(buildingElementLoop) Is Nothing
 
@@ -694,11 +694,11 @@ Public Class NotionalGeometryWales
     'either a metal clad wall or a standard wall.  If the user sets them as a wall
     'curtain walling then they will look like a window when regions checks it.
     Private Sub RemoveCurtainWallingFromExposedSurfaces(theProject As Project,
-                                                                 tbdBE As buildingElement,
-                                                                 replacementMetalCladWall As buildingElement,
-                                                                 replacementTopLitMetalCladWall As buildingElement,
-                                                                 replacementWall026 As buildingElement,
-                                                                 replacementWall022 As buildingElement)
+                                                                 tbdBE As TBD.buildingElement,
+                                                                 replacementMetalCladWall As TBD.buildingElement,
+                                                                 replacementTopLitMetalCladWall As TBD.buildingElement,
+                                                                 replacementWall026 As TBD.buildingElement,
+                                                                 replacementWall022 As TBD.buildingElement)
 
         Dim tbdSurface As zoneSurface
         Dim loop2 As Integer = 1
