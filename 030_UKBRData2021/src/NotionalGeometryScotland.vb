@@ -50,7 +50,7 @@ Public Class NotionalGeometryScotland
     ''' test compares surfaces to them by reference with Is. The glazing pass finds walls and roofs
     ''' only after the earlier passes have reassigned them to those elements.
     ''' </summary>
-    Public Sub UpdateTBDGeometry(ByRef theBuilding As Building, theProject As Project, theSourceSet As SourceSet) Implements INotionalGeometry.UpdateTBDGeometry
+    Public Sub UpdateTBDGeometry(ByRef theBuilding As TBD.Building, theProject As Project, theSourceSet As SourceSet) Implements INotionalGeometry.UpdateTBDGeometry
         Dim theTPDxZone As TPDx2021.Zone = Nothing
 
         '1) Setup the building elemnts
@@ -64,7 +64,7 @@ Public Class NotionalGeometryScotland
         LoopThroughZonesAndRemoveGlazingAndChangeWallAndRoofConstructions(theBuilding, theProject)
 
         Dim tbdbe As TBD.buildingElement
-        Dim theTBDZone As zone
+        Dim theTBDZone As TBD.zone
         Dim zSurf As zoneSurface
         Dim newZoneSurfaceGlazing As zoneSurface
         Dim zsCounter As Integer
@@ -361,10 +361,10 @@ Public Class NotionalGeometryScotland
 
     End Sub
 
-    Private Sub SetupNotionalGeometryExceptWindows(ByRef theBuilding As Building, theProject As Project)
+    Private Sub SetupNotionalGeometryExceptWindows(ByRef theBuilding As TBD.Building, theProject As Project)
         Dim zCounter As Integer
         Dim zsCounter As Integer = 0
-        Dim theTBDZone As zone
+        Dim theTBDZone As TBD.zone
         Dim zSurf As zoneSurface
         Dim tbdbe As TBD.buildingElement
 
@@ -394,10 +394,10 @@ Public Class NotionalGeometryScotland
     ''' parent. Door and exposed floor elements were assigned in
     ''' MakeGlobalBuildingElementChangesToGeometry and are kept here.
     ''' </summary>
-    Private Sub LoopThroughZonesAndRemoveGlazingAndChangeWallAndRoofConstructions(ByRef theBuilding As Building, theProject As Project)
+    Private Sub LoopThroughZonesAndRemoveGlazingAndChangeWallAndRoofConstructions(ByRef theBuilding As TBD.Building, theProject As Project)
         Dim zCounter As Integer
         Dim zsCounter As Integer = 0
-        Dim theTBDZone As zone
+        Dim theTBDZone As TBD.zone
         Dim zSurf As zoneSurface
         Dim tbdbe As TBD.buildingElement
 
@@ -504,7 +504,7 @@ Public Class NotionalGeometryScotland
     End Sub
 
 
-    Private Sub MakeGlobalBuildingElementChangesToGeometry(ByRef theBuilding As Building, theProject As Project, theSourceSet As SourceSet)
+    Private Sub MakeGlobalBuildingElementChangesToGeometry(ByRef theBuilding As TBD.Building, theProject As Project, theSourceSet As SourceSet)
 
         Dim tbdbeCounter As Integer = 0
         Dim theTBDBuildElement As TBD.buildingElement
@@ -545,7 +545,7 @@ NextBuildingElement:
             tbdbeCounter += 1
         End While
     End Sub
-    Private Sub SetupNotionalBuildingElements(theBuilding As Building, conDict As System.Collections.Concurrent.ConcurrentDictionary(Of String, TCD.Construction))
+    Private Sub SetupNotionalBuildingElements(theBuilding As TBD.Building, conDict As System.Collections.Concurrent.ConcurrentDictionary(Of String, TCD.Construction))
 
         ' A name missing below makes the dictionary indexer throw KeyNotFoundException, so the
         ' folder must hold every name in ConstructionList.

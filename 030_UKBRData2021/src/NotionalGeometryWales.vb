@@ -75,7 +75,7 @@ Public Class NotionalGeometryWales
                                                                           theProject)
 
         Dim tbdBE As TBD.buildingElement
-        Dim tbdZone As zone
+        Dim tbdZone As TBD.zone
         Dim surface As zoneSurface
         Dim childSurface As zoneSurface
         Dim zoneLoop As Integer
@@ -426,7 +426,7 @@ Public Class NotionalGeometryWales
         While Not theBuilding.GetZone(Zoneloop) Is Nothing
 
             'Get the zone
-            Dim tbdZone As zone = theBuilding.GetZone(Zoneloop)
+            Dim tbdZone As TBD.zone = theBuilding.GetZone(Zoneloop)
 
             Dim MetalCladindRequired As Boolean = TBDBuildingElementHelpers.DoesActivityRequireMetalCladdingZONE(theProject, tbdZone)
 
@@ -457,7 +457,7 @@ Public Class NotionalGeometryWales
         While Not theBuilding.GetZone(Zoneloop) Is Nothing
 
             'Get the zone and Heating and Venting records
-            Dim tbdZone As zone = theBuilding.GetZone(Zoneloop)
+            Dim tbdZone As TBD.zone = theBuilding.GetZone(Zoneloop)
 
             Dim MetalCladindRequired As Boolean = TBDBuildingElementHelpers.DoesActivityRequireMetalCladdingZONE(theProject, tbdZone)
 
