@@ -1,6 +1,5 @@
 Imports TPDx2021
 
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <ComClass()> _
 Public Class FileSet
     Implements TPDx2021.IXmlSerialise
@@ -271,7 +270,7 @@ Public Class FileSet
                                         doSetActualSolarGain = True
                                     End If
                                     ' Daily result arrays are read at indices 1 to 24.
-                                    For hour = 1 To 24
+                                    For hour As Integer = 1 To 24
                                         ' Converts day and hour to a 0-based hour of the year.
                                         ' Example: day 2, hour 1 gives 25, stored at index 24.
                                         locIndex = hour + ((dayOfYear - 1) * 24)

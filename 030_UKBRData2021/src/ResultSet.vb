@@ -140,14 +140,14 @@ Public Class ResultSet
     End Sub
 
     Private Sub AddRange(Of T, U)(target As Collection(Of T), merge As Collection(Of U))
-        For Each val In merge
+        For Each val As Object In merge
             target.Add(val)
         Next
 
     End Sub
 
     Private Sub AddRange(Of U)(target As IResultItemCollection, merge As Collection(Of U))
-        For Each val In merge
+        For Each val As Object In merge
             target.Add(val)
         Next
 

@@ -1,6 +1,5 @@
 Imports TPDx2021
 
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <ComClass()> _
 Public Class Run
     Implements TPDx2021.IXmlSerialise
