@@ -145,7 +145,7 @@ Partial Public Class Building
         '
         ' Constructor
         '
-        Public Sub New(ByVal data As Object, ByVal bgw As ComponentModel.BackgroundWorker, ByVal proj As Project, ByVal handle As Integer,
+        Public Sub New(ByVal data As Object, ByVal bgw As System.ComponentModel.BackgroundWorker, ByVal proj As Project, ByVal handle As Integer,
                        Optional ByVal _t3dDoc As TAS3D.T3DDocument = Nothing, Optional ByVal _runData As Object = Nothing)
 
             DataObj = data
@@ -700,7 +700,7 @@ Partial Public Class Building
         ''' </summary>
         Private tsddoc As TSD.TSDDocument
 
-        Private _thread As ComponentModel.BackgroundWorker = Nothing
+        Private _thread As System.ComponentModel.BackgroundWorker = Nothing
 
         'These dictionaries return a building level constant for all zones.
         Private pshDict As New Dictionary(Of String, Double) 'Peak Sensible Heat Demand
@@ -722,7 +722,7 @@ Partial Public Class Building
         ''' Exceptions end in a message box here and are not passed to the caller. After an error,
         ''' the dictionaries hold whatever was added before it.
         ''' </summary>
-        Public Sub GenerateDictionaries(model As TPDx.Model, Optional bgw As ComponentModel.BackgroundWorker = Nothing)
+        Public Sub GenerateDictionaries(model As TPDx.Model, Optional bgw As System.ComponentModel.BackgroundWorker = Nothing)
 
             Try
 

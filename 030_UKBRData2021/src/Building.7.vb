@@ -7,7 +7,7 @@ Imports System.IO
 Imports Ionic.Zip
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
-Imports Interop.TSD
+Imports TSD
 Imports System.Drawing
 
 Partial Public Class Building

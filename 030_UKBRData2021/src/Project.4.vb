@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports CYDAFEN.ReportGenerator
-Imports Interop.TBD
+Imports TBD
 Imports TPDx2021
 Imports System.Math
 
@@ -78,12 +78,12 @@ Partial Public Class Project
             ' This is overwritten on every pass. When no source set has external area, the result
             ' keeps only the last source set's permeability; otherwise the weighted average
             ' further down replaces it.
-            total_back_uay = s.GetAirPermeability(Project.BuildFileType.Design)
+            total_back_uay = s.GetAirPermeability(BuildFileType.Design)
             If s.ActualAreaExt <> 0 Then
                 ' total_volume sums volume-to-area ratios rather than volumes. Source sets with
                 ' zero external area are left out of both sums.
                 total_volume += s.TotalVolume / s.ActualAreaExt
-                total_back_uav += s.GetAirPermeability(Project.BuildFileType.Design) * (s.TotalVolume / s.ActualAreaExt)
+                total_back_uav += s.GetAirPermeability(BuildFileType.Design) * (s.TotalVolume / s.ActualAreaExt)
             End If
         Next
         Dim act_uay As Double
@@ -822,7 +822,7 @@ Partial Public Class Project
                             ' this step.
                             lightpow *= 60  ' kwh -> watts
                             Dim lumin As Double
-                            If z.CurrentLights.LampType = Interop.TBD.TB_LAMP_TYPE.LT_User Then
+                            If z.CurrentLights.LampType = ZoneLampType.UserDefined Then
                                 lumin = z.CurrentLights.LampEfficacy
                             Else
                                 lumin = Functions.LampTypeEfficacyLookup(z)

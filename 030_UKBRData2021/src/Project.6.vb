@@ -74,12 +74,12 @@ Partial Public Class Project
             sumareaExtWPerK += ss.NotionalAreaExt * ss.NotionalWPerK
             sumareaExtWperM2K += ss.NotionalAreaExt * ss.NotionalWPerM2K
             sumareaExtAlpha += ss.NotionalAreaExt * ss.NotionalAlpha
-            NotionalExVolByAreaExt = ss.GetAirPermeability(Xml.BuildFileType.Notional)
+            NotionalExVolByAreaExt = ss.GetAirPermeability(BuildFileType.Notional)
             If ss.NotionalAreaExt <> 0 Then
                 ' Permeability is weighted by volume over area. For example, weights 2 and 6 with
                 ' permeabilities 3 and 5 give (3*2 + 5*6) / 8 = 4.5.
                 sumVol += ss.TotalVolume / ss.NotionalAreaExt
-                sumAirPer += ss.GetAirPermeability(Xml.BuildFileType.Notional) * (ss.TotalVolume / ss.NotionalAreaExt)
+                sumAirPer += ss.GetAirPermeability(BuildFileType.Notional) * (ss.TotalVolume / ss.NotionalAreaExt)
             End If
 
         Next
@@ -464,10 +464,10 @@ Partial Public Class Project
             sumareaExtWPerK += ss.ReferenceAreaExt * ss.ReferenceWPerK
             sumareaExtWperM2K += ss.ReferenceAreaExt * ss.ReferenceWPerM2K
             sumareaExtAlpha += ss.ReferenceAreaExt * ss.ReferenceAlpha
-            ReferenceExVolByAreaExt = ss.GetAirPermeability(Xml.BuildFileType.Reference)
+            ReferenceExVolByAreaExt = ss.GetAirPermeability(BuildFileType.Reference)
             If ss.ReferenceAreaExt <> 0 Then
                 sumVol += ss.TotalVolume / ss.ReferenceAreaExt
-                sumAirPer += ss.GetAirPermeability(Xml.BuildFileType.Reference) * (ss.TotalVolume / ss.ReferenceAreaExt)
+                sumAirPer += ss.GetAirPermeability(BuildFileType.Reference) * (ss.TotalVolume / ss.ReferenceAreaExt)
             End If
 
         Next
