@@ -47,6 +47,7 @@ Public Module APDTypeHelperMethods
     ''' The text for each value here, and in ToShortString, is what APDTypeFromString matches on.
     ''' Changing either changes which strings parse. A value not listed returns "".
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToFullString(ByVal value As APDType) As String
         Dim result As String = ""
 
@@ -123,6 +124,7 @@ Public Module APDTypeHelperMethods
     ''' <summary>
     ''' A value not listed returns "".
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToShortString(ByVal value As APDType) As String
         Dim result As String = ""
 

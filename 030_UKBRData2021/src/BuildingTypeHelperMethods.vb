@@ -4,6 +4,7 @@ Public Module BuildingTypeHelperMethods
     ''' <summary>
     ''' One display label per building type. Any other value returns "".
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToFullString(ByVal value As BuildingType) As String
         Dim result As String = ""
 

@@ -4,6 +4,7 @@ Public Module DaylightControlTypeHelperMethods
     ''' This text and ToShortString's text are what DaylightControlTypeFromString matches, so
     ''' changing them changes what parses. Any other value returns "".
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToFullString(ByVal value As DaylightControlType) As String
         Dim result As String = ""
 
@@ -24,6 +25,7 @@ Public Module DaylightControlTypeHelperMethods
         Return result
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToShortString(ByVal value As DaylightControlType) As String
         Dim result As String = ""
 

@@ -4,6 +4,7 @@ Public Module EPCAnalysisHelperMethods
     ''' <summary>
     ''' Case Else sets "" so the result is always assigned.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToFullString(ByVal value As EPCAnalysis) As String
         Dim result As String
 

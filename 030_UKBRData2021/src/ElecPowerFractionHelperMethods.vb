@@ -3,6 +3,7 @@ Public Module ElecPowerFractionHelperMethods
     ''' <summary>
     ''' Shows the band as text. Any other value returns "".
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToFullString(ByVal value As ElecPowerFraction) As String
         Dim result As String = ""
 

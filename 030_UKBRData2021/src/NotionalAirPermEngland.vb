@@ -6,7 +6,7 @@ Public Class NotionalAirPermEngland
         If isActMetalClad Then actLitType = LitType.Roof_Lit
 
         Select Case actLitType
-            Case LitType.Unlit, LitType.Vertical_Glazing
+            Case LitType.No_Lit, LitType.Side_Lit
                 Return 3
             Case LitType.Roof_Lit
                 Return 5

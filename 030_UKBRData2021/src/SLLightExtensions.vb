@@ -20,6 +20,7 @@ Module SLLightExtensions
     ''' Scans row by row from (0, 0) and returns the first cell whose value contains text, or
     ''' Nothing when the scan ends.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function LocateCell(doc As SpreadsheetLight.SLDocument, text As String) As ExcelCellReference
         Dim check As Integer = 0
         Dim iteration As Integer = 0
