@@ -39,7 +39,7 @@ Public Class AreaCalculator
         ' Only these two methods are accepted; any other method throws. Conditioned area adds each
         ' zone's area times its system multiplicity, but skips zones with no system or an
         ' ideal-loads system.
-        If calculationMethod = FoundationAreaMethod.GreatestStoreysArea OrElse calculationMethod = FoundationAreaMethod.ConditionedArea Then
+        If calculationMethod = FoundationAreaMethod.Specify_Value OrElse calculationMethod = FoundationAreaMethod.Calculate Then
             _ConditionedArea = 0
             For Each z As TPDx2021.Zone In model.Zones
                 If z.System IsNot Nothing AndAlso z.System.Type <> tpdxEnums.SystemType.sysIdealLoads Then
@@ -117,7 +117,7 @@ Public Class AreaCalculator
     Public ReadOnly Property FoundationArea As Double Implements IAreaCalculator.FoundationArea
         Get
             Dim areaToUse As Double
-            If FoundationAreaCalculationMethod = FoundationAreaMethod.ConditionedArea Then
+            If FoundationAreaCalculationMethod = FoundationAreaMethod.Calculate Then
                 areaToUse = calculatedFoundationArea
             Else
                 areaToUse = specifiedFoundationArea

@@ -110,12 +110,12 @@ Partial Public Class S63APData
                     ' The Byte converts to Boolean here, so any nonzero m2 counts as true.
                     If Me.m2 Then
                         Select Case li.DaylightControl
-                            Case DaylightControlType.Man, DaylightControlType.Auto
+                            Case DaylightControlType.Manual, DaylightControlType.PhotocellOnOff, DaylightControlType.PhotocellDimming
                                 Me.m2 = 0
                         End Select
 
                         Select Case li.APD
-                            Case APDType.Auto, APDType.Man
+                            Case APDType.AutoOn_Dimmed, APDType.AutoOn_AutoOff, APDType.ManualOn_Dimmed, APDType.ManualOn_AutoOff, APDType.ManualOnOff_WithAutoSweepingExtinctionSignal
                                 Me.m2 = 0
                         End Select
                     End If

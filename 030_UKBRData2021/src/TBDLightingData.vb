@@ -78,9 +78,9 @@ Public Class TBDLightingData
         Get
             Dim strRes As String = ""
             Select Case DaylightControl
-                Case DaylightControlType.Manual, DaylightControlType.AreaResponsive
+                Case DaylightControlType.Manual, DaylightControlType.None
                     strRes = "-"
-                Case DaylightControlType.PhotoZoneCC, DaylightControlType.PhotoZoneSC
+                Case DaylightControlType.PhotocellDimming, DaylightControlType.PhotocellOnOff
                     If SensorOnTimerClock Then
                         strRes = "Yes"
                     Else
@@ -120,9 +120,9 @@ Public Class TBDLightingData
         Get
             Dim strRes As String = ""
             Select Case DaylightControl
-                Case DaylightControlType.Manual, DaylightControlType.AreaResponsive
+                Case DaylightControlType.Manual, DaylightControlType.None
                     strRes = "-"
-                Case DaylightControlType.PhotoZoneCC, DaylightControlType.PhotoZoneSC
+                Case DaylightControlType.PhotocellDimming, DaylightControlType.PhotocellOnOff
                     If BackSpaceSensor Then
                         strRes = "Yes"
                     Else

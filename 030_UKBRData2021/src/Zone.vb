@@ -116,7 +116,7 @@
         Get
             Dim r As String = ""
             If CurrentLights.bEfficacyLightingFunc Then
-                If CurrentLights.LampType = ZoneLampType.OtherLamp Then
+                If CurrentLights.LampType = ZoneLampType.UserDefined Then
                     r = CurrentLights.LampEfficacy
                 Else
                     r = LampTypeEfficacyLookup(CurrentLights.LampType, TopLitSideLit, Project.bModular, Project.Country)
