@@ -115,7 +115,7 @@ Partial Public Class Project
         If (Me.Building.Areas Is Nothing) Then
             ' The calculator is built once and reused. An existing calculator is not refreshed
             ' here, so its areas come from whatever source sets it was created with.
-            Me.Building.Areas = New TPDx2021.AreaCalculator(Me.Building.SourceSets, fs.TPDxTemplate, Me.Building.FoundationArea, Me.Building.NumberOfStoreys, Me.Building.FoundationAreaMethod)
+            Me.Building.Areas = New AreaCalculator(Me.Building.SourceSets, fs.TPDxTemplate, Me.Building.FoundationArea, Me.Building.NumberOfStoreys, Me.Building.FoundationAreaMethod)
         End If
         bdata.General.FOUNDATION_AREA = Me.Building.Areas.FoundationArea
         ' The value is written both to the chosen record and to the project record, because with

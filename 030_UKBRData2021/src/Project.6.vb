@@ -103,7 +103,7 @@ Partial Public Class Project
         ' The area calculator is built once and cached on the building. The reference pass uses
         ' the same instance.
         If Me.Building.Areas Is Nothing Then
-            Me.Building.Areas = New HelperClasses.AreaCalculator(Me.Building.SourceSets, fs.TPDxTemplate, Me.Building.FoundationArea, Me.Building.NumberOfStoreys, Me.Building.FoundationAreaMethod)
+            Me.Building.Areas = New AreaCalculator(Me.Building.SourceSets, fs.TPDxTemplate, Me.Building.FoundationArea, Me.Building.NumberOfStoreys, Me.Building.FoundationAreaMethod)
         End If
         fs.ResultSet.FloorArea = Me.Building.Areas.TotalFloorArea
         fs.ResultSet.ShellAndCoreFloorArea = Me.Building.Areas.ShellAndCoreFloorArea
@@ -379,7 +379,7 @@ Partial Public Class Project
             ' TYR is 4 times TER in England and Wales and 4.63 times in Wales. For example, TER 20
             ' gives 80 or 92.6. Any other country throws, after the notional values above have
             ' already been written.
-            If Country = CountryType.EnglandWales Then
+            If Country = CountryType.England Then
 
                 If epc_t2.bw.TER > 0 Then
                     epc_t2.bw.TYR = CDbl(CStr(epc_t2.bw.TER * 4))

@@ -30,7 +30,7 @@ Partial Public Class S63APData
             Me.S63BuildingDataActual.WriteOutData(oWrite)
 
             For Each oHVC As BRUKL_HVAC_SYSTEM_DATA In HVAC_SYSTEM_DATACol
-                If oHVC.buildingType = HVACbuildingType.Actual Then
+                If oHVC.buildingType = EPCAnalysis.Actual Then
                     oHVC.WriteCheck(oWrite)
                 End If
             Next
