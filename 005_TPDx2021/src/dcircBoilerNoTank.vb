@@ -28,14 +28,14 @@ Public Class dcircBoilerNoTank
         Else
             Name = RM.GetString("LBL_NewDHWCircuit")
         End If
-        ' The types are reset to Unspec before H is added, so the result is always Unspec + H and
+        ' The types are reset to 0 before DHW is added, so the result is always DHW and
         ' matches GroupTypes instead of accumulating.
-        BoilerField.GroupType = GroupType.Unspec
-        PumpField.GroupType = GroupType.Unspec
+        BoilerField.GroupType = 0
+        PumpField.GroupType = 0
         Boiler.DesignDeltaT = 0
         Boiler.MinTemp = 60
-        BoilerField.GroupType += GroupType.H
-        PumpField.GroupType += GroupType.H
+        BoilerField.GroupType += GroupType.DHW
+        PumpField.GroupType += GroupType.DHW
         InitComponents()
     End Sub
     Public Overrides Sub InitComponents()
@@ -64,7 +64,7 @@ Public Class dcircBoilerNoTank
     <Browsable(False)>
     Public Overrides ReadOnly Property GroupTypes As Integer
         Get
-            Return GroupType.Unspec + GroupType.H
+            Return 0 + GroupType.DHW
         End Get
     End Property
     <Browsable(False)>
@@ -85,10 +85,10 @@ Public Class dcircBoilerNoTank
     <OurCategory("LBL_Circuit"), OurDisplayName("LBL_CircuitLength")>
     Public Property CircuitLengthConv As String
         Get
-            Return Converter.GetStringByValue(CircuitLength, UnitsType.Pipeworklength, 0, -1)
+            Return Converter.GetStringByValue(CircuitLength, 12, 0, -1)
         End Get
         Set(ByVal Value As String)
-            Dim val As Double = Converter.GetValueByString(Value, UnitsType.Pipeworklength, -1, 0)
+            Dim val As Double = Converter.GetValueByString(Value, 12, -1, 0)
             CircuitLength = val
         End Set
     End Property
@@ -264,7 +264,7 @@ Public Class dcircBoilerNoTank
         ' before this circuit. After loading, the back-link is restored because SetGroup only
         ' assigns the field.
         node.SerialiseIndex(Of DHWGroup)("Group", PlantRoom.DHWGroups, GroupField, AddressOf SetGroup)
-        If node.Type = dotNetXmlWrapper.XmlNodeType.Deserialise Then GroupField.Circuit = Me
+        If node.Type = XmlWrapper.WRType.Read Then GroupField.Circuit = Me
     End Sub
 
     Public Overrides Sub ApplyPropertyTransferStorePlant(ptsp As PropertyTransferStorePlant)

@@ -73,12 +73,12 @@ Public Class frmHost
                 Else
                     e.Step = 1
                 End If
-            ' With no systems, or only Air systems, a step of 2 skips page 5 and lands on page 6.
+            ' With no systems, or only unassigned (imported) systems, a step of 2 skips page 5 and lands on page 6.
             ' Back from page 6 applies the same rule.
             Case 4
                 Dim aircon As Boolean = True
                 For Each sys As HVACSystem In TheProject.Systems
-                    If sys.Type <> HVACTypes.Air Then
+                    If sys.Type <> tpdxEnums.SystemType.sysUnassigned Then
                         aircon = False
                         Exit For
                     End If
@@ -234,7 +234,7 @@ Public Class frmHost
             Case 6
                 Dim aircon As Boolean = True
                 For Each sys As HVACSystem In TheProject.Systems
-                    If sys.Type <> HVACTypes.Air Then
+                    If sys.Type <> tpdxEnums.SystemType.sysUnassigned Then
                         aircon = False
                         Exit For
                     End If
@@ -791,9 +791,9 @@ Public Class frmHost
                         TheProject.TBDFilePaths(i) = newDlgOpen.FileName
                         ' The new TBD path is written into each TSD that pointed at the old one,
                         ' and then into the TPD's TSD entries.
-                        For Each tsd In TheProject.TSDs
+                        For Each tsdPath In TheProject.TSDs
                             Dim TSDInt As New TSD.TSDDocumentClass
-                            If TSDInt.open(tsd) Then
+                            If TSDInt.open(tsdPath) Then
                                 If TSDInt.SimulationData.buildingPath = curPath Then
                                     TSDInt.SimulationData.buildingPath = newDlgOpen.FileName
                                     TSDInt.save()

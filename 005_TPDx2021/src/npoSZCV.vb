@@ -32,8 +32,8 @@ Public Class npoOneZoneCAVMember
         Optimiser.Name = RM.GetString("LBL_MixingBox")
         PreHeatCoil.Name = RM.GetString("LBL_PreHeatCoil")
 
-        FreshAirFan.FanType = FanType.Sized
-        ExtractFan.FanType = FanType.Sized
+        FreshAirFan.FanType = tpdxEnums.FanType.Sized
+        ExtractFan.FanType = tpdxEnums.FanType.Sized
 
         Optimiser.HighLimitShutoff = -1000.0
 
@@ -179,7 +179,7 @@ Public Class npoOneZoneCAVMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
         ' Loading replaces the component fields, so the Components list is rebuilt to point at the
         ' loaded objects.
-        If node.Type = NodeType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
 End Class
@@ -434,7 +434,7 @@ Public Class npoSZCV
         node.SerialiseIndex(Of ElecGroup)("elecCirc", Project.Plantroom.ElectricGroups, heatElecField, AddressOf SetElecCirc)
 
         ' Rebuilds the component list after loading, as in the member's Serialise.
-        If node.Type = NodeType.Load Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 End Class
 

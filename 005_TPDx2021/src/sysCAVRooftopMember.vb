@@ -188,7 +188,7 @@ Public Class sysCAVRooftopMember
         Optimiser.TPDObject.SetSchedule(sched)
         Optimiser.TPDObject.ScheduleMode = CType(1, TPD.tpdOptimiserScheduleMode)
         'if no schedule reference
-        If Optimiser.Behaviour = HVACHelper.HVACHelper.enumOptimiserBehaviour.PrimaryTempConstant Then _
+        If Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then _
             Optimiser.TPDObject.RemoveSchedule()
     End Sub
 
@@ -216,7 +216,7 @@ Public Class sysCAVRooftopMember
         AddressOf SetZone)
         ' After a read, the Components list is rebuilt from the component fields as they stand
         ' once loading has finished.
-        If node.Type = XmlWrapper.ReadWrite.Read Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Call InitComponents() 'create from file
         End If
     End Sub

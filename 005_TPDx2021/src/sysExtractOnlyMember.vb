@@ -26,7 +26,7 @@ Public Class sysExtractOnlyMember
 
         InitComponents()
         If LCUKBR() Then
-            ExtractFan.SetExtraOption(ExtractFan.Category.VSP, True)
+            ExtractFan.SetExtraOption(4, True)
             ' The zone count is read at construction. AddZone and the Zones setter add the zone
             ' before creating the member, so this applies to a system with one zone.
             If Me.Parent.Zones.Count = 1 Then InitBRUKL()
@@ -35,7 +35,7 @@ Public Class sysExtractOnlyMember
     End Sub
 
     Public Overrides Sub InitBRUKL()
-        Me.HVACType.Type = HvacType.CentralHeatingUsingWaterRadiators
+        Me.HVACType.Type = TPDx2021.HvacType.CentralHeatingUsingWaterRadiators
         PumpConfigType.Type = EnumPumpConfig.VSPMultipleSensorsInSystem
         DemandControlType.Type = TPDx2021.DemandControlType.None
         CoolingConfigType.Type = hvacTypeCooling.Pacsdt
@@ -115,7 +115,7 @@ Public Class sysExtractOnlyMember
         node.SerialiseIndex("Zone", Project.Zones, ZoneField, AddressOf SetZone)
 
         ' The fan and heating objects may be replaced by loading, so Components is rebuilt.
-        If node.Type = XmlWrapper.SerialiseType.Deserialise Then InitComponents()
+        If node.Type = XmlWrapper.WRType.Read Then InitComponents()
     End Sub
 
     Public Overrides Sub RetreieveHeatingDemandResults(ByVal tpdComp As TPD.SystemComponent)

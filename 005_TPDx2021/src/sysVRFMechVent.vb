@@ -485,7 +485,7 @@ Public Class sysVRFMechVent
 
         Dim newZones As New ObjectModel.Collection(Of Zone)
 
-        For Each zone In Me.Zones
+        For Each zone As Zone In Me.Zones
             newZones.Add(zones.Item(zone.GUID))
         Next
 
@@ -607,7 +607,7 @@ Public Class sysVRFMechVent
 
     Public Overrides Sub Serialise(node As XmlWrapper)
         MyBase.Serialise(node)
-        If node.Type = tpdxEnums.XmlNodeType.xmlRead Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' After reading, the components are rebuilt from the loaded data. On write, nothing
             ' extra is done.
             InitComponents()

@@ -4,6 +4,11 @@
 Public Enum FileVersionEnum
 
     ''' <summary>
+    ''' Files older than 9.2.0; -1 keeps the stored numbers of the members below.
+    ''' </summary>
+    v9_0_0 = -1
+
+    ''' <summary>
     ''' References as 9.2.0
     ''' </summary>
     v9_2_0
@@ -75,6 +80,47 @@ Public Enum CIBSEBuildingUseType
     Hospital
     Hotel
     Dwelling
+End Enum
+
+Public Enum CIBSEBuildingSizeType
+    OfficeType1_1Storey_250m2
+    OfficeType1_2Storey_500m2
+    OfficeType1_4Storey_2000m2
+    OfficeType1_6Storey_3000m2
+    OfficeType2_2Storey_500m2
+    OfficeType2_2Storey_1000m2
+    OfficeType2_4Storey_2000m2
+    OfficeType2_8Storey_4000m2
+    OfficeType3_2Storey_2000m2
+    OfficeType3_4Storey_4000m2
+    OfficeType3_6Storey_6000m2
+    OfficeType3_8Storey_8000m2
+    OfficeType4_lt2Storey_1000m2pfl
+    OfficeType4_lt4Storey_1000m2pfl
+    OfficeType4_lt8Storey_1000m2pfl
+    OfficeType4_lt12Storey_1000m2pfl
+    OfficeType4_lt16Storey_1000m2pfl
+    OfficeType4_lt20Storey_1000m2pfl
+    Factory_500m2
+    Factory_1500m2
+    Factory_5000m2
+    Factory_10000m2
+    School_1Storey_500m2
+    School_1Storey_1000m2
+    School_2Storey_1000m2pfl
+    School_3Storey_1000m2pfl
+    Hospital_lt2Storey_500m2pfl
+    Hospital_lt4Storey_1000m2pfl
+    Hospital_lt8Storey_1000m2pfl
+    Hospital_lt12Storey_1000m2pfl
+    Hotel_1Storey_600m2pfl
+    Hotel_2Storey_600m2pfl
+    Hotel_5Storey_600m2pfl
+    Hotel_10Storey_600m2pfl
+    Dwelling_1Storey_80m2pfl
+    Dwelling_2Storey_80m2pfl
+    Dwelling_AptmtsStoreys1to5_80m2pfl
+    Dwelling_AptmtsStoreys6to10_80m2pfl
 End Enum
 
 Public Enum BuildingCategoryType
@@ -270,6 +316,252 @@ Public Enum epcAirConInstalled
     [NO]
     YES
     UNKNOWN
+End Enum
+
+Public Enum epcType
+    EnglandandWales
+    Scottish
+    NorthernIreland
+
+End Enum
+
+Public Enum epcLanguage
+    ENGLISH
+    WELSH
+End Enum
+
+Public Enum epcYesNo
+    ''' <summary>
+    ''' YES is 0, so an unset field reads as YES.
+    ''' </summary>
+    YES
+    NO
+End Enum
+
+Public Enum epcNOSLevel
+    Undefined
+    Level3
+    Level4
+    Level5
+End Enum
+
+Public Enum epcQualifications
+    NOS3
+    NOS4
+    NOS5
+End Enum
+
+Public Enum epcRestrictedAccessXml
+    NoRestriction
+    NoAccessAllowed
+End Enum
+
+Public Enum epcPayBack
+    epcLONG
+    MEDIUM
+    epcSHORT
+    UNKNOWN
+End Enum
+
+Public Enum epcStandard
+    Good
+    Fair
+    Poor
+    NotApplicable
+End Enum
+
+Public Enum epcSC
+    USER
+    CALC
+End Enum
+
+Public Enum epcSave
+    GOOD
+    FAIR
+    POOR
+    UNKNOWN
+End Enum
+
+Public Enum epcTransactionType
+    ''' <summary>
+    ''' An unset field reads as MandatoryIssueMarketedSale.
+    ''' </summary>
+    MandatoryIssueMarketedSale = 0
+    MandatoryIssueNonMarketedSale = 1
+    MandatoryIssuePropertyOnConstruction = 2
+    MandatoryIssuePropertyToLet = 3
+    VoluntaryReIssue = 4
+    Voluntary = 5
+    MandatoryIssueDisplayInPublicBuilding = 6
+End Enum
+
+Public Enum epcRelPartDisc
+    NOT_RELATED
+    RELATIVE_OF_OWNER
+    RELATIVE_OF_PROFESSIONAL
+    INDIRECT_RELATION
+    OCCUPIER
+    OWNER_OR_DIRECTOR
+    EMPLOYED_BY_ORG
+    FINANCIAL_INTEREST
+    EMPLOYED_BY_OWNER
+    CONTRACTED_FOR_ENERGY_ASSESSMENT
+    CONTRACTED_FOR_OTHER
+    PREVIOUS_RELATION
+End Enum
+
+Public Enum epcIndexType
+    AssetRating
+    OperationalRating
+End Enum
+
+Public Enum epcFuelType
+    OTHER
+    NATURAL_GAS
+    LPG
+    BIOGAS
+    OIL
+    COAL
+    ANTHRACITE
+    SMOKELESS_FUEL
+    DUAL_FUEL
+    BIOMASS
+    GRID_SUPPLIED_ELEC
+    GRID_DISPLACED_ELEC
+    WASTE_HEAT
+    DISTRICT_HEATING
+End Enum
+
+Public Enum epcRenewableMain
+    FROM_CALC
+    OTHER_NON_CALC
+End Enum
+
+Public Enum epcRecSource
+    CALC_IN
+    USER_IN
+    USER_OUT
+End Enum
+
+Public Enum epcImpact
+    HIGH
+    MEDIUM
+    LOW
+    UNKNOWN
+End Enum
+
+Public Enum epcRecommendationType
+
+    Heating = 0
+    Cooling = 1
+    HotWater = 2
+    Lighting = 3
+    Renewables = 4
+    Overheating = 5
+    Envelope = 6
+    FuelSwitching = 7
+    Auxiliary = 8
+    Other = 9
+
+End Enum
+
+Public Enum epcRecommendationCode
+    ''' <summary>
+    ''' User is 0 and the rest are implicit. The group comments do not affect numbering, so inserting
+    ''' a code renumbers every later one.
+    ''' </summary>
+    User
+
+    'Lighting
+    EPC_C1
+    EPC_C2
+    EPC_C3
+
+    'heating
+    EPC_W1
+    EPC_W2
+    EPC_W3
+    EPC_W4
+
+    'electricity
+    EPC_E1
+    EPC_E2
+    EPC_E3
+    EPC_E4
+    EPC_E5
+    EPC_E6
+    EPC_E7
+    EPC_E8
+
+    'Further work
+    EPC_F1
+    EPC_F2
+    EPC_F3
+    EPC_F4
+    EPC_F5
+    EPC_F6
+
+    'Policy
+    EPC_H1
+    EPC_H2
+    EPC_H3
+    EPC_H4
+    EPC_H5
+    EPC_H6
+    EPC_H7
+    EPC_H8
+
+    'low carbon
+    EPC_L1
+    EPC_L2
+    EPC_L3
+    EPC_L4
+    EPC_L5
+    EPC_L6
+    EPC_L7
+
+    EPC_V1
+
+    'Renewables
+    EPC_R1
+    EPC_R2
+    EPC_R3
+    EPC_R4
+    EPC_R5
+
+End Enum
+
+Public Enum epcRefObjectType
+    WHOLE_BUILDING
+    HVAC_SYSTEM
+    DHW_GENERATOR
+End Enum
+
+''' <summary>
+''' GetProfile codes of the internal gain profiles that the generation sets.
+''' </summary>
+Public Enum eGains
+    eInfiltration = 7
+    eAHU = 10
+    eTransientVentilation = 11
+End Enum
+
+''' <summary>
+''' GetProfile codes of the thermostat profiles: upper and lower limit.
+''' </summary>
+Public Enum eThermostatProfile
+    eHTC = 1
+    eCTC = 2
+End Enum
+
+''' <summary>
+''' GetProfile codes of the profiles that the UK regulation functions read and write.
+''' </summary>
+Public Enum UKBRProfileType
+    UKBRProfile_InternalTemperature = 2
+    UKBRProfile_Ventilation = 8
+    UKBRProfile_Lighting = 9
+    UKBRProfile_Occupancy = 10
 End Enum
 
 Public Enum circuitType

@@ -13,7 +13,7 @@ Partial Public Class Project
     ''' </summary>
     Sub UpdateReferenceRegsData(ByVal fs As FileSet)
 
-        Dim buildingRef As HelperClasses.BRUKL_BUILDING_DATA = EPCData.Building_DataReference
+        Dim buildingRef As BRUKL_BUILDING_DATA = EPCData.Building_DataReference
 
         ' Slot index is ActivityID − 1000, so the 317 slots cover IDs 1000 to 1316. Zones with
         ' other IDs are ignored.
@@ -352,7 +352,7 @@ Partial Public Class Project
         Dim notionalSerValue As Single = c02Tonnes
         ' The emission rate is the reference CO2 per m² scaled by 0.765. For example, 40 gives
         ' 30.6.
-        EPCData.bm.SER = notionalSerValue * 0.765
+        EPCData.EPC.SER = notionalSerValue * 0.765
 
     End Sub
 
