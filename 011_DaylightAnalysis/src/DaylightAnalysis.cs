@@ -159,6 +159,8 @@ namespace DaylightAnalysis
     /// </summary>
     public class Window
     {
+        /// <summary>Tolerance in metres within which two windows' corners count as the same window.</summary>
+        public const double GeometryMargin = 0.01;
 
         string windowReferenceField;
 

@@ -144,6 +144,7 @@ namespace DaylightAnalysis
         private bool BuildingGridAngleField = false;
         private bool OmitExternalSurfacesField = false;
         private bool? usePanePositionField;
+        protected Dictionary<string, DaylightSettings> tagOverridesField;
 
         /// <summary>
         /// Raised on most setters, but GlassCompletelyTransparent raises nothing. SkyType and

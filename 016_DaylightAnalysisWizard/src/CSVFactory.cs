@@ -459,7 +459,7 @@ namespace DaylightAnalysisWizard
                         double proposedPerecentage = (double)proposedAreaEFZEquivalent / curPair.ProposedZone.FloorArea * 100;
 
                         double frontLoss = 0, firstLoss = 0, secondLoss = 0, makeweightLoss = 0;
-                        double NetEFZ = DaylightAnalysisResults.data.resEFZ.calcEFZ(curPair.FloorArea, existingAreaEFZEquivalent, proposedAreaEFZEquivalent, ref frontLoss, ref firstLoss, ref secondLoss, ref makeweightLoss);
+                        double NetEFZ = DaylightAnalysisResults.data.resEFZ.calcEFZ(curPair.FloorArea, existingAreaEFZEquivalent, proposedAreaEFZEquivalent, out frontLoss, out firstLoss, out secondLoss, out makeweightLoss);
                         double totalLoss = frontLoss + firstLoss + secondLoss + makeweightLoss;
 
                         outFile.addValue(curPair.ExistingZone.BuildingName);

@@ -188,7 +188,7 @@ namespace DaylightAnalysisWizard {
     public DaylightSettings permanentOvershadowingSettings {
       get {
         if (permanentOvershadowingSettingsField == null) {
-          permanentOvershadowingSettingsField = new DaylightSettings(CalculationTypes.PermnanentOvershadowing);
+          permanentOvershadowingSettingsField = new DaylightSettings(CalculationTypes.permanentOvershadowing);
         }
         return permanentOvershadowingSettingsField;
       }

@@ -402,8 +402,8 @@ namespace DaylightAnalysisWizard {
                 //Only save result sets where there are actually results
                 if (curZone.DaylightResults.hasPOResults) {
                     //If no doc for results, make one
-                    if (doc.getResultSet(CalculationType.PermanentOvershadowing) == null) {
-                        doc.setResultsSet(CalculationType.PermanentOvershadowing, cSet);
+                    if (doc.getResultSet(CalculationType.PermenantOvershadowing) == null) {
+                        doc.setResultsSet(CalculationType.PermenantOvershadowing, cSet);
                     }
 
                     if (!cSet.Results.ContainsKey(curZone.Name)) {

@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Runtime.Serialization;
 using zoneCalcSettings = DaylightAnalysis.DaylightSettings;
-using EFZZoneCalcSettings = DaylightAnalysis.EFZSettings;
 
 
 
@@ -123,7 +122,7 @@ namespace DaylightAnalysisWizard
                     AverageDaylightFactorField = new zoneCalcSettings();
                     
                     // need to set the default settings for ADF
-                    AverageDaylightFactorField.setToDefaults(DaylightAnalysis.CalculationTypes.AverageDaylightFactor);
+                    AverageDaylightFactorField.setToDefaults(DaylightAnalysis.CalculationTypes.DaylightFactor);
                     // The handler is subscribed only when the object is created here. For objects
                     // that came from a file, the loading constructor subscribes it instead.
                     AverageDaylightFactorField.PropertyChanged += new 
@@ -207,7 +206,7 @@ namespace DaylightAnalysisWizard
                 if (PermanentOvershadowingField == null)
                 {
                     PermanentOvershadowingField = new zoneCalcSettings();
-                    PermanentOvershadowingField.setToDefaults(DaylightAnalysis.CalculationTypes.PermanentOvershadowing);
+                    PermanentOvershadowingField.setToDefaults(DaylightAnalysis.CalculationTypes.permanentOvershadowing);
                     PermanentOvershadowingField.PropertyChanged += new
                         DaylightAnalysis.DaylightSettings.PropertyChangedEventHandler(
                         propertyChangedEventHandler);
@@ -376,7 +375,7 @@ namespace DaylightAnalysisWizard
             // Files whose EquivalentFirstZone accuracy is Wiz_Accuracy are discarded and replaced
             // by defaults. Reading EquivalentFirstZone here also creates it with defaults if the
             // file held null.
-            if (userSettings.EquivalentFirstZone.DaylightAccuracy == DaylightAnalysis.EDaylightAccuracy.Wiz_Accuracy)
+            if (userSettings.EquivalentFirstZone.DaylightAccuracy == TAS3D.DaylightAccuracyType.Wiz_Accuracy)
             {
                 try
                 {

@@ -7,9 +7,7 @@ using System.Windows.Forms;
 using System.Linq;
 using System.Threading;
 using Microsoft.Win32;
-using TasManagerHooks;
 
-using DaylightAnalysis.JobObject;
 
 using DaylightAnalysis;
 
@@ -230,8 +228,8 @@ namespace DaylightAnalysisWizard
             // Both files must exist. If either is missing, neither is opened.
             if (File.Exists(existingPath) && File.Exists(proposedPath))
             {
-                storage.openT3D(existingPath, T3DType.existing);
-                storage.openT3D(proposedPath, T3DType.proposed);
+                storage.openT3D(existingPath, T3DType.Existing);
+                storage.openT3D(proposedPath, T3DType.Proposed);
             }
             else
             {

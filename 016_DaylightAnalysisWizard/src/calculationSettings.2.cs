@@ -86,6 +86,7 @@ namespace DaylightAnalysisWizard
     [Serializable]
     public class EFZZoneCalcSettings : zoneCalcSettings
     {
+        private double skyFactorTargetDecimal = 0.002;
         #region properties
 
         /// <summary>

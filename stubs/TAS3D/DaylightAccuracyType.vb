@@ -16,4 +16,5 @@ Public Enum DaylightAccuracyType
     DaylightAccuracyType_Accurate = 9
     DAY_DAYLIGHT_ACCURACY_AVERAGE = 10
     DaylightAccuCalibrationRough = 11
+    Wiz_Accuracy = 12
 End Enum

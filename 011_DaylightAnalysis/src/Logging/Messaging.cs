@@ -6,7 +6,9 @@ namespace DaylightAnalysis.Logging
     public enum Stage
     {
         Simulation,
-        ImportingT3Ds
+        ImportingT3Ds,
+        Reporting,
+        Unassigned
     }
 
     public enum EntryType

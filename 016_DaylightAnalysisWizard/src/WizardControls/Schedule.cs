@@ -1,5 +1,4 @@
 using DaylightAnalysisWizard.WzdEventArgs;
-using start_panels;
 using System.Windows.Forms;
 
 namespace DaylightAnalysisWizard.WizardControls

@@ -8,12 +8,7 @@ using EDSL.Controls.Tree;
 using EDSL.Controls.Tree.NodeControls;
 using DaylightAnalysis;
 using DaylightAnalysis.Logging;
-using DaylightAnalysis.Climate;
-using DaylightAnalysis.Climate.BTD;
-using DaylightAnalysis.Climate.WeatherWorks;
-using DaylightAnalysisWizard.Utilities;
 using DaylightAnalysisWizard.LogViewing;
-using DaylightAnalysisWizard.CalibrationRequest;
 using DaylightAnalysisWizard.WzdEventArgs;
 
 namespace DaylightAnalysisWizard.WizardControls
@@ -201,12 +196,12 @@ namespace DaylightAnalysisWizard.WizardControls
                                 }
                                 catch (ZoneAreaMismatchException)
                                 {
-                                    MsgLog.getLog().addEntry(new Entry(Stage.import, EntryType.warn, "Existing zone has a different floor area to proposed zone, so could not be imported.", exist_zone.Name));
+                                    MsgLog.getLog().addEntry(new Entry(Stage.ImportingT3Ds, EntryType.Warning, "Existing zone has a different floor area to proposed zone, so could not be imported.", exist_zone.Name));
                                 }
                             }
                             else   // no matching proposed zone, so just add existing zone
                             {
-                                 ZoneSingle z = new ZoneSingle(exist_zone, T3DType.existing);
+                                 ZoneSingle z = new ZoneSingle(exist_zone, T3DType.Existing);
                                  this.storage.ZoneSingles.Add(z);
                                  this.treeModelField.Nodes.Add(new zoneCalcNode(z));
                             }
@@ -230,7 +225,7 @@ namespace DaylightAnalysisWizard.WizardControls
                             // room appears exactly once.
                             if (exist_zone == null || !exist_zone.IsUsed)//only add the proposed zone node if no matching existing - otherwise it's already added
                             {
-                                ZoneSingle z = new ZoneSingle(prop_zone, T3DType.proposed);
+                                ZoneSingle z = new ZoneSingle(prop_zone, T3DType.Proposed);
                                 storage.ZoneSingles.Add(z);
                                 treeModelField.Nodes.Add(new zoneCalcNode(z));
                             }
@@ -240,9 +235,9 @@ namespace DaylightAnalysisWizard.WizardControls
 
                 // Any import-stage log entry, whether warning or error, opens the log viewer
                 // modally before the page is used.
-                if (MsgLog.getLog().EntryCount(Stage.import) > 0) // something went wrong, or there are warnings - so tell the user
+                if (MsgLog.getLog().EntryCount(Stage.ImportingT3Ds) > 0) // something went wrong, or there are warnings - so tell the user
                 {
-                    new LogViewer(MsgLog.getLog(), Stage.import) { StartPosition = FormStartPosition.CenterParent }.ShowDialog();
+                    new LogViewer(MsgLog.getLog(), Stage.ImportingT3Ds) { StartPosition = FormStartPosition.CenterParent }.ShowDialog();
                 }
             }
             else
@@ -383,32 +378,32 @@ namespace DaylightAnalysisWizard.WizardControls
 
         private void annualProbableSunlightHours_btnOnOff(object sender, EventArgs e)
         {
-            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.APSH);
+            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.AnnualProbableSunlightHours);
         }
 
         private void daylightFactor_btnOnOff(object sender, EventArgs e)
         {
-            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.DF);
+            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.DaylightFactor);
         }
 
         private void daylightDistribution_btnOnOff(object sender, EventArgs e)
         {
-            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.DD);
+            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.DaylightDistribution);
         }
 
         private void eFZ_btnOnOff(object sender, EventArgs e)
         {
-            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.EFZ);
+            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.EquivalentFirstZone);
         }
 
         private void vSC_btnOnOff(object sender, EventArgs e)
         {
-            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.VSC);
+            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.VerticalSkyComponent);
         }
 
         private void permanentOvershadowing_btnOnOff(object sender, EventArgs e)
         {
-            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.PO);
+            turnCalc_On_off((ToolStripMenuItem)sender, CalculationTypes.permanentOvershadowing);
         }
 
         /// <summary>
@@ -455,22 +450,22 @@ namespace DaylightAnalysisWizard.WizardControls
             {
                 switch (calcType)
                 {
-                    case CalculationTypes.APSH:
+                    case CalculationTypes.AnnualProbableSunlightHours:
                         zone.Settings.APSHON = turn_on_calc;
                         break;
-                    case CalculationTypes.DD:
+                    case CalculationTypes.DaylightDistribution:
                         zone.Settings.DDON = turn_on_calc;
                         break;
-                    case CalculationTypes.DF:
+                    case CalculationTypes.DaylightFactor:
                         zone.Settings.DFON = turn_on_calc;
                         break;
-                    case CalculationTypes.EFZ:
+                    case CalculationTypes.EquivalentFirstZone:
                         zone.Settings.EFZON = turn_on_calc;
                         break;
-                    case CalculationTypes.PO:
+                    case CalculationTypes.permanentOvershadowing:
                         zone.Settings.POON = turn_on_calc;
                         break;
-                    case CalculationTypes.VSC:
+                    case CalculationTypes.VerticalSkyComponent:
                         zone.Settings.VSCON = turn_on_calc;
                         break;
                     default:

@@ -431,11 +431,11 @@ namespace DaylightAnalysisWizard.WizardControls
                     //add to list, continue
                     if (ExistingPOT3DCentered != null && ExistingPOT3DCentered.getZone(zoneName) != null)
                     {
-                        settingsPOExisting.addZone(ExistingPOT3DCentered.getZone(zoneName), CalculationTypes.PermanentOvershadowing);
+                        settingsPOExisting.addZone(ExistingPOT3DCentered.getZone(zoneName), CalculationTypes.permanentOvershadowing);
                     }
                     if (ProposedPOT3DCentered != null && ProposedPOT3DCentered.getZone(zoneName) != null)
                     {
-                        settingsPOProposed.addZone(ProposedPOT3DCentered.getZone(zoneName), CalculationTypes.PermanentOvershadowing);
+                        settingsPOProposed.addZone(ProposedPOT3DCentered.getZone(zoneName), CalculationTypes.permanentOvershadowing);
                     }
                 }
                 jobjectPermOversh JobPOExisting = new jobjectPermOversh(ExistingPOT3DCentered, settingsPOExisting);
@@ -906,9 +906,9 @@ namespace DaylightAnalysisWizard.WizardControls
 
         private void showLogViewer()
         {
-            if (MsgLog.getLog().EntryCount(Stage.T3Dr) > 0)
+            if (MsgLog.getLog().EntryCount(Stage.Reporting) > 0)
             {
-                LogViewer logViewer = new LogViewer(MsgLog.getLog(), Stage.T3Dr);
+                LogViewer logViewer = new LogViewer(MsgLog.getLog(), Stage.Reporting);
                 logViewer.StartPosition = FormStartPosition.CenterParent;
                 logViewer.ShowDialog();
             }

@@ -52,7 +52,7 @@ namespace DaylightAnalysisWizard.job_objects
             
 
             // Progress is ignored once finished so a late update cannot overwrite the final state.
-            if (e.EventType == DaylightEventType.Progressupdate && !IsFinished)
+            if (e.EventType == DaylightEventType.ProgressReport && !IsFinished)
             {
                 progressField = e.value;
                 statusField = "Simulating";
