@@ -501,12 +501,11 @@ namespace DaylightAnalysis
         }
 
         /// <summary>
-        /// Sets a tiny non-null area rather than null, so the getter keeps returning it instead of
-        /// re-reading the native value.
+        /// Drops the cached area, so the next read takes the native value again.
         /// </summary>
         public void ClearFloorArea()
         {
-            floorAreaField = 0.0001;
+            floorAreaField = null;
         }
 
         public string FloorName

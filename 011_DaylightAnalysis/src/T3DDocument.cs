@@ -45,10 +45,13 @@ namespace DaylightAnalysis
             return nativeField.Save();
         }
 
-        /// <summary>A separate document opened from a copy of this one's file, for a calculation of its own.</summary>
+        /// <summary>
+        /// A separate document opened from a copy of this one's file, for a calculation of its own. Copies are
+        /// named *.t3dWZD in the temporary folder, which the wizard clears after an unclean shutdown.
+        /// </summary>
         public T3DDocument getCopy(T3DType type)
         {
-            string copyPath = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() + Path.GetExtension(FilePath));
+            string copyPath = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() + ".t3dWZD");
             File.Copy(FilePath, copyPath);
             return open(copyPath, type);
         }

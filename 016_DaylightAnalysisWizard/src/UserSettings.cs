@@ -69,7 +69,7 @@ namespace DaylightAnalysisWizard
             System.IO.Path.Combine(
                 Environment.GetFolderPath(
                     Environment.SpecialFolder.ApplicationData),
-                @"EDSL\TAS\DaylightAnalysisWizard");
+                Path.Combine("EDSL", "TAS", "DaylightAnalysisWizard"));
         private static string storageFileName = @"UserSettings.xml";
         private static string storageFilePathFull =
             System.IO.Path.Combine(

@@ -23,7 +23,7 @@ namespace DaylightAnalysisWizard.WizardControls
             Rectangle rect = this.ClientRectangle;
             Graphics g = e.Graphics;
 
-            ProgressBarRenderer.DrawHorizontalBar(g, rect);
+            if (ProgressBarRenderer.IsSupported) ProgressBarRenderer.DrawHorizontalBar(g, rect); else ControlPaint.DrawBorder3D(g, rect, Border3DStyle.SunkenOuter);
             rect.Inflate(-3, -3);
 
             if (Value > 0)
@@ -31,7 +31,7 @@ namespace DaylightAnalysisWizard.WizardControls
                 // Chunk width is Value over Maximum of the inner width, e.g. 30 of 100 across 200
                 // px gives 60 px; float division avoids integer truncation to 0.
                 Rectangle clip = new Rectangle(rect.X, rect.Y, (int)Math.Round(((float)Value / Maximum) * rect.Width), rect.Height);
-                ProgressBarRenderer.DrawHorizontalChunks(g, clip);
+                if (ProgressBarRenderer.IsSupported) ProgressBarRenderer.DrawHorizontalChunks(g, clip); else g.FillRectangle(SystemBrushes.Highlight, clip);
             }
 
             // In Percentage mode Value is shown as a percent as it stands, so a Maximum other than

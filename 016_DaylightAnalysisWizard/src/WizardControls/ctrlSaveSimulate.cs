@@ -1040,7 +1040,7 @@ namespace DaylightAnalysisWizard.WizardControls
                 //update textbox
                 textBoxBasePath.Text = basepath;
                 //replace output paths
-                data.OutputPaths.PathAPSH = basepath+@"\"+FileNameFromPath(data.OutputPaths.PathAPSH);
+                data.OutputPaths.PathAPSH = Path.Combine(basepath, FileNameFromPath(data.OutputPaths.PathAPSH));
                 //textbox
                 this.pathAPSH = data.OutputPaths.PathAPSH;
                 // Everything after the name subitem is removed before the path is re-added, so
@@ -1051,7 +1051,7 @@ namespace DaylightAnalysisWizard.WizardControls
                 }
                 this.colAnnualProbableSunlightHours.SubItems.Add(this.pathAPSH);
                 //same for the others
-                data.OutputPaths.PathDD = basepath+@"\"+FileNameFromPath(data.OutputPaths.PathDD);
+                data.OutputPaths.PathDD = Path.Combine(basepath, FileNameFromPath(data.OutputPaths.PathDD));
                 this.pathDD = data.OutputPaths.PathDD;
                 while (this.colDaylightDistribution.SubItems.Count > 1) 
                 {
@@ -1059,7 +1059,7 @@ namespace DaylightAnalysisWizard.WizardControls
                 }
                 this.colDaylightDistribution.SubItems.Add(this.pathDD);
 
-                data.OutputPaths.PathDF = basepath+@"\"+FileNameFromPath(data.OutputPaths.PathDF);
+                data.OutputPaths.PathDF = Path.Combine(basepath, FileNameFromPath(data.OutputPaths.PathDF));
                 this.pathDF = data.OutputPaths.PathDF;
                 while (this.colDaylightFactor.SubItems.Count > 1) 
                 {
@@ -1067,7 +1067,7 @@ namespace DaylightAnalysisWizard.WizardControls
                 }
                 this.colDaylightFactor.SubItems.Add(this.pathDF);
 
-                data.OutputPaths.PathEFZ = basepath+@"\"+FileNameFromPath(data.OutputPaths.PathEFZ);
+                data.OutputPaths.PathEFZ = Path.Combine(basepath, FileNameFromPath(data.OutputPaths.PathEFZ));
                 this.pathEFZ = data.OutputPaths.PathEFZ;
                 while (this.colEquivalentFirstZone.SubItems.Count > 1) 
                 {
@@ -1075,7 +1075,7 @@ namespace DaylightAnalysisWizard.WizardControls
                 }
                 this.colEquivalentFirstZone.SubItems.Add(this.pathEFZ);
 
-                data.OutputPaths.PathPO = basepath+@"\"+FileNameFromPath(data.OutputPaths.PathPO);
+                data.OutputPaths.PathPO = Path.Combine(basepath, FileNameFromPath(data.OutputPaths.PathPO));
                 this.pathPO = data.OutputPaths.PathPO;
                 while (this.colpermanentOvershadowing.SubItems.Count > 1) 
                 {
@@ -1083,7 +1083,7 @@ namespace DaylightAnalysisWizard.WizardControls
                 }
                 this.colpermanentOvershadowing.SubItems.Add(this.pathPO);
 
-                data.OutputPaths.PathVSC = basepath+@"\"+FileNameFromPath(data.OutputPaths.PathVSC);
+                data.OutputPaths.PathVSC = Path.Combine(basepath, FileNameFromPath(data.OutputPaths.PathVSC));
                 this.pathVSC = data.OutputPaths.PathVSC;
                 while (this.colVerticalSkyComponent.SubItems.Count > 1) 
                 {
@@ -1095,26 +1095,13 @@ namespace DaylightAnalysisWizard.WizardControls
 
         private String FileNameFromPath(String myPath)
         {
-            // This splits only on a backslash. A path with no backslash is returned whole.
-            String[] parts = myPath.Split(new char[] { '\\' });
-            int pathLength = parts.Length;
-            return parts[pathLength - 1];
+            return Path.GetFileName(myPath);
         }
 
         private String FolderPathFromString(String myPath)
         {
-            String[] parts = myPath.Split(new char[] { '\\' });
-            String retVal = "";
-            // All parts except the last are joined back together with no trailing backslash. For
-            // example, "C:\a\b.csv" gives "C:\a", and "b.csv" gives "".
-            for (int i = 0; i < parts.Length - 1; i ++)
-            {
-                retVal += parts[i];
-                if (i < parts.Length - 2) {
-                    retVal += '\\';
-                }
-            }
-            return retVal;
+            // "/a/b.csv" gives "/a", and "b.csv" gives "".
+            return Path.GetDirectoryName(myPath);
         }
 
         //Code to enable/disable the appropriate boxes.
