@@ -55,8 +55,7 @@ namespace DaylightAnalysisWizard.Tests
                 {
                     if (f == host) continue;
                     titles.Add(f.Text);
-                    Console.WriteLine("DIALOG " + f.Text + ": " + string.Join(" | ", f.Controls.Cast<Control>().Select(c => c.Text)));
-                    f.Close();
+                    if (f.InvokeRequired) f.BeginInvoke((Action)f.Close); else f.Close();
                 }
             };
             timer.Start();
