@@ -28,12 +28,12 @@ namespace DaylightAnalysisWizard
         private WizardIO storage = WizardIO.get();
         private UserSettings settings = UserSettings.get();
         /// <summary>
-        /// Starts with only Cancel and Back. A page control must raise a button change request
-        /// before Next or Finish appears.
+        /// Starts with Cancel, Back and Next; a page control raises a button change request to
+        /// lock them or to offer Finish.
         /// </summary>
         private EDSL.Controls.Wizard.WizardForm.TWizardsButtons buttonsField =
             EDSL.Controls.Wizard.WizardForm.TWizardsButtons.wbButtonCancel |
-            EDSL.Controls.Wizard.WizardForm.TWizardsButtons.wbButtonBack;
+            EDSL.Controls.Wizard.WizardForm.TWizardsButtons.wbButtonBack | EDSL.Controls.Wizard.WizardForm.TWizardsButtons.Next;
 
         private UnexpectedShutdownManager CleanShutdownWatcher = UnexpectedShutdownManager.get();
         RegistryEDSL registry = new RegistryEDSL("DaylightWizard");
