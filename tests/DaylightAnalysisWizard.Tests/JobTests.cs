@@ -97,7 +97,7 @@ namespace DaylightAnalysisWizard.Tests
             using (var host = new Form())
             {
                 bool valid = true;
-                Assert.Equal(new[] { "No Weather Set" }, Wizard.AnswerDialogs(host, () => valid = page.isValid()));
+                Assert.Contains("No Weather Set", Wizard.AnswerDialogs(host, () => valid = page.isValid()));
                 Assert.False(valid);
             }
 

@@ -33,14 +33,16 @@ namespace DaylightAnalysisWizard.Tests
             using (var form = new Form())
             {
                 var page = new ctrlSaveSimulate();
+                bool finishOffered = false;
+                page.ButtonChangeRequestEvent += (s, e) => finishOffered |= (e.Buttons & EDSL.Controls.Wizard.WizardForm.TWizardsButtons.Finish) != 0;
                 form.Controls.Add(page);
                 form.Show();
-                var dialogs = Wizard.AnswerDialogs(form, delegate
+                Wizard.AnswerDialogs(form, delegate
                 {
                     page.EnterForward();
                     Wizard.PumpUntil(() => !Wizard.Get<Thread>(page, "backgroundThread").IsAlive, 60);
                     Wizard.Call(page, "btnSimulate_Click", null, EventArgs.Empty);
-                    Wizard.PumpUntil(() => Wizard.Get<jobject>(page, "resultsExtractionJob").IsFinished, 120);
+                    Wizard.PumpUntil(() => finishOffered, 120);
                 });
                 Assert.False(Wizard.Get<jobject>(page, "resultsExtractionJob").IsError);
             }
