@@ -7,9 +7,7 @@ using System.Windows.Forms;
 using System.Linq;
 using System.Threading;
 using Microsoft.Win32;
-using TasManagerHooks;
 
-using DaylightAnalysis.JobObject;
 
 using DaylightAnalysis;
 
@@ -30,12 +28,12 @@ namespace DaylightAnalysisWizard
         private WizardIO storage = WizardIO.get();
         private UserSettings settings = UserSettings.get();
         /// <summary>
-        /// Starts with only Cancel and Back. A page control must raise a button change request
-        /// before Next or Finish appears.
+        /// Starts with Cancel, Back and Next; a page control raises a button change request to
+        /// lock them or to offer Finish.
         /// </summary>
         private EDSL.Controls.Wizard.WizardForm.TWizardsButtons buttonsField =
             EDSL.Controls.Wizard.WizardForm.TWizardsButtons.wbButtonCancel |
-            EDSL.Controls.Wizard.WizardForm.TWizardsButtons.wbButtonBack;
+            EDSL.Controls.Wizard.WizardForm.TWizardsButtons.wbButtonBack | EDSL.Controls.Wizard.WizardForm.TWizardsButtons.Next;
 
         private UnexpectedShutdownManager CleanShutdownWatcher = UnexpectedShutdownManager.get();
         RegistryEDSL registry = new RegistryEDSL("DaylightWizard");
@@ -230,8 +228,8 @@ namespace DaylightAnalysisWizard
             // Both files must exist. If either is missing, neither is opened.
             if (File.Exists(existingPath) && File.Exists(proposedPath))
             {
-                storage.openT3D(existingPath, T3DType.existing);
-                storage.openT3D(proposedPath, T3DType.proposed);
+                storage.openT3D(existingPath, T3DType.Existing);
+                storage.openT3D(proposedPath, T3DType.Proposed);
             }
             else
             {

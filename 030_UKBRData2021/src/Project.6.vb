@@ -74,12 +74,12 @@ Partial Public Class Project
             sumareaExtWPerK += ss.NotionalAreaExt * ss.NotionalWPerK
             sumareaExtWperM2K += ss.NotionalAreaExt * ss.NotionalWPerM2K
             sumareaExtAlpha += ss.NotionalAreaExt * ss.NotionalAlpha
-            NotionalExVolByAreaExt = ss.GetAirPermeability(Xml.BuildFileType.Notional)
+            NotionalExVolByAreaExt = ss.GetAirPermeability(BuildFileType.Notional)
             If ss.NotionalAreaExt <> 0 Then
                 ' Permeability is weighted by volume over area. For example, weights 2 and 6 with
                 ' permeabilities 3 and 5 give (3*2 + 5*6) / 8 = 4.5.
                 sumVol += ss.TotalVolume / ss.NotionalAreaExt
-                sumAirPer += ss.GetAirPermeability(Xml.BuildFileType.Notional) * (ss.TotalVolume / ss.NotionalAreaExt)
+                sumAirPer += ss.GetAirPermeability(BuildFileType.Notional) * (ss.TotalVolume / ss.NotionalAreaExt)
             End If
 
         Next
@@ -103,7 +103,7 @@ Partial Public Class Project
         ' The area calculator is built once and cached on the building. The reference pass uses
         ' the same instance.
         If Me.Building.Areas Is Nothing Then
-            Me.Building.Areas = New HelperClasses.AreaCalculator(Me.Building.SourceSets, fs.TPDxTemplate, Me.Building.FoundationArea, Me.Building.NumberOfStoreys, Me.Building.FoundationAreaMethod)
+            Me.Building.Areas = New AreaCalculator(Me.Building.SourceSets, fs.TPDxTemplate, Me.Building.FoundationArea, Me.Building.NumberOfStoreys, Me.Building.FoundationAreaMethod)
         End If
         fs.ResultSet.FloorArea = Me.Building.Areas.TotalFloorArea
         fs.ResultSet.ShellAndCoreFloorArea = Me.Building.Areas.ShellAndCoreFloorArea
@@ -379,7 +379,7 @@ Partial Public Class Project
             ' TYR is 4 times TER in England and Wales and 4.63 times in Wales. For example, TER 20
             ' gives 80 or 92.6. Any other country throws, after the notional values above have
             ' already been written.
-            If Country = CountryType.EnglandWales Then
+            If Country = CountryType.England Then
 
                 If epc_t2.bw.TER > 0 Then
                     epc_t2.bw.TYR = CDbl(CStr(epc_t2.bw.TER * 4))
@@ -464,10 +464,10 @@ Partial Public Class Project
             sumareaExtWPerK += ss.ReferenceAreaExt * ss.ReferenceWPerK
             sumareaExtWperM2K += ss.ReferenceAreaExt * ss.ReferenceWPerM2K
             sumareaExtAlpha += ss.ReferenceAreaExt * ss.ReferenceAlpha
-            ReferenceExVolByAreaExt = ss.GetAirPermeability(Xml.BuildFileType.Reference)
+            ReferenceExVolByAreaExt = ss.GetAirPermeability(BuildFileType.Reference)
             If ss.ReferenceAreaExt <> 0 Then
                 sumVol += ss.TotalVolume / ss.ReferenceAreaExt
-                sumAirPer += ss.GetAirPermeability(Xml.BuildFileType.Reference) * (ss.TotalVolume / ss.ReferenceAreaExt)
+                sumAirPer += ss.GetAirPermeability(BuildFileType.Reference) * (ss.TotalVolume / ss.ReferenceAreaExt)
             End If
 
         Next
