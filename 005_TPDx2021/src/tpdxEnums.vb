@@ -76,6 +76,8 @@ Public Module tpdxEnums
     Public Enum TankInsulationSizeType
         Sized = 0
         Value = 1
+        PositiveValueForMinimumHeatLoss = 2 ' 030's name
+        SetThickness = 3 ' 030's name
     End Enum
 
     Public Enum FlowRateType
@@ -112,6 +114,10 @@ Public Module tpdxEnums
         DryCooler = 21
         ChilledBeam = 22
         WSChiller = 23
+        UnitaryHeater_Type = 100 ' 030's name
+        ZONEHEAT = 101 ' 030's name
+        ZoneHeating_Type = 102 ' 030's name
+        ctHeatingEquipment = 103 ' 030's name
     End Enum
 
     'SCR-347 1.89.2
@@ -218,6 +224,10 @@ Public Module tpdxEnums
         D_BoilerTankSHW = 31
         D_Boiler2TankSHW = 32
         HD_BoilerCHPTank = 33   '182.1
+        circHeatpump1TankSHW = 100 ' 030's name
+        circHeatpump2TankSHW = 101 ' 030's name
+        circHeatpumpTank = 102 ' 030's name
+        trigenCHPPortAbs = 103 ' 030's name
     End Enum
 
     ''' <summary>
@@ -397,6 +407,10 @@ Public Module tpdxEnums
         Remote = 0
         Local = 1
         None = 2
+        Axial = 3 ' 030's name
+        Centrifugal = 4 ' 030's name
+        CentrifugalConstrained = 5 ' 030's name
+        FanAndDuct = 6 ' 030's name
     End Enum
 
     Public Enum MixingBoxType
@@ -488,6 +502,29 @@ Public Module tpdxEnums
         '1.119.1
         DH21_NotionalNew = 90
 
+        Biomethane = 100 ' 030's name
+        CHP_Biomass_Engine = 101 ' 030's name
+        CHP_Gas_Engine = 102 ' 030's name
+        CHP_Gas_Steam = 103 ' 030's name
+        CHP_Gas_Turbine = 104 ' 030's name
+        DistrictChp = 105 ' 030's name
+        DistrictGeo = 106 ' 030's name
+        DistrictHeatingStandard = 107 ' 030's name
+        DistrictWaste = 108 ' 030's name
+        Electricity = 109 ' 030's name
+        Gas_LPG_bottled = 110 ' 030's name
+        GridDisplacedUnlimited = 111 ' 030's name
+        GridSupplyUnlimited = 112 ' 030's name
+        HeavyFuelOil = 113 ' 030's name
+        Hps = 114 ' 030's name
+        HpsUnknown = 115 ' 030's name
+        LightFuelOil = 116 ' 030's name
+        ManufacturedSemiSmokelessFuel = 117 ' 030's name
+        MineralOilGasOil_Kerosene = 118 ' 030's name
+        NaturalGasCHP = 119 ' 030's name
+        Notional = 120 ' 030's name
+        PumpedWaterHeating = 121 ' 030's name
+        Wood = 122 ' 030's name
     End Enum
 
     ''' <summary>
@@ -613,6 +650,76 @@ Public Module tpdxEnums
         sysBaseline13 = 34 '1.126.1
         sysBaseline9Multi = 35
         sysBaseline10Multi = 36
+        AirHandlingUnitWithPerimeterReheat = 100 ' 030's name
+        Astral = 101 ' 030's name
+        CT = 102 ' 030's name
+        Commercial_IAQ_fresh_air_unit_for_AC_and_space_heating = 103 ' 030's name
+        Commercial_heating_only_ceiling_mounted_fan_forced_or_radiators = 104 ' 030's name
+        Commercial_heating_only_fan_forced = 105 ' 030's name
+        Commercial_heating_only_radiators = 106 ' 030's name
+        Cooling = 107 ' 030's name
+        DHWeDHW = 108 ' 030's name
+        DHWeTWF = 109 ' 030's name
+        DataElements = 110 ' 030's name
+        DirectData = 111 ' 030's name
+        Dishwasher = 112 ' 030's name
+        Domestic_heating_only_point_gas_fired = 113 ' 030's name
+        FanCoil4PipeSystem_VRFHeatCool = 114 ' 030's name
+        FanCoil4PipeSystem_VRFHeatPump = 115 ' 030's name
+        FanCoilsWithCentralPlant = 116 ' 030's name
+        FanCoilsWithDistributedHotWaterHeating = 117 ' 030's name
+        FanCoilsWithLocalWaterChilling = 118 ' 030's name
+        HVAC_SYS_COLDSTORAGE = 119 ' 030's name
+        HVAC_SYS_COOLEMITTER_ONLY = 120 ' 030's name
+        HVAC_SYS_DHWHEAT_ONLY = 121 ' 030's name
+        HVAC_SYS_FLOORHEAT_ONLY = 122 ' 030's name
+        HVAC_SYS_HEATEMITTER_ONLY = 123 ' 030's name
+        HVAC_SYS_WARMAIR_ONLY = 124 ' 030's name
+        HYBRID_DCV_NV_INLET = 125 ' 030's name
+        HYBRID_MV_EXTRACT_NV_INLET = 126 ' 030's name
+        Heat_Rejection = 127 ' 030's name
+        HeatedMechanicalVentilationSystem = 128 ' 030's name
+        HeatingOnly = 129 ' 030's name
+        Heating_e310 = 130 ' 030's name
+        Heating_e340 = 131 ' 030's name
+        HeatingonlySideLit = 132 ' 030's name
+        HeatingonlyTopLit = 133 ' 030's name
+        Lighting = 134 ' 030's name
+        LocalCooling = 135 ' 030's name
+        LocalHeating = 136 ' 030's name
+        MECH = 137 ' 030's name
+        MultiLevelMultipleFanCoilsWithCentralPlant = 138 ' 030's name
+        MultipleFanCoilsWithCentralPlant = 139 ' 030's name
+        MultizoneAirHandlingUnits = 140 ' 030's name
+        NV_Cross_Vent = 141 ' 030's name
+        NV_None = 142 ' 030's name
+        NV_Open_Plan = 143 ' 030's name
+        NV_Roof_Vent = 144 ' 030's name
+        NV_Single_Aspect = 145 ' 030's name
+        NV_Statchamber = 146 ' 030's name
+        NV_Top_Lit_Shaft = 147 ' 030's name
+        NaturalConvectorsWithCentralPlant = 148 ' 030's name
+        OnSiteFans = 149 ' 030's name
+        Pumps = 150 ' 030's name
+        TowersAndRecoolers = 151 ' 030's name
+        Unconditioned = 152 ' 030's name
+        UnitHeatersWithCentralPlant = 153 ' 030's name
+        Unknown = 154 ' 030's name
+        Unoccupied = 155 ' 030's name
+        UnoccupiedUnheated = 156 ' 030's name
+        UnventedCavityTransfer = 157 ' 030's name
+        WaterLoopHeatPumpsWithCentralPlant = 158 ' 030's name
+        eNatVent = 159 ' 030's name
+        eSysOther = 160 ' 030's name
+        gsFancoils_All = 161 ' 030's name
+        gsSelfContained_Cooling = 162 ' 030's name
+        minimumVentilationRate = 163 ' 030's name
+        minimumVentilationRateWithHeatRecovery_Enthalpy = 164 ' 030's name
+        naturalVentilation = 165 ' 030's name
+        stVRFmechventextsupp = 166 ' 030's name
+        stVRFmechventsupp = 167 ' 030's name
+        sysIdealLoads = 168 ' 030's name
+        sysMixedModeVentilationAndMechanicalCooling = 169 ' 030's name
     End Enum
 
 
@@ -756,11 +863,13 @@ Public Module tpdxEnums
     Public Enum PanelCalcType
         UseZoneSurface = 0
         SpecifyValues = 1
+        EfficiencyMethod = 2 ' 030's name
     End Enum
 
     Public Enum PanelEfficiencyMethod
         StandardTestConditions = 0
         Detailed = 1
+        ModuleEfficiency = 2 ' 030's name
     End Enum
 
     Public Enum RenewableType

@@ -34,6 +34,8 @@ Public Enum DemandControlType
     ControlOccupancySensor = 1
     ControlGasSensor = 2
     EnhancedNaturalVentilation = 3
+    ConstantVent = 4 ' 030's name
+    PassiveStack = 5 ' 030's name
 End Enum
 
 Public Enum PVModuleType
@@ -55,6 +57,7 @@ Public Enum PVOverShading
     Modest = 2
     Significant = 3
     Heavy = 4
+    Small = 5 ' 030's name
 End Enum
 
 Public Enum PVVentStrategy
@@ -87,23 +90,34 @@ Public Enum ResultCategoryType
     TankTemperature = 16
     CHPCoolingConsumption = 17
     FuelGroupDemand = 18
+    ResultCatFanElectricity = 19 ' 030's name
 End Enum
 
 Public Enum enumPumpPower
     None = 0
     LTHWOnly = 1
     BothLTHWAndCHW = 2
+    BATHS_CATA = 3 ' 030's name
+    CENTRALSUPPLY = 4 ' 030's name
+    DCV_NV = 5 ' 030's name
+    LOW_PRESSURE = 6 ' 030's name
+    NAV = 7 ' 030's name
+    STANDARD = 8 ' 030's name
+    TERMINALFAN = 9 ' 030's name
 End Enum
 
 Public Enum AirFlowRegulationType
     DamperControl = 0
     SpeedControl = 1
+    OnOffOrElectric = 2 ' 030's name
+    constantAirFlow = 3 ' 030's name
 End Enum
 
 Public Enum TankInsulation
     UninsulatedVessel = 0
     LooseJacketOfInsulation = 1
     FactoryFittedInsulation = 2
+    BRUKL_2017 = 3 ' 030's name
 End Enum
 
 Public Enum ShellAssumedType
@@ -111,6 +125,8 @@ Public Enum ShellAssumedType
     NA = 0
     Yes = 1
     No = 2
+    NonShellAssumed = 3 ' 030's name
+    SAT_STANDARD_FABRIC = 4 ' 030's name
 End Enum
 
 Public Enum HvacType
@@ -148,6 +164,10 @@ Public Enum HvacType
     SingleRoomCoolingSystem
     VariableRefrigerantFlow
     ChilledCeilingOrPassiveChilledBeamsMixingVent
+    htAirHeat ' 030's name
+    htElectricResistance ' 030's name
+    htMEV4 ' 030's name
+    htWarmAir ' 030's name
 End Enum
 Public Enum hvacHeatSource
     LTHWb = 0

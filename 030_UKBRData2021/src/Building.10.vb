@@ -38,10 +38,10 @@ Partial Public Class Building
             ExcludeNonShellAsBuiltSystems(TPDxSource)
 
 
-            Dim fsElectricity As New FuelSourceDefaults(tpdxEnums.FuelType.Electricity)
+            Dim fsElectricity As New FuelSourceDefaults(tpdxEnums.FuelType.GridSuppliedElectricity)
             new_tpdx.Plantroom.FuelSources.Add(fsElectricity)
 
-            Dim fsFossil As New FuelSourceDefaults(tpdxEnums.FuelType.MainsGas)
+            Dim fsFossil As New FuelSourceDefaults(tpdxEnums.FuelType.NaturalGas)
             new_tpdx.Plantroom.FuelSources.Add(fsFossil)
 
             Dim coolgrp As New CoolGroup(new_tpdx.Plantroom)
@@ -200,7 +200,7 @@ Partial Public Class Building
                                                 CType(ufHC, compPreHeat).Enabled = True
                                             End If
 
-                                        Case tpdxEnums.ComponentType.HeatExchanger
+                                        Case tpdxEnums.ComponentType.Exchanger
                                             Dim ufHX = CType(comp, compExchanger)
                                             ' Heat recovery gets zero latent and sensible
                                             ' efficiency.

@@ -73,7 +73,7 @@ Partial Public Class Building
                 ' ActualSystemSFP and ActualFARAux for its zones. For a system type not listed
                 ' here, those zone values keep whatever they held before.
                 Select Case tpdxSystem.Type
-                    Case Is = TPDx2021.tpdxEnums.SystemType.CAVRooftop
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysCAVRooftop
                         ' The For Each variable type casts each member, so a member of another
                         ' class throws InvalidCastException.
                         For Each rooftopMember As TPDx2021.sysCAVRooftopMember In tpdxSystem.Members
@@ -111,7 +111,7 @@ Partial Public Class Building
                             rooftopMember.ExtractFan.FlowRate = Max(rooftopMaxFlowRate, zoneSCR)
                             rooftopMember.Optimiser.MinFreshAir = rooftopMaxFlowRate
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.CAVTerminal
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysCAVTerminal
                         Dim tpdxSysCAVTerminal As TPDx2021.sysCAVTerminal = CType(tpdxSystem, TPDx2021.sysCAVTerminal)
                         ' Grouped systems read heating and cooling from the system-keyed
                         ' dictionaries, so one SCR covers the whole AHU.
@@ -164,7 +164,7 @@ Partial Public Class Building
 
                     ' This follows the same two-pass structure as CAVTerminal. The only difference
                     ' is that ActualSystemSFP omits a terminal fan.
-                    Case Is = TPDx2021.tpdxEnums.SystemType.CAVReheat
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysCAVReheat
                         Dim tpdxSysCAVReheat As TPDx2021.sysCAVReheat = CType(tpdxSystem, TPDx2021.sysCAVReheat)
                         Dim grpHCFPS2 As Double = ghv.Item(tpdxSystem.TPDxGUID)
                         Dim grpCCFPS2 As Double = gcv.Item(tpdxSystem.TPDxGUID)
@@ -202,7 +202,7 @@ Partial Public Class Building
                         tpdxSysCAVReheat.FreshAirFan.FlowRate = Max(groupSCR, runningMinAHURate)
                         tpdxSysCAVReheat.ExtractFan.FlowRate = Max(groupSCR, runningMinAHURate)
 
-                    Case Is = TPDx2021.tpdxEnums.SystemType.ChilledCeiling
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysChilledCeilingChilledBeam
                         For Each CCMember As TPDx2021.sysChilledCeilingChilledBeamMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(CCMember.Zone.GUID)
                             Dim ccHFPS2 As Double = hcv.Item(CCMember.Zone.GUID)
@@ -233,7 +233,7 @@ Partial Public Class Building
                             End If
                         Next
 
-                    Case Is = TPDx2021.tpdxEnums.SystemType.DisplacementVent
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysDisplacementVent
                         For Each displacementMember As TPDx2021.sysDisplacementVentMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(displacementMember.Zone.GUID)
                             Dim displacementHFPS2 As Double = hcv.Item(displacementMember.Zone.GUID)
@@ -256,7 +256,7 @@ Partial Public Class Building
                             displacementMember.FreshAirFan.FlowRate = displacementMaxFlowRate
                             displacementMember.ExtractFan.FlowRate = displacementMaxFlowRate
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.ExtractOnly
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysExtractOnly
                         For Each extractMember As TPDx2021.sysExtractOnlyMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(extractMember.Zone.GUID)
                             myZone.bCoolingRequired = False
@@ -270,7 +270,7 @@ Partial Public Class Building
                             myZone.ActualFARAux = extractMember.ExtractFan.FlowRate
 
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.FanCoil
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysFancoil
                         For Each FCMember As TPDx2021.sysFancoilMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(FCMember.Zone.GUID)
                             Dim fcHFPS2 As Double = hcv.Item(FCMember.Zone.GUID)
@@ -296,7 +296,7 @@ Partial Public Class Building
                                 FCMember.TerminalFan.FlowRate = zoneSCR
                             End If
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.FanCoilHeatingOnly
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysFancoilHeatingOnly
                         For Each FCHO As TPDx2021.sysFancoilHeatingOnlyMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(FCHO.Zone.GUID)
                             Dim fchoHFPS2 As Double = hcv.Item(FCHO.Zone.GUID)
@@ -321,7 +321,7 @@ Partial Public Class Building
                             End If
 
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.FATVAV
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysFATVAV
                         Dim tpdxSysFATVAV As TPDx2021.sysFATVAV = CType(tpdxSystem, TPDx2021.sysFATVAV)
                         ' FATVAV has no separate group SCR lookup. Its SCR is built from the
                         ' per-zone values summed in the loop.
@@ -369,7 +369,7 @@ Partial Public Class Building
                         tpdxSysFATVAV.Optimiser.MaxFreshAir = Max(runningTrueSCR, runningAHUSpecificMinimumRate)
                         tpdxSysFATVAV.FreshAirFan.FlowRate = Max(runningTrueSCR, runningAHUSpecificMinimumRate)
                         tpdxSysFATVAV.ExtractFan.FlowRate = Max(runningTrueSCR, runningAHUSpecificMinimumRate)
-                    Case Is = TPDx2021.tpdxEnums.SystemType.MechanicalVent
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysMechVent
                         For Each MVMember As TPDx2021.sysMechVentMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(MVMember.Zone.GUID)
                             myZone.bCoolingRequired = False
@@ -386,7 +386,7 @@ Partial Public Class Building
                             myZone.ActualSystemSFP = MVMember.FreshAirFan.SFP + MVMember.ExtractFan.SFP
                             myZone.ActualFARAux = mvFreshAuxFPS
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.MechVentRecirc
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysMechVentRecirc
                         Dim tpdxSysMechVentRecirc As TPDx2021.sysMechVentRecirc = CType(tpdxSystem, TPDx2021.sysMechVentRecirc)
                         ' Only the heating group value is read, with cooling fixed at 0, so this
                         ' system never needs a gcv entry and its zones are never marked as
@@ -417,7 +417,7 @@ Partial Public Class Building
                         tpdxSysMechVentRecirc.Optimiser.MaxFreshAir = Max(runningAHUSCR, runningAHUSpecificMinimumRate)
                         tpdxSysMechVentRecirc.FreshAirFan.FlowRate = Max(runningAHUSCR, runningAHUSpecificMinimumRate)
                         tpdxSysMechVentRecirc.ExtractFan.FlowRate = Max(runningAHUSCR, runningAHUSpecificMinimumRate)
-                    Case Is = TPDx2021.tpdxEnums.SystemType.MixedMode
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysMixedMode
                         For Each MMMember As TPDx2021.sysMixedModeMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(MMMember.Zone.GUID)
                             Dim MMHFPS2 As Double = hcv.Item(MMMember.Zone.GUID)
@@ -446,7 +446,7 @@ Partial Public Class Building
                                 MMMember.TerminalFan.FlowRate = zoneSCR
                             End If
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.NatVent
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysNatVent
                         ' Natural ventilation zeroes every figure and reads no dictionary, so its
                         ' zones need no entries.
                         For Each NVMember As TPDx2021.sysNatVentMember In tpdxSystem.Members
@@ -458,7 +458,7 @@ Partial Public Class Building
                             myZone.ActualSystemSFP = 0
                             myZone.ActualFARAux = 0
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.VAV
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysVAV
                         Dim tpdxSysVAV As TPDx2021.sysVAV = CType(tpdxSystem, TPDx2021.sysVAV)
                         Dim runningTrueSCR As Double = 0
                         Dim runningAHUSpecificMinimumRate As Double = 0
@@ -496,7 +496,7 @@ Partial Public Class Building
                         tpdxSysVAV.Optimiser.MaxFreshAir = Max(runningTrueSCR, runningAHUSpecificMinimumRate)
                         tpdxSysVAV.FreshAirFan.FlowRate = Max(runningTrueSCR, runningAHUSpecificMinimumRate)
                         tpdxSysVAV.ExtractFan.FlowRate = Max(runningTrueSCR, runningAHUSpecificMinimumRate)
-                    Case Is = TPDx2021.tpdxEnums.SystemType.VRF
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysVRF
                         For Each VRFMember As TPDx2021.sysVRFMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(VRFMember.Zone.GUID)
 
@@ -528,7 +528,7 @@ Partial Public Class Building
                             End If
 
                         Next
-                    Case Is = TPDx2021.tpdxEnums.SystemType.VRFMechVent
+                    Case Is = TPDx2021.tpdxEnums.SystemType.sysVRFMechVent
                         For Each VRFMVMEMBER As TPDx2021.sysVRFMechVentMember In tpdxSystem.Members
                             Dim myZone As Zone = Me.GetZoneByGUID(VRFMVMEMBER.Zone.GUID)
                             Dim VRFMVHFPS2 As Double = hcv.Item(VRFMVMEMBER.Zone.GUID)
@@ -586,32 +586,32 @@ Partial Public Class Building
             If plantCircuit IsNot Nothing Then
                 ' Circuit types not listed keep their existing setpoints.
                 Select Case plantCircuit.Type
-                    Case Is = TPDx2021.tpdxEnums.CircuitType.hcircOneBoiler
+                    Case Is = TPDx2021.tpdxEnums.CircuitType.H_OneBoiler
                         Dim tpdxBoiler As TPDx2021.hcircOneBoiler = CType(plantCircuit, TPDx2021.hcircOneBoiler)
                         ' Every boiler handled here gets the same setpoint of 71.
                         tpdxBoiler.Boiler.Setpoint = 71
-                    Case Is = TPDx2021.tpdxEnums.CircuitType.hdcircBoilerTank
+                    Case Is = TPDx2021.tpdxEnums.CircuitType.HD_BoilerTank
                         Dim tpdxBTank As TPDx2021.hdcircBoilerTank = CType(plantCircuit, TPDx2021.hdcircBoilerTank)
                         ' The heating circuit is cast to hcircOneBoiler, which throws
                         ' InvalidCastException if it is a different circuit class.
                         Dim tpdxBtHcirc As TPDx2021.hcircOneBoiler = CType(tpdxBTank.HeatingCircuit, TPDx2021.hcircOneBoiler)
                         tpdxBtHcirc.Boiler.Setpoint = 71
-                    Case Is = TPDx2021.tpdxEnums.CircuitType.hdcircBoiler1TankSHW
+                    Case Is = TPDx2021.tpdxEnums.CircuitType.HD_BoilerTankSHW
                         Dim tpdxBTankSHW As TPDx2021.hdcircBoiler1TankSHW = CType(plantCircuit, TPDx2021.hdcircBoiler1TankSHW)
                         Dim tpdxBtHcirc As TPDx2021.hcircOneBoiler = CType(tpdxBTankSHW.HeatingCircuit, TPDx2021.hcircOneBoiler)
                         tpdxBtHcirc.Boiler.Setpoint = 71
-                    Case Is = TPDx2021.tpdxEnums.CircuitType.hdcircBoiler2TankSHW
+                    Case Is = TPDx2021.tpdxEnums.CircuitType.HD_Boiler2TankSHW
                         Dim tpdxBTankSHW As TPDx2021.hdcircBoiler2TankSHW = CType(plantCircuit, TPDx2021.hdcircBoiler2TankSHW)
                         Dim tpdxBtHcirc As TPDx2021.hcircOneBoiler = CType(tpdxBTankSHW.HeatingCircuit, TPDx2021.hcircOneBoiler)
                         tpdxBtHcirc.Boiler.Setpoint = 71
-                    Case Is = TPDx2021.tpdxEnums.CircuitType.hdcircBoilerCHP
+                    Case Is = TPDx2021.tpdxEnums.CircuitType.HD_BoilerCHP
                         Dim tpdxBCHP As TPDx2021.hdcircBoilerCHP = CType(plantCircuit, TPDx2021.hdcircBoilerCHP)
 
                         tpdxBCHP.HeatingCircuit.Boiler.Setpoint = 71
                         ' The heat exchanger setpoint is assigned as text. It carries the same 71
                         ' as the boiler on this circuit.
                         tpdxBCHP.HeatingCircuit.HeatExchanger.Setpoint = "71"
-                    Case Is = TPDx2021.tpdxEnums.CircuitType.hdcircBoilerCHPTank
+                    Case Is = TPDx2021.tpdxEnums.CircuitType.HD_BoilerCHPTank
                         Dim tpdxBCHPTank As TPDx2021.hdcircBoilerCHPTank = CType(plantCircuit, TPDx2021.hdcircBoilerCHPTank)
                         tpdxBCHPTank.HeatingCircuit.Boiler.Setpoint = 71
                         tpdxBCHPTank.HeatingCircuit.HeatExchanger.Setpoint = "71"

@@ -79,7 +79,7 @@ Partial Public Class Building
                     tpdxEnums.SystemType.HVAC_SYS_COLDSTORAGE
 
                     Continue For
-                Case tpdxEnums.SystemType.HVAC_SYS_CAVROOFTOP
+                Case tpdxEnums.SystemType.sysCAVRooftop
                     For Each member As TPDx2021.sysCAVRooftopMember In BuildingSystem.Members
                         Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
                         Dim zoneSCR As Double = memberZone.ActualSCR
@@ -114,7 +114,7 @@ Partial Public Class Building
                             End If
                         End If
                     Next
-                Case tpdxEnums.SystemType.HVAC_SYS_CAVTERMINAL
+                Case tpdxEnums.SystemType.sysCAVTerminal
                     Dim sysCAVTerminal As TPDx2021.sysCAVTerminal = BuildingSystem
                     Dim zoneSCR As Double = 0
                     Dim zoneFPS As Double = 0
@@ -218,7 +218,7 @@ Partial Public Class Building
                     systemRow.FanDataCol.Add(fanRow)
                     equivalentSFPDataSet.SystemDataCol.Add(systemRow)
 
-                Case tpdxEnums.SystemType.HVAC_SYS_CAVREHEAT
+                Case tpdxEnums.SystemType.sysCAVReheat
                     Dim sysCAVReheat As TPDx2021.sysCAVReheat = BuildingSystem
                     Dim zoneSCR As Double = 0
                     Dim totalFARmax As Double = 0
@@ -258,7 +258,7 @@ Partial Public Class Building
                         End If
                     End If
 
-                Case tpdxEnums.SystemType.HVAC_SYS_FANCOIL
+                Case tpdxEnums.SystemType.sysFancoil
                     For Each member As TPDx2021.sysFancoilMember In BuildingSystem.Members
                         Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
                         Dim zoneSCR As Double = memberZone.ActualSCR
@@ -339,7 +339,7 @@ Partial Public Class Building
                         equivalentSFPDataSet.SystemDataCol.Add(systemRow)
                     Next
 
-                Case tpdxEnums.SystemType.HVAC_SYS_FANCOILHEATONLY
+                Case tpdxEnums.SystemType.sysFancoilHeatingOnly
                     For Each member As TPDx2021.sysFancoilHeatingOnlyMember In BuildingSystem.Members
                         Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
                         Dim zoneSCR As Double = memberZone.ActualSCR
@@ -402,7 +402,7 @@ Partial Public Class Building
                         equivalentSFPDataSet.SystemDataCol.Add(systemRow)
                     Next
 
-                Case tpdxEnums.SystemType.HVAC_SYS_FATVAV
+                Case tpdxEnums.SystemType.sysFATVAV
                     Dim sysFATVAV As TPDx2021.sysFATVAV = BuildingSystem
                     Dim zoneSCR As Double = 0
                     Dim zoneFPS As Double = 0
@@ -477,7 +477,7 @@ Partial Public Class Building
                     systemRow.FanDataCol.Add(fanRow)
                     equivalentSFPDataSet.SystemDataCol.Add(systemRow)
 
-                Case tpdxEnums.SystemType.HVAC_SYS_MIXEDMODE
+                Case tpdxEnums.SystemType.sysMixedMode
                     For Each member As sysMixedModeMember In BuildingSystem.Members
                         Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
                         Dim zoneSCR As Double = memberZone.ActualSCR
@@ -542,7 +542,7 @@ Partial Public Class Building
                     Next
 
 
-                Case tpdxEnums.SystemType.HVAC_SYS_VAV
+                Case tpdxEnums.SystemType.sysVAV
                     Dim sysVAV As TPDx2021.sysVAV = BuildingSystem
                     Dim zoneSCR As Double = 0
                     Dim zoneFPS As Double = 0

@@ -75,7 +75,7 @@ Partial Public Class Building
 
                 ' Loop in the rules to be followed:
                 Select Case sys.Type
-                    Case TPDx2021.tpdxEnums.SystemType.OccupiedUnheatedVentSystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysOccupiedAndUnheated
                         ' For Each with a declared member type casts each member. Every member of
                         ' this system type must be a sysOccupiedUnheatedMember, or the loop
                         ' throws.
@@ -86,7 +86,7 @@ Partial Public Class Building
                             thisZone.NotionalFARAux = 0
                             thisZone.NotionalSCR = 0
                         Next
-                    Case TPDx2021.tpdxEnums.SystemType.NaturallyVentedSystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysNatVent
                         For Each sysMember_ As sysNatVentMember In sys.Members
                             Dim thisZone As Zone = GetZoneByGUID(sysMember_.Zone.GUID)
                             thisZone.NotionalFPS = 0
@@ -94,7 +94,7 @@ Partial Public Class Building
                             thisZone.NotionalFARAux = 0
                             thisZone.NotionalSCR = 0
                         Next
-                    Case TPDx2021.tpdxEnums.SystemType.MechanicalVentilationSystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysMechVent
                         For Each sysMember_ As sysMechVentMember In sys.Members
                             Dim thisZone As Zone = GetZoneByGUID(sysMember_.Zone.GUID)
                             Dim hasHEPAFilter As Boolean = CheckIfActivityHasHEPAFilter(Project.ActivityLookupv2021(thisZone.ActivityID))
@@ -119,7 +119,7 @@ Partial Public Class Building
                             ' and takes the unheated branch.
                             Dim sourceZone As TPDx2021.Zone = TPDxSource.ZoneByGUID(sysMember_.Zone.GUID)
                             Select Case sourceZone.System.Type
-                                Case tpdxEnums.SystemType.MechanicalVentilationSystem
+                                Case tpdxEnums.SystemType.sysMechVent
                                     Dim mechSys = DirectCast(sourceZone.System, TPDx2021.sysMechVent)
                                     hasHeating = mechSys.FreshAirIsHeated
                                 Case tpdxEnums.SystemType.HeatedMechanicalVentilationSystem
@@ -162,7 +162,7 @@ Partial Public Class Building
                             End If
 
                         Next
-                    Case TPDx2021.tpdxEnums.SystemType.ExtractOnlySystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysExtractOnly
 
                         For Each sysMember_ As sysExtractOnlyMember In sys.Members
 
@@ -188,7 +188,7 @@ Partial Public Class Building
                             thisZone.NotionalFARAux = sysMember_.ExtractFan.FlowRate
                             thisZone.NotionalSCR = 0
                         Next
-                    Case TPDx2021.tpdxEnums.SystemType.FanCoilSystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysFancoil
                         For Each sysMember_ As sysFancoilMember In sys.Members
 
                             Dim thisZone As Zone = GetZoneByGUID(sysMember_.Zone.GUID)
@@ -255,7 +255,7 @@ Partial Public Class Building
 
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.FanCoilHeatingOnlySystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysFancoilHeatingOnly
                         For Each sysMember_ As sysFancoilHeatingOnlyMember In sys.Members
 
                             Dim thisZone As Zone = GetZoneByGUID(sysMember_.Zone.GUID)
@@ -285,7 +285,7 @@ Partial Public Class Building
                             sysMember_.TerminalFan.FlowRate = NCR
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.MixedModeSystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysMixedMode
                         For Each sysMember_ As sysMixedModeMember In sys.Members
                             Dim thisZone As Zone = GetZoneByGUID(sysMember_.Zone.GUID)
                             Dim hasHEPAFilter As Boolean = CheckIfActivityHasHEPAFilter(Project.ActivityLookupv2021(thisZone.ActivityID))
@@ -331,31 +331,31 @@ Partial Public Class Building
             If circuit IsNot Nothing Then
 
                 Select Case circuit.Type
-                    Case tpdxEnums.CircuitType.HeatingCircuitWithBoiler
+                    Case tpdxEnums.CircuitType.H_OneBoiler
                         Dim thisCircuit = DirectCast(circuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.HeatingCircuitWithBoilerAndTank
+                    Case tpdxEnums.CircuitType.HD_BoilerTank
                         ' The inner heating circuit must be an hcircOneBoiler, or DirectCast
                         ' throws. The same applies to the two SHW cases below.
                         Dim thisCircuit = DirectCast(DirectCast(circuit, hdcircBoilerTank).HeatingCircuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoiler1TankSHW
+                    Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                         Dim thisCircuit = DirectCast(DirectCast(circuit, hdcircBoiler1TankSHW).HeatingCircuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoiler2TankSHW
+                    Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                         Dim thisCircuit = DirectCast(DirectCast(circuit, hdcircBoiler2TankSHW).HeatingCircuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoilerCHP
+                    Case tpdxEnums.CircuitType.HD_BoilerCHP
                         Dim thisCircuit = DirectCast(circuit, hdcircBoilerCHP)
                         thisCircuit.HeatingCircuit.Boiler.Setpoint = 71
                         ' For boiler and CHP circuits, the heat exchanger is given the same 71 as
                         ' the boiler.
                         thisCircuit.HeatingCircuit.HeatExchanger.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoilerCHPTank
+                    Case tpdxEnums.CircuitType.HD_BoilerCHPTank
                         Dim thisCircuit = DirectCast(circuit, hdcircBoilerCHPTank)
                         thisCircuit.HeatingCircuit.Boiler.Setpoint = 71
                         thisCircuit.HeatingCircuit.HeatExchanger.Setpoint = 71
-                    Case tpdxEnums.CircuitType.trigenCHPAbs
+                    Case tpdxEnums.CircuitType.HDC_CHP
                         Dim thisCircuit = DirectCast(circuit, trigenCHPAbs)
                         ' The trigeneration heating circuit must be an hcircBoilerCHPPort.
                         Dim thisHeatingCircuit = DirectCast(thisCircuit.HeatingCircuit, hcircBoilerCHPPort)
@@ -375,7 +375,7 @@ Partial Public Class Building
     ''' </summary>
     Private Shared Function GetExtractFanTypeFromBoolean(hasRemoteExtractFan As Boolean) As TPDx2021.tpdxEnums.ExtractFanType
         If hasRemoteExtractFan Then
-            Return TPDx2021.tpdxEnums.ExtractFanType.RemoteExtractFan
+            Return TPDx2021.tpdxEnums.ExtractFanType.Remote
         Else
             Return TPDx2021.tpdxEnums.ExtractFanType.FanAndDuct
         End If
@@ -438,7 +438,7 @@ Partial Public Class Building
                 Next
 
                 Select Case sys.Type
-                    Case TPDx2021.tpdxEnums.SystemType.FanCoilSystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysFancoil
                         For Each sysFancoilMember As sysFancoilMember In sys.Members
                             Dim thisZone_ As Zone = GetZoneByGUID(sysFancoilMember.Zone.GUID)
                             Dim NAmax As Double
@@ -462,7 +462,7 @@ Partial Public Class Building
 
                             Dim sourceSystem As HVACSystem = TPDxSource.ZoneByGUID(sysFancoilMember.Zone.GUID).System
                             Select Case sourceSystem.Type
-                                Case TPDx2021.tpdxEnums.SystemType.ExtractOnlySystem
+                                Case TPDx2021.tpdxEnums.SystemType.sysExtractOnly
                                     ' The source system must be an sysExtractOnly whose member for
                                     ' this zone is an sysExtractOnlyMember, or DirectCast throws.
                                     Dim sysExtractOnlyMember As sysExtractOnlyMember = DirectCast(DirectCast(sourceSystem, sysExtractOnly).FindMemberByGUID(sysFancoilMember.Zone.GUID), sysExtractOnlyMember)
@@ -481,7 +481,7 @@ Partial Public Class Building
                             sysFancoilMember.TerminalFan.FlowRate = NCR
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.OccupiedUnheatedVentSystem
+                    Case TPDx2021.tpdxEnums.SystemType.sysOccupiedAndUnheated
 
                         For Each sysOccupiedUnheatedMember As sysOccupiedUnheatedMember In sys.Members
                             ' Only FPS is reset here; the other reference fields keep their
@@ -502,27 +502,27 @@ Partial Public Class Building
             If circuit IsNot Nothing Then
 
                 Select Case circuit.Type
-                    Case tpdxEnums.CircuitType.HeatingCircuitWithBoiler
+                    Case tpdxEnums.CircuitType.H_OneBoiler
                         Dim thisCircuit = DirectCast(circuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.HeatingCircuitWithBoilerAndTank
+                    Case tpdxEnums.CircuitType.HD_BoilerTank
                         Dim thisCircuit = DirectCast(DirectCast(circuit, hdcircBoilerTank).HeatingCircuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoiler1TankSHW
+                    Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                         Dim thisCircuit = DirectCast(DirectCast(circuit, hdcircBoiler1TankSHW).HeatingCircuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoiler2TankSHW
+                    Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                         Dim thisCircuit = DirectCast(DirectCast(circuit, hdcircBoiler2TankSHW).HeatingCircuit, hcircOneBoiler)
                         thisCircuit.Boiler.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoilerCHP
+                    Case tpdxEnums.CircuitType.HD_BoilerCHP
                         Dim thisCircuit = DirectCast(circuit, hdcircBoilerCHP)
                         thisCircuit.HeatingCircuit.Boiler.Setpoint = 71
                         thisCircuit.HeatingCircuit.HeatExchanger.Setpoint = 71
-                    Case tpdxEnums.CircuitType.hdcircBoilerCHPTank
+                    Case tpdxEnums.CircuitType.HD_BoilerCHPTank
                         Dim thisCircuit = DirectCast(circuit, hdcircBoilerCHPTank)
                         thisCircuit.HeatingCircuit.Boiler.Setpoint = 71
                         thisCircuit.HeatingCircuit.HeatExchanger.Setpoint = 71
-                    Case tpdxEnums.CircuitType.trigenCHPAbs
+                    Case tpdxEnums.CircuitType.HDC_CHP
                         Dim thisCircuit = DirectCast(circuit, trigenCHPAbs)
                         Dim thisHeatingCircuit = DirectCast(thisCircuit.HeatingCircuit, hcircBoilerCHPPort)
                         thisHeatingCircuit.Boiler.Setpoint = 71

@@ -23,10 +23,10 @@ Partial Public Class Building
 
         ' Both conditions are added to the plantroom first, so each component below is given a
         ' condition that belongs to this model.
-        Dim coolDesignCond As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.SummerDesignCondition, "Summer", 2881, 6552)
+        Dim coolDesignCond As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.CoolingDay, "Summer", 2881, 6552)
         tpdxModel.Plantroom.DesignConditions.Add(coolDesignCond)
 
-        Dim heatDesignCond As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.WinterDesignCondition, "NCM Design Day", 1, 24)
+        Dim heatDesignCond As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.HeatingDay, "NCM Design Day", 1, 24)
         tpdxModel.Plantroom.DesignConditions.Add(heatDesignCond)
 
         ' Only boilers, chillers, absorption chillers and CHP units are assigned a condition here.
@@ -38,20 +38,20 @@ Partial Public Class Building
                 Dim type As TPDx.tpdxEnums.ComponentType
                 type = tpdxComponent.ComponentType
                 Select Case type
-                    Case TPDx.tpdxEnums.ComponentType.Boiler_Type
+                    Case TPDx.tpdxEnums.ComponentType.Boiler
                         CType(tpdxComponent, TPDx.compBoiler).DesignCondition = heatDesignCond
 
-                    Case TPDx.tpdxEnums.ComponentType.Chiller_Type
+                    Case TPDx.tpdxEnums.ComponentType.Chiller
                         CType(tpdxComponent, TPDx.compChiller).DesignCondition = coolDesignCond
 
-                    Case TPDx.tpdxEnums.ComponentType.AbsorptionChiller_Type
+                    Case TPDx.tpdxEnums.ComponentType.AbsChiller
                         CType(tpdxComponent, TPDx.compAbsChiller).DesignCondition = coolDesignCond
 
-                    Case TPDx.tpdxEnums.ComponentType.CHP_Type
+                    Case TPDx.tpdxEnums.ComponentType.CHP
                         Dim compCHP As TPDx.compCHP = CType(tpdxComponent, TPDx.compCHP)
                         ' A CHP sized on its DHW component takes the summer condition. Every other
                         ' size method takes the NCM heating design day.
-                        If compCHP.SizeMethod = TPDx.tpdxEnums.CHPSizeMethod.DHW_Component Then
+                        If compCHP.SizeMethod = TPDx.tpdxEnums.CHPSizeMethod.DHW Then
                             compCHP.DesignCondition = coolDesignCond
                         Else
                             compCHP.DesignCondition = heatDesignCond
@@ -70,7 +70,7 @@ Partial Public Class Building
                     Dim type As TPDx.tpdxEnums.ComponentType
                     type = tpdxComponent.ComponentType
                     Select Case type
-                        Case TPDx.tpdxEnums.ComponentType.CoolingCoil_Type
+                        Case TPDx.tpdxEnums.ComponentType.CoolCoil
                             CType(tpdxComponent, TPDx.compCoolCoil).DesignCondition = coolDesignCond
 
                         ' Unitary heaters and zone heating components are both cast to
@@ -78,7 +78,7 @@ Partial Public Class Building
                         Case TPDx.tpdxEnums.ComponentType.UnitaryHeater_Type, TPDx.tpdxEnums.ComponentType.ZoneHeating_Type
                             CType(tpdxComponent, TPDx.compZoneHeating).DesignCondition = heatDesignCond
 
-                        Case TPDx.tpdxEnums.ComponentType.HeatingCoil_Type
+                        Case TPDx.tpdxEnums.ComponentType.HeatCoil
                             CType(tpdxComponent, TPDx.compHeatCoil).DesignCondition = heatDesignCond
                     End Select
                 Next
@@ -90,13 +90,13 @@ Partial Public Class Building
                         Dim type As TPDx.tpdxEnums.ComponentType
                         type = tpdxComponent.ComponentType
                         Select Case type
-                            Case TPDx.tpdxEnums.ComponentType.CoolingCoil_Type
+                            Case TPDx.tpdxEnums.ComponentType.CoolCoil
                                 CType(tpdxComponent, TPDx.compCoolCoil).DesignCondition = coolDesignCond
 
                             Case TPDx.tpdxEnums.ComponentType.UnitaryHeater_Type, TPDx.tpdxEnums.ComponentType.ZoneHeating_Type
                                 CType(tpdxComponent, TPDx.compZoneHeating).DesignCondition = heatDesignCond
 
-                            Case TPDx.tpdxEnums.ComponentType.HeatingCoil_Type
+                            Case TPDx.tpdxEnums.ComponentType.HeatCoil
                                 CType(tpdxComponent, TPDx.compHeatCoil).DesignCondition = heatDesignCond
                         End Select
                     Next

@@ -549,7 +549,7 @@ Partial Public Class Building
                     tbdIG.GetProfile(7).factor = 1
                     tbdIG.GetProfile(7).schedule = Nothing
 
-                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.null
+                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.sysUnassigned
                     If Not tpdxZone.System Is Nothing Then
 
                         systemtype = tpdxZone.System.Type
@@ -698,13 +698,13 @@ Partial Public Class Building
 
                 If Not tpdxZone Is Nothing And Not sourceSetZone Is Nothing Then
 
-                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.null
+                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.sysUnassigned
                     If Not tpdxZone.System Is Nothing Then systemtype = tpdxZone.System.Type
 
                     ' Zones with no system, or with type 16, have profile 8 zeroed and both
                     ' thermostat limits removed. Every other system type gets the fixed heating
                     ' setpoint below.
-                    If systemtype = TPDx2021.tpdxEnums.SystemType.null Or systemtype = 16 Then
+                    If systemtype = TPDx2021.tpdxEnums.SystemType.sysUnassigned Or systemtype = 16 Then
                         'de-activeate upper and lower limit
                         tbdIG.GetProfile(8).type = TBD.ProfileTypes.ptFixed
                         tbdIG.GetProfile(8).value = 0
@@ -914,7 +914,7 @@ Partial Public Class Building
                     tbdIG.GetProfile(7).factor = 1
                     tbdIG.GetProfile(7).schedule = Nothing
 
-                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.null
+                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.sysUnassigned
                     Dim zoneHvacType As TPDx2021.HvacType
                     If Not tpdxZone.System Is Nothing Then
                         systemtype = tpdxZone.System.Type

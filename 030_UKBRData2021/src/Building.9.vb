@@ -314,7 +314,7 @@ Partial Public Class Building
             ' The first electric fuel source found is reused. A new one is added only if none
             ' exists.
             For Each fuelSrc As TPDx2021.IFuelSource In result.Plantroom.FuelSources
-                If fuelSrc.Type = tpdxEnums.FuelType.Electricity Then
+                If fuelSrc.Type = tpdxEnums.FuelType.GridSuppliedElectricity Then
                     fs2 = fuelSrc
                     Exit For
                 End If
@@ -322,7 +322,7 @@ Partial Public Class Building
 
             ' if no electric fuel source exists, add one
             If fs2 Is Nothing Then
-                fs2 = New TPDx2021.FuelSourceDefaults(TPDx2021.tpdxEnums.FuelType.Electricity)
+                fs2 = New TPDx2021.FuelSourceDefaults(TPDx2021.tpdxEnums.FuelType.GridSuppliedElectricity)
                 result.Plantroom.FuelSources.Add(fs2)
             End If
 

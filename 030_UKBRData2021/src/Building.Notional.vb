@@ -64,7 +64,7 @@ Partial Public Class Building
 
 
             'Add Notional Fuel source
-            Dim gasPrices As TPDx2021.FuelSourceDefaults = New FuelSourceDefaults(tpdxEnums.FuelType.Electricity)
+            Dim gasPrices As TPDx2021.FuelSourceDefaults = New FuelSourceDefaults(tpdxEnums.FuelType.GridSuppliedElectricity)
             m.Plantroom.FuelSources.Add(gasPrices)
 
             'Configuring so there is room to hook additional cooling systems up to a chiller
@@ -232,10 +232,10 @@ Partial Public Class Building
                         ' both adds one entry from each pass.
                         For Each c In DirectCast(srcSystem, TPDx2021.HVACBase).Components
                             Select Case c.ComponentType
-                                Case TPDx2021.tpdxEnums.ComponentType.CompHeatingCoil, TPDx2021.tpdxEnums.ComponentType.CompZoneHeatingRadiator
+                                Case TPDx2021.tpdxEnums.ComponentType.HeatCoil, TPDx2021.tpdxEnums.ComponentType.Radiator
                                     Dim circuitToCheck As TPDx2021.BaseCircuit
 
-                                    If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.CompHeatingCoil Then
+                                    If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.HeatCoil Then
                                         ' A heating coil that casts to compPreHeat is skipped. For
                                         ' every other heating coil the cast throws, the exception
                                         ' is discarded, and processing falls through to the plain
@@ -259,14 +259,14 @@ Partial Public Class Building
                                         ' GroupType is a flag set, and only boilers carrying the
                                         ' space heating flag count. Each such boiler overwrites
                                         ' the description's GUID, so the last one found wins.
-                                        If fuelCirc.ComponentType = TPDx2021.tpdxEnums.ComponentType.CompBoiler And (fuelCirc.GroupType And GroupType.SpaceHeating) Then
+                                        If fuelCirc.ComponentType = TPDx2021.tpdxEnums.ComponentType.Boiler And (fuelCirc.GroupType And GroupType.Heating) Then
                                             Dim currentfuelCircBoiler As TPDx2021.compBoiler = CType(fuelCirc, TPDx2021.compBoiler)
                                             currentZoneNotionalPlantDesc.GUID = DirectCast(currentfuelCircBoiler, TPDx2021.compBase).GUID
                                             For Each boilerProfile As TPDx2021.compBoilerProfile In currentfuelCircBoiler.CustomBoilerProfiles
                                                 Dim highCapHPBoiCalc As New HeatingGeneratorFuelType
                                                 highCapHPBoiCalc.Capacity = boilerProfile.Capacity
                                                 If boilerProfile.IsHeatPump Then
-                                                    If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.Electricity Then
+                                                    If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity Then
                                                         highCapHPBoiCalc.ElectricHeatPump = True
                                                     Else
                                                         highCapHPBoiCalc.NonElectricHeatPump = True
@@ -299,7 +299,7 @@ Partial Public Class Building
                                         End If
                                     Next
 
-                                Case tpdxEnums.ComponentType.CompElecHeater
+                                Case tpdxEnums.ComponentType.DirectElectric
 
 
                                     currentZoneNotionalPlantDesc.DirectElectric = True
@@ -332,9 +332,9 @@ Partial Public Class Building
                             If Not TypeOf (c) Is TPDx2021.compPreHeat Then
 
                                 Select Case c.ComponentType
-                                    Case TPDx2021.tpdxEnums.ComponentType.CompHeatingCoil, TPDx2021.tpdxEnums.ComponentType.CompZoneHeatingRadiator
+                                    Case TPDx2021.tpdxEnums.ComponentType.HeatCoil, TPDx2021.tpdxEnums.ComponentType.Radiator
                                         Dim circuitToCheck As TPDx2021.BaseCircuit
-                                        If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.CompHeatingCoil Then
+                                        If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.HeatCoil Then
                                             Dim tmpCoil As TPDx2021.compHeatCoil = CType(c, TPDx2021.compHeatCoil)
                                             circuitToCheck = DirectCast(tmpCoil.HeatingGroup, TPDx2021.BaseGroup).Circuit
 
@@ -347,14 +347,14 @@ Partial Public Class Building
 
                                         For Each fuelCirc In circuitToCheck.Components
 
-                                            If fuelCirc.ComponentType = TPDx2021.tpdxEnums.ComponentType.CompBoiler And (fuelCirc.GroupType And GroupType.SpaceHeating) Then
+                                            If fuelCirc.ComponentType = TPDx2021.tpdxEnums.ComponentType.Boiler And (fuelCirc.GroupType And GroupType.Heating) Then
                                                 Dim currentfuelCircBoiler As TPDx2021.compBoiler = CType(fuelCirc, TPDx2021.compBoiler)
                                                 currentZoneNotionalPlantDesc.GUID = DirectCast(currentfuelCircBoiler, TPDx2021.compBase).GUID
                                                 For Each boilerProfile As TPDx2021.compBoilerProfile In currentfuelCircBoiler.CustomBoilerProfiles
                                                     Dim highCapHPBoiCalc As New HeatingGeneratorFuelType
                                                     highCapHPBoiCalc.Capacity = boilerProfile.Capacity
                                                     If boilerProfile.IsHeatPump Then
-                                                        If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.Electricity Then
+                                                        If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity Then
                                                             highCapHPBoiCalc.ElectricHeatPump = True
                                                         Else
                                                             highCapHPBoiCalc.NonElectricHeatPump = True
@@ -403,7 +403,7 @@ Partial Public Class Building
 
                                         Next
 
-                                    Case tpdxEnums.ComponentType.CompElecHeater
+                                    Case tpdxEnums.ComponentType.DirectElectric
 
                                         currentZoneNotionalPlantDesc.DirectElectric = True
                                         Dim elecGrp As TPDx2021.ElecGroup = CType(DirectCast(c, TPDx2021.compZoneHeating).Group, TPDx2021.ElecGroup)
@@ -441,7 +441,7 @@ Partial Public Class Building
                     ' stops the whole build with a message.
                     For Each c In CType(srcZone.DHWGroup, TPDx2021.BaseGroup).Circuit.Components
 
-                        If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.CompBoiler And (c.GroupType And GroupType.DHW) Then
+                        If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.Boiler And (c.GroupType And GroupType.DHW) Then
 
                             Dim currentComp As TPDx2021.compBoiler = CType(c, TPDx2021.compBoiler)
                             currentZoneNotionalPlantDescDHW.GUID = DirectCast(currentComp, TPDx2021.compBase).GUID
@@ -461,7 +461,7 @@ Partial Public Class Building
 
                                 If boilerProfile.IsHeatPump Then
 
-                                    If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.Electricity Then
+                                    If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity Then
                                         highCapHPBoiCalc.ElectricHeatPump = True
                                     Else
                                         highCapHPBoiCalc.NonElectricHeatPump = True
@@ -528,7 +528,7 @@ Partial Public Class Building
                     If Not (destMember Is Nothing) Then
                         For Each srcc In DirectCast(destMember, TPDx2021.HVACBase).Components
                             Select Case srcc.ComponentType
-                                Case TPDx2021.tpdxEnums.ComponentType.CompFan
+                                Case TPDx2021.tpdxEnums.ComponentType.Fan
                                     Dim actualFan As TPDx2021.compFan = CType(srcc, TPDx2021.compFan)
 
                                     Dim grpFan As TPDx2021.ElecGroup = Nothing
@@ -551,7 +551,7 @@ Partial Public Class Building
                                     actualFan.ElecGroup = grpFan
 
 
-                                Case TPDx2021.tpdxEnums.ComponentType.CompCoolCoil
+                                Case TPDx2021.tpdxEnums.ComponentType.CoolCoil
                                     Dim actualCoolCoil As TPDx2021.compCoolCoil = CType(srcc, TPDx2021.compCoolCoil)
                                     ' This is an exact type comparison, so a subclass of
                                     ' sysMixedModeMember goes to the standard chiller group.
@@ -564,7 +564,7 @@ Partial Public Class Building
                                         notionalChillerGroupIsUsed = True
                                     End If
 
-                                Case tpdxEnums.ComponentType.CompHeatingCoil
+                                Case tpdxEnums.ComponentType.HeatCoil
 
                                     Dim copyHCoil As TPDx2021.compHeatCoil = CType(srcc, TPDx2021.compHeatCoil)
                                     Dim lookupNotionalKey As NotionalPlantDescription = Nothing
@@ -589,13 +589,13 @@ Partial Public Class Building
 
                                     copyHCoil.HeatingGroup = haveHCirc
 
-                                Case TPDx2021.tpdxEnums.ComponentType.CompElecHeater
+                                Case TPDx2021.tpdxEnums.ComponentType.DirectElectric
 
                                     ' An electric heater on the notional member is only logged and
                                     ' is given no group here.
                                     Console.WriteLine("WARNING: SHOULD NOT GET HERE")
 
-                                Case TPDx2021.tpdxEnums.ComponentType.CompZoneHeatingRadiator
+                                Case TPDx2021.tpdxEnums.ComponentType.Radiator
                                     Dim copyRad As TPDx2021.compZoneHeating = CType(srcc, TPDx2021.compZoneHeating)
                                     Dim lookupNotionalKey As NotionalPlantDescription = Nothing
                                     For Each uk In uniqueCircuitId
@@ -619,7 +619,7 @@ Partial Public Class Building
                                     End If
                                     copyRad.Group = haveHCirc
 
-                                Case TPDx2021.tpdxEnums.ComponentType.CompExchanger
+                                Case TPDx2021.tpdxEnums.ComponentType.Exchanger
                                     Dim copyXCHG As TPDx2021.compExchanger = CType(srcc, TPDx2021.compExchanger)
                                     ' The exchanger takes the country efficiency chosen above, for
                                     ' example 0.76 in England.

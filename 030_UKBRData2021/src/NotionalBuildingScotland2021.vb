@@ -102,7 +102,7 @@ Public Class NotionalBuildingScotland2021
     Sub New()
         ' Notional demand control is on/off or electric airflow regulation with CO2 sensing, the
         ' same as in the other nations.
-        Me._DemandControl = New BRUKLDemandControl(AirFlowRegulationType.OnOffOrElectric, DemandControlType.CO2Sensor)
+        Me._DemandControl = New BRUKLDemandControl(AirFlowRegulationType.OnOffOrElectric, DemandControlType.ControlGasSensor)
 
     End Sub
 

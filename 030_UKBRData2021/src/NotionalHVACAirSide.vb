@@ -43,7 +43,7 @@ Public Class NotionalHVACAirSide
                 theNotionalSystem = New sysFancoilHeatingOnly(notModel)
             Case tpdxEnums.SystemType.sysMixedModeVentilationAndMechanicalCooling
                 theNotionalSystem = New sysMixedMode(notModel)
-            Case tpdxEnums.SystemType.ExtractOnly
+            Case tpdxEnums.SystemType.sysExtractOnly
                 theNotionalSystem = New sysExtractOnly(notModel)
 
         End Select

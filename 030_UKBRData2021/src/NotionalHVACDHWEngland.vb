@@ -149,14 +149,14 @@ Public Class NotionalHVACDHWEngland
     Private Function NotionalDHWFuelSourceIfNotAHeatPump(actualFuelSource As FuelType, highDemandActivity As Boolean, isNewDH As Boolean) As FuelType
         If FuelIsDistrictHeating(actualFuelSource) Then
             If isNewDH Then
-                Return FuelType.NewDistrictHeating
+                Return FuelType.DH21_NotionalNew
             Else
                 Return actualFuelSource
             End If
         Else
             Select Case actualFuelSource
-                Case FuelType.MainsGas
-                    Return FuelType.MainsGas
+                Case FuelType.NaturalGas
+                    Return FuelType.NaturalGas
                 Case FuelType.LPG
                     Return FuelType.LPG
                 Case FuelType.Electricity,
@@ -168,8 +168,8 @@ Public Class NotionalHVACDHWEngland
                     ' Electric and CHP supplies give Electricity for high-demand activities and
                     ' GridSuppliedElectricity otherwise.
                     Return IIf(highDemandActivity, FuelType.Electricity, FuelType.GridSuppliedElectricity)
-                Case FuelType.Oil
-                    Return FuelType.Oil
+                Case FuelType.FuelOil
+                    Return FuelType.FuelOil
                 Case FuelType.Biomethane
                     ' Assumed biomethane gas and mains gas are using the same piping system.
                     ' According to Table 39 of BDB 2021 ADE Spec Volume 2 Part 1, Biomethane CO2 emission factor equals to that of mains gas. 
@@ -201,9 +201,9 @@ Public Class NotionalHVACDHWEngland
                  FuelType.CHP_Gas_Turbine,
                  FuelType.CHP_Biomass_Engine,
                  FuelType.PumpedWaterHeating,
-                 FuelType.MainsGas,
+                 FuelType.NaturalGas,
                  FuelType.LPG,
-                 FuelType.Oil,
+                 FuelType.FuelOil,
                  FuelType.Biomethane
                 Return 140
             Case FuelType.GridSuppliedElectricity
@@ -232,9 +232,9 @@ Public Class NotionalHVACDHWEngland
                      FuelType.PumpedWaterHeating
                     ' IIf returns Object, so the chosen value is converted to Double on return.
                     Return IIf(highDemandActivity, 93, 100)
-                Case FuelType.Oil
+                Case FuelType.FuelOil
                     Return 91
-                Case FuelType.MainsGas,
+                Case FuelType.NaturalGas,
                      FuelType.LPG,
                      FuelType.Biomethane
                     Return 70
@@ -264,10 +264,10 @@ Public Class NotionalHVACDHWEngland
                      FuelType.CHP_Biomass_Engine,
                      FuelType.PumpedWaterHeating
                     Return IIf(highDemandActivity, True, False)
-                Case FuelType.MainsGas,
+                Case FuelType.NaturalGas,
                      FuelType.LPG,
                      FuelType.Biomethane,
-                     FuelType.Oil
+                     FuelType.FuelOil
                     Return True
                 Case FuelType.GridSuppliedElectricity
                     Return False

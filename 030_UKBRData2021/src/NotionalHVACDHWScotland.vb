@@ -25,14 +25,14 @@ Public Class NotionalHVACDHWScotland
     Public Function NotionalDHWFuelSource(actualFuelSource As tpdxEnums.FuelType, isHeatPump As Boolean, highDemandActivity As Boolean, isNewDH As Boolean) As  tpdxEnums.FuelType Implements INotionalHVACDHW.NotionalDHWFuelSource
         ' Grid displaced electricity is rejected before any branching, so no notional fuel is ever
         ' derived from it.
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
         End If
         Dim result As tpdxEnums.FuelType
         If highDemandActivity Then
             result = NotionalDHWFuelSourceIfHighDemand(actualFuelSource, isHeatPump)
         Else
-            result = tpdxEnums.FuelType.Elec
+            result = tpdxEnums.FuelType.GridSuppliedElectricity
         End If
 
         Return result
@@ -46,7 +46,7 @@ Public Class NotionalHVACDHWScotland
     ''' <param name="highDemandActivity">Pass True if the building has a high demand activity</param>
     ''' <returns>Notional SCOP.</returns>
     Public Function NotionalDHWSCOP(actualFuelSource As tpdxEnums.FuelType, isHeatPump As Boolean, highDemandActivity As Boolean) As Double Implements INotionalHVACDHW.NotionalDHWSCOP
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
         End If
         Dim result As Double
@@ -68,7 +68,7 @@ Public Class NotionalHVACDHWScotland
     ''' <param name="highDemandActivity">Pass True if the building has a high demand activity</param>
     ''' <returns>Boolean</returns>
     Public Function NotionalDHWHasStorageAndSecondaryCirculation(actualFuelSource As tpdxEnums.FuelType, isHeatPump As Boolean, highDemandActivity As Boolean) As Boolean Implements INotionalHVACDHW.NotionalDHWHasStorageAndSecondaryCirculation
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for heating.")
         End If
         ' Storage and secondary circulation follow high demand alone. The fuel and the heat pump
@@ -162,7 +162,7 @@ Public Class NotionalHVACDHWScotland
     ''' <param name="actualFuelSource">Actual HVAC fuel source.</param>
     ''' <returns>Notional fuel source.</returns>
     Private Function  NotionalDHWFuelSourceIfHighDemand(actualFuelSource As tpdxEnums.FuelType, isHeatPump As Boolean) As tpdxEnums.FuelType
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
         End If
 
@@ -170,9 +170,9 @@ Public Class NotionalHVACDHWScotland
         ' There are three outcomes, lettered to match NotionalDHWSCOPIfHighDemand. An electric
         ' heat pump stays electric, district heating keeps its own fuel type, and anything else
         ' becomes heating oil.
-        If actualFuelSource = tpdxEnums.FuelType.Elec AndAlso isHeatPump Then
+        If actualFuelSource = tpdxEnums.FuelType.GridSuppliedElectricity AndAlso isHeatPump Then
             ' Case [a]
-            result = tpdxEnums.FuelType.Elec
+            result = tpdxEnums.FuelType.GridSuppliedElectricity
         Else
             ' Heat pumps on a fuel other than electricity fall through to here too. They end up on
             ' heating oil unless their fuel counts as district heating.
@@ -181,7 +181,7 @@ Public Class NotionalHVACDHWScotland
                 result = actualFuelSource
             Else
                 ' Case [b]
-                result = tpdxEnums.FuelType.HeatingOil
+                result = tpdxEnums.FuelType.FuelOil
             End If
         End If
 
@@ -197,13 +197,13 @@ Public Class NotionalHVACDHWScotland
     ''' <param name="isHeatPump">True if space heating is a heat pump</param>
     ''' <returns>Notional space heating SCOP.</returns>
     Private Function NotionalDHWSCOPIfHighDemand(actualFuelSource As tpdxEnums.FuelType, isHeatPump As Boolean) As Double
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
         End If
         Dim result As Double
         ' Each SCOP pairs with the fuel chosen for the same case: 270 for an electric heat pump,
         ' 100 for district heating, 93 for heating oil.
-        If actualFuelSource = tpdxEnums.FuelType.Elec AndAlso isHeatPump Then
+        If actualFuelSource = tpdxEnums.FuelType.GridSuppliedElectricity AndAlso isHeatPump Then
             ' Case [a]
             result = 270
         Else

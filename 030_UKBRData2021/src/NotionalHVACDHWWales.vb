@@ -61,7 +61,7 @@ Public Class NotionalHVACDHWWales
     ''' <param name="highDemandActivity">Pass True if the building has a high demand activity</param>
     ''' <returns>Boolean</returns>
     Public Function NotionalDHWHasStorageAndSecondaryCirculation(actualFuelSource As tpdxEnums.FuelType, isHeatPump As Boolean, highDemandActivity As Boolean) As Boolean Implements INotionalHVACDHW.NotionalDHWHasStorageAndSecondaryCirculation
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for heating.")
         End If
         Dim result As Boolean
@@ -154,16 +154,16 @@ Public Class NotionalHVACDHWWales
     ''' <param name="highDemandActivity">True if this is a buiding with a high demand activity</param>
     ''' <returns>Notional fuel source.</returns>
     Private Function NotionalDHWFuelSourceIfHeatPump(actualFuelSource As tpdxEnums.FuelType, highDemandActivity As Boolean) As tpdxEnums.FuelType
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
         End If
 
         Dim result As tpdxEnums.FuelType
         ' Case [Ahs] 
         If highDemandActivity Then
-            result = tpdxEnums.FuelType.HeatingOil
+            result = tpdxEnums.FuelType.FuelOil
         Else
-            result = tpdxEnums.FuelType.Elec
+            result = tpdxEnums.FuelType.GridSuppliedElectricity
         End If
 
         Return result
@@ -186,36 +186,36 @@ Public Class NotionalHVACDHWWales
             ' Fuels not listed below throw NotImplementedException. A new fuel type has to be
             ' added here, in the SCOP list and in the storage list together.
             Select Case actualFuelSource
-                Case tpdxEnums.FuelType.Gas,
+                Case tpdxEnums.FuelType.NaturalGas,
                     tpdxEnums.FuelType.Coal,
                     tpdxEnums.FuelType.Wood,
                     tpdxEnums.FuelType.LPG
 
                     ' Case [c]
-                    result = tpdxEnums.FuelType.HeatingOil
+                    result = tpdxEnums.FuelType.FuelOil
 
-                Case tpdxEnums.FuelType.Elec
+                Case tpdxEnums.FuelType.GridSuppliedElectricity
                     ' Case ([d]
-                    result = tpdxEnums.FuelType.Elec
+                    result = tpdxEnums.FuelType.GridSuppliedElectricity
 
                 ' These fuels follow demand: heating oil when high, electricity otherwise. The
                 ' SCOP and storage lists treat the same group the same way.
                 Case tpdxEnums.FuelType.Hps,
                     tpdxEnums.FuelType.HpsUnknown,
-                    tpdxEnums.FuelType.HeatingOil,
+                    tpdxEnums.FuelType.FuelOil,
                     tpdxEnums.FuelType.DistrictChp,
                     tpdxEnums.FuelType.DistrictGeo,
                     tpdxEnums.FuelType.DistrictWaste
 
                     If highDemandActivity Then
                         'Case (g)
-                        result = tpdxEnums.FuelType.HeatingOil
+                        result = tpdxEnums.FuelType.FuelOil
                     Else
                         ' Case ([h]
-                        result = tpdxEnums.FuelType.Elec
+                        result = tpdxEnums.FuelType.GridSuppliedElectricity
                     End If
 
-                Case tpdxEnums.FuelType.GridDisplaced
+                Case tpdxEnums.FuelType.GridDisplacedElectricity
                     Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
 
                 Case Else
@@ -236,7 +236,7 @@ Public Class NotionalHVACDHWWales
     Private Function NotionalDHWSCOPIfHeatPump(actualFuelSource As tpdxEnums.FuelType, highDemandActivity As Boolean) As Double
         Dim result As Double
 
-        If actualFuelSource = tpdxEnums.FuelType.GridDisplaced Then
+        If actualFuelSource = tpdxEnums.FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
         End If
 
@@ -270,7 +270,7 @@ Public Class NotionalHVACDHWWales
             ' The values mirror the fuel chosen for each case in
             ' NotionalDHWFuelSourceIfNotAHeatPump. Change both together.
             Select Case actualFuelSource
-                Case tpdxEnums.FuelType.Gas,
+                Case tpdxEnums.FuelType.NaturalGas,
                     tpdxEnums.FuelType.Coal,
                     tpdxEnums.FuelType.Wood,
                     tpdxEnums.FuelType.LPG
@@ -278,12 +278,12 @@ Public Class NotionalHVACDHWWales
                     ' Case [c]
                     result = 93
 
-                Case tpdxEnums.FuelType.Elec
+                Case tpdxEnums.FuelType.GridSuppliedElectricity
                     ' Case ([d]
                     result = 100
                 Case tpdxEnums.FuelType.Hps,
                     tpdxEnums.FuelType.HpsUnknown,
-                    tpdxEnums.FuelType.HeatingOil,
+                    tpdxEnums.FuelType.FuelOil,
                     tpdxEnums.FuelType.DistrictChp,
                     tpdxEnums.FuelType.DistrictGeo,
                     tpdxEnums.FuelType.DistrictWaste
@@ -298,7 +298,7 @@ Public Class NotionalHVACDHWWales
                         result = 100
                     End If
 
-                Case tpdxEnums.FuelType.GridDisplaced
+                Case tpdxEnums.FuelType.GridDisplacedElectricity
                     Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
 
                 Case Else
@@ -323,7 +323,7 @@ Public Class NotionalHVACDHWWales
             result = IIf(highDemandActivity, True, False)
         Else
             Select Case actualFuelSource
-                Case tpdxEnums.FuelType.Gas,
+                Case tpdxEnums.FuelType.NaturalGas,
                     tpdxEnums.FuelType.Coal,
                     tpdxEnums.FuelType.Wood,
                     tpdxEnums.FuelType.LPG
@@ -331,19 +331,19 @@ Public Class NotionalHVACDHWWales
                     ' Case [c]
                     result = True
 
-                Case tpdxEnums.FuelType.Elec
+                Case tpdxEnums.FuelType.GridSuppliedElectricity
                     ' Case ([d]
                     result = False
                 Case tpdxEnums.FuelType.Hps,
                     tpdxEnums.FuelType.HpsUnknown,
-                    tpdxEnums.FuelType.HeatingOil,
+                    tpdxEnums.FuelType.FuelOil,
                     tpdxEnums.FuelType.DistrictChp,
                     tpdxEnums.FuelType.DistrictGeo,
                     tpdxEnums.FuelType.DistrictWaste
 
                     result = highDemandActivity
 
-                Case tpdxEnums.FuelType.GridDisplaced
+                Case tpdxEnums.FuelType.GridDisplacedElectricity
                     Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
 
                 Case Else

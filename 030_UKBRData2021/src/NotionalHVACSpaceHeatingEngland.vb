@@ -87,14 +87,14 @@ Public Class NotionalHVACSpaceHeatingEngland
     Private Function NotionalSpaceHeatingFuelSourceIfNotAHeatPump(actualFuelSource As FuelType, isNewDH As Boolean) As FuelType
         If FuelIsDistrictHeating(actualFuelSource) Then
             If isNewDH Then
-                Return FuelType.NewDistrictHeating
+                Return FuelType.DH21_NotionalNew
             Else
                 Return actualFuelSource
             End If
         Else
             Select Case actualFuelSource
-                Case FuelType.MainsGas
-                    Return FuelType.MainsGas
+                Case FuelType.NaturalGas
+                    Return FuelType.NaturalGas
                 Case FuelType.LPG
                     Return FuelType.LPG
                 Case FuelType.Electricity,
@@ -104,8 +104,8 @@ Public Class NotionalHVACSpaceHeatingEngland
                      FuelType.CHP_Biomass_Engine,
                      FuelType.PumpedWaterHeating
                     Return FuelType.Electricity
-                Case FuelType.Oil
-                    Return FuelType.Oil
+                Case FuelType.FuelOil
+                    Return FuelType.FuelOil
                 Case FuelType.Biomethane
                     Return FuelType.Biomethane
                 Case FuelType.GridSuppliedElectricity
@@ -133,9 +133,9 @@ Public Class NotionalHVACSpaceHeatingEngland
                  FuelType.CHP_Gas_Turbine,
                  FuelType.CHP_Biomass_Engine,
                  FuelType.PumpedWaterHeating,
-                 FuelType.MainsGas,
+                 FuelType.NaturalGas,
                  FuelType.LPG,
-                 FuelType.Oil,
+                 FuelType.FuelOil,
                  FuelType.Biomethane
                 Return 126
             Case FuelType.GridSuppliedElectricity
@@ -159,11 +159,11 @@ Public Class NotionalHVACSpaceHeatingEngland
                      FuelType.CHP_Biomass_Engine,
                      FuelType.PumpedWaterHeating
                     Return 86
-                Case FuelType.Oil
+                Case FuelType.FuelOil
                     ' Oil is the only fuel whose value depends on hasHeatedOnlyTopLitAct: 86 with
                     ' such an activity, 81.9 otherwise.
                     Return If(hasHeatedOnlyTopLitAct, 86, 81.9)
-                Case FuelType.MainsGas,
+                Case FuelType.NaturalGas,
                      FuelType.LPG,
                      FuelType.Biomethane
                     ' Gas, LPG and biomethane share 63, the lowest value on this path.

@@ -85,7 +85,7 @@ Public Class NotionalHVACSpaceHeatingScotland
             Return actualFuelSource
         Else
             Select Case actualFuelSource
-                Case FuelType.MainsGas, FuelType.LPG, FuelType.Oil, FuelType.Electricity,
+                Case FuelType.NaturalGas, FuelType.LPG, FuelType.FuelOil, FuelType.Electricity,
                      FuelType.CHP_Gas_Engine, FuelType.CHP_Gas_Steam, FuelType.CHP_Gas_Turbine,
                      FuelType.CHP_Biomass_Engine, FuelType.PumpedWaterHeating, FuelType.Biomethane
                     Return FuelType.Electricity
@@ -109,7 +109,7 @@ Public Class NotionalHVACSpaceHeatingScotland
         End If
 
         Select Case actualFuelSource
-            Case FuelType.MainsGas, FuelType.LPG, FuelType.Oil, FuelType.Electricity,
+            Case FuelType.NaturalGas, FuelType.LPG, FuelType.FuelOil, FuelType.Electricity,
                  FuelType.CHP_Gas_Engine, FuelType.CHP_Gas_Steam, FuelType.CHP_Gas_Turbine,
                  FuelType.CHP_Biomass_Engine, FuelType.PumpedWaterHeating, FuelType.Biomethane
                 ' A heated-only top-lit activity lowers the value by one, from 93 to 92.
@@ -132,9 +132,9 @@ Public Class NotionalHVACSpaceHeatingScotland
             Return 100
         Else
             Select Case actualFuelSource
-                Case FuelType.MainsGas,
+                Case FuelType.NaturalGas,
                      FuelType.LPG,
-                     FuelType.Oil,
+                     FuelType.FuelOil,
                      FuelType.GridSuppliedElectricity,
                      FuelType.Electricity,
                      FuelType.CHP_Gas_Engine,

@@ -49,7 +49,7 @@ Public Class NotionalHVACSpaceHeatingWales
         End If
 
         If FuelIsDistrictHeating(actualFuelSource) Then
-            Return FuelType.NewDistrictHeating
+            Return FuelType.DH21_NotionalNew
         Else
             Return FuelType.Electricity
         End If

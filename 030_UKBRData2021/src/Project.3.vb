@@ -54,19 +54,19 @@ Partial Public Class Project
     ' explicitly returns None for, plus eNatVent and minus eSysOther.
     If tpdxZone.System IsNot Nothing Then
       Select Case tpdxZone.System.Type
-        Case TPDx2021.tpdxEnums.SystemType.eSysMechVent
+        Case TPDx2021.tpdxEnums.SystemType.sysMechVent
           bFound = True
 
-        Case TPDx2021.tpdxEnums.SystemType.eSysExtractOnly
+        Case TPDx2021.tpdxEnums.SystemType.sysExtractOnly
           bFound = True
 
-        Case TPDx2021.tpdxEnums.SystemType.eSysMechVentRecirc
+        Case TPDx2021.tpdxEnums.SystemType.sysMechVentRecirc
           bFound = True
 
-        Case TPDx2021.tpdxEnums.SystemType.eSysNatVent
+        Case TPDx2021.tpdxEnums.SystemType.sysNatVent
           bFound = True
 
-        Case TPDx2021.tpdxEnums.SystemType.eSysNone
+        Case TPDx2021.tpdxEnums.SystemType.sysUnassigned
           bFound = True
 
         Case TPDx2021.tpdxEnums.SystemType.eNatVent
@@ -85,9 +85,9 @@ Partial Public Class Project
     ' by IsTPDxZoneHeatedOnly.
     If tpdxZone.System IsNot Nothing Then
       Select Case tpdxZone.System.Type
-        Case TPDx2021.tpdxEnums.SystemType.eSysNatVent
+        Case TPDx2021.tpdxEnums.SystemType.sysNatVent
           bFound = True
-        Case TPDx2021.tpdxEnums.SystemType.eSysNone
+        Case TPDx2021.tpdxEnums.SystemType.sysUnassigned
           bFound = True
 
       End Select
@@ -325,77 +325,77 @@ Partial Public Class Project
   ''' BoilerProfiles(0) are read, and an empty list throws.
   ''' </summary>
   Public Function GetFirstHeatingFuelType(_system As TPDx2021.HVACSystem)
-    Dim thisHeatType As TPDx2021.tpdxEnums.FuelType = TPDx2021.tpdxEnums.FuelType.None
+    Dim thisHeatType As TPDx2021.tpdxEnums.FuelType = TPDx2021.tpdxEnums.FuelType.Unassigned
 
     Dim heatGrp As TPDx2021.HeatGroup = Nothing
 
     Select Case _system.Type
-      Case TPDx2021.tpdxEnums.SystemType.eSysCAVReheat
+      Case TPDx2021.tpdxEnums.SystemType.sysCAVReheat
         heatGrp = CType(_system, TPDx2021.sysCAVReheat).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysCAVRooftop
+      Case TPDx2021.tpdxEnums.SystemType.sysCAVRooftop
         heatGrp = CType(CType(_system, TPDx2021.sysCAVRooftop).Members(0), TPDx2021.sysCAVRooftopMember).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysCAVTerminal
+      Case TPDx2021.tpdxEnums.SystemType.sysCAVTerminal
         heatGrp = CType(_system, TPDx2021.sysCAVTerminal).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysChilledCeilingChilledBeam
+      Case TPDx2021.tpdxEnums.SystemType.sysChilledCeilingChilledBeam
         heatGrp = CType(CType(_system, TPDx2021.sysChilledCeilingChilledBeam).Members(0), TPDx2021.sysChilledCeilingChilledBeamMember).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysDisplacementVent
+      Case TPDx2021.tpdxEnums.SystemType.sysDisplacementVent
         heatGrp = CType(CType(_system, TPDx2021.sysDisplacementVent).Members(0), TPDx2021.sysDisplacementVentMember).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysExtractOnly
+      Case TPDx2021.tpdxEnums.SystemType.sysExtractOnly
         Dim mbrTpd As TPDx2021.sysExtractOnlyMember = CType(_system, TPDx2021.sysExtractOnly).Members(0)
         ' Any other zone-heating component type leaves heatGrp as Nothing, which yields None.
-        If mbrTpd.ZoneHeating.ComponentType = TPDx2021.tpdxEnums.ComponentType.ePlantHeatingCoil Then
+        If mbrTpd.ZoneHeating.ComponentType = TPDx2021.tpdxEnums.ComponentType.HeatCoil Then
           heatGrp = CType(mbrTpd.ZoneHeating.Group, TPDx2021.HeatGroup)
         End If
 
-      Case TPDx2021.tpdxEnums.SystemType.eSysFancoil
+      Case TPDx2021.tpdxEnums.SystemType.sysFancoil
         heatGrp = CType(CType(_system, TPDx2021.sysFancoil).Members(0), TPDx2021.sysFancoilMember).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysFATVAV
+      Case TPDx2021.tpdxEnums.SystemType.sysFATVAV
         heatGrp = CType(_system, TPDx2021.sysFATVAV).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysMechVent
+      Case TPDx2021.tpdxEnums.SystemType.sysMechVent
         Dim mbrTpd As TPDx2021.sysMechVentMember = CType(_system, TPDx2021.sysMechVent).Members(0)
-        If mbrTpd.ZoneHeating.ComponentType = TPDx2021.tpdxEnums.ComponentType.ePlantHeatingCoil Then
+        If mbrTpd.ZoneHeating.ComponentType = TPDx2021.tpdxEnums.ComponentType.HeatCoil Then
           heatGrp = CType(mbrTpd.ZoneHeating.Group, TPDx2021.HeatGroup)
         End If
 
-      Case TPDx2021.tpdxEnums.SystemType.eSysMechVentRecirc
+      Case TPDx2021.tpdxEnums.SystemType.sysMechVentRecirc
         heatGrp = CType(_system, TPDx2021.sysMechVentRecirc).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysMixedMode
+      Case TPDx2021.tpdxEnums.SystemType.sysMixedMode
         heatGrp = CType(CType(_system, TPDx2021.sysMixedMode).Members(0), TPDx2021.sysMixedModeMember).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysNatVent
+      Case TPDx2021.tpdxEnums.SystemType.sysNatVent
         Dim mbrTpd As TPDx2021.sysNatVentMember = CType(_system, TPDx2021.sysNatVent).Members(0)
-        If mbrTpd.ZoneHeating.ComponentType = TPDx2021.tpdxEnums.ComponentType.ePlantHeatingCoil Then
+        If mbrTpd.ZoneHeating.ComponentType = TPDx2021.tpdxEnums.ComponentType.HeatCoil Then
           heatGrp = CType(mbrTpd.ZoneHeating.Group, TPDx2021.HeatGroup)
         End If
 
-      Case TPDx2021.tpdxEnums.SystemType.eSysNone
-        Return TPDx2021.tpdxEnums.FuelType.None
+      Case TPDx2021.tpdxEnums.SystemType.sysUnassigned
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
       Case TPDx2021.tpdxEnums.SystemType.eSysOther
-        Return TPDx2021.tpdxEnums.FuelType.None
-      Case TPDx2021.tpdxEnums.SystemType.eSysVAV
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
+      Case TPDx2021.tpdxEnums.SystemType.sysVAV
         heatGrp = CType(_system, TPDx2021.sysVAV).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysVRF
+      Case TPDx2021.tpdxEnums.SystemType.sysVRF
         heatGrp = CType(CType(_system, TPDx2021.sysVRF).Members(0), TPDx2021.sysVRFMember).HeatingCoil.HeatingGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysVRFMechVent
+      Case TPDx2021.tpdxEnums.SystemType.sysVRFMechVent
         heatGrp = CType(CType(_system, TPDx2021.sysVRFMechVent).Members(0), TPDx2021.sysVRFMechVentMember).HeatingCoil.HeatingGroup
       Case Else
-        Return TPDx2021.tpdxEnums.FuelType.None
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
     End Select
 
     If heatGrp Is Nothing Then
-      Return TPDx2021.tpdxEnums.FuelType.None
+      Return TPDx2021.tpdxEnums.FuelType.Unassigned
     End If
 
     ' Only boiler and boiler-CHP circuits yield a fuel. On the CHP port the CHP's own fuel is
     ' returned, not a boiler's.
     Select Case heatGrp.Circuit.Type
-      Case TPDx2021.tpdxEnums.CircuitType.eCircBoilerPort
+      Case TPDx2021.tpdxEnums.CircuitType.H_BoilerPort
         thisHeatType = (CType(heatGrp.Circuit, TPDx2021.hcircBoilerPort).Boiler.BoilerProfiles(0).FuelSource.Type)
-      Case TPDx2021.tpdxEnums.CircuitType.eCircOneBoiler
+      Case TPDx2021.tpdxEnums.CircuitType.H_OneBoiler
         thisHeatType = (CType(heatGrp.Circuit, TPDx2021.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type)
-      Case TPDx2021.tpdxEnums.CircuitType.eCircBoilerCHPPort
+      Case TPDx2021.tpdxEnums.CircuitType.H_BoilerCHPPort
         thisHeatType = (CType(heatGrp.Circuit, TPDx2021.hcircBoilerCHPPort).CHP.FuelSource.Type)
       Case Else
-        Return TPDx2021.tpdxEnums.FuelType.None
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
     End Select
 
     Return thisHeatType
@@ -407,58 +407,58 @@ Partial Public Class Project
   ''' only, and None when nothing is found.
   ''' </summary>
   Public Function GetFirstCoolingFuelType(_system As TPDx2021.HVACSystem)
-    Dim thisCoolType As TPDx2021.tpdxEnums.FuelType = TPDx2021.tpdxEnums.FuelType.None
+    Dim thisCoolType As TPDx2021.tpdxEnums.FuelType = TPDx2021.tpdxEnums.FuelType.Unassigned
     Dim thisCoolGrp As TPDx2021.CoolGroup
 
     Select Case _system.Type
-      Case TPDx2021.tpdxEnums.SystemType.eSysCAVReheat
+      Case TPDx2021.tpdxEnums.SystemType.sysCAVReheat
         thisCoolGrp = CType(_system, TPDx2021.sysCAVReheat).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysCAVRooftop
+      Case TPDx2021.tpdxEnums.SystemType.sysCAVRooftop
         thisCoolGrp = CType(CType(_system, TPDx2021.sysCAVRooftop).Members(0), TPDx2021.sysCAVRooftopMember).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysCAVTerminal
+      Case TPDx2021.tpdxEnums.SystemType.sysCAVTerminal
         thisCoolGrp = CType(_system, TPDx2021.sysCAVTerminal).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysChilledCeilingChilledBeam
+      Case TPDx2021.tpdxEnums.SystemType.sysChilledCeilingChilledBeam
         thisCoolGrp = CType(CType(_system, TPDx2021.sysChilledCeilingChilledBeam).Members(0), TPDx2021.sysChilledCeilingChilledBeamMember).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysDisplacementVent
+      Case TPDx2021.tpdxEnums.SystemType.sysDisplacementVent
         thisCoolGrp = CType(CType(_system, TPDx2021.sysDisplacementVent).Members(0), TPDx2021.sysDisplacementVentMember).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysExtractOnly
-        Return TPDx2021.tpdxEnums.FuelType.None
-      Case TPDx2021.tpdxEnums.SystemType.eSysFancoil
+      Case TPDx2021.tpdxEnums.SystemType.sysExtractOnly
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
+      Case TPDx2021.tpdxEnums.SystemType.sysFancoil
         thisCoolGrp = CType(CType(_system, TPDx2021.sysFancoil).Members(0), TPDx2021.sysFancoilMember).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysFATVAV
+      Case TPDx2021.tpdxEnums.SystemType.sysFATVAV
         thisCoolGrp = CType(_system, TPDx2021.sysFATVAV).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysMechVent
-        Return TPDx2021.tpdxEnums.FuelType.None
-      Case TPDx2021.tpdxEnums.SystemType.eSysMechVentRecirc
-        Return TPDx2021.tpdxEnums.FuelType.None
-      Case TPDx2021.tpdxEnums.SystemType.eSysMixedMode
+      Case TPDx2021.tpdxEnums.SystemType.sysMechVent
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
+      Case TPDx2021.tpdxEnums.SystemType.sysMechVentRecirc
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
+      Case TPDx2021.tpdxEnums.SystemType.sysMixedMode
         thisCoolGrp = CType(CType(_system, TPDx2021.sysMixedMode).Members(0), TPDx2021.sysMixedModeMember).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysNatVent
-        Return TPDx2021.tpdxEnums.FuelType.None
-      Case TPDx2021.tpdxEnums.SystemType.eSysNone
-        Return TPDx2021.tpdxEnums.FuelType.None
+      Case TPDx2021.tpdxEnums.SystemType.sysNatVent
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
+      Case TPDx2021.tpdxEnums.SystemType.sysUnassigned
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
       Case TPDx2021.tpdxEnums.SystemType.eSysOther
-        Return TPDx2021.tpdxEnums.FuelType.None
-      Case TPDx2021.tpdxEnums.SystemType.eSysVAV
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
+      Case TPDx2021.tpdxEnums.SystemType.sysVAV
         thisCoolGrp = CType(_system, TPDx2021.sysVAV).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysVRF
+      Case TPDx2021.tpdxEnums.SystemType.sysVRF
         thisCoolGrp = CType(CType(_system, TPDx2021.sysVRF).Members(0), TPDx2021.sysVRFMember).CoolingCoil.CoolGroup
-      Case TPDx2021.tpdxEnums.SystemType.eSysVRFMechVent
+      Case TPDx2021.tpdxEnums.SystemType.sysVRFMechVent
         thisCoolGrp = CType(CType(_system, TPDx2021.sysVRFMechVent).Members(0), TPDx2021.sysVRFMechVentMember).CoolingCoil.CoolGroup
       Case Else
-        Return TPDx2021.tpdxEnums.FuelType.None
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
     End Select
 
     If thisCoolGrp Is Nothing Then
-      Return TPDx2021.tpdxEnums.FuelType.None
+      Return TPDx2021.tpdxEnums.FuelType.Unassigned
     End If
     ' Only a single-chiller circuit yields a fuel, taken from its first chiller profile.
     Select Case thisCoolGrp.Circuit.Type
-      Case TPDx2021.tpdxEnums.CircuitType.eCircOneChiller
+      Case TPDx2021.tpdxEnums.CircuitType.C_OneChiller
         thisCoolType = CType(thisCoolGrp.Circuit, TPDx2021.ccircOneChiller).Chiller.ChillerProfiles(0).FuelSource.Type
 
       Case Else
-        Return TPDx2021.tpdxEnums.FuelType.None
+        Return TPDx2021.tpdxEnums.FuelType.Unassigned
     End Select
 
     Return thisCoolType
@@ -496,7 +496,7 @@ Partial Public Class Project
         End Select
 
       ' Biogas and LPG share the same three bands and coefficients.
-      Case TPDx2021.tpdxEnums.FuelType.BioGasAD
+      Case TPDx2021.tpdxEnums.FuelType.Biogas
         Select Case TPCMW
           Case Is <= 1
             Return CHPQICalc(249, Epower, 115, Eheat)

@@ -62,7 +62,7 @@ Partial Public Class Project
         For i = 0 To fs.TPDxTemplate.Plantroom.FuelSources.Count - 1
             isource = fs.TPDxTemplate.Plantroom.FuelSources(i)
             Select Case isource.Type
-                Case TPDx2021.tpdxEnums.FuelType.ftElectricity
+                Case TPDx2021.tpdxEnums.FuelType.GridSuppliedElectricity
                     With CType(isource, TPDx2021.IElectricity)
                         Dim pfc As Double = Me.Building.CalcPowerFactionManagementFactor
                         .PowerFactorCorrection = pfc
@@ -192,7 +192,7 @@ Partial Public Class Project
                 ' reheat, FAT VAV, recirculating mech vent and VAV instead apply one system-wide
                 ' rate and one averaged hour profile.
                 Select Case s.Type
-                    Case TPDx2021.tpdxEnums.SystemType.stCAVRooftop
+                    Case TPDx2021.tpdxEnums.SystemType.sysCAVRooftop
                         Dim s2 As TPDx2021.sysCAVRooftop = s
                         a_s = s2.RegsObject
 
@@ -206,7 +206,7 @@ Partial Public Class Project
                         Next
 
 
-                    Case TPDx2021.tpdxEnums.SystemType.stCAVTerminal
+                    Case TPDx2021.tpdxEnums.SystemType.sysCAVTerminal
                         Dim s2 As TPDx2021.sysCAVTerminal = s
                         a_s = s2.RegsObject
 
@@ -269,7 +269,7 @@ Partial Public Class Project
                             End If
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.stCAVReheat
+                    Case TPDx2021.tpdxEnums.SystemType.sysCAVReheat
                         Dim s2 As TPDx2021.sysCAVReheat = s
                         a_s = s2.RegsObject
 
@@ -320,7 +320,7 @@ Partial Public Class Project
                             End If
                         Next i
 
-                    Case TPDx2021.tpdxEnums.SystemType.stChilledCeilingChilledBeam
+                    Case TPDx2021.tpdxEnums.SystemType.sysChilledCeilingChilledBeam
                         Dim s2 As TPDx2021.sysChilledCeilingChilledBeam = s
                         a_s = s2.RegsObject
 
@@ -337,7 +337,7 @@ Partial Public Class Project
                         Next
 
 
-                    Case TPDx2021.tpdxEnums.SystemType.stDisplacementVent
+                    Case TPDx2021.tpdxEnums.SystemType.sysDisplacementVent
                         Dim s2 As TPDx2021.sysDisplacementVent = s
                         a_s = s2.RegsObject
 
@@ -354,7 +354,7 @@ Partial Public Class Project
                         Next
 
 
-                    Case TPDx2021.tpdxEnums.SystemType.stExtractOnly
+                    Case TPDx2021.tpdxEnums.SystemType.sysExtractOnly
                         a_s = s.RegsObject
 
                         ' Get pump power density
@@ -392,7 +392,7 @@ Partial Public Class Project
 
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.stFancoil
+                    Case TPDx2021.tpdxEnums.SystemType.sysFancoil
                         Dim s2 As TPDx2021.sysFancoil = s
                         a_s = s2.RegsObject
 
@@ -409,7 +409,7 @@ Partial Public Class Project
                         Next
 
 
-                    Case TPDx2021.tpdxEnums.SystemType.stFancoilHeatingOnly
+                    Case TPDx2021.tpdxEnums.SystemType.sysFancoilHeatingOnly
                         Dim s2 As TPDx2021.sysFancoilHeatingOnly = s
                         a_s = s2.RegsObject
 
@@ -425,7 +425,7 @@ Partial Public Class Project
                         Next
 
 
-                    Case TPDx2021.tpdxEnums.SystemType.stFATVAV
+                    Case TPDx2021.tpdxEnums.SystemType.sysFATVAV
                         Dim s2 As TPDx2021.sysFATVAV = s
                         a_s = s2.RegsObject
 
@@ -482,7 +482,7 @@ Partial Public Class Project
 
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.stMechVent
+                    Case TPDx2021.tpdxEnums.SystemType.sysMechVent
                         Dim s2 As TPDx2021.sysMechVent = s
                         a_s = s2.RegsObject
 
@@ -498,7 +498,7 @@ Partial Public Class Project
 
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.stMechVentRecirc
+                    Case TPDx2021.tpdxEnums.SystemType.sysMechVentRecirc
                         Dim s2 As TPDx2021.sysMechVentRecirc = s
                         a_s = s2.RegsObject
 
@@ -548,7 +548,7 @@ Partial Public Class Project
                             End If
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.stMixedModeNatVent
+                    Case TPDx2021.tpdxEnums.SystemType.sysMixedMode
                         Dim s2 As TPDx2021.sysMixedMode = s
                         a_s = s2.RegsObject
 
@@ -565,7 +565,7 @@ Partial Public Class Project
 
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.stNatVent
+                    Case TPDx2021.tpdxEnums.SystemType.sysNatVent
 
                         Dim s2 As TPDx2021.sysNatVent = s
                         a_s = s2.RegsObject
@@ -605,7 +605,7 @@ Partial Public Class Project
 
                         End Select
 
-                    Case TPDx2021.tpdxEnums.SystemType.stVAV
+                    Case TPDx2021.tpdxEnums.SystemType.sysVAV
 
                         Dim s2 As TPDx2021.sysVAV = s
                         a_s = s2.RegsObject

@@ -132,7 +132,7 @@ Partial Public Class Project
                     fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.MineralOilGasOil_Kerosene : resultsHolder.DualFuelResult +=
                         fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.NaturalGasPipeline : resultsHolder.NaturalGasResult +=
+                Case tpdxEnums.FuelType.NaturalGas : resultsHolder.NaturalGasResult +=
                         fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.WasteHeat : resultsHolder.WasteHeatResult +=
                         fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)

@@ -60,7 +60,7 @@ Partial Public Class Project
             Dim thisfuelsource As TPDx2021.IFuelSource = fs.TPDxTemplate.Plantroom.FuelSources(i)
             Dim ft As tpdxEnums.FuelType = thisfuelsource.Type
             Select Case ft
-                Case TPDx2021.tpdxEnums.FuelType.FS_Electricity
+                Case TPDx2021.tpdxEnums.FuelType.GridSuppliedElectricity
                     thisfuelsource.PowerFactorCorrection = 0.975
             End Select
 
@@ -214,7 +214,7 @@ Partial Public Class Project
                             End If
                         Next
 
-                    Case TPDx2021.tpdxEnums.SystemType.MECH, TPDx2021.tpdxEnums.SystemType.HYBRID_MV_EXTRACT_NV_INLET, TPDx2021.tpdxEnums.SystemType.FAN_COIL, TPDx2021.tpdxEnums.SystemType.HYBRID_DCV_NV_INLET
+                    Case TPDx2021.tpdxEnums.SystemType.MECH, TPDx2021.tpdxEnums.SystemType.HYBRID_MV_EXTRACT_NV_INLET, TPDx2021.tpdxEnums.SystemType.sysFancoil, TPDx2021.tpdxEnums.SystemType.HYBRID_DCV_NV_INLET
                         For Each hvacBaseMember In thissystem.Members
                             aPower = 0.0 'Reset power
                             Dim thiszone As TPDx2021.Zone = hvacBaseMember.Zone
@@ -447,7 +447,7 @@ Partial Public Class Project
             Dim thisfuelsource As TPDx2021.IFuelSource = fs.TPDxTemplate.Plantroom.FuelSources(i)
             Dim ft As tpdxEnums.FuelType = thisfuelsource.Type
             Select Case ft
-                Case tpdxEnums.FuelType.FS_Electricity
+                Case tpdxEnums.FuelType.GridSuppliedElectricity
                     thisfuelsource.PowerFactorCorrection = 1
             End Select
 

@@ -425,7 +425,7 @@ Partial Public Class Project
                     ' An empty fuel string falls back to electricity. Heating fuel uses the BRUKL
                     ' converter, while cooling fuel uses the plain one.
                     If sysFuel = "" Then
-                        sysFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.electricity)
+                        sysFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.GridSuppliedElectricity)
                     End If
 
                     .FUEL_TYPE = sysFuel
@@ -435,7 +435,7 @@ Partial Public Class Project
                     sysCoolingFuel = tpdxFuelTypeToString(GetFirstCoolingFuelType(sysTest))
 
                     If sysCoolingFuel = "" Then
-                        sysCoolingFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.electricity)
+                        sysCoolingFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.GridSuppliedElectricity)
                     End If
 
                     .FUEL_TYPE_COOL = sysCoolingFuel

@@ -4,11 +4,11 @@ Public Class RenewableSurfaceAreaCalculator
 
 
     Public Shared Function GetPVPanelAreaWhenUsingUseZoneSurface(ByVal panel As TPDx2021.PVPanel, ByVal tpdx As TPDx2021.Model) As Double
-        Return CalculateArea(panel, tpdx, TPDx2021.tpdxEnums.RenewableType.sysPhotovoltaic)
+        Return CalculateArea(panel, tpdx, TPDx2021.tpdxEnums.RenewableType.PV)
     End Function
 
     Public Shared Function GetSHWPanelAreaWhenUsingUseZoneSurface(ByVal panel As TPDx2021.SHWPanel, ByVal tpdx As TPDx2021.Model) As Double
-        Return CalculateArea(panel, tpdx, TPDx2021.tpdxEnums.RenewableType.sysSHW)
+        Return CalculateArea(panel, tpdx, TPDx2021.tpdxEnums.RenewableType.SHW)
     End Function
 
 

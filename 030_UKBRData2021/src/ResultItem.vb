@@ -230,7 +230,7 @@ Public Class ResultItem
         If FileSet.CurrentSavingFileSet.TPDxTemplate IsNot Nothing Then
             'serialise the fuel source
             node.SerialiseIndex("FuelSource", FileSet.CurrentSavingFileSet.TPDxTemplate.Plantroom.FuelSources, FuelSource, AddressOf SetFuelSource)
-            If node.Type = XmlWrapper.WRType.WT_WRITE Then
+            If node.Type = XmlWrapper.WRType.Write Then
                 'this value is retrieved on write
                 If Me.tpdxCompObject IsNot Nothing Then
                     'mark result source
@@ -367,7 +367,7 @@ Public Class ResultItem
                     End If
                 End If
             End If
-            If node.Type = XmlWrapper.WRType.WT_WRITE Then
+            If node.Type = XmlWrapper.WRType.Write Then
                 'this value is retrieved on write
                 If Me.tpdxGrpObject IsNot Nothing Then
                     'mark result source

@@ -178,7 +178,7 @@ Public Class Run
         node.SerialiseIndex("TPDxSourceField", Project.CurrentSavingProject.Building.TPDxSetups, TPDxSourceField, AddressOf SetTPDxSource)
 
         ' ParentRun is not saved by FileSet.Serialise. It is relinked here after loading.
-        If node.Type = XmlWrapper.WRType.Deserialising Then
+        If node.Type = XmlWrapper.WRType.Read Then
             If Not Me.ActualFileSetField Is Nothing Then Me.ActualFileSetField.ParentRun = Me
             If Not Me.NotionalFileSetField Is Nothing Then Me.NotionalFileSetField.ParentRun = Me
             If Not Me.ReferenceFileSetField Is Nothing Then Me.ReferenceFileSetField.ParentRun = Me

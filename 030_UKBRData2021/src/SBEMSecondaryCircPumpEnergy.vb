@@ -12,11 +12,11 @@ Partial Public Class SBEMSecondaryCircPumpEnergy
 
         For Each circuit As TPDx2021.BaseCircuit In fs.TPDxTemplate.Plantroom.Circuits
             Select Case circuit.Type
-                Case tpdxEnums.CircuitType.circBoilerTank
+                Case tpdxEnums.CircuitType.D_BoilerTank
                     AddPumpEnergyToArray(Of dcircBoilerTank)(fs, circuit, secondaryCircuitPumpEnergy)
-                Case tpdxEnums.CircuitType.circBoiler1TankSHW
+                Case tpdxEnums.CircuitType.D_BoilerTankSHW
                     AddPumpEnergyToArray(Of dcircBoiler1TankSHW)(fs, circuit, secondaryCircuitPumpEnergy)
-                Case tpdxEnums.CircuitType.circBoiler2TankSHW
+                Case tpdxEnums.CircuitType.D_Boiler2TankSHW
                     AddPumpEnergyToArray(Of dcircBoiler2TankSHW)(fs, circuit, secondaryCircuitPumpEnergy)
                 Case tpdxEnums.CircuitType.circHeatpumpTank
                     ' The heat pump and CHP types pass their DHWCircuit, not the circuit itself.
@@ -31,7 +31,7 @@ Partial Public Class SBEMSecondaryCircPumpEnergy
                     ' The two-tank heat pump case uses dcirc2Tank; the other heat pump cases use
                     ' dcircTank.
                     If heatpump2TankSHWcircuit IsNot Nothing Then AddPumpEnergyToArray(Of dcirc2Tank)(fs, heatpump2TankSHWcircuit.DHWCircuit, secondaryCircuitPumpEnergy)
-                Case tpdxEnums.CircuitType.circBoilerCHPTank
+                Case tpdxEnums.CircuitType.HD_BoilerCHPTank
                     Dim CHPTankCircuit As TPDx2021.hdcircBoilerCHPTank = TryCast(circuit, TPDx2021.hdcircBoilerCHPTank)
                     If CHPTankCircuit IsNot Nothing Then AddPumpEnergyToArray(Of dcircBoilerExchTank)(fs, CHPTankCircuit.DHWCircuit, secondaryCircuitPumpEnergy)
             End Select
