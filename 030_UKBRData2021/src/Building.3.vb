@@ -145,7 +145,7 @@ Partial Public Class Building
 
                 ' External constructions take the U-value at the flowDir index of the returned
                 ' array; all other constructions use index 7.
-                If tbdConst.type = TBD.ConstructionTypes.ExternalConstruction Then
+                If tbdConst.type = TBD.ConstructionTypes.ctOpaque Then
                     myBE.UValue = arrU(flowDir)
                 Else
                     myBE.UValue = arrU(7)
@@ -365,7 +365,7 @@ Partial Public Class Building
                     tbdBE = tbdSurf.buildingElement
                     If Not tbdBE.ghost Then  ' if this BE is switched off, don't count it!
                         tbdC = tbdBE.GetConstruction
-                        If tbdC.type = TBD.ConstructionTypes.Glazing Then
+                        If tbdC.type = TBD.ConstructionTypes.ctGlazing Then
                             vT = tbdC.lightTransmittance
 
                             sArea = tbdSurf.area

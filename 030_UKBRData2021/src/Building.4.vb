@@ -159,7 +159,7 @@ Partial Public Class Building
         ' 0.5 gives FARmin = 100.
         Dim floorArea As Double = actData.PeopleDensity * tbdZone.floorArea
         ' The factor is taken from the full yearly occupancy profile values of the internal gain.
-        Dim minimumOccupancyFactor As Double = MinOccCalcs.CalculateMinOccupancyFactor(tbdIC.GetInternalGain.GetProfile(ProfileType.Occupancy).GetYearlyValues())
+        Dim minimumOccupancyFactor As Double = MinOccCalcs.CalculateMinOccupancyFactor(tbdIC.GetInternalGain.GetProfile(TBD.ProfilePurposes.occupancyRate).GetYearlyValues())
         myZone.FARmax = tbdIC.GetInternalGain.freshAirRate * floorArea
         myZone.FARmin = tbdIC.GetInternalGain.freshAirRate * floorArea * minimumOccupancyFactor
     End Sub

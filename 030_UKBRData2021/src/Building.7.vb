@@ -579,11 +579,11 @@ Partial Public Class Building
                             'vacant zone (see image below). After this, please re-export for a notional example case so it can be 
                             'checked again.
 
-                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(10).value = 0
                             tbdIG.GetProfile(10).schedule = Nothing
 
-                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(11).value = 0
                             tbdIG.GetProfile(11).schedule = Nothing
 
@@ -706,7 +706,7 @@ Partial Public Class Building
                     ' setpoint below.
                     If systemtype = TPDx2021.tpdxEnums.SystemType.sysUnassigned Or systemtype = 16 Then
                         'de-activeate upper and lower limit
-                        tbdIG.GetProfile(8).type = TBD.ProfileTypes.ptFixed
+                        tbdIG.GetProfile(8).type = TBD.ProfileTypes.ptConstant
                         tbdIG.GetProfile(8).value = 0
                         tbdIG.GetProfile(8).factor = 1
                         tbdIG.GetProfile(8).schedule = Nothing
@@ -931,11 +931,11 @@ Partial Public Class Building
                             'vacant zone (see image below). After this, please re-export for a notional example case so it can be 
                             'checked again.
 
-                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(10).value = 0
                             tbdIG.GetProfile(10).schedule = Nothing
 
-                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(11).value = 0
                             tbdIG.GetProfile(11).schedule = Nothing
 

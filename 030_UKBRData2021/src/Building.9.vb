@@ -89,18 +89,18 @@ Partial Public Class Building
         Dim th As TBD.Thermostat
 
         tbdvent.type = TBD.ProfileTypes.yearly
-        tbdvent.type = TBD.ProfileTypes.function
+        tbdvent.type = TBD.ProfileTypes.ticFunctionProfile
         tbdvent.schedule = Nothing
         tbdvent.factor = 1
         th = tbdIC.GetThermostat
-        occProfile = th.GetProfile(TBD.ThermostatType.heating)
+        occProfile = th.GetProfile(TBD.thermostatPurposes.heating)
 
         ' Any other profile type leaves both setpoints at 0.
         Select Case occProfile.type
-            Case TBD.ProfileTypes.static
+            Case TBD.ProfileTypes.Constant
                 heatSetpoint = CSng(occProfile.value) + 1
                 coolSetpoint = CSng(occProfile.value) + 2
-            Case TBD.ProfileTypes.hourly
+            Case TBD.ProfileTypes.Daily
                 ' The search starts at -50, so a profile entirely below -50 still gives setpoints
                 ' of -49 and -48. Hourly values are indexed 1 to 24 and yearly values 1 to 8760.
                 Dim maxTemp As Single = -50
@@ -239,7 +239,7 @@ Partial Public Class Building
             thermostat = IC.GetThermostat
             ' The cooling upper limit is removed so that cooling does not act on the heating
             ' design day.
-            gainProfile = thermostat.GetProfile(TBD.ThermostatType.cooling) : TBDHelpers.RemoveUpperLimitFromIC(gainProfile)
+            gainProfile = thermostat.GetProfile(TBD.thermostatPurposes.cooling) : TBDHelpers.RemoveUpperLimitFromIC(gainProfile)
 
             Dim dbLowerLimitDeltaT As Object = Nothing
             'Set the setpoint as Zone's Lower limit delta T
@@ -253,9 +253,9 @@ Partial Public Class Building
             If Not dbLowerLimitDeltaT Is Nothing Then
                 lowerSetpoint = CSng(dbLowerLimitDeltaT)
             End If
-            Dim ncmThermostat As TBD.profile = thermostat.GetProfile(TBD.ThermostatType.heating)
+            Dim ncmThermostat As TBD.profile = thermostat.GetProfile(TBD.thermostatPurposes.heating)
             With ncmThermostat
-                .type = TBD.ProfileTypes.static
+                .type = TBD.ProfileTypes.Constant
                 .value = lowerSetpoint
                 .factor = 1
                 .setbackValue = lowerSetpoint
@@ -291,7 +291,7 @@ Partial Public Class Building
         Try
 
             atStep = "Cloning source HVAC data"
-            result = TPDxSource.Clone
+            result = TPDxSource.Clone(New Dictionary(Of TPDx2021.IFuelSource, TPDx2021.IFuelSource))
             result.TPDFilePath = fs.TPDFile.FilePath
             ' The TSD list is rebuilt from every building set in the file set, in order.
             result.TSDs.Clear()

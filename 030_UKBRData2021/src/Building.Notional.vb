@@ -134,7 +134,7 @@ Partial Public Class Building
                     Dim Multiplicity As Integer = srcSystem.Multiplicity
                     Dim ExcludeFromExport As Boolean = DirectCast(srcSystem, TPDx2021.HVACBase).ExcludeFromExport
 
-                    Dim uzmDHW As TPDx2021.compDHWSource = uzm.dhw
+                    Dim uzmDHW As Double = uzm.dhw
 
 
                     ' One notional system is shared by all zones with the same activity, system

@@ -610,13 +610,13 @@ Public Module Functions
     Function TBDZoneGroupTypeToString(value As TBD.ZoneGroupType) As String
         Dim s As String = ""
         Select Case value
-            Case TBD.ZoneGroupType.tbdZoneGroup
+            Case TBD.ZoneGroupType.ZoneGroupType_ZoneGroups
                 s = "Zone Groups"
-            Case TBD.ZoneGroupType.tbdHVACGroup
+            Case TBD.ZoneGroupType.ZoneGroupType_HVACSystemGroups
                 s = "HVAC Groups"
-            Case TBD.ZoneGroupType.tbdOutputGroup
+            Case TBD.ZoneGroupType.ZoneGroupType_OutputGroups
                 s = "Output Groups"
-            Case TBD.ZoneGroupType.tbdZoneSet
+            Case TBD.ZoneGroupType.ZoneGroupType_ZoneSets
                 s = "Zone Sets"
         End Select
         Return s

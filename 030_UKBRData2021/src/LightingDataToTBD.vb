@@ -11,7 +11,7 @@ Public Module LightingDataToTBD
     Public Sub SetupTBDLightingProfileForUKRegs(ByVal profile As TBD.profile, ByVal isHeatedAndNaturallyVentilated As Boolean, ByVal data As TBDLightingData)
         If data Is Nothing Then Return
         Dim inv = Globalization.CultureInfo.InvariantCulture
-        profile.type = TBD.ProfileTypes.function
+        profile.type = TBD.ProfileTypes.ticFunctionProfile
         profile.factor = CSng(data.MaxLightingGain)
         profile.Function = String.Join(",", "tlight",
                                        data.LowLuxForLightingGain.ToString(inv), data.HighLuxForLightingGain.ToString(inv),

@@ -128,7 +128,7 @@ Public Class NotionalGeometryWales
                     'get total glazing.  Also check for areas of walls and areas of the roof.
                     'The frontage here is the Zone Height facade.
 
-                    Dim act As HelperClasses.ActivityData = Project.ActivityLookupv2021(DirectCast(tbdZone.GetIC(0).GetInternalGain, TBD.IInternalGain).activityID)
+                    Dim act As HelperClasses.ActivityData = Project.ActivityLookupv2021(DirectCast(tbdZone.GetIC(0).GetInternalGain, TBD.InternalGain).activityID)
                     ' The lit type comes from the activity of the zone's first internal condition.
                     zoneLitType = act.TopLitSideLit
 

@@ -79,13 +79,13 @@ Public Class TBDBuildingElementHelpers
             Dim s As TBD.zoneSurface = tbdBE.zoneSurfaces(i)
             ' Ground and exposed surfaces each take a separate top-lit replacement when the zone's
             ' activity is roof lit.
-            If s.type = TBD.SurfaceType.GROUND Then
+            If s.type = TBD.SurfaceType.stGround Then
                 If isActivityTopLit(theProject, s) = True Then
                     s.buildingElement = replacementTopLitGroundFloor
                 Else
                     s.buildingElement = replacementGroundFloor
                 End If
-            ElseIf s.type = TBD.SurfaceType.EXPOSED Then
+            ElseIf s.type = TBD.SurfaceType.tbdExposed Then
                 If isActivityTopLit(theProject, s) = True Then
                     s.buildingElement = replacementTopLitExposedFloor
                 Else
@@ -109,7 +109,7 @@ Public Class TBDBuildingElementHelpers
         ' Same index rule: i advances only past non-exposed surfaces.
         Do Until tbdBE.zoneSurfaces(i) Is Nothing
             Dim s As TBD.zoneSurface = tbdBE.zoneSurfaces(i)
-            If s.type = TBD.SurfaceType.EXPOSED Then
+            If s.type = TBD.SurfaceType.tbdExposed Then
                 s.buildingElement = replacementBE
             Else
                 i += 1

@@ -56,7 +56,7 @@ Public Class TBDHelpers
         ' A fixed-value profile with factor 1.0 and no schedule applies the value as-is at every
         ' hour. The setback value is set to the same value so setback periods do not bring back
         ' the old limit or gain.
-        profile.type = TBD.ProfileTypes.Profile_Value
+        profile.type = TBD.ProfileTypes.ticValueProfile
         profile.value = value
         profile.factor = 1.0
         profile.schedule = Nothing

@@ -129,7 +129,7 @@ Public Class TCDWrapper : Implements IDisposable
         End If
 
         Try
-            _tcd = New TCD.DocumentClass()
+            _tcd = New TCD.Document()
             If Not _tcd.openReadOnly(tcdFilepath) Then
                 Throw New System.Exception("The TCD file could not be opened, is it already open?")
             End If

@@ -11,4 +11,6 @@ Public Enum ConstructionTypes
     ctOpaque = 1
     ctGlazing = 2
     ConstructionType_Transparent = 2
+    ' the name 030 uses (a light construction, as against a heavy one)
+    ctLight = 3
 End Enum

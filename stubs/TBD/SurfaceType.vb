@@ -24,4 +24,10 @@ Public Enum SurfaceType
     stPartition = 2
     ' the name 009 uses
     tbdExposed = 0
+    ' the names 030 uses
+    tbdLink = 3
+    INTERNAL_BOUNDED = 3
+    INTERNAL_ADIABATIC = 4
+    CONSTRAINED = 12
+    stRoof = 13
 End Enum

@@ -19,15 +19,17 @@ Public Class zone
         End Set
     End Property
 
-    ''' <summary>Assigns (True) or unassigns (False) a building internal condition to the zone.</summary>
-    Public Sub AssignIC(ic As InternalCondition, assign As Boolean)
+    ''' <summary>Assigns (True) or unassigns (False) a building internal condition to the zone; 1 when done.</summary>
+    Public Function AssignIC(ic As InternalCondition, assign As Boolean) As Integer
         If icsField Is Nothing Then icsField = New List(Of InternalCondition)
         If assign Then
             If Not icsField.Contains(ic) Then icsField.Add(ic)
         Else
             icsField.Remove(ic)
         End If
-    End Sub
+        ic.JoinZone(Me, assign)
+        Return 1
+    End Function
 
     ''' <summary>0-based over the assigned internal conditions; Nothing past the last one.</summary>
     Public Function GetIC(index As Integer) As InternalCondition
