@@ -19,7 +19,7 @@ Partial Public Class Project
 
 
     ''' <summary>
-    ''' Rebuilds the notional or reference HVAC rows for BRUKL or EPC from simulation results.
+    ''' Rebuilds the actual, notional or reference HVAC rows for BRUKL or EPC from simulation results.
     ''' Existing rows of the same building type are replaced.
     ''' </summary>
     Public Sub UpdateRegsDataFromTPD(type As EPCAnalysis, ByRef tpddoc As TPD.TPDDoc, isbrukl As Boolean, resDict As Dictionary(Of BaseCircuit, Collection(Of ResultContainer)), Optional activeRun As Run = Nothing)
@@ -78,9 +78,11 @@ Partial Public Class Project
 
         Dim fileSet As FileSet = Nothing
 
-        ' type must be Notional or Reference, because fileSet is only assigned for these and is
+        ' type must be Actual, Notional or Reference, because fileSet is only assigned for these and is
         ' used below without a check.
         Select Case type
+            Case EPCAnalysis.Actual
+                fileSet = run.ActualFileSet
             Case EPCAnalysis.Notional
                 fileSet = run.NotionalFileSet
             Case EPCAnalysis.Reference
@@ -482,6 +484,10 @@ Partial Public Class Project
         Next
 
 
+    End Sub
+
+    Public Sub UpdateActualRegsDataFromTPD(ByRef tpddoc As TPD.TPDDoc, isbrukl As Boolean, resDict As Dictionary(Of BaseCircuit, Collection(Of ResultContainer)), Optional activeRun As Run = Nothing)
+        UpdateRegsDataFromTPD(EPCAnalysis.Actual, tpddoc, isbrukl, resDict, activeRun)
     End Sub
 
     Public Sub UpdateActualBRUKLDataFromTPD(ByRef tpddoc As TPD.TPDDoc, resDict As Dictionary(Of BaseCircuit, Collection(Of ResultContainer)), Optional activeRun As Run = Nothing)
