@@ -14,7 +14,7 @@ Public Class FileDetails
     Public ReadOnly Property FileName As String
         Get
             If FilePathField Is Nothing Then Return ""
-            Return FilePathField.Split("\"c).Last()
+            Return FilePathField.Split(Path.DirectorySeparatorChar).Last()
         End Get
     End Property
 
@@ -40,30 +40,30 @@ Public Class FileDetails
     Public Shared Function GetRelativePath(FullPath As String, BasePath As String) As String
         FullPath = FullPath.ToLower
         BasePath = BasePath.ToLower
-        If BasePath.EndsWith("\") Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
-        If FullPath.EndsWith("\") Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
+        If BasePath.EndsWith(Path.DirectorySeparatorChar) Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
+        If FullPath.EndsWith(Path.DirectorySeparatorChar) Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
         If FullPath.IndexOf(BasePath) > -1 Then
             Return FullPath.Replace(BasePath, ".")
         Else
             Dim strStub As String = ""
             Dim strTest As String = BasePath
-            Dim lastBackslash = strTest.LastIndexOf("\")
+            Dim lastBackslash = strTest.LastIndexOf(Path.DirectorySeparatorChar)
             ' Walks up one folder of the base at a time, adding "..\" for each step. Example:
             ' "c:\other\x.tsd" against "c:\proj\sub" gives "..\..\other\x.tsd". With no common
             ' prefix, the lowercased full path is returned.
             Do While lastBackslash > 0
                 strTest = strTest.Substring(0, lastBackslash)
-                strStub = strStub & "..\"
+                strStub = strStub & ".." & Path.DirectorySeparatorChar
                 If FullPath.IndexOf(strTest) > -1 Then
                     ' A target that is itself an ancestor folder gets the stub without its
                     ' trailing backslash, e.g. "..".
                     If FullPath = strTest Then
                         Return FullPath.Replace(strTest, strStub.Substring(0, strStub.Length - 1))
                     Else
-                        Return FullPath.Replace(strTest & If(FullPath = strTest, "", "\"), strStub)
+                        Return FullPath.Replace(strTest & If(FullPath = strTest, "", Path.DirectorySeparatorChar), strStub)
                     End If
                 End If
-                lastBackslash = strTest.LastIndexOf("\", strTest.Length - 1)
+                lastBackslash = strTest.LastIndexOf(Path.DirectorySeparatorChar, strTest.Length - 1)
             Loop
             Return FullPath
         End If

@@ -142,7 +142,7 @@ Partial Public Class Project
         Try
             ' ProjectDirectory is shared and ends with a backslash. An invalid path returns False
             ' instead of throwing.
-            FileDetails.ProjectDirectory = Path.GetDirectoryName(strPath) & "\"
+            FileDetails.ProjectDirectory = Path.GetDirectoryName(strPath) & Path.DirectorySeparatorChar
             myProject.ProjectFile.FilePath = strPath
         Catch ex As Exception
             Return False

@@ -1,0 +1,22 @@
+Imports UKBRData2021
+
+Public Class ProjectFileTests
+    <Fact>
+    Public Sub NewProjectIsSavedAndOpensWithItsData()
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".tplp2021")
+        Try
+            Dim p As New Project()
+            Assert.True(p.SetFullProjectPath(path))
+            p.Description = "Office block"
+            p.NewProject(path)
+            Assert.True(File.Exists(path))
+
+            Dim opened = p.OpenProject(path)
+            Assert.NotNull(opened)
+            Assert.Equal("Office block", opened.Description)
+            Assert.Equal(path, opened.ProjectFile.FilePath)
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
+End Class
