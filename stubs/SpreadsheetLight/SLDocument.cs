@@ -148,7 +148,7 @@ namespace SpreadsheetLight
                 cell.Value = data ?? "";
         }
 
-        public string GetCellValueAsString(int RowIndex, int ColumnIndex) { return AsString(Cell(RowIndex, ColumnIndex)); }
+        public string GetCellValueAsString(int RowIndex, int ColumnIndex) { return RowIndex < 1 || ColumnIndex < 1 ? "" : AsString(Cell(RowIndex, ColumnIndex)); }
         public string GetCellValueAsString(string CellReference) { return AsString(Cell(CellReference)); }
         public double GetCellValueAsDouble(int RowIndex, int ColumnIndex) { return AsDouble(Cell(RowIndex, ColumnIndex)); }
         public double GetCellValueAsDouble(string CellReference) { return AsDouble(Cell(CellReference)); }
