@@ -294,12 +294,12 @@ Partial Public Class Building
                             newFilePath = Replace(notionalSourceSet.NotionalTBD.FilePath, ".tbd", "_notional.tbd", 1, -1, CompareMethod.Text)
 
                             'Move the file path to the data directory
-                            Dim fileParts() As String = newFilePath.Split("\")
+                            Dim fileParts() As String = newFilePath.Split(IO.Path.DirectorySeparatorChar)
                             newFileName = fileParts(fileParts.Length - 1)
                             ' The notional copy always lands in the run directory, for example
                             ' RunDirectory\Office_notional.tbd, whatever folder the source TBD is
                             ' in.
-                            newFilePath = currRun.RunDirectory & "\" & newFileName
+                            newFilePath = currRun.RunDirectory & IO.Path.DirectorySeparatorChar & newFileName
 
                             If My.Computer.FileSystem.DirectoryExists(currRun.RunDirectory) Then
 

@@ -467,9 +467,9 @@ Partial Public Class Building
                         If Not EDSL.Controls.FileAccess.TryOpenFile(mySourceSet.PCMSourceTBD.FilePath) Then Return False
                         actualTBDPath = Replace(mySourceSet.PCMSourceTBD.FilePath, ".tbd", "_actual.tbd", 1, -1, CompareMethod.Text)
                     End If
-                    Dim pathParts() As String = actualTBDPath.Split("\"c)
+                    Dim pathParts() As String = actualTBDPath.Split(IO.Path.DirectorySeparatorChar)
                     Dim fileName As String = pathParts(pathParts.Length - 1)
-                    actualTBDPath = currentRun.RunDirectory & "\" & fileName
+                    actualTBDPath = currentRun.RunDirectory & IO.Path.DirectorySeparatorChar & fileName
                     If Not My.Computer.FileSystem.DirectoryExists(currentRun.RunDirectory) Then
                         errorCode = CStr(2055)
                         Throw New Exception()
@@ -507,7 +507,7 @@ Partial Public Class Building
                         ' actual TBD.
                         windSourcePath = Replace(mySourceSet.SourceTBD.FilePath, mySourceSet.SourceTBD.FileName, "", 1, -1, CompareMethod.Text) & tbdBuilding.GetGeneralDetails().windPressureCoeffFile
                         If File.Exists(windSourcePath) Then
-                            windTargetPath = currentRun.RunDirectory & "\" & tbdBuilding.GetGeneralDetails().windPressureCoeffFile
+                            windTargetPath = currentRun.RunDirectory & IO.Path.DirectorySeparatorChar & tbdBuilding.GetGeneralDetails().windPressureCoeffFile
                             File.Copy(windSourcePath, windTargetPath, True)
                         End If
                     End If

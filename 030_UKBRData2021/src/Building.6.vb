@@ -54,10 +54,10 @@ Partial Public Class Building
                     ' kept and placed in the run directory. For example, Office.TBD becomes
                     ' Office_reference.tbd.
                     Dim refTBDFilePath As String = Replace(thePair.NotionalTBD.FilePath, ".tbd", "_reference.tbd", 1, -1, CompareMethod.Text)
-                    Dim filePathList = refTBDFilePath.Split("\"c)
+                    Dim filePathList = refTBDFilePath.Split(IO.Path.DirectorySeparatorChar)
                     Dim refTBDFileName = filePathList(filePathList.Length - 1)
 
-                    refTBDFilePath = Me.Project.CurrentRun.RunDirectory & "\" & refTBDFileName
+                    refTBDFilePath = Me.Project.CurrentRun.RunDirectory & IO.Path.DirectorySeparatorChar & refTBDFileName
 
                     ' A missing run directory is routed through the catch, so it reports 2055 and
                     ' returns False.

@@ -17,10 +17,10 @@ Public Class BuildingSet
     ''' </summary>
     Public Sub New(toCopy As BuildingSet, parent As Run)
         ' Each file keeps its name but its path is moved into the run's directory.
-        TBDFile = New FileDetails(parent.RunDirectory & "\" & toCopy.TBDFile.FileName)
+        TBDFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.TBDFile.FileName)
 
         For Each fl In toCopy.TSDFiles
-            Dim f As New FileDetails(parent.RunDirectory & "\" & fl.FileName)
+            Dim f As New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & fl.FileName)
             TSDFiles.Add(f)
         Next
 

@@ -47,9 +47,9 @@ Public Class FileSet
 
         ' The lazy getters never return Nothing. An unset file has FileName "" and is skipped.
         ' Copied names are lowercase because stored paths are lowercased.
-        If Not toCopy.TPDFile.FileName = "" Then Me.TPDFile = New FileDetails(parent.RunDirectory & "\" & toCopy.TPDFile.FileName)
-        If Not toCopy.BRUKLIMPFile.FileName = "" Then Me.BRUKLIMPFile = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLIMPFile.FileName)
-        If Not toCopy.EPCIMPFile.FileName = "" Then Me.EPCIMPFile = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCIMPFile.FileName)
+        If Not toCopy.TPDFile.FileName = "" Then Me.TPDFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.TPDFile.FileName)
+        If Not toCopy.BRUKLIMPFile.FileName = "" Then Me.BRUKLIMPFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLIMPFile.FileName)
+        If Not toCopy.EPCIMPFile.FileName = "" Then Me.EPCIMPFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCIMPFile.FileName)
 
         Dim newBS As BuildingSet
         For Each bs In toCopy.BuildingSet

@@ -199,20 +199,20 @@ Public Class ResultSet_v1
         ShellAndCoreFloorArea = toCopy.ShellAndCoreFloorArea
 
         'Drop the filePath from the runDirectory
-        BRUKLPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLPDF.FileName)
+        BRUKLPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLPDF.FileName)
         ' Each file keeps only its FileName and is re-rooted under parent.RunDirectory with a
         ' backslash, so the copy points at files in its own run folder. If any FileDetails on
         ' toCopy is Nothing, reading FileName throws.
-        BRUKL2 = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKL2.FileName)
-        BRUKLLOG = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLLOG.FileName)
-        BRUKLERR = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLERR.FileName)
-        EquivalentSFPFile = New FileDetails(parent.RunDirectory & "\" & toCopy.EquivalentSFPFile.FileName)
-        EPCPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCPDF.FileName)
-        EPCRECPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCRECPDF.FileName)
-        EPCSRECPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCSRECPDF.FileName)
-        EPCEPCWPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCEPCWPDF.FileName)
-        EPCERR = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCERR.FileName)
-        EPCLOG = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCLOG.FileName)
+        BRUKL2 = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKL2.FileName)
+        BRUKLLOG = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLLOG.FileName)
+        BRUKLERR = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLERR.FileName)
+        EquivalentSFPFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EquivalentSFPFile.FileName)
+        EPCPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCPDF.FileName)
+        EPCRECPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCRECPDF.FileName)
+        EPCSRECPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCSRECPDF.FileName)
+        EPCEPCWPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCEPCWPDF.FileName)
+        EPCERR = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCERR.FileName)
+        EPCLOG = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCLOG.FileName)
     End Sub
 
     ''' <summary>
