@@ -33,4 +33,33 @@ Public Class NotionalBuildingTests
         Next
         Assert.Throws(Of NotImplementedException)(Function() NotionalFactory.CreateNotionalBuilding(CountryType.NorthernIreland))
     End Sub
+
+    ''' <summary>Areas of a small building as the area calculator would report them.</summary>
+    Private Class Areas
+        Implements IAreaCalculator
+        Public ReadOnly Property ActivityAreaArray As Double() Implements IAreaCalculator.ActivityAreaArray
+        Public ReadOnly Property ShellAndCoreFloorArea As Double Implements IAreaCalculator.ShellAndCoreFloorArea
+        Public ReadOnly Property SideLitNoLitArea As Double = 750 Implements IAreaCalculator.SideLitNoLitArea
+        Public ReadOnly Property TopLitArea As Double = 250 Implements IAreaCalculator.TopLitArea
+        Public ReadOnly Property TotalFloorArea As Double = 1000 Implements IAreaCalculator.TotalFloorArea
+        Public ReadOnly Property FoundationArea As Double = 500 Implements IAreaCalculator.FoundationArea
+        Public ReadOnly Property FoundationAreaCalculationMethod As FoundationAreaMethod Implements IAreaCalculator.FoundationAreaCalculationMethod
+        Public ReadOnly Property NumberOfStoreys As Integer = 2 Implements IAreaCalculator.NumberOfStoreys
+        Public ReadOnly Property ConditionedArea As Double = 800 Implements IAreaCalculator.ConditionedArea
+        Public ReadOnly Property RoofArea As Double = 400 Implements IAreaCalculator.RoofArea
+    End Class
+
+    <Fact>
+    Public Sub EachCountrySizesItsOwnNotionalPV()
+        Dim plant = New Model().Plantroom
+        Dim pv = Function(c As CountryType, heatPump As Double) NotionalFactory.CreateNotionalBuilding(c).PV.GenerateNotionalPVPanel(plant, New Areas(), heatPump, Nothing)
+
+        Assert.Equal(93.75, pv(CountryType.England, 25).SurfaceArea, 6)
+        Assert.Equal(90, pv(CountryType.Scotland, 25).SurfaceArea, 6)
+        Assert.Equal(100, pv(CountryType.Wales, 25).SurfaceArea, 6)
+        Assert.Equal(tpdxEnums.PanelCalcType.EfficiencyMethod, pv(CountryType.Wales, 0).PanelCalcType)
+        ' an all heat-pump building gets no notional PV in England and Scotland
+        Assert.Null(pv(CountryType.England, 100))
+        Assert.Null(pv(CountryType.Scotland, 100))
+    End Sub
 End Class
