@@ -549,7 +549,7 @@ Partial Public Class Building
                     tbdIG.GetProfile(7).factor = 1
                     tbdIG.GetProfile(7).schedule = Nothing
 
-                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.null
+                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.sysUnassigned
                     If Not tpdxZone.System Is Nothing Then
 
                         systemtype = tpdxZone.System.Type
@@ -579,11 +579,11 @@ Partial Public Class Building
                             'vacant zone (see image below). After this, please re-export for a notional example case so it can be 
                             'checked again.
 
-                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(10).value = 0
                             tbdIG.GetProfile(10).schedule = Nothing
 
-                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(11).value = 0
                             tbdIG.GetProfile(11).schedule = Nothing
 
@@ -698,15 +698,15 @@ Partial Public Class Building
 
                 If Not tpdxZone Is Nothing And Not sourceSetZone Is Nothing Then
 
-                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.null
+                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.sysUnassigned
                     If Not tpdxZone.System Is Nothing Then systemtype = tpdxZone.System.Type
 
                     ' Zones with no system, or with type 16, have profile 8 zeroed and both
                     ' thermostat limits removed. Every other system type gets the fixed heating
                     ' setpoint below.
-                    If systemtype = TPDx2021.tpdxEnums.SystemType.null Or systemtype = 16 Then
+                    If systemtype = TPDx2021.tpdxEnums.SystemType.sysUnassigned Or systemtype = 16 Then
                         'de-activeate upper and lower limit
-                        tbdIG.GetProfile(8).type = TBD.ProfileTypes.ptFixed
+                        tbdIG.GetProfile(8).type = TBD.ProfileTypes.ptConstant
                         tbdIG.GetProfile(8).value = 0
                         tbdIG.GetProfile(8).factor = 1
                         tbdIG.GetProfile(8).schedule = Nothing
@@ -914,7 +914,7 @@ Partial Public Class Building
                     tbdIG.GetProfile(7).factor = 1
                     tbdIG.GetProfile(7).schedule = Nothing
 
-                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.null
+                    Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.sysUnassigned
                     Dim zoneHvacType As TPDx2021.HvacType
                     If Not tpdxZone.System Is Nothing Then
                         systemtype = tpdxZone.System.Type
@@ -931,11 +931,11 @@ Partial Public Class Building
                             'vacant zone (see image below). After this, please re-export for a notional example case so it can be 
                             'checked again.
 
-                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(10).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(10).value = 0
                             tbdIG.GetProfile(10).schedule = Nothing
 
-                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptFixed
+                            tbdIG.GetProfile(11).type = TBD.ProfileTypes.ptConstant
                             tbdIG.GetProfile(11).value = 0
                             tbdIG.GetProfile(11).schedule = Nothing
 

@@ -1,0 +1,65 @@
+Imports TPDx2021
+Imports UKBRData2021
+
+Public Class NotionalBuildingTests
+    <Fact>
+    Public Sub EachCountryTakesItsOwnNotionalHeating()
+        Dim england = NotionalFactory.CreateNotionalBuilding(CountryType.England).HVACSpaceHeating
+        Dim scotland = NotionalFactory.CreateNotionalBuilding(CountryType.Scotland).HVACSpaceHeating
+        Dim wales = NotionalFactory.CreateNotionalBuilding(CountryType.Wales).HVACSpaceHeating
+        Dim gas = tpdxEnums.FuelType.NaturalGas
+
+        ' a gas-fired actual building keeps gas in England, goes electric in Scotland and Wales
+        Assert.Equal(gas, england.NotionalSpaceHeatingFuelSource(gas, False, False))
+        Assert.Equal(63, england.NotionalSpaceHeatingSCOP(gas, False, False))
+        Assert.Equal(tpdxEnums.FuelType.Electricity, scotland.NotionalSpaceHeatingFuelSource(gas, False, False))
+        Assert.Equal(93, scotland.NotionalSpaceHeatingSCOP(gas, True, False))
+        Assert.Equal(tpdxEnums.FuelType.Electricity, wales.NotionalSpaceHeatingFuelSource(gas, False, False))
+        Assert.Equal(86, wales.NotionalSpaceHeatingSCOP(gas, False, False))
+
+        ' district heating stays district heating (new network in England when asked, and in Wales)
+        Dim dh = tpdxEnums.FuelType.DH21_Blr_Gas
+        Assert.Equal(tpdxEnums.FuelType.DH21_NotionalNew, england.NotionalSpaceHeatingFuelSource(dh, False, True))
+        Assert.Equal(dh, scotland.NotionalSpaceHeatingFuelSource(dh, False, False))
+        Assert.Equal(tpdxEnums.FuelType.DH21_NotionalNew, wales.NotionalSpaceHeatingFuelSource(dh, False, False))
+        Assert.Equal(100, england.NotionalSpaceHeatingSCOP(dh, False, False))
+    End Sub
+
+    <Fact>
+    Public Sub GridDisplacedHeatingAndIrelandAreRefused()
+        For Each c In {CountryType.England, CountryType.Scotland, CountryType.Wales}
+            Dim heating = NotionalFactory.CreateNotionalBuilding(c).HVACSpaceHeating
+            Assert.Throws(Of ArgumentException)(Function() heating.NotionalSpaceHeatingFuelSource(tpdxEnums.FuelType.GridDisplacedElectricity, False, False))
+        Next
+        Assert.Throws(Of NotImplementedException)(Function() NotionalFactory.CreateNotionalBuilding(CountryType.NorthernIreland))
+    End Sub
+
+    ''' <summary>Areas of a small building as the area calculator would report them.</summary>
+    Private Class Areas
+        Implements IAreaCalculator
+        Public ReadOnly Property ActivityAreaArray As Double() Implements IAreaCalculator.ActivityAreaArray
+        Public ReadOnly Property ShellAndCoreFloorArea As Double Implements IAreaCalculator.ShellAndCoreFloorArea
+        Public ReadOnly Property SideLitNoLitArea As Double = 750 Implements IAreaCalculator.SideLitNoLitArea
+        Public ReadOnly Property TopLitArea As Double = 250 Implements IAreaCalculator.TopLitArea
+        Public ReadOnly Property TotalFloorArea As Double = 1000 Implements IAreaCalculator.TotalFloorArea
+        Public ReadOnly Property FoundationArea As Double = 500 Implements IAreaCalculator.FoundationArea
+        Public ReadOnly Property FoundationAreaCalculationMethod As FoundationAreaMethod Implements IAreaCalculator.FoundationAreaCalculationMethod
+        Public ReadOnly Property NumberOfStoreys As Integer = 2 Implements IAreaCalculator.NumberOfStoreys
+        Public ReadOnly Property ConditionedArea As Double = 800 Implements IAreaCalculator.ConditionedArea
+        Public ReadOnly Property RoofArea As Double = 400 Implements IAreaCalculator.RoofArea
+    End Class
+
+    <Fact>
+    Public Sub EachCountrySizesItsOwnNotionalPV()
+        Dim plant = New Model().Plantroom
+        Dim pv = Function(c As CountryType, heatPump As Double) NotionalFactory.CreateNotionalBuilding(c).PV.GenerateNotionalPVPanel(plant, New Areas(), heatPump, Nothing)
+
+        Assert.Equal(93.75, pv(CountryType.England, 25).SurfaceArea, 6)
+        Assert.Equal(90, pv(CountryType.Scotland, 25).SurfaceArea, 6)
+        Assert.Equal(100, pv(CountryType.Wales, 25).SurfaceArea, 6)
+        Assert.Equal(tpdxEnums.PanelCalcType.EfficiencyMethod, pv(CountryType.Wales, 0).PanelCalcType)
+        ' an all heat-pump building gets no notional PV in England and Scotland
+        Assert.Null(pv(CountryType.England, 100))
+        Assert.Null(pv(CountryType.Scotland, 100))
+    End Sub
+End Class
