@@ -158,8 +158,8 @@ Public Module HelperObjects
             SetProgImgIndex(sum)
         End Sub
 
-        Public Sub ShowError(ByVal errorID As Integer)
-            ParentForm.ShowError(errorID)
+        Public Sub ShowError(ByVal errorID As Integer, Optional ByRef details As Exception = Nothing)
+            ParentForm.ShowError(errorID, details)
         End Sub
 
     End Class

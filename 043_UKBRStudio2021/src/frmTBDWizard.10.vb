@@ -360,7 +360,7 @@ Partial Public Class frmTBDWizard
                         Dim objTBD As ITBD = Nothing
                         ' Creating the COM object goes through RetryAction rather than a single
                         ' attempt.
-                        RetryAction(Sub() objTBD = New ITBD, 5, 100)
+                        RetryAction(Sub() objTBD = New TBDDocument, 5, 100)
 
                         Try
                             ' Exit Sub leaves the loop, so the remaining selected sets and the
@@ -490,7 +490,7 @@ Partial Public Class frmTBDWizard
     ''' completed handler.
     ''' </summary>
     Private Sub UValueThread_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles UValueThread.DoWork
-        Dim myBuilding As Building = CType(e.Argument, Building)
+        Dim myBuilding As UKBRData2021.Building = CType(e.Argument, UKBRData2021.Building)
         e.Result = myBuilding.CalcWeightedUValue()
     End Sub
 
@@ -505,7 +505,7 @@ Partial Public Class frmTBDWizard
     ''' empty.
     ''' </summary>
     Private Sub PopulateUvalueTable(col As Collection(Of WeightedUValueObj))
-        Dim myBuilding As Building = frmMain.myProject.Building
+        Dim myBuilding As UKBRData2021.Building = frmMain.myProject.Building
         lvwUValues.Items.Clear()
         lvwUValuesIreland.Items.Clear()
 
@@ -607,7 +607,7 @@ Partial Public Class frmTBDWizard
     ''' element tree.
     ''' </summary>
     Private Sub btnUVRefresh_Click(sender As Object, e As EventArgs) Handles btnUVRefresh.Click
-        Dim myBuilding As Building = frmMain.myProject.Building
+        Dim myBuilding As UKBRData2021.Building = frmMain.myProject.Building
         InitBETree()
         PopulateUvalueTable(myBuilding.CalcWeightedUValue())
     End Sub

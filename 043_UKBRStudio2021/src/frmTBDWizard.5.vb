@@ -304,7 +304,7 @@ Partial Public Class frmTBDWizard
                 Dim strBaseElement As String = ""
                 ' "Null" elements and "-frame" elements never get their own row. A frame appears
                 ' only inside the row of its matching "-pane" element.
-                If Not (If(be.Name = "Null", True, False) Or If(Right(be.Name, 6) = "-frame", True, False)) Then
+                If Not (If(be.Name = "Null", True, False) Or If(Strings.Right(be.Name, 6) = "-frame", True, False)) Then
                     strBaseElement = be.Name
                     subtreenode = New BuildingElementNode
                     subtreenode.Image = imgList.Images("be")
@@ -312,8 +312,8 @@ Partial Public Class frmTBDWizard
                     ' A pane and its frame are grouped under the base name. For example "W1-pane"
                     ' gives a row "W1" holding "W1-pane" and "W1-frame". The frame takes the
                     ' pane's type, so the group starts with one type.
-                    If Right(be.Name, 5) = "-pane" Then
-                        strBaseElement = Left(be.Name, Len(be.Name) - 5)
+                    If Strings.Right(be.Name, 5) = "-pane" Then
+                        strBaseElement = Strings.Left(be.Name, Len(be.Name) - 5)
                         For Each hw As BuildingElement In sst.BuildingElements
                             If hw.Name = strBaseElement & "-frame" Then
                                 hw.BEType = be.BEType
@@ -350,7 +350,7 @@ Partial Public Class frmTBDWizard
             ' The menu opens only when the selection includes at least one element row. Source-set
             ' rows alone don't open it.
             If LeafCount.Count >= 1 Then
-                ContextMenuBE.Show(New Point(Cursor.Position.X, Cursor.Position.Y))
+                ContextMenuBE.Show(New System.Drawing.Point(Cursor.Position.X, Cursor.Position.Y))
             End If
         End If
     End Sub
