@@ -177,7 +177,7 @@ ByVal drt As displayedResultType)
                     ' Only demand and consumption are converted, and only for non-hourly steps.
                     ' For example, 12000 over 100 m² is 120, then becomes 0.12 kWh/m². Hourly
                     ' values keep W/m², matching the Units set below.
-                    If Not timeStep = ResultTimeStepType.Hour Then
+                    If Not timeStep = ResultTimeStepType.Hourly Then
                         ConvertobjEPCEnergyUseFromWhPerM2ToKWhPerM2(_new)
                     End If
             End Select
@@ -191,14 +191,14 @@ ByVal drt As displayedResultType)
         Select Case drt
             Case displayedResultType.Demand
                 ReportView.AddParameter("Title", typeStr & " " & ResultTimeStepTypeHelperMethods.ToFullString(timeStep) & " Demand")
-                If timeStep = ResultTimeStepType.Hour Then
+                If timeStep = ResultTimeStepType.Hourly Then
                     ReportView.AddParameter("Units", "Demand (W/m²)")
                 Else
                     ReportView.AddParameter("Units", "Demand (kWh/m²)")
                 End If
             Case displayedResultType.Consumption
                 ReportView.AddParameter("Title", typeStr & " " & ResultTimeStepTypeHelperMethods.ToFullString(timeStep) & " Consumption")
-                If timeStep = ResultTimeStepType.Hour Then
+                If timeStep = ResultTimeStepType.Hourly Then
                     ReportView.AddParameter("Units", "Consumption (W/m²)")
                 Else
                     ReportView.AddParameter("Units", "Consumption (kWh/m²)")
@@ -228,7 +228,7 @@ ByVal drt As displayedResultType)
         Select Case periodType
             Case ResultTimeStepType.Total
                 ReportView.SetReportType(CYDAFEN.ReportGenerator.reportEnums.ReportType.OverallResults)
-            Case ResultTimeStepType.Month, ResultTimeStepType.Hour
+            Case ResultTimeStepType.Monthly, ResultTimeStepType.Hourly
                 ReportView.SetReportType(CYDAFEN.ReportGenerator.reportEnums.ReportType.PeriodicDemandAndConsumption)
             Case Else
                 Exit Sub
@@ -257,9 +257,9 @@ ByVal drt As displayedResultType)
         Select Case periodType
             Case ResultTimeStepType.Total
                 Return ResultTimeStepTypeHelperMethods.ToFullString(periodType)
-            Case ResultTimeStepType.Month
+            Case ResultTimeStepType.Monthly
                 Return Format(New Date(2000, period, 1), "MMM")
-            Case ResultTimeStepType.Day, ResultTimeStepType.Quarter, ResultTimeStepType.Hour
+            Case ResultTimeStepType.Daily, ResultTimeStepType.Quarter, ResultTimeStepType.Hourly
                 Return period.ToString
             Case Else
                 Return period.ToString

@@ -522,23 +522,23 @@ Partial Public Class frmTBDWizard
                 lblStep4Label2.Text = "* Automatic U-value check by the tool does not apply to curtain walls whose limiting standards are similar to those for windows."
                 lblStep4Label3.Text = "** Display windows and similar glazing are not required to meet the standard given in this table."
                 ' In England the weighted and maximum limits are the same for every element.
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllWalls, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Walls, col)
                 AddUValueItem(uValue, "Walls*", "0.26", "0.26", 0.26, 0.26)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllFloors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Floors, col)
                 AddUValueItem(uValue, "Floors", "0.18", "0.18", 0.18, 0.18)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRoofs, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.PitchedRoofs, col)
                 AddUValueItem(uValue, "Pitched roofs", "0.16", "0.16", 0.16, 0.16)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllFlatRoofs, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.FlatRoofs, col)
                 AddUValueItem(uValue, "Flat roofs", "0.18", "0.18", 0.18, 0.18)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllWindows, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.WindowsRoofWindows, col)
                 AddUValueItem(uValue, "Windows** and roof windows", "1.6", "1.6", 1.6, 1.6)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRooflights, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Rooflights, col)
                 AddUValueItem(uValue, "Rooflights", "2.2", "2.2", 2.2, 2.2)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllPersonnelDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.PersonnelDoors, col)
                 AddUValueItem(uValue, "Personnel doors", "1.6", "1.6", 1.6, 1.6)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllVehicleAccessDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessSimilarLargeDoors, col)
                 AddUValueItem(uValue, "Vehicle access & similar large doors", "1.3", "1.3", 1.3, 1.3)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllHighUsageDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.HighUsageEntranceDoors, col)
                 AddUValueItem(uValue, "High usage entrance doors", "3", "3", 3, 3)
             ' Scotland has separate maximum limits and a single roof row that includes flat roofs.
             Case CountryType.Scotland 'Section 6
@@ -550,21 +550,21 @@ Partial Public Class frmTBDWizard
                 WizardPageBase5.Description = "Section 6 U-Value Check"
                 lblStep4Label2.Text = "* Automatic U-value check by the tool does not apply to curtain walls whose limiting standards are similar to those for windows."
                 lblStep4Label3.Text = "** Display windows and similar glazing are not required to meet the standard given in this table."
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllWalls, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Walls, col)
                 AddUValueItem(uValue, "Walls*", "0.21", "0.7", 0.21, 0.7)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllFloors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Floors, col)
                 AddUValueItem(uValue, "Floors", "0.18", "0.7", 0.18, 0.7)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRoofsInclFlat, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRoofs, col)
                 AddUValueItem(uValue, "Roofs", "0.16", "0.35", 0.16, 0.16)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllWindows, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.WindowsRoofWindows, col)
                 AddUValueItem(uValue, "Windows** and roof windows", "1.6", "3.3", 1.6, 3.3)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRooflights, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Rooflights, col)
                 AddUValueItem(uValue, "Rooflights", "2.2", "3.8", 2.2, 3.8)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllPersonnelDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.PersonnelDoors, col)
                 AddUValueItem(uValue, "Personnel doors", "1.4", "3.3", 1.4, 3.3)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllVehicleAccessDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessSimilarLargeDoors, col)
                 AddUValueItem(uValue, "Vehicle access & similar large doors", "1.5", "3.3", 1.5, 3.3)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllHighUsageDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.HighUsageEntranceDoors, col)
                 AddUValueItem(uValue, "High usage entrance doors", "3", "3", 3, 3)
             Case CountryType.Northern_Ireland
                 lvwUValues.Visible = True
@@ -575,27 +575,27 @@ Partial Public Class frmTBDWizard
                 WizardPageBase5.Description = "Part L U-Value Check"
                 lblStep4Label2.Text = "* Automatic U-value check by the tool does not apply to curtain walls whose limiting standards are similar to those for windows."
                 lblStep4Label3.Text = "** Display windows and similar glazing are not required to meet the standard given in this table."
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllWalls, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Walls, col)
                 AddUValueItem(uValue, "Walls*", "0.26", "0.26", 0.26, 0.26)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllFloors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Floors, col)
                 AddUValueItem(uValue, "Floors", "0.22", "0.22", 0.22, 0.22)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRoofs, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.PitchedRoofs, col)
                 AddUValueItem(uValue, "Pitched roofs", "0.2", "0.2", 0.2, 0.2)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllFlatRoofs, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.FlatRoofs, col)
                 AddUValueItem(uValue, "Flat roofs", "0.2", "0.2", 0.2, 0.2)
                 ' Northern Ireland splits windows and roof windows into separate rows with
                 ' different limits.
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllWindowsEng, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.JustWindows, col)
                 AddUValueItem(uValue, "Windows**", "1.6", "1.6", 1.6, 1.6)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRoofWindows, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.JustRoofWindows, col)
                 AddUValueItem(uValue, "Roof windows", "1.8", "1.8", 1.8, 1.8)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllRooflights, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.Rooflights, col)
                 AddUValueItem(uValue, "Rooflights", "2.2", "2.2", 2.2, 2.2)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllPersonnelDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.PersonnelDoors, col)
                 AddUValueItem(uValue, "Personnel doors", "1.8", "1.8", 1.8, 1.8)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllVehicleAccessDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessSimilarLargeDoors, col)
                 AddUValueItem(uValue, "Vehicle access & similar large doors", "1.3", "1.3", 1.3, 1.3)
-                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.AllHighUsageDoors, col)
+                uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.HighUsageEntranceDoors, col)
                 AddUValueItem(uValue, "High usage entrance doors", "3", "3", 3, 3)
             Case Else
                 Throw New NotImplementedException

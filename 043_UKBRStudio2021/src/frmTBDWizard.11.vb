@@ -37,11 +37,11 @@ Partial Public Class frmTBDWizard
                 Dim RtnValue As String = ""
                 ' Unmatched building types give an empty name.
                 Select Case buildFileTypeField
-                    Case BuildFileType.BuildTypeActual
+                    Case BuildFileType.Design
                         RtnValue = "Actual"
-                    Case BuildFileType.BuildTypeNotional
+                    Case BuildFileType.Notional
                         RtnValue = "Notional"
-                    Case BuildFileType.BuildTypeReference
+                    Case BuildFileType.Reference
                         RtnValue = "Reference"
                 End Select
                 Return RtnValue
@@ -62,7 +62,7 @@ Partial Public Class frmTBDWizard
             Get
                 Dim RtnValue As String = ""
                 Select Case buildFileTypeField
-                    Case BuildFileType.BuildTypeReference
+                    Case BuildFileType.Reference
                         ' Only the reference building has a fixed value. Actual and notional rows
                         ' at building level stay blank.
                         RtnValue = CStr(10)
@@ -79,7 +79,7 @@ Partial Public Class frmTBDWizard
                 Dim RtnValue As String = ""
                 Select Case buildFileTypeField
 
-                    Case BuildFileType.BuildTypeReference
+                    Case BuildFileType.Reference
                         ' The reference building always uses a fixed air permeability of 10 with
                         ' the project's CIBSE size, whatever the zones hold.
                         Dim ACH As Double = frmMain.myProject.AverageInfiltrationRate(SourceSet.CIBSEBuildingSize, 10.0)
@@ -166,13 +166,13 @@ Partial Public Class frmTBDWizard
                 Dim RtnValue As String = "-"
                 ' Reference and any unmatched type keep "-", which DecimalComparer sorts as zero.
                 Select Case buildFileTypeField
-                    Case BuildFileType.BuildTypeActual
+                    Case BuildFileType.Design
                         ' Only the first zone is read, so the other zones in the collection never
                         ' change the value shown.
                         If Zones.Count > 0 Then
                             RtnValue = Zones(0).AirPermeability
                         End If
-                    Case BuildFileType.BuildTypeNotional
+                    Case BuildFileType.Notional
                         ' The notional building is built from the project country before the zone
                         ' check, so it is created even when the node has no zones.
                         Dim NotionalBuilding As INotionalBuilding = NotionalFactory.CreateNotionalBuilding(Project.Country)
@@ -200,7 +200,7 @@ Partial Public Class frmTBDWizard
                 Dim RtnValue As String = "-"
                 Dim ACH As Double = 0
                 Select Case buildFileTypeField
-                    Case BuildFileType.BuildTypeActual
+                    Case BuildFileType.Design
                         If Zones.Count > 0 Then
                             ' The zone's air permeability goes through CStr and back into a
                             ' Double, so the text must parse as a number under the current culture
@@ -209,7 +209,7 @@ Partial Public Class frmTBDWizard
                             ACH = frmMain.myProject.AverageInfiltrationRate(SourceSet.CIBSEBuildingSize, AirPerm)
                             RtnValue = Format(ACH, "0.000")
                         End If
-                    Case BuildFileType.BuildTypeNotional
+                    Case BuildFileType.Notional
                         Dim NotionalBuilding As INotionalBuilding = NotionalFactory.CreateNotionalBuilding(Project.Country)
                         If Zones.Count > 0 Then
                             Dim ActivityData As HelperClasses.ActivityData = Project.ActivityLookupv2021(Zones(0).ActivityID)
@@ -401,11 +401,11 @@ Partial Public Class frmTBDWizard
                 ' Minimum illuminance only applies to the two automatic control types. Any other
                 ' control type shows "-".
                 Select Case zoneField.CurrentLights.DaylightControl
-                    Case DaylightControlType.NoDaylightControls
+                    Case DaylightControlType.None
                         RtnValue = "-"
-                    Case DaylightControlType.AutomaticContinuous
+                    Case DaylightControlType.PhotocellDimming
                         RtnValue = (zoneField.CurrentLights.MinIlluminance)
-                    Case DaylightControlType.AutomaticOnOffNonVR
+                    Case DaylightControlType.PhotocellOnOff
                         RtnValue = (zoneField.CurrentLights.MinIlluminance)
                 End Select
                 Return RtnValue

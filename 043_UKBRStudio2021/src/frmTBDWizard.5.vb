@@ -223,22 +223,22 @@ Partial Public Class frmTBDWizard
 
 #Region "BE Tree Code"
     Private Sub mnuBEWalls_Click(sender As Object, e As EventArgs) Handles mnuBEWalls.Click
-        UpdateBEType(BuildingElementType.Walls)
+        UpdateBEType(BuildingElementType.ExternalWalls)
     End Sub
     Private Sub mnuBECurtainWall_Click(sender As Object, e As EventArgs) Handles mnuBECurtainWall.Click
-        UpdateBEType(BuildingElementType.CurtainWalls)
+        UpdateBEType(BuildingElementType.CurtainWalling)
     End Sub
     Private Sub mnuBEWin_Click(sender As Object, e As EventArgs) Handles mnuBEWin.Click
         UpdateBEType(BuildingElementType.Windows)
     End Sub
     Private Sub mnuBEFloors_Click(sender As Object, e As EventArgs) Handles mnuBEFloors.Click
-        UpdateBEType(BuildingElementType.Floors)
+        UpdateBEType(BuildingElementType.ExposedAndGroundFloors)
     End Sub
     Private Sub mnuBEPitchedRoof_Click(sender As Object, e As EventArgs) Handles mnuBEPitchedRoof.Click
-        UpdateBEType(BuildingElementType.PitchedRoofs)
+        UpdateBEType(BuildingElementType.PitchedRoof)
     End Sub
     Private Sub mnuBEFlatRoof_Click(sender As Object, e As EventArgs) Handles mnuBEFlatRoof.Click
-        UpdateBEType(BuildingElementType.FlatRoofs)
+        UpdateBEType(BuildingElementType.FlatRoof)
     End Sub
     Private Sub mnuBERooflights_Click(sender As Object, e As EventArgs) Handles mnuBERooflights.Click
         UpdateBEType(BuildingElementType.Rooflights)
@@ -256,19 +256,19 @@ Partial Public Class frmTBDWizard
         UpdateBEType(BuildingElementType.InternalFloors)
     End Sub
     Private Sub mnuBEPedDoors_Click(sender As Object, e As EventArgs) Handles mnuBEPedDoors.Click
-        UpdateBEType(BuildingElementType.PedestrainDoors)
+        UpdateBEType(BuildingElementType.PedestrianDoors)
     End Sub
     Private Sub mnuBEDisplayWin_Click(sender As Object, e As EventArgs) Handles mnuBEDisplayWin.Click
         UpdateBEType(BuildingElementType.DisplayWindows)
     End Sub
     Private Sub mnuBEVehAccDoors_Click(sender As Object, e As EventArgs) Handles mnuBEVehAccDoors.Click
-        UpdateBEType(BuildingElementType.VehicleAccessDoor)
+        UpdateBEType(BuildingElementType.VehicleAccessDoors)
     End Sub
     Private Sub mnuBEHUEDoors_Click(sender As Object, e As EventArgs) Handles mnuBEHUEDoors.Click
         UpdateBEType(BuildingElementType.HighUsageEntranceDoors)
     End Sub
     Private Sub mnuBEUnassigned_Click(sender As Object, e As EventArgs) Handles mnuBEUnassigned.Click
-        UpdateBEType(BuildingElementType.Unknown)
+        UpdateBEType(BuildingElementType.Unassigned)
     End Sub
 
     Public Sub UpdateBEType(beType As BuildingElementType)

@@ -95,8 +95,8 @@ Public Class pnlLightEdit
         cmbDaylightControl.Items.Clear()
         cmbDaylightControl.Items.Add(New ComboItem(CInt(DaylightControlType.None), DaylightControlTypeHelperMethods.ToFullString(DaylightControlType.None)))
         cmbDaylightControl.Items.Add(New ComboItem(CInt(DaylightControlType.Manual), DaylightControlTypeHelperMethods.ToFullString(DaylightControlType.Manual)))
-        cmbDaylightControl.Items.Add(New ComboItem(CInt(DaylightControlType.PhotoCellSwitching), DaylightControlTypeHelperMethods.ToFullString(DaylightControlType.PhotoCellSwitching)))
-        cmbDaylightControl.Items.Add(New ComboItem(CInt(DaylightControlType.PhotoCellDimmable), DaylightControlTypeHelperMethods.ToFullString(DaylightControlType.PhotoCellDimmable)))
+        cmbDaylightControl.Items.Add(New ComboItem(CInt(DaylightControlType.PhotocellOnOff), DaylightControlTypeHelperMethods.ToFullString(DaylightControlType.PhotocellOnOff)))
+        cmbDaylightControl.Items.Add(New ComboItem(CInt(DaylightControlType.PhotocellDimming), DaylightControlTypeHelperMethods.ToFullString(DaylightControlType.PhotocellDimming)))
 
         cmbLampType.Items.Clear()
         cmbLampType.Items.Add(New ComboItem(CInt(ZoneLampType.Other), ZoneLampTypeToString(ZoneLampType.Other)))
@@ -171,9 +171,9 @@ Public Class pnlLightEdit
                     bDLCNone = True
                 Case DaylightControlType.Manual
                     bDLCMan = True
-                Case DaylightControlType.PhotoCellDimmable
+                Case DaylightControlType.PhotocellDimming
                     bDLCPhotoDim = True
-                Case DaylightControlType.PhotoCellSwitching
+                Case DaylightControlType.PhotocellOnOff
                     bDLCPhotoSwitch = True
             End Select
             If z.CurrentLights.bBackSpaceSensor Then
@@ -223,10 +223,10 @@ Public Class pnlLightEdit
             Else
                 txtLightingEfficacy.ReadOnly = True
                 Dim lampnosideW As String
-                lampnosideW = CStr(LampTypeEfficacyLookup(z.CurrentLights.LampType, LitType.NoSideLit, Project.bModular, Project.Country))
+                lampnosideW = CStr(LampTypeEfficacyLookup(z.CurrentLights.LampType, LitType.No_Lit, Project.bModular, Project.Country))
 
                 Dim lamptopW As String
-                lamptopW = CStr(LampTypeEfficacyLookup(z.CurrentLights.LampType, LitType.TopLit, Project.bModular, Project.Country))
+                lamptopW = CStr(LampTypeEfficacyLookup(z.CurrentLights.LampType, LitType.Roof_Lit, Project.bModular, Project.Country))
                 Dim strval As String
                 strval = lampnosideW + " No/Side lit" + ", " + lamptopW + " Top lit"
                 CheckSetTextBox(txtLightingEfficacy, strval)
@@ -424,9 +424,9 @@ Public Class pnlLightEdit
             Next
             txtLightingEfficacy.ReadOnly = False
         Else
-            Dim lampnosideW As String = CStr(LampTypeEfficacyLookup(item.EnumValue, LitType.NoSideLit, Project.bModular, Project.Country))
+            Dim lampnosideW As String = CStr(LampTypeEfficacyLookup(item.EnumValue, LitType.No_Lit, Project.bModular, Project.Country))
 
-            Dim lampTopW As String = CStr(LampTypeEfficacyLookup(item.EnumValue, LitType.TopLit, Project.bModular, Project.Country))
+            Dim lampTopW As String = CStr(LampTypeEfficacyLookup(item.EnumValue, LitType.Roof_Lit, Project.bModular, Project.Country))
             stxt = lampnosideW + " No/Side lit" + ", " + lampTopW + " Top lit"
             txtLightingEfficacy.Text = stxt
             txtLightingEfficacy.ReadOnly = True
@@ -579,7 +579,7 @@ Public Class pnlLightEdit
             Select Case DirectCast(cmbDaylightControl.SelectedItem, ComboItem).EnumValue
                 Case DaylightControlType.Manual
                     mul = 2
-                Case DaylightControlType.PhotoCellDimmable, DaylightControlType.PhotoCellSwitching
+                Case DaylightControlType.PhotocellDimming, DaylightControlType.PhotocellOnOff
                     mul = 3
                 Case Else
                     mul = 1
@@ -743,7 +743,7 @@ Public Class pnlLightEdit
                 txtMinPercent.Text = "0"
             ' For photocell control, the minimum percentage follows the sensor: 0 with a back
             ' space sensor and 50 without. The field is left read-only.
-            Case DaylightControlType.PhotoCellSwitching
+            Case DaylightControlType.PhotocellOnOff
                 If ckbBackSpaceSensor.Checked Then
                     txtMinPercent.Text = "0"
                     txtMinPercent.ReadOnly = True
@@ -751,7 +751,7 @@ Public Class pnlLightEdit
                     txtMinPercent.Text = CStr(50)
                     txtMinPercent.ReadOnly = True
                 End If
-            Case DaylightControlType.PhotoCellDimmable
+            Case DaylightControlType.PhotocellDimming
                 If ckbBackSpaceSensor.Checked Then
 
                     txtMinPercent.Text = CStr(0)
@@ -969,7 +969,7 @@ Public Class pnlLightEdit
                     End If
                 ' For photocell control, parasitic power is always saved. The minimum percentage
                 ' must be from 0 to 100 inclusive.
-                Case DaylightControlType.PhotoCellDimmable, DaylightControlType.PhotoCellSwitching
+                Case DaylightControlType.PhotocellDimming, DaylightControlType.PhotocellOnOff
                     If txtParasiticPower.Text <> "<Multi>" Then
                         If Double.TryParse(txtParasiticPower.Text, dtemp) Then
                             If dtemp >= 0 Then
