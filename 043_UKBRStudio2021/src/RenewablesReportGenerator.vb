@@ -30,9 +30,9 @@ Public Class RenewablesReportGenerator
             For Each r As ResultItem In _fs.ResultSet.DisplacedElectricity.Collection
                 ' Only PV, wind turbine and CHP items count. Other component types are ignored.
                 Select Case r.ComponentType
-                    Case ResultComponentType.PV
+                    Case ResultComponentType.PVPanel
                         objEPC.PV += r.AnnualValue / 1000
-                    Case ResultComponentType.WindTurbine
+                    Case ResultComponentType.Turbine
                         objEPC.Turbines += r.AnnualValue / 1000
                     Case ResultComponentType.CHP
                         objEPC.CHP += r.AnnualValue / 1000

@@ -566,7 +566,7 @@ Partial Public Class frmTBDWizard
                 AddUValueItem(uValue, "Vehicle access & similar large doors", "1.5", "3.3", 1.5, 3.3)
                 uValue = myBuilding.WeightedUValueByType(Functions.WeightedUValueObjType.HighUsageEntranceDoors, col)
                 AddUValueItem(uValue, "High usage entrance doors", "3", "3", 3, 3)
-            Case CountryType.Northern_Ireland
+            Case CountryType.NorthernIreland
                 lvwUValues.Visible = True
                 lvwUValuesIreland.Visible = False
                 Label10.Visible = True

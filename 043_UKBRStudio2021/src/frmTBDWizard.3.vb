@@ -33,7 +33,7 @@ Partial Public Class frmTBDWizard
                     Case UKBRData2021.CountryType.England, UKBRData2021.CountryType.Scotland
                         ' These foundation checks only show messages and never set the result to
                         ' False, so the user can still proceed.
-                        If CurrentProject.Building.FoundationAreaMethod = UKBRData2021.FoundationAreaMethod.UserDefinedArea AndAlso CurrentProject.Building.FoundationArea = 0 Then
+                        If CurrentProject.Building.FoundationAreaMethod = UKBRData2021.FoundationAreaMethod.Specify_Value AndAlso CurrentProject.Building.FoundationArea = 0 Then
                             MsgBox("Building foundation area should be greater than zero.")
                         ElseIf (CurrentProject.Building.FoundationAreaMethod = UKBRData2021.FoundationAreaMethod.NumberOfStoreys) AndAlso (CurrentProject.Building.NumberOfStoreys = 0) Then
                             MsgBox("Number of storeys must be greater than zero.")

@@ -453,7 +453,7 @@ Partial Public Class frmTBDWizard
 
             txtFoundationArea.Text = .FoundationArea
             txtNumStoreys.Text = .NumberOfStoreys
-            If .FoundationAreaMethod = FoundationAreaMethod.CalculateFromGeometry Then
+            If .FoundationAreaMethod = FoundationAreaMethod.Calculate Then
               rbFoundationCalculate.Checked = True
             Else
               rbFoundationSpecify.Checked = True

@@ -186,7 +186,7 @@ Partial Public Class frmTBDWizard
             txtNumStoreys.Enabled = False
             lblFoundationArea.Enabled = True
             txtFoundationArea.Enabled = True
-            frmMain.myProject.Building.FoundationAreaMethod = FoundationAreaMethod.Specify
+            frmMain.myProject.Building.FoundationAreaMethod = FoundationAreaMethod.Specify_Value
         End If
     End Sub
 

@@ -509,7 +509,7 @@ Partial Public Class frmTBDWizard
 
     Public Function CheckSourceT3DPathOK(ByVal strPath As String, ByVal checkedT3Dpath As Boolean) As Boolean
         Try
-            Dim obj_tbd As TBD.TBD
+            Dim obj_tbd As TBD.TBDDocument
 
             ' Preset to False so that an exception (only its message is shown) or a cancelled
             ' choice returns False.
@@ -519,7 +519,7 @@ Partial Public Class frmTBDWizard
 
             ' Creating the TBD COM object is retried, 5 attempts with 100 as the delay argument,
             ' before open is called on it.
-            Retry.RetryAction(Sub() obj_tbd = New TBD.TBD, 5, 100)
+            Retry.RetryAction(Sub() obj_tbd = New TBD.TBDDocument, 5, 100)
 
             obj_tbd.open(strPath)
 
