@@ -29,7 +29,7 @@ Public Class FuelUseReportGenerator
             Dim peak As Double = _fs.ResultSet.FuelSourcePeak(src) / 1000
             ' Exported electricity is negated so it shows as a negative amount against imported
             ' fuels.
-            If src.Type = TPDx2021.tpdxEnums.FuelType.tpdxFuelElecExp Then val *= -1
+            If src.Type = TPDx2021.tpdxEnums.FuelType.GridDisplacedElectricity Then val *= -1
 
             ' Rows are numbered from 1. Value and peak are passed as text formatted with the
             ' current culture.

@@ -466,7 +466,7 @@ Class ImportTBDThread
                     End If
                     While (Not HeatDesignDay Is Nothing)
                         Dim newDD As TPDx2021.DesignCondition
-                        newDD = New TPDx2021.DesignCondition(TPDx2021.tpdxEnums.DesignConditionType.HeatingDesignCondition, HeatDesignDay.name, 1, 24)
+                        newDD = New TPDx2021.DesignCondition(TPDx2021.tpdxEnums.DesignConditionType.HeatingDay, HeatDesignDay.name, 1, 24)
                         Dim alreadyImported As Boolean = False
                         ' Design conditions are deduplicated by name, so repeated imports and
                         ' multiple source sets add each name only once.
@@ -491,7 +491,7 @@ Class ImportTBDThread
                     End If
                     While (Not CoolDesignDay Is Nothing)
                         Dim newDD As TPDx2021.DesignCondition
-                        newDD = New TPDx2021.DesignCondition(TPDx2021.tpdxEnums.DesignConditionType.CoolingDesignCondition, CoolDesignDay.name, 1, 24)
+                        newDD = New TPDx2021.DesignCondition(TPDx2021.tpdxEnums.DesignConditionType.CoolingDay, CoolDesignDay.name, 1, 24)
                         Dim alreadyImported As Boolean = False
                         For Each dd In m.Plantroom.DesignConditions
                             If dd.Name = newDD.Name Then

@@ -37,7 +37,7 @@ Public Class SystemSummaryReportGenerator
             For Each tpdxComponent As TPDx2021.compBase In tpdxSys.Components
 
                 Select Case tpdxComponent.ComponentType
-                    Case tpdxEnums.ComponentType.CoolingCoil
+                    Case tpdxEnums.ComponentType.CoolCoil
                         Dim coolcoil As compCoolCoil = tpdxComponent
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Bypass Factor", coolcoil.BypassFactorConv))
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Duty", coolcoil.Duty))
@@ -52,7 +52,7 @@ Public Class SystemSummaryReportGenerator
                         Dim fan As compFan = tpdxComponent
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Design Flow Rate", fan.FlowRateConv))
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "SFP", fan.SFPConv))
-                    Case tpdxEnums.ComponentType.HeatingCoil
+                    Case tpdxEnums.ComponentType.HeatCoil
                         Dim heating As compHeatCoil = tpdxComponent
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Duty", heating.Duty))
 
@@ -78,7 +78,7 @@ Public Class SystemSummaryReportGenerator
                     For Each tpdxComponent As TPDx2021.compBase In tpdxSysMem.Components
 
                         Select Case tpdxComponent.ComponentType
-                            Case tpdxEnums.ComponentType.CoolingCoil
+                            Case tpdxEnums.ComponentType.CoolCoil
                                 Dim coolcoil As compCoolCoil = tpdxComponent
                                 dicComponentProperties.Add(tpdxComponent.Name & " Bypass Factor", coolcoil.BypassFactorConv)
                                 dicComponentProperties.Add(tpdxComponent.Name & " Duty", coolcoil.Duty)
@@ -97,7 +97,7 @@ Public Class SystemSummaryReportGenerator
                                 Dim fan As compFan = tpdxComponent
                                 dicComponentProperties.Add(tpdxComponent.Name & " Design Flow Rate", fan.FlowRateConv)
                                 dicComponentProperties.Add(tpdxComponent.Name & " SFP", fan.SFPConv)
-                            Case tpdxEnums.ComponentType.HeatingCoil
+                            Case tpdxEnums.ComponentType.HeatCoil
                                 Dim heating As compHeatCoil = tpdxComponent
                                 dicComponentProperties.Add(tpdxComponent.Name & " Duty", heating.Duty)
                         End Select
@@ -114,7 +114,7 @@ Public Class SystemSummaryReportGenerator
                 For Each tpdxComponent As TPDx2021.compBase In tpdxSysMem.Components
 
                     Select Case tpdxComponent.ComponentType
-                        Case tpdxEnums.ComponentType.CoolingCoil
+                        Case tpdxEnums.ComponentType.CoolCoil
                             Dim coolcoil As compCoolCoil = tpdxComponent
                             If dicComponentProperties(tpdxComponent.Name & " Bypass Factor") <> coolcoil.BypassFactorConv Then
                                 UseSingleRow = False
@@ -146,7 +146,7 @@ Public Class SystemSummaryReportGenerator
                             If dicComponentProperties(tpdxComponent.Name & " SFP") <> fan.SFPConv Then
                                 UseSingleRow = False
                             End If
-                        Case tpdxEnums.ComponentType.HeatingCoil
+                        Case tpdxEnums.ComponentType.HeatCoil
                             Dim heating As compHeatCoil = tpdxComponent
                             If dicComponentProperties(tpdxComponent.Name & " Duty") <> heating.Duty Then
                                 UseSingleRow = False
@@ -164,7 +164,7 @@ Public Class SystemSummaryReportGenerator
             ' adds no rows.
             If UseSingleRow And tpdxSys.Members.Count > 1 Then
                 'Use a single row
-                If tpdxSys.Type = tpdxEnums.SystemType.VRF Then
+                If tpdxSys.Type = tpdxEnums.SystemType.sysVRF Then
                     ' A VRF system that qualifies for a single row reports only a member count
                     ' under the "System" label. It adds no component rows.
                     ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, "Zone", "Count", tpdxSys.Members.Count.ToString, "System"))
@@ -173,7 +173,7 @@ Public Class SystemSummaryReportGenerator
                     For Each tpdxComponent As TPDx2021.compBase In tpdxSys.Members.First.Components
 
                         Select Case tpdxComponent.ComponentType
-                            Case tpdxEnums.ComponentType.CoolingCoil
+                            Case tpdxEnums.ComponentType.CoolCoil
                                 Dim coolcoil As compCoolCoil = tpdxComponent
                                 ' The group label counts tpdxSys.Zones, not Members. For example,
                                 ' 12 zones gives "12 Zones".
@@ -190,7 +190,7 @@ Public Class SystemSummaryReportGenerator
                                 Dim fan As compFan = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, tpdxComponent.Name, "Design Flow Rate", fan.FlowRateConv, tpdxSys.Zones.Count.ToString & " Zones"))
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, tpdxComponent.Name, "SFP", fan.SFPConv, tpdxSys.Zones.Count.ToString & " Zones"))
-                            Case tpdxEnums.ComponentType.HeatingCoil
+                            Case tpdxEnums.ComponentType.HeatCoil
                                 Dim heating As compHeatCoil = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, tpdxComponent.Name, "Duty", heating.Duty, tpdxSys.Zones.Count.ToString & " Zones"))
                         End Select
@@ -208,7 +208,7 @@ Public Class SystemSummaryReportGenerator
                     For Each tpdxComponent As TPDx2021.compBase In tpdxSysMem.Components
 
                         Select Case tpdxComponent.ComponentType
-                            Case tpdxEnums.ComponentType.CoolingCoil
+                            Case tpdxEnums.ComponentType.CoolCoil
                                 Dim coolcoil As compCoolCoil = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Bypass Factor", coolcoil.BypassFactorConv))
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Duty", coolcoil.Duty))
@@ -223,7 +223,7 @@ Public Class SystemSummaryReportGenerator
                                 Dim fan As compFan = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Design Flow Rate", fan.FlowRateConv))
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "SFP", fan.SFPConv))
-                            Case tpdxEnums.ComponentType.HeatingCoil
+                            Case tpdxEnums.ComponentType.HeatCoil
                                 Dim heating As compHeatCoil = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Duty", heating.Duty))
                         End Select
@@ -341,7 +341,7 @@ Public Class SystemSummaryReportGenerator
                             Next
                         Next
 
-                    Case tpdxEnums.ComponentType.AbsorptionChiller
+                    Case tpdxEnums.ComponentType.AbsChiller
                         Dim achiller As compAbsChiller = tpdxComp
 
                         ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, achiller.Name, "Duty", achiller.Duty))
@@ -372,19 +372,19 @@ Public Class SystemSummaryReportGenerator
                         ' HeatingCircuit. A new priority value or text has to be added in each of
                         ' the three.
                         Select Case tpdxCircuit.Type
-                            Case tpdxEnums.CircuitType.CircuitBoilerCHP
+                            Case tpdxEnums.CircuitType.HD_BoilerCHP
                                 ' The cast depends on tpdxCircuit.Type matching the runtime class.
                                 ' If they disagree, CType throws InvalidCastException.
                                 Dim heatCircuit As TPDx2021.BaseCircuit = CType(tpdxCircuit, hdcircBoilerCHP).HeatingCircuit
                                 Select Case heatCircuit.Type
-                                    Case tpdxEnums.CircuitType.HeatCircuit_BoilerCHPPort
+                                    Case tpdxEnums.CircuitType.H_BoilerCHPPort
                                         Select Case CType(heatCircuit, hcircBoilerCHPPort).Priority
                                             Case tpdxEnums.PriorityType.Heating
                                                 priority = "Heating"
                                             Case tpdxEnums.PriorityType.DHW
                                                 priority = "DHW"
                                         End Select
-                                    Case tpdxEnums.CircuitType.HeatCircuit_BoilerCHP2Port
+                                    Case tpdxEnums.CircuitType.H_BoilerCHP2Port
                                         Select Case CType(heatCircuit, hcircBoilerCHP2Port).Priority
                                             Case tpdxEnums.TrigenPriorityType.CoolingDHWHeating
                                                 priority = "Cooling, DHW, Heating"
@@ -400,17 +400,17 @@ Public Class SystemSummaryReportGenerator
                                                 priority = "Heating, DHW, Cooling"
                                         End Select
                                 End Select
-                            Case tpdxEnums.CircuitType.CircuitBoilerCHPTank
+                            Case tpdxEnums.CircuitType.HD_BoilerCHPTank
                                 Dim heatCircuit As TPDx2021.BaseCircuit = CType(tpdxCircuit, hdcircBoilerCHPTank).HeatingCircuit
                                 Select Case heatCircuit.Type
-                                    Case tpdxEnums.CircuitType.HeatCircuit_BoilerCHPPort
+                                    Case tpdxEnums.CircuitType.H_BoilerCHPPort
                                         Select Case CType(heatCircuit, hcircBoilerCHPPort).Priority
                                             Case tpdxEnums.PriorityType.Heating
                                                 priority = "Heating"
                                             Case tpdxEnums.PriorityType.DHW
                                                 priority = "DHW"
                                         End Select
-                                    Case tpdxEnums.CircuitType.HeatCircuit_BoilerCHP2Port
+                                    Case tpdxEnums.CircuitType.H_BoilerCHP2Port
                                         Select Case CType(heatCircuit, hcircBoilerCHP2Port).Priority
                                             Case tpdxEnums.TrigenPriorityType.CoolingDHWHeating
                                                 priority = "Cooling, DHW, Heating"
@@ -426,17 +426,17 @@ Public Class SystemSummaryReportGenerator
                                                 priority = "Heating, DHW, Cooling"
                                         End Select
                                 End Select
-                            Case tpdxEnums.CircuitType.CircuitTrigenAbs
+                            Case tpdxEnums.CircuitType.HDC_CHP
                                 Dim heatCircuit As TPDx2021.BaseCircuit = CType(tpdxCircuit, trigenCHPAbs).HeatingCircuit
                                 Select Case heatCircuit.Type
-                                    Case tpdxEnums.CircuitType.HeatCircuit_BoilerCHPPort
+                                    Case tpdxEnums.CircuitType.H_BoilerCHPPort
                                         Select Case CType(heatCircuit, hcircBoilerCHPPort).Priority
                                             Case tpdxEnums.PriorityType.Heating
                                                 priority = "Heating"
                                             Case tpdxEnums.PriorityType.DHW
                                                 priority = "DHW"
                                         End Select
-                                    Case tpdxEnums.CircuitType.HeatCircuit_BoilerCHP2Port
+                                    Case tpdxEnums.CircuitType.H_BoilerCHP2Port
                                         Select Case CType(heatCircuit, hcircBoilerCHP2Port).Priority
                                             Case tpdxEnums.TrigenPriorityType.CoolingDHWHeating
                                                 priority = "Cooling, DHW, Heating"
@@ -477,29 +477,29 @@ Public Class SystemSummaryReportGenerator
             ' its component rows but no distribution efficiency or solar rows.
             Select Case tpdxCircuit.Type
 
-                Case tpdxEnums.CircuitType.CoolCircuit_OneChiller
+                Case tpdxEnums.CircuitType.C_OneChiller
                     ' This implicit narrowing assignment needs the runtime class to match the enum
                     ' value. A mismatch throws InvalidCastException before any row is added.
                     Dim ctest As ccircOneChiller = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Cooling Group", "Distribution Efficiency", ctest.CoolGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.DHWCircuit
+                Case tpdxEnums.CircuitType.D_OneBoiler
                     Dim dtest As dcircBoilerNoTank = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.HeatCircuit
+                Case tpdxEnums.CircuitType.H_OneBoiler
                     Dim htest As hcircOneBoiler = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.HeatDHWCircuit_BoilerTank
+                Case tpdxEnums.CircuitType.HD_BoilerTank
                     Dim htest As hdcircBoilerTank = tpdxCircuit
                     ' The heating side must be an hcircOneBoiler to reach HeatGroup, and the DHW
                     ' side a BaseSecondaryCirculationCircuit to reach DHWGroup.
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(htest.HeatingCircuit, TPDx2021.hcircOneBoiler).HeatGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(htest.DHWCircuit, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.DHWCircuit_BoilerTank
+                Case tpdxEnums.CircuitType.D_BoilerTank
                     Dim dtest As dcircBoilerTank = tpdxCircuit
                     ' DHWGroup is reached through BaseSecondaryCirculationCircuit, so
                     ' dcircBoilerTank must derive from it or the cast throws.
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(dtest, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.DHWCircuit_BoilerSolarTank
+                Case tpdxEnums.CircuitType.D_BoilerTankSHW
                     Dim dtest As dcircBoiler1TankSHW = tpdxCircuit
                     ' Solar panel rows are labelled "Solar Panel". Because they share this
                     ' circuit's group number, they appear inside the circuit rather than under
@@ -509,14 +509,14 @@ Public Class SystemSummaryReportGenerator
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(dtest, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.DHWCircuit_BoilerSolarTanks
+                Case tpdxEnums.CircuitType.D_Boiler2TankSHW
                     Dim dtest As dcircBoiler2TankSHW = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", dtest.SHWCircuit.SHWPanel.AlphaOneConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", dtest.SHWCircuit.SHWPanel.AlphaTwoConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(dtest, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.HeatDHWCircuit_BoilerSolarTank
+                Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                     Dim htest As hdcircBoiler1TankSHW = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
@@ -524,22 +524,22 @@ Public Class SystemSummaryReportGenerator
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", htest.SHWCircuit.SHWPanel.Multiplicity.ToString))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(htest.HeatingCircuit, TPDx2021.hcircOneBoiler).HeatGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(htest.DHWCircuit, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.HeatDHWCircuit_BoilerSolarTanks
+                Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                     Dim htest As hdcircBoiler2TankSHW = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", htest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(htest.HeatingCircuit, TPDx2021.hcircOneBoiler).HeatGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(htest.DHWCircuit, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.CircuitBoilerCHP
+                Case tpdxEnums.CircuitType.HD_BoilerCHP
                     Dim CHPTest As hdcircBoilerCHP = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CHPTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CHPTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.CircuitBoilerCHPTank
+                Case tpdxEnums.CircuitType.HD_BoilerCHPTank
                     Dim CHPTest As hdcircBoilerCHPTank = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CHPTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CHPTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
-                Case tpdxEnums.CircuitType.CircuitTrigenAbs
+                Case tpdxEnums.CircuitType.HDC_CHP
                     Dim trigenTest As trigenCHPAbs = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(trigenTest.HeatingCircuit, hcircBoilerCHPPort).HeatGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Cooling Group", "Distribution Efficiency", trigenTest.CoolingCircuit.CoolGroup.DistributionEfficiencyConv))
@@ -577,7 +577,7 @@ Public Class SystemSummaryReportGenerator
             ' Only PV panels and wind turbines are reported. Other renewable types still reserve
             ' their name in the set but add no rows.
             Select Case renewable.Type
-                Case tpdxEnums.RenewableType.PVPanel
+                Case tpdxEnums.RenewableType.PV
                     Dim panel As TPDx2021.PVPanel = renewable
                     ' The type argument is -1 for PV and -2 for wind, which keeps renewable rows
                     ' apart from the real circuit types. The inverter size is always the fixed
@@ -594,12 +594,12 @@ Public Class SystemSummaryReportGenerator
                     ' occupied zone's surface, and from the panel's own SurfaceArea when it is
                     ' entered directly.
                     Select Case panel.PanelCalcType
-                        Case tpdxEnums.PanelCalcType.Inputs_Occupied_One_Zone
+                        Case tpdxEnums.PanelCalcType.UseZoneSurface
                             SumAreas = UKBRData2021.RenewableSurfaceAreaCalculator.GetPVPanelAreaWhenUsingUseZoneSurface(panel, proj.Building.TPDxSource)
                             ' Rounding to two places keeps the displayed area short. For example,
                             ' 12.3456 becomes 12.35.
                             SumAreas = Math.Round(SumAreas, 2)
-                        Case tpdxEnums.PanelCalcType.Inputs_Directly
+                        Case tpdxEnums.PanelCalcType.SpecifyValues
                             SumAreas = Math.Round(panel.SurfaceArea, 2)
                     End Select
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", boilerNumber.ToString, -1, renewableTestName, "Area (m²)", SumAreas.ToString))
@@ -611,7 +611,7 @@ Public Class SystemSummaryReportGenerator
                         ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(boilerNumber.ToString, renewableTestName, "Irradiance (W/m²)", point.X, "Efficiency (%)", point.Y))
                     Next
 
-                Case tpdxEnums.RenewableType.Wind
+                Case tpdxEnums.RenewableType.Turbine
                     Dim turbine As TPDx2021.Turbine = renewable
                     ' Turbines use lastNum, not boilerNumber, which places them in a different
                     ' group from PV panels.

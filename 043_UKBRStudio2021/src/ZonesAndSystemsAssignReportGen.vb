@@ -72,7 +72,7 @@ Public Class ZonesAndSystemsAssignReportGen
                     ' Any type not listed here leaves heating and cooling at "-".
                     Select Case tpdxZone.System.Type
 
-                        Case SystemType.CAVReheat
+                        Case SystemType.sysCAVReheat
                             Dim member As sysCAVReheatMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 ' Each lookup has its own Try. A missing coil, group or circuit
@@ -82,35 +82,35 @@ Public Class ZonesAndSystemsAssignReportGen
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.CAVRooftop
+                        Case SystemType.sysCAVRooftop
                             Dim member As sysCAVRooftopMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.CAVTerminal
+                        Case SystemType.sysCAVTerminal
                             Dim member As sysCAVTerminalMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.ChilledCeilingChilledBeam
+                        Case SystemType.sysChilledCeilingChilledBeam
                             Dim member As sysChilledCeilingChilledBeamMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.DisplacementVent
+                        Case SystemType.sysDisplacementVent
                             Dim member As sysDisplacementVentMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.ExtractOnly
+                        Case SystemType.sysExtractOnly
                             Dim member As sysExtractOnlyMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try
@@ -127,7 +127,7 @@ Public Class ZonesAndSystemsAssignReportGen
                                 End Try
                             End If
 
-                        Case SystemType.Fancoil
+                        Case SystemType.sysFancoil
                             Dim member As sysFancoilMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
@@ -135,20 +135,20 @@ Public Class ZonesAndSystemsAssignReportGen
                             End If
 
                         ' Heating-only types never set the cooling column.
-                        Case SystemType.FancoilHeatingOnly
+                        Case SystemType.sysFancoilHeatingOnly
                             Dim member As sysFancoilHeatingOnlyMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.FATVAV
+                        Case SystemType.sysFATVAV
                             Dim member As sysFATVAVMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.MechVent
+                        Case SystemType.sysMechVent
                             Dim member As sysMechVentMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try
@@ -161,20 +161,20 @@ Public Class ZonesAndSystemsAssignReportGen
                                 End Try
                             End If
 
-                        Case SystemType.MechVentRecirc
+                        Case SystemType.sysMechVentRecirc
                             Dim member As sysMechVentRecircMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.MixedMode
+                        Case SystemType.sysMixedMode
                             Dim member As sysMixedModeMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.NatVent
+                        Case SystemType.sysNatVent
                             Dim member As sysNatVentMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try
@@ -187,21 +187,21 @@ Public Class ZonesAndSystemsAssignReportGen
                                 End Try
                             End If
 
-                        Case SystemType.VAV
+                        Case SystemType.sysVAV
                             Dim member As sysVAVMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.VRF
+                        Case SystemType.sysVRF
                             Dim member As sysVRFMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try
                                 Try : c = member.CoolingCoil.CoolGroup.Circuit.Name : Catch ex As Exception : End Try
                             End If
 
-                        Case SystemType.VRFMechVent
+                        Case SystemType.sysVRFMechVent
                             Dim member As sysVRFMechVentMember = tpdxZone.System.FindMemberByGUID(tpdxZone.GUID)
                             If member IsNot Nothing Then
                                 Try : h = member.HeatingCoil.HeatingGroup.Circuit.Name : Catch ex As Exception : End Try

@@ -74,7 +74,7 @@ Public Class frmMain
                 tpdxWizField.InitModel(myProject.Building.TPDxSource)
             End If
 
-            Return tpdxWizField.GetWizardPages(TPDx2021.tpdxEnums.LaunchClientType.eLctStudio)
+            Return tpdxWizField.GetWizardPages(TPDx2021.tpdxEnums.LaunchClientType.UKBRStudio)
         End Get
     End Property
 
@@ -206,7 +206,7 @@ Public Class frmMain
 
         ' This is set first, ahead of closing the old project and loading the new one, so the TPDx
         ' model initialised below sees the Studio client type.
-        TPDx2021.Model.ForceClientType(TPDx2021.tpdxEnums.LaunchClientType.eLctStudio)
+        TPDx2021.Model.ForceClientType(TPDx2021.tpdxEnums.LaunchClientType.UKBRStudio)
 
         Cursor.Current = Cursors.WaitCursor
 

@@ -95,7 +95,7 @@ Partial Public Class frmTBDWizard
                   End If
                 End If
               Case 2
-                If cpt.ComponentType = tpdxEnums.ComponentType.CoolingCoil Then
+                If cpt.ComponentType = tpdxEnums.ComponentType.CoolCoil Then
                   Dim h As compCoolCoil = CType(cpt, compCoolCoil)
                   If Not h.CoolGroup Is Nothing Then
                     If Not h.CoolGroup.Circuit Is Nothing Then
@@ -231,7 +231,7 @@ Partial Public Class frmTBDWizard
                     End If
                   End If
                 Case 2
-                  If cpt.ComponentType = tpdxEnums.ComponentType.CoolingCoil Then
+                  If cpt.ComponentType = tpdxEnums.ComponentType.CoolCoil Then
                     Dim h As compCoolCoil = CType(cpt, compCoolCoil)
                     If Not h.CoolGroup Is Nothing Then
                       If Not h.CoolGroup.Circuit Is Nothing Then
@@ -321,7 +321,7 @@ Partial Public Class frmTBDWizard
                   End If
                 End If
               Case 2
-                If cpt.ComponentType = tpdxEnums.ComponentType.CoolingCoil Then
+                If cpt.ComponentType = tpdxEnums.ComponentType.CoolCoil Then
                   Dim h As compCoolCoil = CType(cpt, compCoolCoil)
                   If Not h.CoolGroup Is Nothing Then
                     If Not h.CoolGroup.Circuit Is Nothing Then
