@@ -1,7 +1,11 @@
-' Stand-in for the host's TBD type library: zone group types, under the names 034 uses.
+' Stand-in for the host's TBD type library: zone group types, under the names 034 and 043 use.
 Public Enum ZoneGroupType
     ZoneGroupType_ZoneGroups = 0
     ZoneGroupType_HVACSystemGroups = 1
     ZoneGroupType_OutputGroups = 2
     ZoneGroupType_ZoneSets = 3
+    HeatingNatural = 4
+    HeatingMechanical = 5
+    CoolingMechanical = 6
+    HeatGain = 7
 End Enum
