@@ -186,7 +186,7 @@ Partial Public Class frmTBDWizard
             txtNumStoreys.Enabled = False
             lblFoundationArea.Enabled = True
             txtFoundationArea.Enabled = True
-            frmMain.myProject.Building.FoundationAreaMethod = FoundationAreaMethod.Specify
+            frmMain.myProject.Building.FoundationAreaMethod = FoundationAreaMethod.Specify_Value
         End If
     End Sub
 
@@ -223,22 +223,22 @@ Partial Public Class frmTBDWizard
 
 #Region "BE Tree Code"
     Private Sub mnuBEWalls_Click(sender As Object, e As EventArgs) Handles mnuBEWalls.Click
-        UpdateBEType(BuildingElementType.Walls)
+        UpdateBEType(BuildingElementType.ExternalWalls)
     End Sub
     Private Sub mnuBECurtainWall_Click(sender As Object, e As EventArgs) Handles mnuBECurtainWall.Click
-        UpdateBEType(BuildingElementType.CurtainWalls)
+        UpdateBEType(BuildingElementType.CurtainWalling)
     End Sub
     Private Sub mnuBEWin_Click(sender As Object, e As EventArgs) Handles mnuBEWin.Click
         UpdateBEType(BuildingElementType.Windows)
     End Sub
     Private Sub mnuBEFloors_Click(sender As Object, e As EventArgs) Handles mnuBEFloors.Click
-        UpdateBEType(BuildingElementType.Floors)
+        UpdateBEType(BuildingElementType.ExposedAndGroundFloors)
     End Sub
     Private Sub mnuBEPitchedRoof_Click(sender As Object, e As EventArgs) Handles mnuBEPitchedRoof.Click
-        UpdateBEType(BuildingElementType.PitchedRoofs)
+        UpdateBEType(BuildingElementType.PitchedRoof)
     End Sub
     Private Sub mnuBEFlatRoof_Click(sender As Object, e As EventArgs) Handles mnuBEFlatRoof.Click
-        UpdateBEType(BuildingElementType.FlatRoofs)
+        UpdateBEType(BuildingElementType.FlatRoof)
     End Sub
     Private Sub mnuBERooflights_Click(sender As Object, e As EventArgs) Handles mnuBERooflights.Click
         UpdateBEType(BuildingElementType.Rooflights)
@@ -256,19 +256,19 @@ Partial Public Class frmTBDWizard
         UpdateBEType(BuildingElementType.InternalFloors)
     End Sub
     Private Sub mnuBEPedDoors_Click(sender As Object, e As EventArgs) Handles mnuBEPedDoors.Click
-        UpdateBEType(BuildingElementType.PedestrainDoors)
+        UpdateBEType(BuildingElementType.PedestrianDoors)
     End Sub
     Private Sub mnuBEDisplayWin_Click(sender As Object, e As EventArgs) Handles mnuBEDisplayWin.Click
         UpdateBEType(BuildingElementType.DisplayWindows)
     End Sub
     Private Sub mnuBEVehAccDoors_Click(sender As Object, e As EventArgs) Handles mnuBEVehAccDoors.Click
-        UpdateBEType(BuildingElementType.VehicleAccessDoor)
+        UpdateBEType(BuildingElementType.VehicleAccessDoors)
     End Sub
     Private Sub mnuBEHUEDoors_Click(sender As Object, e As EventArgs) Handles mnuBEHUEDoors.Click
         UpdateBEType(BuildingElementType.HighUsageEntranceDoors)
     End Sub
     Private Sub mnuBEUnassigned_Click(sender As Object, e As EventArgs) Handles mnuBEUnassigned.Click
-        UpdateBEType(BuildingElementType.Unknown)
+        UpdateBEType(BuildingElementType.Unassigned)
     End Sub
 
     Public Sub UpdateBEType(beType As BuildingElementType)
@@ -304,7 +304,7 @@ Partial Public Class frmTBDWizard
                 Dim strBaseElement As String = ""
                 ' "Null" elements and "-frame" elements never get their own row. A frame appears
                 ' only inside the row of its matching "-pane" element.
-                If Not (If(be.Name = "Null", True, False) Or If(Right(be.Name, 6) = "-frame", True, False)) Then
+                If Not (If(be.Name = "Null", True, False) Or If(Strings.Right(be.Name, 6) = "-frame", True, False)) Then
                     strBaseElement = be.Name
                     subtreenode = New BuildingElementNode
                     subtreenode.Image = imgList.Images("be")
@@ -312,8 +312,8 @@ Partial Public Class frmTBDWizard
                     ' A pane and its frame are grouped under the base name. For example "W1-pane"
                     ' gives a row "W1" holding "W1-pane" and "W1-frame". The frame takes the
                     ' pane's type, so the group starts with one type.
-                    If Right(be.Name, 5) = "-pane" Then
-                        strBaseElement = Left(be.Name, Len(be.Name) - 5)
+                    If Strings.Right(be.Name, 5) = "-pane" Then
+                        strBaseElement = Strings.Left(be.Name, Len(be.Name) - 5)
                         For Each hw As BuildingElement In sst.BuildingElements
                             If hw.Name = strBaseElement & "-frame" Then
                                 hw.BEType = be.BEType
@@ -350,7 +350,7 @@ Partial Public Class frmTBDWizard
             ' The menu opens only when the selection includes at least one element row. Source-set
             ' rows alone don't open it.
             If LeafCount.Count >= 1 Then
-                ContextMenuBE.Show(New Point(Cursor.Position.X, Cursor.Position.Y))
+                ContextMenuBE.Show(New System.Drawing.Point(Cursor.Position.X, Cursor.Position.Y))
             End If
         End If
     End Sub
