@@ -230,7 +230,7 @@ Partial Public Class Building
                 If CType(s.RegsObject, BRUKL_System).HVACMonitoring = True Then
                     For Each mem As HVACSystemMember In s.Members
                         For Each c As compBase In mem.Components
-                            If c.ComponentType = tpdxEnums.ComponentType.ct_ZoneHeating Then
+                            If c.ComponentType = tpdxEnums.ComponentType.DirectElectric Then
                                 CType(c, compZoneHeating).Group = newElecGroup
                             End If
                         Next

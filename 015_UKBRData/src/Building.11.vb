@@ -65,7 +65,7 @@ Partial Public Class Building
 
             ' This single electric source is reused for every pump, chiller profile and the fans
             ' group.
-            Dim electricFuelSource As New FuelSource(FuelType.fElectric)
+            Dim electricFuelSource As New FuelSource(FuelType.GridSuppliedElectricity)
             result.Plantroom.FuelSources.Add(electricFuelSource)
 
 
@@ -147,22 +147,22 @@ Partial Public Class Building
                         ' Any type not listed leaves targetSystem as Nothing. The next line then
                         ' throws, and the outer handler reports the current step.
                         Select Case targetSystemType
-                            Case SystemType.stUnconditionedSpace
+                            Case SystemType.sysOccupiedAndUnheated
                                 targetSystem = New sysOccupiedUnheated
-                            Case SystemType.stNaturalVentilation
+                            Case SystemType.sysNatVent
                                 targetSystem = New TPDx.sysNatVent
-                            Case SystemType.stExtractVentilationOnly
+                            Case SystemType.sysExtractOnly
                                 targetSystem = New sysExtractOnly
-                            Case SystemType.stBalancedSupplyAndExtract, SystemType.stPositiveRelVent
+                            Case SystemType.sysMechVent, SystemType.stPositiveRelVent
                                 targetSystem = New TPDx.sysMechVent
-                            Case SystemType.stTwoPipeUnregulatedNonVAV, SystemType.stTwoPipeUnregulatedVAV, SystemType.stVRFSystem,
+                            Case SystemType.stTwoPipeUnregulatedNonVAV, SystemType.stTwoPipeUnregulatedVAV, SystemType.sysVRF,
                                  SystemType.stTwoPipeAndTwoWireCapability,
                                  SystemType.stFourPipeUnregulatedNonVAV, SystemType.stFourPipeUnregulatedVAV,
-                                 SystemType.stMicroBore, SystemType.stNaturalCirculationLoops, SystemType.stThreeOrFourPipeFCU
+                                 SystemType.stMicroBore, SystemType.stNaturalCirculationLoops, SystemType.sysFancoil
                                 targetSystem = New sysFancoil
-                            Case SystemType.stHeatPumpFancoils
+                            Case SystemType.sysFancoilHeatingOnly
                                 targetSystem = New sysFancoilHeatingOnly
-                            Case SystemType.stMixedMode
+                            Case SystemType.sysMixedMode
                                 targetSystem = New TPDx.sysMixedMode
                         End Select
                         targetSystem.ExcludeFromExport = templateSystem.ExcludeFromExport
@@ -227,10 +227,10 @@ Partial Public Class Building
                         For Each bc As compBase In templateSystem.Components
                             Select Case bc.ComponentType
 
-                                Case ComponentType.ccHeatCoil, ComponentType.ccZoneHeating
+                                Case ComponentType.HeatCoil, ComponentType.Radiator
                                     Dim templateBoiler As compBoiler
                                     Dim heatCircuit As BaseCircuit
-                                    If bc.ComponentType = ComponentType.ccHeatCoil Then
+                                    If bc.ComponentType = ComponentType.HeatCoil Then
                                         ' The cast is used as a type test. If bc converts to
                                         ' compPreHeat, Exit Select leaves this case, so its
                                         ' circuit is never walked for space-heating generators. A
@@ -251,7 +251,7 @@ Partial Public Class Building
                                     For Each boilerComponent As compBase In heatCircuit.Components
                                         ' The boiler must carry the heat-group flag, so boilers
                                         ' that serve only DHW are skipped here.
-                                        If (boilerComponent.ComponentType = ComponentType.ccBoiler And (boilerComponent.GroupType And tpdxEnums.GroupType.Heating)) Then
+                                        If (boilerComponent.ComponentType = ComponentType.Boiler And (boilerComponent.GroupType And tpdxEnums.GroupType.Heating)) Then
                                             templateBoiler = DirectCast(boilerComponent, compBoiler)
                                             ' With several heat boilers on the circuit, the last
                                             ' one's GUID is the one kept.
@@ -264,7 +264,7 @@ Partial Public Class Building
                                                 ' sets ElectricHeatPump, and any other fuel sets
                                                 ' NonElectricHeatPump.
                                                 If TemplateBProfile.IsHeatPump Then
-                                                    If TemplateBProfile.FuelSource.Type = FuelType.fElectric Then
+                                                    If TemplateBProfile.FuelSource.Type = FuelType.GridSuppliedElectricity Then
                                                         notFuel_Gen.ElectricHeatPump = True
                                                     Else
                                                         notFuel_Gen.NonElectricHeatPump = True
@@ -289,7 +289,7 @@ Partial Public Class Building
 
                                     Exit Select
 
-                                Case ComponentType.ccElectricSpaceHeating
+                                Case ComponentType.DirectElectric
                                     'the zone-level eletric space heating circuit (no boilers)
                                     Dim templateElecHeat As compZoneHeating = DirectCast(bc, compZoneHeating)
                                     ' From here on, later lookups for this zone see DirectElectric
@@ -329,17 +329,17 @@ Partial Public Class Building
 
                             Select Case bc.ComponentType
 
-                                Case ComponentType.ccHeatCoil, ComponentType.ccZoneHeating
+                                Case ComponentType.HeatCoil, ComponentType.Radiator
 
                                     Dim templateBoiler As compBoiler
                                     Dim heatCircuit As BaseCircuit
-                                    If bc.ComponentType = ComponentType.ccHeatCoil Then
+                                    If bc.ComponentType = ComponentType.HeatCoil Then
                                         heatCircuit = DirectCast(bc, compHeatCoil).HeatingGroup.Circuit
                                     Else
                                         heatCircuit = DirectCast(bc, compZoneHeating).Group.Circuit
                                     End If
                                     For Each boilerComponent As compBase In heatCircuit.Components
-                                        If (boilerComponent.ComponentType = ComponentType.ccBoiler And (boilerComponent.GroupType And tpdxEnums.GroupType.Heating)) Then
+                                        If (boilerComponent.ComponentType = ComponentType.Boiler And (boilerComponent.GroupType And tpdxEnums.GroupType.Heating)) Then
                                             templateBoiler = DirectCast(boilerComponent, compBoiler)
 
                                             notHeat.GUID = templateBoiler.GUID
@@ -348,7 +348,7 @@ Partial Public Class Building
                                                 Dim notFuel_Gen As New HeatingGeneratorFuelType
                                                 notFuel_Gen.Capacity = TemplateBProfile.Capacity
                                                 If TemplateBProfile.IsHeatPump Then
-                                                    If TemplateBProfile.FuelSource.Type = FuelType.fElectric Then
+                                                    If TemplateBProfile.FuelSource.Type = FuelType.GridSuppliedElectricity Then
                                                         notFuel_Gen.ElectricHeatPump = True
                                                     Else
                                                         notFuel_Gen.NonElectricHeatPump = True
@@ -367,7 +367,7 @@ Partial Public Class Building
                                     Next
 
                                     Exit Select
-                                Case ComponentType.ccElectricSpaceHeating
+                                Case ComponentType.DirectElectric
                                     'the zone-level eletric space heating circuit (no boilers)
                                     Dim templateElecHeat As compZoneHeating = DirectCast(bc, compZoneHeating)
                                     notHeat.DirectElectric = True
@@ -391,7 +391,7 @@ Partial Public Class Building
                     ' Setup plantroom description ready to create groups etc on templateTPDx
                     For Each bc As compBase In tpdxzone.DHWGroup.Circuit.Components
                         ' Only boilers flagged for the DHW group count here.
-                        If (bc.ComponentType = ComponentType.ccBoiler And (bc.GroupType And tpdxEnums.GroupType.DHW)) Then
+                        If (bc.ComponentType = ComponentType.Boiler And (bc.GroupType And tpdxEnums.GroupType.DHW)) Then
 
                             Dim templateBoiler As compBoiler = DirectCast(bc, compBoiler)
 
@@ -401,7 +401,7 @@ Partial Public Class Building
                                 Dim notFuel_Gen As New HeatingGeneratorFuelType
                                 notFuel_Gen.Capacity = TemplateBProfile.Capacity
                                 If TemplateBProfile.IsHeatPump Then
-                                    If TemplateBProfile.FuelSource.Type = FuelType.fElectric Then
+                                    If TemplateBProfile.FuelSource.Type = FuelType.GridSuppliedElectricity Then
                                         notFuel_Gen.ElectricHeatPump = True
                                     Else
                                         notFuel_Gen.NonElectricHeatPump = True
@@ -427,7 +427,7 @@ Partial Public Class Building
                         '  check for cooling coil
                         For Each bc As compBase In notionalSystemMember.Components
                             Select Case bc.ComponentType
-                                Case ComponentType.ccFan
+                                Case ComponentType.Fan
 
                                     Dim templateFan As compFan = DirectCast(bc, compFan)
                                     Dim fanGroup As ElecGroup = Nothing
@@ -447,7 +447,7 @@ Partial Public Class Building
                                     End If
                                     templateFan.ElecGroup = fanGroup
 
-                                Case ComponentType.ccCoolCoil
+                                Case ComponentType.CoolCoil
 
                                     Dim templateCoil As compCoolCoil = DirectCast(bc, compCoolCoil)
                                     ' Select Case on a Type compares for exact equality. A
@@ -464,7 +464,7 @@ Partial Public Class Building
                                     End Select
 
 
-                                Case ComponentType.ccHeatCoil
+                                Case ComponentType.HeatCoil
 
                                     Dim templateCoil As compHeatCoil = DirectCast(bc, compHeatCoil)
 
@@ -502,12 +502,12 @@ Partial Public Class Building
                                     End If
                                     templateCoil.HeatingGroup = group
 
-                                Case ComponentType.ccElectricSpaceHeating
+                                Case ComponentType.DirectElectric
 
                                     Console.WriteLine("WARNING: SHOULD NOT GET HERE")
 
 
-                                Case ComponentType.ccZoneHeating
+                                Case ComponentType.Radiator
 
                                     Dim templateHeatCircData As compZoneHeating = DirectCast(bc, compZoneHeating)
 
@@ -548,11 +548,11 @@ Partial Public Class Building
 
                         'remove links from fans to existing electrical groups
                         Select Case templateSystemMember.Parent.Type
-                            Case SystemType.stThreeOrFourPipeFCU
+                            Case SystemType.sysFancoil
                                 DirectCast(notionalSystemMember, sysFancoilMember).TerminalFan.ElecGroup = Nothing
                                 DirectCast(notionalSystemMember, sysFancoilMember).FreshAirFan.ElecGroup = Nothing
                                 DirectCast(notionalSystemMember, sysFancoilMember).ExtractFan.ElecGroup = Nothing
-                            Case SystemType.stHeatPumpFancoils
+                            Case SystemType.sysFancoilHeatingOnly
                                 DirectCast(notionalSystemMember, sysFancoilHeatingOnlyMember).TerminalFan.ElecGroup = Nothing
                             Case Else
 

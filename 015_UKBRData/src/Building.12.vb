@@ -46,9 +46,9 @@ Partial Public Class Building
             ExcludeNonShellAsBuiltSystems(Me.TPDxSource)
 
             'Add the fuel sources
-            Dim fsElec As New TPDx.FuelSource(FuelType.fuelElectric)
+            Dim fsElec As New TPDx.FuelSource(FuelType.GridSuppliedElectricity)
             NewTPD.Plantroom.FuelSources.Add(fsElec)
-            Dim fsFOss As New TPDx.FuelSource(FuelType.fuelOilNaturalGasLPG)
+            Dim fsFOss As New TPDx.FuelSource(FuelType.NaturalGas)
             NewTPD.Plantroom.FuelSources.Add(fsFOss)
 
             'Add generic boiler, chiller, fans and ESPs. 1 of each circuit type (OAU not required)
@@ -137,7 +137,7 @@ Partial Public Class Building
                         Else
                             ' Only the occupancy-controlled unheated type keeps its own kind;
                             ' every other source type becomes a fan coil system.
-                            If hvz.Type = SystemType.Terminal_OccupancyControlledUnheatedOnly Then
+                            If hvz.Type = SystemType.sysOccupiedAndUnheated Then
                                 hvn = New TPDx.sysOccupiedUnheated
                             Else
                                 hvn = New TPDx.sysFancoil
@@ -152,7 +152,7 @@ Partial Public Class Building
                         End If
 
                         'Set aspects of the system that are the same for all
-                        If hvz.Type <> SystemType.Terminal_OccupancyControlledUnheatedOnly Then
+                        If hvz.Type <> SystemType.sysOccupiedAndUnheated Then
 
                             'Map source members and destination members via GUID
                             Dim hcmSource As TPDx.HVACSystemMember = hvz.FindMemberByGUID(z.GUID)
@@ -160,7 +160,7 @@ Partial Public Class Building
 
                             For Each comp In hcmDest.Components
                                 Select Case comp.ComponentType
-                                    Case TPDx.tpdxEnums.ComponentType.FanComponent
+                                    Case TPDx.tpdxEnums.ComponentType.Fan
                                         Dim fancomp As TPDx.compFan = comp
                                         Dim elecgroup As TPDx.ElecGroup = Nothing
                                         For Each currelecgroup As TPDx.ElecGroup In NewTPD.Plantroom.ElectricGroups
@@ -181,14 +181,14 @@ Partial Public Class Building
 
                                         fancomp.ElecGroup = elecgroup
 
-                                    Case TPDx.tpdxEnums.ComponentType.CoolCoilComponent
+                                    Case TPDx.tpdxEnums.ComponentType.CoolCoil
                                         Dim cc As TPDx.compCoolCoil = comp
                                         cc.CoolGroup = cgn
                                         ' The chiller circuit below is added only if at least
                                         ' one cooling coil is found.
                                         bHasChiller = True
 
-                                    Case TPDx.tpdxEnums.ComponentType.HeatCoilComponent
+                                    Case TPDx.tpdxEnums.ComponentType.HeatCoil
                                         Dim hc As TPDx.compHeatCoil = comp
                                         hc.HeatingGroup = hgn
                                         ' This is an exact type test, so types derived from
@@ -197,7 +197,7 @@ Partial Public Class Building
                                             CType(hc, TPDx.compPreHeat).Enabled = True
                                         End If
 
-                                    Case TPDx.tpdxEnums.ComponentType.Heat_Recovery
+                                    Case TPDx.tpdxEnums.ComponentType.Exchanger
                                         Dim he As TPDx.compExchanger = comp
                                         ' With zero efficiencies the exchanger recovers no
                                         ' heat.

@@ -48,7 +48,7 @@ Partial Public Class Building
             ' Any system type not listed below falls through unchanged, and its zones keep their
             ' earlier values.
             Select Case objSys.Type
-                Case tpdxEnums.SystemType.stCAVRooftop
+                Case tpdxEnums.SystemType.sysCAVRooftop
                     For Each objMember As sysCAVRooftopMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         ' Per-zone systems look up P(S)H and P(S)C by the zone's GUID. The group
@@ -79,7 +79,7 @@ Partial Public Class Building
                         ' The demand-controlled rate replaces FARmax in the fan-power figure only
                         ' when demand control is active and the air flow is regulated by an
                         ' optimiser. Otherwise FARmax is used.
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation9(DemandControlledFlowRate, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
                             End If
@@ -95,7 +95,7 @@ Partial Public Class Building
                         objMember.ExtractFan.FlowRate = Math.Max(DemandControlledFlowRate, actualSCR)
                         objMember.Optimiser.MinFreshAir = DemandControlledFlowRate
                     Next
-                Case tpdxEnums.SystemType.stCAVTerminal
+                Case tpdxEnums.SystemType.sysCAVTerminal
                     ' The cast relies on the Type enum matching the runtime class. A mismatch
                     ' throws InvalidCastException.
                     Dim objSyscav As sysCAVTerminal = objSys
@@ -124,7 +124,7 @@ Partial Public Class Building
                     Next
                     Dim ActualFlowPerSecond As Double
                     ActualFlowPerSecond = NCMEquation9(SysMaxFARFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
-                    If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                    If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                         If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                             ActualFlowPerSecond = NCMEquation9(SysActualDemandControlledFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
                         End If
@@ -146,7 +146,7 @@ Partial Public Class Building
                     objSyscav.Optimiser.MaxFreshAir = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSyscav.FreshAirFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSyscav.ExtractFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
-                Case tpdxEnums.SystemType.stCAVReheat
+                Case tpdxEnums.SystemType.sysCAVReheat
                     ' This follows the same two-pass group pattern as the CAV terminal case.
                     Dim objSyscav As sysCAVReheat = objSys
                     Dim PsHourly As Double = dctPgH(objSys.TPDxGUID)
@@ -166,7 +166,7 @@ Partial Public Class Building
                         SysMaxFARFlowRate += currentZone.FARmax
                     Next
                     Dim ActualFlowPerSecond As Double = NCMEquation9(SysMaxFARFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
-                    If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                    If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                         If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                             ActualFlowPerSecond = NCMEquation9(SysActualDemandControlledFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
                         End If
@@ -181,7 +181,7 @@ Partial Public Class Building
                     objSyscav.Optimiser.MaxFreshAir = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSyscav.FreshAirFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSyscav.ExtractFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
-                Case tpdxEnums.SystemType.stChilledCeilingChilledBeam
+                Case tpdxEnums.SystemType.sysChilledCeilingChilledBeam
                     For Each objMember As sysChilledCeilingChilledBeamMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         Dim PsHourly As Double = dctPsH(objMember.Zone.GUID)
@@ -203,7 +203,7 @@ Partial Public Class Building
                         ' The choice between FARmax and the demand rate follows the same optimiser
                         ' rule.
                         Dim ActualFlowPerSecond As Double = NCMEquation10(currentZone.FARmax, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation10(DemandControlledFlowRate, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
                             End If
@@ -221,7 +221,7 @@ Partial Public Class Building
                             objMember.TerminalFlowRate = actualSCR
                         End If
                     Next
-                Case tpdxEnums.SystemType.stDisplacmentVentilation
+                Case tpdxEnums.SystemType.sysDisplacementVent
                     For Each objMember As sysDisplacementVentMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         Dim PsHourly As Double = dctPsH(objMember.Zone.GUID)
@@ -242,7 +242,7 @@ Partial Public Class Building
                         ' Equation 11 takes no SCR, so only the fresh-air and extract fan SFPs
                         ' feed the flow-per-second figure.
                         Dim ActualFlowPerSecond As Double = NCMEquation11(currentZone.FARmax, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation11(DemandControlledFlowRate, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
                             End If
@@ -251,7 +251,7 @@ Partial Public Class Building
                         objMember.FreshAirFan.FlowRate = DemandControlledFlowRate
                         objMember.ExtractFan.FlowRate = DemandControlledFlowRate
                     Next
-                Case tpdxEnums.SystemType.stExtractOnly
+                Case tpdxEnums.SystemType.sysExtractOnly
                     For Each objMember As sysExtractOnlyMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         currentZone.bCoolingRequired = False
@@ -268,7 +268,7 @@ Partial Public Class Building
                         currentZone.ActualSCR = 0
                         currentZone.ActualGroupSCR = 0
                     Next
-                Case tpdxEnums.SystemType.stFanCoil
+                Case tpdxEnums.SystemType.sysFancoil
                     For Each objMember As sysFancoilMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         Dim PsHourly As Double = dctPsH(objMember.Zone.GUID)
@@ -287,7 +287,7 @@ Partial Public Class Building
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
                         Dim ActualFlowPerSecond As Double = NCMEquation8(currentZone.FARmax, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP, objMember.TerminalFan.SFP)
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation8(DemandControlledFlowRate, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP, objMember.TerminalFan.SFP)
                             End If
@@ -306,7 +306,7 @@ Partial Public Class Building
                     Next
                 ' Heating-only fan coils fix cooling at 0, so no PsC entry is needed for these
                 ' zones. bCoolingRequired is not written in this case.
-                Case tpdxEnums.SystemType.stFanCoilHeatingOnly
+                Case tpdxEnums.SystemType.sysFancoilHeatingOnly
                     For Each objMember As sysFancoilHeatingOnlyMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         Dim PsHourly As Double = dctPsH(objMember.Zone.GUID)
@@ -320,7 +320,7 @@ Partial Public Class Building
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
                         Dim ActualFlowPerSecond As Double = NCMEquation8(currentZone.FARmax, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP, objMember.TerminalFan.SFP)
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation8(DemandControlledFlowRate, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP, objMember.TerminalFan.SFP)
                             End If
@@ -337,7 +337,7 @@ Partial Public Class Building
                         End If
 
                     Next
-                Case tpdxEnums.SystemType.stFATVAV
+                Case tpdxEnums.SystemType.sysFATVAV
                     Dim objSyscav As sysFATVAV = objSys
                     Dim PsHourly As Double = dctPgH(objSys.TPDxGUID)
                     Dim PsCooling As Double = dctPgC(objSys.TPDxGUID)
@@ -359,7 +359,7 @@ Partial Public Class Building
                     Next
                     Dim ActualFlowPerSecond As Double
                     ActualFlowPerSecond = NCMEquation9(SysActualDemandControlledFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
-                    If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                    If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                         If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                             ActualFlowPerSecond = NCMEquation9(SysMaxFARFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
                         End If
@@ -375,7 +375,7 @@ Partial Public Class Building
                     objSyscav.Optimiser.MaxFreshAir = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSyscav.FreshAirFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSyscav.ExtractFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
-                Case tpdxEnums.SystemType.stMechVent
+                Case tpdxEnums.SystemType.sysMechVent
                     ' Zones served by mechanical ventilation are never marked as needing cooling.
                     ' The fans take the demand-controlled rate directly, and no SCR is recorded.
                     For Each objMember As sysMechVentMember In objSys.Members
@@ -386,7 +386,7 @@ Partial Public Class Building
                         objMember.ExtractFan.FlowRate = DemandControlledFlowRate
 
                         Dim ActualFlowPerSecond As Double = NCMEquation11(currentZone.FARmax, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation11(DemandControlledFlowRate, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
                             End If
@@ -395,7 +395,7 @@ Partial Public Class Building
                         currentZone.ActualSCR = 0
                         currentZone.ActualGroupSCR = 0
                     Next
-                Case tpdxEnums.SystemType.stMechVentRecirc
+                Case tpdxEnums.SystemType.sysMechVentRecirc
                     ' Only the heating value is read here, so no PgC entry is needed for this
                     ' system. Cooling is fixed at 0 and every member is marked as not needing
                     ' cooling.
@@ -414,7 +414,7 @@ Partial Public Class Building
                     Next
 
                     Dim ActualFlowPerSecond As Double = NCMEquation9(SysMaxFARFlowRate, SysActualSCR, objSysMVR.FreshAirFan.SFP + objSysMVR.ExtractFan.SFP)
-                    If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                    If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                         If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                             ActualFlowPerSecond = NCMEquation9(SysActualDemandControlledFlowRate, SysActualSCR, objSysMVR.FreshAirFan.SFP + objSysMVR.ExtractFan.SFP)
                         End If
@@ -430,7 +430,7 @@ Partial Public Class Building
                     objSysMVR.Optimiser.MaxFreshAir = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSysMVR.FreshAirFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                     objSysMVR.ExtractFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
-                Case tpdxEnums.SystemType.stMixedMode
+                Case tpdxEnums.SystemType.sysMixedMode
                     For Each objMember As sysMixedModeMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         Dim PsHourly As Double = dctPsH(objMember.Zone.GUID)
@@ -449,7 +449,7 @@ Partial Public Class Building
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
                         Dim ActualFlowPerSecond As Double = NCMEquation8(currentZone.FARmax, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP, objMember.TerminalFan.SFP)
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation8(DemandControlledFlowRate, actualSCR, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP, objMember.TerminalFan.SFP)
                             End If
@@ -464,7 +464,7 @@ Partial Public Class Building
                             objMember.TerminalFan.FlowRate = actualSCR
                         End If
                     Next
-                Case tpdxEnums.SystemType.stNatVent
+                Case tpdxEnums.SystemType.sysNatVent
                     ' Natural ventilation has no fans, so every flow result is zeroed and the regs
                     ' object is not read.
                     For Each objMember As sysNatVentMember In objSys.Members
@@ -474,7 +474,7 @@ Partial Public Class Building
                         currentZone.ActualGroupSCR = 0
                         currentZone.ActualFPS = 0
                     Next
-                Case tpdxEnums.SystemType.stVAV
+                Case tpdxEnums.SystemType.sysVAV
                     Dim objSyscav As sysVAV = objSys
                     Dim PsHourly As Double = dctPgH(objSys.TPDxGUID)
                     Dim PsCooling As Double = dctPgC(objSys.TPDxGUID)
@@ -494,7 +494,7 @@ Partial Public Class Building
                     Next
                     Dim ActualFlowPerSecond As Double
                     ActualFlowPerSecond = NCMEquation9(SysMaxFARFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
-                    If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                    If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                         If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                             ActualFlowPerSecond = NCMEquation9(SysActualDemandControlledFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
                         End If
@@ -512,7 +512,7 @@ Partial Public Class Building
                     objSyscav.ExtractFan.FlowRate = Math.Max(SysActualSCR, SysActualDemandControlledFlowRate)
                 ' VRF heat recovery records no fan power, so ActualFPS is fixed at 0. The
                 ' fresh-air rate is written to FreshAirFlowRate rather than to a fan.
-                Case tpdxEnums.SystemType.stVRFHeatRecovery
+                Case tpdxEnums.SystemType.sysVRF
                     For Each objMember As sysVRFMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         Dim PsHourly As Double = dctPsH(objMember.Zone.GUID)
@@ -539,7 +539,7 @@ Partial Public Class Building
                             objMember.TerminalFlowRate = actualSCR
                         End If
                     Next
-                Case tpdxEnums.SystemType.stVRFMV
+                Case tpdxEnums.SystemType.sysVRFMechVent
                     For Each objMember As sysVRFMechVentMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         Dim PsHourly As Double = dctPsH(objMember.Zone.GUID)
@@ -558,7 +558,7 @@ Partial Public Class Building
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
                         Dim ActualFlowPerSecond As Double = NCMEquation11(currentZone.FARmax, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
-                        If brukl_sys.DemandControlType.Type <> DemandControlType.Ignored Then
+                        If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                             If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
                                 ActualFlowPerSecond = NCMEquation11(DemandControlledFlowRate, objMember.FreshAirFan.SFP + objMember.ExtractFan.SFP)
                             End If
@@ -573,7 +573,7 @@ Partial Public Class Building
                         End If
                     Next
                 ' Unheated occupied spaces get all results zeroed and no cooling flag.
-                Case tpdxEnums.SystemType.stOccupiedSpaceUnheated
+                Case tpdxEnums.SystemType.sysOccupiedAndUnheated
                     For Each objMember As sysOccupiedUnheatedMember In objSys.Members
                         Dim currentZone As Zone = GetZoneByGUID(objMember.Zone.GUID)
                         currentZone.bCoolingRequired = False
@@ -597,25 +597,25 @@ Partial Public Class Building
                 Case tpdxEnums.CircuitType.thcircDistributionExt
                 Case tpdxEnums.CircuitType.thcircMainsCold
                 Case tpdxEnums.CircuitType.thcircMainsHot
-                Case tpdxEnums.CircuitType.thcircOneBoiler
+                Case tpdxEnums.CircuitType.H_OneBoiler
                     Dim c As hcircOneBoiler = circ
                     ' Every boiler reached by this loop is fixed at the same setpoint of 71.
                     c.Boiler.Setpoint = 71
-                Case tpdxEnums.CircuitType.thdcircBoilerTank
+                Case tpdxEnums.CircuitType.HD_BoilerTank
                     Dim dc As hdcircBoilerTank = circ
                     ' Combined heating and hot-water circuits hold their boiler inside a heating
                     ' sub-circuit, so the setpoint is written there.
                     Dim c As hcircOneBoiler = dc.HeatingCircuit
                     c.Boiler.Setpoint = 71
-                Case tpdxEnums.CircuitType.thdcircBoiler1TankSHW
+                Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                     Dim dc As hdcircBoiler1TankSHW = circ
                     Dim c As hcircOneBoiler = dc.HeatingCircuit
                     c.Boiler.Setpoint = 71
-                Case tpdxEnums.CircuitType.thdcircBoiler2TankSHW
+                Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                     Dim dc As hdcircBoiler2TankSHW = circ
                     Dim c As hcircOneBoiler = dc.HeatingCircuit
                     c.Boiler.Setpoint = 71
-                Case tpdxEnums.CircuitType.thdcircBoilerCHP
+                Case tpdxEnums.CircuitType.HD_BoilerCHP
                     Dim dc As hdcircBoilerCHP = circ
                     ' CHP port circuits set the heat exchanger as well as the boiler, so both
                     ' sources run to the same setpoint.
@@ -632,7 +632,7 @@ Partial Public Class Building
                 Case tpdxEnums.CircuitType.thdcircVRF
                 Case tpdxEnums.CircuitType.thdcircVRFHRC
                 Case tpdxEnums.CircuitType.thdcircDistributionMain
-                Case tpdxEnums.CircuitType.thdcircBoilerCHPPortThermal3Tank
+                Case tpdxEnums.CircuitType.HDC_CHP
                     ' Cast as trigenCHPAbs to reach the same kind of CHP port heating circuit,
                     ' then set both of its setpoints.
                     Dim dc As trigenCHPAbs = circ

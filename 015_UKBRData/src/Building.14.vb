@@ -77,10 +77,10 @@ Partial Public Class Building
                          TPDx.tpdxEnums.SystemType.DirectExpansion,
                          TPDx.tpdxEnums.SystemType.EvaporativeCooler,
                          TPDx.tpdxEnums.SystemType.Fan,
-                         TPDx.tpdxEnums.SystemType.NaturalVentilation
+                         TPDx.tpdxEnums.SystemType.sysNatVent
                         'ignore
 
-                    Case TPDx.tpdxEnums.SystemType.CAVRooftop
+                    Case TPDx.tpdxEnums.SystemType.sysCAVRooftop
                         'For the CAVR system the calculation includes the SCR, flow per area (FPS) and operable hours (OH) of each zone.
                         For Each member As TPDx.sysCAVRooftopMember In hvacSystem.Members
 
@@ -128,7 +128,7 @@ Partial Public Class Building
                             End If
                         Next
 
-                    Case TPDx.tpdxEnums.SystemType.CAVTerminal
+                    Case TPDx.tpdxEnums.SystemType.sysCAVTerminal
                         ' This assignment is a runtime cast. It relies on Type agreeing with the
                         ' object's actual class and throws InvalidCastException if they differ.
                         ' The same holds for the other system casts and for each typed For Each
@@ -257,7 +257,7 @@ Partial Public Class Building
                         'Add the fan details to the system
                         dsmEquivalentSFP.SystemDataCol.Add(rd)
 
-                    Case TPDx.tpdxEnums.SystemType.CAVReheat
+                    Case TPDx.tpdxEnums.SystemType.sysCAVReheat
                         Dim cavr As TPDx.sysCAVReheat = hvacSystem
                         Dim actualSCR As Double = 0.0
                         Dim dsmAnnualFanEnergy As Double = 0.0
@@ -298,7 +298,7 @@ Partial Public Class Building
                             End If
                         End If
 
-                    Case TPDx.tpdxEnums.SystemType.FCU
+                    Case TPDx.tpdxEnums.SystemType.sysFancoil
                         For Each member As TPDx.sysFancoilMember In hvacSystem.Members
                             Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
                             Dim zoneSCR As Double = memberZone.ActualSCR
@@ -386,7 +386,7 @@ Partial Public Class Building
                             dsmEquivalentSFP.SystemDataCol.Add(rd)
                         Next
 
-                    Case TPDx.tpdxEnums.SystemType.FCUHeatingOnly
+                    Case TPDx.tpdxEnums.SystemType.sysFancoilHeatingOnly
                         For Each member As TPDx.sysFancoilHeatingOnlyMember In hvacSystem.Members
 
                             Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
@@ -461,7 +461,7 @@ Partial Public Class Building
                             dsmEquivalentSFP.SystemDataCol.Add(rd)
                         Next
 
-                    Case TPDx.tpdxEnums.SystemType.FATVAV
+                    Case TPDx.tpdxEnums.SystemType.sysFATVAV
                         Dim fatvav As TPDx.sysFATVAV = hvacSystem
 
                         Dim actualSCR As Double = 0.0
@@ -561,7 +561,7 @@ Partial Public Class Building
                         'Add the fan details to the system
                         dsmEquivalentSFP.SystemDataCol.Add(rd)
 
-                    Case TPDx.tpdxEnums.SystemType.MixedMode
+                    Case TPDx.tpdxEnums.SystemType.sysMixedMode
                         For Each member As TPDx.sysMixedModeMember In hvacSystem.Members
 
                             Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
@@ -636,7 +636,7 @@ Partial Public Class Building
                             dsmEquivalentSFP.SystemDataCol.Add(rd)
                         Next
 
-                    Case TPDx.tpdxEnums.SystemType.VAV
+                    Case TPDx.tpdxEnums.SystemType.sysVAV
                         Dim vav As TPDx.sysVAV = hvacSystem
                         Dim actualSCR As Double = 0.0
                         Dim terminalFanSFP As Double = 0.0

@@ -56,12 +56,12 @@ Partial Public Class Building
                             Dim thisZone As Zone = Me.GetZoneByGUID(member.Zone.GUID)
                             thisZone.NotionalFPS = 0
                         Next
-                    Case tpdxEnums.SystemType.NaturalVentilation
+                    Case tpdxEnums.SystemType.sysNatVent
                         For Each member As sysNatVentMember In HVACSys.Members
                             Dim thisZone As Zone = Me.GetZoneByGUID(member.Zone.GUID)
                             thisZone.NotionalFPS = 0
                         Next
-                    Case tpdxEnums.SystemType.MechanicalVentilation
+                    Case tpdxEnums.SystemType.sysMechVent
                         For Each member As sysMechVentMember In HVACSys.Members
                             Dim thisZone As Zone = Me.GetZoneByGUID(member.Zone.GUID)
                             ' Dictionary.Item throws KeyNotFoundException if the zone GUID has no
@@ -89,14 +89,14 @@ Partial Public Class Building
                             Dim VentZoneObj As TPDx.Zone = TPDxSource.ZoneByGUID(member.Zone.GUID)
                             Select Case VentZoneObj.System.Type
 
-                                Case tpdxEnums.SystemType.MechanicalVentilation
+                                Case tpdxEnums.SystemType.sysMechVent
                                     Dim blahVent As TPDx.sysMechVent = VentZoneObj.System
                                     FreshAirIsHeated = blahVent.FreshAirIsHeated
                                     TypeExtractFan = blahVent.ExtractFanType
 
-                                Case tpdxEnums.SystemType.MixedModeVentilation
+                                Case tpdxEnums.SystemType.sysMixedMode
                                     FreshAirIsHeated = True
-                                    TypeExtractFan = tpdxEnums.ExtractFanType.Central
+                                    TypeExtractFan = tpdxEnums.ExtractFanType.Remote
                             End Select
 
                             ' Heated fresh air goes through the full EQ12/EQ4/EQ5/EQ3 chain with
@@ -117,9 +117,9 @@ Partial Public Class Building
                                 Select Case TypeExtractFan
                                     Case tpdxEnums.ExtractFanType.Local
                                         ExtractFan.SFP = 0.4
-                                    Case tpdxEnums.ExtractFanType.Central
+                                    Case tpdxEnums.ExtractFanType.Remote
                                         ExtractFan.SFP = 0.6
-                                    Case tpdxEnums.ExtractFanType.NotSel
+                                    Case tpdxEnums.ExtractFanType.None
                                         ExtractFan.SFP = 0
                                 End Select
 
@@ -152,7 +152,7 @@ Partial Public Class Building
                             Dim notionalFPS As Double = SFP * member.ExtractFan.FlowRate
                             thisZone.NotionalFPS = notionalFPS
                         Next
-                    Case tpdxEnums.SystemType.FanCoil
+                    Case tpdxEnums.SystemType.sysFancoil
                         For Each member As sysFancoilMember In HVACSys.Members
 
                             Dim thisZone As Zone = Me.GetZoneByGUID(member.Zone.GUID)
@@ -174,7 +174,7 @@ Partial Public Class Building
                                     member.Exchanger.SensibleEfficiency = 0
                                     member.Exchanger.LatentEfficiency = 0
 
-                                Case tpdxEnums.SystemType.VRFWithHROVentilation
+                                Case tpdxEnums.SystemType.sysVRFMechVent
                                     member.FreshAirFan.SFP = 0.9
 
                                     ' The VRF terminal units carry no fan power here. Only the
@@ -185,9 +185,9 @@ Partial Public Class Building
                                     Select Case Uval_HVACSys.ExtractFanType
                                         Case tpdxEnums.ExtractFanType.Local
                                             member.ExtractFan.SFP = 0.4
-                                        Case tpdxEnums.ExtractFanType.Central
+                                        Case tpdxEnums.ExtractFanType.Remote
                                             member.ExtractFan.SFP = 0.6
-                                        Case tpdxEnums.ExtractFanType.NotSel
+                                        Case tpdxEnums.ExtractFanType.None
                                             member.ExtractFan.SFP = 0
                                     End Select
                             End Select
@@ -207,7 +207,7 @@ Partial Public Class Building
                             ' The terminal fan flow is the EQ12 result, not the fresh air rate.
                             member.TerminalFan.FlowRate = TA_CONDIT
                         Next
-                    Case tpdxEnums.SystemType.FanCoilHeatingOnly
+                    Case tpdxEnums.SystemType.sysFancoilHeatingOnly
                         For Each member As sysFancoilHeatingOnlyMember In HVACSys.Members
 
                             Dim thisZone As Zone = Me.GetZoneByGUID(member.Zone.GUID)
@@ -227,7 +227,7 @@ Partial Public Class Building
                             member.TerminalFan.FlowRate = TA_CONDIT
                         Next
 
-                    Case tpdxEnums.SystemType.Mixed
+                    Case tpdxEnums.SystemType.sysMixedMode
                         For Each member As sysMixedModeMember In HVACSys.Members
 
                             Dim thisZone As Zone = Me.GetZoneByGUID(member.Zone.GUID)
@@ -263,31 +263,31 @@ Partial Public Class Building
                     Case tpdxEnums.CircuitType.HeatExchanger
                     Case tpdxEnums.CircuitType.DirectExpansion
                     Case tpdxEnums.CircuitType.Abs
-                    Case tpdxEnums.CircuitType.CHWBooster
+                    Case tpdxEnums.CircuitType.H_OneBoiler
                         ' This narrowing conversion to hcircOneBoiler throws InvalidCastException
                         ' if the object is not that type.
                         Dim cctHeating As hcircOneBoiler = cct
                         cctHeating.Boiler.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.HDCWBooster 'Boiler Tank
+                    Case tpdxEnums.CircuitType.HD_BoilerTank 'Boiler Tank
                         Dim cctHeating As hcircOneBoiler = CType(cct, hdcircBoilerTank).HeatingCircuit
                         cctHeating.Boiler.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.HDCWSHTBooster1T 'Boiler Single Tank SHW
+                    Case tpdxEnums.CircuitType.HD_BoilerTankSHW 'Boiler Single Tank SHW
                         Dim cctHeating As hcircOneBoiler = CType(cct, hdcircBoiler1TankSHW).HeatingCircuit
                         cctHeating.Boiler.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.HDCWSHTBooster2T 'Boiler Twin Tank SHW
+                    Case tpdxEnums.CircuitType.HD_Boiler2TankSHW 'Boiler Twin Tank SHW
                         Dim cctHeating As hcircOneBoiler = CType(cct, hdcircBoiler2TankSHW).HeatingCircuit
                         cctHeating.Boiler.Setpoint = 71
 
                     ' CHP circuits set both the boiler and the CHP heat exchanger to 71.
-                    Case tpdxEnums.CircuitType.CHPBoilerBooster 'CHP
+                    Case tpdxEnums.CircuitType.HD_BoilerCHP 'CHP
                         Dim cctCHP As hdcircBoilerCHP = cct
                         cctCHP.HeatingCircuit.Boiler.Setpoint = 71
                         cctCHP.HeatingCircuit.HeatExchanger.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.CHPPort2CHW
+                    Case tpdxEnums.CircuitType.HDC_CHP
                         Dim cctCHP As trigenCHPAbs = cct
                         Dim hcct As hcircBoilerCHPPort = cctCHP.HeatingCircuit
 
@@ -328,7 +328,7 @@ Partial Public Class Building
 
             If Not HVACSys Is Nothing Then
                 Select Case HVACSys.Type
-                    Case tpdxEnums.SystemType.FanCoil
+                    Case tpdxEnums.SystemType.sysFancoil
                         For Each member As sysFancoilMember In HVACSys.Members
 
                             Dim thisZone As Zone = Me.GetZoneByGUID(member.Zone.GUID)
@@ -365,28 +365,28 @@ Partial Public Class Building
                     Case tpdxEnums.CircuitType.HeatExchanger
                     Case tpdxEnums.CircuitType.DirectExpansion
                     Case tpdxEnums.CircuitType.Abs
-                    Case tpdxEnums.CircuitType.CHWBooster
+                    Case tpdxEnums.CircuitType.H_OneBoiler
                         Dim cctHeating As hcircOneBoiler = cct
                         cctHeating.Boiler.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.HDCWBooster 'Boiler Tank
+                    Case tpdxEnums.CircuitType.HD_BoilerTank 'Boiler Tank
                         Dim cctHeating As hcircOneBoiler = CType(cct, hdcircBoilerTank).HeatingCircuit
                         cctHeating.Boiler.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.HDCWSHTBooster1T 'Boiler Single Tank SHW
+                    Case tpdxEnums.CircuitType.HD_BoilerTankSHW 'Boiler Single Tank SHW
                         Dim cctHeating As hcircOneBoiler = CType(cct, hdcircBoiler1TankSHW).HeatingCircuit
                         cctHeating.Boiler.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.HDCWSHTBooster2T 'Boiler Twin Tank SHW
+                    Case tpdxEnums.CircuitType.HD_Boiler2TankSHW 'Boiler Twin Tank SHW
                         Dim cctHeating As hcircOneBoiler = CType(cct, hdcircBoiler2TankSHW).HeatingCircuit
                         cctHeating.Boiler.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.CHPBoilerBooster 'CHP
+                    Case tpdxEnums.CircuitType.HD_BoilerCHP 'CHP
                         Dim cctCHP As hdcircBoilerCHP = cct
                         cctCHP.HeatingCircuit.Boiler.Setpoint = 71
                         cctCHP.HeatingCircuit.HeatExchanger.Setpoint = 71
 
-                    Case tpdxEnums.CircuitType.CHPPort2CHW
+                    Case tpdxEnums.CircuitType.HDC_CHP
                         Dim cctCHP As trigenCHPAbs = cct
                         Dim hcct As hcircBoilerCHPPort = cctCHP.HeatingCircuit
 
@@ -400,9 +400,9 @@ Partial Public Class Building
     Private Sub SetupActualCoilSizing(ByVal tpdxModel As TPDx.Model)
         ' Each call adds two new design conditions to the plantroom, so calling it twice on one
         ' model leaves duplicates.
-        Dim dcCooling As New TPDx.DesignCondition(tpdxEnums.DesignConditionType.Cooling, "Summer", 2905, 6552)
+        Dim dcCooling As New TPDx.DesignCondition(tpdxEnums.DesignConditionType.CoolingDay, "Summer", 2905, 6552)
         tpdxModel.Plantroom.DesignConditions.Add(dcCooling)
-        Dim dcNCM As New TPDx.DesignCondition(tpdxEnums.DesignConditionType.NCMDesignDay, "NCM Design Day", 1, 24)
+        Dim dcNCM As New TPDx.DesignCondition(tpdxEnums.DesignConditionType.HeatingDay, "NCM Design Day", 1, 24)
         tpdxModel.Plantroom.DesignConditions.Add(dcNCM)
 
         ' Cooling plant (chillers and absorption chillers) is sized on the cooling condition and
@@ -445,7 +445,7 @@ Partial Public Class Building
                                 CType(cp, compCoolCoil).DesignCondition = dcCooling
                             Case tpdxEnums.ComponentType.HeatCoil
                                 CType(cp, compHeatCoil).DesignCondition = dcNCM
-                            Case tpdxEnums.ComponentType.HeatingZone, tpdxEnums.ComponentType.RadiatorZone
+                            Case tpdxEnums.ComponentType.DirectElectric, tpdxEnums.ComponentType.Radiator
                                 CType(cp, compZoneHeating).DesignCondition = dcNCM
                         End Select
                     Next
@@ -457,7 +457,7 @@ Partial Public Class Building
                                     CType(cp, compCoolCoil).DesignCondition = dcCooling
                                 Case tpdxEnums.ComponentType.HeatCoil
                                     CType(cp, compHeatCoil).DesignCondition = dcNCM
-                                Case tpdxEnums.ComponentType.HeatingZone, tpdxEnums.ComponentType.RadiatorZone
+                                Case tpdxEnums.ComponentType.DirectElectric, tpdxEnums.ComponentType.Radiator
                                     CType(cp, compZoneHeating).DesignCondition = dcNCM
                             End Select
                         Next

@@ -69,7 +69,7 @@ Partial Public Class Building
                             tbdThermostat.GetProfile(eThermostatProfile.eCTC).factor = 1
                             tbdThermostat.GetProfile(eThermostatProfile.eCTC).schedule = Nothing
 
-                        Case tpdxEnums.SystemType.None
+                        Case tpdxEnums.SystemType.sysUnassigned
 
                             'Heating values are set to 150oF (65oC) which is a value sufficient to keep the domestic system within the model, but is outside the likely temperature range for the space in which it is located. Therefore, under normal modelling conditions, it is expected to function as though it were an unconditioned space through providing a complete thermal barrier resulting from zero natural ventilation.
 
@@ -85,7 +85,7 @@ Partial Public Class Building
 
                             SetVentilationFunction(tbdIC, False, False)
 
-                        Case tpdxEnums.SystemType.Mech
+                        Case tpdxEnums.SystemType.sysMechVent
 
                             ' On-Site Update - 13/10/2017
                             tbdThermostat.GetProfile(eThermostatProfile.eHTC).type = 1
@@ -101,7 +101,7 @@ Partial Public Class Building
                             ' type leaves it as it was.
                             If tpdxSystem.DemandControlType.Type = DemandControlType.None Then
                                 SetVentilationFunction(tbdIC, False, False)
-                            ElseIf tpdxSystem.DemandControlType.Type = DemandControlType.CO2OutsideAirControl Then
+                            ElseIf tpdxSystem.DemandControlType.Type = DemandControlType.ControlGasSensor Then
                                 SetVentilationFunction(tbdIC, False, True)
                             End If
 
@@ -120,7 +120,7 @@ Partial Public Class Building
                             tbdThermostat.GetProfile(eThermostatProfile.eHTC).factor = 1
                             tbdThermostat.GetProfile(eThermostatProfile.eHTC).schedule = Nothing
 
-                        Case tpdxEnums.SystemType.Extract
+                        Case tpdxEnums.SystemType.sysExtractOnly
 
                             ' On-Site Update - 13/10/2017
                             tbdThermostat.GetProfile(eThermostatProfile.eHTC).type = 1
@@ -135,7 +135,7 @@ Partial Public Class Building
                         ' setpoint are left as found.
                         Case tpdxEnums.SystemType.Supply, _
                             tpdxEnums.SystemType.Combined, _
-                            tpdxEnums.SystemType.ActiveChilledBeam
+                            tpdxEnums.SystemType.sysChilledCeilingChilledBeam
 
                             ' On-Site Update - 12/10/2017
                             tbdThermostat.GetProfile(eThermostatProfile.eHTC).type = 1

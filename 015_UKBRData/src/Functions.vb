@@ -1039,20 +1039,20 @@ Public Module Functions
         ' There is no counterpart of epcFuelType.OTHER here, so any fuel type without a case gives
         ' an empty string.
         Select Case type
-            Case TPDx.tpdxEnums.FuelType.tpdxNAT_GAS : tpdxFuelTypeToString = "Natural Gas"
-            Case TPDx.tpdxEnums.FuelType.tpdxLPG : tpdxFuelTypeToString = "LPG"
-            Case TPDx.tpdxEnums.FuelType.tpdxBIO_GAS : tpdxFuelTypeToString = "Biogas"
-            Case TPDx.tpdxEnums.FuelType.tpdxOIL : tpdxFuelTypeToString = "Oil"
-            Case TPDx.tpdxEnums.FuelType.tpdxCOAL : tpdxFuelTypeToString = "Coal"
-            Case TPDx.tpdxEnums.FuelType.tpdxANTHRACITE : tpdxFuelTypeToString = "Anthracite"
-            Case TPDx.tpdxEnums.FuelType.tpdxSMOKEFREE : tpdxFuelTypeToString = "Smokeless Fuel (inc Coke)"
-            Case TPDx.tpdxEnums.FuelType.tpdxDUAL_FUEL : tpdxFuelTypeToString = "Dual Fuel Appliances (Mineral + Wood)"
-            Case TPDx.tpdxEnums.FuelType.tpdxBIOMASS : tpdxFuelTypeToString = "Biomass"
-            Case TPDx.tpdxEnums.FuelType.tpdxGRID_ELEC : tpdxFuelTypeToString = "Grid Supplied Electricity"
+            Case TPDx.tpdxEnums.FuelType.NaturalGas : tpdxFuelTypeToString = "Natural Gas"
+            Case TPDx.tpdxEnums.FuelType.LPG : tpdxFuelTypeToString = "LPG"
+            Case TPDx.tpdxEnums.FuelType.Biogas : tpdxFuelTypeToString = "Biogas"
+            Case TPDx.tpdxEnums.FuelType.FuelOil : tpdxFuelTypeToString = "Oil"
+            Case TPDx.tpdxEnums.FuelType.Coal : tpdxFuelTypeToString = "Coal"
+            Case TPDx.tpdxEnums.FuelType.Anthracite : tpdxFuelTypeToString = "Anthracite"
+            Case TPDx.tpdxEnums.FuelType.ManufacturedSmokelessFuel : tpdxFuelTypeToString = "Smokeless Fuel (inc Coke)"
+            Case TPDx.tpdxEnums.FuelType.MineralWood : tpdxFuelTypeToString = "Dual Fuel Appliances (Mineral + Wood)"
+            Case TPDx.tpdxEnums.FuelType.Biomass : tpdxFuelTypeToString = "Biomass"
+            Case TPDx.tpdxEnums.FuelType.GridSuppliedElectricity : tpdxFuelTypeToString = "Grid Supplied Electricity"
             ' tpdxSE_ELEC is shown with the same label as epcFuelType.GRID_DISPLACED_ELEC.
-            Case TPDx.tpdxEnums.FuelType.tpdxSE_ELEC : tpdxFuelTypeToString = "Grid Displaced Electricity"
-            Case TPDx.tpdxEnums.FuelType.tpdxWASTE_HEAT : tpdxFuelTypeToString = "Waste Heat"
-            Case TPDx.tpdxEnums.FuelType.tpdxDISTRICT_HEATING : tpdxFuelTypeToString = "District Heating"
+            Case TPDx.tpdxEnums.FuelType.GridDisplacedElectricity : tpdxFuelTypeToString = "Grid Displaced Electricity"
+            Case TPDx.tpdxEnums.FuelType.WasteHeat : tpdxFuelTypeToString = "Waste Heat"
+            Case TPDx.tpdxEnums.FuelType.DistrictHeating : tpdxFuelTypeToString = "District Heating"
         End Select
     End Function
 
@@ -1252,10 +1252,10 @@ Public Module Functions
     ''' </summary>
     Public Function GetTPDxRegsCountry(value As CountryType) As TPDx.tpdxEnums.RegsType
         Select Case value
-            Case CountryType.EnglandAndWales : Return TPDx.tpdxEnums.RegsType.tpdxEngland_Wales
-            Case CountryType.Scotland : Return TPDx.tpdxEnums.RegsType.tpdxScotland
-            Case CountryType.NorthernIreland : Return TPDx.tpdxEnums.RegsType.tpdxNorthern_Ireland
-            Case Else : Return TPDx.tpdxEnums.RegsType.tpdxNONE
+            Case CountryType.EnglandAndWales : Return TPDx.tpdxEnums.RegsType.EnglandAndWales
+            Case CountryType.Scotland : Return TPDx.tpdxEnums.RegsType.Scotland
+            Case CountryType.NorthernIreland : Return TPDx.tpdxEnums.RegsType.NI
+            Case Else : Return TPDx.tpdxEnums.RegsType.NotRegs
         End Select
     End Function
 

@@ -220,13 +220,13 @@ Public Module HelperClasses
                             returnValue = 243
                         Else
                             Select Case sourceFuelSource.Type
-                                Case tpdxEnums.FuelType.Gas, tpdxEnums.FuelType.Oil, tpdxEnums.FuelType.LPG
+                                Case tpdxEnums.FuelType.NaturalGas, tpdxEnums.FuelType.FuelOil, tpdxEnums.FuelType.LPG
                                     returnValue = 63
                                 Case tpdxEnums.FuelType.Coal, tpdxEnums.FuelType.Wood, tpdxEnums.FuelType.Peat, tpdxEnums.FuelType.StandardCharcoal
                                     returnValue = 79.2
-                                Case tpdxEnums.FuelType.AnthraciteCoal, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
+                                Case tpdxEnums.FuelType.Anthracite, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
                                     returnValue = 79.2
-                                Case tpdxEnums.FuelType.MineralWool
+                                Case tpdxEnums.FuelType.MineralWood
                                     returnValue = 79.2
                                 Case tpdxEnums.FuelType.Biogas
                                 Case tpdxEnums.FuelType.DistrictHeating
@@ -245,13 +245,13 @@ Public Module HelperClasses
                             returnValue = 256.5
                         Else
                             Select Case sourceFuelSource.Type
-                                Case tpdxEnums.FuelType.Gas, tpdxEnums.FuelType.Oil, tpdxEnums.FuelType.LPG
+                                Case tpdxEnums.FuelType.NaturalGas, tpdxEnums.FuelType.FuelOil, tpdxEnums.FuelType.LPG
                                     returnValue = 66.5
                                 Case tpdxEnums.FuelType.Coal, tpdxEnums.FuelType.Wood, tpdxEnums.FuelType.Peat, tpdxEnums.FuelType.StandardCharcoal
                                     returnValue = 83.6
-                                Case tpdxEnums.FuelType.AnthraciteCoal, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
+                                Case tpdxEnums.FuelType.Anthracite, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
                                     returnValue = 83.6
-                                Case tpdxEnums.FuelType.MineralWool
+                                Case tpdxEnums.FuelType.MineralWood
                                     returnValue = 83.6
                                 Case tpdxEnums.FuelType.Biogas
                                 Case tpdxEnums.FuelType.DistrictHeating
@@ -273,7 +273,7 @@ Public Module HelperClasses
                             returnValue = 243
                         Else
                             Select Case sourceFuelSource.Type
-                                Case tpdxEnums.FuelType.Gas, tpdxEnums.FuelType.Oil, tpdxEnums.FuelType.LPG
+                                Case tpdxEnums.FuelType.NaturalGas, tpdxEnums.FuelType.FuelOil, tpdxEnums.FuelType.LPG
                                     returnValue = 63
                                 Case tpdxEnums.FuelType.Coal, tpdxEnums.FuelType.Wood, tpdxEnums.FuelType.Peat, tpdxEnums.FuelType.StandardCharcoal
                                     If bRadiant Then
@@ -282,13 +282,13 @@ Public Module HelperClasses
                                         returnValue = 81
                                     End If
 
-                                Case tpdxEnums.FuelType.AnthraciteCoal, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
+                                Case tpdxEnums.FuelType.Anthracite, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
                                     If bRadiant Then
                                         returnValue = 86
                                     Else
                                         returnValue = 81
                                     End If
-                                Case tpdxEnums.FuelType.MineralWool
+                                Case tpdxEnums.FuelType.MineralWood
                                     If bRadiant Then
                                         returnValue = 86
                                     Else
@@ -308,15 +308,15 @@ Public Module HelperClasses
                         returnValue = 256.5
                     Else
                         Select Case sourceFuelSource.Type
-                            Case tpdxEnums.FuelType.Gas, tpdxEnums.FuelType.Oil, tpdxEnums.FuelType.LPG
+                            Case tpdxEnums.FuelType.NaturalGas, tpdxEnums.FuelType.FuelOil, tpdxEnums.FuelType.LPG
                                 returnValue = 66.5
                             Case tpdxEnums.FuelType.Coal, tpdxEnums.FuelType.Wood, tpdxEnums.FuelType.Peat, tpdxEnums.FuelType.StandardCharcoal
                                 ' With bNoLitSideLit False, solid fuel hot water is 85.5 rather
                                 ' than the 83.6 of the other branch.
                                 returnValue = 85.5
-                            Case tpdxEnums.FuelType.AnthraciteCoal, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
+                            Case tpdxEnums.FuelType.Anthracite, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
                                 returnValue = 85.5
-                            Case tpdxEnums.FuelType.MineralWool
+                            Case tpdxEnums.FuelType.MineralWood
                                 returnValue = 85.5
                             Case tpdxEnums.FuelType.Biogas
                             Case tpdxEnums.FuelType.DistrictHeating
@@ -343,16 +343,16 @@ Public Module HelperClasses
                 bFuelSource.Type = fuelSource.Type
             Else
                 Select Case fuelSource.Type
-                    Case tpdxEnums.FuelType.Coal, tpdxEnums.FuelType.Gas, tpdxEnums.FuelType.Oil, tpdxEnums.FuelType.LPG, tpdxEnums.FuelType.Wood, tpdxEnums.FuelType.Peat, tpdxEnums.FuelType.StandardCharcoal
+                    Case tpdxEnums.FuelType.Coal, tpdxEnums.FuelType.NaturalGas, tpdxEnums.FuelType.FuelOil, tpdxEnums.FuelType.LPG, tpdxEnums.FuelType.Wood, tpdxEnums.FuelType.Peat, tpdxEnums.FuelType.StandardCharcoal
                         bFuelSource.Type = fuelSource.Type
                     ' These solid fuels are all treated as Coal in the notional building.
-                    Case tpdxEnums.FuelType.AnthraciteCoal, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
+                    Case tpdxEnums.FuelType.Anthracite, tpdxEnums.FuelType.DualPurposeCoke, tpdxEnums.FuelType.HighGradeCoal
                         bFuelSource.Type = tpdxEnums.FuelType.Coal
-                    Case tpdxEnums.FuelType.MineralWool
+                    Case tpdxEnums.FuelType.MineralWood
                         ' MineralWool is kept only alongside an electric heat pump; otherwise it
                         ' becomes Coal.
                         If bElectricHeatPump Then
-                            bFuelSource.Type = tpdxEnums.FuelType.MineralWool
+                            bFuelSource.Type = tpdxEnums.FuelType.MineralWood
                         Else
                             bFuelSource.Type = tpdxEnums.FuelType.Coal
                         End If

@@ -205,68 +205,68 @@ Partial Public Class Project
         Dim rd As FuelType = Nothing
         Dim hg As HeatGroup = Nothing
         Select Case _system.Type
-            Case SystemType.tpd_SYSTEM_CAV_Reheat
+            Case SystemType.sysCAVReheat
                 hg = DirectCast(_system, sysCAVReheat).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_CAV_Rooftop
+            Case SystemType.sysCAVRooftop
                 hg = DirectCast(DirectCast(_system, sysCAVRooftop).Members(0), sysCAVRooftopMember).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_CAV_Term
+            Case SystemType.sysCAVTerminal
                 hg = DirectCast(_system, sysCAVTerminal).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_ChilledCeilingChilledBeam
+            Case SystemType.sysChilledCeilingChilledBeam
                 hg = DirectCast(DirectCast(_system, sysChilledCeilingChilledBeam).Members(0), sysChilledCeilingChilledBeamMember).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_DisplacementVent
+            Case SystemType.sysDisplacementVent
                 hg = DirectCast(DirectCast(_system, sysDisplacementVent).Members(0), sysDisplacementVentMember).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_ExtractOnly
+            Case SystemType.sysExtractOnly
                 ' These systems have no heating coil here, so zone heating counts only when it is
                 ' a group component. Otherwise hg stays Nothing. The assignment has no DirectCast
                 ' and converts under Option Strict Off.
                 Dim s As sysExtractOnlyMember = DirectCast(_system, sysExtractOnly).Members(0)
-                If s.ZoneHeating.ComponentType = ComponentType.tpd_COMP_Group Then
+                If s.ZoneHeating.ComponentType = ComponentType.Radiator Then
                     hg = s.ZoneHeating.Group
                 End If
-            Case SystemType.tpd_SYSTEM_Fancoil
+            Case SystemType.sysFancoil
                 hg = DirectCast(DirectCast(_system, sysFancoil).Members(0), sysFancoilMember).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_FATVAV
+            Case SystemType.sysFATVAV
                 hg = DirectCast(_system, sysFATVAV).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_MechVent
+            Case SystemType.sysMechVent
                 Dim s As sysMechVentMember = DirectCast(_system, sysMechVent).Members(0)
-                If s.ZoneHeating.ComponentType = ComponentType.tpd_COMP_Group Then
+                If s.ZoneHeating.ComponentType = ComponentType.Radiator Then
                     hg = s.ZoneHeating.Group
                 End If
-            Case SystemType.tpd_SYSTEM_MechVentRecirc
+            Case SystemType.sysMechVentRecirc
                 hg = DirectCast(_system, sysMechVentRecirc).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_MixedMode
+            Case SystemType.sysMixedMode
                 hg = DirectCast(DirectCast(_system, sysMixedMode).Members(0), sysMixedModeMember).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_NatVent
+            Case SystemType.sysNatVent
                 Dim s As sysNatVentMember = DirectCast(_system, sysNatVent).Members(0)
-                If s.ZoneHeating.ComponentType = ComponentType.tpd_COMP_Group Then
+                If s.ZoneHeating.ComponentType = ComponentType.Radiator Then
                     hg = s.ZoneHeating.Group
                 End If
-            Case SystemType.tpd_SYSTEM_NotSpecified
-                Return FuelType.tpd_FUEL_None
-            Case SystemType.tpd_SYSTEM_VAVBox
+            Case SystemType.sysUnassigned
+                Return FuelType.Unassigned
+            Case SystemType.sysVAV
                 hg = DirectCast(_system, sysVAV).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_VRF
+            Case SystemType.sysVRF
                 hg = DirectCast(DirectCast(_system, sysVRF).Members(0), sysVRFMember).HeatingCoil.HeatingGroup
-            Case SystemType.tpd_SYSTEM_VRFMechVent
+            Case SystemType.sysVRFMechVent
                 hg = DirectCast(DirectCast(_system, sysVRFMechVent).Members(0), sysVRFMechVentMember).HeatingCoil.HeatingGroup
             Case Else
-                Return FuelType.tpd_FUEL_None
+                Return FuelType.Unassigned
         End Select
 
-        If hg Is Nothing Then Return FuelType.tpd_FUEL_None
+        If hg Is Nothing Then Return FuelType.Unassigned
         Dim c As BaseCircuit = hg.Circuit
         Select Case c.Type
-            Case tpdxEnums.CircuitType.tpd_CIRC_BoilerPort
+            Case tpdxEnums.CircuitType.H_BoilerPort
                 ' Only the first boiler profile is read. Later profiles on the same boiler are
                 ' ignored.
                 rd = DirectCast(c, hcircBoilerPort).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case tpdxEnums.CircuitType.tpd_CIRC_OneBoiler
+            Case tpdxEnums.CircuitType.H_OneBoiler
                 rd = DirectCast(c, hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case tpdxEnums.CircuitType.tpd_CIRC_BoilerCHPPort
+            Case tpdxEnums.CircuitType.H_BoilerCHPPort
                 ' For a boiler/CHP port the CHP's fuel is reported, not the boiler's.
                 rd = DirectCast(c, hcircBoilerCHPPort).CHP.FuelSource.Type
             Case Else
-                Return FuelType.tpd_FUEL_None
+                Return FuelType.Unassigned
         End Select
         Return rd
     End Function
@@ -278,44 +278,44 @@ Partial Public Class Project
 
         Dim cg As CoolGroup
         Select Case _system.Type
-            Case SystemType.tpd_SYSTEM_CAV_Reheat
+            Case SystemType.sysCAVReheat
                 cg = DirectCast(_system, sysCAVReheat).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_CAV_Rooftop
+            Case SystemType.sysCAVRooftop
                 cg = DirectCast(DirectCast(_system, sysCAVRooftop).Members(0), sysCAVRooftopMember).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_CAV_Term
+            Case SystemType.sysCAVTerminal
                 cg = DirectCast(_system, sysCAVTerminal).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_ChilledCeilingChilledBeam
+            Case SystemType.sysChilledCeilingChilledBeam
                 cg = DirectCast(DirectCast(_system, sysChilledCeilingChilledBeam).Members(0), sysChilledCeilingChilledBeamMember).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_DisplacementVent
+            Case SystemType.sysDisplacementVent
                 cg = DirectCast(DirectCast(_system, sysDisplacementVent).Members(0), sysDisplacementVentMember).CoolingCoil.CoolGroup
             ' Extract-only, mechanical vent, recirculating mechanical vent and natural vent
             ' systems always report no cooling fuel.
-            Case SystemType.tpd_SYSTEM_ExtractOnly
-                Return FuelType.tpd_FUEL_None
-            Case SystemType.tpd_SYSTEM_Fancoil
+            Case SystemType.sysExtractOnly
+                Return FuelType.Unassigned
+            Case SystemType.sysFancoil
                 cg = DirectCast(DirectCast(_system, sysFancoil).Members(0), sysFancoilMember).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_FATVAV
+            Case SystemType.sysFATVAV
                 cg = DirectCast(_system, sysFATVAV).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_MechVent
-                Return FuelType.tpd_FUEL_None
-            Case SystemType.tpd_SYSTEM_MechVentRecirc
-                Return FuelType.tpd_FUEL_None
-            Case SystemType.tpd_SYSTEM_MixedMode
+            Case SystemType.sysMechVent
+                Return FuelType.Unassigned
+            Case SystemType.sysMechVentRecirc
+                Return FuelType.Unassigned
+            Case SystemType.sysMixedMode
                 cg = DirectCast(DirectCast(_system, sysMixedMode).Members(0), sysMixedModeMember).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_NatVent
-                Return FuelType.tpd_FUEL_None
-            Case SystemType.tpd_SYSTEM_NotSpecified
-                Return FuelType.tpd_FUEL_None
-            Case SystemType.tpd_SYSTEM_VAVBox
+            Case SystemType.sysNatVent
+                Return FuelType.Unassigned
+            Case SystemType.sysUnassigned
+                Return FuelType.Unassigned
+            Case SystemType.sysVAV
                 cg = DirectCast(_system, sysVAV).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_VRF
+            Case SystemType.sysVRF
                 cg = DirectCast(DirectCast(_system, sysVRF).Members(0), sysVRFMember).CoolingCoil.CoolGroup
-            Case SystemType.tpd_SYSTEM_VRFMechVent
+            Case SystemType.sysVRFMechVent
                 cg = DirectCast(DirectCast(_system, sysVRFMechVent).Members(0), sysVRFMechVentMember).CoolingCoil.CoolGroup
             Case Else
-                Return FuelType.tpd_FUEL_None
+                Return FuelType.Unassigned
         End Select
-        If cg Is Nothing Then Return FuelType.tpd_FUEL_None
+        If cg Is Nothing Then Return FuelType.Unassigned
 
         Dim c As BaseCircuit = cg.Circuit
         'just doing compressor fuel, not sure what else used for cooling
@@ -323,10 +323,10 @@ Partial Public Class Project
         Select Case c.Type
             ' A one-compressor circuit is read as ccircOneChiller. Every other circuit type
             ' reports FuelType.tpd_FUEL_None.
-            Case tpdxEnums.CircuitType.tpd_CIRC_OneCompressor
+            Case tpdxEnums.CircuitType.C_OneChiller
                 ft = DirectCast(c, ccircOneChiller).Chiller.ChillerProfiles(0).FuelSource.Type
             Case Else
-                Return FuelType.tpd_FUEL_None
+                Return FuelType.Unassigned
         End Select
         Return ft
     End Function

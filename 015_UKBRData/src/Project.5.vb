@@ -248,7 +248,7 @@ Partial Public Class Project
 
                 Select Case sysItem.Type
 
-                    Case TPDx.tpdxEnums.SystemType.SystemExtractOnly
+                    Case TPDx.tpdxEnums.SystemType.sysExtractOnly
 
                         For Each member As TPDx.sysExtractOnlyMember In sysItem.Members
 
@@ -265,14 +265,14 @@ Partial Public Class Project
                                 ' CType throws InvalidCastException if RegsObject is not a
                                 ' BRUKL_System.
                                 Select Case CType(actualSystem.RegsObject, TPDx.BRUKL_System).HVACType.GetPumpPowerType()
-                                    Case TPDx.enumPumpPower.ppNone
+                                    Case TPDx.enumPumpPower.None
                                         pumpPower = 0.0#
-                                    Case TPDx.enumPumpPower.ppHeatingOnly
+                                    Case TPDx.enumPumpPower.LTHWOnly
                                         ' The pump power is multiplied by zone area below, so
                                         ' it is a per-m² rate: 0.3 for heating only and 0.9
                                         ' for heating with cooling.
                                         pumpPower = 0.3
-                                    Case TPDx.enumPumpPower.ppHeatingCooling
+                                    Case TPDx.enumPumpPower.BothLTHWAndCHW
                                         pumpPower = 0.9
                                 End Select
                             Else
@@ -305,7 +305,7 @@ Partial Public Class Project
 
                         Next
 
-                    Case TPDx.tpdxEnums.SystemType.SystemFullAir, TPDx.tpdxEnums.SystemType.SystemMixedMode, TPDx.tpdxEnums.SystemType.SystemSupplyExtract, TPDx.tpdxEnums.SystemType.SystemDisplacement
+                    Case TPDx.tpdxEnums.SystemType.SystemFullAir, TPDx.tpdxEnums.SystemType.sysMixedMode, TPDx.tpdxEnums.SystemType.SystemSupplyExtract, TPDx.tpdxEnums.SystemType.sysDisplacementVent
 
                         For Each member As TPDx.HVACSystemMember In sysItem.Members
 
@@ -324,11 +324,11 @@ Partial Public Class Project
                                         pumpPower = 0.0#
                                     Case Else
                                         Select Case CType(actualSystem.RegsObject, TPDx.BRUKL_System).HVACType.GetPumpPowerType()
-                                            Case TPDx.enumPumpPower.ppNone
+                                            Case TPDx.enumPumpPower.None
                                                 pumpPower = 0.0#
-                                            Case TPDx.enumPumpPower.ppHeatingOnly
+                                            Case TPDx.enumPumpPower.LTHWOnly
                                                 pumpPower = 0.3
-                                            Case TPDx.enumPumpPower.ppHeatingCooling
+                                            Case TPDx.enumPumpPower.BothLTHWAndCHW
                                                 pumpPower = 0.9
                                         End Select
                                 End Select
@@ -351,7 +351,7 @@ Partial Public Class Project
                         Next
 
                     ' Natural ventilation adds only pump energy and never any fan energy.
-                    Case TPDx.tpdxEnums.SystemType.SystemNatVent
+                    Case TPDx.tpdxEnums.SystemType.sysNatVent
 
                         For Each member As TPDx.sysNatVentMember In sysItem.Members
 
@@ -363,11 +363,11 @@ Partial Public Class Project
 
                             If Not actualSystem Is Nothing Then
                                 Select Case CType(actualSystem.RegsObject, TPDx.BRUKL_System).HVACType.GetPumpPowerType()
-                                    Case TPDx.enumPumpPower.ppNone
+                                    Case TPDx.enumPumpPower.None
                                         pumpPower = 0.0#
-                                    Case TPDx.enumPumpPower.ppHeatingOnly
+                                    Case TPDx.enumPumpPower.LTHWOnly
                                         pumpPower = 0.3
-                                    Case TPDx.enumPumpPower.ppHeatingCooling
+                                    Case TPDx.enumPumpPower.BothLTHWAndCHW
                                         pumpPower = 0.9
                                 End Select
                             Else
@@ -403,22 +403,22 @@ Partial Public Class Project
             Dim resSource As TPDx.FuelSource = fs.TPDxTemplate.Plantroom.FuelSources(fuelIndex)
 
             Select Case resSource.Type
-                Case TPDx.tpdxEnums.FuelType.FuelAnthracite
+                Case TPDx.tpdxEnums.FuelType.Anthracite
 
                     ' Index 0 of the annual series is the single annual value. Several sources
                     ' of the same fuel type are summed, and fuel types not listed here are
                     ' ignored.
                     fuelAnthracite += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelBioGas
+                Case TPDx.tpdxEnums.FuelType.Biogas
 
                     fuelBioGas += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelBiomass
+                Case TPDx.tpdxEnums.FuelType.Biomass
 
                     fuelBiomass += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelCoal
+                Case TPDx.tpdxEnums.FuelType.Coal
 
                     fuelCoal += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
@@ -426,35 +426,35 @@ Partial Public Class Project
 
                     fuelOil += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelDisplacedElectric
+                Case TPDx.tpdxEnums.FuelType.GridDisplacedElectricity
 
                     fuelDisplaced += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelSupplyElectric
+                Case TPDx.tpdxEnums.FuelType.GridSuppliedElectricity
 
                     fuelSupplyElec += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelLPG
+                Case TPDx.tpdxEnums.FuelType.LPG
 
                     fuelLPG += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelSmokelessCoal
+                Case TPDx.tpdxEnums.FuelType.ManufacturedSmokelessFuel
 
                     fuelSmokeless += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelDualFuel
+                Case TPDx.tpdxEnums.FuelType.MineralWood
 
                     fuelDualFuel += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelNaturalGas
+                Case TPDx.tpdxEnums.FuelType.NaturalGas
 
                     fuelNaturalGas += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelWasteHeat
+                Case TPDx.tpdxEnums.FuelType.WasteHeat
 
                     fuelWasteHeat += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
 
-                Case TPDx.tpdxEnums.FuelType.FuelHeatFromNetwork
+                Case TPDx.tpdxEnums.FuelType.DistrictHeating
 
                     fuelDistrictHeating += fs.ResultSet.ConsumptionByFuelSource(resSource, ResultTimeStepType.Annual)(0)
             End Select

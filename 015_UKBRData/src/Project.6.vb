@@ -214,29 +214,29 @@ Partial Public Class Project
                     ' For an annual time step, element 0 holds the year's value. Several fuel
                     ' sources of one type add together.
                     annConsBiogas += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.DisplacedElectricity
+                Case tpdxEnums.FuelType.GridDisplacedElectricity
                     annConsDisplacedElec += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.Biomass
                     annConsBiomass += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.Oil
+                Case tpdxEnums.FuelType.FuelOil
                     annConsOil += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.LPG
                     annConsLPG += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.Coal
                     annConsCoal += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.Electricity
+                Case tpdxEnums.FuelType.GridSuppliedElectricity
                     ' This electricity total is the one stored as KWHPerM2_SUPELEC.
                     annConsElecHeating += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.Waste
+                Case tpdxEnums.FuelType.WasteHeat
                     ' This total for the Waste fuel type is the one stored as KWHPerM2_WASTEHEAT.
                     annConsElecCooling += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.NaturalGas
                     annConsNaturalGas += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.Anthracite
                     annConsAnthracite += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.Smokeless
+                Case tpdxEnums.FuelType.ManufacturedSmokelessFuel
                     annConsSmokeless += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.DualFuel
+                Case tpdxEnums.FuelType.MineralWood
                     annConsDualFuel += fs.ResultSet.ConsumptionByFuelSource(dFSource, ResultTimeStepType.Annual).GetValue(0)
 
             End Select

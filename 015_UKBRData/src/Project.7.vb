@@ -81,7 +81,7 @@ Partial Public Class Project
 					If IsNothing(brsys) Then brsys = regsys
 					Select Case regsys.Type
 						Case TPDx.tpdxEnums.SystemType.UNDERFLOOR_HEATING, TPDx.tpdxEnums.SystemType.DECENTRALISED_MECH_VENTILATION, tpdxEnums.SystemType.UNFlOODEDPIPESAIR, TpdxEnums.SystemType.CENTRALHEATING,
-							 TpdxEnums.SystemType.NATVENT,
+							 TpdxEnums.SystemType.sysNatVent,
 							 TpdxEnums.SystemType.CHILLER_PEOPLECOOLING_CHCT,
 							 TpdxEnums.SystemType.VRF_PEOPLECOOLING_CHCT,
 								 TpdxEnums.SystemType.CHILLER_PEOPLECOOLING_CHCT_Both, TpdxEnums.SystemType.VRF_PEOPLECOOLING_CHCT_Both
@@ -108,9 +108,9 @@ Partial Public Class Project
 												Select Case rsys.HVACType.GetPumpPowerType
 													Case enumPumpPower.NONE
 														SpecificPumpPower = 0
-													Case enumPumpPower.LOW
+													Case enumPumpPower.LTHWOnly
 														SpecificPumpPower = 0.3
-													Case enumPumpPower.HIGH
+													Case enumPumpPower.BothLTHWAndCHW
 														SpecificPumpPower = 0.9
 												End Select
 
@@ -204,9 +204,9 @@ TPDx.tpdxEnums.SystemType.VRF_PEOPLECOOLING_Both
 															Select Case rsys.HVACType.GetPumpPowerType
 																Case enumPumpPower.NONE
 																	SBEMSpecificPumpPower = 0
-																Case enumPumpPower.LOW
+																Case enumPumpPower.LTHWOnly
 																	SBEMSpecificPumpPower = 0.3
-																Case enumPumpPower.HIGH
+																Case enumPumpPower.BothLTHWAndCHW
 																	SBEMSpecificPumpPower = 0.9
 															End Select
 														End If
@@ -295,14 +295,14 @@ TPDx.tpdxEnums.SystemType.VRF_PEOPLECOOLING_Both
 						HeatingFuel = tpdxFuelTypeToString(GetFirstHeatingFuelType(brsys))
 						' An empty fuel string is replaced by the NONE fuel's string.
 						If HeatingFuel = "" Then
-							HeatingFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.NONE)
+							HeatingFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.Unassigned)
 						End If
 						.FUEL_TYPE = HeatingFuel
 
 						Dim CoolingFuel As String
 						CoolingFuel = tpdxFuelTypeToString(GetFirstCoolingFuelType(brsys))
 						If CoolingFuel = "" Then
-							CoolingFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.NONE)
+							CoolingFuel = tpdxFuelTypeToString(tpdxEnums.FuelType.Unassigned)
 						End If
 						.FUEL_TYPE_COOL = CoolingFuel
 

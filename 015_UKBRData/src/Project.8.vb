@@ -73,10 +73,10 @@ Partial Public Class Project
                 ' one summary per system. Any other type adds no summary, so the Count check
                 ' further down keeps it out of hvaccol, but its zone areas are still summed.
                 Select Case SYS.Type
-                    Case TPDx.tpdxEnums.SystemType.DuctBeam, TPDx.tpdxEnums.SystemType.CAVRooftop,
-                TPDx.tpdxEnums.SystemType.ChilledCeilingChilledBeam, TPDx.tpdxEnums.SystemType.DisplacementVent,
-                TPDx.tpdxEnums.SystemType.Fancoil, TPDx.tpdxEnums.SystemType.MechVent,
-                TPDx.tpdxEnums.SystemType.MixedMode, TPDx.tpdxEnums.SystemType.VRFHeatPump, TPDx.tpdxEnums.SystemType.VRFMechVent
+                    Case TPDx.tpdxEnums.SystemType.DuctBeam, TPDx.tpdxEnums.SystemType.sysCAVRooftop,
+                TPDx.tpdxEnums.SystemType.sysChilledCeilingChilledBeam, TPDx.tpdxEnums.SystemType.sysDisplacementVent,
+                TPDx.tpdxEnums.SystemType.sysFancoil, TPDx.tpdxEnums.SystemType.sysMechVent,
+                TPDx.tpdxEnums.SystemType.sysMixedMode, TPDx.tpdxEnums.SystemType.sysVRF, TPDx.tpdxEnums.SystemType.sysVRFMechVent
 
                         'declare check211col for system
                         Dim check211col As New ObjectModel.Collection(Of BRUKL_CHECK2_11)
@@ -100,37 +100,37 @@ Partial Public Class Project
 
                                 'add sys sfp and exch eff
                                 Select Case SYS.Type
-                                    Case TPDx.tpdxEnums.SystemType.Fancoil
+                                    Case TPDx.tpdxEnums.SystemType.sysFancoil
                                         With CType(AllSys, TPDx.sysFancoilMember)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.CAVRooftop
+                                    Case TPDx.tpdxEnums.SystemType.sysCAVRooftop
                                         With CType(AllSys, TPDx.sysCAVRooftopMember)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.ChilledCeilingChilledBeam
+                                    Case TPDx.tpdxEnums.SystemType.sysChilledCeilingChilledBeam
                                         With CType(AllSys, TPDx.sysChilledCeilingChilledBeamMember)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.MechVent
+                                    Case TPDx.tpdxEnums.SystemType.sysMechVent
                                         With CType(AllSys, TPDx.sysMechVentMember)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.MixedMode
+                                    Case TPDx.tpdxEnums.SystemType.sysMixedMode
                                         With CType(AllSys, TPDx.sysMixedModeMember)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.DisplacementVent
+                                    Case TPDx.tpdxEnums.SystemType.sysDisplacementVent
                                         With CType(AllSys, TPDx.sysDisplacementVentMember)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
@@ -138,11 +138,11 @@ Partial Public Class Project
                                         End With
                                     ' VRFHeatPump reads no fans or exchanger, so its SFP and heat
                                     ' recovery stay 0.
-                                    Case TPDx.tpdxEnums.SystemType.VRFHeatPump
+                                    Case TPDx.tpdxEnums.SystemType.sysVRF
                                         With CType(AllSys, TPDx.sysVRFMember)
                                         End With
 
-                                    Case TPDx.tpdxEnums.SystemType.VRFMechVent
+                                    Case TPDx.tpdxEnums.SystemType.sysVRFMechVent
                                         With CType(AllSys, TPDx.sysVRFMechVentMember)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
@@ -205,9 +205,9 @@ Partial Public Class Project
                         Next
 
                     ' For these central types, one summary covers the whole system.
-                    Case TPDx.tpdxEnums.SystemType.VAV, TPDx.tpdxEnums.SystemType.CAVTerminal, TPDx.tpdxEnums.SystemType.FanCoilPIU,
-                TPDx.tpdxEnums.SystemType.CAVReheat, TPDx.tpdxEnums.SystemType.FATVAV, TPDx.tpdxEnums.SystemType.MechVentRecirc,
-                TPDx.tpdxEnums.SystemType.ExtractOnly
+                    Case TPDx.tpdxEnums.SystemType.sysVAV, TPDx.tpdxEnums.SystemType.sysCAVTerminal, TPDx.tpdxEnums.SystemType.FanCoilPIU,
+                TPDx.tpdxEnums.SystemType.sysCAVReheat, TPDx.tpdxEnums.SystemType.sysFATVAV, TPDx.tpdxEnums.SystemType.sysMechVentRecirc,
+                TPDx.tpdxEnums.SystemType.sysExtractOnly
                         ' A system not found in plant room 1 adds no summary and no Check 2.11
                         ' row.
                         If systemDict.ContainsKey(SYS.GUID) Then
@@ -218,7 +218,7 @@ Partial Public Class Project
                             Dim mysumm As HelperClasses.UKBRAnnualSummary = GetAnnualSummary(SYS, indTPDSystem, tpddoc, False, resDict)
 
                             'Get SBEM fans and pumps from system data
-                            If SYS.Type = TPDx.tpdxEnums.SystemType.ExtractOnly Then        'extract only we have to look to individual zones
+                            If SYS.Type = TPDx.tpdxEnums.SystemType.sysExtractOnly Then        'extract only we have to look to individual zones
                                 Dim SBEMFANS As Double = 0
                                 Dim SBEMPUMPS_LIGHTING As Double = 0
                                 Dim check211col As New ObjectModel.Collection(Of BRUKL_CHECK2_11)
@@ -325,31 +325,31 @@ Partial Public Class Project
 
                                 'add sys sfp and exch eff
                                 Select Case SYS.Type
-                                    Case TPDx.tpdxEnums.SystemType.CAVTerminal
+                                    Case TPDx.tpdxEnums.SystemType.sysCAVTerminal
                                         With CType(SYS, TPDx.sysCAVTerminal)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.CAVReheat
+                                    Case TPDx.tpdxEnums.SystemType.sysCAVReheat
                                         With CType(SYS, TPDx.sysCAVReheat)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.FATVAV
+                                    Case TPDx.tpdxEnums.SystemType.sysFATVAV
                                         With CType(SYS, TPDx.sysFATVAV)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.MechVentRecirc
+                                    Case TPDx.tpdxEnums.SystemType.sysMechVentRecirc
                                         With CType(SYS, TPDx.sysMechVentRecirc)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
                                             sysSeffective += .Exchanger.SensibleEfficiency
                                         End With
-                                    Case TPDx.tpdxEnums.SystemType.VAV
+                                    Case TPDx.tpdxEnums.SystemType.sysVAV
                                         With CType(SYS, TPDx.sysVAV)
                                             sysSFP += .FreshAirFan.SFP
                                             sysSFP += .ExtractFan.SFP
@@ -418,11 +418,11 @@ Partial Public Class Project
 
                             Dim heatfuel = tpdxFuelTypeToString(GetFirstHeatingFuelType(SYS))
                             ' An empty fuel string falls back to the text for ftyNone.
-                            If heatfuel = "" Then heatfuel = tpdxFuelTypeToString(TPDx.tpdxEnums.FuelType.ftyNone)
+                            If heatfuel = "" Then heatfuel = tpdxFuelTypeToString(TPDx.tpdxEnums.FuelType.Unassigned)
                             .FUEL_TYPE = heatfuel
 
                             Dim coolfuel = tpdxFuelTypeToString(GetFirstCoolingFuelType(SYS))
-                            If coolfuel = "" Then coolfuel = tpdxFuelTypeToString(TPDx.tpdxEnums.FuelType.ftyNone)
+                            If coolfuel = "" Then coolfuel = tpdxFuelTypeToString(TPDx.tpdxEnums.FuelType.Unassigned)
                             .FUEL_TYPE_COOL = coolfuel
 
                             ' × 3.6 / 1000 turns Wh into MJ, since 1 Wh = 0.0036 MJ. For example,
@@ -481,7 +481,7 @@ Partial Public Class Project
                 If Not DemCircuit.Parent Is Nothing Then DemCircuit = DemCircuit.Parent
 
                 Select Case DemCircuit.Type
-                    Case TPDx.tpdxEnums.CircuitType.dcircBoilerNoTank
+                    Case TPDx.tpdxEnums.CircuitType.D_OneBoiler
                         Dim myCirc = CType(grp.Circuit, TPDx.dcircBoilerNoTank)
                         'Boiler Efficiency
                         Dim resC = CType(myCirc.Boiler.GetResults(), Collection(Of TPDx.ResultContainer))
@@ -511,7 +511,7 @@ Partial Public Class Project
                         'no results - better than showing 0 which confuses the form
                         vol_loss = -6666
 
-                    Case TPDx.tpdxEnums.CircuitType.dcircTank
+                    Case TPDx.tpdxEnums.CircuitType.D_Tank
                         Dim myCirc = CType(grp.Circuit, TPDx.dcircTank)
                         ' CType throws InvalidCastException if the tank's parent is not a
                         ' boiler-tank circuit.
@@ -585,7 +585,7 @@ Partial Public Class Project
                         tot_dhw_demandkwh = CType(grp.GetResults(), TPDx.ResultContainer).GetAnnualValue() * 3600 / (50 * 4184) 'Losses in kwh
                         'Standing loss / DHW demand in kwh
                         vol_loss = vol_loss / tot_dhw_demandkwh / 365
-                    Case TPDx.tpdxEnums.CircuitType.dcirc2Tank
+                    Case TPDx.tpdxEnums.CircuitType.D_2Tank
                         Dim myCirc = CType(grp.Circuit, TPDx.dcirc2Tank)
                         Dim myParentCirc = CType(myCirc.Parent, TPDx.hdcircBoiler2TankSHW)
 
@@ -623,7 +623,7 @@ Partial Public Class Project
                         vol_loss = vol_loss / tot_dhw_demandkwh / 365
                     ' Plate and exchanger circuits are both read as dcircBoilerExch. They have no
                     ' tank, so the loss is marked -6666.
-                    Case TPDx.tpdxEnums.CircuitType.dcircBoilerPlate, TPDx.tpdxEnums.CircuitType.dcircBoilerExch
+                    Case TPDx.tpdxEnums.CircuitType.dcircBoilerPlate, TPDx.tpdxEnums.CircuitType.D_BoilerExch
                         Dim myCirc = CType(grp.Circuit, TPDx.dcircBoilerExch)
                         Dim resC = CType(myCirc.Boiler.GetResults(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualFuel As Double = 0

@@ -631,7 +631,7 @@ Partial Public Class Project
         ' Systems of type None or Unconditioned do not count as serviced. An empty system list
         ' also returns False here.
         For Each sys As HVACSystem In Me.Building.TPDxSource.Systems
-            If sys.Type <> tpdxEnums.SystemType.None And Not sys.Type = tpdxEnums.SystemType.Unconditioned Then
+            If sys.Type <> tpdxEnums.SystemType.sysUnassigned And Not sys.Type = tpdxEnums.SystemType.sysOccupiedAndUnheated Then
                 sysNotServiced = False
                 Exit For
             End If
@@ -689,7 +689,7 @@ Partial Public Class Project
         node.Serialise("fileWarningShown", fileWarningShown)
 
         ' Give all runs a pointer to this project (which is not re-created at deserialisation)
-        If node.Type = XmlWrapper.WRType.wrtDeserialise Then
+        If node.Type = XmlWrapper.WRType.Read Then
             For Each rr As Run In RunsField
                 rr.Parent = Me
             Next

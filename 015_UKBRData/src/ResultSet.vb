@@ -936,7 +936,7 @@ Public Class ResultSet
             _fuelfactor = 0
 
             For Each _res As ResultItem In Me.Heating
-                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.Electricity, _res.HVACMonitoring, _powerfaction)
+                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, _res.HVACMonitoring, _powerfaction)
                 ' Dividing by 1000 turns the Wh series into kWh before the CO2 factor is applied.
                 ' Example: 2,000,000 Wh of electricity at factor 0.5 for NOTIONAL gives 2,000 ×
                 ' 0.5 × 0.925 = 925.
@@ -969,7 +969,7 @@ Public Class ResultSet
             _fuelfactor = 0
 
             For Each _res As ResultItem In Me.Cooling
-                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.Electricity, _res.HVACMonitoring, _powerfaction)
+                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, _res.HVACMonitoring, _powerfaction)
                 result += (_res.AnnualValue / 1000) * _res.FuelSource.CO2Factor * _fuelfactor
             Next
 
@@ -999,7 +999,7 @@ Public Class ResultSet
             _fuelfactor = 0
 
             For Each _res As ResultItem In Me.DHW
-                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.Electricity, _res.HVACMonitoring, _powerfaction)
+                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, _res.HVACMonitoring, _powerfaction)
                 result += (_res.AnnualValue / 1000) * _res.FuelSource.CO2Factor * _fuelfactor
             Next
 
@@ -1039,7 +1039,7 @@ Public Class ResultSet
                     ' Reference auxiliary CO2 counts only the SBEM reference months, at factor 1.
                     ' DSM items and SBEM fan and pump values are left out. Auxiliary must hold at
                     ' least one item, or Me.Auxiliary(0) throws.
-                    _fuelfactor = GetFuelFactor(epcAnalysis.REFERENCE, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, False)
+                    _fuelfactor = GetFuelFactor(epcAnalysis.REFERENCE, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False)
                     result += (SBEMAuxRef / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
                 Case Else
                     For Each _res As ResultItem In Me.Auxiliary
@@ -1060,21 +1060,21 @@ Public Class ResultSet
                     ' of 0.975, that gives 0.975 and 0.925 respectively.
                     If Not pumpincl Then
                         ' Nomon (not sure how to calculate)
-                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, False, _powerfaction)
+                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, _powerfaction)
                         result += (SBEMAuxPumpNoMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
 
                         'mon
-                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, True, _powerfaction)
+                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, _powerfaction)
                         result += (SBEMAuxPumpMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
                     End If
 
                     If Not fanincl Then
                         ' Nomon (not sure how to calculate)
-                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, False, _powerfaction)
+                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, _powerfaction)
                         result += (SBEMAuxFanNoMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
 
                         'mon
-                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, True, _powerfaction)
+                        _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, _powerfaction)
                         result += (SBEMAuxFanMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
                     End If
             End Select
@@ -1177,26 +1177,26 @@ Public Class ResultSet
             _fuelfactor = 0
 
             For Each _res As ResultItem In Me.Heating
-                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.Electricity, _res.HVACMonitoring, _powerfaction)
+                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, _res.HVACMonitoring, _powerfaction)
                 result += (_res.AnnualValue / 1000) * _res.FuelSource.CO2Factor * _fuelfactor
             Next
 
             'cooling
             For Each _res As ResultItem In Me.Cooling
-                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.Electricity, _res.HVACMonitoring, _powerfaction)
+                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, _res.HVACMonitoring, _powerfaction)
                 result += (_res.AnnualValue / 1000) * _res.FuelSource.CO2Factor * _fuelfactor
             Next
 
             'dhw
             For Each _res As ResultItem In Me.DHW
-                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.Electricity, _res.HVACMonitoring, _powerfaction)
+                _fuelfactor = GetFuelFactor(_type, _res.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, _res.HVACMonitoring, _powerfaction)
                 result += (_res.AnnualValue / 1000) * _res.FuelSource.CO2Factor * _fuelfactor
             Next
 
             'Pumps fans and refrigeration
             'Auxiliary
             If (_type = epcAnalysis.REFERENCE) Then
-                _fuelfactor = GetFuelFactor(epcAnalysis.REFERENCE, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, False)
+                _fuelfactor = GetFuelFactor(epcAnalysis.REFERENCE, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False)
                 result += (SBEMAuxRef / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
             Else
                 For Each _res As ResultItem In Me.Auxiliary
@@ -1209,21 +1209,21 @@ Public Class ResultSet
 
                 If Not pumpincl Then
                     ' Nomon (not sure how to calculate)
-                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, False, _powerfaction)
+                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, _powerfaction)
                     result += (SBEMAuxPumpNoMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
 
                     'mon
-                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, True, _powerfaction)
+                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, _powerfaction)
                     result += (SBEMAuxPumpMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
                 End If
 
                 If Not fanincl Then
                     ' Nomon (not sure how to calculate)
-                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, False, _powerfaction)
+                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, _powerfaction)
                     result += (SBEMAuxFanNoMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
 
                     'mon
-                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electricity, True, _powerfaction)
+                    _fuelfactor = GetFuelFactor(_type, Me.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, _powerfaction)
                     result += (SBEMAuxFanMon / 1000) * Me.Auxiliary(0).FuelSource.CO2Factor * _fuelfactor
                 End If
             End If

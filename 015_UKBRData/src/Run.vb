@@ -183,7 +183,7 @@ Public Class Run : Implements IXmlSerialise
 
         ' Reads the fields, not the lazy properties, so all three file sets must exist here.
         ' Project.CurrentSavingProject must be set by the caller.
-        If node.Type = XmlWrapper.WRType.Saving Then
+        If node.Type = XmlWrapper.WRType.Write Then
             'Ensure all filesets get assigned to the project's TPDx model (except at this level the source will (should!) always be the same so no need for extra checks)
             Me.TPDxSourceField = Project.CurrentSavingProject.Building.TPDxSource
             ' FileSet.Serialise does not write its parent run, so the back-references are

@@ -482,12 +482,12 @@ Partial Public Class Project
                                         ' For extract-only systems, pump energy counts only in
                                         ' zones whose heating component is a water pump. Fan
                                         ' energy counts in every zone.
-                                        If zs.ZoneHeating.ComponentType = TPDxEnums.ComponentType.PumpWater Then
+                                        If zs.ZoneHeating.ComponentType = TPDxEnums.ComponentType.Radiator Then
                                             sbemAuxPumpKWhPerM2(i + 12) += zoneAuxPumpKWhPerM2
                                         End If
                                     Else
                                         sbemAuxFanKWhPerM2(i) += zoneAuxFanKWhPerM2
-                                        If zs.ZoneHeating.ComponentType = TPDxEnums.ComponentType.PumpWater Then
+                                        If zs.ZoneHeating.ComponentType = TPDxEnums.ComponentType.Radiator Then
                                             sbemAuxPumpKWhPerM2(i) += zoneAuxPumpKWhPerM2
                                         End If
                                     End If
@@ -713,7 +713,7 @@ Partial Public Class Project
                                 Dim newsys_hvacsystem_pumppower As Double = newsys_hvacsystem.PumpConfigType.PumpPowerDensity(newsys_hvacsystem.PumpConfigType.Type, newsys_hvacsystem.HVACType.PumpPowerDataLookup(newsys_hvacsystem.HVACType.Type).ePumpPower)
 
                                 For Each zs As sysNatVentMember In newsys.Members
-                                    If zs.ZoneHeating.ComponentType = TPDxEnums.ComponentType.PumpWater Then
+                                    If zs.ZoneHeating.ComponentType = TPDxEnums.ComponentType.Radiator Then
 
                                         Dim templateZone As TPDx.Zone = zs.Zone
                                         Dim actualZone As Zone = Building.GetZoneByGUID(templateZone.GUID)
@@ -829,36 +829,34 @@ Partial Public Class Project
         For fs_i As Integer = 0 To fs.TPDxTemplate.Plantroom.FuelSources.Count - 1
             Dim tempFuelSource As FuelSource = fs.TPDxTemplate.Plantroom.FuelSources(fs_i)
 
-            ' Several fuel types feed fields with different names. CoalBIO feeds Biogas, CoalOTH
-            ' feeds Biomass, CoalRDF feeds Coal, LHV feeds LPG, and ElecGen feeds the figure
-            ' written to KWHPerM2_DISP. Any fuel type not listed is dropped. Only index 0 of each
-            ' annual series is taken.
+            ' GridDisplacedElectricity feeds the figure written to KWHPerM2_DISP. Any fuel type not
+            ' listed is dropped. Only index 0 of each annual series is taken.
             Select Case tempFuelSource.Type
-                Case TPDxEnums.FuelType.CoalANT
+                Case TPDxEnums.FuelType.Anthracite
                     kWhPerM2Anth += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.CoalBIO
+                Case TPDxEnums.FuelType.Biogas
                     kWhPerM2Biogas += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.CoalOTH
+                Case TPDxEnums.FuelType.Biomass
                     kWhPerM2Biomass += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.CoalRDF
+                Case TPDxEnums.FuelType.Coal
                     kWhPerM2Coal += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.DuelFuel
+                Case TPDxEnums.FuelType.MineralWood
                     kWhPerM2DualFuel += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.ElecGen
+                Case TPDxEnums.FuelType.GridDisplacedElectricity
                     kWhPerM2DisplacedPetrol += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.LiquidFuelOil
+                Case TPDxEnums.FuelType.FuelOil
                     kWhPerM2Oil += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.LHV
+                Case TPDxEnums.FuelType.LPG
                     kWhPerM2LPG += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.Smokeless
+                Case TPDxEnums.FuelType.ManufacturedSmokelessFuel
                     kWhPerM2Smokeless += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.Gas
+                Case TPDxEnums.FuelType.NaturalGas
                     kWhPerM2Gas += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.Electricity
+                Case TPDxEnums.FuelType.GridSuppliedElectricity
                     kWhPerM2Elect += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.DistrictHeat
+                Case TPDxEnums.FuelType.DistrictHeating
                     kWhPerM2DistrictHeat += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
-                Case TPDxEnums.FuelType.WASTE_HEAT
+                Case TPDxEnums.FuelType.WasteHeat
                     kWhPerM2WasteHeat += fs.ResultSet.ConsumptionByFuelSource(tempFuelSource, ResultTimeStepType.Annual)(0)
                 Case Else
             End Select
@@ -1095,7 +1093,7 @@ Partial Public Class Project
                                         ' per-type lookup.
                                         check2zone.VENT_SFP = -6666.0
                                         check2zone.EXH_SFP = -6666.0
-                                        check2zone.SHELL_ASSUMED = CInt(TPDxEnums.ShellAssumedType.Type1)
+                                        check2zone.SHELL_ASSUMED = CInt(ShellAssumedType.Type1)
                                         GoTo gotsys
                                     End If
                                     Select Case .Type

@@ -4,6 +4,7 @@
 Public Enum AirFlowRegulationType
     DamperControl = 0
     SpeedControl = 1
+    Optimiser = 2
 End Enum
 
 Public Enum DemandControlType
@@ -17,6 +18,7 @@ Public Enum ShellAssumedType
     NA = 0
     Yes = 1
     No = 2
+    Type1 = 3
 End Enum
 
 Public Enum enumPumpConfig
@@ -83,6 +85,12 @@ Public Enum hvacType
     Wlhp = 24
     Smss = 25
     Srcs = 26
+    NVType1 = 27
+    NVType2 = 28
+    NVType4 = 29
+    NoFan_Gravity = 30
+    NoFan_RoofMonitor = 31
+    NoFan_Other = 32
 End Enum
 
 ''' <summary>

@@ -23,4 +23,5 @@ Public Enum ResultCategoryType
     TankTemperature
     CHPCoolingConsumption
     FuelGroupDemand
+    Fans
 End Enum

@@ -40,6 +40,50 @@ Public Module tpdxEnums
         sysBaseline10 = 30
         sysFancoilGrp = 31
 
+        CENTRALHEATING = 32
+        CHILLER_PEOPLECOOLING_CHCT = 33
+        CHILLER_PEOPLECOOLING_CHCT_Both = 34
+        CHW = 35
+        ChilledBeam = 36
+        Combined = 37
+        CooledOccupiedUnheated = 38
+        Cooling = 39
+        DECENTRALISED_MECH_VENTILATION = 40
+        DehumidificationSystem = 41
+        DirectExpansion = 42
+        DuctBeam = 43
+        EvaporativeCooler = 44
+        FANCOILS = 45
+        Fan = 46
+        FanCoilPIU = 47
+        Heating = 48
+        HeatingCooled = 49
+        LocalExtract = 50
+        OpenableWindows = 51
+        REFURB_VENTILATION = 52
+        Supply = 53
+        SystemFullAir = 54
+        SystemLocalElectric = 55
+        SystemLocalFuel = 56
+        SystemSupplyExtract = 57
+        UNDERFLOOR_HEATING = 58
+        UNFlOODEDPIPESAIR = 59
+        VRF_PEOPLECOOLING = 60
+        VRF_PEOPLECOOLING_Both = 61
+        VRF_PEOPLECOOLING_CHCT = 62
+        VRF_PEOPLECOOLING_CHCT_Both = 63
+        Ventilation = 64
+        WATERLOOP_VRF = 65
+        WATERLOOP_VRF_AirToWaterHP_WLHP_VRFHP = 66
+        WATERLOOP_VRF_AirToWaterHeatPump_VRFHeatPump = 67
+        stFourPipeUnregulatedNonVAV = 68
+        stFourPipeUnregulatedVAV = 69
+        stMicroBore = 70
+        stNaturalCirculationLoops = 71
+        stPositiveRelVent = 72
+        stTwoPipeAndTwoWireCapability = 73
+        stTwoPipeUnregulatedNonVAV = 74
+        stTwoPipeUnregulatedVAV = 75
     End Enum
 
 
@@ -74,6 +118,12 @@ Public Module tpdxEnums
         DistrictHeating
         Custom
         Imported
+        Wood
+        Peat
+        StandardCharcoal
+        DualPurposeCoke
+        HighGradeCoal
+        ftMonitoredElectric
     End Enum
 
     ''' <summary>Circuit Type</summary>
@@ -124,6 +174,31 @@ Public Module tpdxEnums
         HC_HPCoolTower  'GSHP and Cooling Tower
         HC_HPDryCooler  'GSHP and Dry Cooler
         HC_HPSlinky  'GSHP and Slinky coil
+        Abs = 27
+        DirectExpansion = 28
+        HeatExchanger = 29
+        dcircBoilerPlate = 30
+        dcircLocalBasin = 31
+        dcircLocalShower = 32
+        dcircPoolEvap = 33
+        dcircTankSHW = 34
+        thccircAbsorption = 35
+        thccircDistributionHotCold = 36
+        thccircVapourCompression = 37
+        thcircDistributionExt = 38
+        thcircMainsCold = 39
+        thcircMainsHot = 40
+        thdcicrAirHPHRC = 41
+        thdcircAirHP = 42
+        thdcircBoilerTrigenCHPPort = 43
+        thdcircDistributionHotCold = 44
+        thdcircDistributionMain = 45
+        thdcircFourPipeAirHP = 46
+        thdcircFourPipeAirHPHRC = 47
+        thdcircGeothermalHP = 48
+        thdcircVRF = 49
+        thdcircVRFHRC = 50
+        thdcircWaterBodyHP = 51
     End Enum
 
     Public Enum ComponentType
@@ -151,6 +226,11 @@ Public Module tpdxEnums
         DryCooler
         ChilledBeam
         WSChiller
+        Abs
+        CuFa
+        DX
+        Pipe
+        bgrHeatPump
     End Enum
 
     Public Enum BoilerControlStrategy
@@ -203,6 +283,7 @@ Public Module tpdxEnums
     Enum InitType
         Standard
         Notional
+        fromCountry
     End Enum
 
     Enum MixingBoxType
@@ -295,6 +376,7 @@ Public Module tpdxEnums
         UKBRStudio = 1
         NPOStudio = 2
         IESVE = 3
+        VersionIndependant = 4
     End Enum
 
     '----------------------------------------------------
@@ -335,6 +417,7 @@ Public Module tpdxEnums
         Heating
         DHW
         Cooling
+        User
     End Enum
 
 

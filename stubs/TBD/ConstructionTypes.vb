@@ -11,4 +11,6 @@ Public Enum ConstructionTypes
     ctOpaque = 1
     ctGlazing = 2
     ConstructionType_Transparent = 2
+    tbdTransparentConstruction = 2
+    tbdCTYPAdvanced = 3
 End Enum

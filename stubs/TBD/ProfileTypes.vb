@@ -45,4 +45,12 @@ Public Enum ProfileTypes
     ' the names 028 uses
     ptConstant = 1
     ptYearly = 3
+    ' the names 015 uses: the gain and set-point profiles it reads (GetProfile codes) and the constant kind
+    iNone = 0
+    iSetPointMax = 1
+    iSetPointMin = 2
+    iInfiltration = 7
+    iLighting = 9
+    iPlugLoad = 12
+    CONSTANT_PROFILE = 1
 End Enum

@@ -24,4 +24,12 @@ Public Enum SurfaceType
     stPartition = 2
     ' the name 009 uses
     tbdExposed = 0
+    ' the names 015 uses
+    sTypeExternal = 0
+    tbdGround = 1
+    tbdSTYPInternal = 2
+    tbdLink = 3
+    tbdSTYPunlinked = 3
+    tbdNullLink = 4
+    tbdShade = 5
 End Enum

@@ -4,4 +4,9 @@ Public Enum ZoneGroupType
     ZoneGroupType_HVACSystemGroups = 1
     ZoneGroupType_OutputGroups = 2
     ZoneGroupType_ZoneSets = 3
+    ' the names 015 uses
+    ZoneGroups = 0
+    HVACGroups = 1
+    Output = 2
+    ZoneSets = 3
 End Enum

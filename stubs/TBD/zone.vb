@@ -27,6 +27,7 @@ Public Class zone
         Else
             icsField.Remove(ic)
         End If
+        ic.NoteZone(Me, assign)
     End Sub
 
     ''' <summary>0-based over the assigned internal conditions; Nothing past the last one.</summary>
