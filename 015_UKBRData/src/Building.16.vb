@@ -92,11 +92,11 @@ Partial Public Class Building
                                 ' "C:\Jobs\Office_notional.tbd", and only the name
                                 ' "Office_notional.tbd" is kept.
                                 Dim NotionalTBDFile As String = Replace(tSourceSet.NotionalTBD.FilePath, ".tbd", "_notional.tbd", , -1, CompareMethod.Text)
-                                Dim parts As String() = NotionalTBDFile.Split("\"c)
+                                Dim parts As String() = NotionalTBDFile.Split(IO.Path.DirectorySeparatorChar)
                                 Dim tName As String = parts(parts.Length - 1)
                                 ' The copy is written to the run folder, so the source TBD file is
                                 ' never edited here.
-                                NotionalTBDFile = Project.CurrentRun.RunDirectory & "\" & tName
+                                NotionalTBDFile = Project.CurrentRun.RunDirectory & IO.Path.DirectorySeparatorChar & tName
                                 ' Overwrite is allowed, so a rerun replaces the notional file from
                                 ' the previous run.
                                 System.IO.File.Copy(tSourceSet.NotionalTBD.FilePath, NotionalTBDFile, True)

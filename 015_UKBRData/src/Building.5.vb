@@ -75,9 +75,9 @@ Partial Public Class Building
 
                     ' Only the last "\"-separated segment is kept, so the copy always lands in the
                     ' run directory whatever folder the source came from.
-                    Dim tempArray() As String = actual_Tbd.Split("\")
+                    Dim tempArray() As String = actual_Tbd.Split(IO.Path.DirectorySeparatorChar)
                     actualTbdFileName = tempArray(tempArray.Length - 1)
-                    actual_Tbd = Project.CurrentRun.RunDirectory & "\" & actualTbdFileName
+                    actual_Tbd = Project.CurrentRun.RunDirectory & IO.Path.DirectorySeparatorChar & actualTbdFileName
 
                     part = 2003
 
@@ -128,7 +128,7 @@ Partial Public Class Building
                         Replace(sSourceSet.SourceTBD.FilePath, sSourceSet.SourceTBD.FileName, "", 1, -1, CompareMethod.Text) & bd.GetGeneralDetails.windPressureCoeffFile
                         If File.Exists(prmFilename_1) Then
                             Dim TgtFilename_1 As String = _
-                            Project.CurrentRun.RunDirectory & "\" & bd.GetGeneralDetails.windPressureCoeffFile
+                            Project.CurrentRun.RunDirectory & IO.Path.DirectorySeparatorChar & bd.GetGeneralDetails.windPressureCoeffFile
                             File.Copy(prmFilename_1, TgtFilename_1, True)
                         End If
                     End If
@@ -335,9 +335,9 @@ Partial Public Class Building
                     End If
 
                     Dim reference_Tbd As String = Replace(sSourceSet.NotionalTBD.FilePath, ".tbd", "_reference.tbd", 1, -1, CompareMethod.Text)
-                    Dim tempArray() As String = reference_Tbd.Split("\")
+                    Dim tempArray() As String = reference_Tbd.Split(IO.Path.DirectorySeparatorChar)
                     Dim referenceTbdFileName As String = tempArray(tempArray.Length - 1)
-                    reference_Tbd = Project.CurrentRun.RunDirectory & "\" & referenceTbdFileName
+                    reference_Tbd = Project.CurrentRun.RunDirectory & IO.Path.DirectorySeparatorChar & referenceTbdFileName
 
                     'copy the tbd file and add to collection
                     File.Copy(sSourceSet.NotionalTBD.FilePath, reference_Tbd, True)

@@ -40,7 +40,7 @@ Public Class FileDetails : Implements IXmlSerialise
             If FilePathField Is Nothing Then
                 Return ""
             Else
-                Return FilePathField.Split("\").Last()
+                Return FilePathField.Split(IO.Path.DirectorySeparatorChar).Last()
             End If
         End Get
     End Property
@@ -91,13 +91,13 @@ Public Class FileDetails : Implements IXmlSerialise
 
         ' Make sure that the specified base path doesn't end with "\" .
         ' If it does, just remove it. We will add it back later.
-        If BasePath.EndsWith("\") Then
+        If BasePath.EndsWith(IO.Path.DirectorySeparatorChar) Then
             BasePath = BasePath.Substring(0, BasePath.Length - 1)
         End If
 
         ' Also, make sure that the full path doesn't end with "\" .
         ' If it does, just remove it.
-        If FullPath.EndsWith("\") Then
+        If FullPath.EndsWith(IO.Path.DirectorySeparatorChar) Then
             FullPath = FullPath.Substring(0, FullPath.Length - 1)
         End If
 
@@ -110,14 +110,14 @@ Public Class FileDetails : Implements IXmlSerialise
             'Assume that there is some common path between the two, but that we are ascending
             Dim RelativePath As String = ""
             Dim strCommonPath As String = BasePath
-            Dim Index As Integer = strCommonPath.LastIndexOf("\")
+            Dim Index As Integer = strCommonPath.LastIndexOf(IO.Path.DirectorySeparatorChar)
 
             'Keep rising up the folders until we find one that is part of full path
             'This will add one ".." for every folder that is different in the base path
             While Index > 0
                 strCommonPath = strCommonPath.Substring(0, Index)
 
-                RelativePath = RelativePath & "..\"
+                RelativePath = RelativePath & ".." & IO.Path.DirectorySeparatorChar
 
                 If FullPath.IndexOf(strCommonPath) > -1 Then
 
@@ -128,12 +128,12 @@ Public Class FileDetails : Implements IXmlSerialise
                     Else
                         ' For example, c:\proj\other\x.tsd with base c:\proj\sub gives
                         ' ..\other\x.tsd.
-                        Return FullPath.Replace(strCommonPath & If(FullPath = strCommonPath, "", "\"), RelativePath)
+                        Return FullPath.Replace(strCommonPath & If(FullPath = strCommonPath, "", IO.Path.DirectorySeparatorChar), RelativePath)
                     End If
 
                 End If
 
-                Index = strCommonPath.LastIndexOf("\", strCommonPath.Length - 1)
+                Index = strCommonPath.LastIndexOf(IO.Path.DirectorySeparatorChar, strCommonPath.Length - 1)
             End While
 
             'No common path. Return the full path.

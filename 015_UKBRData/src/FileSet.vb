@@ -46,13 +46,13 @@ Public Class FileSet : Implements IXmlSerialise
         ' The getters create an empty FileDetails on demand, so FileName = "" means no file was
         ' assigned.
         If Not toCopy.TPDFile.FileName = "" Then
-            Me.TPDFile = New FileDetails(parent.RunDirectory & "\" & toCopy.TPDFile.FileName)
+            Me.TPDFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.TPDFile.FileName)
         End If
         If Not toCopy.BRUKLIMPFile.FileName = "" Then
-            Me.BRUKLIMPFile = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLIMPFile.FileName)
+            Me.BRUKLIMPFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLIMPFile.FileName)
         End If
         If Not toCopy.EPCIMPFile.FileName = "" Then
-            Me.EPCIMPFile = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCIMPFile.FileName)
+            Me.EPCIMPFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCIMPFile.FileName)
         End If
 
         'Copy all BuildingSets

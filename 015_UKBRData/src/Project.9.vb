@@ -251,7 +251,7 @@ Partial Public Class Project
         Try
             ' The directory gets a trailing backslash. If the next line throws, this assignment
             ' stays in place and False is returned.
-            FileDetails.ProjectDirectory = System.IO.Path.GetDirectoryName(strPath) & "\"
+            FileDetails.ProjectDirectory = System.IO.Path.GetDirectoryName(strPath) & IO.Path.DirectorySeparatorChar
             myProject.ProjectFile.FilePath = strPath
         Catch e As Exception
             Return False

@@ -137,18 +137,18 @@ Public Class ResultSet
         Me.FloorArea = toCopy.FloorArea
         Me.ShellAndCoreFloorArea = toCopy.ShellAndCoreFloorArea
 
-        Me.BRUKLPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLPDF.FileName)
-        Me.BRUKL2 = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKL2.FileName)
-        Me.BRUKLLOG = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLLOG.FileName)
-        Me.BRUKLERR = New FileDetails(parent.RunDirectory & "\" & toCopy.BRUKLERR.FileName)
-        Me.EquivalentSFPFile = New FileDetails(parent.RunDirectory & "\" & toCopy.EquivalentSFPFile.FileName)
+        Me.BRUKLPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLPDF.FileName)
+        Me.BRUKL2 = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKL2.FileName)
+        Me.BRUKLLOG = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLLOG.FileName)
+        Me.BRUKLERR = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.BRUKLERR.FileName)
+        Me.EquivalentSFPFile = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EquivalentSFPFile.FileName)
 
-        Me.EPCPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCPDF.FileName)
-        Me.EPCRECPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCRECPDF.FileName)
-        Me.EPCSRECPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCSRECPDF.FileName)
-        Me.EPCEPCWPDF = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCEPCWPDF.FileName)
-        Me.EPCERR = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCERR.FileName)
-        Me.EPCLOG = New FileDetails(parent.RunDirectory & "\" & toCopy.EPCLOG.FileName)
+        Me.EPCPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCPDF.FileName)
+        Me.EPCRECPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCRECPDF.FileName)
+        Me.EPCSRECPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCSRECPDF.FileName)
+        Me.EPCEPCWPDF = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCEPCWPDF.FileName)
+        Me.EPCERR = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCERR.FileName)
+        Me.EPCLOG = New FileDetails(parent.RunDirectory & IO.Path.DirectorySeparatorChar & toCopy.EPCLOG.FileName)
     End Sub
 #End Region
 
