@@ -1,0 +1,74 @@
+Imports System.Windows.Forms
+Imports UKBRData
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Projects and source TBDs made with the library's and the stand-in's own API; messages answered.</summary>
+Friend Module Helpers
+    Function TempDir() As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ukbrdata_" & Guid.NewGuid().ToString("N"))).FullName
+    End Function
+
+    ''' <summary>A new project file in dir, as 004's New command makes it.</summary>
+    Function NewProject(dir As String) As Project
+        Dim file = Path.Combine(dir, "a.tplp")
+        Dim p As New Project
+        p.myProject = p
+        p.SetFullProjectPath(file)
+        p.NewProject(file)
+        Return p
+    End Function
+
+    ''' <summary>A source TBD: one external wall, one zone group, one output zone (100 m2, 300 m3) with an
+    ''' office internal condition of the given NCM activity (holding the calendar's day type unless told not), the London weather year.</summary>
+    Function NewSourceTbd(dir As String, Optional activity As Integer = 1002, Optional withDayTypes As Boolean = True) As String
+        Dim file = Path.Combine(dir, "source.tbd")
+        Dim doc As New TBD.TBDDocument
+        doc.create(file)
+        Dim b = doc.Building
+        b.GUID = Guid.NewGuid().ToString("B")
+        Dim be = b.AddBuildingElement()
+        be.name = "External Wall"
+        be.AssignConstruction(b.AddConstruction(Nothing))
+        b.AddZoneGroup().name = "All"
+        Dim ic = b.AddIC(Nothing)
+        ic.name = "Office"
+        ic.GetInternalGain().activityID = activity
+        If withDayTypes Then ic.SetDayType(b.GetCalendar().dayTypes(1), True)
+        Dim z = b.AddZone()
+        z.name = "Office 1"
+        z.output = -1
+        z.floorArea = 100
+        z.volume = 300
+        z.AssignIC(ic, True)
+        b.AddWeatherYear().name = "London TRY"
+        Assert.True(doc.save())
+        Return file
+    End Function
+
+    Function Worker() As System.ComponentModel.BackgroundWorker
+        Return New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+    End Function
+
+    ''' <summary>Runs act; every message box that shows meanwhile is answered with the button named answer
+    ''' (else closed) and its text kept.</summary>
+    Function Answering(act As Action, Optional answer As String = "OK") As List(Of String)
+        Dim messages As New List(Of String)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick,
+            Sub()
+                For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                    messages.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                    Dim b = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = answer)
+                    If b IsNot Nothing Then b.PerformClick() Else f.Close()
+                Next
+            End Sub
+        t.Start()
+        Try
+            act()
+        Finally
+            t.Stop()
+        End Try
+        Return messages
+    End Function
+End Module
