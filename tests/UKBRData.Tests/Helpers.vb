@@ -58,7 +58,8 @@ Friend Module Helpers
         AddHandler t.Tick,
             Sub()
                 For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-                    messages.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                    Dim texts = f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))
+                    messages.Add(f.Text & ": " & String.Join(" ", texts))
                     Dim b = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = answer)
                     If b IsNot Nothing Then b.PerformClick() Else f.Close()
                 Next
@@ -70,5 +71,36 @@ Friend Module Helpers
             t.Stop()
         End Try
         Return messages
+    End Function
+End Module
+
+Friend Module Runs
+    ''' <summary>A project in a new folder with the source TBD imported and a new run made current, as 004's
+    ''' generation start makes it (Runs\Run1 in the project folder).</summary>
+    Function ImportedProjectWithRun(ByRef dir As String) As Project
+        dir = TempDir()
+        Dim p = NewProject(dir)
+        Dim src = NewSourceTbd(dir)
+        Assert.True(p.Building.LoadSourceSet(src, False, Worker()))
+        ' the HVAC model's zones, as 004's import thread adds them after the source set
+        If p.Building.TPDxSource Is Nothing Then p.Building.TPDxSource = New TPDx.Model
+        Dim sz = p.Building.SourceSets(0).Zones(0)
+        Dim tz As New TPDx.Zone(sz.Name, 300, 100)
+        tz.GUID = sz.GUID
+        p.Building.TPDxSource.Zones.Add(tz)
+        Dim r As New Run(p)
+        Dim runDir = Path.Combine(dir, "runs", "run1")
+        Directory.CreateDirectory(runDir)
+        r.RunDirectory = runDir
+        p.Runs.Add(r)
+        p.CurrentRun = r
+        Return p
+    End Function
+
+    ''' <summary>A worker that keeps the progress it is sent (code: state).</summary>
+    Function RecordingWorker(log As List(Of String)) As System.ComponentModel.BackgroundWorker
+        Dim w = Worker()
+        AddHandler w.ProgressChanged, Sub(s, e) log.Add(e.ProgressPercentage & ": " & If(TypeOf e.UserState Is Collection, String.Join("/", CType(e.UserState, Collection).Cast(Of Object)()), CStr(e.UserState)))
+        Return w
     End Function
 End Module
