@@ -19,4 +19,42 @@ Public Class GenerationTests
         Assert.Equal("NCM Design Day", doc.Building.GetHeatingDesignDay(0).name)
         p.CloseProject()
     End Sub
+    ''' <summary>004's TBD generation task for the notional building: the notional TBD in the run folder.</summary>
+    <Fact>
+    Public Sub GenerateNotional_WritesTheNotionalTbdIntoTheRun()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        Dim log As New List(Of String)
+        Dim ok As Boolean
+        Dim msgs = Answering(Sub() ok = p.Building.GenerateNotional(p.Building.SourceSets(0), RecordingWorker(log), 0, Nothing))
+        Assert.True(ok, String.Join(Environment.NewLine, log.Concat(msgs)))
+        Assert.Empty(msgs)
+        Dim bs = Assert.Single(p.CurrentRun.NotionalFileSet.BuildingSet)
+        Dim doc As New TBD.TBDDocument
+        Assert.True(doc.openReadOnly(bs.TBDFile.FilePath))
+        Dim names = Enumerable.Range(0, 100).Select(Function(i) doc.Building.GetBuildingElement(i)).TakeWhile(Function(e) e IsNot Nothing).Select(Function(e) e.name)
+        Assert.Contains("Notional External Wall 1", names)
+        p.CloseProject()
+    End Sub
+
+    ''' <summary>004's TBD generation task for the reference building: made from the notional TBD.</summary>
+    <Fact>
+    Public Sub GenerateReference_WritesTheReferenceTbdFromTheNotional()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        Dim log As New List(Of String)
+        Dim ok As Boolean
+        Dim msgs = Answering(Sub()
+                                 ok = p.Building.GenerateNotional(p.Building.SourceSets(0), RecordingWorker(log), 0, Nothing) AndAlso
+                                      p.Building.GenerateReference(p.Building.SourceSets(0), RecordingWorker(log))
+                             End Sub)
+        Assert.True(ok, String.Join(Environment.NewLine, log.Concat(msgs)))
+        Assert.Empty(msgs)
+        Dim bs = Assert.Single(p.CurrentRun.ReferenceFileSet.BuildingSet)
+        Assert.EndsWith("_reference.tbd", bs.TBDFile.FilePath)
+        Dim doc As New TBD.TBDDocument
+        Assert.True(doc.openReadOnly(bs.TBDFile.FilePath))
+        Assert.Equal("NCM Design Day", doc.Building.GetHeatingDesignDay(0).name)
+        p.CloseProject()
+    End Sub
 End Class
