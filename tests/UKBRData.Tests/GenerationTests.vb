@@ -11,7 +11,7 @@ Public Class GenerationTests
         Dim ok As Boolean
         Dim msgs = Answering(Sub() ok = p.Building.GenerateActual(p.Building.SourceSets(0), RecordingWorker(log)))
         Assert.True(ok, String.Join(Environment.NewLine, log.Concat(msgs)))
-        Assert.Empty(msgs)
+        NoMessages(msgs)
         Dim bs = Assert.Single(p.CurrentRun.ActualFileSet.BuildingSet)
         Assert.True(File.Exists(bs.TBDFile.FilePath))
         Dim doc As New TBD.TBDDocument
@@ -28,7 +28,7 @@ Public Class GenerationTests
         Dim ok As Boolean
         Dim msgs = Answering(Sub() ok = p.Building.GenerateNotional(p.Building.SourceSets(0), RecordingWorker(log), 0, Nothing))
         Assert.True(ok, String.Join(Environment.NewLine, log.Concat(msgs)))
-        Assert.Empty(msgs)
+        NoMessages(msgs)
         Dim bs = Assert.Single(p.CurrentRun.NotionalFileSet.BuildingSet)
         Dim doc As New TBD.TBDDocument
         Assert.True(doc.openReadOnly(bs.TBDFile.FilePath))
@@ -49,7 +49,7 @@ Public Class GenerationTests
                                       p.Building.GenerateReference(p.Building.SourceSets(0), RecordingWorker(log))
                              End Sub)
         Assert.True(ok, String.Join(Environment.NewLine, log.Concat(msgs)))
-        Assert.Empty(msgs)
+        NoMessages(msgs)
         Dim bs = Assert.Single(p.CurrentRun.ReferenceFileSet.BuildingSet)
         Assert.EndsWith("_reference.tbd", bs.TBDFile.FilePath)
         Dim doc As New TBD.TBDDocument

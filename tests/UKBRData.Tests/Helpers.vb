@@ -104,3 +104,9 @@ Friend Module Runs
         Return w
     End Function
 End Module
+
+Friend Module Checks
+    Sub NoMessages(msgs As List(Of String))
+        Assert.True(msgs.Count = 0, String.Join(Environment.NewLine, msgs))
+    End Sub
+End Module

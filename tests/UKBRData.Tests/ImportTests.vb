@@ -9,7 +9,7 @@ Public Class ImportTests
         Dim tbd = NewSourceTbd(dir)
         Dim ok As Boolean
         Dim msgs = Answering(Sub() ok = p.Building.LoadSourceSet(tbd, False, Worker()))
-        Assert.Empty(msgs)
+        NoMessages(msgs)
         Assert.True(ok)
         Dim ss = Assert.Single(p.Building.SourceSets)
         Dim z = Assert.Single(ss.Zones)
