@@ -259,7 +259,7 @@ Public Class BRUKL
         Dim iErrorCount As Integer = 0
 
         ' CodeBase is a URI, so Uri.LocalPath turns it into a file system path.
-        strBRUKLPath = Path.Combine(New Uri(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath, "BRUKL")
+        strBRUKLPath = Path.Combine(IO.Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).LocalPath), "BRUKL")
 
         strBRUKLFile = Path.Combine(strBRUKLPath, "brukl.exe")
         strCommand = " /I " & Chr(34) & Path.Combine(FileDetails.ProjectDirectory, "BRUKL.ini") & Chr(34)

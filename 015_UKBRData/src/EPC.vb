@@ -219,18 +219,18 @@ Public Class EPC
         Dim oEPCShell As String
         Dim oEPCParams As String
         Dim iRetry As Integer = 0
-        ' CodeBase is a file URI, and LocalPath turns it into a Windows path. EPCgen is therefore
+        ' CodeBase is a file URI, and LocalPath turns it into a local path. EPCgen is therefore
         ' looked for beside this assembly, not in the working directory.
-        Dim strAppPath As String = New Uri(Path.GetDirectoryName(
-   System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath
+        Dim strAppPath As String = Path.GetDirectoryName(New Uri(
+   System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).LocalPath)
 
         If Not (strAppPath.EndsWith("\") Or strAppPath.EndsWith("/")) Then
-            strAppPath = strAppPath & "\"
+            strAppPath = strAppPath & Path.DirectorySeparatorChar
         End If
 
-        ' The folder keeps a trailing backslash, so appending the exe name gives, for example,
+        ' The folder keeps a trailing separator, so appending the exe name gives, for example,
         ' "C:\App\EPCgen\EPCgen.exe".
-        EPCGenPath = Path.Combine(strAppPath, "EPCgen\")
+        EPCGenPath = Path.Combine(strAppPath, "EPCgen" & Path.DirectorySeparatorChar)
 
         oEPCShell = EPCGenPath & "EPCgen.exe"
 

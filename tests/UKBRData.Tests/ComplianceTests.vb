@@ -1,0 +1,74 @@
+Imports UKBRData
+
+Public Class ComplianceTests
+    Private Shared Function ActualWithModel(ByRef dir As String) As Project
+        Dim p = SimulatedActual(dir)
+        Dim fs = p.CurrentRun.ActualFileSet
+        fs.TPDFile.FilePath = Path.Combine(p.CurrentRun.RunDirectory, "source_actual.tpd")
+        NoMessages(Answering(Sub()
+                                 fs.RetrieveTSDData(Worker())
+                                 p.Building.PrepareActualTPDx(fs, Worker())
+                             End Sub))
+        ' the plant simulation's fan energy, 0.1 every hour on grid electricity, and the grid electricity of
+        ' lighting and equipment, as 004's results parse adds them
+        Dim elec As New TPDx.FuelSource(TPDx.tpdxEnums.FuelType.GridSuppliedElectricity)
+        Dim fan As New ResultItem With {.HourlyValues = Enumerable.Repeat(0.1F, 8760).ToArray(), .ComponentType = ResultComponentType.Fan, .FuelSource = elec}
+        fs.ResultSet.Auxiliary.Add(fan)
+        For Each li In fs.ResultSet.Lighting.Concat(fs.ResultSet.Equipment)
+            li.FuelSource = elec
+        Next
+        Return p
+    End Function
+
+    ''' <summary>004's TPD results task, actual building: UpdateActualBRUKLData fills the BRUKL container
+    ''' (compliance header; the actual building's floor area, each zone counted by its system's multiplicity).</summary>
+    <Fact>
+    Public Sub UpdateActualBRUKLData_FillsTheActualBuildingData()
+        Dim dir As String = Nothing
+        Dim p = ActualWithModel(dir)
+        NoMessages(Answering(Sub() p.UpdateActualBRUKLData(p.CurrentRun.ActualFileSet)))
+        Assert.Equal("TAS", p.BRUKLData.Compliance.COMPLIANCE)
+        Assert.Equal(epcAnalysis.ACTUAL, p.BRUKLData.Building_DataActual.ANALYSIS)
+        Assert.Equal(200.0, CDbl(p.BRUKLData.Building_DataActual.AREA), 3)
+        p.CloseProject()
+    End Sub
+
+    ''' <summary>004's finalise step: CreateBRUKL writes the BRUKL input next to the TPD and the ini naming it;
+    ''' brukl.exe (an outside Windows program) is not here, which the run reports.</summary>
+    <Fact>
+    Public Sub CreateBRUKL_WritesTheInputAndIni()
+        Dim dir As String = Nothing
+        Dim p = ActualWithModel(dir)
+        Dim fs = p.CurrentRun.ActualFileSet
+        Dim msgs = Answering(Sub()
+                                 p.UpdateActualBRUKLData(fs)
+                                 p.CreateBRUKL(fs, False)
+                             End Sub)
+        Assert.Equal(Path.Combine(p.CurrentRun.RunDirectory, "source_actual_brukl.inp"), fs.BRUKLIMPFile.FilePath)
+        Dim inp = File.ReadAllText(fs.BRUKLIMPFile.FilePath)
+        Assert.Contains("""CHECK5"" = CHECK5", inp)
+        Dim ini = File.ReadAllLines(Path.Combine(dir, "BRUKL.ini"))
+        Assert.Equal(fs.BRUKLIMPFile.FilePath, ini(1))
+        Assert.Equal({"Error: BRUKL not found, cannot proceed."}, msgs.Select(Function(m) m.Trim()).ToArray())
+        p.CloseProject()
+    End Sub
+
+    ''' <summary>004's finalise step: CreateEPC writes the EPC input (*_epc.inp); running EPCgen.exe (an outside
+    ''' Windows program, not here) then fails.</summary>
+    <Fact>
+    Public Sub CreateEPC_WritesTheEpcInput()
+        Dim dir As String = Nothing
+        Dim p = ActualWithModel(dir)
+        Dim fs = p.CurrentRun.ActualFileSet
+        Dim failure As Exception = Nothing
+        Dim msgs = Answering(Sub()
+                                 p.UpdateActualEPCData(fs)
+                                 failure = Record.Exception(Sub() p.CreateEPC(fs))
+                             End Sub)
+        NoMessages(msgs)
+        Assert.IsType(Of FileNotFoundException)(failure)
+        Assert.True(File.Exists(fs.EPCIMPFile.FilePath))
+        Assert.EndsWith("_epc.inp", fs.EPCIMPFile.FilePath)
+        p.CloseProject()
+    End Sub
+End Class
