@@ -87,7 +87,9 @@ Friend Module Runs
         Dim sz = p.Building.SourceSets(0).Zones(0)
         Dim tz As New TPDx.Zone(sz.Name, 300, 100)
         tz.GUID = sz.GUID
-        p.Building.TPDxSource.Zones.Add(tz)
+        For Each sm In p.Building.TPDxSetups
+            sm.Zones.Add(tz)
+        Next
         Dim r As New Run(p)
         Dim runDir = Path.Combine(dir, "runs", "run1")
         Directory.CreateDirectory(runDir)

@@ -30,3 +30,30 @@ Public Class ProjectFileTests
         opened.CloseProject()
     End Sub
 End Class
+
+Public Class ProjectExportTests
+    ''' <summary>004's export: Project.Export writes "&lt;file&gt;2013", a zip whose "database" entry is the project as
+    ''' XML (version 5), with the imported source set and no runs.</summary>
+    <Fact>
+    Public Sub Export_WritesTheZippedXmlCopy()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        p.Description = "Office block"
+        p.SaveProject(True)
+        Dim file = p.ProjectFile.FilePath
+        Dim msgs = Answering(Sub() p.Export(file))
+        NoMessages(msgs)
+        Dim xml As System.Xml.Linq.XDocument
+        Using zip = Ionic.Zip.ZipFile.Read(file & "2013")
+            Using s = zip("database").OpenReader()
+                xml = System.Xml.Linq.XDocument.Load(s)
+            End Using
+        End Using
+        Assert.Equal("UKBrData", xml.Root.Name.LocalName)
+        Assert.Equal("5", xml.Root.Element("Version").Value)
+        Dim text = xml.ToString()
+        Assert.Contains("Office block", text)
+        Assert.Contains("Office 1", text)
+        Assert.DoesNotContain("run1", text)
+    End Sub
+End Class
