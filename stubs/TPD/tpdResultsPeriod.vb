@@ -11,7 +11,7 @@ Public Enum tpdResultsPeriod
     rpMonthly = 2
     tpdMonthly = 2
     tpdResultsMonth = 2
-    tpdResultsAnnual = 3
+    tpdResultsAnnual = 0 ' its one caller (015) reads hours 1 to 8760 under this name
     tpdResultsPeriodAnnual = 3
     ResultsPeriodAnnual = 3
     pdANNUAL = 3

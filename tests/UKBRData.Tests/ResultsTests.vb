@@ -4,11 +4,17 @@ Friend Module Simulated
     ''' <summary>An imported project whose zone is served by a natural ventilation system (multiplicity 2) heated by a boiler and its hot water from another, the
     ''' actual TBD generated and the results document of its simulation written (lighting gain 1.5 and
     ''' equipment gain 0.25 every hour; a heat loss of 2000 on the NCM design day), as 004's generation leaves it before the results task.</summary>
-    Function SimulatedActual(ByRef dir As String) As Project
+    Function SimulatedActual(ByRef dir As String, Optional makeOther As Func(Of TPDx.HVACSystem) = Nothing) As Project
         TPDx.Model.ForceClient(TPDx.tpdxEnums.LaunchClientType.UKBRStudio)
         Dim p = ImportedProjectWithRun(dir)
         Dim tz = p.Building.TPDxSource.Zones(0)
         Dim sys As New TPDx.sysNatVent
+        If makeOther IsNot Nothing Then
+            Dim other = makeOther()
+            ' another kind of system serving the zone, alone
+            other.AddZone(tz)
+            p.Building.TPDxSource.Systems.Add(other)
+        Else
         sys.AddZone(tz)
         sys.Multiplicity = 2
         p.Building.TPDxSource.Systems.Add(sys)
@@ -26,6 +32,7 @@ Friend Module Simulated
         p.Building.TPDxSource.Plantroom.DHWGroups.Add(dg)
         p.Building.TPDxSource.Plantroom.Circuits.Add(dcirc)
         tz.DHWGroup = dg
+        End If
         Assert.Empty(Answering(Sub() Assert.True(p.Building.GenerateActual(p.Building.SourceSets(0), Worker()))))
 
         Dim tsdPath = Path.Combine(p.CurrentRun.RunDirectory, "source_actual.tsd")
