@@ -57,3 +57,26 @@ Public Class ProjectExportTests
         Assert.DoesNotContain("run1", text)
     End Sub
 End Class
+
+Public Class ProjectPathTests
+    ''' <summary>File paths are kept relative to the project's folder, so a project moved with its files finds
+    ''' them in the new place.</summary>
+    <Fact>
+    Public Sub MovedProject_FindsItsSourceTbdBesideIt()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        p.SaveProject(True)
+        p.CloseProject()
+        Dim moved = Path.Combine(TempDir(), "moved")
+        Directory.Move(dir, moved)
+
+        Dim q As New Project
+        q.myProject = q
+        q.SetFullProjectPath(Path.Combine(moved, "a.tplp"))
+        Dim opened = q.OpenProject(Path.Combine(moved, "a.tplp"))
+        Assert.Equal(Path.Combine(moved, "source.tbd"), opened.Building.SourceSets(0).SourceTBD.FilePath)
+        Assert.True(File.Exists(opened.Building.SourceSets(0).SourceTBD.FilePath))
+        Assert.Equal(Path.Combine(moved, "runs", "run1"), opened.CurrentRun.RunDirectory)
+        opened.CloseProject()
+    End Sub
+End Class
