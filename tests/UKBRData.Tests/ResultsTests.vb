@@ -110,4 +110,29 @@ Public Class TPDxModelTests
         Assert.Equal(p.Building.TPDxSource.Zones(0).GUID, Assert.Single(sys.Zones).GUID)
         p.CloseProject()
     End Sub
+
+    ''' <summary>004's TPD generation task, reference building (after its TBD and simulation): every served zone gets the reference fan-coil
+    ''' system, fed by grid electricity and natural gas.</summary>
+    <Fact>
+    Public Sub PrepareReferenceTPDx_GivesTheZoneTheReferenceFancoil()
+        Dim dir As String = Nothing
+        Dim p = SimulatedActual(dir)
+        Dim fs = p.CurrentRun.ReferenceFileSet
+        NoMessages(Answering(Sub()
+                                 Assert.True(p.Building.GenerateNotional(p.Building.SourceSets(0), Worker(), 0, Nothing))
+                                 Assert.True(p.Building.GenerateReference(p.Building.SourceSets(0), Worker()))
+                             End Sub))
+        ' the reference building's simulation results: the same as the actual one's here
+        Dim tsd = Path.Combine(p.CurrentRun.RunDirectory, "source_notional_reference.tsd")
+        File.Copy(p.CurrentRun.ActualFileSet.BuildingSet(0).TSDFiles(0).FilePath, tsd)
+        fs.BuildingSet(0).TSDFiles.Add(New FileDetails(tsd))
+        Dim model As TPDx.Model = Nothing
+        NoMessages(Answering(Sub() model = p.Building.PrepareReferenceTPDx(fs, Worker())))
+        Dim sys = Assert.Single(model.Systems)
+        Assert.IsType(Of TPDx.sysFancoil)(sys)
+        Assert.Equal("Reference", sys.Name)
+        Assert.Equal(2, sys.Multiplicity)
+        Assert.Equal({TPDx.tpdxEnums.FuelType.GridSuppliedElectricity, TPDx.tpdxEnums.FuelType.NaturalGas}, model.Plantroom.FuelSources.Select(Function(f) f.Type).ToArray())
+        p.CloseProject()
+    End Sub
 End Class
