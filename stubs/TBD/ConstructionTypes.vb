@@ -13,4 +13,6 @@ Public Enum ConstructionTypes
     ConstructionType_Transparent = 2
     ' the name 030 uses (a light construction, as against a heavy one)
     ctLight = 3
+    tbdTransparentConstruction = 2
+    tbdCTYPAdvanced = 3
 End Enum

@@ -30,4 +30,11 @@ Public Enum SurfaceType
     INTERNAL_ADIABATIC = 4
     CONSTRAINED = 12
     stRoof = 13
+    ' the names 015 uses
+    sTypeExternal = 0
+    tbdGround = 1
+    tbdSTYPInternal = 2
+    tbdSTYPunlinked = 3
+    tbdNullLink = 4
+    tbdShade = 5
 End Enum

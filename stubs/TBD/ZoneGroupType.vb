@@ -8,4 +8,9 @@ Public Enum ZoneGroupType
     HeatingMechanical = 5
     CoolingMechanical = 6
     HeatGain = 7
+    ' the names 015 uses
+    ZoneGroups = 0
+    HVACGroups = 1
+    Output = 2
+    ZoneSets = 3
 End Enum

@@ -1,0 +1,82 @@
+Imports UKBRData
+
+Public Class ProjectFileTests
+    Private Shared Function TempPath(name As String) As String
+        Dim d = Path.Combine(Path.GetTempPath(), "ukbrdata_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return Path.Combine(d, name)
+    End Function
+
+    ''' <summary>New project as 004's New command makes it, saved, closed and opened again.</summary>
+    <Fact>
+    Public Sub NewSaveOpen_KeepsTheProjectData()
+        Dim file = TempPath("a.tplp")
+        Dim p As New Project
+        p.myProject = p
+        p.SetFullProjectPath(file)
+        p.NewProject(file)
+        p.Description = "Office block"
+        p.SaveProject(True)
+        p.CloseProject()
+        Assert.True(IO.File.Exists(file))
+
+        Dim q As New Project
+        q.myProject = q
+        q.SetFullProjectPath(file)
+        Dim opened = q.OpenProject(file)
+        Assert.NotNull(opened)
+        Assert.Equal("Office block", opened.Description)
+        Assert.False(opened.DoReImport)
+        opened.CloseProject()
+    End Sub
+End Class
+
+Public Class ProjectExportTests
+    ''' <summary>004's export: Project.Export writes "&lt;file&gt;2013", a zip whose "database" entry is the project as
+    ''' XML (version 5), with the imported source set and no runs.</summary>
+    <Fact>
+    Public Sub Export_WritesTheZippedXmlCopy()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        p.Description = "Office block"
+        p.SaveProject(True)
+        Dim file = p.ProjectFile.FilePath
+        Dim msgs = Answering(Sub() p.Export(file))
+        NoMessages(msgs)
+        Dim xml As System.Xml.Linq.XDocument
+        Using zip = Ionic.Zip.ZipFile.Read(file & "2013")
+            Using s = zip("database").OpenReader()
+                xml = System.Xml.Linq.XDocument.Load(s)
+            End Using
+        End Using
+        Assert.Equal("UKBrData", xml.Root.Name.LocalName)
+        Assert.Equal("5", xml.Root.Element("Version").Value)
+        Dim text = xml.ToString()
+        Assert.Contains("Office block", text)
+        Assert.Contains("Office 1", text)
+        Assert.DoesNotContain("run1", text)
+    End Sub
+End Class
+
+Public Class ProjectPathTests
+    ''' <summary>File paths are kept relative to the project's folder, so a project moved with its files finds
+    ''' them in the new place.</summary>
+    <Fact>
+    Public Sub MovedProject_FindsItsSourceTbdBesideIt()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        p.SaveProject(True)
+        p.CloseProject()
+        Dim moved = Path.Combine(TempDir(), "moved")
+        Directory.Move(dir, moved)
+
+        Dim q As New Project
+        q.myProject = q
+        q.SetFullProjectPath(Path.Combine(moved, "a.tplp"))
+        Dim opened = q.OpenProject(Path.Combine(moved, "a.tplp"))
+        Assert.Equal(Path.Combine(moved, "source.tbd"), opened.Building.SourceSets(0).SourceTBD.FilePath)
+        Assert.True(File.Exists(opened.Building.SourceSets(0).SourceTBD.FilePath))
+        Assert.Equal(Path.Combine(moved, "runs", "run1"), opened.CurrentRun.RunDirectory)
+        opened.CloseProject()
+    End Sub
+End Class
