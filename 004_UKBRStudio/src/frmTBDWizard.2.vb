@@ -32,8 +32,6 @@ Partial Public Class frmTBDWizard
     Dim pnlLighting As New pnlLightEdit(Me)
     Dim pnlInfiltration As New pnlInfEdit(Me)
 
-    Private Property UValueThread As BackgroundWorker = New BackgroundWorker()
-
     ''' <summary>
     ''' Starts at -1, outside any valid column index.
     ''' </summary>

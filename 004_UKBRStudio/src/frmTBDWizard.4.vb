@@ -51,7 +51,7 @@ Partial Public Class frmTBDWizard
 
         Next
     End Sub
-    Private WithEvents UValueThread As BackgroundWorker
+    Private WithEvents UValueThread As New BackgroundWorker
     Private WithEvents importTBDObject As ImportTBDThread
 
     Private Sub WizardForm1_PageShown(sender As Object,

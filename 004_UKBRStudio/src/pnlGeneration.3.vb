@@ -6,58 +6,6 @@ Imports System.Threading
 Partial Public Class pnlGeneration
     Inherits System.Windows.Forms.UserControl
 
-    ''' <summary>
-    ''' Shows one node per queued task under its stage folder; the tree's model is rebuilt on every
-    ''' PopulateTree.
-    ''' </summary>
-    Friend WithEvents tvwTasks As EDSL.Controls.Tree.TreeViewAdv
-    Friend WithEvents imgs As System.Windows.Forms.ImageList
-    Friend WithEvents imgProgGreen As System.Windows.Forms.ImageList
-    Friend WithEvents imgProgBlu As System.Windows.Forms.ImageList
-    Friend WithEvents imgProgOrange As System.Windows.Forms.ImageList
-    Friend WithEvents radNew As System.Windows.Forms.RadioButton
-    Friend WithEvents cmbExistingRun As System.Windows.Forms.ComboBox
-    Friend WithEvents chkActGenTbd As System.Windows.Forms.CheckBox
-    Friend WithEvents chkActGenSys As System.Windows.Forms.CheckBox
-    Friend WithEvents chkRefGenDoc As System.Windows.Forms.CheckBox
-    Friend WithEvents chkActSimTbd As System.Windows.Forms.CheckBox
-    Friend WithEvents chkActSimSys As System.Windows.Forms.CheckBox
-    Friend WithEvents chkActGenDoc As System.Windows.Forms.CheckBox
-    Friend WithEvents chkNotGenTbd As System.Windows.Forms.CheckBox
-    Friend WithEvents chkNotSimTbd As System.Windows.Forms.CheckBox
-    Friend WithEvents chkNotGenSys As System.Windows.Forms.CheckBox
-    Friend WithEvents chkNotSimSys As System.Windows.Forms.CheckBox
-    Friend WithEvents chkNotGenDoc As System.Windows.Forms.CheckBox
-    Friend WithEvents chkRefSimSys As System.Windows.Forms.CheckBox
-    Friend WithEvents chkRefGenSys As System.Windows.Forms.CheckBox
-    Friend WithEvents chkRefSimTbd As System.Windows.Forms.CheckBox
-    Friend WithEvents chkRefGenTbd As System.Windows.Forms.CheckBox
-    Friend WithEvents cmbSourceSets As System.Windows.Forms.ComboBox
-    Friend WithEvents chkActRes As CheckBox
-    Friend WithEvents chkNotRes As CheckBox
-    Friend WithEvents chkRefRes As CheckBox
-
-    ' Holds all delegates added to the tasks, so they can eventually be removed
-    Dim delegates As Collection
-
-    ''' <summary>
-    ''' While True, toggling radNew still changes CurrentRun but does not rebuild the stages or the
-    ''' task tree.
-    ''' </summary>
-    Private bUpdating As Boolean
-
-    Dim genModel As EDSL.Controls.Tree.TreeModel
-
-    ''' <summary>
-    ''' Every queued task of the current tree. They are disposed and cleared on each rebuild, so a
-    ''' task never outlives the tree it was built for.
-    ''' </summary>
-    Dim tasks As Collection(Of generationObject)
-
-    ''' <summary>
-    ''' One report generator is shared by every task of a build and replaced on each rebuild.
-    ''' </summary>
-    Dim rptGen As pnlReports
 
     ''' <summary>
     ''' Fills the scope list. Item values are positions in Building.SourceSets, and PopulateTree

@@ -270,17 +270,6 @@ Partial Public Class pnlReports
     End Sub
 
 #Region "Event Handlers"
-    ''' <summary>
-    ''' Send signal to the main form to return to the previous layout
-    ''' </summary>
-    Private Sub btnReturn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnReturn.Click
-        MainForm.ReturnToResults()
-    End Sub
-
-
-    Private Sub btnLighting_Click(sender As Object, e As EventArgs) Handles btnLighting.Click
-        Call MainForm.ReimportLightingFile()
-    End Sub
 #End Region
 
 End Class
