@@ -287,7 +287,7 @@ Partial Public Class frmTBDWizard
 
     Friend Class LightingZoneNode
         Inherits Node
-        Private zoneField As Zone
+        Private zoneField As UKBRData.Zone
 
         ''' <summary>
         ''' This constructor leaves the zone unset, so every display property throws until Zone
@@ -301,17 +301,17 @@ Partial Public Class frmTBDWizard
         ''' The zone must not be Nothing. Its name becomes the node text and the zone itself
         ''' becomes the tag.
         ''' </summary>
-        Public Sub New(ByVal _zone As Zone)
+        Public Sub New(ByVal _zone As UKBRData.Zone)
             zoneField = _zone
             Text = _zone.Name
             Tag = _zone
         End Sub
 
-        Public Property Zone() As Zone
+        Public Property Zone() As UKBRData.Zone
             Get
                 Return zoneField
             End Get
-            Set(value As Zone)
+            Set(value As UKBRData.Zone)
                 Me.zoneField = value
             End Set
         End Property

@@ -167,6 +167,8 @@ Public Module HelperObjects
         Actual
         Notional
         Reference
+        Unknown
+        Finalise
     End Enum
     Public Enum GenerationState
         None
@@ -187,6 +189,8 @@ Public Module HelperObjects
         TPDGenerate
         TPDSimulate
         GenDoc
+        Prepare
+        Finalise
     End Enum
 
     ''' <summary>

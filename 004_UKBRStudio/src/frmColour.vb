@@ -32,7 +32,7 @@ Public Class frmColour
 
             Case 1 ' Output Group
                 For Each ss As SourceSet In frmMain.myProject.Building.SourceSets
-                    For Each zn As ZoneGroup In ss.ZoneGroups
+                    For Each zn As UKBRData.ZoneGroup In ss.ZoneGroups
                         If zn.ZoneGroupType = 2 Then
                             model.Nodes.Add(New ColourNode With {.Text = zn.Name,
                                                          .Num = zn.Zones.Count, .Tag = zn})
@@ -103,7 +103,7 @@ Public Class frmColour
                     Next
                 Case 1 ' Output Group
                     For Each cn As ColourNode In model.Nodes
-                        Dim og As ZoneGroup = cn.Tag
+                        Dim og As UKBRData.ZoneGroup = cn.Tag
                         If Not og Is Nothing Then
                             For Each zn As UKBRData.Zone In og.Zones
                                 dicCol.Add(zn.GUID, cn.GetColour)

@@ -116,4 +116,58 @@ Public Class frmPdfExport
     End Sub
 #End Region
 
+#Region " Report Numbers "
+    ''' <summary>
+    ''' A FileNode's BuildingType: the report group pnlReports.PrepareReport selects on (1 to 3 one
+    ''' building set, 4 the comparison of the sets).
+    ''' </summary>
+    Public Enum BuildingType
+        Actual_Building = 1
+        Notional_Building = 2
+        Reference_Building = 3
+        Part_L = 4
+    End Enum
+
+    ''' <summary>
+    ''' A FileNode's ReportType: the report number PrepareReport selects on within its group (0: no
+    ''' report). The document types (BRUKL, EPC, SFP) are opened as files by frmMain and never reach
+    ''' PrepareReport.
+    ''' </summary>
+    Public Enum ReportType
+        Cat_U = 1
+        Fuel_usage = 2
+        Annual_demand = 3
+        Annual_consumption = 4
+        Monthly_demand = 5
+        Monthly_consumption = 6
+        Hourly_demand = 7
+        Hourly_consumption = 8
+        AnnualCO2eEmissions = 9
+        Criterion_3_Check = 30
+        RenewableSummary = 40
+        CO2_Emissions = 3
+        Tabular_Results = 6
+        BrukL = 201
+        BruklPdf = 202
+        Bruk_l2 = 203
+        BruklErr = 204
+        BruklLog = 205
+        EquivalentSFP = 206
+        EpcDoc = 207
+        EpcEPCWPDF = 208
+        EpcErr = 209
+        EpcLog = 210
+        EpcRec = 211
+    End Enum
+
+    ''' <summary>
+    ''' The project-wide reports, passed as both group and type (PrepareReport's negative numbers).
+    ''' </summary>
+    Public Enum Constants
+        SI_Input_Summary = -1
+        SI_System_Summary = -2
+        Zone_and_System_Assignments = -3
+    End Enum
+#End Region
+
 End Class

@@ -1,7 +1,6 @@
 Imports System
 Imports UKBRData
 Imports System.Environment
-Imports TAS3D = TAS3D_AUTO.TASAUTO
 Imports System.Math
 
 Partial Public Class frmTBDWizard

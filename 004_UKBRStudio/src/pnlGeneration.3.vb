@@ -292,7 +292,7 @@ Partial Public Class pnlGeneration
 
         ' Add the building-continuing stage dependencies
         For Each t In tasks
-            Dim disposableDel As generationObject.GenerationStageEndedDelegate
+            Dim disposableDel As generationObject.WindowProcDelegate
             t.State = GenerationState.Queued
             disposableDel = t.Hook()
             ' Collected so the delegate returned by Hook can be removed later.

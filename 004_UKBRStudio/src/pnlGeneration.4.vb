@@ -40,7 +40,7 @@ Partial Public Class pnlGeneration
         ' Automated tests skip the dialog; otherwise cancelling it stops generation before the
         ' worker starts.
         If Not frmMain.AutomatedTest AndAlso pl.Count > 0 Then
-            Dim frm As Form = New frmProcesses(pl, False)
+            Dim frm As Form = New frmProcessesOLD(New Collection(Of Process)(pl), False, "")
             cancel = frm.ShowDialog = DialogResult.Cancel
         End If
         If cancel Then

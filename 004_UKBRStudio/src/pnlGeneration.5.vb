@@ -275,4 +275,13 @@ Partial Public Class pnlGeneration
         SetHighlight(sender)
     End Sub
 
+    ''' <summary>
+    ''' Starts a new hover group: clears chkHighlighted and highlights the given check box (none for
+    ''' Nothing). The label cases add their boxes to the group after this call.
+    ''' </summary>
+    Private Sub SetHighlight(ByVal chk As Object)
+        chkHighlighted.Clear()
+        If TypeOf chk Is CheckBox Then CType(chk, CheckBox).Tag.DoHighlight(True)
+    End Sub
+
 End Class
