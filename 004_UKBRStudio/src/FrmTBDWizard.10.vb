@@ -198,7 +198,7 @@ Partial Public Class frmTBDWizard
                 Dim returnStr As String = ""
 
                 Select Case buildFileTypeField
-                    Case BuildFileType.actual
+                    Case BuildFileType.Design
                         returnStr = "Actual"
                     Case BuildFileType.notional
                         returnStr = "Notional"
@@ -223,7 +223,7 @@ Partial Public Class frmTBDWizard
             Get
                 Dim returnstr As String = "-"
                 Select Case buildFileTypeField
-                    Case BuildFileType.actual
+                    Case BuildFileType.Design
                         ' Only the actual building uses the entered permeability. Notional and
                         ' reference use the fixed values 5 and 10, and any other type shows
                         ' "-".
@@ -241,7 +241,7 @@ Partial Public Class frmTBDWizard
             Get
                 Dim returnstr As String = "-"
                 Select Case buildFileTypeField
-                    Case BuildFileType.actual
+                    Case BuildFileType.Design
                         ' The notional and reference rows must pass the same fixed
                         ' permeabilities (5 and 10) as GetAirPermeability, so that the two
                         ' columns of each row describe the same case.
@@ -655,7 +655,7 @@ Partial Public Class frmTBDWizard
         lvwUValues.Items.Clear()
         lvwUValuesIreland.Items.Clear()
         Select Case bld.Country
-            Case CountryType.EnglandWales, CountryType.Scotland
+            Case CountryType.EnglandAndWales, CountryType.Scotland
                 lvwUValues.Visible = True
                 lvwUValuesIreland.Visible = False
                 Label10.Visible = True
@@ -680,16 +680,16 @@ Partial Public Class frmTBDWizard
                 UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.roof, col)
                 AddUValueItem(UObj, "Roof", "0.25", "0.35", 0.25, 0.35)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.window, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.Windows, col)
                 AddUValueItem(UObj, "Windows***, roof windows, and rooflights", "2.2", "3.3", 2.2, 3.3)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.personnel_door, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.PedestrianDoors, col)
                 AddUValueItem(UObj, "Personnel doors", "2.2", "3", 2.2, 3.0)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.vehicle_door, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessDoors, col)
                 AddUValueItem(UObj, "Vehicle access doors", "1.5", "4", 1.5, 4.0)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.high_usage_entrance_door, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.HighUsageEntranceDoors, col)
                 AddUValueItem(UObj, "High usage entrance doors", "3.5", "6", 3.5, 6.0)
             Case CountryType.NorthernIreland
                 lvwUValues.Visible = True
@@ -714,13 +714,13 @@ Partial Public Class frmTBDWizard
                         UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.roof, col)
                         AddUValueItem(UObj, "Roof", "0.25", "0.35", 0.25, 0.35)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.window, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.Windows, col)
                         AddUValueItem(UObj, "Windows***, roof windows, and rooflights", "2.2", "3.3", 2.2, 3.3)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.personnel_door, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.PedestrianDoors, col)
                         AddUValueItem(UObj, "Personnel doors", "2.2", "3.3", 2.2, 3.3)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.vehicle_door, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessDoors, col)
                         AddUValueItem(UObj, "Vehicle access doors", "1.5", "1.5", 1.5, 1.5)
 
 
@@ -737,13 +737,13 @@ Partial Public Class frmTBDWizard
                         UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.roof, col)
                         AddUValueItem(UObj, "Roof", "0.16***", "0.35", 0.16, 0.35)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.window, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.Windows, col)
                         AddUValueItem(UObj, "Windows***, roof windows, and rooflights", "1.8", "3.3", 1.8, 3.3)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.personnel_door, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.PedestrianDoors, col)
                         AddUValueItem(UObj, "Personnel doors", "1.8", "3.3", 1.8, 3.3)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.vehicle_door, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessDoors, col)
                         AddUValueItem(UObj, "Vehicle access doors", "1.5", "1.5", 1.5, 1.5)
 
                     Case BuildingCategoryType.other
@@ -760,20 +760,20 @@ Partial Public Class frmTBDWizard
                         UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.roof, col)
                         AddUValueItem(UObj, "Roof", "0.16", "0.35", 0.16, 0.35)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.window, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.Windows, col)
                         AddUValueItem(UObj, "Windows***, roof windows, and rooflights", "1.8", "3.3", 1.8, 3.3)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.personnel_door, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.PedestrianDoors, col)
                         AddUValueItem(UObj, "Personnel doors", "1.8", "3.3", 1.8, 3.3)
 
-                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.vehicle_door, col)
+                        UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessDoors, col)
                         AddUValueItem(UObj, "Vehicle access doors", "1.5", "1.5", 1.5, 1.5)
 
                     ' An unrecognised building category leaves the list empty and keeps the
                     ' footnote text from the previous fill.
                     Case Else : Exit Sub
                 End Select
-            Case CountryType.Ireland
+            Case CountryType.RepublicOfIreland
                 lvwUValues.Visible = False
                 ' Label10 to Label12 are shown and hidden together with the UK list.
                 lvwUValuesIreland.Visible = True
@@ -794,21 +794,21 @@ Partial Public Class frmTBDWizard
                 UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.roof, col)
                 AddUValueItemIreland(UObj, "Roofs", "0.25", 0.25)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.window, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.Windows, col)
                 ' These rows pass "-" and 0 because this table sets no maximum for them.
                 AddUValueItemIreland(UObj, "Windows, roof windows, and rooflights", "-", 0)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.personnel_door, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.PedestrianDoors, col)
                 AddUValueItemIreland(UObj, "Personnel doors", "-", 0)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.vehicle_door, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.VehicleAccessDoors, col)
                 AddUValueItemIreland(UObj, "Vehicle access & similar large doors", "-", 0)
 
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.high_usage_entrance_door, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.HighUsageEntranceDoors, col)
                 AddUValueItemIreland(UObj, "High usage entrance doors", "-", 0)
 
                 ' U Calc Ireland XS formula = 0.24 + 0.19 * total volume / total area of all elements
-                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.all_elements_weighted, col)
+                UObj = bld.WeightedUValueByType(Functions.WeightedUValueObjType.AllElements, col)
                 ' Worked example: a total volume of 3000 m3 over a total element area of 1500
                 ' m2 gives 0.24 + 0.19 * 3000 / 1500 = 0.24 + 0.38 = 0.62.
                 Dim XS As Single = (0.24 + 0.19 * bld.TotalVolume / UObj.TotalArea)

@@ -33,7 +33,7 @@ Public Class frmEditRecommendation
         Dim sPayback As UKBRData.epcPayBack = CType(CType(cmbPayback.SelectedItem, ComboItem).EnumValue, UKBRData.epcPayBack)
         ' The years box only applies to a known payback. While hidden, btnOK_Click ignores its
         ' text and stores 0.
-        If (sPayback = UKBRData.epcPayBack.unknown_paybackx) Then
+        If (sPayback = UKBRData.epcPayBack.UNKNOWN) Then
             lblPaybackYears.Visible = False
             txtPaybackYears.Visible = False
         Else
@@ -89,7 +89,7 @@ Public Class frmEditRecommendation
         RecommendationToEdit.CO2_SAVE_POUND_SC = UKBRData.epcSC.Unknown
         RecommendationToEdit.PAY_BACK = CType(CType(Me.cmbPayback.SelectedItem, ComboItem).EnumValue, UKBRData.epcPayBack)
         RecommendationToEdit.PAY_BACK_SC = UKBRData.epcSC.Unknown
-        If (RecommendationToEdit.PAY_BACK = UKBRData.epcPayBack.unknown_paybackx) Then
+        If (RecommendationToEdit.PAY_BACK = UKBRData.epcPayBack.UNKNOWN) Then
             ' PAY_BACK_NUM is 0 whenever payback is Unknown, even if years were typed before
             ' switching to Unknown.
             RecommendationToEdit.PAY_BACK_NUM = 0
@@ -187,7 +187,7 @@ Public Class frmEditRecommendation
         Next
 
         PopulatePaybackCombo()
-        Dim _Payback As UKBRData.epcPayBack = UKBRData.epcPayBack.unknown_paybackx
+        Dim _Payback As UKBRData.epcPayBack = UKBRData.epcPayBack.UNKNOWN
         If (Not IsNothing(RecommendationToEdit)) Then _Payback = RecommendationToEdit.PAY_BACK
         For idx As Integer = 0 To cmbPayback.Items.Count - 1
             If (CType(cmbPayback.Items(idx), ComboItem).EnumValue = CType(_Payback, Integer)) Then
@@ -200,7 +200,7 @@ Public Class frmEditRecommendation
 
         ' Years are shown from the record only for a known payback. Otherwise the box starts at
         ' "0", which is also what btnOK_Click stores for Unknown.
-        If (Not IsNothing(RecommendationToEdit) AndAlso RecommendationToEdit.PAY_BACK <> UKBRData.epcPayBack.unknown_paybackx) Then
+        If (Not IsNothing(RecommendationToEdit) AndAlso RecommendationToEdit.PAY_BACK <> UKBRData.epcPayBack.UNKNOWN) Then
             txtPaybackYears.Text = RecommendationToEdit.PAY_BACK_NUM.ToString
         Else
             txtPaybackYears.Text = "0"
@@ -217,16 +217,16 @@ Public Class frmEditRecommendation
 
     Private Sub PopulateCategoryCombo()
         cmbCategory.Items.Clear()
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.heating_window, "Heating"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.cooling_window, "Cooling"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.hotWater_window, "Hot Water"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.lighting_window, "Lighting"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.renewables_window, "Renewables"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.overheating_window, "Overheating"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.envelope_window, "Envelope"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.fuelSwitching_window, "Fuel Switching"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.auxiliary_window, "Auxiliary"))
-        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.other_window, "Other"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Heating, "Heating"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Cooling, "Cooling"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.HotWater, "Hot Water"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Lighting, "Lighting"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Renewables, "Renewables"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Overheating, "Overheating"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Envelope, "Envelope"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.FuelSwitching, "Fuel Switching"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Auxiliary, "Auxiliary"))
+        cmbCategory.Items.Add(New ComboItem(UKBRData.epcRecommendationType.Other, "Other"))
     End Sub
 
     Private Sub PopulateTextCombo()
@@ -234,7 +234,7 @@ Public Class frmEditRecommendation
         ' This throws if no category is selected, so callers must select one first.
         Dim category As UKBRData.epcRecommendationType = CType(CType(cmbCategory.SelectedItem, ComboItem).EnumValue, UKBRData.epcRecommendationType)
         Select Case category
-            Case UKBRData.epcRecommendationType.heating_window
+            Case UKBRData.epcRecommendationType.Heating
                 '22 -29
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa2HuaExpand, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa2HuaExpand)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa2bHuaZoneControl, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa2bHuaZoneControl)))
@@ -244,18 +244,18 @@ Public Class frmEditRecommendation
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa2fBoilerControls, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa2fBoilerControls)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa2gHeatingControls, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa2gHeatingControls)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa2hWarmAirControls, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa2hWarmAirControls)))
-            Case UKBRData.epcRecommendationType.cooling_window
+            Case UKBRData.epcRecommendationType.Cooling
                 '1 - 3
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa3eChillerUpgrade, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa3eChillerUpgrade)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa3tfLodsAirCooling, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa3tfLodsAirCooling)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa3ghLodsDehumidification, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa3ghLodsDehumidification)))
-            Case UKBRData.epcRecommendationType.hotWater_window
+            Case UKBRData.epcRecommendationType.HotWater
                 '4 - 7
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa4aLodsHeatExchange, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa4aLodsHeatExchange)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa4bLodsPipeInsulation, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa4bLodsPipeInsulation)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa4cLodsRecirculation, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa4cLodsRecirculation)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa4dLodsAcuCooling, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa4dLodsAcuCooling)))
-            Case UKBRData.epcRecommendationType.lighting_window
+            Case UKBRData.epcRecommendationType.Lighting
                 '30 - 36
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oaNaSpaceHeating, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oaNaSpaceHeating)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oaNaSpaceCooling, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oaNaSpaceCooling)))
@@ -264,17 +264,17 @@ Public Class frmEditRecommendation
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oaNaHighEffSpaceHeating, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oaNaHighEffSpaceHeating)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oaNaHighEffSpaceCooling, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oaNaHighEffSpaceCooling)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oaNaHighEffHotWater, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oaNaHighEffHotWater)))
-            Case UKBRData.epcRecommendationType.renewables_window
+            Case UKBRData.epcRecommendationType.Renewables
                 '38 - 42
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa6aOtherRenewablePower, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa6aOtherRenewablePower)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa6bOtherRenewableHeating, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa6bOtherRenewableHeating)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa6cRoofMPV, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa6cRoofMPV)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa6fGroundSource3zoneHP, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa6fGroundSource3zoneHP)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa6gAirSource3zoneHP, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa6gAirSource3zoneHP)))
-            Case UKBRData.epcRecommendationType.overheating_window
+            Case UKBRData.epcRecommendationType.Overheating
                 '37
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa37bAuditDomesticHighTemperatures, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa37bAuditDomesticHighTemperatures)))
-            Case UKBRData.epcRecommendationType.envelope_window
+            Case UKBRData.epcRecommendationType.Envelope
                 '8 - 15
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7aFloor, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7aFloor)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7bExtWall, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7bExtWall)))
@@ -284,7 +284,7 @@ Public Class frmEditRecommendation
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7fWall, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7fWall)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7gZeroCarbon, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7gZeroCarbon)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7hZeroCarbon, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7hZeroCarbon)))
-            Case UKBRData.epcRecommendationType.fuelSwitching_window
+            Case UKBRData.epcRecommendationType.FuelSwitching
                 '16 - 21
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7iElecTariffLow, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7iElecTariffLow)))
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7iElecTariffMedium, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7iElecTariffMedium)))
@@ -294,9 +294,9 @@ Public Class frmEditRecommendation
                 cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oa7lFuelSwitchOtherTariffs, UKBRData.Functions.RecommendationCodeToString(UKBRData.epcRecommendationCode.oa7lFuelSwitchOtherTariffs)))
             ' Auxiliary and Other get no standard texts. Only the user-defined entry appended
             ' below is offered.
-            Case UKBRData.epcRecommendationType.auxiliary_window
+            Case UKBRData.epcRecommendationType.Auxiliary
                 'NA
-            Case UKBRData.epcRecommendationType.other_window
+            Case UKBRData.epcRecommendationType.Other
                 'NA
         End Select
         ' Always added last. cmbCategory_SelectedIndexChanged relies on the last item being the
@@ -330,10 +330,10 @@ Public Class frmEditRecommendation
 
     Public Sub PopulatePaybackCombo()
         cmbPayback.Items.Clear()
-        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.long_paybackx, "Long"))
-        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.medium_paybackx, "Medium"))
-        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.short_paybackx, "Short"))
-        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.unknown_paybackx, "Unknown"))
+        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.epcLONG, "Long"))
+        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.MEDIUM, "Medium"))
+        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.epcSHORT, "Short"))
+        cmbPayback.Items.Add(New ComboItem(UKBRData.epcPayBack.UNKNOWN, "Unknown"))
     End Sub
 
     Private Sub cmbCategory_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCategory.SelectedIndexChanged

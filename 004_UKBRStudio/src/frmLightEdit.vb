@@ -127,8 +127,8 @@ Public Class frmLightEdit
                     txtLightingEfficacy.Text = selZone.LampEfficacy
                     txtLightingEfficacy.ReadOnly = False
                 Else
-                    Dim EffacyNo As String = LampTypeEfficacyLookup(selZone.LampType, LitType.SideLit)
-                    Dim EffacyTop As String = LampTypeEfficacyLookup(selZone.LampType, LitType.TopLit)
+                    Dim EffacyNo As String = LampTypeEfficacyLookup(selZone.LampType, LitType.Side_Lit)
+                    Dim EffacyTop As String = LampTypeEfficacyLookup(selZone.LampType, LitType.Roof_Lit)
                     Dim TextStr As String = EffacyNo & " No/Side lit, " & EffacyTop & " Top lit"
                     txtLightingEfficacy.Text = TextStr
                     txtLightingEfficacy.ReadOnly = True
@@ -383,8 +383,8 @@ Public Class frmLightEdit
             txtLightingEfficacy.ReadOnly = False
             Exit Sub
         End If
-        Dim EffacyNo As String = LampTypeEfficacyLookup(cmbItm.EnumValue, LitType.SideLit)
-        Dim EffacyTop As String = LampTypeEfficacyLookup(cmbItm.EnumValue, LitType.TopLit)
+        Dim EffacyNo As String = LampTypeEfficacyLookup(cmbItm.EnumValue, LitType.Side_Lit)
+        Dim EffacyTop As String = LampTypeEfficacyLookup(cmbItm.EnumValue, LitType.Roof_Lit)
         Dim TextStr As String = EffacyNo & " No/Side lit, " & EffacyTop & " Top lit"
         txtLightingEfficacy.Text = TextStr
         txtLightingEfficacy.ReadOnly = True

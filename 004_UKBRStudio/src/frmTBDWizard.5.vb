@@ -625,48 +625,48 @@ Partial Public Class frmTBDWizard
     ''' Each menu item passes one BuildingElementType to UpdateBEType; Unassigned uses beUnknown.
     ''' </summary>
     Private Sub mnuBEWalls_Click(sender As Object, e As EventArgs) Handles mnuBEWalls.Click
-        UpdateBEType(BuildingElementType.beWall)
+        UpdateBEType(BuildingElementType.ExternalWalls)
     End Sub
     Private Sub mnuBECurtainWall_Click(sender As Object, e As EventArgs) Handles mnuBECurtainWall.Click
-        UpdateBEType(BuildingElementType.beCurtainWall)
+        UpdateBEType(BuildingElementType.CurtainWalling)
     End Sub
     Private Sub mnuBEWin_Click(sender As Object, e As EventArgs) Handles mnuBEWin.Click
-        UpdateBEType(BuildingElementType.beWindow)
+        UpdateBEType(BuildingElementType.Windows)
     End Sub
     Private Sub mnuBEFloors_Click(sender As Object, e As EventArgs) Handles mnuBEFloors.Click
-        UpdateBEType(BuildingElementType.beFloor)
+        UpdateBEType(BuildingElementType.ExposedAndGroundFloors)
     End Sub
     Private Sub mnuBERoof_Click(sender As Object, e As EventArgs) Handles mnuBERoof.Click
-        UpdateBEType(BuildingElementType.beRoof)
+        UpdateBEType(BuildingElementType.Roof)
     End Sub
     Private Sub mnuBERooflights_Click(sender As Object, e As EventArgs) Handles mnuBERooflights.Click
-        UpdateBEType(BuildingElementType.beRooflight)
+        UpdateBEType(BuildingElementType.Rooflights)
     End Sub
     Private Sub mnuBERoofWin_Click(sender As Object, e As EventArgs) Handles mnuBERoofWin.Click
-        UpdateBEType(BuildingElementType.beRoofWindow)
+        UpdateBEType(BuildingElementType.RoofWindows)
     End Sub
     Private Sub mnuBEIntWalls_Click(sender As Object, e As EventArgs) Handles mnuBEIntWalls.Click
-        UpdateBEType(BuildingElementType.beInternalWall)
+        UpdateBEType(BuildingElementType.InternalWalls)
     End Sub
     Private Sub mnuBEIntWin_Click(sender As Object, e As EventArgs) Handles mnuBEIntWin.Click
-        UpdateBEType(BuildingElementType.beInternalWindow)
+        UpdateBEType(BuildingElementType.InternalWindows)
     End Sub
     Private Sub mnuBEIntFloors_Click(sender As Object, e As EventArgs) Handles mnuBEIntFloors.Click
-        UpdateBEType(BuildingElementType.beInternalFloor)
+        UpdateBEType(BuildingElementType.InternalFloors)
     End Sub
     Private Sub mnuBEPedDoors_Click(sender As Object, e As EventArgs) Handles mnuBEPedDoors.Click
-        UpdateBEType(BuildingElementType.bePedestrianDoor)
+        UpdateBEType(BuildingElementType.PedestrianDoors)
     End Sub
     Private Sub mnuBEDisplayWin_Click(sender As Object, e As EventArgs) Handles mnuBEDisplayWin.Click
-        UpdateBEType(BuildingElementType.beDisplayWindow)
+        UpdateBEType(BuildingElementType.DisplayWindows)
     End Sub
     Private Sub mnuBEVehAccDoors_Click(sender As Object, e As EventArgs) Handles mnuBEVehAccDoors.Click
-        UpdateBEType(BuildingElementType.beVehicleAccess)
+        UpdateBEType(BuildingElementType.VehicleAccessDoors)
     End Sub
     Private Sub mnuBEHUEDoors_Click(sender As Object, e As EventArgs) Handles mnuBEHUEDoors.Click
-        UpdateBEType(BuildingElementType.beHighUsageEntranceDoor)
+        UpdateBEType(BuildingElementType.HighUsageEntranceDoors)
     End Sub
     Private Sub mnuBEUnassigned_Click(sender As Object, e As EventArgs) Handles mnuBEUnassigned.Click
-        UpdateBEType(BuildingElementType.beUnknown)
+        UpdateBEType(BuildingElementType.Unassigned)
     End Sub
 End Class

@@ -511,17 +511,17 @@ Partial Public Class frmTBDWizard
             infUKBRNode = New frmTBDWizard.InfiltrationNode
             infUKBRNode.SourceSet = ss
             infUKBRNode.Tag = ss
-            infUKBRNode.BuildingType = BuildFileType.ActualEPC
+            infUKBRNode.BuildingType = BuildFileType.Design
             UKBRNode.Nodes.Add(infUKBRNode)
             infUKBRNode = New frmTBDWizard.InfiltrationNode
             infUKBRNode.SourceSet = ss
             infUKBRNode.Tag = ss
-            infUKBRNode.BuildingType = BuildFileType.NotionalBR
+            infUKBRNode.BuildingType = BuildFileType.Notional
             UKBRNode.Nodes.Add(infUKBRNode)
             infUKBRNode = New frmTBDWizard.InfiltrationNode
             infUKBRNode.SourceSet = ss
             infUKBRNode.Tag = ss
-            infUKBRNode.BuildingType = BuildFileType.ReferenceBR
+            infUKBRNode.BuildingType = BuildFileType.Reference
             UKBRNode.Nodes.Add(infUKBRNode)
         Next
 

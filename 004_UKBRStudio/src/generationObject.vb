@@ -620,7 +620,7 @@ Public Class generationObject
             ' Iterates backwards so that removing an item does not skip the one after it.
             For i As Integer = rs.Demand.Count - 1 To 0 Step -1
                 Dim di As DemandItem = rs.Demand(i)
-                If Not (di.type = DemandType.equip Or di.type = DemandType.light) Then rs.Demand.Remove(di)
+                If Not (di.type = DemandType.Equipment Or di.type = DemandType.Lighting) Then rs.Demand.Remove(di)
             Next
 
             For Each li In rs.Lighting
@@ -659,13 +659,13 @@ Public Class generationObject
                         ' with a DHW-generator component. All other electric groups count as
                         ' auxiliary. A name containing "Monitored" marks the result as monitored.
                         If grp.Name.EndsWith("Direct Electric") Then
-                            d = New DemandItem(DemandType.heat)
+                            d = New DemandItem(DemandType.Heating)
                             d.ComponentType = ResultComponentType.dhwgen
                             ri.ComponentType = ResultComponentType.dhwgen
                             If grp.Name.Contains("Monitored") Then ri.HVACMonitoring = True
                             rs.Heating.Add(ri)
                         Else
-                            d = New DemandItem(DemandType.aux)
+                            d = New DemandItem(DemandType.Auxiliary)
                             d.ComponentType = ResultComponentType.auxiliary
                             ri.ComponentType = ResultComponentType.auxiliary
                             rs.Auxiliary.Add(ri)
@@ -675,7 +675,7 @@ Public Class generationObject
                     Case TPDx.ResultCategoryType.PLANTBOILER_GROUP
                         ri.ComponentType = ResultComponentType.gensystem
                         rs.Auxiliary.Add(ri)
-                        Dim d As New DemandItem(DemandType.aux)
+                        Dim d As New DemandItem(DemandType.Auxiliary)
                         d.ComponentType = ResultComponentType.gensystem
                         d.HourlyValues = result.Values
                         rs.Demand.Add(d)
@@ -699,9 +699,9 @@ Public Class generationObject
                         Dim dt As DemandType
                         Select Case result.Type
                             Case TPDx.ResultCategoryType.EXTHEAT_GAIN
-                                dt = DemandType.heat
+                                dt = DemandType.Heating
                             Case TPDx.ResultCategoryType.EXTHEAT_LOAD
-                                dt = DemandType.cool
+                                dt = DemandType.Cooling
                             Case TPDx.ResultCategoryType.CVHC_SOURCE
                                 dt = DemandType.cvhc
                         End Select

@@ -103,8 +103,8 @@ Public Class pnlLightEdit
         cmbDaylightControl.Items.Clear()
         cmbDaylightControl.Items.Add(New ComboItem(DaylightControlType.none, DaylightControlToString(DaylightControlType.none)))
         cmbDaylightControl.Items.Add(New ComboItem(DaylightControlType.manual, DaylightControlToString(DaylightControlType.manual)))
-        cmbDaylightControl.Items.Add(New ComboItem(DaylightControlType.photoelectricswitching, DaylightControlToString(DaylightControlType.photoelectricswitching)))
-        cmbDaylightControl.Items.Add(New ComboItem(DaylightControlType.photoelectricdimming, DaylightControlToString(DaylightControlType.photoelectricdimming)))
+        cmbDaylightControl.Items.Add(New ComboItem(DaylightControlType.PhotocellOnOff, DaylightControlToString(DaylightControlType.PhotocellOnOff)))
+        cmbDaylightControl.Items.Add(New ComboItem(DaylightControlType.PhotocellDimming, DaylightControlToString(DaylightControlType.PhotocellDimming)))
 
         cmbLampType.Items.Clear()
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.userdefined, ZoneLampTypeToString(ZoneLampType.userdefined)))
@@ -174,9 +174,9 @@ Public Class pnlLightEdit
                     bDLCNone = True
                 Case DaylightControlType.manual
                     bDLCMan = True
-                Case DaylightControlType.photoelectricdimming
+                Case DaylightControlType.PhotocellDimming
                     bDLCPhotoDim = True
-                Case DaylightControlType.photoelectricswitching
+                Case DaylightControlType.PhotocellOnOff
                     bDLCPhotoSwitch = True
             End Select
 
@@ -212,8 +212,8 @@ Public Class pnlLightEdit
                 ' Built-in lamp types show the looked-up efficacies for both lit types as
                 ' read-only text.
                 txtLightingEfficacy.ReadOnly = True
-                Dim efficacyNOLit As String = LampTypeEfficacyLookup(z.LampType, LitType.nolit)
-                Dim efficacyTOPLit As String = LampTypeEfficacyLookup(z.LampType, LitType.toplit)
+                Dim efficacyNOLit As String = LampTypeEfficacyLookup(z.LampType, LitType.No_Lit)
+                Dim efficacyTOPLit As String = LampTypeEfficacyLookup(z.LampType, LitType.Roof_Lit)
                 Dim text As String = efficacyNOLit & " No/Side lit, " & efficacyTOPLit & " Top lit"
                 CheckSetTextBox(txtLightingEfficacy, text)
             End If
@@ -392,8 +392,8 @@ Public Class pnlLightEdit
                 Next
                 txtLightingEfficacy.ReadOnly = False
             Else
-                Dim efficacyNOLit As String = LampTypeEfficacyLookup(item1.EnumValue, LitType.nolit)
-                Dim efficacyTOPLit As String = LampTypeEfficacyLookup(item1.EnumValue, LitType.toplit)
+                Dim efficacyNOLit As String = LampTypeEfficacyLookup(item1.EnumValue, LitType.No_Lit)
+                Dim efficacyTOPLit As String = LampTypeEfficacyLookup(item1.EnumValue, LitType.Roof_Lit)
                 Dim text As String = efficacyNOLit & " No/Side lit, " & efficacyTOPLit & " Top lit"
                 txtLightingEfficacy.Text = text
                 txtLightingEfficacy.ReadOnly = True
@@ -536,8 +536,8 @@ Public Class pnlLightEdit
             Select Case CType(cmbDaylightControl.SelectedItem, ComboItem).EnumValue
                 Case DaylightControlType.manual
                     mode = 2
-                Case DaylightControlType.photoelectricdimming,
-                        DaylightControlType.photoelectricswitching
+                Case DaylightControlType.PhotocellDimming,
+                        DaylightControlType.PhotocellOnOff
                     mode = 3
                 Case Else
                     mode = 1
@@ -658,7 +658,7 @@ Public Class pnlLightEdit
         Select Case CType(cmbDaylightControl.SelectedItem, ComboItem).EnumValue
             Case DaylightControlType.manual
                 txtMinPercent.Text = "0"
-            Case DaylightControlType.photoelectricdimming
+            Case DaylightControlType.PhotocellDimming
                 If ckbBackSpaceSensor.Checked Then
                     txtMinPercent.Text = 0
                     txtMinPercent.ReadOnly = True
@@ -666,7 +666,7 @@ Public Class pnlLightEdit
                     txtMinPercent.Text = 50
                     txtMinPercent.ReadOnly = True
                 End If
-            Case DaylightControlType.photoelectricswitching
+            Case DaylightControlType.PhotocellOnOff
                 If ckbBackSpaceSensor.Checked Then
                     txtMinPercent.Text = "0"
                     txtMinPercent.ReadOnly = True
@@ -839,14 +839,14 @@ Public Class pnlLightEdit
                             Exit Sub
                         End If
                     End If
-                Case DaylightControlType.photoelectricswitching, DaylightControlType.photoelectricdimming
+                Case DaylightControlType.PhotocellOnOff, DaylightControlType.PhotocellDimming
 
 
                     ' Dimming gets a minimum illuminance of 0. Switching gets the zone's target
                     ' illuminance.
-                    If z.DaylightControl = DaylightControlType.photoelectricdimming Then
+                    If z.DaylightControl = DaylightControlType.PhotocellDimming Then
                         z.MinIlluminance = 0
-                    ElseIf z.DaylightControl = DaylightControlType.photoelectricswitching Then
+                    ElseIf z.DaylightControl = DaylightControlType.PhotocellOnOff Then
                         z.MinIlluminance = z.TargetIlluminance
                     End If
 

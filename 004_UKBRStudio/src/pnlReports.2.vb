@@ -46,7 +46,7 @@ Partial Public Class pnlReports
                 ' The three door types fall into the empty first Case and are skipped. Every other
                 ' weighted U-value type, including any type added later, is listed.
                 Select Case uValue.Type
-                    Case UKBRData.Functions.WeightedUValueObjType.PedestrianDoor, UKBRData.Functions.WeightedUValueObjType.VehicleDoor, UKBRData.Functions.WeightedUValueObjType.HighUsageDoor
+                    Case UKBRData.Functions.WeightedUValueObjType.PedestrianDoors, UKBRData.Functions.WeightedUValueObjType.VehicleAccessDoors, UKBRData.Functions.WeightedUValueObjType.HighUsageEntranceDoors
                     Case Else
                         ReportView.AddDataSourceItem(3, uValue)
                 End Select
@@ -1138,7 +1138,7 @@ Partial Public Class pnlReports
                                     d_objEPCEnergyUse.Heating += (r_d.AnnualValue / 1000)
                                 Case DemandType.Cooling
                                     d_objEPCEnergyUse.Cooling += (r_d.AnnualValue / 1000)
-                                Case DemandType.DomesticHotWater
+                                Case DemandType.DHW
                                     d_objEPCEnergyUse.DHW += (r_d.AnnualValue / 1000)
                                 Case DemandType.Lighting
                                     d_objEPCEnergyUse.Lighting += (r_d.AnnualValue / 1000)
@@ -1355,7 +1355,7 @@ Partial Public Class pnlReports
                                         d_objEPCEnergyUse.Heating += (r_d.MonthlyValues(month - 1) / 1000)
                                     Case DemandType.Cooling
                                         d_objEPCEnergyUse.Cooling += (r_d.MonthlyValues(month - 1) / 1000)
-                                    Case DemandType.DomesticHotWater
+                                    Case DemandType.DHW
                                         d_objEPCEnergyUse.DHW += (r_d.MonthlyValues(month - 1) / 1000)
                                     Case DemandType.Lighting
                                         d_objEPCEnergyUse.Lighting += (r_d.MonthlyValues(month - 1) / 1000)
@@ -1554,7 +1554,7 @@ Partial Public Class pnlReports
                                         d_objEPCEnergyUse.Heating += (r_d.HourlyValues(hour - 1))
                                     Case DemandType.Cooling
                                         d_objEPCEnergyUse.Cooling += (r_d.HourlyValues(hour - 1))
-                                    Case DemandType.DomesticHotWater
+                                    Case DemandType.DHW
                                         d_objEPCEnergyUse.DHW += (r_d.HourlyValues(hour - 1))
                                     Case DemandType.Lighting
                                         d_objEPCEnergyUse.Lighting += (r_d.HourlyValues(hour - 1))
@@ -2550,7 +2550,7 @@ Partial Public Class pnlReports
                                         d_objDemand.Heating += (r_d.AnnualValue / 1000)
                                     Case DemandType.Cooling
                                         d_objDemand.Cooling += (r_d.AnnualValue / 1000)
-                                    Case DemandType.DomesticHotWater
+                                    Case DemandType.DHW
                                         d_objDemand.DHW += (r_d.AnnualValue / 1000)
                                     Case DemandType.Lighting
                                         d_objDemand.Lighting += (r_d.AnnualValue / 1000)
@@ -2791,7 +2791,7 @@ Partial Public Class pnlReports
                                                 dHeating += r_d.AnnualValue / 1000
                                             Case DemandType.Cooling
                                                 dCooling += r_d.AnnualValue / 1000
-                                            Case DemandType.DomesticHotWater
+                                            Case DemandType.DHW
                                                 dDHW += r_d.AnnualValue / 1000
                                             Case DemandType.Lighting
                                                 dLighting += r_d.AnnualValue / 1000
@@ -2911,7 +2911,7 @@ Partial Public Class pnlReports
                                                     dMonthHeating += r_d.MonthlyValues(iMonth - 1) / 1000
                                                 Case DemandType.Cooling
                                                     dMonthCooling += r_d.MonthlyValues(iMonth - 1) / 1000
-                                                Case DemandType.DomesticHotWater
+                                                Case DemandType.DHW
                                                     dMonthDHW += r_d.MonthlyValues(iMonth - 1) / 1000
                                                 Case DemandType.Lighting
                                                     dMonthLighting += r_d.MonthlyValues(iMonth - 1) / 1000
