@@ -289,7 +289,7 @@ Class ImportTBDThread
                         i = 0
                         tzg = CType((tbdDoc.Building), TBD.IBuilding).GetzoneGroup(i)
                         While Not tzg Is Nothing
-                            If CType(tzg, TBD.IZoneGroup).type = zoneGroupType.zgHVAC Then
+                            If CType(tzg, TBD.IZoneGroup).type = TBD.ZoneGroupType.zgHVAC Then
                                 Dim nextSystem As TPDx.HVACSystem = SystemIntelligentGuess(CType(tzg, TBD.IZoneGroup).name)
                                 ' A name with no recognised keyword gives sysOccupiedUnheated, and
                                 ' that case is not reported.

@@ -7,6 +7,7 @@ Public Enum ZoneGroupType
     ' the names 015 uses
     ZoneGroups = 0
     HVACGroups = 1
+    zgHVAC = 1
     Output = 2
     ZoneSets = 3
 End Enum
