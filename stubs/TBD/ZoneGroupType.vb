@@ -10,4 +10,9 @@ Public Enum ZoneGroupType
     zgHVAC = 1
     Output = 2
     ZoneSets = 3
+    ' the names 004's zone group filter uses
+    LivingType = 0
+    NonLivingType = 1
+    SmallZone = 2
+    Tower = 3
 End Enum
