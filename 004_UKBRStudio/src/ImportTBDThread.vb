@@ -293,7 +293,7 @@ Class ImportTBDThread
                                 Dim nextSystem As TPDx.HVACSystem = SystemIntelligentGuess(CType(tzg, TBD.IZoneGroup).name)
                                 ' A name with no recognised keyword gives sysOccupiedUnheated, and
                                 ' that case is not reported.
-                                If nextSystem.Type <> TPDx.tpdxEnums.SystemType.shOccupiedUnheated Then TheThread.ReportProgress(-3, CType(tzg, TBD.IZoneGroup).name & " system type detected.")
+                                If nextSystem.Type <> TPDx.tpdxEnums.SystemType.sysOccupiedAndUnheated Then TheThread.ReportProgress(-3, CType(tzg, TBD.IZoneGroup).name & " system type detected.")
                                 nextSystem.Name = CType(tzg, TBD.IZoneGroup).name
                                 nextSystem.Multiplicity = 1
                                 j = 0
@@ -389,7 +389,7 @@ Class ImportTBDThread
                     ' Design conditions are matched by name, so re-importing never duplicates them
                     ' and never removes ones that no longer exist.
                     While Not tsh Is Nothing
-                        Dim nextDc As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.dcHeating, CType(tsh, TBD.IHeatingDesignDay).name, 1, 24)
+                        Dim nextDc As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.HeatingDay, CType(tsh, TBD.IHeatingDesignDay).name, 1, 24)
                         Dim bExisting = False
                         For Each cdc In sm.Plantroom.DesignConditions
                             If cdc.Name = nextDc.Name Then
@@ -406,7 +406,7 @@ Class ImportTBDThread
                     tcd = CType(tbdDoc.Building, TBD.IBuilding).GetCoolingDesignDay(i)
                     If Not tcd Is Nothing Then TheThread.ReportProgress(-1, "Source tbd contains cooling design days.")
                     While Not tcd Is Nothing
-                        Dim nextDc As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.dcCooling, CType(tcd, TBD.ICoolingDesignDay).name, 1, 24)
+                        Dim nextDc As New TPDx.DesignCondition(TPDx.tpdxEnums.DesignConditionType.CoolingDay, CType(tcd, TBD.ICoolingDesignDay).name, 1, 24)
                         Dim bExisting = False
                         For Each cdc In sm.Plantroom.DesignConditions
                             If cdc.Name = nextDc.Name Then

@@ -194,13 +194,13 @@ Public Class frmColour
                     GetNextColour = Color.PaleGreen
                 Case tpdxEnums.SystemType.CAV
                     GetNextColour = Color.MediumSpringGreen
-                Case tpdxEnums.SystemType.VAV
+                Case tpdxEnums.SystemType.sysVAV
                     GetNextColour = Color.Cyan
                 Case tpdxEnums.SystemType.VAVDisplacement
                     GetNextColour = Color.LightCyan
                 Case tpdxEnums.SystemType.UFAD
                     GetNextColour = Color.Firebrick
-                Case tpdxEnums.SystemType.VRF
+                Case tpdxEnums.SystemType.sysVRF
                     GetNextColour = Color.OrangeRed
                 Case tpdxEnums.SystemType.FCU
                     GetNextColour = Color.Tomato

@@ -199,7 +199,7 @@ Partial Public Class frmTBDWizard
                             End If
                         End If
                         ' The exact rating is only checked for the under-12 kW choice.
-                        If .EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = epcAirConKw.less_than_twelve_kw AndAlso
+                        If .EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = epcAirConKw.BELOW_12KW AndAlso
                             .EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW_EXACT < 0.0 Then
                             MsgBox("Rated output cannot be less than 0kW.")
                             Return False

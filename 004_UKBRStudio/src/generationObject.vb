@@ -380,12 +380,12 @@ Public Class generationObject
                         ' With And, both sides are always evaluated, so a non-null system must
                         ' have a RegsObject even when the compliance flag is neither "YES" nor
                         ' "NO".
-                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.NotAssumed Then
+                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.No Then
                             shellbad = True
-                        ElseIf projectField.BRUKLData.Compliance.SHELL_AND_CORE = "NO" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.IsShell Then
+                        ElseIf projectField.BRUKLData.Compliance.SHELL_AND_CORE = "NO" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.Yes Then
                             shellshouldbebad = True
                         End If
-                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" AndAlso (brs.ShellAssumed.Type = TPDx.ShellAssumedType.NotAssumed Or brs.ShellAssumed.Type = TPDx.ShellAssumedType.NotApplicable) Then shellgood = False
+                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" AndAlso (brs.ShellAssumed.Type = TPDx.ShellAssumedType.No Or brs.ShellAssumed.Type = TPDx.ShellAssumedType.NA) Then shellgood = False
                     End If
                 Next
 
@@ -688,7 +688,7 @@ Public Class generationObject
                         ri.ComponentType = ResultComponentType.solarhw
                         rs.DisplacedElectricity.Add(ri)
                     Case TPDx.ResultCategoryType.WINDTURBINE_GROUP
-                        ri.ComponentType = ResultComponentType.wind
+                        ri.ComponentType = ResultComponentType.Turbine
                         rs.DisplacedElectricity.Add(ri)
 
                     Case TPDx.ResultCategoryType.EXTHEAT_GAIN,

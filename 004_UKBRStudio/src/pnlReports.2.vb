@@ -96,7 +96,7 @@ Partial Public Class pnlReports
                 ' members.
                 For Each comp As compBase In CType(sys, HVACBase).Components
                     Select Case comp.ComponentType
-                        Case tpdxEnums.ComponentType.CoolingCoil
+                        Case tpdxEnums.ComponentType.CoolCoil
                             Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Bypass Factor", coolCoil.BypassFactorConv))
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Duty", coolCoil.Duty))
@@ -104,14 +104,14 @@ Partial Public Class pnlReports
                             Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Duty", CType(zoneHeating, compZoneObj).Duty))
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Type", zoneHeating.Type.ToString()))
-                        Case tpdxEnums.ComponentType.HeatExchanger
+                        Case tpdxEnums.ComponentType.Exchanger
                             Dim exchanger As compExchanger = CType(comp, compExchanger)
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Sensible Efficiency", exchanger.SensibleEfficiencyConv))
                         Case tpdxEnums.ComponentType.Fan
                             Dim fan As compFan = CType(comp, compFan)
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Design Flow Rate", fan.FlowRateConv))
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "SFP", fan.SFPConv))
-                        Case tpdxEnums.ComponentType.HeatingCoil
+                        Case tpdxEnums.ComponentType.HeatCoil
                             Dim heatCoil As compHeatCoil = CType(comp, compHeatCoil)
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Duty", heatCoil.Duty))
                     End Select
@@ -135,7 +135,7 @@ Partial Public Class pnlReports
                         dictComp = New Dictionary(Of String, String)
                         For Each comp As compBase In CType(member, HVACBase).Components
                             Select Case comp.ComponentType
-                                Case tpdxEnums.ComponentType.CoolingCoil
+                                Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
                                     dictComp.Add(comp.Name & " Bypass Factor", coolCoil.BypassFactorConv)
                                     dictComp.Add(comp.Name & " Duty", coolCoil.Duty)
@@ -143,7 +143,7 @@ Partial Public Class pnlReports
                                     Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
                                     dictComp.Add(comp.Name & " Duty", CType(zoneHeating, compZoneObj).Duty)
                                     dictComp.Add(comp.Name & " Type", zoneHeating.Type.ToString())
-                                Case tpdxEnums.ComponentType.HeatExchanger
+                                Case tpdxEnums.ComponentType.Exchanger
                                     Dim exchanger As compExchanger = CType(comp, compExchanger)
                                     dictComp.Add(comp.Name & " Sensible Efficiency", exchanger.SensibleEfficiencyConv)
                                     ' The heat exchanger setpoint takes part in the sameness check
@@ -154,7 +154,7 @@ Partial Public Class pnlReports
                                     Dim fan As compFan = CType(comp, compFan)
                                     dictComp.Add(comp.Name & " Design Flow Rate", fan.FlowRateConv)
                                     dictComp.Add(comp.Name & " SFP", fan.SFPConv)
-                                Case tpdxEnums.ComponentType.HeatingCoil
+                                Case tpdxEnums.ComponentType.HeatCoil
                                     Dim heatCoil As compHeatCoil = CType(comp, compHeatCoil)
                                     dictComp.Add(comp.Name & " Duty", heatCoil.Duty)
                             End Select
@@ -166,7 +166,7 @@ Partial Public Class pnlReports
                         ' member, or this loop fails instead of reporting a difference.
                         For Each comp As compBase In CType(member, HVACBase).Components
                             Select Case comp.ComponentType
-                                Case tpdxEnums.ComponentType.CoolingCoil
+                                Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
                                     ' The baseline is held in a Dictionary(Of String, String), so
                                     ' each check compares the member's value with the text stored
@@ -186,7 +186,7 @@ Partial Public Class pnlReports
                                     If dictComp(comp.Name & " Type") <> zoneHeating.Type.ToString() Then
                                         bSame = False
                                     End If
-                                Case tpdxEnums.ComponentType.HeatExchanger
+                                Case tpdxEnums.ComponentType.Exchanger
                                     Dim exchanger As compExchanger = CType(comp, compExchanger)
                                     If dictComp(comp.Name & " Sensible Efficiency") <> exchanger.SensibleEfficiencyConv Then
                                         bSame = False
@@ -202,7 +202,7 @@ Partial Public Class pnlReports
                                     If dictComp(comp.Name & " SFP") <> fan.SFPConv Then
                                         bSame = False
                                     End If
-                                Case tpdxEnums.ComponentType.HeatingCoil
+                                Case tpdxEnums.ComponentType.HeatCoil
                                     Dim heatCoil As compHeatCoil = CType(comp, compHeatCoil)
                                     If dictComp(comp.Name & " Duty") <> heatCoil.Duty Then
                                         bSame = False
@@ -229,7 +229,7 @@ Partial Public Class pnlReports
                     Else
                         For Each comp As compBase In CType(sys.Members.First(), HVACBase).Components
                             Select Case comp.ComponentType
-                                Case tpdxEnums.ComponentType.CoolingCoil
+                                Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
                                     ' The zone-count label comes from sys.Zones.Count, not from
                                     ' sys.Members.Count. The label shows the system's zone count
@@ -241,14 +241,14 @@ Partial Public Class pnlReports
                                     Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Duty", CType(zoneHeating, compZoneObj).Duty, sys.Zones.Count.ToString() & " Zones"))
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Type", zoneHeating.Type.ToString(), sys.Zones.Count.ToString() & " Zones"))
-                                Case tpdxEnums.ComponentType.HeatExchanger
+                                Case tpdxEnums.ComponentType.Exchanger
                                     Dim exchanger As compExchanger = CType(comp, compExchanger)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Sensible Efficiency", exchanger.SensibleEfficiencyConv, sys.Zones.Count.ToString() & " Zones"))
                                 Case tpdxEnums.ComponentType.Fan
                                     Dim fan As compFan = CType(comp, compFan)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Design Flow Rate", fan.FlowRateConv, sys.Zones.Count.ToString() & " Zones"))
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "SFP", fan.SFPConv, sys.Zones.Count.ToString() & " Zones"))
-                                Case tpdxEnums.ComponentType.HeatingCoil
+                                Case tpdxEnums.ComponentType.HeatCoil
                                     Dim heatCoil As compHeatCoil = CType(comp, compHeatCoil)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Duty", heatCoil.Duty, sys.Zones.Count.ToString() & " Zones"))
                             End Select
@@ -265,7 +265,7 @@ Partial Public Class pnlReports
 
                         For Each comp As compBase In CType(member, HVACBase).Components
                             Select Case comp.ComponentType
-                                Case tpdxEnums.ComponentType.CoolingCoil
+                                Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Bypass Factor", coolCoil.BypassFactorConv))
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Duty", coolCoil.Duty))
@@ -273,14 +273,14 @@ Partial Public Class pnlReports
                                     Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Duty", CType(zoneHeating, compZoneObj).Duty))
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Type", zoneHeating.Type.ToString()))
-                                Case tpdxEnums.ComponentType.HeatExchanger
+                                Case tpdxEnums.ComponentType.Exchanger
                                     Dim exchanger As compExchanger = CType(comp, compExchanger)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Sensible Efficiency", exchanger.SensibleEfficiencyConv))
                                 Case tpdxEnums.ComponentType.Fan
                                     Dim fan As compFan = CType(comp, compFan)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Design Flow Rate", fan.FlowRateConv))
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "SFP", fan.SFPConv))
-                                Case tpdxEnums.ComponentType.HeatingCoil
+                                Case tpdxEnums.ComponentType.HeatCoil
                                     Dim heatCoil As compHeatCoil = CType(comp, compHeatCoil)
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Duty", heatCoil.Duty))
                             End Select
@@ -396,20 +396,20 @@ Partial Public Class pnlReports
                             ' classes. The priority row is still added, with empty text.
                             Dim sPriority As String = ""
                             Select Case circuit.Type
-                                Case tpdxEnums.CircuitType.hdcircBoilerCHP
+                                Case tpdxEnums.CircuitType.HD_BoilerCHP
                                     ' The heating circuit is read as a BaseCircuit and narrowed by
                                     ' its Type before the cast, so a heating circuit of another
                                     ' class is skipped instead of cast.
                                     Dim heatCircuit As BaseCircuit = CType(circuit, hdcircBoilerCHP).HeatingCircuit
                                     Select Case heatCircuit.Type
-                                        Case tpdxEnums.CircuitType.hcircBoilerCHPPort
+                                        Case tpdxEnums.CircuitType.H_BoilerCHPPort
                                             Select Case CType(heatCircuit, hcircBoilerCHPPort).Priority
                                                 Case tpdxEnums.PriorityType.Heating
                                                     sPriority = "Heating"
                                                 Case tpdxEnums.PriorityType.DHW
                                                     sPriority = "DHW"
                                             End Select
-                                        Case tpdxEnums.CircuitType.hcircBoilerCHP2Port
+                                        Case tpdxEnums.CircuitType.H_BoilerCHP2Port
                                             Select Case CType(heatCircuit, hcircBoilerCHP2Port).Priority
                                                 Case tpdxEnums.TrigenPriorityType.CoolingDHWHeating
                                                     sPriority = "Cooling, DHW, Heating"
@@ -428,14 +428,14 @@ Partial Public Class pnlReports
                                 Case tpdxEnums.CircuitType.trigenCHPAbs
                                     Dim heatCircuit As BaseCircuit = CType(circuit, trigenCHPAbs).HeatingCircuit
                                     Select Case heatCircuit.Type
-                                        Case tpdxEnums.CircuitType.hcircBoilerCHPPort
+                                        Case tpdxEnums.CircuitType.H_BoilerCHPPort
                                             Select Case CType(heatCircuit, hcircBoilerCHPPort).Priority
                                                 Case tpdxEnums.PriorityType.Heating
                                                     sPriority = "Heating"
                                                 Case tpdxEnums.PriorityType.DHW
                                                     sPriority = "DHW"
                                             End Select
-                                        Case tpdxEnums.CircuitType.hcircBoilerCHP2Port
+                                        Case tpdxEnums.CircuitType.H_BoilerCHP2Port
                                             Select Case CType(heatCircuit, hcircBoilerCHP2Port).Priority
                                                 Case tpdxEnums.TrigenPriorityType.CoolingDHWHeating
                                                     sPriority = "Cooling, DHW, Heating"
@@ -466,7 +466,7 @@ Partial Public Class pnlReports
                             ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), comp.Name, "Insulation Thickness", tank.InsulationThicknessConv))
                             ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), comp.Name, "Volume", tank.VolumeConv))
 
-                        Case tpdxEnums.ComponentType.AbsorptionChiller
+                        Case tpdxEnums.ComponentType.AbsChiller
                             Dim absChiller As compAbsChiller = CType(comp, compAbsChiller)
                             ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), comp.Name, "Duty", absChiller.Duty))
                             ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), comp.Name, "Size Fraction", absChiller.SizeFraction.ToString()))
@@ -480,16 +480,16 @@ Partial Public Class pnlReports
                 ' Group distribution efficiencies are added after all component rows of the
                 ' circuit. Circuit types not named here get no group rows.
                 Select Case circuit.Type
-                    Case tpdxEnums.CircuitType.ccircOneChiller
+                    Case tpdxEnums.CircuitType.C_OneChiller
                         Dim oneChiller As ccircOneChiller = CType(circuit, ccircOneChiller)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Cooling Group", "Distribution Efficiency", CType(oneChiller.CoolGroup, BaseGroup).DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.dcircBoilerNoTank
                         Dim dhwCircuit As dcircBoilerNoTank = CType(circuit, dcircBoilerNoTank)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(dhwCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
-                    Case tpdxEnums.CircuitType.hcircOneBoiler
+                    Case tpdxEnums.CircuitType.H_OneBoiler
                         Dim oneBoiler As hcircOneBoiler = CType(circuit, hcircOneBoiler)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(oneBoiler.HeatGroup, BaseGroup).DistributionEfficiencyConv))
-                    Case tpdxEnums.CircuitType.hdcircBoilerTank
+                    Case tpdxEnums.CircuitType.HD_BoilerTank
                         Dim boilerTank As hdcircBoilerTank = CType(circuit, hdcircBoilerTank)
                         ' The heating circuit is cast directly to hcircOneBoiler. If a circuit of
                         ' this type holds a heating circuit of another class, CType throws
@@ -497,7 +497,7 @@ Partial Public Class pnlReports
                         ' cases below follow the same rule with their own classes.
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(boilerTank.HeatingCircuit, hcircOneBoiler).HeatGroup, BaseGroup).DistributionEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(boilerTank.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
-                    Case tpdxEnums.CircuitType.hdcircBoiler1TankSHW
+                    Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                         Dim shwCircuit As hdcircBoiler1TankSHW = CType(circuit, hdcircBoiler1TankSHW)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-1", shwCircuit.SHWCircuit.SHWPanel.AlphaOneConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-2", shwCircuit.SHWCircuit.SHWPanel.AlphaTwoConv))
@@ -505,14 +505,14 @@ Partial Public Class pnlReports
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Multiplication Factor", shwCircuit.SHWCircuit.SHWPanel.Multiplicity.ToString()))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(shwCircuit.HeatingCircuit, hcircOneBoiler).HeatGroup, BaseGroup).DistributionEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(shwCircuit.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
-                    Case tpdxEnums.CircuitType.hdcircBoiler2TankSHW
+                    Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                         Dim shwCircuit As hdcircBoiler2TankSHW = CType(circuit, hdcircBoiler2TankSHW)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-1", shwCircuit.SHWCircuit.SHWPanel.AlphaOneConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-2", shwCircuit.SHWCircuit.SHWPanel.AlphaTwoConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Maximum Efficiency", shwCircuit.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(shwCircuit.HeatingCircuit, hcircOneBoiler).HeatGroup, BaseGroup).DistributionEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(shwCircuit.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
-                    Case tpdxEnums.CircuitType.hdcircBoilerCHP
+                    Case tpdxEnums.CircuitType.HD_BoilerCHP
                         Dim chpCircuit As hdcircBoilerCHP = CType(circuit, hdcircBoilerCHP)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(chpCircuit.HeatingCircuit.HeatGroup, BaseGroup).DistributionEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(chpCircuit.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
@@ -630,7 +630,7 @@ Partial Public Class pnlReports
                         sSystem = tpdZone.System.Name
 
                         Select Case tpdZone.System.Type
-                            Case tpdxEnums.SystemType.CAVReheat
+                            Case tpdxEnums.SystemType.sysCAVReheat
                                 ' The member found by GUID is cast to the member class of this
                                 ' system type. When no member matches, the lookup yields Nothing
                                 ' and both columns stay "-".
@@ -649,7 +649,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.CAVRooftop
+                            Case tpdxEnums.SystemType.sysCAVRooftop
                                 Dim member As sysCAVRooftopMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysCAVRooftopMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -661,7 +661,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.CAVTerminal
+                            Case tpdxEnums.SystemType.sysCAVTerminal
                                 Dim member As sysCAVTerminalMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysCAVTerminalMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -673,7 +673,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.ChilledCeilingChilledBeam
+                            Case tpdxEnums.SystemType.sysChilledCeilingChilledBeam
                                 Dim member As sysChilledCeilingChilledBeamMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysChilledCeilingChilledBeamMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -685,7 +685,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.DisplacementVent
+                            Case tpdxEnums.SystemType.sysDisplacementVent
                                 Dim member As sysDisplacementVentMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysDisplacementVentMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -697,7 +697,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.ExtractOnly
+                            Case tpdxEnums.SystemType.sysExtractOnly
                                 Dim member As sysExtractOnlyMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysExtractOnlyMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -713,7 +713,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.Fancoil
+                            Case tpdxEnums.SystemType.sysFancoil
                                 Dim member As sysFancoilMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysFancoilMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -727,7 +727,7 @@ Partial Public Class pnlReports
                                 End If
                             ' Heating-only types set only sHeating, so their cooling column always
                             ' shows "-".
-                            Case tpdxEnums.SystemType.FancoilHeatingOnly
+                            Case tpdxEnums.SystemType.sysFancoilHeatingOnly
                                 Dim member As sysFancoilHeatingOnlyMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysFancoilHeatingOnlyMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -735,7 +735,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.FATVAV
+                            Case tpdxEnums.SystemType.sysFATVAV
                                 Dim member As sysFATVAVMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysFATVAVMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -747,7 +747,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.MechVent
+                            Case tpdxEnums.SystemType.sysMechVent
                                 Dim member As sysMechVentMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysMechVentMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -759,7 +759,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.MechVentRecirc
+                            Case tpdxEnums.SystemType.sysMechVentRecirc
                                 Dim member As sysMechVentRecircMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysMechVentRecircMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -767,7 +767,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.MixedMode
+                            Case tpdxEnums.SystemType.sysMixedMode
                                 Dim member As sysMixedModeMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysMixedModeMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -779,7 +779,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.NatVent
+                            Case tpdxEnums.SystemType.sysNatVent
                                 Dim member As sysNatVentMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysNatVentMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -791,7 +791,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.VAV
+                            Case tpdxEnums.SystemType.sysVAV
                                 Dim member As sysVAVMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysVAVMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -803,7 +803,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.VRF
+                            Case tpdxEnums.SystemType.sysVRF
                                 Dim member As sysVRFMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysVRFMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -815,7 +815,7 @@ Partial Public Class pnlReports
                                     Catch ex As Exception
                                     End Try
                                 End If
-                            Case tpdxEnums.SystemType.VRFMechVent
+                            Case tpdxEnums.SystemType.sysVRFMechVent
                                 Dim member As sysVRFMechVentMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysVRFMechVentMember)
                                 If member IsNot Nothing Then
                                     Try
@@ -1781,7 +1781,7 @@ Partial Public Class pnlReports
                             ' The SBEM reference total has no fuel of its own, so it uses the fuel
                             ' of the first auxiliary result and passes 1 as the last argument.
                             ' fs.ResultSet.Auxiliary must hold at least one item.
-                            factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, 1)
+                            factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, 1)
                             d_objEPCEnergyUse.Auxiliary += (fs.ResultSet.SBEMAuxRef / 1000) * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                         Else
                             For Each result As ResultItem In fs.ResultSet.Auxiliary
@@ -1797,31 +1797,31 @@ Partial Public Class pnlReports
                             ' True for the monitored one. Both parts use the fuel of the first
                             ' auxiliary result.
                             If Not bPumpCalc Then
-                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, ecoPower)
                                 d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxPumpNoMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
-                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, True, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, ecoPower)
                                 d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxPumpMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                             End If
                             If Not bFanCalc Then
-                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, ecoPower)
                                 d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxFanNoMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
-                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, True, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, ecoPower)
                                 d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxFanMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                             End If
                         End If
 
                         For Each result As ResultItem In fs.ResultSet.Heating
-                            factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                            factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                             d_objEPCEnergyUse.Heating += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                         Next
 
                         For Each result As ResultItem In fs.ResultSet.Cooling
-                            factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                            factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                             d_objEPCEnergyUse.Cooling += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                         Next
 
                         For Each result As ResultItem In fs.ResultSet.DHW
-                            factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                            factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                             d_objEPCEnergyUse.DHW += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                         Next
 
@@ -1960,7 +1960,7 @@ Partial Public Class pnlReports
                             ' are ignored.
                             For Each result As ResultItem In fs.ResultSet.DisplacedElectricity
                                 Select Case result.ComponentType
-                                    Case ResultComponentType.PV
+                                    Case ResultComponentType.PVPanel
                                         d_objEPCRenewables.PV += result.AnnualValue / 1000
                                     Case ResultComponentType.Turbine
                                         d_objEPCRenewables.Turbines += result.AnnualValue / 1000
@@ -2239,7 +2239,7 @@ Partial Public Class pnlReports
 
                             Dim factor As Double = 0
                             If i = 3 Then
-                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, 1)
+                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, 1)
                                 d_objEPCEnergyUse.Auxiliary += (fs.ResultSet.SBEMAuxRef / 1000) * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                             Else
                                 For Each result As ResultItem In fs.ResultSet.Auxiliary
@@ -2249,31 +2249,31 @@ Partial Public Class pnlReports
                                     End If
                                 Next
                                 If Not bPumpCalc Then
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, ecoPower)
                                     d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxPumpNoMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, True, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, ecoPower)
                                     d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxPumpMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                                 End If
                                 If Not bFanCalc Then
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, ecoPower)
                                     d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxFanNoMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, True, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, ecoPower)
                                     d_objEPCEnergyUse.Auxiliary += fs.ResultSet.SBEMAuxFanMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                                 End If
                             End If
 
                             For Each result As ResultItem In fs.ResultSet.Heating
-                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                                 d_objEPCEnergyUse.Heating += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                             Next
 
                             For Each result As ResultItem In fs.ResultSet.Cooling
-                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                                 d_objEPCEnergyUse.Cooling += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                             Next
 
                             For Each result As ResultItem In fs.ResultSet.DHW
-                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                                 d_objEPCEnergyUse.DHW += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                             Next
 
@@ -2335,11 +2335,11 @@ Partial Public Class pnlReports
                                 ' type name. Every other system type is reported with empty type
                                 ' text.
                                 Select Case tpdZone.System.Type
-                                    Case tpdxEnums.SystemType.ExtractOnly
+                                    Case tpdxEnums.SystemType.sysExtractOnly
                                         sType = "Extract Only"
-                                    Case tpdxEnums.SystemType.Fancoil
+                                    Case tpdxEnums.SystemType.sysFancoil
                                         sType = "Fancoil"
-                                    Case tpdxEnums.SystemType.NatVent
+                                    Case tpdxEnums.SystemType.sysNatVent
                                         sType = "Natural Ventilation"
                                 End Select
 
@@ -2423,9 +2423,9 @@ Partial Public Class pnlReports
                                 ' System types not listed in either case leave IsGroupType at the
                                 ' default of a new objAuxCalc.
                                 Select Case tpdZone.System.Type
-                                    Case tpdxEnums.SystemType.CAVTerminal, tpdxEnums.SystemType.CAVReheat, tpdxEnums.SystemType.FATVAV, tpdxEnums.SystemType.MechVentRecirc, tpdxEnums.SystemType.VAV
+                                    Case tpdxEnums.SystemType.sysCAVTerminal, tpdxEnums.SystemType.sysCAVReheat, tpdxEnums.SystemType.sysFATVAV, tpdxEnums.SystemType.sysMechVentRecirc, tpdxEnums.SystemType.sysVAV
                                         d_objAuxCalc.IsGroupType = True
-                                    Case tpdxEnums.SystemType.CAVRooftop, tpdxEnums.SystemType.ChilledCeilingChilledBeam, tpdxEnums.SystemType.Fancoil, tpdxEnums.SystemType.MechVent, tpdxEnums.SystemType.ExtractOnly, tpdxEnums.SystemType.MixedMode, tpdxEnums.SystemType.NatVent, tpdxEnums.SystemType.VRF, tpdxEnums.SystemType.VRFMechVent, tpdxEnums.SystemType.Zonal
+                                    Case tpdxEnums.SystemType.sysCAVRooftop, tpdxEnums.SystemType.sysChilledCeilingChilledBeam, tpdxEnums.SystemType.sysFancoil, tpdxEnums.SystemType.sysMechVent, tpdxEnums.SystemType.sysExtractOnly, tpdxEnums.SystemType.sysMixedMode, tpdxEnums.SystemType.sysNatVent, tpdxEnums.SystemType.sysVRF, tpdxEnums.SystemType.sysVRFMechVent, tpdxEnums.SystemType.Zonal
                                         d_objAuxCalc.IsGroupType = False
                                 End Select
 
@@ -2508,7 +2508,7 @@ Partial Public Class pnlReports
                             If i = 3 Then
                                 d_objDemand.Auxiliary += fs.ResultSet.SBEMAuxRef / 1000
                                 d_objConsumption.Auxiliary += fs.ResultSet.SBEMAuxRef / 1000
-                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, 1)
+                                factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, 1)
                                 d_objCO2.Auxiliary += fs.ResultSet.SBEMAuxRef / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                             Else
                                 For Each result As ResultItem In fs.ResultSet.Auxiliary
@@ -2527,17 +2527,17 @@ Partial Public Class pnlReports
                                     ' monitored parts with separate factors.
                                     d_objDemand.Auxiliary += (fs.ResultSet.SBEMAuxPumpMon + fs.ResultSet.SBEMAuxPumpNoMon) / 1000
                                     d_objConsumption.Auxiliary += (fs.ResultSet.SBEMAuxPumpMon + fs.ResultSet.SBEMAuxPumpNoMon) / 1000
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, ecoPower)
                                     d_objCO2.Auxiliary += fs.ResultSet.SBEMAuxPumpNoMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, True, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, ecoPower)
                                     d_objCO2.Auxiliary += fs.ResultSet.SBEMAuxPumpMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                                 End If
                                 If Not bFanCalc Then
                                     d_objDemand.Auxiliary += (fs.ResultSet.SBEMAuxFanMon + fs.ResultSet.SBEMAuxFanNoMon) / 1000
                                     d_objConsumption.Auxiliary += (fs.ResultSet.SBEMAuxFanMon + fs.ResultSet.SBEMAuxFanNoMon) / 1000
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, False, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, False, ecoPower)
                                     d_objCO2.Auxiliary += fs.ResultSet.SBEMAuxFanNoMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
-                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.Electric, True, ecoPower)
+                                    factor = fs.ResultSet.GetFuelFactor(eco, fs.ResultSet.Auxiliary(0).FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, True, ecoPower)
                                     d_objCO2.Auxiliary += fs.ResultSet.SBEMAuxFanMon / 1000 * fs.ResultSet.Auxiliary(0).FuelSource.CO2Factor * factor
                                 End If
                             End If
@@ -2576,19 +2576,19 @@ Partial Public Class pnlReports
 
                             For Each result As ResultItem In fs.ResultSet.Heating
                                 d_objConsumption.Heating += result.AnnualValue / 1000
-                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                                 d_objCO2.Heating += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                             Next
 
                             For Each result As ResultItem In fs.ResultSet.Cooling
                                 d_objConsumption.Cooling += result.AnnualValue / 1000
-                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                                 d_objCO2.Cooling += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                             Next
 
                             For Each result As ResultItem In fs.ResultSet.DHW
                                 d_objConsumption.DHW += result.AnnualValue / 1000
-                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.Electric, result.HVACMonitoring, ecoPower)
+                                factor = fs.ResultSet.GetFuelFactor(eco, result.FuelSource.Type = tpdxEnums.FuelType.GridSuppliedElectricity, result.HVACMonitoring, ecoPower)
                                 d_objCO2.DHW += result.AnnualValue / 1000 * result.FuelSource.CO2Factor * factor
                             Next
 
@@ -2694,7 +2694,7 @@ Partial Public Class pnlReports
                                     dCHP += result.AnnualValue / 1000
                                 Case ResultComponentType.Turbine
                                     dTurbines += result.AnnualValue / 1000
-                                Case ResultComponentType.PV
+                                Case ResultComponentType.PVPanel
                                     dPV += result.AnnualValue / 1000
                             End Select
                         Next
