@@ -1636,7 +1636,7 @@ Partial Public Class frmMain
                                         ' copied.
                                         Dim sourceFiles As String() = Directory.GetFiles(selRun.RunDirectory)
                                         For i As Integer = 0 To UBound(sourceFiles)
-                                            File.Copy(sourceFiles(i), newDir & "\" & Path.GetFileName(sourceFiles(i)))
+                                            File.Copy(sourceFiles(i), Path.Combine(newDir, Path.GetFileName(sourceFiles(i))))
                                         Next
 
                                         Dim tpdTypeInfo As Type = GetType(TPD.TPDDoc)
@@ -2070,7 +2070,7 @@ Partial Public Class frmMain
             End If
         Next
 
-        pnlGeneration.Instance.SimulateStudioProject(IO.Directory.GetCurrentDirectory + "\TestDirectory")
+        pnlGeneration.Instance.SimulateStudioProject(IO.Path.Combine(IO.Directory.GetCurrentDirectory, "TestDirectory"))
     End Sub
 
     ''' <summary>

@@ -50,8 +50,8 @@ Public Class frmPdfExport
         rptGen = New pnlReports()
         ' Reports go in a Reports folder under the current run directory, created here when it
         ' does not yet exist.
-        If Not System.IO.Directory.Exists(proj.CurrentRun.RunDirectory & "\Reports") Then
-            System.IO.Directory.CreateDirectory(proj.CurrentRun.RunDirectory & "\Reports")
+        If Not System.IO.Directory.Exists(IO.Path.Combine(proj.CurrentRun.RunDirectory, "Reports")) Then
+            System.IO.Directory.CreateDirectory(IO.Path.Combine(proj.CurrentRun.RunDirectory, "Reports"))
         End If
         count = 0
         For Each nd As FileNode In nod.Nodes

@@ -144,7 +144,7 @@ Partial Public Class frmTBDWizard
 
                 Select Case t3dMB
                     Case MsgBoxResult.Yes
-                        strT3DDir = GetSetting("TasManager", "CurrentProject", "Path", "") & "\"
+                        strT3DDir = GetSetting("TasManager", "CurrentProject", "Path", "") & IO.Path.DirectorySeparatorChar
                         dlgT3D = New OpenFileDialog
                         dlgT3D.Filter = "Tas 3D Modeller (*.t3d)|*.t3d"
                         dlgT3D.FilterIndex = 1

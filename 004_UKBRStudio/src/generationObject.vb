@@ -337,12 +337,12 @@ Public Class generationObject
                 If Me.BuildingTypeField = GenBuildingType.Actual Then
                     Dim parentRun As Run = fileSetField.ParentRun
                     ' The Reports folder must exist before the Criterion 3 export writes into it.
-                    If Not IO.Directory.Exists(parentRun.RunDirectory & "\Reports") Then
-                        IO.Directory.CreateDirectory(parentRun.RunDirectory & "\Reports")
+                    If Not IO.Directory.Exists(IO.Path.Combine(parentRun.RunDirectory, "Reports")) Then
+                        IO.Directory.CreateDirectory(IO.Path.Combine(parentRun.RunDirectory, "Reports"))
                     End If
                     SendOutputMessage("Creating Criterion 3 Documents", HelperObjects.OutputInfoType.ImpTSD, ThreadField)
-                    rptGen.Export(1, 30, parentRun.Parent, parentRun.RunDirectory & "\Reports\Criterion 3 Check", "pdf")
-                    rptGen.Export(1, 30, parentRun.Parent, parentRun.RunDirectory & "\Reports\Criterion 3 Check", "xls")
+                    rptGen.Export(1, 30, parentRun.Parent, IO.Path.Combine(parentRun.RunDirectory, "Reports", "Criterion 3 Check"), "pdf")
+                    rptGen.Export(1, 30, parentRun.Parent, IO.Path.Combine(parentRun.RunDirectory, "Reports", "Criterion 3 Check"), "xls")
                 End If
                 If ResultThreadField.CancellationPending Then e.Cancel = True
             Case GenerationTask.TPDGenerate
@@ -353,7 +353,7 @@ Public Class generationObject
                     Case GenBuildingType.Actual
                         model = projectField.Building.PrepareActualTPDx(fileSetField, ThreadField)
                         Dim parentRun As Run = fileSetField.ParentRun
-                        Dim path As String = parentRun.RunDirectory & "\" & parentRun.GetRunDirectoryName & "_actual.tpdx"
+                        Dim path As String = IO.Path.Combine(parentRun.RunDirectory, parentRun.GetRunDirectoryName & "_actual.tpdx")
                         model.ExportTPDxModel(path, model)
                     Case GenBuildingType.Notional
                         model = projectField.Building.PrepareNotionalTPDx(fileSetField, ThreadField)

@@ -125,11 +125,11 @@ Partial Public Class pnlGeneration
     End Sub
 
     Private Function FileNameFromPath(ByVal path As String) As String
-        Dim p() As String = path.Split("\"c)
+        Dim p() As String = path.Split(IO.Path.DirectorySeparatorChar)
         Dim filename As String = p(p.Length - 1)
         ' Drops the last four characters, which assumes a dot and three-letter extension:
         ' "C:\Runs\model.tbd" gives "model". A name shorter than four characters makes the length
-        ' negative and Left throws. A path with no backslash is used whole.
+        ' negative and Left throws. A path with no separator is used whole.
         Return Microsoft.VisualBasic.Left(filename, filename.Length - 4)
     End Function
 
