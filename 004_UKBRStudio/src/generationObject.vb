@@ -793,6 +793,7 @@ Public Class generationObject
     Dim tbdPath As String
     Dim tsdPath As String
     Private msgCtrl As Form
+    Private interceptor As EDSL.Controls.WinMessageInterceptor
     Dim tbddoc As TBD.TBDDocument
     Dim tpddoc As TPD.TPDDoc
     Dim tpdxGenerationObject As TPDx.TPDCreationObject
@@ -1156,17 +1157,19 @@ Public Class generationObject
 
     ''' <summary>
     ''' Creates the hidden window whose handle gHW is given to the engines. IsHooked is only ever
-    ''' set here, so the window procedure is replaced at most once per object.
+    ''' set here, so WindowProc is joined to it at most once per object.
     ''' </summary>
     Public Function Hook() As WindowProcDelegate
 
         msgCtrl = New Form
-        gHW = msgCtrl.Handle
+        ' The engines' messages reach WindowProc through a managed message window (no user32 hook).
+        interceptor = New EDSL.Controls.WinMessageInterceptor
+        gHW = interceptor.Handle
 
         If IsHooked Then
             Console.WriteLine("Already hooked.")
         Else
-            lpPrevWndProc = SetWindowLongPtrA(gHW, New IntPtr(GWL_WNDPROC), myDelegate)
+            AddHandler interceptor.WindowMessageReceived, Sub(m) WindowProc(m.HWnd, New IntPtr(m.Msg), m.WParam, m.LParam)
             IsHooked = True
         End If
 
