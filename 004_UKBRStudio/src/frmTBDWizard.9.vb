@@ -118,7 +118,7 @@ Partial Public Class frmTBDWizard
 
             oSourceTBD = Nothing
             ' Creation of the COM object is wrapped in a retry.
-            Retry.RetryAction(Sub() oSourceTBD = CType(Activator.CreateInstance(Type.GetTypeFromProgID("tbd.tbd")), ITBD), 5, 100)
+            Retry.RetryAction(Sub() oSourceTBD = CType(New TBD.TBDDocument, ITBD), 5, 100)
             oSourceTBD.open(strPath)
 
             iSourceBuilding = oSourceTBD.Building
@@ -361,7 +361,7 @@ Partial Public Class frmTBDWizard
                     Dim iNotionalTBDBuilding As TBD.IBuilding
                     tbdPath = frmMain.OpenFileDialog1.FileName
                     oNotionalTBD = Nothing
-                    Retry.RetryAction(Sub() oNotionalTBD = CType(Activator.CreateInstance(Type.GetTypeFromProgID("tbd.tbd")), ITBD), 5, 100)
+                    Retry.RetryAction(Sub() oNotionalTBD = CType(New TBD.TBDDocument, ITBD), 5, 100)
                     Try
                         ' If the file cannot be opened read-only, the whole handler returns.
                         ' Remaining selected sets are not processed and the tree is not refreshed.
