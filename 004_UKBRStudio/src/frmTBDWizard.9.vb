@@ -118,7 +118,7 @@ Partial Public Class frmTBDWizard
 
             oSourceTBD = Nothing
             ' Creation of the COM object is wrapped in a retry.
-            Retry.RetryAction(Sub() oSourceTBD = CType(Activator.CreateInstance(Type.GetTypeFromProgID("tbd.tbd")), ITBD), 5, 100)
+            Retry.RetryAction(Sub() oSourceTBD = CType(New TBD.TBDDocument, ITBD), 5, 100)
             oSourceTBD.open(strPath)
 
             iSourceBuilding = oSourceTBD.Building
@@ -144,7 +144,7 @@ Partial Public Class frmTBDWizard
 
                 Select Case t3dMB
                     Case MsgBoxResult.Yes
-                        strT3DDir = GetSetting("TasManager", "CurrentProject", "Path", "") & "\"
+                        strT3DDir = GetSetting("TasManager", "CurrentProject", "Path", "") & IO.Path.DirectorySeparatorChar
                         dlgT3D = New OpenFileDialog
                         dlgT3D.Filter = "Tas 3D Modeller (*.t3d)|*.t3d"
                         dlgT3D.FilterIndex = 1
@@ -361,7 +361,7 @@ Partial Public Class frmTBDWizard
                     Dim iNotionalTBDBuilding As TBD.IBuilding
                     tbdPath = frmMain.OpenFileDialog1.FileName
                     oNotionalTBD = Nothing
-                    Retry.RetryAction(Sub() oNotionalTBD = CType(Activator.CreateInstance(Type.GetTypeFromProgID("tbd.tbd")), ITBD), 5, 100)
+                    Retry.RetryAction(Sub() oNotionalTBD = CType(New TBD.TBDDocument, ITBD), 5, 100)
                     Try
                         ' If the file cannot be opened read-only, the whole handler returns.
                         ' Remaining selected sets are not processed and the tree is not refreshed.

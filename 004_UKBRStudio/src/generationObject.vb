@@ -337,12 +337,12 @@ Public Class generationObject
                 If Me.BuildingTypeField = GenBuildingType.Actual Then
                     Dim parentRun As Run = fileSetField.ParentRun
                     ' The Reports folder must exist before the Criterion 3 export writes into it.
-                    If Not IO.Directory.Exists(parentRun.RunDirectory & "\Reports") Then
-                        IO.Directory.CreateDirectory(parentRun.RunDirectory & "\Reports")
+                    If Not IO.Directory.Exists(IO.Path.Combine(parentRun.RunDirectory, "Reports")) Then
+                        IO.Directory.CreateDirectory(IO.Path.Combine(parentRun.RunDirectory, "Reports"))
                     End If
                     SendOutputMessage("Creating Criterion 3 Documents", HelperObjects.OutputInfoType.ImpTSD, ThreadField)
-                    rptGen.Export(1, 30, parentRun.Parent, parentRun.RunDirectory & "\Reports\Criterion 3 Check", "pdf")
-                    rptGen.Export(1, 30, parentRun.Parent, parentRun.RunDirectory & "\Reports\Criterion 3 Check", "xls")
+                    rptGen.Export(1, 30, parentRun.Parent, IO.Path.Combine(parentRun.RunDirectory, "Reports", "Criterion 3 Check"), "pdf")
+                    rptGen.Export(1, 30, parentRun.Parent, IO.Path.Combine(parentRun.RunDirectory, "Reports", "Criterion 3 Check"), "xls")
                 End If
                 If ResultThreadField.CancellationPending Then e.Cancel = True
             Case GenerationTask.TPDGenerate
@@ -353,7 +353,7 @@ Public Class generationObject
                     Case GenBuildingType.Actual
                         model = projectField.Building.PrepareActualTPDx(fileSetField, ThreadField)
                         Dim parentRun As Run = fileSetField.ParentRun
-                        Dim path As String = parentRun.RunDirectory & "\" & parentRun.GetRunDirectoryName & "_actual.tpdx"
+                        Dim path As String = IO.Path.Combine(parentRun.RunDirectory, parentRun.GetRunDirectoryName & "_actual.tpdx")
                         model.ExportTPDxModel(path, model)
                     Case GenBuildingType.Notional
                         model = projectField.Building.PrepareNotionalTPDx(fileSetField, ThreadField)
@@ -380,12 +380,12 @@ Public Class generationObject
                         ' With And, both sides are always evaluated, so a non-null system must
                         ' have a RegsObject even when the compliance flag is neither "YES" nor
                         ' "NO".
-                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.NotAssumed Then
+                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.No Then
                             shellbad = True
-                        ElseIf projectField.BRUKLData.Compliance.SHELL_AND_CORE = "NO" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.IsShell Then
+                        ElseIf projectField.BRUKLData.Compliance.SHELL_AND_CORE = "NO" And brs.ShellAssumed.Type = TPDx.ShellAssumedType.Yes Then
                             shellshouldbebad = True
                         End If
-                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" AndAlso (brs.ShellAssumed.Type = TPDx.ShellAssumedType.NotAssumed Or brs.ShellAssumed.Type = TPDx.ShellAssumedType.NotApplicable) Then shellgood = False
+                        If projectField.BRUKLData.Compliance.SHELL_AND_CORE = "YES" AndAlso (brs.ShellAssumed.Type = TPDx.ShellAssumedType.No Or brs.ShellAssumed.Type = TPDx.ShellAssumedType.NA) Then shellgood = False
                     End If
                 Next
 
@@ -620,7 +620,7 @@ Public Class generationObject
             ' Iterates backwards so that removing an item does not skip the one after it.
             For i As Integer = rs.Demand.Count - 1 To 0 Step -1
                 Dim di As DemandItem = rs.Demand(i)
-                If Not (di.type = DemandType.equip Or di.type = DemandType.light) Then rs.Demand.Remove(di)
+                If Not (di.type = DemandType.Equipment Or di.type = DemandType.Lighting) Then rs.Demand.Remove(di)
             Next
 
             For Each li In rs.Lighting
@@ -659,13 +659,13 @@ Public Class generationObject
                         ' with a DHW-generator component. All other electric groups count as
                         ' auxiliary. A name containing "Monitored" marks the result as monitored.
                         If grp.Name.EndsWith("Direct Electric") Then
-                            d = New DemandItem(DemandType.heat)
+                            d = New DemandItem(DemandType.Heating)
                             d.ComponentType = ResultComponentType.dhwgen
                             ri.ComponentType = ResultComponentType.dhwgen
                             If grp.Name.Contains("Monitored") Then ri.HVACMonitoring = True
                             rs.Heating.Add(ri)
                         Else
-                            d = New DemandItem(DemandType.aux)
+                            d = New DemandItem(DemandType.Auxiliary)
                             d.ComponentType = ResultComponentType.auxiliary
                             ri.ComponentType = ResultComponentType.auxiliary
                             rs.Auxiliary.Add(ri)
@@ -675,7 +675,7 @@ Public Class generationObject
                     Case TPDx.ResultCategoryType.PLANTBOILER_GROUP
                         ri.ComponentType = ResultComponentType.gensystem
                         rs.Auxiliary.Add(ri)
-                        Dim d As New DemandItem(DemandType.aux)
+                        Dim d As New DemandItem(DemandType.Auxiliary)
                         d.ComponentType = ResultComponentType.gensystem
                         d.HourlyValues = result.Values
                         rs.Demand.Add(d)
@@ -688,7 +688,7 @@ Public Class generationObject
                         ri.ComponentType = ResultComponentType.solarhw
                         rs.DisplacedElectricity.Add(ri)
                     Case TPDx.ResultCategoryType.WINDTURBINE_GROUP
-                        ri.ComponentType = ResultComponentType.wind
+                        ri.ComponentType = ResultComponentType.Turbine
                         rs.DisplacedElectricity.Add(ri)
 
                     Case TPDx.ResultCategoryType.EXTHEAT_GAIN,
@@ -699,9 +699,9 @@ Public Class generationObject
                         Dim dt As DemandType
                         Select Case result.Type
                             Case TPDx.ResultCategoryType.EXTHEAT_GAIN
-                                dt = DemandType.heat
+                                dt = DemandType.Heating
                             Case TPDx.ResultCategoryType.EXTHEAT_LOAD
-                                dt = DemandType.cool
+                                dt = DemandType.Cooling
                             Case TPDx.ResultCategoryType.CVHC_SOURCE
                                 dt = DemandType.cvhc
                         End Select
@@ -793,6 +793,7 @@ Public Class generationObject
     Dim tbdPath As String
     Dim tsdPath As String
     Private msgCtrl As Form
+    Private interceptor As EDSL.Controls.WinMessageInterceptor
     Dim tbddoc As TBD.TBDDocument
     Dim tpddoc As TPD.TPDDoc
     Dim tpdxGenerationObject As TPDx.TPDCreationObject
@@ -1156,17 +1157,19 @@ Public Class generationObject
 
     ''' <summary>
     ''' Creates the hidden window whose handle gHW is given to the engines. IsHooked is only ever
-    ''' set here, so the window procedure is replaced at most once per object.
+    ''' set here, so WindowProc is joined to it at most once per object.
     ''' </summary>
     Public Function Hook() As WindowProcDelegate
 
         msgCtrl = New Form
-        gHW = msgCtrl.Handle
+        ' The engines' messages reach WindowProc through a managed message window (no user32 hook).
+        interceptor = New EDSL.Controls.WinMessageInterceptor
+        gHW = interceptor.Handle
 
         If IsHooked Then
             Console.WriteLine("Already hooked.")
         Else
-            lpPrevWndProc = SetWindowLongPtrA(gHW, New IntPtr(GWL_WNDPROC), myDelegate)
+            AddHandler interceptor.WindowMessageReceived, Sub(m) WindowProc(m.HWnd, New IntPtr(m.Msg), m.WParam, m.LParam)
             IsHooked = True
         End If
 

@@ -11,6 +11,12 @@ Public Enum ZoneGroupType
     ' the names 015 uses
     ZoneGroups = 0
     HVACGroups = 1
+    zgHVAC = 1
     Output = 2
     ZoneSets = 3
+    ' the names 004's zone group filter uses
+    LivingType = 0
+    NonLivingType = 1
+    SmallZone = 2
+    Tower = 3
 End Enum
