@@ -878,7 +878,7 @@ Public Class frmHost
 
             Dim dlg As New OpenFileDialog
             'start in the project directory, in case we must be requesting file locations
-            dlg.InitialDirectory = TheProjectPath.Substring(0, TheProjectPath.LastIndexOf("\"))
+            dlg.InitialDirectory = TheProjectPath.Substring(0, TheProjectPath.LastIndexOf(Path.DirectorySeparatorChar))
             dlg.CheckFileExists = True
             dlg.Multiselect = False
 
@@ -889,12 +889,12 @@ Public Class frmHost
                 If MsgBox(String.Format(rm.GetString("FMT_TPDFilePathCannotBeAccessedLocateFile"), vbNewLine, TheProject.TPDFilePath), MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                     'try to use the name of the .tpd stored in the .tpdx file to find the file
                     dlg.Filter = String.Format(rm.GetString("FMT_TPDFilesFilterShort"), "|*.tpd")
-                    dlg.FileName = dlg.InitialDirectory + TheProject.TPDFilePath.Substring(TheProject.TPDFilePath.LastIndexOf("\"))
+                    dlg.FileName = dlg.InitialDirectory + TheProject.TPDFilePath.Substring(TheProject.TPDFilePath.LastIndexOf(Path.DirectorySeparatorChar))
                     'if new file location is required, make sure that filenames are consistent.
                     While dlg.ShowDialog = Windows.Forms.DialogResult.OK
                         ' Only file names are compared, ignoring case, so "D:\new\Model.TPD" is
                         ' accepted for "C:\old\model.tpd".
-                        If TheProject.TPDFilePath.Substring(TheProject.TPDFilePath.LastIndexOf("\") + 1).ToLower = dlg.FileName.Substring(dlg.FileName.LastIndexOf("\") + 1).ToLower Then
+                        If TheProject.TPDFilePath.Substring(TheProject.TPDFilePath.LastIndexOf(Path.DirectorySeparatorChar) + 1).ToLower = dlg.FileName.Substring(dlg.FileName.LastIndexOf(Path.DirectorySeparatorChar) + 1).ToLower Then
                             TheProject.TPDFilePath = dlg.FileName
                             SaveProject()
                             GoTo CheckTSDVersions
@@ -917,10 +917,10 @@ CheckTSDVersions:
                 If MsgBox(String.Format(rm.GetString("FMT_TSDFilePathCannotBeAccessedLocateFile"), vbNewLine, filepath), MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                     'try to use the name of the .tsd stored in the .tpdx file to find the file
                     dlg.Filter = String.Format(rm.GetString("FMT_TSDFilesFilterShort"), "|*.tsd")
-                    dlg.FileName = dlg.InitialDirectory + filepath.Substring(filepath.LastIndexOf("\"))
+                    dlg.FileName = dlg.InitialDirectory + filepath.Substring(filepath.LastIndexOf(Path.DirectorySeparatorChar))
                     'if new file location is required, make sure that filenames are consistent.
                     While (dlg.ShowDialog = Windows.Forms.DialogResult.OK)
-                        If filepath.Substring(filepath.LastIndexOf("\") + 1).ToLower = dlg.FileName.Substring(dlg.FileName.LastIndexOf("\") + 1).ToLower Then
+                        If filepath.Substring(filepath.LastIndexOf(Path.DirectorySeparatorChar) + 1).ToLower = dlg.FileName.Substring(dlg.FileName.LastIndexOf(Path.DirectorySeparatorChar) + 1).ToLower Then
                             'save the new tsd filepath and update it in the tpd
                             TheProject.TSDs(i) = dlg.FileName
                             Dim tt As New TPD.TPDDoc
@@ -969,10 +969,10 @@ CheckTSDVersions:
                 If MsgBox(String.Format(rm.GetString("FMT_TBDFilePathCannotBeAccessedLocateFile"), vbNewLine, filepath), MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                     'try to use the name of the .tbd stored in the .tpdx file to find the file
                     dlg.Filter = String.Format(rm.GetString("FMT_TBDFileFilterShort"), "|*.tbd")
-                    dlg.FileName = dlg.InitialDirectory + filepath.Substring(filepath.LastIndexOf("\"))
+                    dlg.FileName = dlg.InitialDirectory + filepath.Substring(filepath.LastIndexOf(Path.DirectorySeparatorChar))
                     'if new file location is required, make sure that filenames are consistent.
                     While (dlg.ShowDialog = Windows.Forms.DialogResult.OK)
-                        If filepath.Substring(filepath.LastIndexOf("\") + 1).ToLower = dlg.FileName.Substring(dlg.FileName.LastIndexOf("\") + 1).ToLower Then
+                        If filepath.Substring(filepath.LastIndexOf(Path.DirectorySeparatorChar) + 1).ToLower = dlg.FileName.Substring(dlg.FileName.LastIndexOf(Path.DirectorySeparatorChar) + 1).ToLower Then
                             TheProject.TBDFilePaths(i) = dlg.FileName
 
                             ' Every tsd that points at the old tbd path is rewritten. A tsd that

@@ -86,7 +86,7 @@ Public Class pnlStageExport
         ' When the stored TSD path is missing, a file with the same name in the project directory
         ' is used instead. The TSD list is updated in place. If neither file exists, the original
         ' path is kept.
-        Dim strFileNew As String = Model.ProjectDirectory & "\" & strFileOnly
+        Dim strFileNew As String = IO.Path.Combine(Model.ProjectDirectory, strFileOnly)
         If IO.File.Exists(strFileNew) Then
           strFile = strFileNew
           TheProject.TSDs(i) = strFile

@@ -52,7 +52,21 @@ Module Harness
         Return tsdPath
     End Function
 
+    ''' <summary>A saved project naming its plant document, results file and building (as the wizard leaves it).</summary>
+    Public Sub MakeProject(tpdxPath As String, tpdPath As String, tsdPath As String, tbdPath As String)
+        TPDx.NewProject(tpdxPath)
+        TPDx.TheProject.TPDFilePath = tpdPath
+        TPDx.TheProject.TSDs.Add(tsdPath)
+        TPDx.TheProject.TBDFilePaths.Add(tbdPath)
+        TPDx.TheProject.Zones.Add(New TPDx.Zone("Office", 300, 100) With {.GUID = ZoneGuid1})
+        TPDx.SaveProject()
+        TPDx.CloseProject()
+    End Sub
+
     Private ReadOnly closing As New HashSet(Of Form)
+
+    ''' <summary>Buttons ("OK", "Yes" ...) to press on the next message boxes, in turn; the others are closed.</summary>
+    Public ReadOnly Answers As New Queue(Of String)
 
     ''' <summary>Closes every message box the plug-in shows and keeps its text (Mono's message box form).</summary>
     Public Sub CloseMessageBoxes(messages As List(Of String))
@@ -65,7 +79,16 @@ Module Harness
             SyncLock messages
                 messages.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
             End SyncLock
-            If f.InvokeRequired Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close)) Else f.Close()
+            Dim answer As String = Nothing
+            SyncLock Answers
+                If Answers.Count > 0 Then answer = Answers.Dequeue()
+            End SyncLock
+            Dim press As MethodInvoker = AddressOf f.Close
+            If answer IsNot Nothing Then
+                Dim btn = f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = answer)
+                press = AddressOf btn.PerformClick
+            End If
+            If f.InvokeRequired Then f.BeginInvoke(press) Else press()
         Next
     End Sub
 
@@ -82,8 +105,14 @@ Module Harness
                     If busy Then Return
                     busy = True
                     Try
-                        If [step](messages) OrElse (DateTime.Now - started).TotalSeconds > 60 Then
+                        If [step](messages) Then
                             t.Stop()
+                        ElseIf (DateTime.Now - started).TotalSeconds > 60 Then
+                            ' stuck: close what is open so that the modal start returns and the test fails
+                            t.Stop()
+                            For Each f In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+                                f.Close()
+                            Next
                         End If
                     Finally
                         busy = False
