@@ -49,7 +49,13 @@ Public Class TPDCreationObject
     ''' <summary>
     ''' The window handle is passed as a 32-bit Integer.
     ''' </summary>
-    Private Declare Function PostMessage Lib "user32" Alias "PostMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Private Function PostMessage(ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        ' Mono has no user32: the message is queued to the window's thread and handed to its window target
+        Dim target As Control = Control.FromHandle(New IntPtr(hwnd))
+        Dim m As Message = Message.Create(target.Handle, wMsg, New IntPtr(wParam), New IntPtr(lParam))
+        target.BeginInvoke(New MethodInvoker(Sub() target.WindowTarget.OnMessage(m)))
+        Return 1
+    End Function
 #End Region
 
 #Region " Public Properties "

@@ -17,8 +17,28 @@ Public Class pnlStageExport
 
 #Region "Windows Proc"
   Public Delegate Function WindowProcDelegate(ByVal hw As Integer, ByVal uMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
-  Public Declare Function CallWindowProc Lib "user32" Alias "CallWindowProcA" (ByVal lpPrevWndFunc As Integer, ByVal hwnd As Integer, ByVal Msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
-  Public Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As WindowProcDelegate) As Integer
+  ' Mono has no user32: the hidden window is subclassed through its managed window target, which hands every
+  ' message to the new procedure and then to the window's own target (so the previous procedure needs no call).
+  Public Shared Function CallWindowProc(ByVal lpPrevWndFunc As Integer, ByVal hwnd As Integer, ByVal Msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    Return 0
+  End Function
+  Public Shared Function SetWindowLong(ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As WindowProcDelegate) As Integer
+    Dim ctl As Control = Control.FromHandle(New IntPtr(hwnd))
+    ctl.WindowTarget = New ProcTarget With {.Proc = dwNewLong, .Previous = ctl.WindowTarget}
+    Return 0
+  End Function
+  Private Class ProcTarget
+    Implements IWindowTarget
+    Public Proc As WindowProcDelegate
+    Public Previous As IWindowTarget
+    Public Sub OnHandleChange(newHandle As IntPtr) Implements IWindowTarget.OnHandleChange
+      Previous.OnHandleChange(newHandle)
+    End Sub
+    Public Sub OnMessage(ByRef m As Message) Implements IWindowTarget.OnMessage
+      Proc(m.HWnd.ToInt32, m.Msg, m.WParam.ToInt32, m.LParam.ToInt32)
+      Previous.OnMessage(m)
+    End Sub
+  End Class
 #End Region
 
 #Region " Windows Form Designer generated code "

@@ -1,0 +1,59 @@
+' Stand-in for the host's TPD type library: the energy centre (plant rooms and the results sets used).
+Partial Public Class EnergyCentre
+    ''' <summary>Imports a results file into a new results set, as the host does when a plug-in hands it a window:
+    ''' one zone load per zone of the results (name, GUID, floor area), with volume and surfaces from the building
+    ''' the results name, and a design condition per design day of the building; then posts the host's "results imported" message (1126, stage 7) to that window.</summary>
+    Public Function AddTSDData(tsdPath As String, messageWindow As Integer) As TSDData
+        Dim tsd As Object = Activator.CreateInstance(Global.System.Type.GetType("TSD.TSDDocument, TSD", True))
+        tsd.openReadOnly(tsdPath)
+        Dim tbdPath As String = tsd.SimulationData.buildingPath
+        Dim data As TSDData = AddTSDData(tsdPath, tbdPath)
+        Dim tbd As Object = Activator.CreateInstance(Global.System.Type.GetType("TBD.TBDDocument, TBD", True))
+        tbd.openReadOnly(tbdPath)
+        Dim results As Object = tsd.SimulationData.GetBuildingData()
+        Dim i As Integer = 1
+        While results.GetZoneData(i) IsNot Nothing
+            Dim zoneData As Object = results.GetZoneData(i)
+            Dim load As ZoneLoad = data.AddZoneLoad(zoneData.name, zoneData.zoneGUID)
+            load.FloorArea = zoneData.floorArea
+            Dim zone As Object = tbd.Building.FindZoneNoCreate(zoneData.zoneGUID)
+            If zone IsNot Nothing Then
+                load.Volume = zone.volume
+                Dim j As Integer = 0
+                While zone.GetSurface(j) IsNot Nothing
+                    Dim surface As Object = zone.GetSurface(j)
+                    Dim surfaceLoad As SurfaceLoad = load.AddSurface(surface.number, surface.area)
+                    surfaceLoad.OutputSpec = 1
+                    If surface.buildingElement IsNot Nothing Then surfaceLoad.BEName = surface.buildingElement.name
+                    j += 1
+                End While
+            End If
+            i += 1
+        End While
+        ' the building's design days become the document's design conditions (once per name and kind)
+        For Each kind In {tpdDesignConditionType.tpdHeatingDesignDay, tpdDesignConditionType.tpdCoolingDesignDay}
+            Dim d As Integer = 0
+            Dim day As Object = If(kind = tpdDesignConditionType.tpdHeatingDesignDay, tbd.Building.GetHeatingDesignDay(d), tbd.Building.GetCoolingDesignDay(d))
+            While day IsNot Nothing
+                Dim dayName As String = day.name
+                If Not Children.OfType(Of DesignConditionLoad)().Any(Function(c) c.Name = dayName AndAlso c.Type = kind) Then
+                    Dim condition As DesignConditionLoad = AddDesignCondition()
+                    condition.Name = dayName
+                    condition.Type = kind
+                    condition.EndHour = 23
+                End If
+                d += 1
+                day = If(kind = tpdDesignConditionType.tpdHeatingDesignDay, tbd.Building.GetHeatingDesignDay(d), tbd.Building.GetCoolingDesignDay(d))
+            End While
+        Next
+        tsd.close()
+        tbd.close()
+        ' the host posts to the plug-in's window; a window of this process gets it through its own message queue
+        Dim target As Global.System.Windows.Forms.Control = Global.System.Windows.Forms.Control.FromHandle(New IntPtr(messageWindow))
+        If target IsNot Nothing Then
+            Dim m As Global.System.Windows.Forms.Message = Global.System.Windows.Forms.Message.Create(target.Handle, 1126, New IntPtr(7), IntPtr.Zero)
+            target.BeginInvoke(New Global.System.Windows.Forms.MethodInvoker(Sub() target.WindowTarget.OnMessage(m)))
+        End If
+        Return data
+    End Function
+End Class
