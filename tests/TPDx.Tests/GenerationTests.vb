@@ -4,9 +4,9 @@ Imports TPDx
 ''' last: the plant document is made through the creation object, its progress coming back as window messages.</summary>
 Public Class GenerationTests
 
-    ''' <summary>Runs the wizard from its start to the export page, calls onPages(host) there, then Generate, and waits
+    ''' <summary>Runs the wizard from its start to the export page, calls onPage(host, page) on each page, then Generate, and waits
     ''' until the wizard closes itself. Returns the pages passed and the message boxes shown.</summary>
-    Public Shared Function RunToGenerate(host As frmHost, tsdPath As String, Optional onZones As Action(Of frmHost) = Nothing) As (Pages As List(Of Integer), Messages As List(Of String))
+    Public Shared Function RunToGenerate(host As frmHost, tsdPath As String, Optional onPage As Action(Of frmHost, Integer) = Nothing) As (Pages As List(Of Integer), Messages As List(Of String))
         Dim messages As New List(Of String)
         Dim pages As New List(Of Integer)
         Dim stage = 0
@@ -24,11 +24,11 @@ Public Class GenerationTests
                       Case 2
                           If host.lvwTSD.Items.Count = 1 AndAlso host.btnAddTSD.Enabled Then
                               Wizard(host).PerformNext()
-                              If onZones IsNot Nothing Then onZones(host)
                               stage = 3
                           End If
                       Case 3
                           pages.Add(Wizard(host).PageIndex)
+                          If onPage IsNot Nothing Then onPage(host, Wizard(host).PageIndex)
                           If Wizard(host).PageIndex = 12 Then
                               host.PnlStage31.btnGenerate.PerformClick()
                               stage = 5
@@ -39,6 +39,16 @@ Public Class GenerationTests
                   End Select
                   Return False
               End Function, messages)
+        ' the wizard closes on the "saving" message: the creation object's worker saves after it
+        Dim creation = GetField(host.PnlStage31, "tpdxGenObject")
+        If creation IsNot Nothing Then
+            Dim worker = CType(GetField(creation, "__genThread"), ComponentModel.BackgroundWorker)
+            Dim waited = DateTime.Now
+            While worker.IsBusy AndAlso (DateTime.Now - waited).TotalSeconds < 30
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            End While
+        End If
         Return (pages, messages)
     End Function
 
@@ -53,7 +63,7 @@ Public Class GenerationTests
 
         Dim run = RunToGenerate(host, tsdPath)
 
-        Assert.Empty(run.Messages)
+        Assert.Equal("", String.Join(" | ", run.Messages))
         Assert.Equal({4, 6, 7, 8, 9, 10, 11, 12}, run.Pages)
         Assert.False(host.Visible)
         Dim back As New TPD.TPDDoc()
@@ -65,5 +75,46 @@ Public Class GenerationTests
         Assert.Equal({"Winter", "Summer"}, Enumerable.Range(1, back.EnergyCentre.GetDesignConditionCount()).Select(Function(i) back.EnergyCentre.GetDesignCondition(i).Name))
         Dim room = back.EnergyCentre.GetPlantRoom(1)
         Assert.Equal(2, room.GetComponentCount())
+    End Sub
+
+    ''' <summary>Zones page: the office dropped on the systems tree's empty space (a new system); systems page: that
+    ''' system made "mechanical ventilation" from the tree's menu. The document gets the system serving the office.</summary>
+    <Fact>
+    Public Sub Generate_ZoneDroppedIntoASystemOfAType_ExportsTheSystem()
+        Dim dir = NewFolder()
+        Dim tsdPath = MakeResults(dir)
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(dir, "plant.tpd"))
+        Dim host As New frmHost()
+        host.SetPointer(doc, Path.Combine(dir, "plant.tpd"))
+
+        Dim run = RunToGenerate(host, tsdPath,
+            Sub(h, page)
+                If page = 4 Then DropOnNewSystem(h.PnlStage11, "Office")
+                If page = 5 Then h.PnlStage21.ToolStripMenuItem7.PerformClick()
+            End Sub)
+
+        Assert.Equal("", String.Join(" | ", run.Messages))
+        Assert.Equal({4, 5, 6, 7, 8, 9, 10, 11, 12}, run.Pages)
+        Dim back As New TPD.TPDDoc()
+        Assert.True(back.Open(Path.Combine(dir, "results.tpd")))
+        Dim room = back.EnergyCentre.GetPlantRoom(1)
+        Assert.Equal(1, room.GetSystemCount())
+        Dim sys = room.GetSystem(1)
+        Assert.Equal("Mechanical Ventilation - Office", sys.Name)
+        ' the zone stands in the system's multiplicity group
+        Dim group = Enumerable.Range(1, sys.GetComponentCount()).Select(Function(i) sys.GetComponent(i)).OfType(Of TPD.ComponentGroup)().Single()
+        Dim zones = Enumerable.Range(1, group.GetComponentCount()).Select(Function(i) group.GetComponent(i)).OfType(Of TPD.SystemZone)().ToList()
+        Assert.Equal({ZoneGuid1}, zones.Select(Function(z) z.GetZoneLoad(1).GUID))
+    End Sub
+
+    ''' <summary>Drops the zone row named zoneName on the empty space of the zones page's systems tree.</summary>
+    Public Shared Sub DropOnNewSystem(page As pnlStageZones, zoneName As String)
+        page.tvwZones.ExpandAll()
+        Dim row = page.tvwZones.AllNodes.First(Function(n) TypeOf CallByName(n.Tag, "Tag", CallType.Get) Is Zone AndAlso CStr(CallByName(n.Tag, "Name", CallType.Get)) = zoneName)
+        Dim dragged As Object = Activator.CreateInstance(GetType(Collections.ObjectModel.Collection(Of )).MakeGenericType(row.Tag.GetType()))
+        dragged.Add(row.Tag)
+        Dim args As New DragEventArgs(New DataObject(dragged), 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy)
+        GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(page.tvwSystems, New Object() {args})
     End Sub
 End Class
