@@ -190,6 +190,8 @@
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Overrides Sub SerialiseGeneric(Of T As {New, IXmlSerialise})(ByVal name As String, ByRef val As T)
+        ' Nothing is written as no node, which the reader loads back as Nothing.
+        If val Is Nothing Then Exit Sub
         Dim node As System.Xml.XmlNode = Add(_node, name)
         ' FullName carries no assembly name, so the reader can rebuild only types its Type.GetType
         ' lookup finds.
