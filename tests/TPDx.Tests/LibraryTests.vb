@@ -1,0 +1,74 @@
+Imports TPDx
+
+''' <summary>The model as the studio (004/015) uses it: cloned, stored as a .tpdx, and generated without a window.</summary>
+Public Class LibraryTests
+
+    Private Shared Function MakeModel(dir As String) As Model
+        Dim m As New Model()
+        m.TPDFilePath = Path.Combine(dir, "studio.tpd")
+        Dim office As New Zone("Office", 300, 100) With {.GUID = ZoneGuid1}
+        m.Zones.Add(office)
+        Dim sys As New sysNatVent() With {.Name = "Natural"}
+        m.Systems.Add(sys)
+        sys.AddZone(office)
+        office.System = sys
+        m.Plantroom.DesignConditions.Add(New DesignCondition(tpdxEnums.DesignConditionType.Standard, "Peak", 1, 24))
+        Return m
+    End Function
+
+    <Fact>
+    Public Sub Clone_PointsTheCopiedZoneAtTheCopiedSystem_AndExportWritesAProjectFile()
+        Dim dir = NewFolder()
+        Dim m = MakeModel(dir)
+
+        Dim copy = m.Clone()
+        m.ExportTPDxModel(Path.Combine(dir, "studio.tpdx"), m)
+
+        Assert.NotSame(m.Zones(0), copy.Zones(0))
+        Assert.Same(copy.Systems(0), copy.Zones(0).System)
+        Assert.Equal({"Office"}, copy.Systems(0).Zones.Select(Function(z) z.Name))
+        CloseProject()
+        OpenProject(Path.Combine(dir, "studio.tpdx"))
+        Try
+            Assert.Equal({"Office"}, TheProject.Zones.Select(Function(z) z.Name))
+            Assert.Equal("Natural", TheProject.Zones(0).System.Name)
+        Finally
+            CloseProject()
+        End Try
+    End Sub
+
+    ''' <summary>The studio's client: the creation object makes its own document at the model's path (no window, no
+    ''' results files: straight to generation), then ReleaseAll drops the document objects.</summary>
+    <Fact>
+    Public Sub GetCreationObject_WithoutAWindow_GeneratesTheDocument_ThenReleaseAllDropsItsObjects()
+        Dim dir = NewFolder()
+        Model.ForceClient(LaunchClientType.UKBRStudio)
+        Dim m = MakeModel(dir)
+        m.Systems.Clear() ' a system needs the zone loads of a results file, which only a window hears imported
+        m.ForceModel(LaunchClientType.UKBRStudio)
+        ExistingFile = False
+        ExistingPlantroom = Nothing
+
+        Dim messages As New List(Of String)
+        Using closer As New Threading.Timer(Sub(state) CloseMessageBoxes(messages), Nothing, 200, 200)
+            Dim creation = m.GetCreationObject(0)
+            creation.PerformTask()
+            Dim started = DateTime.Now
+            While Not File.Exists(m.TPDFilePath) AndAlso (DateTime.Now - started).TotalSeconds < 20
+                Threading.Thread.Sleep(50)
+            End While
+            Threading.Thread.Sleep(500)
+        End Using
+
+        Assert.Equal("", String.Join(" | ", messages))
+
+        Dim back As New TPD.TPDDoc()
+        Assert.True(back.Open(m.TPDFilePath))
+        Assert.Equal("Peak", back.EnergyCentre.GetDesignCondition(1).Name)
+        Assert.Equal(1, back.EnergyCentre.GetPlantRoomCount())
+        Assert.NotNull(m.Plantroom.DesignConditions(0).TPDObject)
+        m.ReleaseAll()
+        Assert.Null(m.Plantroom.DesignConditions(0).TPDObject)
+        Model.ForceClient(LaunchClientType.Systems)
+    End Sub
+End Class
