@@ -117,4 +117,30 @@ Public Class GenerationTests
         Dim args As New DragEventArgs(New DataObject(dragged), 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy)
         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(page.tvwSystems, New Object() {args})
     End Sub
+
+    ''' <summary>Heating circuits page: "single boiler" from its toolbar. The plant room gets the circuit: a heating
+    ''' group fed by a boiler with its pump.
+    <Fact>
+    Public Sub Generate_SingleBoilerCircuit_ExportsHeatingGroupAndBoiler()
+        Dim dir = NewFolder()
+        Dim tsdPath = MakeResults(dir)
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(dir, "plant.tpd"))
+        Dim host As New frmHost()
+        host.SetPointer(doc, Path.Combine(dir, "plant.tpd"))
+
+        Dim run = RunToGenerate(host, tsdPath,
+            Sub(h, page)
+                If page = 6 Then h.PnlStage32.SingleBoilerToolStripMenuItem1.PerformClick()
+            End Sub)
+
+        Assert.Equal("", String.Join(" | ", run.Messages))
+        Dim back As New TPD.TPDDoc()
+        Assert.True(back.Open(Path.Combine(dir, "results.tpd")))
+        Dim room = back.EnergyCentre.GetPlantRoom(1)
+        Dim parts = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).ToList()
+        Assert.Single(parts.OfType(Of TPD.HeatingGroup)())
+        Assert.Single(parts.OfType(Of TPD.MultiBoiler)())
+        Assert.Single(parts.OfType(Of TPD.Pump)())
+    End Sub
 End Class
