@@ -525,6 +525,9 @@ Public Module tpdxEnums
         Notional = 120 ' 030's name
         PumpedWaterHeating = 121 ' 030's name
         Wood = 122 ' 030's name
+        GeothermalEnergy = 123 ' 043's name
+        HeatPumpGroundSource = 124 ' 043's name
+        HeatPumpWaterSource = 125 ' 043's name
     End Enum
 
     ''' <summary>
@@ -720,6 +723,16 @@ Public Module tpdxEnums
         stVRFmechventsupp = 167 ' 030's name
         sysIdealLoads = 168 ' 030's name
         sysMixedModeVentilationAndMechanicalCooling = 169 ' 030's name
+        Warm_Air_Heating_System_With_Central_Heating_And_Hot_Water = 170 ' 043's name
+        Warm_Air_Heating_System_Without_Central_Heating_And_Hot_Water = 171 ' 043's name
+        Warm_Air_Heating_System_Without_Central_Heating_But_With_Hot_Water = 172 ' 043's name
+        Warm_Air_Heating_System_With_Central_Heating_But_Without_Hot_Water = 173 ' 043's name
+        Split_Or_Multi_Split_System = 174 ' 043's name
+        Packaged_Cooling_System = 175 ' 043's name
+        Fan_Coil_System_With_Central_System = 176 ' 043's name
+        Sealed_Variable_Refrigerant_Volumne_With_Heat_Pump_Air_To_Air = 177 ' 043's name
+        Multi_Split = 178 ' 043's name
+        RefurbishmentSystem = 179 ' 043's name
     End Enum
 
 

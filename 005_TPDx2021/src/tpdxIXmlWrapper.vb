@@ -91,6 +91,20 @@ Public Enum ResultCategoryType
     CHPCoolingConsumption = 17
     FuelGroupDemand = 18
     ResultCatFanElectricity = 19 ' 030's name
+    Solar = 20 ' 043's name
+    SpaceCooling = 21 ' 043's name
+    DomesticHotWater = 22 ' 043's name
+    Cooling = 23 ' 043's name
+    DHW = 24 ' 043's name
+    Heating = 25 ' 043's name
+    DistBoundaryHeatingPositive = 26 ' 043's name
+    DistBoundaryCoolingPositive = 27 ' 043's name
+    DistBoundaryDHWPositive = 28 ' 043's name
+    ElecGroup = 29 ' 043's name
+    FanGroup = 30 ' 043's name
+    DHWDemand = 31 ' 043's name
+    SpaceHeating = 32 ' 043's name
+    DirectHeating = 33 ' 043's name
 End Enum
 
 Public Enum enumPumpPower
@@ -104,6 +118,9 @@ Public Enum enumPumpPower
     NAV = 7 ' 030's name
     STANDARD = 8 ' 030's name
     TERMINALFAN = 9 ' 030's name
+    Naturally_Ventilated = 10 ' 043's name
+    Mechanically_Ventilated = 11 ' 043's name
+    Mechanically_Ventilated_With_Heat_Recovery = 12 ' 043's name
 End Enum
 
 Public Enum AirFlowRegulationType
@@ -127,6 +144,9 @@ Public Enum ShellAssumedType
     No = 2
     NonShellAssumed = 3 ' 030's name
     SAT_STANDARD_FABRIC = 4 ' 030's name
+    Core = 5 ' 043's name
+    Shell = 6 ' 043's name
+    CoreShell = 7 ' 043's name
 End Enum
 
 Public Enum HvacType

@@ -27,6 +27,7 @@ Public Enum NCMVersionNo
   vNCM4_1
   vNCM5_2
   vNCM6_1
+  ncm16 ' 043's name
 End Enum
 
 ''' <summary>
@@ -89,6 +90,8 @@ Public Enum ResultTimeStepType
   Weekly = 2
   Monthly = 3
   Annual = 4
+  DailyAverage = 5 ' 043's name
+  Quarter = 6 ' 043's name
 End Enum
 
 ''' <summary>
@@ -135,6 +138,18 @@ Public Enum ZoneLampType
   [T5FluorTriHigh] = 11
   FluorNoDetails = 12
 
+  Other = 13 ' 043's name
+  TF26TriP = 14 ' 043's name
+  CFL4Pin10W42 = 15 ' 043's name
+  CFL4Pin13W42 = 16 ' 043's name
+  CFL2Pin10W42 = 17 ' 043's name
+  CFL2Pin13W42 = 18 ' 043's name
+  CFLBiA19 = 19 ' 043's name
+  CFLBiA21 = 20 ' 043's name
+  CFLStraightInline = 21 ' 043's name
+  GLS = 22 ' 043's name
+  IncandescentReflector = 23 ' 043's name
+  InductionLamp = 24 ' 043's name
 End Enum
 
 ''' <summary>
@@ -163,6 +178,8 @@ Public Enum enumModularYears
   lessThanTwoYears
   moreThanTwoYears
 
+  BEFORE_MARCH_2022 ' 043's name
+  THIRTY_YEARS_OR_MORE ' 043's name
 End Enum
 
 ''' <summary>
@@ -180,6 +197,13 @@ Public Enum ModularADL3_T3
   PreApril2006 = 9        'CATEG09
   PreDec2022 = 101        'added 2020-09-15 to enable calling of PreDec category from WELVANIX outside of slection list
   PostDec2022 = 102        'added 2020-09-15 to enable calling of PostDec category from WELVANIX outside of slection list
+  ENG_WALES_NEW_EXTENSION_BUILDINGS = 103 ' 043's name
+  ENG_WALES_CHANGES_OF_USE = 104 ' 043's name
+  NEW_RESIDENTIAL_BUILDINGS = 105 ' 043's name
+  RESIDENTIAL_CHANGES_OF_USE = 106 ' 043's name
+  NON_DWELLING_WITH_NO_FIXED_HEATING_SYSTEM = 107 ' 043's name
+  SCT_NEW_RESIDENTIAL_BUILDINGS = 108 ' 043's name
+  SCT_ALL_OTHER_BUILDINGS = 109 ' 043's name
 End Enum
 
 #Region "EPC Classifications"
@@ -216,6 +240,7 @@ Public Enum epcNOSLevel
   Level3
   Level4
   Level5
+  NoInput ' 043's name
 End Enum
 
 ''' <summary>
@@ -254,6 +279,7 @@ Public Enum epcAirConKw
   BELOW_12KW
   BETWEEN_12KW_AND_250KW
   GREATER_THAN_250KW
+  NoInput ' 043's name
 End Enum
 
 Public Enum epcPayBack
@@ -449,6 +475,7 @@ Public Enum epcRecommendationCode
   EPC_R4
   EPC_R5
 
+  None_OtherNBS_IT ' 043's name
 End Enum
 
 ''' <summary>
@@ -475,4 +502,9 @@ Public Enum ResultComponentType
   Fan
   CHP
 
+  Heating ' 043's name
+  DispChillers ' 043's name
+  Direct ' 043's name
+  DHW ' 043's name
+  Auxiliary ' 043's name
 End Enum

@@ -54,6 +54,15 @@ Public Enum CIBSEBuildingUseType
     Hospital
     Hotel
     Dwelling
+    CIBSE_Residential_Dwelling ' 043's name
+    CIBSE_Residential_Institute ' 043's name
+    CIBSE_Residential_Hotel ' 043's name
+    CIBSE_Office ' 043's name
+    CIBSE_Retail_General ' 043's name
+    CIBSE_Retail_FoodStore ' 043's name
+    CIBSE_Study_Library ' 043's name
+    CIBSE_Study_LecturePostSchool ' 043's name
+    CIBSE_Assembly_Place_Worship ' 043's name
 End Enum
 
 ' sizes within each CIBSEBuildingUseType
@@ -96,12 +105,51 @@ Public Enum CIBSEBuildingSizeType
     Dwelling_2Storey_80m2pfl
     Dwelling_AptmtsStoreys1to5_80m2pfl
     Dwelling_AptmtsStoreys6to10_80m2pfl
+    CIBSE_Residential_Dwelling_Avg_Area_80_Floors_1 ' 043's name
+    CIBSE_Residential_Dwelling_Avg_Area_166_Floors_2 ' 043's name
+    CIBSE_Residential_Dwelling_Avg_Area_369_Floors_3_To_5 ' 043's name
+    CIBSE_Residential_Dwelling_Avg_Area_800_Floors_6_To_12 ' 043's name
+    CIBSE_Residential_Institute_Avg_Area_250_Floors_1 ' 043's name
+    CIBSE_Residential_Institute_Avg_Area_4500_Floors_2_To_4 ' 043's name
+    CIBSE_Residential_Institute_Avg_Area_7552_Floors_2_To_4 ' 043's name
+    CIBSE_Residential_Institute_Avg_Area_13300_Floors_5_To_11 ' 043's name
+    CIBSE_Residential_Hotel_Avg_Area_489_Floors_2 ' 043's name
+    CIBSE_Residential_Hotel_Avg_Area_3351_Floors_3 ' 043's name
+    CIBSE_Residential_Hotel_Avg_Area_4584_Floors_4 ' 043's name
+    CIBSE_Residential_Hotel_Avg_Area_5000_Floors_5 ' 043's name
+    CIBSE_Office_Avg_Area_1293_Floors_1 ' 043's name
+    CIBSE_Office_Avg_Area_804_Floors_2 ' 043's name
+    CIBSE_Office_Avg_Area_448_Floors_3_To_5 ' 043's name
+    CIBSE_Office_Avg_Area_391_Floors_6_To_12 ' 043's name
+    CIBSE_Office_Avg_Area_2000_Floors_13_To_20 ' 043's name
+    CIBSE_Office_Avg_Area_5000_Floors_21 ' 043's name
+    CIBSE_Retail_General_Avg_Area_299_Floors_1 ' 043's name
+    CIBSE_Retail_General_Avg_Area_805_Floors_2_To_4 ' 043's name
+    CIBSE_Retail_General_Avg_Area_2464_Floors_5_To_7 ' 043's name
+    CIBSE_Retail_General_Avg_Area_9170_Floors_8_To_11 ' 043's name
+    CIBSE_Retail_FoodStore_Avg_Area_746_Floors_1 ' 043's name
+    CIBSE_Retail_FoodStore_Avg_Area_847_Floors_2_To_4 ' 043's name
+    CIBSE_Retail_FoodStore_Avg_Area_2345_Floors_5 ' 043's name
+    CIBSE_Retail_FoodStore_Avg_Area_7861_Floors_6 ' 043's name
+    CIBSE_Study_Library_Avg_Area_1949_Floors_1 ' 043's name
+    CIBSE_Study_Library_Avg_Area_4601_Floors_2_To_4 ' 043's name
+    CIBSE_Study_Library_Avg_Area_9860_Floors_5_To_7 ' 043's name
+    CIBSE_Study_Library_Avg_Area_45000_Floors_8 ' 043's name
+    CIBSE_Study_LecturePostSchool_Avg_Area_1888_Floors_1_To_2 ' 043's name
+    CIBSE_Study_LecturePostSchool_Avg_Area_5169_Floors_3_To_5 ' 043's name
+    CIBSE_Study_LecturePostSchool_Avg_Area_11661_Floors_6_To_12 ' 043's name
+    CIBSE_Study_LecturePostSchool_Avg_Area_1381400_Floors_21 ' 043's name
+    CIBSE_Assembly_Place_Worship_Avg_Area_260_Floors_1 ' 043's name
+    CIBSE_Assembly_Place_Worship_Avg_Area_1826_Floors_2_To_4 ' 043's name
+    CIBSE_Assembly_Place_Worship_Avg_Area_4345_Floors_5_To_7 ' 043's name
+    CIBSE_Assembly_Place_Worship_Avg_Area_8346_Floors_8 ' 043's name
 End Enum
 
 Public Enum BuildingCategoryType
     Other
     ShellFitOut
     Extensions
+    SCH_NCB ' 043's name
 End Enum
 
 ''' <summary>
@@ -136,11 +184,14 @@ Public Enum EPCAnalysis
     Reference = 2
     Typical = 3			' typical buildings type
     Prescriptive = 99
+    Refurbishment = 100 ' 043's name
+    giOwnArchetype = 101 ' 043's name
 End Enum
 
 Public Enum FoundationAreaMethod
     Calculate = 0
     Specify_Value = 1
+    NumberOfStoreys = 2 ' 043's name
 End Enum
 
 ''' <summary>
@@ -172,6 +223,9 @@ Public Enum BuildFileType
     Design
     Notional
     Reference
+    FS ' 043's name
+    PS ' 043's name
+    SS ' 043's name
 End Enum
 
 Public Enum BuildingRegulationType
@@ -199,6 +253,12 @@ Public Enum APDType
     ManualOn_Dimmed
     ManualOn_AutoOff
     ManualOnOff_WithAutoSweepingExtinctionSignal
+    None ' 043's name
+    OnOccupancy ' 043's name
+    At50pc ' 043's name
+    At20pc ' 043's name
+    At10pc ' 043's name
+    At5pc ' 043's name
 End Enum
 
 'store file version information

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Extension helper giving display names for result time steps.
 ''' </summary>
-Module ResultTimeStepTypeHelperMethods
+Public Module ResultTimeStepTypeHelperMethods
 	''' <summary>
 	''' Converts a <see cref="ResultTimeStepType"/> value to a formatted string e.g. <see cref="ResultTimeStepType.Hourly"/> -> "Hourly"
 	''' </summary>

@@ -1,4 +1,4 @@
-Module WeatherFileHelperMethods
+Public Module WeatherFileHelperMethods
 	''' <summary>
 	''' Gets the 'short' prefix name for the property location
 	''' </summary>

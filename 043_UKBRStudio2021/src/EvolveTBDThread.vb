@@ -159,7 +159,7 @@ Class EvolveTBDThread
 
             ' Weather is replaced only when its data checksum matches no known file. The 2006 name
             ' is then mapped to a checksum and searched for in the 2016 database.
-            If GetWeatherFromChecksum(newTBD.Building.GetWeatherYear.CalculateDataChecksum) = WeatherFileEnum.other Then
+            If GetWeatherFromChecksum(newTBD.Building.GetWeatherYear.CalculateDataChecksum) = WeatherFileEnum.Unknown Then
                 Dim galdaviaPath As String = Application.UserAppDataRegistry.GetValue("CIBSE2016TRYDatabase", "")
 
                 Dim weatherDoc = New GALDAVIA.Document
@@ -212,7 +212,7 @@ Class EvolveTBDThread
         Dim tryRegex As New Regex("(.*) TRY", RegexOptions.IgnoreCase)
         If Not tryRegex.IsMatch(name) Then Return Nothing
         Dim wFileEnum As WeatherFileEnum = StringToWeatherFile(tryRegex.Match(name).Groups(1).Value.ToLower)
-        If wFileEnum = WeatherFileEnum.other Then Return Nothing
+        If wFileEnum = WeatherFileEnum.Unknown Then Return Nothing
         Return GetChecksumForWeather(wFileEnum)
     End Function
 

@@ -26,10 +26,10 @@ Public Class FuelComparisionReportGenerator
         For Each src As TPDx2021.IFuelSource In fsa.TPDxTemplate.Plantroom.FuelSources
             ' Actual and Notional are assigned, so a repeated name within one design keeps only
             ' the last source. Values are divided by 1000, e.g. 250000 becomes 250.
-            GetOrAddFuelConumptionObject(dic, src).Actual = fsa.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Total)(0) / 1000
+            GetOrAddFuelConumptionObject(dic, src).Actual = fsa.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Annual)(0) / 1000
         Next
         For Each src As TPDx2021.IFuelSource In fsn.TPDxTemplate.Plantroom.FuelSources
-            GetOrAddFuelConumptionObject(dic, src).Notional = fsn.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Total)(0) / 1000
+            GetOrAddFuelConumptionObject(dic, src).Notional = fsn.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Annual)(0) / 1000
         Next
 
         ' Reference figures are added only when reference results exist. Otherwise every row's
@@ -39,7 +39,7 @@ Public Class FuelComparisionReportGenerator
                 With GetOrAddFuelConumptionObject(dic, src)
                     ' Reference accumulates with +=, so same-named reference sources are summed
                     ' rather than overwritten.
-                    .Reference += fsr.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Total)(0) / 1000
+                    .Reference += fsr.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Annual)(0) / 1000
                 End With
             Next
         End If

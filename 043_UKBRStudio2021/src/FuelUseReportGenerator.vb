@@ -25,7 +25,7 @@ Public Class FuelUseReportGenerator
             Dim src As TPDx2021.IFuelSource = _fs.TPDxTemplate.Plantroom.FuelSources.Item(m)
             ' Total consumption is element 0 of the total series. It and the peak are divided by
             ' 1000 to match the "kWh" unit given below.
-            Dim val As Double = _fs.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Total).GetValue(0) / 1000
+            Dim val As Double = _fs.ResultSet.GetConsumptionByFuelSource(src, ResultTimeStepType.Annual).GetValue(0) / 1000
             Dim peak As Double = _fs.ResultSet.FuelSourcePeak(src) / 1000
             ' Exported electricity is negated so it shows as a negative amount against imported
             ' fuels.

@@ -212,7 +212,7 @@ ByVal drt As displayedResultType)
         End Select
 
         ' The auxiliary spreading note is added for every step except Total.
-        If timeStep <> ResultTimeStepType.Total Then
+        If timeStep <> ResultTimeStepType.Annual Then
             Dim _sbemMonthlyAuxWarning As String = "SBEM calculates Auxiliary on a monthly basis. " & _
         "Ancillary loads are entered on an annual basis." & _
                         "For time periods smaller than this, the loads are spread evenly across the smaller periods."
@@ -226,7 +226,7 @@ ByVal drt As displayedResultType)
     ''' </summary>
     Private Sub SetConsumptionAndDemandReportType(ByVal periodType As ResultTimeStepType)
         Select Case periodType
-            Case ResultTimeStepType.Total
+            Case ResultTimeStepType.Annual
                 ReportView.SetReportType(CYDAFEN.ReportGenerator.reportEnums.ReportType.OverallResults)
             Case ResultTimeStepType.Monthly, ResultTimeStepType.Hourly
                 ReportView.SetReportType(CYDAFEN.ReportGenerator.reportEnums.ReportType.PeriodicDemandAndConsumption)
@@ -255,7 +255,7 @@ ByVal drt As displayedResultType)
     ''' </summary>
     Private Function GenerateResultObjectNameFromTimePeriod(ByVal periodType As ResultTimeStepType, ByVal period As Integer) As String
         Select Case periodType
-            Case ResultTimeStepType.Total
+            Case ResultTimeStepType.Annual
                 Return ResultTimeStepTypeHelperMethods.ToFullString(periodType)
             Case ResultTimeStepType.Monthly
                 Return Format(New Date(2000, period, 1), "MMM")

@@ -40,7 +40,7 @@ Public Class RenewablesReportGenerator
             Next
             ' Solar hot water is added without the division by 1000 applied to the displaced
             ' electricity items above.
-            objEPC.SHW += _fs.ResultSet.SolarPanel.SumResults(ResultTimeStepType.Total)(0)
+            objEPC.SHW += _fs.ResultSet.SolarPanel.SumResults(ResultTimeStepType.Annual)(0)
         End If
 
         objEPC.PV = objEPC.PV / objEPC.Area

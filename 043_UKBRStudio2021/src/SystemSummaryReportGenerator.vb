@@ -41,7 +41,7 @@ Public Class SystemSummaryReportGenerator
                         Dim coolcoil As compCoolCoil = tpdxComponent
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Bypass Factor", coolcoil.BypassFactorConv))
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Duty", coolcoil.Duty))
-                    Case tpdxEnums.ComponentType.Standalone_Heater, tpdxEnums.ComponentType.ZoneHeating
+                    Case tpdxEnums.ComponentType.UnitaryHeater_Type, tpdxEnums.ComponentType.ZoneHeating_Type
                         Dim heater As compZoneHeating = tpdxComponent
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Duty", heater.Duty))
                         ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, Nothing, tpdxComponent.Name, "Type", heater.Type.ToString))
@@ -82,7 +82,7 @@ Public Class SystemSummaryReportGenerator
                                 Dim coolcoil As compCoolCoil = tpdxComponent
                                 dicComponentProperties.Add(tpdxComponent.Name & " Bypass Factor", coolcoil.BypassFactorConv)
                                 dicComponentProperties.Add(tpdxComponent.Name & " Duty", coolcoil.Duty)
-                            Case tpdxEnums.ComponentType.Standalone_Heater, tpdxEnums.ComponentType.ZoneHeating
+                            Case tpdxEnums.ComponentType.UnitaryHeater_Type, tpdxEnums.ComponentType.ZoneHeating_Type
                                 Dim heater As compZoneHeating = tpdxComponent
                                 dicComponentProperties.Add(tpdxComponent.Name & " Duty", heater.Duty)
                                 dicComponentProperties.Add(tpdxComponent.Name & " Type", heater.Type.ToString)
@@ -122,7 +122,7 @@ Public Class SystemSummaryReportGenerator
                             If dicComponentProperties(tpdxComponent.Name & " Duty") <> coolcoil.Duty Then
                                 UseSingleRow = False
                             End If
-                        Case tpdxEnums.ComponentType.Standalone_Heater, tpdxEnums.ComponentType.ZoneHeating
+                        Case tpdxEnums.ComponentType.UnitaryHeater_Type, tpdxEnums.ComponentType.ZoneHeating_Type
                             Dim heater As compZoneHeating = tpdxComponent
                             If dicComponentProperties(tpdxComponent.Name & " Duty") <> heater.Duty Then
                                 UseSingleRow = False
@@ -179,7 +179,7 @@ Public Class SystemSummaryReportGenerator
                                 ' 12 zones gives "12 Zones".
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, tpdxComponent.Name, "Bypass Factor", coolcoil.BypassFactorConv, tpdxSys.Zones.Count.ToString & " Zones"))
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, tpdxComponent.Name, "Duty", coolcoil.Duty, tpdxSys.Zones.Count.ToString & " Zones"))
-                            Case tpdxEnums.ComponentType.Standalone_Heater, tpdxEnums.ComponentType.ZoneHeating
+                            Case tpdxEnums.ComponentType.UnitaryHeater_Type, tpdxEnums.ComponentType.ZoneHeating_Type
                                 Dim heater As compZoneHeating = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, tpdxComponent.Name, "Duty", heater.Duty, tpdxSys.Zones.Count.ToString & " Zones"))
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSys.Members.First, tpdxComponent.Name, "Type", heater.Type.ToString, tpdxSys.Zones.Count.ToString & " Zones"))
@@ -212,7 +212,7 @@ Public Class SystemSummaryReportGenerator
                                 Dim coolcoil As compCoolCoil = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Bypass Factor", coolcoil.BypassFactorConv))
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Duty", coolcoil.Duty))
-                            Case tpdxEnums.ComponentType.Standalone_Heater, tpdxEnums.ComponentType.ZoneHeating
+                            Case tpdxEnums.ComponentType.UnitaryHeater_Type, tpdxEnums.ComponentType.ZoneHeating_Type
                                 Dim heater As compZoneHeating = tpdxComponent
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Duty", heater.Duty))
                                 ReportView.AddDataSourceItem(1, New CYDAFEN.ReportGenerator.objSysData(tpdxSys, tpdxSysMem, tpdxComponent.Name, "Type", heater.Type.ToString))

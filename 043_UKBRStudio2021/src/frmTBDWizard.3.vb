@@ -180,9 +180,9 @@ Partial Public Class frmTBDWizard
                             Else
 
                                 ' Save PER (Scotland) and England Rating (English TER)
-                                Double.TryParse(txtPotentialCO2.Text, frmMain.myProject.EPCData.EPC.PER)
-                                If cbEnglandEPCRating.Checked Then Integer.TryParse(txtEnglandEPCRating.Text, frmMain.myProject.EPCData.EPC.S_ENG_EPC_RATING) Else frmMain.myProject.EPCData.EPC.S_ENG_EPC_RATING = (-7777)
-                                Double.TryParse(txtSTER2002.Text, frmMain.myProject.EPCData.EPC.S_TER_2002)
+                                Double.TryParse(txtPotentialCO2.Text, frmMain.myProject.EPCData.bw.PER)
+                                If cbEnglandEPCRating.Checked Then Integer.TryParse(txtEnglandEPCRating.Text, frmMain.myProject.EPCData.bw.S_ENG_EPC_RATING) Else frmMain.myProject.EPCData.bw.S_ENG_EPC_RATING = (-7777)
+                                Double.TryParse(txtSTER2002.Text, frmMain.myProject.EPCData.bw.S_TER_2002)
                             End If
 
                         Else
@@ -198,7 +198,7 @@ Partial Public Class frmTBDWizard
 
                         End If
                     End If
-                    If CurrentProject.EPCData.EPC.NOS_LEVEL = UKBRData2021.epcNOSLevel.NoInput Then
+                    If CurrentProject.EPCData.bw.NOS_LEVEL = UKBRData2021.epcNOSLevel.NoInput Then
                         MsgBox("NOS Level of Building has not been set.")
                         Return False
                     End If

@@ -74,7 +74,7 @@ Partial Public Class frmTBDWizard
                       End If
                     End If
                   End If
-                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating Then
+                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating_Type Then
                   Dim c As compZoneHeating = CType(cpt, compZoneHeating)
                   If Not c.Group Is Nothing Then
                     If Not c.Group.Circuit Is Nothing Then
@@ -216,7 +216,7 @@ Partial Public Class frmTBDWizard
                         End If
                       End If
                     End If
-                  ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating Then
+                  ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating_Type Then
                     Dim c As compZoneHeating = CType(cpt, compZoneHeating)
                     If Not c.Group Is Nothing Then
                       If Not c.Group.Circuit Is Nothing Then
@@ -300,7 +300,7 @@ Partial Public Class frmTBDWizard
                       End If
                     End If
                   End If
-                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating Then
+                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating_Type Then
                   Dim c As compZoneHeating = CType(cpt, compZoneHeating)
                   If Not c.Group Is Nothing Then
                     If Not c.Group.Circuit Is Nothing Then
@@ -530,8 +530,8 @@ Partial Public Class frmTBDWizard
             If frmMain.myProject.EPCData.GENERAL Is Nothing Then
               frmMain.myProject.EPCData.GENERAL = New UKBRData2021.EPC_GENERAL()
             End If
-            If frmMain.myProject.EPCData.EPC Is Nothing Then
-              frmMain.myProject.EPCData.EPC = New UKBRData2021.EPC_EPC()
+            If frmMain.myProject.EPCData.bw Is Nothing Then
+              frmMain.myProject.EPCData.bw = New UKBRData2021.EPC_EPC()
             End If
 
             If frmMain.myProject.S63APData Is Nothing Then

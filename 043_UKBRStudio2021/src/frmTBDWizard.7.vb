@@ -270,7 +270,7 @@ Partial Public Class frmTBDWizard
             cmbLanguage.Items.Add(cif)
         Next
         For iel = 0 To cmbLanguage.Items.Count - 1
-            If CType(cmbLanguage.Items(iel), ComboItem).EnumValue = myEPC.EPC.EPC_LANGUAGE Then
+            If CType(cmbLanguage.Items(iel), ComboItem).EnumValue = myEPC.bw.EPC_LANGUAGE Then
                 cmbLanguage.SelectedIndex = iel
             End If
         Next
@@ -290,7 +290,7 @@ Partial Public Class frmTBDWizard
             cmbTransactionType.Items.Add(ciTT)
         End If
         For i = 0 To cmbTransactionType.Items.Count - 1
-            If CType(cmbTransactionType.Items(i), ComboItem).EnumValue = myEPC.EPC.TRANSACTION_TYPE Then
+            If CType(cmbTransactionType.Items(i), ComboItem).EnumValue = myEPC.bw.TRANSACTION_TYPE Then
                 cmbTransactionType.SelectedIndex = i
             End If
         Next
@@ -304,7 +304,7 @@ Partial Public Class frmTBDWizard
             cmbMainHeatingFuel.Items.Add(cimhf)
         Next
         For imhf = 0 To cmbMainHeatingFuel.Items.Count - 1
-            If CType(cmbMainHeatingFuel.Items(imhf), ComboItem).EnumValue = myEPC.EPC.MAIN_FUEL_TYPE Then
+            If CType(cmbMainHeatingFuel.Items(imhf), ComboItem).EnumValue = myEPC.bw.MAIN_FUEL_TYPE Then
                 cmbMainHeatingFuel.SelectedIndex = imhf
             End If
         Next
@@ -318,7 +318,7 @@ Partial Public Class frmTBDWizard
             cmbBuildingEnvironment.Items.Add(cibe)
         Next
         For ibe = 0 To cmbBuildingEnvironment.Items.Count - 1
-            If CType(cmbBuildingEnvironment.Items(ibe), ComboItem).EnumValue = myEPC.EPC.BUILDING_ENVIRONMENT Then
+            If CType(cmbBuildingEnvironment.Items(ibe), ComboItem).EnumValue = myEPC.bw.BUILDING_ENVIRONMENT Then
                 cmbBuildingEnvironment.SelectedIndex = ibe
             End If
         Next
@@ -332,7 +332,7 @@ Partial Public Class frmTBDWizard
             cmbIndexType.Items.Add(ciit)
         Next
         For iit = 0 To cmbIndexType.Items.Count - 1
-            If CType(cmbIndexType.Items(iit), ComboItem).EnumValue = myEPC.EPC.INDEX_TYPE Then
+            If CType(cmbIndexType.Items(iit), ComboItem).EnumValue = myEPC.bw.INDEX_TYPE Then
                 cmbIndexType.SelectedIndex = iit
             End If
         Next
@@ -346,7 +346,7 @@ Partial Public Class frmTBDWizard
             cmbContextType.Items.Add(cict)
         Next
         For ict = 0 To cmbContextType.Items.Count - 1
-            If CType(cmbContextType.Items(ict), ComboItem).EnumValue = myEPC.EPC.CONTEXT_TYPE Then
+            If CType(cmbContextType.Items(ict), ComboItem).EnumValue = myEPC.bw.CONTEXT_TYPE Then
                 cmbContextType.SelectedIndex = ict
             End If
         Next
@@ -378,18 +378,18 @@ Partial Public Class frmTBDWizard
             TBS63energy.Text = frmMain.myProject.S63APData.PrescriptiveEnergy
             lblSTER2002.Visible = True
             txtSTER2002.Visible = True
-            txtSTER2002.Text = myEPC.EPC.S_TER_2002
-            txtSTER2002.Text = myEPC.EPC.S_TER_2002
+            txtSTER2002.Text = myEPC.bw.S_TER_2002
+            txtSTER2002.Text = myEPC.bw.S_TER_2002
             lblPotentialCO2.Visible = True
             txtPotentialCO2.Visible = True
-            txtPotentialCO2.Text = myEPC.EPC.PER
+            txtPotentialCO2.Text = myEPC.bw.PER
             lblEnglandEPCRating.Visible = True
             cbEnglandEPCRating.Visible = True
             ' -7777 means there is no England rating. The box is unchecked and the rating text
             ' hidden, but the text box still receives the value.
-            cbEnglandEPCRating.Checked = Not (myEPC.EPC.S_ENG_EPC_RATING = -7777)
+            cbEnglandEPCRating.Checked = Not (myEPC.bw.S_ENG_EPC_RATING = -7777)
             txtEnglandEPCRating.Visible = cbEnglandEPCRating.Checked
-            txtEnglandEPCRating.Text = myEPC.EPC.S_ENG_EPC_RATING
+            txtEnglandEPCRating.Text = myEPC.bw.S_ENG_EPC_RATING
         Else
             GroupBoxS63ActionPlan.Visible = False
             lblSTER2002.Visible = False

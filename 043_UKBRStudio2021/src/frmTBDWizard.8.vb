@@ -274,37 +274,37 @@ Partial Public Class frmTBDWizard
 
   Private Sub cmbTransactionType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbTransactionType.SelectedIndexChanged
     Dim TransactionType As ComboItem = CType(cmbTransactionType.SelectedItem, ComboItem)
-    frmMain.myProject.EPCData.EPC.TRANSACTION_TYPE = CType(TransactionType.EnumValue, epcTransactionType)
+    frmMain.myProject.EPCData.bw.TRANSACTION_TYPE = CType(TransactionType.EnumValue, epcTransactionType)
   End Sub
 
   Private Sub cmbLanguage_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbLanguage.SelectedIndexChanged
     Dim LanguageType As ComboItem = CType(cmbLanguage.SelectedItem, ComboItem)
-    frmMain.myProject.EPCData.EPC.EPC_LANGUAGE = CType(LanguageType.EnumValue, epcLanguage)
+    frmMain.myProject.EPCData.bw.EPC_LANGUAGE = CType(LanguageType.EnumValue, epcLanguage)
   End Sub
 
   Private Sub cmbMainHeatingFuel_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbMainHeatingFuel.SelectedIndexChanged
     Dim MainFuelType As ComboItem = CType(cmbMainHeatingFuel.SelectedItem, ComboItem)
-    frmMain.myProject.EPCData.EPC.MAIN_FUEL_TYPE = CType(MainFuelType.EnumValue, epcFuelType)
+    frmMain.myProject.EPCData.bw.MAIN_FUEL_TYPE = CType(MainFuelType.EnumValue, epcFuelType)
   End Sub
 
   Private Sub cmbBuildingEnvironment_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbBuildingEnvironment.SelectedIndexChanged
     Dim BuildingEnv As ComboItem = CType(cmbBuildingEnvironment.SelectedItem, ComboItem)
-    frmMain.myProject.EPCData.EPC.BUILDING_ENVIRONMENT = CType(BuildingEnv.EnumValue, epcBuildingEnvironment)
+    frmMain.myProject.EPCData.bw.BUILDING_ENVIRONMENT = CType(BuildingEnv.EnumValue, epcBuildingEnvironment)
   End Sub
 
   Private Sub cmbContextType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbContextType.SelectedIndexChanged
     Dim ContextType As ComboItem = CType(cmbContextType.SelectedItem, ComboItem)
-    frmMain.myProject.EPCData.EPC.CONTEXT_TYPE = CType(ContextType.EnumValue, epcContextType)
+    frmMain.myProject.EPCData.bw.CONTEXT_TYPE = CType(ContextType.EnumValue, epcContextType)
   End Sub
 
   Private Sub cmbNOSLevel_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbNOSLevel.SelectedIndexChanged
     Dim NosLevel As ComboItem = CType(cmbNOSLevel.SelectedItem, ComboItem)
-    frmMain.myProject.EPCData.EPC.NOS_LEVEL = CType(NosLevel.EnumValue, epcNOSLevel)
+    frmMain.myProject.EPCData.bw.NOS_LEVEL = CType(NosLevel.EnumValue, epcNOSLevel)
   End Sub
 
   Private Sub cmbIndexType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbIndexType.SelectedIndexChanged
     Dim IndexType As ComboItem = CType(cmbIndexType.SelectedItem, ComboItem)
-    frmMain.myProject.EPCData.EPC.INDEX_TYPE = CType(IndexType.EnumValue, epcIndexType)
+    frmMain.myProject.EPCData.bw.INDEX_TYPE = CType(IndexType.EnumValue, epcIndexType)
   End Sub
 
 
@@ -380,7 +380,7 @@ Partial Public Class frmTBDWizard
     Dim String1 As String = txtPotentialCO2.Text
     ' If the text does not parse, TryParse writes 0 into PER, so a blank or bad entry clears the
     ' previous value.
-    Double.TryParse(String1, frmMain.myProject.EPCData.EPC.PER)
+    Double.TryParse(String1, frmMain.myProject.EPCData.bw.PER)
 
   End Sub
 
@@ -390,11 +390,11 @@ Partial Public Class frmTBDWizard
     If cbEnglandEPCRating.Checked = True Then
 
       Dim String1 As String = txtEnglandEPCRating.Text
-      Double.TryParse(String1, frmMain.myProject.EPCData.EPC.S_ENG_EPC_RATING) 'cast to int32
+      Double.TryParse(String1, frmMain.myProject.EPCData.bw.S_ENG_EPC_RATING) 'cast to int32
 
     Else
       ' Outside enum values !
-      frmMain.myProject.EPCData.EPC.S_ENG_EPC_RATING = -7777
+      frmMain.myProject.EPCData.bw.S_ENG_EPC_RATING = -7777
 
     End If
   End Sub
@@ -402,7 +402,7 @@ Partial Public Class frmTBDWizard
   Private Sub txtSTER2002_LostFocus(sender As Object, e As EventArgs) Handles txtSTER2002.LostFocus
     Dim String1 As String = txtSTER2002.Text
     ' As with PER, text that does not parse sets S_TER_2002 to 0.
-    Double.TryParse(String1, frmMain.myProject.EPCData.EPC.S_TER_2002)
+    Double.TryParse(String1, frmMain.myProject.EPCData.bw.S_TER_2002)
 
   End Sub
   Private Sub txtAddress0_LostFocus(sender As Object, e As EventArgs) Handles txtAddress0.LostFocus

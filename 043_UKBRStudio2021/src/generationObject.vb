@@ -770,11 +770,11 @@ Public Class generationObject
                             ds.HourlyValues = r.Values
                             .Demand.Add(ds)
                         Case ResultCategoryType.FanGroup
-                            rs.ComponentType = CircType.Fans
+                            rs.ComponentType = CircType.Fan
                             .Auxiliary.Add(rs)
                             .AuxiliaryReference.Add(rs)
                             Dim ds As New DemandItem(DemandType.Auxiliary, r.Values, r.Obj)
-                            ds.ComponentType = CircType.Fans
+                            ds.ComponentType = CircType.Fan
                             ds.HVACMonitoring = rs.HVACMonitoring
                             .Demand.Add(ds)
                         Case ResultCategoryType.SpaceCooling
