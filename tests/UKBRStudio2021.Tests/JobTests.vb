@@ -1,0 +1,23 @@
+Imports UKBRStudio2021
+
+''' <summary>The jobs of UKBRStudio2021 run through its own frmMain (the program's one main form).</summary>
+Public Class JobTests
+
+    <Fact>
+    Public Sub NewSaveOpen_WritesTheTplp2021ThatOpensAgainOnTheWizardsFirstPage()
+        Dim file = Path.Combine(NewDir(), "job.tplp2021")
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", file)
+        Assert.True(IO.File.Exists(file))
+        Assert.True(f.lstPages.Items.Count > 1)
+        frmMain.myProject.Description = "Tower"
+        Click(f, "SaveToolStripMenuItem_Click")
+        frmMain.myProject.Description = "changed, not saved"
+        Drive(f, "OpenProject", {file})
+        Assert.Equal("Tower", frmMain.myProject.Description)
+        Assert.Equal(file, frmMain.myProject.ProjectFile.FilePath)
+        Assert.Equal(0, f.UKBRWizard.PageIndex)
+        frmMain.myProject.CloseProject()
+    End Sub
+
+End Class
