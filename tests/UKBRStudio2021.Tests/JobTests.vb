@@ -20,4 +20,15 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    <Fact>
+    Public Sub WizardNext_OnTheSourcePageWithoutASourceTbd_SaysSoAndStays()
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(NewDir(), "empty.tplp2021"))
+        Dim messages As New List(Of String)
+        Drive(f.UKBRWizard, "PerformNext", {}, messages:=messages)
+        Assert.Single(messages) ' "Import a source .tbd file before proceeding" (Mono's message box paints its text)
+        Assert.Equal(0, f.UKBRWizard.PageIndex)
+        frmMain.myProject.CloseProject()
+    End Sub
+
 End Class
