@@ -26,7 +26,7 @@ Friend Module Harness
                             f.AcceptButton.PerformClick()
                         End If
                     Else
-                        If messages IsNot Nothing Then messages.Add(f.Text & ": " & String.Join(" ", AllControls(f).Select(Function(c) c.Text)))
+                        If messages IsNot Nothing Then messages.Add(f.Text & ": " & MessageText(f))
                         f.Close()
                     End If
                 Next
@@ -42,6 +42,13 @@ Friend Module Harness
             timer.Stop()
         End Try
     End Sub
+
+    ''' <summary>The text of a message window (Mono's message box paints it, keeping it in a field) or of its controls.</summary>
+    Friend Function MessageText(f As Form) As String
+        Dim field = f.GetType().GetField("msgbox_text", Flags)
+        If field IsNot Nothing Then Return CStr(field.GetValue(f))
+        Return String.Join(" ", AllControls(f).Select(Function(c) c.Text))
+    End Function
 
     Friend Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))

@@ -26,7 +26,7 @@ Public Class JobTests
         Click(f, "NewToolStripMenuItem_Click", Path.Combine(NewDir(), "empty.tplp2021"))
         Dim messages As New List(Of String)
         Drive(f.UKBRWizard, "PerformNext", {}, messages:=messages)
-        Assert.Single(messages) ' "Import a source .tbd file before proceeding" (Mono's message box paints its text)
+        Assert.Contains(messages, Function(m) m.Contains("Import a source .tbd file before proceeding"))
         Assert.Equal(0, f.UKBRWizard.PageIndex)
         frmMain.myProject.CloseProject()
     End Sub
