@@ -18,4 +18,9 @@ Partial Public Class WeatherYear
         AnnualParameters.TryGetValue(WID, value)
         Return value
     End Function
+
+    ''' <summary>The hourly series numbered WID, for callers counting in Long.</summary>
+    Public Function GetAnnualParameter(WID As Long) As Object
+        Return GetAnnualParameter(CInt(WID))
+    End Function
 End Class

@@ -13,4 +13,9 @@ Partial Public Class WeatherYear
         If AnnualParameters IsNot Nothing Then AnnualParameters.TryGetValue(WID, value)
         Return value
     End Function
+
+    ''' <summary>The hourly series numbered WID, for callers counting in Long.</summary>
+    Public Sub SetAnnualParameter(values As Object, WID As Long)
+        SetAnnualParameter(values, CInt(WID))
+    End Sub
 End Class
