@@ -13,7 +13,7 @@ Public Class frmEditRecommendation
         ' Every entry in cmbText is a ComboItem whose EnumValue is an epcRecommendationCode,
         ' including the user-defined entry PopulateTextCombo appends.
         Dim sText As UKBRData.epcRecommendationCode = CType(CType(cmbText.SelectedItem, ComboItem).EnumValue, UKBRData.epcRecommendationCode)
-        If (sText = UKBRData.epcRecommendationCode.oaUserDefined) Then
+        If (sText = UKBRData.epcRecommendationCode.User) Then
             ' Row 2 holds txtCustomText and is a Percent row (50 in the designer). Setting 0
             ' collapses it so the other 50% row, the comment box, takes the space. Setting 50
             ' restores the designer split.
@@ -58,7 +58,7 @@ Public Class frmEditRecommendation
         'do the mapping stuff
         RecommendationToEdit.CATEGORY = CType(CType(Me.cmbCategory.SelectedItem, ComboItem).EnumValue, UKBRData.epcRecommendationType)
         RecommendationToEdit.CODE = CType(CType(Me.cmbText.SelectedItem, ComboItem).EnumValue, UKBRData.epcRecommendationCode)
-        If (RecommendationToEdit.CODE = UKBRData.epcRecommendationCode.oaUserDefined) Then
+        If (RecommendationToEdit.CODE = UKBRData.epcRecommendationCode.User) Then
             ' Line breaks from the multiline box become spaces, and the flattened text is also
             ' written back to the box. Only CR+LF pairs are replaced; a lone LF stays.
             txtCustomText.Text = txtCustomText.Text.Replace(vbCrLf, " ")
@@ -146,7 +146,7 @@ Public Class frmEditRecommendation
         txtRecCode.Text = UKBRData.Functions.RecommendationCodeToCodeString(_code)
         ' Custom text is loaded only for the user-defined code, matching btnOK_Click, which saves
         ' it only in that case.
-        If (Not IsNothing(RecommendationToEdit) AndAlso RecommendationToEdit.CODE = UKBRData.epcRecommendationCode.oaUserDefined) Then
+        If (Not IsNothing(RecommendationToEdit) AndAlso RecommendationToEdit.CODE = UKBRData.epcRecommendationCode.User) Then
             txtCustomText.Text = RecommendationToEdit.REC_TEXT
         Else
             txtCustomText.Text = ""
@@ -301,7 +301,7 @@ Public Class frmEditRecommendation
         End Select
         ' Always added last. cmbCategory_SelectedIndexChanged relies on the last item being the
         ' user-defined entry for its fallback.
-        cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.oaUserDefined, "<User-defined>"))
+        cmbText.Items.Add(New ComboItem(UKBRData.epcRecommendationCode.User, "<User-defined>"))
     End Sub
 
     Public Sub PopulateEnergyImpactCombo()

@@ -40,7 +40,7 @@ Public Class frmLightEdit
         cmbDaylightControl.Items.Clear()
         ' The combo shows AbsenceDaylight before Absence. Items are matched by EnumValue
         ' everywhere, so the display order does not affect what is stored.
-        itm = New ComboItem(DaylightControlType.NotInstalled, DaylightControlToString(DaylightControlType.NotInstalled))
+        itm = New ComboItem(DaylightControlType.None, DaylightControlToString(DaylightControlType.None))
         Dim itmDaylight As ComboItem = New ComboItem(DaylightControlType.Daylight, DaylightControlToString(DaylightControlType.Daylight))
         Dim itmAbsence As ComboItem = New ComboItem(DaylightControlType.Absence, DaylightControlToString(DaylightControlType.Absence))
         Dim itmAbsenceDaylight = New ComboItem(DaylightControlType.AbsenceDaylight, DaylightControlToString(DaylightControlType.AbsenceDaylight))
@@ -51,7 +51,7 @@ Public Class frmLightEdit
 
         ' cmbLampType
         cmbLampType.Items.Clear()
-        Dim itmUser As ComboItem = New ComboItem(ZoneLampType.User, ZoneLampTypeToString(ZoneLampType.User))
+        Dim itmUser As ComboItem = New ComboItem(ZoneLampType.UserDefined, ZoneLampTypeToString(ZoneLampType.UserDefined))
         Dim itmFluorescent As ComboItem = New ComboItem(ZoneLampType.Fluorescent, ZoneLampTypeToString(ZoneLampType.Fluorescent))
         Dim itmCompactFLT As ComboItem = New ComboItem(ZoneLampType.CompactFLT, ZoneLampTypeToString(ZoneLampType.CompactFLT))
         Dim itmTungstenFLV As ComboItem = New ComboItem(ZoneLampType.TungstenFLV, ZoneLampTypeToString(ZoneLampType.TungstenFLV))
@@ -123,7 +123,7 @@ Public Class frmLightEdit
                 ' Only a User lamp type takes a typed efficacy. For the others the box shows the
                 ' looked-up side-lit and top-lit values as one read-only string, which will not
                 ' parse as a number.
-                If selZone.LampType = ZoneLampType.User Then
+                If selZone.LampType = ZoneLampType.UserDefined Then
                     txtLightingEfficacy.Text = selZone.LampEfficacy
                     txtLightingEfficacy.ReadOnly = False
                 Else
@@ -216,7 +216,7 @@ Public Class frmLightEdit
                     z.bEfficacyLightingFunc = True
                     ' For a non-User lamp type LampEfficacy is left unchanged. The box then holds
                     ' the looked-up text, not a number.
-                    If z.LampType = ZoneLampType.User Then
+                    If z.LampType = ZoneLampType.UserDefined Then
                         If Double.TryParse(txtLightingEfficacy.Text, dNum) Then
                             ' Efficacy must be strictly positive. Zero and negatives are rejected.
                             If dNum > 0 Then
@@ -279,7 +279,7 @@ Public Class frmLightEdit
                     ' No daylight control writes none of the fields below. The zone keeps its
                     ' previous cut-off, percentage, parasitic power, sensor flags and
                     ' MinIlluminance.
-                    Case DaylightControlType.NotInstalled
+                    Case DaylightControlType.None
                     Case DaylightControlType.Daylight
                         ' MinIlluminance is set from the control type, never from
                         ' txtMinIlluminance, which is display only.
@@ -378,7 +378,7 @@ Public Class frmLightEdit
         Dim cmbItm As ComboItem
         cmbItm = cmbLampType.SelectedItem
         ' Switching back to User restores selZone's stored efficacy, not any number typed earlier.
-        If cmbItm.EnumValue = ZoneLampType.User Then
+        If cmbItm.EnumValue = ZoneLampType.UserDefined Then
             txtLightingEfficacy.Text = selZone.LampEfficacy
             txtLightingEfficacy.ReadOnly = False
             Exit Sub
@@ -403,7 +403,7 @@ Public Class frmLightEdit
         Dim cmbItm As ComboItem
         cmbItm = cmbDaylightControl.SelectedItem
         Select Case cmbItm.EnumValue
-            Case DaylightControlType.NotInstalled
+            Case DaylightControlType.None
                 lblCutOff.Visible = False
                 txtCutOff.Visible = False
                 txtMinPercent.Visible = False
@@ -487,7 +487,7 @@ Public Class frmLightEdit
         Dim cmbItm As ComboItem
         cmbItm = cmbDaylightControl.SelectedItem
         Select Case cmbItm.EnumValue
-            Case DaylightControlType.NotInstalled
+            Case DaylightControlType.None
                 lblDaylightFactorMultiplier.Visible = False
             Case DaylightControlType.Daylight
                 ' Any change of control type or sensor resets the Daylight percentage to 0,
@@ -556,7 +556,7 @@ Public Class frmLightEdit
         ' button changes.
         Dim cmbItm As ComboItem
         cmbItm = cmbLampType.SelectedItem
-        If btnLightingEfficacyFunc.Checked And cmbItm.EnumValue = ZoneLampType.User Then
+        If btnLightingEfficacyFunc.Checked And cmbItm.EnumValue = ZoneLampType.UserDefined Then
             txtLightingEfficacy.ReadOnly = False
         Else
             txtLightingEfficacy.ReadOnly = True
@@ -728,7 +728,7 @@ Public Class frmLightEdit
                 If btnLightingEfficacyFunc.Checked = True Then
                     ' Uses the zone's own lamp type when the lamp type was not flagged. Zones not
                     ' of type User skip the efficacy check.
-                    If z.LampType = ZoneLampType.User Then
+                    If z.LampType = ZoneLampType.UserDefined Then
                         If Double.TryParse(txtLightingEfficacy.Text, dNum) Then
                             If dNum > 0 Then
                                 If bLampEfficacy Then
@@ -796,7 +796,7 @@ Public Class frmLightEdit
                 Select Case z.DaylightControl
                     ' Switches on each zone's own control type when it was not flagged, so the
                     ' fields validated can differ from zone to zone.
-                    Case DaylightControlType.NotInstalled
+                    Case DaylightControlType.None
                     Case DaylightControlType.Daylight
                         z.MinIlluminance = 0
                         'cut off area

@@ -187,7 +187,7 @@ Partial Public Class frmTBDWizard
                                    "A property reference should be 10 or 12 digits (UPRN) or 20 digits (RRN).")
                             Return False
                         End If
-                        If .EPCData.EPC.NOS_LEVEL = epcNOSLevel.none Then
+                        If .EPCData.EPC.NOS_LEVEL = epcNOSLevel.Undefined Then
                             MsgBox("NOS Level of Building has not been set.")
                             Return False
                         End If

@@ -2399,9 +2399,9 @@ Partial Public Class pnlReports
                                 Select Case brukl.HVACType.GetPumpPowerType()
                                     Case enumPumpPower.None
                                         dNotionalPPD = 0
-                                    Case enumPumpPower.HeatingOnly
+                                    Case enumPumpPower.LTHWOnly
                                         dNotionalPPD = 0.3
-                                    Case enumPumpPower.HeatingAndCooling
+                                    Case enumPumpPower.BothLTHWAndCHW
                                         dNotionalPPD = 0.9
                                 End Select
 

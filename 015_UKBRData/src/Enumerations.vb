@@ -58,6 +58,7 @@ Public Enum NCMVersionNo
     ''' NCM version 4.1
     ''' </summary>
     vNCM4_1
+    ncm70
 End Enum
 
 ''' <summary>
@@ -68,6 +69,8 @@ Public Enum BuildingUseType
     Residential
     PlacesOfAssemblyOfficeShop
     IndustrialAndStorage
+    Industrial
+    Non_Res
 End Enum
 
 Public Enum CIBSEBuildingUseType
@@ -80,6 +83,13 @@ Public Enum CIBSEBuildingUseType
     Hospital
     Hotel
     Dwelling
+    Library_Museums_Galleries
+    Office
+    Retail
+    Dwellings
+    PrisonLivingUnit
+    Hospital_Clinic
+    Laboratory
 End Enum
 
 Public Enum CIBSEBuildingSizeType
@@ -121,12 +131,53 @@ Public Enum CIBSEBuildingSizeType
     Dwelling_2Storey_80m2pfl
     Dwelling_AptmtsStoreys1to5_80m2pfl
     Dwelling_AptmtsStoreys6to10_80m2pfl
+    CIBSEBS_Libr_Small
+    CIBSEBS_Libr_MedDer
+    CIBSEBS_Libr_MedAbvLn_Lst
+    CIBSEBS_Libr_MedAbvLn_Fst
+    CIBSEBS_Office_NatVent
+    CIBSEBS_Office_DblSded
+    CIBSEBS_Office_Cellular
+    CIBSEBS_Office_OpenPlan
+    CIBSEBS_Retail_Shop
+    CIBSEBS_Retail_ExclShop
+    CIBSEBS_Retail_SupMarket
+    CIBSEBS_Retail_Storage
+    CIBSEBS_School_LowRise
+    CIBSEBS_School_HighRise
+    CIBSEBS_School_MMF
+    CIBSEBS_School_Class
+    CIBSEBS_DwelDetSmall
+    CIBSEBS_DwelDetLarge
+    CIBSEBS_DwelAttachedTer
+    CIBSEBS_DwelCorner
+    CIBSEBS_PrisLU_NoEntLobby
+    CIBSEBS_PrisLU_SinEntLobby
+    CIBSEBS_PrisLU_DblEntLobby
+    CIBSEBS_PrisLU_TwoEntLobbies
+    CIBSEBS_HospClin_Nur1stFloor
+    CIBSEBS_HospClin_NurUpperFloor
+    CIBSEBS_HospClin_TheatsClinics
+    CIBSEBS_HospClin_Diagnostic
+    CIBSEBS_Hotel_3Star
+    CIBSEBS_Hotel_3StarSuite
+    CIBSEBS_Hotel_5Star
+    CIBSEBS_Hotel_5StarSuite
+    CIBSEBS_Hotel_5StarFlat
+    CIBSEBS_Hotel_5StarRoom
+    CIBSEBS_Lab_OneCol
+    CIBSEBS_Lab_TwoCol
+    CIBSEBS_Lab_ThreeCol
+    CIBSEBS_Lab_FourCol
 End Enum
 
 Public Enum BuildingCategoryType
     Other
     ShellFitOut
     Extensions
+    dwelling
+    office
+    WS_Industrial
 End Enum
 
 Public Enum BuildingRegulationType
@@ -141,6 +192,8 @@ Public Enum CountryType
     Scotland
     NorthernIreland
     RepublicOfIreland
+    England
+    Wales
 End Enum
 
 ''' <summary>
@@ -176,6 +229,16 @@ Public Enum APDType
     AutoOn_AutoOff
     ManualOn_Dimmed
     ManualOn_AutoOff
+    Basic
+    HighFrequencyWindow
+    ArchetypePublic
+    ArchetypePublicEnhanced
+    ArchetypePrivate
+    doorentry
+    entryexit
+    manual
+    automatic
+    walkthrough
 End Enum
 
 Public Enum BuildingElementType
@@ -206,6 +269,7 @@ Public Enum DemandType
     Auxiliary
     Equipment
     Lighting
+    cvhc
 End Enum
 
 ''' <summary>
@@ -225,6 +289,29 @@ Public Enum ZoneLampType
     HPSodium
     T5FluorTriHigh
     FluorNoDetails
+    JustAnotherAlternative
+    Fluorescent
+    CompactFLT
+    TungstenFLV
+    TungstenGLS
+    TungstenHalogen
+    HP
+    HPL
+    InductionLampsLT
+    LP
+    OLED
+    LEDGeneral
+    fli
+    mh
+    tfhf
+    tfhf26
+    tfhfled
+    tfhfscot
+    tfhfwhite
+    tfhfwarm
+    tfoled
+    tfot
+    tft8hf
 End Enum
 
 Public Enum DaylightControlType
@@ -235,6 +322,12 @@ Public Enum DaylightControlType
     Manual
     PhotocellOnOff
     PhotocellDimming
+    PhotoCell
+    ManualSwitchingAUTO
+    ManualSwitchingNONAUTO
+    Daylight
+    Absence
+    AbsenceDaylight
 End Enum
 
 ''' <summary>
@@ -261,6 +354,11 @@ Public Enum ResultComponentType
     Fan
     CHP
 
+    dhwgen
+    auxiliary
+    gensystem
+    solardhw
+    solarhw
 End Enum
 
 ''' <summary>
@@ -310,6 +408,7 @@ Public Enum epcAirConKw
     BELOW_12KW
     BETWEEN_12KW_AND_250KW
     GREATER_THAN_250KW
+    AIR_CON_KW_0
 End Enum
 
 Public Enum epcAirConInstalled
@@ -373,6 +472,7 @@ End Enum
 Public Enum epcSC
     USER
     CALC
+    Unknown
 End Enum
 
 Public Enum epcSave
@@ -441,6 +541,7 @@ Public Enum epcRecSource
     CALC_IN
     USER_IN
     USER_OUT
+    CONSULTANT
 End Enum
 
 Public Enum epcImpact
@@ -529,12 +630,56 @@ Public Enum epcRecommendationCode
     EPC_R4
     EPC_R5
 
+    oa2HuaExpand
+    oa2bHuaZoneControl
+    oa2cHeatPump
+    oa2dChillerSystem
+    oa2eHeatRecovery
+    oa2fBoilerControls
+    oa2gHeatingControls
+    oa2hWarmAirControls
+    oa3eChillerUpgrade
+    oa3tfLodsAirCooling
+    oa3ghLodsDehumidification
+    oa4aLodsHeatExchange
+    oa4bLodsPipeInsulation
+    oa4cLodsRecirculation
+    oa4dLodsAcuCooling
+    oaNaSpaceHeating
+    oaNaSpaceCooling
+    oaNaHotWater
+    oaNaLodsGen
+    oaNaHighEffSpaceHeating
+    oaNaHighEffSpaceCooling
+    oaNaHighEffHotWater
+    oa6aOtherRenewablePower
+    oa6bOtherRenewableHeating
+    oa6cRoofMPV
+    oa6fGroundSource3zoneHP
+    oa6gAirSource3zoneHP
+    oa37bAuditDomesticHighTemperatures
+    oa7aFloor
+    oa7bExtWall
+    oa7cRoof
+    oa7dSkylight
+    oa7eIntWall
+    oa7fWall
+    oa7gZeroCarbon
+    oa7hZeroCarbon
+    oa7iElecTariffLow
+    oa7iElecTariffMedium
+    oa7iElecTariffHigh
+    oa7jHVACFuel
+    oa7kClimate
+    oa7lFuelSwitchOtherTariffs
+    ONO
 End Enum
 
 Public Enum epcRefObjectType
     WHOLE_BUILDING
     HVAC_SYSTEM
     DHW_GENERATOR
+    SECTION_1
 End Enum
 
 ''' <summary>

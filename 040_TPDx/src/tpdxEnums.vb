@@ -84,6 +84,22 @@ Public Module tpdxEnums
         stTwoPipeAndTwoWireCapability = 73
         stTwoPipeUnregulatedNonVAV = 74
         stTwoPipeUnregulatedVAV = 75
+        PSZ = 76
+        MSZ = 77
+        CAV = 78
+        VAVDisplacement = 79
+        UFAD = 80
+        FCU = 81
+        FCU2P = 82
+        FCU4P = 83
+        FCU3PChewD = 84
+        FCU4PChewD = 85
+        Cassette4Way = 86
+        VRFSnowmeltSource = 87
+        IdealLoads = 88
+        WetFCU = 89
+        ChilledBeams = 90
+        Zonal = 91
     End Enum
 
 
@@ -199,6 +215,8 @@ Public Module tpdxEnums
         thdcircVRF = 49
         thdcircVRFHRC = 50
         thdcircWaterBodyHP = 51
+        trigenCHPAbs = 52
+        dcircBoilerNoTank = 53
     End Enum
 
     Public Enum ComponentType
@@ -231,6 +249,9 @@ Public Module tpdxEnums
         DX
         Pipe
         bgrHeatPump
+        Heating
+        ZoneHeating
+        Cooling
     End Enum
 
     Public Enum BoilerControlStrategy
