@@ -1,0 +1,62 @@
+Imports UKBRData
+Imports UKBRStudio
+
+''' <summary>The jobs of UKBRStudio run through its own main form, as a user drives it.</summary>
+Public Class JobTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.CloseProject()
+        frmMain.myProject = Nothing
+    End Sub
+
+    ''' <summary>File/New writes the project where the dialog names it and opens the wizard on its pages;
+    ''' File/Save keeps what was set; opening it again (the start with a project path) reads it back.</summary>
+    <Fact>
+    Public Sub NewSaveOpen_KeepsTheProject()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim file = Path.Combine(dir, "job.tplp")
+        Assert.Equal(file, frmMain.myProject.ProjectFile.FilePath)
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Assert.Equal("Select Source TBD File(s)", pages.Items(0).Text)
+        Assert.True(Field(Of ToolStripMenuItem)(f, "_SaveToolStripMenuItem").Enabled)
+        frmMain.myProject.Description = "Office block"
+        Drive(f, "SaveToolStripMenuItem_Click", {Nothing, EventArgs.Empty})
+        Assert.True(IO.File.Exists(file))
+
+        Dim msgs As New List(Of String)
+        Drive(f, "OpenProject", {file}, messages:=msgs)
+        Assert.Equal("Office block", frmMain.myProject.Description)
+        Assert.Empty(msgs)
+    End Sub
+
+    ''' <summary>File/New cancelled leaves no project.</summary>
+    <Fact>
+    Public Sub New_Cancelled_OpensNothing()
+        Drive(MainForm(), "NewToolStripMenuItem_Click", {Nothing, EventArgs.Empty})
+        Assert.Null(frmMain.myProject)
+    End Sub
+
+    ''' <summary>The wizard's first page holds the user on it until a source TBD is imported, then lets them on.</summary>
+    <Fact>
+    Public Sub Wizard_FirstPage_NeedsASourceTbd()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Dim msgs As New List(Of String)
+        Drive(Sub() pages.Items(1).Selected = True, messages:=msgs)
+        Assert.Contains(msgs, Function(m) m.Contains("Import a source .tbd file before proceeding"))
+        Assert.Equal(0, f.UKBRWizard.PageIndex)
+
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(NewSourceTbd(dir), False, w))
+        msgs.Clear()
+        Drive(Sub()
+                  pages.SelectedItems.Clear()
+                  pages.Items(1).Selected = True
+              End Sub, messages:=msgs)
+        Assert.Empty(msgs)
+        Assert.Equal(1, f.UKBRWizard.PageIndex)
+    End Sub
+End Class
