@@ -9,7 +9,8 @@ Friend Module Harness
     Friend Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
     ''' <summary>Calls method on target while a timer answers the windows that open: a file dialog gets fileName
-    ''' typed and accepted (Nothing: cancelled); any other window is a message, whose title and text are added to
+    ''' typed and accepted (Nothing: cancelled); any other window is a message, whose title and text (a message box
+    ''' keeps it in a field) are added to
     ''' messages, and closed.</summary>
     Friend Sub Drive(target As Object, method As String, args As Object(), Optional fileName As String = Nothing,
                      Optional messages As List(Of String) = Nothing)
@@ -31,7 +32,8 @@ Friend Module Harness
                             f.AcceptButton.PerformClick()
                         End If
                     Else
-                        If messages IsNot Nothing Then messages.Add(f.Text & ": " & String.Join(" ", AllControls(f).Select(Function(c) c.Text)))
+                        If messages IsNot Nothing Then messages.Add(f.Text & ": " & String.Join(" ", AllControls(f).Select(Function(c) c.Text)) & " " &
+                            String.Join(" ", f.GetType().GetFields(Flags).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))))
                         f.Close()
                     End If
                 Next

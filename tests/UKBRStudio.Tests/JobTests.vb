@@ -45,6 +45,7 @@ Public Class JobTests
         Dim f = NewProject(dir)
         Dim pages = Field(Of ListView)(f, "_lstPages")
         Dim msgs As New List(Of String)
+        Dim shown = pages.Handle ' the list raises its selection events once it is on screen
         Drive(Sub() pages.Items(1).Selected = True, messages:=msgs)
         Assert.Contains(msgs, Function(m) m.Contains("Import a source .tbd file before proceeding"))
         Assert.Equal(0, f.UKBRWizard.PageIndex)
