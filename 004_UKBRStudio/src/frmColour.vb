@@ -220,7 +220,7 @@ Public Class frmColour
                     GetNextColour = Color.Khaki
                 Case tpdxEnums.SystemType.WetFCU
                     GetNextColour = Color.Sienna
-                Case tpdxEnums.SystemType.ChilledBeams
+                Case tpdxEnums.SystemType.ChilledBeam
                     GetNextColour = Color.Maroon
             End Select
         Else

@@ -34,7 +34,7 @@ Partial Public Class frmTBDWizard
 
                         Select Case page
                             Case 1
-                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.Heating Then
+                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.HeatCoil Then
                                     Dim hc As TPDx.compHeatCoil = bc
                                     'If HVAC monitoring is enabled for the current system and the heatCoilGroup for this HVAC object hasn't already been added to the allHeatingHMCircuits collection, then add it
                                     If Not hc.HeatingGroup Is Nothing Then
@@ -50,7 +50,7 @@ Partial Public Class frmTBDWizard
                                             End If
                                         End If
                                     End If
-                                ElseIf bc.ComponentType = TPDx.tpdxEnums.ComponentType.ZoneHeating Then
+                                ElseIf TypeOf bc Is TPDx.compZoneHeating Then
                                     Dim zh As TPDx.compZoneHeating = bc
                                     'Can assume heating so don't check
                                     If Not zh.Group Is Nothing AndAlso Not zh.Group.Circuit Is Nothing Then
@@ -67,7 +67,7 @@ Partial Public Class frmTBDWizard
                                 End If
 
                             Case 2
-                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.Cooling Then
+                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.CoolCoil Then
                                     Dim cc As TPDx.compCoolCoil = bc
                                     'If HVAC monitoring is enabled for the current system and the coolCoilGroup for this HVAC object hasn't already been added to the allCoolingHMCircuits collection, then add it
                                     If Not cc.CoolGroup Is Nothing Then
@@ -160,7 +160,7 @@ Partial Public Class frmTBDWizard
 
                             Select Case page
                                 Case 1
-                                    If bc.ComponentType = TPDx.tpdxEnums.ComponentType.Heating Then
+                                    If bc.ComponentType = TPDx.tpdxEnums.ComponentType.HeatCoil Then
                                         Dim hc As TPDx.compHeatCoil = bc
                                         If Not hc.HeatingGroup Is Nothing Then
                                             If Not hc.HeatingGroup.Circuit Is Nothing Then
@@ -171,7 +171,7 @@ Partial Public Class frmTBDWizard
                                                 End If
                                             End If
                                         End If
-                                    ElseIf bc.ComponentType = TPDx.tpdxEnums.ComponentType.ZoneHeating Then
+                                    ElseIf TypeOf bc Is TPDx.compZoneHeating Then
                                         Dim zh As TPDx.compZoneHeating = bc
                                         'Can assume heating so don't check
                                         If Not zh.Group Is Nothing AndAlso Not zh.Group.Circuit Is Nothing Then
@@ -184,7 +184,7 @@ Partial Public Class frmTBDWizard
                                     End If
 
                                 Case 2
-                                    If bc.ComponentType = TPDx.tpdxEnums.ComponentType.Cooling Then
+                                    If bc.ComponentType = TPDx.tpdxEnums.ComponentType.CoolCoil Then
                                         Dim cc As TPDx.compCoolCoil = bc
                                         If Not cc.CoolGroup Is Nothing Then
                                             If Not cc.CoolGroup.Circuit Is Nothing Then
@@ -227,7 +227,7 @@ Partial Public Class frmTBDWizard
                     For Each bc As TPDx.compBase In subsys.Components
                         Select Case page
                             Case 1
-                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.Heating Then
+                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.HeatCoil Then
                                     Dim hc As TPDx.compHeatCoil = bc
                                     'If HVAC monitoring is enabled for the current system and the heatCoilGroup for this HVAC object hasn't already been added to the allHeatingHMCircuits collection, then add it
                                     If Not hc.HeatingGroup Is Nothing Then
@@ -243,7 +243,7 @@ Partial Public Class frmTBDWizard
                                             End If
                                         End If
                                     End If
-                                ElseIf bc.ComponentType = TPDx.tpdxEnums.ComponentType.ZoneHeating Then
+                                ElseIf TypeOf bc Is TPDx.compZoneHeating Then
                                     Dim zh As TPDx.compZoneHeating = bc
                                     'Can assume heating so don't check
                                     If Not zh.Group Is Nothing AndAlso Not zh.Group.Circuit Is Nothing Then
@@ -260,7 +260,7 @@ Partial Public Class frmTBDWizard
                                 End If
 
                             Case 2
-                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.Cooling Then
+                                If bc.ComponentType = TPDx.tpdxEnums.ComponentType.CoolCoil Then
                                     Dim cc As TPDx.compCoolCoil = bc
                                     'If HVAC monitoring is enabled for the current system and the coolCoilGroup for this HVAC object hasn't already been added to the allCoolingHMCircuits collection, then add it
                                     If Not cc.CoolGroup Is Nothing Then

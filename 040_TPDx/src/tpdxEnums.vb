@@ -98,8 +98,7 @@ Public Module tpdxEnums
         VRFSnowmeltSource = 87
         IdealLoads = 88
         WetFCU = 89
-        ChilledBeams = 90
-        Zonal = 91
+        Zonal = 90
     End Enum
 
 
@@ -249,9 +248,6 @@ Public Module tpdxEnums
         DX
         Pipe
         bgrHeatPump
-        Heating
-        ZoneHeating
-        Cooling
     End Enum
 
     Public Enum BoilerControlStrategy
