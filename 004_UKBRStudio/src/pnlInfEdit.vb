@@ -51,39 +51,39 @@ Public Class pnlInfEdit
 
         Select Case eCIBSEBuildType
             Case UKBRData.CIBSEBuildingUseType.Dwellings
-                Dim Item0 As New ComboItem(0, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelDetSmall))
-                Dim Item1 As New ComboItem(1, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelDetLarge))
-                Dim Item2 As New ComboItem(2, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelAttachedTer))
-                Dim Item3 As New ComboItem(3, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelCorner))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelDetSmall, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelDetSmall))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelDetLarge, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelDetLarge))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelAttachedTer, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelAttachedTer))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelCorner, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_DwelCorner))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
                 cmbBuildSize.Items.Add(Item3)
             Case UKBRData.CIBSEBuildingUseType.PrisonLivingUnit
-                Dim Item0 As New ComboItem(4, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_NoEntLobby))
-                Dim Item1 As New ComboItem(5, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_SinEntLobby))
-                Dim Item2 As New ComboItem(6, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_DblEntLobby))
-                Dim Item3 As New ComboItem(7, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_TwoEntLobbies))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_NoEntLobby, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_NoEntLobby))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_SinEntLobby, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_SinEntLobby))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_DblEntLobby, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_DblEntLobby))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_TwoEntLobbies, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_PrisLU_TwoEntLobbies))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
                 cmbBuildSize.Items.Add(Item3)
             Case UKBRData.CIBSEBuildingUseType.Hospital_Clinic
-                Dim Item0 As New ComboItem(8, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_Nur1stFloor))
-                Dim Item1 As New ComboItem(9, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_NurUpperFloor))
-                Dim Item2 As New ComboItem(10, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_TheatsClinics))
-                Dim Item3 As New ComboItem(11, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_Diagnostic))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_Nur1stFloor, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_Nur1stFloor))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_NurUpperFloor, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_NurUpperFloor))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_TheatsClinics, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_TheatsClinics))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_Diagnostic, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_HospClin_Diagnostic))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
                 cmbBuildSize.Items.Add(Item3)
             Case UKBRData.CIBSEBuildingUseType.Hotel
-                Dim Item0 As New ComboItem(12, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_3Star))
-                Dim Item1 As New ComboItem(13, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_3StarSuite))
-                Dim Item2 As New ComboItem(14, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5Star))
-                Dim Item3 As New ComboItem(15, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarSuite))
-                Dim Item4 As New ComboItem(16, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarFlat))
-                Dim Item5 As New ComboItem(17, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarRoom))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_3Star, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_3Star))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_3StarSuite, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_3StarSuite))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5Star, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5Star))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarSuite, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarSuite))
+                Dim Item4 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarFlat, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarFlat))
+                Dim Item5 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarRoom, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Hotel_5StarRoom))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
@@ -91,46 +91,46 @@ Public Class pnlInfEdit
                 cmbBuildSize.Items.Add(Item4)
                 cmbBuildSize.Items.Add(Item5)
             Case UKBRData.CIBSEBuildingUseType.Laboratory
-                Dim Item0 As New ComboItem(18, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_OneCol))
-                Dim Item1 As New ComboItem(19, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_TwoCol))
-                Dim Item2 As New ComboItem(20, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_ThreeCol))
-                Dim Item3 As New ComboItem(21, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_FourCol))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_OneCol, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_OneCol))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_TwoCol, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_TwoCol))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_ThreeCol, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_ThreeCol))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_FourCol, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Lab_FourCol))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
                 cmbBuildSize.Items.Add(Item3)
             Case UKBRData.CIBSEBuildingUseType.Library_Museums_Galleries
-                Dim Item0 As New ComboItem(22, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_Small))
-                Dim Item1 As New ComboItem(23, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedDer))
-                Dim Item2 As New ComboItem(24, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedAbvLn_Lst))
-                Dim Item3 As New ComboItem(25, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedAbvLn_Fst))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_Small, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_Small))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedDer, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedDer))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedAbvLn_Lst, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedAbvLn_Lst))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedAbvLn_Fst, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Libr_MedAbvLn_Fst))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
                 cmbBuildSize.Items.Add(Item3)
             Case UKBRData.CIBSEBuildingUseType.Office
-                Dim Item0 As New ComboItem(26, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_NatVent))
-                Dim Item1 As New ComboItem(27, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_DblSded))
-                Dim Item2 As New ComboItem(28, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_Cellular))
-                Dim Item3 As New ComboItem(29, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_OpenPlan))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_NatVent, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_NatVent))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_DblSded, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_DblSded))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_Cellular, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_Cellular))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_OpenPlan, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Office_OpenPlan))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
                 cmbBuildSize.Items.Add(Item3)
             Case UKBRData.CIBSEBuildingUseType.Retail
-                Dim Item0 As New ComboItem(30, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_Shop))
-                Dim Item1 As New ComboItem(31, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_ExclShop))
-                Dim Item2 As New ComboItem(32, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_SupMarket))
-                Dim Item3 As New ComboItem(33, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_Storage))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_Shop, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_Shop))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_ExclShop, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_ExclShop))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_SupMarket, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_SupMarket))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_Storage, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_Retail_Storage))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
                 cmbBuildSize.Items.Add(Item3)
             Case UKBRData.CIBSEBuildingUseType.School
-                Dim Item0 As New ComboItem(34, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_LowRise))
-                Dim Item1 As New ComboItem(35, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_HighRise))
-                Dim Item2 As New ComboItem(36, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_MMF))
-                Dim Item3 As New ComboItem(37, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_Class))
+                Dim Item0 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_LowRise, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_LowRise))
+                Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_HighRise, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_HighRise))
+                Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_MMF, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_MMF))
+                Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_Class, UKBRData.Functions.CIBSEBuildingSizeTypeToString(UKBRData.CIBSEBuildingSizeType.CIBSEBS_School_Class))
                 cmbBuildSize.Items.Add(Item0)
                 cmbBuildSize.Items.Add(Item1)
                 cmbBuildSize.Items.Add(Item2)
@@ -140,10 +140,8 @@ Public Class pnlInfEdit
         Dim bHasSize As Boolean = False
 
         For i = 0 To cmbBuildSize.Items.Count - 1
-            ' The size numbers given to ComboItem above are matched here against
-            ' eCIBSEBuildSizeType through EnumValue, and that same EnumValue is what gets stored.
-            ' Each number must therefore equal the enum's own value for that size. They run on
-            ' without gaps across use types, from 0 to 37.
+            ' Each ComboItem above carries its size's own enum value, matched here against
+            ' eCIBSEBuildSizeType through EnumValue; that same EnumValue is what gets stored.
             If CType(cmbBuildSize.Items(i), ComboItem).EnumValue = eCIBSEBuildSizeType Then
                 cmbBuildSize.SelectedIndex = i
                 bHasSize = True
@@ -178,17 +176,17 @@ Public Class pnlInfEdit
             eCIBSEBuildSizeType = selSourceSet.CIBSEBuildingSize
 
             cmbBuildType.Items.Clear()
-            ' As with the sizes, these numbers must equal the CIBSEBuildingUseType values, since
-            ' the loop below compares them through EnumValue.
-            Dim Item1 As New ComboItem(0, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Dwellings))
-            Dim Item2 As New ComboItem(1, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.PrisonLivingUnit))
-            Dim Item3 As New ComboItem(2, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hospital_Clinic))
-            Dim Item4 As New ComboItem(3, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hotel))
-            Dim Item5 As New ComboItem(4, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Laboratory))
-            Dim Item6 As New ComboItem(5, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Library_Museums_Galleries))
-            Dim Item7 As New ComboItem(6, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Office))
-            Dim Item8 As New ComboItem(7, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Retail))
-            Dim Item9 As New ComboItem(8, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.School))
+            ' As with the sizes, each item carries its CIBSEBuildingUseType value, since the loop
+            ' below compares them through EnumValue.
+            Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingUseType.Dwellings, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Dwellings))
+            Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingUseType.PrisonLivingUnit, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.PrisonLivingUnit))
+            Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingUseType.Hospital_Clinic, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hospital_Clinic))
+            Dim Item4 As New ComboItem(UKBRData.CIBSEBuildingUseType.Hotel, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hotel))
+            Dim Item5 As New ComboItem(UKBRData.CIBSEBuildingUseType.Laboratory, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Laboratory))
+            Dim Item6 As New ComboItem(UKBRData.CIBSEBuildingUseType.Library_Museums_Galleries, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Library_Museums_Galleries))
+            Dim Item7 As New ComboItem(UKBRData.CIBSEBuildingUseType.Office, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Office))
+            Dim Item8 As New ComboItem(UKBRData.CIBSEBuildingUseType.Retail, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Retail))
+            Dim Item9 As New ComboItem(UKBRData.CIBSEBuildingUseType.School, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.School))
 
             cmbBuildType.Items.Add(Item1)
             cmbBuildType.Items.Add(Item2)

@@ -61,7 +61,7 @@ Public Module Functions
     End Function
 
     Public Function APDToString(value As APDType) As String
-        APDToString = ""
+        APDToString = value.ToString()
         Select Case value
             Case APDType.[None]
                 APDToString = "None"
@@ -81,7 +81,7 @@ Public Module Functions
     ''' LampTypeEfficacyLookup.
     ''' </summary>
     Public Function ZoneLampTypeToString(value As ZoneLampType) As String
-        ZoneLampTypeToString = ""
+        ZoneLampTypeToString = value.ToString()
         Select Case value
             Case ZoneLampType.UserDefined
                 ZoneLampTypeToString = "User Defined"
@@ -115,7 +115,7 @@ Public Module Functions
     End Function
 
     Public Function DaylightControlToString(value As DaylightControlType) As String
-        DaylightControlToString = ""
+        DaylightControlToString = value.ToString()
         Select Case value
             Case DaylightControlType.None
                 DaylightControlToString = "No Daylight Control"
@@ -149,7 +149,7 @@ Public Module Functions
     End Function
 
     Public Function CountryToString(value As CountryType) As String
-        CountryToString = ""
+        CountryToString = value.ToString()
         Select Case value
             Case CountryType.EnglandAndWales
                 CountryToString = "England and Wales"
@@ -271,7 +271,7 @@ Public Module Functions
     End Function
 
     Public Function CIBSEBuildingUseTypeToString(value As CIBSEBuildingUseType) As String
-        CIBSEBuildingUseTypeToString = ""
+        CIBSEBuildingUseTypeToString = value.ToString()
         Select Case value
             Case CIBSEBuildingUseType.OfficeType1
                 CIBSEBuildingUseTypeToString = "Office Type 1 - Naturally Ventilated"
@@ -300,7 +300,7 @@ Public Module Functions
     ''' storey count is used: Hospital_lt2Storey_500m2pfl gives 2 × 500 = 1000m².
     ''' </summary>
     Public Function CIBSEBuildingSizeTypeToString(value As CIBSEBuildingSizeType) As String
-        CIBSEBuildingSizeTypeToString = ""
+        CIBSEBuildingSizeTypeToString = value.ToString()
         Select Case value
             ' The same label appears under several building uses. OfficeType1_2Storey_500m2 and
             ' OfficeType2_2Storey_500m2 both give "2 Storeys, 500m²". The text therefore cannot be

@@ -61,3 +61,47 @@ Public Class JobTests
         Assert.Equal(1, f.UKBRWizard.PageIndex)
     End Sub
 End Class
+
+Public Class AirPermeabilityTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.CloseProject()
+        frmMain.myProject = Nothing
+    End Sub
+
+    ''' <summary>The air permeability page lists the source set's building type and its sizes; a size picked and
+    ''' applied is stored on the source set.</summary>
+    <Fact>
+    Public Sub AirPermeability_ShowsAndStoresTheBuildingSize()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(NewSourceTbd(dir), False, w))
+        Dim ss = frmMain.myProject.Building.SourceSets(0)
+        ss.CIBSEBuildingType = CIBSEBuildingUseType.Office
+        ss.CIBSEBuildingSize = CIBSEBuildingSizeType.CIBSEBS_Office_Cellular
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Dim shown = pages.Handle
+        Dim msgs As New List(Of String)
+        Drive(Sub()
+                  pages.SelectedItems.Clear()
+                  pages.Items(2).Selected = True
+              End Sub, messages:=msgs)
+        Assert.Empty(msgs)
+        Assert.Equal(2, f.UKBRWizard.PageIndex)
+        Dim wiz = Field(Of Object)(f, "UKBRWizField")
+        Dim tree = Field(Of EDSL.Controls.Tree.TreeViewAdv)(wiz, "_tvaInfiltration")
+        Drive(Sub() tree.SelectedNode = tree.AllNodes.First(Function(n) n.Tag.GetType().Name = "SourceSetBuildingNode"), messages:=msgs)
+        Assert.Empty(msgs)
+        Dim pnl = Field(Of UKBRStudio.pnlInfEdit)(wiz, "pnlInfiltration")
+        Dim types = Field(Of ComboBox)(pnl, "_cmbBuildType")
+        Dim sizes = Field(Of ComboBox)(pnl, "_cmbBuildSize")
+        Assert.Equal(CInt(CIBSEBuildingUseType.Office), types.SelectedItem.EnumValue)
+        Assert.Equal(4, sizes.Items.Count)
+        Assert.Equal(CInt(CIBSEBuildingSizeType.CIBSEBS_Office_Cellular), sizes.SelectedItem.EnumValue)
+        sizes.SelectedIndex = 3
+        pnl.ApplyChanges()
+        Assert.Equal(CIBSEBuildingSizeType.CIBSEBS_Office_OpenPlan, ss.CIBSEBuildingSize)
+    End Sub
+End Class
