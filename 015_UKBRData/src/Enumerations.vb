@@ -131,44 +131,45 @@ Public Enum CIBSEBuildingSizeType
     Dwelling_2Storey_80m2pfl
     Dwelling_AptmtsStoreys1to5_80m2pfl
     Dwelling_AptmtsStoreys6to10_80m2pfl
-    CIBSEBS_Libr_Small
-    CIBSEBS_Libr_MedDer
-    CIBSEBS_Libr_MedAbvLn_Lst
-    CIBSEBS_Libr_MedAbvLn_Fst
-    CIBSEBS_Office_NatVent
-    CIBSEBS_Office_DblSded
-    CIBSEBS_Office_Cellular
-    CIBSEBS_Office_OpenPlan
-    CIBSEBS_Retail_Shop
-    CIBSEBS_Retail_ExclShop
-    CIBSEBS_Retail_SupMarket
-    CIBSEBS_Retail_Storage
-    CIBSEBS_School_LowRise
-    CIBSEBS_School_HighRise
-    CIBSEBS_School_MMF
-    CIBSEBS_School_Class
-    CIBSEBS_DwelDetSmall
-    CIBSEBS_DwelDetLarge
-    CIBSEBS_DwelAttachedTer
-    CIBSEBS_DwelCorner
-    CIBSEBS_PrisLU_NoEntLobby
-    CIBSEBS_PrisLU_SinEntLobby
-    CIBSEBS_PrisLU_DblEntLobby
-    CIBSEBS_PrisLU_TwoEntLobbies
-    CIBSEBS_HospClin_Nur1stFloor
-    CIBSEBS_HospClin_NurUpperFloor
-    CIBSEBS_HospClin_TheatsClinics
-    CIBSEBS_HospClin_Diagnostic
-    CIBSEBS_Hotel_3Star
-    CIBSEBS_Hotel_3StarSuite
-    CIBSEBS_Hotel_5Star
-    CIBSEBS_Hotel_5StarSuite
-    CIBSEBS_Hotel_5StarFlat
-    CIBSEBS_Hotel_5StarRoom
-    CIBSEBS_Lab_OneCol
-    CIBSEBS_Lab_TwoCol
-    CIBSEBS_Lab_ThreeCol
-    CIBSEBS_Lab_FourCol
+    ' 004's names for the same 38 sizes (the rows of the air permeability table), numbered as its air permeability page lists them
+    CIBSEBS_Libr_Small = 22
+    CIBSEBS_Libr_MedDer = 23
+    CIBSEBS_Libr_MedAbvLn_Lst = 24
+    CIBSEBS_Libr_MedAbvLn_Fst = 25
+    CIBSEBS_Office_NatVent = 26
+    CIBSEBS_Office_DblSded = 27
+    CIBSEBS_Office_Cellular = 28
+    CIBSEBS_Office_OpenPlan = 29
+    CIBSEBS_Retail_Shop = 30
+    CIBSEBS_Retail_ExclShop = 31
+    CIBSEBS_Retail_SupMarket = 32
+    CIBSEBS_Retail_Storage = 33
+    CIBSEBS_School_LowRise = 34
+    CIBSEBS_School_HighRise = 35
+    CIBSEBS_School_MMF = 36
+    CIBSEBS_School_Class = 37
+    CIBSEBS_DwelDetSmall = 0
+    CIBSEBS_DwelDetLarge = 1
+    CIBSEBS_DwelAttachedTer = 2
+    CIBSEBS_DwelCorner = 3
+    CIBSEBS_PrisLU_NoEntLobby = 4
+    CIBSEBS_PrisLU_SinEntLobby = 5
+    CIBSEBS_PrisLU_DblEntLobby = 6
+    CIBSEBS_PrisLU_TwoEntLobbies = 7
+    CIBSEBS_HospClin_Nur1stFloor = 8
+    CIBSEBS_HospClin_NurUpperFloor = 9
+    CIBSEBS_HospClin_TheatsClinics = 10
+    CIBSEBS_HospClin_Diagnostic = 11
+    CIBSEBS_Hotel_3Star = 12
+    CIBSEBS_Hotel_3StarSuite = 13
+    CIBSEBS_Hotel_5Star = 14
+    CIBSEBS_Hotel_5StarSuite = 15
+    CIBSEBS_Hotel_5StarFlat = 16
+    CIBSEBS_Hotel_5StarRoom = 17
+    CIBSEBS_Lab_OneCol = 18
+    CIBSEBS_Lab_TwoCol = 19
+    CIBSEBS_Lab_ThreeCol = 20
+    CIBSEBS_Lab_FourCol = 21
 End Enum
 
 Public Enum BuildingCategoryType
