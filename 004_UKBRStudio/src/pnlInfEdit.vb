@@ -153,8 +153,9 @@ Public Class pnlInfEdit
         ' The stored size often belongs to another use type. For example, after switching from
         ' Office (28) to Hotel, the first entry (12) is taken instead. Outside initialisation this
         ' raises cmbBuildSize_SelectedIndexChanged, which copies the new size into
-        ' eCIBSEBuildSizeType.
-        If Not bHasSize Then cmbBuildSize.SelectedIndex = 0
+        ' eCIBSEBuildSizeType. A use type the list does not hold (a new source set keeps
+        ' UKBRData's own default) lists no sizes, so nothing is selected until a type is picked.
+        If Not bHasSize AndAlso cmbBuildSize.Items.Count > 0 Then cmbBuildSize.SelectedIndex = 0
 
     End Sub
 

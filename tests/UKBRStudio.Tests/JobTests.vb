@@ -70,17 +70,15 @@ Public Class AirPermeabilityTests
         frmMain.myProject = Nothing
     End Sub
 
-    ''' <summary>The air permeability page lists the source set's building type and its sizes; a size picked and
-    ''' applied is stored on the source set.</summary>
+    ''' <summary>The air permeability page on a newly imported source set: the user picks a building type, the
+    ''' sizes of that type are listed, and the size picked and applied is stored on the source set.</summary>
     <Fact>
-    Public Sub AirPermeability_ShowsAndStoresTheBuildingSize()
+    Public Sub AirPermeability_PickedTypeAndSizeAreStored()
         Dim dir = TempDir()
         Dim f = NewProject(dir)
         Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
         Assert.True(frmMain.myProject.Building.LoadSourceSet(NewSourceTbd(dir), False, w))
         Dim ss = frmMain.myProject.Building.SourceSets(0)
-        ss.CIBSEBuildingType = CIBSEBuildingUseType.Office
-        ss.CIBSEBuildingSize = CIBSEBuildingSizeType.CIBSEBS_Office_Cellular
         Dim pages = Field(Of ListView)(f, "_lstPages")
         Dim shown = pages.Handle
         Dim msgs As New List(Of String)
@@ -97,11 +95,15 @@ Public Class AirPermeabilityTests
         Dim pnl = Field(Of UKBRStudio.pnlInfEdit)(wiz, "pnlInfiltration")
         Dim types = Field(Of ComboBox)(pnl, "_cmbBuildType")
         Dim sizes = Field(Of ComboBox)(pnl, "_cmbBuildSize")
-        Assert.Equal(CInt(CIBSEBuildingUseType.Office), types.SelectedItem.EnumValue)
+        Assert.Equal(-1, types.SelectedIndex)
+        Assert.Equal(0, sizes.Items.Count)
+
+        types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(x) x.EnumValue = CIBSEBuildingUseType.Office)
         Assert.Equal(4, sizes.Items.Count)
-        Assert.Equal(CInt(CIBSEBuildingSizeType.CIBSEBS_Office_Cellular), sizes.SelectedItem.EnumValue)
+        Assert.Equal(CInt(CIBSEBuildingSizeType.CIBSEBS_Office_NatVent), sizes.SelectedItem.EnumValue)
         sizes.SelectedIndex = 3
         pnl.ApplyChanges()
+        Assert.Equal(CIBSEBuildingUseType.Office, ss.CIBSEBuildingType)
         Assert.Equal(CIBSEBuildingSizeType.CIBSEBS_Office_OpenPlan, ss.CIBSEBuildingSize)
     End Sub
 End Class
