@@ -107,3 +107,36 @@ Public Class AirPermeabilityTests
         Assert.Equal(CIBSEBuildingSizeType.CIBSEBS_Office_OpenPlan, ss.CIBSEBuildingSize)
     End Sub
 End Class
+
+Public Class ReImportCheckTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.CloseProject()
+        frmMain.myProject = Nothing
+    End Sub
+
+    ''' <summary>Opening a project whose source TBD was changed since the import asks to update it; one whose
+    ''' source TBD is gone says so.</summary>
+    <Fact>
+    Public Sub Open_ChecksTheSourceTbd()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim src = NewSourceTbd(dir)
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(src, False, w))
+        Dim file = frmMain.myProject.ProjectFile.FilePath
+        Drive(f, "SaveToolStripMenuItem_Click", {Nothing, EventArgs.Empty})
+
+        IO.File.SetLastWriteTime(src, IO.File.GetLastWriteTime(src).AddHours(1))
+        Dim msgs As New List(Of String)
+        Drive(f, "OpenProject", {file}, messages:=msgs)
+        Assert.Contains(msgs, Function(m) m.Contains("Source TBD ""source.tbd"" has changed"))
+
+        IO.File.Delete(src)
+        msgs.Clear()
+        Drive(f, "OpenProject", {file}, messages:=msgs)
+        Assert.Contains(msgs, Function(m) m.Contains("The source TBD file path is invalid"))
+        Assert.DoesNotContain(msgs, Function(m) m.Contains("has changed"))
+    End Sub
+End Class
