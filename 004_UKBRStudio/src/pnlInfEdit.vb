@@ -153,8 +153,9 @@ Public Class pnlInfEdit
         ' The stored size often belongs to another use type. For example, after switching from
         ' Office (28) to Hotel, the first entry (12) is taken instead. Outside initialisation this
         ' raises cmbBuildSize_SelectedIndexChanged, which copies the new size into
-        ' eCIBSEBuildSizeType.
-        If Not bHasSize Then cmbBuildSize.SelectedIndex = 0
+        ' eCIBSEBuildSizeType. A use type the list does not hold (a new source set keeps
+        ' UKBRData's own default) lists no sizes, so nothing is selected until a type is picked.
+        If Not bHasSize AndAlso cmbBuildSize.Items.Count > 0 Then cmbBuildSize.SelectedIndex = 0
 
     End Sub
 
@@ -178,17 +179,17 @@ Public Class pnlInfEdit
             eCIBSEBuildSizeType = selSourceSet.CIBSEBuildingSize
 
             cmbBuildType.Items.Clear()
-            ' As with the sizes, these numbers must equal the CIBSEBuildingUseType values, since
-            ' the loop below compares them through EnumValue.
-            Dim Item1 As New ComboItem(0, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Dwellings))
-            Dim Item2 As New ComboItem(1, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.PrisonLivingUnit))
-            Dim Item3 As New ComboItem(2, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hospital_Clinic))
-            Dim Item4 As New ComboItem(3, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hotel))
-            Dim Item5 As New ComboItem(4, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Laboratory))
-            Dim Item6 As New ComboItem(5, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Library_Museums_Galleries))
-            Dim Item7 As New ComboItem(6, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Office))
-            Dim Item8 As New ComboItem(7, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Retail))
-            Dim Item9 As New ComboItem(8, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.School))
+            ' As with the sizes, each item carries its CIBSEBuildingUseType value, since the loop
+            ' below compares them through EnumValue.
+            Dim Item1 As New ComboItem(UKBRData.CIBSEBuildingUseType.Dwellings, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Dwellings))
+            Dim Item2 As New ComboItem(UKBRData.CIBSEBuildingUseType.PrisonLivingUnit, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.PrisonLivingUnit))
+            Dim Item3 As New ComboItem(UKBRData.CIBSEBuildingUseType.Hospital_Clinic, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hospital_Clinic))
+            Dim Item4 As New ComboItem(UKBRData.CIBSEBuildingUseType.Hotel, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Hotel))
+            Dim Item5 As New ComboItem(UKBRData.CIBSEBuildingUseType.Laboratory, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Laboratory))
+            Dim Item6 As New ComboItem(UKBRData.CIBSEBuildingUseType.Library_Museums_Galleries, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Library_Museums_Galleries))
+            Dim Item7 As New ComboItem(UKBRData.CIBSEBuildingUseType.Office, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Office))
+            Dim Item8 As New ComboItem(UKBRData.CIBSEBuildingUseType.Retail, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.Retail))
+            Dim Item9 As New ComboItem(UKBRData.CIBSEBuildingUseType.School, UKBRData.Functions.CIBSEBuildingUseTypeToString(UKBRData.CIBSEBuildingUseType.School))
 
             cmbBuildType.Items.Add(Item1)
             cmbBuildType.Items.Add(Item2)

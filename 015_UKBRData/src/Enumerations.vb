@@ -58,6 +58,7 @@ Public Enum NCMVersionNo
     ''' NCM version 4.1
     ''' </summary>
     vNCM4_1
+    ncm70
 End Enum
 
 ''' <summary>
@@ -68,6 +69,8 @@ Public Enum BuildingUseType
     Residential
     PlacesOfAssemblyOfficeShop
     IndustrialAndStorage
+    Industrial
+    Non_Res
 End Enum
 
 Public Enum CIBSEBuildingUseType
@@ -80,6 +83,13 @@ Public Enum CIBSEBuildingUseType
     Hospital
     Hotel
     Dwelling
+    Library_Museums_Galleries
+    Office
+    Retail
+    Dwellings
+    PrisonLivingUnit
+    Hospital_Clinic
+    Laboratory
 End Enum
 
 Public Enum CIBSEBuildingSizeType
@@ -121,12 +131,54 @@ Public Enum CIBSEBuildingSizeType
     Dwelling_2Storey_80m2pfl
     Dwelling_AptmtsStoreys1to5_80m2pfl
     Dwelling_AptmtsStoreys6to10_80m2pfl
+    ' 004's names for the same 38 sizes (the rows of the air permeability table), numbered as its air permeability page lists them
+    CIBSEBS_Libr_Small = 22
+    CIBSEBS_Libr_MedDer = 23
+    CIBSEBS_Libr_MedAbvLn_Lst = 24
+    CIBSEBS_Libr_MedAbvLn_Fst = 25
+    CIBSEBS_Office_NatVent = 26
+    CIBSEBS_Office_DblSded = 27
+    CIBSEBS_Office_Cellular = 28
+    CIBSEBS_Office_OpenPlan = 29
+    CIBSEBS_Retail_Shop = 30
+    CIBSEBS_Retail_ExclShop = 31
+    CIBSEBS_Retail_SupMarket = 32
+    CIBSEBS_Retail_Storage = 33
+    CIBSEBS_School_LowRise = 34
+    CIBSEBS_School_HighRise = 35
+    CIBSEBS_School_MMF = 36
+    CIBSEBS_School_Class = 37
+    CIBSEBS_DwelDetSmall = 0
+    CIBSEBS_DwelDetLarge = 1
+    CIBSEBS_DwelAttachedTer = 2
+    CIBSEBS_DwelCorner = 3
+    CIBSEBS_PrisLU_NoEntLobby = 4
+    CIBSEBS_PrisLU_SinEntLobby = 5
+    CIBSEBS_PrisLU_DblEntLobby = 6
+    CIBSEBS_PrisLU_TwoEntLobbies = 7
+    CIBSEBS_HospClin_Nur1stFloor = 8
+    CIBSEBS_HospClin_NurUpperFloor = 9
+    CIBSEBS_HospClin_TheatsClinics = 10
+    CIBSEBS_HospClin_Diagnostic = 11
+    CIBSEBS_Hotel_3Star = 12
+    CIBSEBS_Hotel_3StarSuite = 13
+    CIBSEBS_Hotel_5Star = 14
+    CIBSEBS_Hotel_5StarSuite = 15
+    CIBSEBS_Hotel_5StarFlat = 16
+    CIBSEBS_Hotel_5StarRoom = 17
+    CIBSEBS_Lab_OneCol = 18
+    CIBSEBS_Lab_TwoCol = 19
+    CIBSEBS_Lab_ThreeCol = 20
+    CIBSEBS_Lab_FourCol = 21
 End Enum
 
 Public Enum BuildingCategoryType
     Other
     ShellFitOut
     Extensions
+    dwelling
+    office
+    WS_Industrial
 End Enum
 
 Public Enum BuildingRegulationType
@@ -141,6 +193,8 @@ Public Enum CountryType
     Scotland
     NorthernIreland
     RepublicOfIreland
+    England
+    Wales
 End Enum
 
 ''' <summary>
@@ -176,6 +230,16 @@ Public Enum APDType
     AutoOn_AutoOff
     ManualOn_Dimmed
     ManualOn_AutoOff
+    Basic
+    HighFrequencyWindow
+    ArchetypePublic
+    ArchetypePublicEnhanced
+    ArchetypePrivate
+    doorentry
+    entryexit
+    manual
+    automatic
+    walkthrough
 End Enum
 
 Public Enum BuildingElementType
@@ -206,6 +270,7 @@ Public Enum DemandType
     Auxiliary
     Equipment
     Lighting
+    cvhc
 End Enum
 
 ''' <summary>
@@ -225,6 +290,29 @@ Public Enum ZoneLampType
     HPSodium
     T5FluorTriHigh
     FluorNoDetails
+    JustAnotherAlternative
+    Fluorescent
+    CompactFLT
+    TungstenFLV
+    TungstenGLS
+    TungstenHalogen
+    HP
+    HPL
+    InductionLampsLT
+    LP
+    OLED
+    LEDGeneral
+    fli
+    mh
+    tfhf
+    tfhf26
+    tfhfled
+    tfhfscot
+    tfhfwhite
+    tfhfwarm
+    tfoled
+    tfot
+    tft8hf
 End Enum
 
 Public Enum DaylightControlType
@@ -235,6 +323,12 @@ Public Enum DaylightControlType
     Manual
     PhotocellOnOff
     PhotocellDimming
+    PhotoCell
+    ManualSwitchingAUTO
+    ManualSwitchingNONAUTO
+    Daylight
+    Absence
+    AbsenceDaylight
 End Enum
 
 ''' <summary>
@@ -261,6 +355,11 @@ Public Enum ResultComponentType
     Fan
     CHP
 
+    dhwgen
+    auxiliary
+    gensystem
+    solardhw
+    solarhw
 End Enum
 
 ''' <summary>
@@ -310,6 +409,7 @@ Public Enum epcAirConKw
     BELOW_12KW
     BETWEEN_12KW_AND_250KW
     GREATER_THAN_250KW
+    AIR_CON_KW_0
 End Enum
 
 Public Enum epcAirConInstalled
@@ -373,6 +473,7 @@ End Enum
 Public Enum epcSC
     USER
     CALC
+    Unknown
 End Enum
 
 Public Enum epcSave
@@ -441,6 +542,7 @@ Public Enum epcRecSource
     CALC_IN
     USER_IN
     USER_OUT
+    CONSULTANT
 End Enum
 
 Public Enum epcImpact
@@ -529,12 +631,56 @@ Public Enum epcRecommendationCode
     EPC_R4
     EPC_R5
 
+    oa2HuaExpand
+    oa2bHuaZoneControl
+    oa2cHeatPump
+    oa2dChillerSystem
+    oa2eHeatRecovery
+    oa2fBoilerControls
+    oa2gHeatingControls
+    oa2hWarmAirControls
+    oa3eChillerUpgrade
+    oa3tfLodsAirCooling
+    oa3ghLodsDehumidification
+    oa4aLodsHeatExchange
+    oa4bLodsPipeInsulation
+    oa4cLodsRecirculation
+    oa4dLodsAcuCooling
+    oaNaSpaceHeating
+    oaNaSpaceCooling
+    oaNaHotWater
+    oaNaLodsGen
+    oaNaHighEffSpaceHeating
+    oaNaHighEffSpaceCooling
+    oaNaHighEffHotWater
+    oa6aOtherRenewablePower
+    oa6bOtherRenewableHeating
+    oa6cRoofMPV
+    oa6fGroundSource3zoneHP
+    oa6gAirSource3zoneHP
+    oa37bAuditDomesticHighTemperatures
+    oa7aFloor
+    oa7bExtWall
+    oa7cRoof
+    oa7dSkylight
+    oa7eIntWall
+    oa7fWall
+    oa7gZeroCarbon
+    oa7hZeroCarbon
+    oa7iElecTariffLow
+    oa7iElecTariffMedium
+    oa7iElecTariffHigh
+    oa7jHVACFuel
+    oa7kClimate
+    oa7lFuelSwitchOtherTariffs
+    ONO
 End Enum
 
 Public Enum epcRefObjectType
     WHOLE_BUILDING
     HVAC_SYSTEM
     DHW_GENERATOR
+    SECTION_1
 End Enum
 
 ''' <summary>

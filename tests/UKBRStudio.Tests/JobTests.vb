@@ -1,0 +1,142 @@
+Imports UKBRData
+Imports UKBRStudio
+
+''' <summary>The jobs of UKBRStudio run through its own main form, as a user drives it.</summary>
+Public Class JobTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.CloseProject()
+        frmMain.myProject = Nothing
+    End Sub
+
+    ''' <summary>File/New writes the project where the dialog names it and opens the wizard on its pages;
+    ''' File/Save keeps what was set; opening it again (the start with a project path) reads it back.</summary>
+    <Fact>
+    Public Sub NewSaveOpen_KeepsTheProject()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim file = Path.Combine(dir, "job.tplp")
+        Assert.Equal(file, frmMain.myProject.ProjectFile.FilePath)
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Assert.Equal("Select Source TBD File(s)", pages.Items(0).Text)
+        Assert.True(Field(Of ToolStripMenuItem)(f, "_SaveToolStripMenuItem").Enabled)
+        frmMain.myProject.Description = "Office block"
+        Drive(f, "SaveToolStripMenuItem_Click", {Nothing, EventArgs.Empty})
+        Assert.True(IO.File.Exists(file))
+
+        Dim msgs As New List(Of String)
+        Drive(f, "OpenProject", {file}, messages:=msgs)
+        Assert.Equal("Office block", frmMain.myProject.Description)
+        Assert.Empty(msgs)
+    End Sub
+
+    ''' <summary>File/New cancelled leaves no project.</summary>
+    <Fact>
+    Public Sub New_Cancelled_OpensNothing()
+        Drive(MainForm(), "NewToolStripMenuItem_Click", {Nothing, EventArgs.Empty})
+        Assert.Null(frmMain.myProject)
+    End Sub
+
+    ''' <summary>The wizard's first page holds the user on it until a source TBD is imported, then lets them on.</summary>
+    <Fact>
+    Public Sub Wizard_FirstPage_NeedsASourceTbd()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Dim msgs As New List(Of String)
+        Dim shown = pages.Handle ' the list raises its selection events once it is on screen
+        Drive(Sub() pages.Items(1).Selected = True, messages:=msgs)
+        Assert.Contains(msgs, Function(m) m.Contains("Import a source .tbd file before proceeding"))
+        Assert.Equal(0, f.UKBRWizard.PageIndex)
+
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(NewSourceTbd(dir), False, w))
+        msgs.Clear()
+        Drive(Sub()
+                  pages.SelectedItems.Clear()
+                  pages.Items(1).Selected = True
+              End Sub, messages:=msgs)
+        Assert.Empty(msgs)
+        Assert.Equal(1, f.UKBRWizard.PageIndex)
+    End Sub
+End Class
+
+Public Class AirPermeabilityTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.CloseProject()
+        frmMain.myProject = Nothing
+    End Sub
+
+    ''' <summary>The air permeability page on a newly imported source set: the user picks a building type, the
+    ''' sizes of that type are listed, and the size picked and applied is stored on the source set.</summary>
+    <Fact>
+    Public Sub AirPermeability_PickedTypeAndSizeAreStored()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(NewSourceTbd(dir), False, w))
+        Dim ss = frmMain.myProject.Building.SourceSets(0)
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Dim shown = pages.Handle
+        Dim msgs As New List(Of String)
+        Drive(Sub()
+                  pages.SelectedItems.Clear()
+                  pages.Items(2).Selected = True
+              End Sub, messages:=msgs)
+        Assert.Empty(msgs)
+        Assert.Equal(2, f.UKBRWizard.PageIndex)
+        Dim wiz = Field(Of Object)(f, "UKBRWizField")
+        Dim tree = Field(Of EDSL.Controls.Tree.TreeViewAdv)(wiz, "_tvaInfiltration")
+        Drive(Sub() tree.SelectedNode = tree.AllNodes.First(Function(n) n.Tag.GetType().Name = "SourceSetBuildingNode"), messages:=msgs)
+        Assert.Empty(msgs)
+        Dim pnl = Field(Of UKBRStudio.pnlInfEdit)(wiz, "pnlInfiltration")
+        Dim types = Field(Of ComboBox)(pnl, "_cmbBuildType")
+        Dim sizes = Field(Of ComboBox)(pnl, "_cmbBuildSize")
+        Assert.Equal(-1, types.SelectedIndex)
+        Assert.Equal(0, sizes.Items.Count)
+
+        types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(x) x.EnumValue = CIBSEBuildingUseType.Office)
+        Assert.Equal(4, sizes.Items.Count)
+        Assert.Equal(CInt(CIBSEBuildingSizeType.CIBSEBS_Office_NatVent), sizes.SelectedItem.EnumValue)
+        sizes.SelectedIndex = 3
+        pnl.ApplyChanges()
+        Assert.Equal(CIBSEBuildingUseType.Office, ss.CIBSEBuildingType)
+        Assert.Equal(CIBSEBuildingSizeType.CIBSEBS_Office_OpenPlan, ss.CIBSEBuildingSize)
+    End Sub
+End Class
+
+Public Class ReImportCheckTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.CloseProject()
+        frmMain.myProject = Nothing
+    End Sub
+
+    ''' <summary>Opening a project whose source TBD was changed since the import asks to update it; one whose
+    ''' source TBD is gone says so.</summary>
+    <Fact>
+    Public Sub Open_ChecksTheSourceTbd()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim src = NewSourceTbd(dir)
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(src, False, w))
+        Dim file = frmMain.myProject.ProjectFile.FilePath
+        Drive(f, "SaveToolStripMenuItem_Click", {Nothing, EventArgs.Empty})
+
+        IO.File.SetLastWriteTime(src, IO.File.GetLastWriteTime(src).AddHours(1))
+        Dim msgs As New List(Of String)
+        Drive(f, "OpenProject", {file}, messages:=msgs)
+        Assert.Contains(msgs, Function(m) m.Contains("Source TBD ""source.tbd"" has changed"))
+
+        IO.File.Delete(src)
+        msgs.Clear()
+        Drive(f, "OpenProject", {file}, messages:=msgs)
+        Assert.Contains(msgs, Function(m) m.Contains("The source TBD file path is invalid"))
+        Assert.DoesNotContain(msgs, Function(m) m.Contains("has changed"))
+    End Sub
+End Class
