@@ -40,4 +40,29 @@ Public Class EditorTests
 
         Assert.Equal({50.0, 50.0}, profiles.Select(Function(p) Math.Round(p.Capacity, 6)))
     End Sub
+
+    ''' <summary>A chiller added, capacities shared equally, one chiller's curve cleared to the flat default, OK:
+    ''' both kept at 50 % and spanning 0 to 100 % part load, without a message.</summary>
+    <Fact>
+    Public Sub ChillerProfileEditor_AddedChillerSharesTheCapacity()
+        Dim chiller As New compChiller()
+        Dim profiles = chiller.ChillerProfiles
+        profiles(0).EfficiencyProfile.Clear()
+        profiles(0).EfficiencyProfile.Add(New COPPoint(50, 3))
+        Dim messages As New List(Of String)
+        Drive(Sub() Call New ChillerProfileEditor().EditValue(Nothing, New EditorService(), chiller.Profiles),
+              Function(msgs)
+                  Dim frm = OpenForm(Of frmChillerProfileEditor)()
+                  If frm Is Nothing Then Return False
+                  frm.btnAdd.PerformClick()
+                  frm.btnEqualCap.PerformClick()
+                  frm.btnOK.PerformClick()
+                  Return True
+              End Function, messages)
+
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Assert.Equal({50.0, 50.0}, profiles.Select(Function(p) Math.Round(p.Capacity, 6)))
+        ' the first chiller's single point is padded out to 0 and 100 % part load
+        Assert.Equal({"0:3", "50:3", "100:3"}, profiles(0).EfficiencyProfile.Select(Function(p) p.X & ":" & p.Y))
+    End Sub
 End Class
