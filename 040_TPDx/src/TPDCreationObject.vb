@@ -321,7 +321,7 @@ Public Class TPDCreationObject
             For Each renew As Renewable In modelfield.Plantroom.Renewables
                 ' The renewable places itself at pt. The cursor moves only when a group was
                 ' actually returned, so a Nothing result leaves no gap.
-                Dim renewGroup As TPD.RenewableGroup = renew.Export(plantRoom, pt)
+                Dim renewGroup As TPD.PlantComponent = renew.Export(plantRoom, pt)
                 If Not renewGroup Is Nothing Then
                     pt.X += 100
                     If pt.X > 1900 Then

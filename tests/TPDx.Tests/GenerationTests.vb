@@ -118,6 +118,40 @@ Public Class GenerationTests
         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(page.tvwSystems, New Object() {args})
     End Sub
 
+    ''' <summary>Renewables page: a PV panel added from the toolbar, the office's wall dropped on it. The document's zone
+    ''' load has the wall marked as the panel's surface (4).</summary>
+    <Fact>
+    Public Sub Generate_SurfaceDroppedOnAPVPanel_MarksTheSurface()
+        Dim dir = NewFolder()
+        Dim tsdPath = MakeResults(dir)
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(dir, "plant.tpd"))
+        Dim host As New frmHost()
+        host.SetPointer(doc, Path.Combine(dir, "plant.tpd"))
+
+        Dim run = RunToGenerate(host, tsdPath,
+            Sub(h, page)
+                Dim p = h.PnlRenewables
+                If Not p.Visible OrElse TheProject.Plantroom.Renewables.Count > 0 Then Return
+                p.tsPVAdd.PerformClick()
+                p.tvwComponents.ExpandAll()
+                p.tvwComponents.SelectedNode = p.tvwComponents.AllNodes.First(Function(n) TypeOf CallByName(n.Tag, "Tag", CallType.Get) Is Surface)
+                Dim pvRow = p.tvwCircuits.AllNodes.First(Function(n) TypeOf CallByName(n.Tag, "Tag", CallType.Get) Is PVPanel)
+                ' the drag from the surfaces tree, over and onto the panel's row
+                p.GetType().GetField("dragSource", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(p, p.tvwComponents)
+                GetType(EDSL.Controls.Tree.TreeViewAdv).GetProperty("DropPosition").SetValue(p.tvwCircuits, New EDSL.Controls.Tree.DropPosition With {.Node = pvRow})
+                Dim args As New DragEventArgs(New DataObject(p.tvwComponents.SelectedNodes), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
+                CallPrivate(p, "tvwSystems_DragEnter", p.tvwCircuits, args)
+                CallPrivate(p, "tvwSystems_DragDrop", p.tvwCircuits, args)
+            End Sub)
+
+        Assert.True(run.Messages.Count = 0, String.Join(" | ", run.Messages))
+        Dim back As New TPD.TPDDoc()
+        Assert.True(back.Open(Path.Combine(dir, "results.tpd")))
+        Dim office = back.EnergyCentre.GetTSDData(1).GetZoneLoad(1)
+        Assert.Equal(4, office.GetSurface(1).Marked)
+    End Sub
+
     ''' <summary>Heating circuits page: "single boiler" from its toolbar. The plant room gets the circuit: a heating
     ''' group fed by a boiler with its pump.
     <Fact>
