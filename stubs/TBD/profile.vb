@@ -118,9 +118,13 @@ Public Class profile
         Return c
     End Function
 
-    ''' <summary>The 8760 hour values, indexed 1 to 8760 (index 0 unused).</summary>
-    Public Function GetYearlyValues() As Single()
-        Return CType(valuesField.Clone(), Single())
+    ''' <summary>The 8760 hour values, as an Array indexed 1 to 8760.</summary>
+    Public Function GetYearlyValues() As Array
+        Dim values As Array = Array.CreateInstance(GetType(Single), {8760}, {1})
+        For h = 1 To 8760
+            values.SetValue(valuesField(h), h)
+        Next
+        Return values
     End Function
 
     ''' <summary>Takes hour values indexed 1 to 8760 (index 0 unused).</summary>
