@@ -246,7 +246,7 @@ Partial Public Class Building
             Loop
 
             'If curIC does not have all days required, assign them
-            If dayTypeCounter <> dayTypeCol.Count Then
+            If icZoneCounter <> dayTypeCol.Count Then
                 thread.ReportProgress(-3, curIC.name & " is missing some daytypes; resolving.")
                 ' Marks the TBD to be saved after import, because day types were added.
                 bSavePostImport = True

@@ -46,7 +46,7 @@ Public Class JobTests
         Dim ic = b.AddIC(Nothing)
         ic.name = "Toilets_v6.1"
         ic.GetInternalGain().activityID = 1002
-        ic.SetDayType(b.GetCalendar().dayTypes(1), True)
+        For d = 1 To 3 : ic.SetDayType(b.GetCalendar().dayTypes(d), True) : Next
         Dim z = b.AddZone()
         z.name = "WC 1"
         z.output = CInt(True)
