@@ -32,6 +32,8 @@ Friend Module Harness
                 Next
             End Sub
         timer.Start()
+        ' A worker's completion comes back to this (the forms') thread, as in the program, not to xunit's context.
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Try
             target.GetType().GetMethod(method, Flags).Invoke(target, args)
             For i = 1 To 20
@@ -68,6 +70,38 @@ Friend Module Harness
     ''' <summary>A new folder under the temp directory.</summary>
     Friend Function NewDir() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ukbrstudio2021-" & Guid.NewGuid().ToString("N"))).FullName
+    End Function
+
+    ''' <summary>The frmTBDWizard form that holds frmMain's wizard and its page handlers.</summary>
+    Friend Function Wizard(f As UKBRStudio2021.frmMain) As Form
+        Return CType(f.GetType().GetField("UKBRWizField", Flags).GetValue(f), Form)
+    End Function
+
+    ''' <summary>A source TBD in dir that passes the import check: a construction, a zone group, one output zone with a
+    ''' v6.1 NCM condition applying on every calendar day type, London weather and a T3D file beside it.</summary>
+    Friend Function SourceTbd(dir As String) As String
+        Dim file = Path.Combine(dir, "source.tbd")
+        Dim doc As New TBD.TBDDocument
+        doc.create(file)
+        Dim b = doc.Building
+        b.GUID = Guid.NewGuid().ToString("B")
+        b.path3DFile = Path.Combine(dir, "source.t3d")
+        IO.File.WriteAllText(b.path3DFile, "")
+        b.AddBuildingElement().AssignConstruction(b.AddConstruction(Nothing))
+        b.AddZoneGroup().name = "All"
+        Dim ic = b.AddIC(Nothing)
+        ic.name = "Toilets_v6.1"
+        ic.GetInternalGain().activityID = 1002
+        For d = 1 To 3 : ic.SetDayType(b.GetCalendar().dayTypes(d), True) : Next
+        Dim z = b.AddZone()
+        z.name = "WC 1"
+        z.output = CInt(True)
+        z.floorArea = 10
+        z.volume = 30
+        z.AssignIC(ic, True)
+        b.AddWeatherYear().name = "London TRY"
+        Assert.True(doc.save())
+        Return file
     End Function
 
 End Module

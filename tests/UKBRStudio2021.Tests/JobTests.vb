@@ -34,37 +34,39 @@ Public Class JobTests
     <Fact>
     Public Sub ImportSourceTbd_OnTheFirstPage_AddsTheSourceSetWithItsZone()
         Dim dir = NewDir()
-        Dim tbdFile = Path.Combine(dir, "source.tbd")
-        Dim doc As New TBD.TBDDocument
-        doc.create(tbdFile)
-        Dim b = doc.Building
-        b.GUID = Guid.NewGuid().ToString("B")
-        b.path3DFile = Path.Combine(dir, "source.t3d")
-        IO.File.WriteAllText(b.path3DFile, "")
-        b.AddBuildingElement().AssignConstruction(b.AddConstruction(Nothing))
-        b.AddZoneGroup().name = "All"
-        Dim ic = b.AddIC(Nothing)
-        ic.name = "Toilets_v6.1"
-        ic.GetInternalGain().activityID = 1002
-        For d = 1 To 3 : ic.SetDayType(b.GetCalendar().dayTypes(d), True) : Next
-        Dim z = b.AddZone()
-        z.name = "WC 1"
-        z.output = CInt(True)
-        z.floorArea = 10
-        z.volume = 30
-        z.AssignIC(ic, True)
-        b.AddWeatherYear().name = "London TRY"
-        Assert.True(doc.save())
-
+        Dim tbdFile = SourceTbd(dir)
         Dim f = MainForm()
         Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "import.tplp2021"))
-        Dim wizard = f.GetType().GetField("UKBRWizField", Flags).GetValue(f)
         Dim messages As New List(Of String)
-        Click(CType(wizard, Form), "btnSourceTBD_Click", tbdFile, messages)
+        Click(Wizard(f), "btnSourceTBD_Click", tbdFile, messages)
         Assert.Empty(messages)
         Dim ss = Assert.Single(frmMain.myProject.Building.SourceSets)
         Assert.Equal(tbdFile, ss.SourceTBD.FilePath)
         Assert.Equal("WC 1", Assert.Single(ss.Zones).Name)
+        frmMain.myProject.CloseProject()
+    End Sub
+
+    <Fact>
+    Public Sub WizardNext_AfterTheImport_StopsOnTheConstructionsPageUntilItsDatabaseIsLocated()
+        Dim dir = NewDir()
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "pages.tplp2021"))
+        Click(Wizard(f), "btnSourceTBD_Click", SourceTbd(dir))
+        frmMain.myProject.Building.TCDPath = Path.Combine(dir, "gone.tcd")
+        Dim messages As New List(Of String)
+        For page = 1 To 6
+            Drive(f.UKBRWizard, "PerformNext", {}, messages:=messages)
+        Next
+        Assert.Equal("WizardPageBase6", f.UKBRWizard.Pages(f.UKBRWizard.PageIndex).Name)
+        Assert.Contains(messages, Function(m) m.Contains("Specified NCM Constructions database could not be found"))
+        Dim tcd = Path.Combine(dir, "NCMConstructions_v6.1e (Part L 2021).tcd")
+        IO.File.WriteAllText(tcd, "")
+        Click(Wizard(f), "btnConOpenDlg_Click", tcd)
+        messages.Clear()
+        Drive(f.UKBRWizard, "PerformNext", {}, messages:=messages)
+        Assert.Empty(messages)
+        Assert.Equal(tcd, frmMain.myProject.Building.TCDPath)
+        Assert.Equal("WizardPageBase11", f.UKBRWizard.Pages(f.UKBRWizard.PageIndex).Name)
         frmMain.myProject.CloseProject()
     End Sub
 
