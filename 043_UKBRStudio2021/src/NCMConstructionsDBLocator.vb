@@ -11,7 +11,7 @@ Public Class NCMConstructionsDBLocator
     End Function
 
     Private Shared Function ExpectedTasDatabaseDirectory() As String
-        Return Path.Combine(GetPublicFolder(), "Tas Data\Databases\")
+        Return Path.Combine(GetPublicFolder(), "Tas Data", "Databases")
     End Function
 
     Private Shared Function ListAllTCDFiles() As List(Of String)
