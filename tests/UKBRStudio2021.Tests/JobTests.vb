@@ -31,4 +31,43 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    <Fact>
+    Public Sub ImportSourceTbd_OnTheFirstPage_AddsTheSourceSetWithItsZone()
+        Dim dir = NewDir()
+        Dim tbdFile = SourceTbd(dir)
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "import.tplp2021"))
+        Dim messages As New List(Of String)
+        Click(Wizard(f), "btnSourceTBD_Click", tbdFile, messages)
+        Assert.Empty(messages)
+        Dim ss = Assert.Single(frmMain.myProject.Building.SourceSets)
+        Assert.Equal(tbdFile, ss.SourceTBD.FilePath)
+        Assert.Equal("WC 1", Assert.Single(ss.Zones).Name)
+        frmMain.myProject.CloseProject()
+    End Sub
+
+    <Fact>
+    Public Sub WizardNext_AfterTheImport_StopsOnTheConstructionsPageUntilItsDatabaseIsLocated()
+        Dim dir = NewDir()
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "pages.tplp2021"))
+        Click(Wizard(f), "btnSourceTBD_Click", SourceTbd(dir))
+        frmMain.myProject.Building.TCDPath = Path.Combine(dir, "gone.tcd")
+        Dim messages As New List(Of String)
+        For page = 1 To 6
+            Drive(f.UKBRWizard, "PerformNext", {}, messages:=messages)
+        Next
+        Assert.Equal("WizardPageBase6", f.UKBRWizard.Pages(f.UKBRWizard.PageIndex).Name)
+        Assert.Contains(messages, Function(m) m.Contains("Specified NCM Constructions database could not be found"))
+        Dim tcd = Path.Combine(dir, "NCMConstructions_v6.1e (Part L 2021).tcd")
+        IO.File.WriteAllText(tcd, "")
+        Click(Wizard(f), "btnConOpenDlg_Click", tcd)
+        messages.Clear()
+        Drive(f.UKBRWizard, "PerformNext", {}, messages:=messages)
+        Assert.Empty(messages)
+        Assert.Equal(tcd, frmMain.myProject.Building.TCDPath)
+        Assert.Equal("WizardPageBase11", f.UKBRWizard.Pages(f.UKBRWizard.PageIndex).Name)
+        frmMain.myProject.CloseProject()
+    End Sub
+
 End Class
