@@ -80,15 +80,6 @@ Public Class FileDetails : Implements IXmlSerialise
 
 #Region "Public Methods"
     Public Shared Function GetRelativePath(ByVal FullPath As String, ByVal BasePath As String) As String
-        ' Depending on the directories the user can freely type path names
-        ' in both lower and upper case. This could be a problem with the IndexOf() call.
-        ' Therefore we are converting everything to the same case. 
-        ' ToLower() may work better or worse depending on the language and the people !!!
-        FullPath = FullPath.ToLower
-        ' Both paths are lowercased, so the stored relative path and any path rebuilt from it are
-        ' lower case.
-        BasePath = BasePath.ToLower
-
         ' Make sure that the specified base path doesn't end with "\" .
         ' If it does, just remove it. We will add it back later.
         If BasePath.EndsWith(IO.Path.DirectorySeparatorChar) Then
