@@ -50,7 +50,9 @@ Public Class TPDCreationObject
     ''' The window handle is passed as a 32-bit Integer.
     ''' </summary>
     Private Function PostMessage(ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
-        ' Mono has no user32: the message is queued to the window's thread and handed to its window target
+        ' Mono has no user32: a message window of the controls library takes the message itself; a control's is
+        ' queued to the window's thread and handed to its window target
+        If WinMessageInterceptor.Send(New IntPtr(hwnd), wMsg, New IntPtr(wParam), New IntPtr(lParam)) Then Return 1
         Dim target As Control = Control.FromHandle(New IntPtr(hwnd))
         Dim m As Message = Message.Create(target.Handle, wMsg, New IntPtr(wParam), New IntPtr(lParam))
         target.BeginInvoke(New MethodInvoker(Sub() target.WindowTarget.OnMessage(m)))

@@ -15,6 +15,7 @@ Partial Public Class TBDDocument
             tsd.create(resultsFile)
             tsd.SimulationData.firstDay = firstDay
             tsd.SimulationData.lastDay = lastDay
+            tsd.SimulationData.buildingPath = pathField
             Dim zones As New List(Of zone)
             Dim i As Integer = 0
             While buildingField.GetZone(i) IsNot Nothing

@@ -49,7 +49,7 @@ Partial Public Class EnergyCentre
         tsd.close()
         tbd.close()
         ' the host posts to the plug-in's window; a window of this process gets it through its own message queue
-        Dim target As Global.System.Windows.Forms.Control = Global.System.Windows.Forms.Control.FromHandle(New IntPtr(messageWindow))
+        Dim target As Global.System.Windows.Forms.Control = HostWindow.ControlOf(messageWindow, 1126, 7)
         If target IsNot Nothing Then
             Dim m As Global.System.Windows.Forms.Message = Global.System.Windows.Forms.Message.Create(target.Handle, 1126, New IntPtr(7), IntPtr.Zero)
             target.BeginInvoke(New Global.System.Windows.Forms.MethodInvoker(Sub() target.WindowTarget.OnMessage(m)))

@@ -10,10 +10,13 @@ Public Class GenerationTests
         frmMain.myProject = Nothing
     End Sub
 
-    ''' <summary>Ticking Actual / Generate TBD and pressing Generate makes a new run "New Run" whose actual TBD is
-    ''' the source copied into the run folder with the NCM heating design day added.</summary>
+    ''' <summary>Ticking Actual / Results (TBD generation and simulation come with it) and pressing Generate makes a
+    ''' new run "New Run": its actual TBD is the source copied into the run folder with the NCM heating design day
+    ''' added, simulated into a TSD whose results are read back, with the Criterion 3 check written.</summary>
     <Fact>
-    Public Sub Generate_ActualTbd_InNewRun()
+    Public Sub Generate_ActualTbdSimulateResults_InNewRun()
+        ' the workers report back on this thread, as on the program's UI thread
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim dir = TempDir()
         Dim f = NewProject(dir)
         Dim src = NewSourceTbd(dir)
@@ -26,7 +29,7 @@ Public Class GenerationTests
         Dim wiz = Field(Of frmTBDWizard)(f, "UKBRWizField")
         Drive(Sub()
                   wiz.ImportSourceTBD(src, frmMain.myProject, False, False, False)
-                  WaitWhile(Function() Field(Of System.ComponentModel.BackgroundWorker)(Field(Of Object)(wiz, "_importTBDObject"), "_TheThread").IsBusy)
+                  WaitWhile(Function() Not Field(Of Button)(wiz, "_btnSourceTBD").Enabled)
               End Sub)
         Dim hvac = frmMain.myProject.Building.TPDxSource
         Dim sys As New TPDx.sysNatVent
@@ -36,7 +39,7 @@ Public Class GenerationTests
         Dim pnl = Field(Of pnlGeneration)(wiz, "_PnlGeneration1")
         Dim shown = pnl.Handle
         pnl.Init()
-        Dim chk = Field(Of CheckBox)(pnl, "_chkActGenTbd")
+        Dim chk = Field(Of CheckBox)(pnl, "_chkActRes")
         chk.GetType().GetMethod("OnClick", Flags).Invoke(chk, {EventArgs.Empty})
         Dim msgs As New List(Of String)
         Drive(Sub()
@@ -46,7 +49,11 @@ Public Class GenerationTests
         Assert.Empty(msgs)
 
         Dim actual = Path.Combine(dir, "Runs", "New Run", "source_actual.tbd")
-        Assert.Equal(actual, frmMain.myProject.CurrentRun.ActualFileSet.BuildingSet.Single().TBDFile.FilePath)
+        Dim fs = frmMain.myProject.CurrentRun.ActualFileSet
+        Assert.Equal(actual, fs.BuildingSet.Single().TBDFile.FilePath)
+        Assert.Equal(Path.ChangeExtension(actual, ".tsd"), fs.BuildingSet.Single().TSDFiles.Single().FilePath)
+        Assert.NotNull(fs.ResultSet)
+        Assert.True(IO.File.Exists(Path.Combine(dir, "Runs", "New Run", "Reports", "Criterion 3 Check.pdf")))
         doc = New TBD.TBDDocument
         Assert.True(doc.openReadOnly(actual))
         Assert.NotNull(doc.Building.GetHeatingDesignDay(0))
