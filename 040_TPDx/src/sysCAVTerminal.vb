@@ -1,4 +1,3 @@
-Imports TPD
 ''' <summary>
 ''' A constant-volume terminal system. It holds one set of central plant parts and keeps one
 ''' sysCAVTerminalMember per zone, each with its own damper, terminal fan and radiator.

@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports TPD
 
 ''' <summary>
 ''' Supply and extract fans with heat recovery, an optimiser or mixing box, and central cooling then
