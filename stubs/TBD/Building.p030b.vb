@@ -15,9 +15,12 @@ Partial Public Class Building
         Return i
     End Function
 
-    ''' <summary>The day numbers of the building's shade days, indexed 1 to 365 (0 where there is none).</summary>
+    ''' <summary>The day numbers of the building's shade days, indexed 1 to 365 (-1 where there is none).</summary>
     Public Function GetShadeDays() As Object
         Dim days(365) As Integer
+        For k = 1 To 365
+            days(k) = -1
+        Next
         For k = 0 To Math.Min(daysShadesField.Count, 365) - 1
             days(k + 1) = daysShadesField(k).day
         Next

@@ -1,6 +1,6 @@
 ' Stand-in for the host's TBD type library: simulate, which does no physics: it writes the results document (TSD) that
-' the callers open next, with the building's output zones (name, GUID, floor area, volume, surfaces by building element)
-' and, for each heating and cooling design day, the same zones with plain (zero) 24-hour series; it reports its
+' the callers open next, with the building's output zones (name, GUID, floor area, volume, surfaces by building element),
+' a zone data group per zone group of the building holding its output zones, and, for each heating and cooling design day, the same zones with plain (zero) 24-hour series; it reports its
 ' progress to the window handle given, as the host does (message WM_USER + 1: 0 start, 13 per heating and 14 per
 ' cooling design-day repetition, 3 simulating, 5 when done, 11 when it failed); series 1 of each zone is the weather
 ' year's dry bulb over the days simulated.
@@ -23,8 +23,10 @@ Partial Public Class TBDDocument
                 i += 1
             End While
             Dim wy As WeatherYear = buildingField.GetWeatherYear()
+            Dim zoneResults As New Dictionary(Of zone, TSD.ZoneData)
             For Each z In zones
                 Dim zd As TSD.ZoneData = tsd.SimulationData.GetBuildingData().AddZoneData(z.name, z.GUID, z.floorArea)
+                zoneResults(z) = zd
                 AddZoneResults(zd, z, 8760)
                 ' series 1: the weather year's dry bulb over the days simulated
                 Dim dryBulb(8759) As Single
@@ -35,6 +37,18 @@ Partial Public Class TBDDocument
                 End If
                 zd.SetHourlyZoneResult(1, dryBulb)
             Next
+            ' each zone group of the building, with the results of its output zones
+            i = 0
+            While buildingField.GetZoneGroup(i) IsNot Nothing
+                Dim group As ZoneGroup = buildingField.GetZoneGroup(i)
+                Dim groupData As TSD.ZoneDataGroup = tsd.SimulationData.AddZoneDataGroup(group.name)
+                Dim k As Integer = 0
+                While group.GetZone(k) IsNot Nothing
+                    If zoneResults.ContainsKey(group.GetZone(k)) Then groupData.AddZoneData(zoneResults(group.GetZone(k)))
+                    k += 1
+                End While
+                i += 1
+            End While
             i = 0
             While buildingField.GetHeatingDesignDay(i) IsNot Nothing
                 Dim dd As HeatingDesignDay = buildingField.GetHeatingDesignDay(i)

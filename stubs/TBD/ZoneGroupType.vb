@@ -4,10 +4,10 @@ Public Enum ZoneGroupType
     ZoneGroupType_HVACSystemGroups = 1
     ZoneGroupType_OutputGroups = 2
     ZoneGroupType_ZoneSets = 3
-    HeatingNatural = 4
-    HeatingMechanical = 5
-    CoolingMechanical = 6
-    HeatGain = 7
+    HeatingNatural = 0
+    HeatingMechanical = 1
+    CoolingMechanical = 2
+    HeatGain = 3
     ' the names 015 uses
     ZoneGroups = 0
     HVACGroups = 1

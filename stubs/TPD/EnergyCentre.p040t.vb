@@ -19,6 +19,7 @@ Partial Public Class EnergyCentre
             Dim zone As Object = tbd.Building.FindZoneNoCreate(zoneData.zoneGUID)
             If zone IsNot Nothing Then
                 load.Volume = zone.volume
+                load.SetResultsData(ZoneLoad.OccupiedHoursSeries, OccupiedHours(tbd.Building, zone))
                 Dim j As Integer = 0
                 While zone.GetSurface(j) IsNot Nothing
                     Dim surface As Object = zone.GetSurface(j)
@@ -55,5 +56,41 @@ Partial Public Class EnergyCentre
             target.BeginInvoke(New Global.System.Windows.Forms.MethodInvoker(Sub() target.WindowTarget.OnMessage(m)))
         End If
         Return data
+    End Function
+    ''' <summary>1 in the hours of the year (hour 1 first) in which an internal condition of the zone that applies on the
+    ''' calendar's day type has occupants (its occupancy sensible gain profile above 0), else 0.</summary>
+    Private Shared Function OccupiedHours(building As Object, zone As Object) As Single()
+        Dim hours(8759) As Single
+        Dim calendar As Object = building.GetCalendar()
+        For d = 1 To 365
+            Dim dayType As Object = calendar.days(d).dayType
+            Dim i As Integer = 0
+            While zone.GetIC(i) IsNot Nothing
+                Dim ic As Object = zone.GetIC(i)
+                Dim k As Integer = 0
+                While ic.GetDayType(k) IsNot Nothing AndAlso ic.GetDayType(k) IsNot dayType
+                    k += 1
+                End While
+                If ic.GetDayType(k) IsNot Nothing Then
+                    Dim occupancy As Object = ic.GetInternalGain().GetProfile(10)
+                    For h = 1 To 24
+                        Dim v As Single
+                        Select Case CInt(occupancy.type)
+                            Case 0 ' no profile
+                                v = 0
+                            Case 2 ' 24 hourly values
+                                v = occupancy.hourlyValues(h)
+                            Case 3 ' 8760 values
+                                v = occupancy.hourlyValues((d - 1) * 24 + h)
+                            Case Else
+                                v = occupancy.value
+                        End Select
+                        If v * occupancy.factor > 0 Then hours((d - 1) * 24 + h - 1) = 1
+                    Next
+                End If
+                i += 1
+            End While
+        Next
+        Return hours
     End Function
 End Class

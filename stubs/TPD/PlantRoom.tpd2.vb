@@ -143,10 +143,14 @@ Partial Public Class PlantRoom
         Children.RemoveAll(Function(c) TypeOf c Is System AndAlso String.Equals(c.GUID, guid, StringComparison.OrdinalIgnoreCase))
     End Sub
 
-    ''' <summary>Gives every system of the plant room its generated schedule.</summary>
+    ''' <summary>Gives every system of the plant room a generated occupancy schedule ("name - Occupancy Schedule")
+    ''' and a generated system schedule ("name - System Schedule"), which becomes the system's schedule.</summary>
     Public Sub GenerateSystemSchedules()
         For Each s In Children.OfType(Of System)().ToList()
-            s.SetSystemSchedule(s.GenerateSchedule(-1))
+            s.GenerateSchedule(-1).Name = s.Name & " - Occupancy Schedule"
+            Dim systemSchedule As PlantSchedule = s.GenerateSchedule(-1)
+            systemSchedule.Name = s.Name & " - System Schedule"
+            s.SetSystemSchedule(systemSchedule)
         Next
     End Sub
 

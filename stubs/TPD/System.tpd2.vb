@@ -67,11 +67,22 @@ Partial Public Class System
         Return Nothing
     End Function
 
-    ''' <summary>A new schedule of the energy centre for the system (named after it).</summary>
+    ''' <summary>A new schedule of the energy centre for the system (named after it), operable in the hours in which
+    ''' any zone the system serves is occupied.</summary>
     Public Function GenerateSchedule(flags As Integer) As PlantSchedule
         Dim ec = GetPlantRoom().GetEnergyCentre()
         Dim schedule = ec.AddSchedule(tpdScheduleType.tpdSchedOccupancy)
         schedule.Name = Name & " Schedule"
+        Dim hours(8759) As Single
+        For Each served In Children.OfType(Of SystemZone)().SelectMany(Function(z) z.Children.OfType(Of ZoneLoad)())
+            Dim occupied As Single() = Nothing
+            If served.Series.TryGetValue(ZoneLoad.OccupiedHoursSeries, occupied) Then
+                For h = 0 To 8759
+                    hours(h) = Math.Max(hours(h), occupied(h))
+                Next
+            End If
+        Next
+        schedule.SetResultsData(PlantSchedule.OperableHoursSeries, hours)
         Return schedule
     End Function
 

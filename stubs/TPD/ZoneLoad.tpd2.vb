@@ -2,6 +2,9 @@
 Partial Public Class ZoneLoad
     Implements IZoneLoad
 
+    ' the stand-in's own: 1 in the hours (hour 1 first) in which the zone is occupied, as read from its building on import
+    Friend Const OccupiedHoursSeries As Integer = -1
+
     Public Property FloorArea As Double
     Public Property Volume As Double
 

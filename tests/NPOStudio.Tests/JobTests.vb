@@ -281,22 +281,22 @@ Public Class JobTests
         Dim p = f.myProject
         Dim lists = {p.Baseline0Files, p.Baseline90Files, p.Baseline180Files, p.Baseline270Files}
         Dim degs = {"000", "090", "180", "270"}
+        ' each baseline's TBD (the proposed building's zones and zone group), simulated by Batch Simulate into its TSD
+        Dim source = MakeTbd(IO.Directory.CreateDirectory(Path.Combine(dir, "source")).FullName)
         For i = 0 To 3
             Dim tbd = Path.Combine(dir, "bl" & degs(i) & ".tbd")
-            IO.File.WriteAllText(tbd, "")
-            Dim tsd = Path.Combine(dir, "bl" & degs(i) & ".tsd")
-            Dim doc As New TSD.TSDDocumentClass
-            doc.create(tsd)
-            Dim z = doc.SimulationData.GetBuildingData.AddZoneData("Office", "{Z1}", 100.0F)
-            doc.SimulationData.AddZoneDataGroup("Floor 1").AddZoneData(z)
-            doc.save() : doc.close()
+            IO.File.Copy(source, tbd)
             lists(i).Add(New FileDetails(tbd) With {.NPOType = NPOType.Baseline0 + i})
-            lists(i).Add(New FileDetails(tsd) With {.NPOType = NPOType.Baseline0 + i})
         Next
+        BatchSimulate(f, "BatchSimulateToolStripMenuItem_Click")
+        Dim tbdDoc As New TBD.TBDDocument
+        tbdDoc.openReadOnly(Path.Combine(dir, "bl000.tbd"))
+        Dim zoneGuid As String = tbdDoc.Building.GetZone(0).GUID
+        tbdDoc.close()
         Dim tpdFile = MakeTpd(Path.Combine(dir, "sys_000.tpd"))
         Dim tpdDoc As TPD.TPDDoc = New TPD.TPDDocClass
         tpdDoc.Open(tpdFile)
-        tpdDoc.EnergyCentre.AddTSDData(Path.Combine(dir, "bl000.tsd"), Path.Combine(dir, "bl000.tbd")).AddZoneLoad("Office", "{Z1}")
+        tpdDoc.EnergyCentre.AddTSDData(Path.Combine(dir, "bl000.tsd"), Path.Combine(dir, "bl000.tbd")).AddZoneLoad("Office", zoneGuid)
         tpdDoc.Save() : tpdDoc.Close()
         p.Baseline0Files.Add(New FileDetails(tpdFile) With {.NPOType = NPOType.Baseline0})
         Drive(f, "PopulateFileList", {})
