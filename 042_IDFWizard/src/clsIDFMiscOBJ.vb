@@ -290,15 +290,22 @@ Public Class clsIDFConstruction
     ''' Sums layer thicknesses, looking each layer up by position in PM.IDF.Materials through
     ''' MaterialIndex, so those indices must match that list's order. An IRT construction gives 0,
     ''' and IRT layers add nothing. Example: layers of 0.1, 0.05 and one IRT layer give 0.15.
+    ''' Glazing layers index PM.IDF.Panes (even positions) and PM.IDF.WindowGases (odd positions),
+    ''' as ProcessConstruction sets them; simple glazing has no thickness.
     ''' </summary>
     Public Function ThicknessM(PM As clsProjectManager) As Single
-        If IsIRT Then Return 0.0F
+        If IsIRT OrElse IsSimpleGlazing Then Return 0.0F
         Dim myth As Single = 0.0F
         Dim mymat As clsIDFMaterial
-        For Each MInd As Long In Me.myMaterialIndex
+        For idx As Integer = 0 To Me.myMaterialIndex.Count - 1
+            Dim MInd As Long = Me.myMaterialIndex(idx)
+            If IsGlass Then
+                myth += If(idx Mod 2 = 0, PM.IDF.Panes(MInd).Thickness, PM.IDF.WindowGases(MInd).Thickness)
+                Continue For
+            End If
             mymat = PM.IDF.Materials(MInd)
             If Not mymat.IsIRT Then myth += mymat.Thickness
-        Next MInd
+        Next idx
         Return myth
 
     End Function

@@ -303,7 +303,7 @@ Module modTBD
                 isLinkToExtZ = isLinkToExternalZone(ez)
 
                 'If link to external zone, or external surface then calculate surface area
-                If ez.type = CType(1, TBD.SurfaceType) Or isLinkToExtZ Then
+                If ez.type = CType(0, TBD.SurfaceType) Or isLinkToExtZ Then
                     ' Only glazing constructions (type 2) on non-ghost elements add to the sum.
                     ' Other qualifying surfaces only add to the area total.
                     myBE = ez.buildingElement
@@ -1393,12 +1393,12 @@ Module modTBD
         ez.inclination = myFS.Inclination
         ez.orientation = myFS.Orientation
 
-        ' Boundaries 5 and 4 give a linked type 3 surface, and 3 gives type 1. Any other value,
-        ' including 1, goes to ErrorAndExit for frames.
+        ' Boundaries 5 and 4 give a linked type 3 surface, and 3 gives the outdoor wall's type. Any
+        ' other value, including 1, goes to ErrorAndExit for frames.
         If mySurf.OBoundaryCondition = 5 Or mySurf.OBoundaryCondition = 4 Then
             ez.type = CType(3, SurfaceType)
         ElseIf mySurf.OBoundaryCondition = 3 Then
-            ez.type = CType(1, SurfaceType)
+            ez.type = CType(mySurf.TBDSurfType(PM), SurfaceType)
         Else
             ErrorAndExit(PM, FmtStr("FMT_UnrecognisedBoundaryCondition", mySurf.Name, CStr(mySurf.OBoundaryCondition)), "0055")
         End If
@@ -1581,7 +1581,7 @@ Module modTBD
             If mySurf.OBoundaryCondition = 5 Or mySurf.OBoundaryCondition = 4 Then
                 ez.type = CType(3, SurfaceType)
             ElseIf mySurf.OBoundaryCondition = 3 Then
-                ez.type = CType(1, SurfaceType)
+                ez.type = CType(mySurf.TBDSurfType(PM), SurfaceType)
             ElseIf mySurf.OBoundaryCondition = 1 Then
                 ez.type = CType(4, SurfaceType)
                 DBGMSG(PM, "DEBUG MESSAGE: Window in adiabatic surface.")

@@ -1,5 +1,6 @@
 ' Stand-in for the host's TAS3D 3D model library: the export of a model into a TBD file, through the TBD stand-in (late bound).
 Imports System.IO
+Imports System.Linq
 
 Friend Module TBDExport
 
@@ -49,8 +50,12 @@ Friend Module TBDExport
             tz.GUID = z.GUID
             tz.name = z.name
             tz.colour = z.colour
+            tz.floorArea = z.floorArea
+            tz.volume = Volume(z.Faces.Concat(model.Zones.SelectMany(Function(o) o.Faces).Where(Function(f) f.OtherZone Is z)).ToList())
             Dim room As Object = tz.AddRoom()
             room.name = z.name
+            room.floorArea = tz.floorArea
+            room.volume = tz.volume
             zones(z) = tz
         Next
 
@@ -76,6 +81,28 @@ Friend Module TBDExport
         Dim saved As Boolean = tbd.save()
         tbd.close()
         Return saved
+    End Function
+
+    ''' <summary>The volume the faces close (the zone's own and the other sides of internal surfaces facing it): the sum of
+    ''' the pyramids from the mean of their corners to each face (exact for a zone that point sees whole, as a convex one),
+    ''' whichever way round each face is given.</summary>
+    Private Function Volume(faces As List(Of Face)) As Single
+        Dim all = faces.SelectMany(Function(f) f.Points).ToList()
+        If all.Count = 0 Then Return 0
+        Dim c = {all.Average(Function(p) p(0)), all.Average(Function(p) p(1)), all.Average(Function(p) p(2))}
+        Dim v As Double = 0
+        For Each f In faces
+            Dim nx As Double = 0, ny As Double = 0, nz As Double = 0
+            For i = 0 To f.Points.Count - 1
+                Dim p = f.Points(i), q = f.Points((i + 1) Mod f.Points.Count)
+                nx += (p(1) - q(1)) * (p(2) + q(2))
+                ny += (p(2) - q(2)) * (p(0) + q(0))
+                nz += (p(0) - q(0)) * (p(1) + q(1))
+            Next
+            Dim p0 = f.Points(0)
+            v += Math.Abs((p0(0) - c(0)) * nx + (p0(1) - c(1)) * ny + (p0(2) - c(2)) * nz) / 6
+        Next
+        Return CSng(v)
     End Function
 
     ''' <summary>A zone surface with its room surface, whose perimeter face has the points and one hole per opening.</summary>

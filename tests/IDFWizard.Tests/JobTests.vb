@@ -86,3 +86,55 @@ Public Class Tas3DJobTests
         Assert.False(String.IsNullOrEmpty(b.path3DFile))
     End Sub
 End Class
+
+Public Class WindowJobTests
+    ''' <summary>An IDF with pane and simple glazing through the 3D model: the window types get the glazing's width, the zones
+    ''' their floor area and volume from the geometry, and the TBD's windows go back out to an IDF.</summary>
+    <Fact>
+    Public Sub GlazedIdfThroughTas3DGivesWindowsAreasAndVolumesAndExportsTheWindows()
+        Dim dir = NewFolder()
+        Dim t3dPath = Path.Combine(dir, "model.t3d")
+        Dim tbdPath = Path.Combine(dir, "model.tbd")
+        Dim pm As New clsProjectManager(True, True) With {.Options = ImportOptions()}
+        pm.Import(WriteIdf(dir, True), tbdPath, t3dPath, Nothing)
+
+        Dim t3d As New TAS3D.T3DDocument
+        Assert.True(t3d.Open(t3dPath))
+        Dim widths As New Dictionary(Of String, Double)
+        Dim e As TAS3D.Element
+        Do While True
+            e = t3d.Building.GetElement(widths.Count + 1)
+            If e Is Nothing Then Exit Do
+            widths(e.name) = e.width
+        Loop
+        Assert.Equal(0.025, widths("DoubleGlazing"), 4)
+        Assert.Equal(0.0, widths("SimpleWindow"), 4)
+        Assert.NotNull(t3d.Building.GetWindow(1))
+        Dim zs = Zones(OpenTbd(tbdPath).Building)
+        Assert.Equal(9.0F, zs(0).floorArea, 2)
+        Assert.Equal(27.0F, zs(0).volume, 2)
+        Assert.Equal(27.0F, zs(1).GetRoom(0).volume, 2)
+
+        Assert.Equal(2, ExportedWindows(dir, tbdPath))
+    End Sub
+
+    ''' <summary>The TBD-only import writes panes and frames with their outdoor wall's surface type, so the export keeps them
+    ''' and the daylight factor counts them as external glazing.</summary>
+    <Fact>
+    Public Sub GlazedIdfThroughTbdOnlyExportsItsWindows()
+        Dim dir = NewFolder()
+        Dim tbdPath = Path.Combine(dir, "model.tbd")
+        Dim pm As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        pm.Options.DaylightFactorsBRE = True
+        pm.Import(WriteIdf(dir, True), tbdPath, Path.Combine(dir, "model.t3d"), Nothing)
+        Assert.True(Zones(OpenTbd(tbdPath).Building)(0).daylightFactor > 0)
+        Assert.Equal(2, ExportedWindows(dir, tbdPath))
+    End Sub
+
+    Private Shared Function ExportedWindows(dir As String, tbdPath As String) As Integer
+        Dim outIdf = Path.Combine(dir, "out.idf")
+        Dim pm As New clsProjectManager(False, True) With {.Options = New clsOptions With {.Automation = True}}
+        pm.Export(tbdPath, outIdf)
+        Return File.ReadAllText(outIdf).Split({"FenestrationSurface:Detailed,"}, StringSplitOptions.None).Length - 1
+    End Function
+End Class

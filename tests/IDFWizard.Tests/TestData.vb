@@ -28,8 +28,9 @@ Friend Module TestData
         Return s.ToString()
     End Function
 
-    ''' <summary>Writes model.idf (and lights.csv for its Schedule:File) into folder; returns the .idf path.</summary>
-    Function WriteIdf(folder As String) As String
+    ''' <summary>Writes model.idf (and lights.csv for its Schedule:File) into folder; returns the .idf path.
+    ''' windows: a 6/13/6 mm pane unit in ZoneA's south wall and a simple glazing window in ZoneB's east wall.</summary>
+    Function WriteIdf(folder As String, Optional windows As Boolean = False) As String
         Dim csv As New Text.StringBuilder("Lights" & vbCrLf)
         For h = 0 To 8759
             csv.AppendLine(If(h Mod 24 >= 8 AndAlso h Mod 24 < 18, "1", "0.25"))
@@ -58,6 +59,14 @@ Friend Module TestData
             "Lights,ZoneA Lights,ZoneA,LightSched,Watts/Area,,10,,0,0.2,0.2,0;" & vbCrLf &
             "ThermostatSetpoint:DualSetpoint,Dual,Heating,Cooling;" & vbCrLf &
             "ZoneControl:Thermostat,ZoneA Thermostat,ZoneA,AlwaysFour,ThermostatSetpoint:DualSetpoint,Dual;" & vbCrLf
+        If windows Then idf &=
+            "WindowMaterial:Glazing,Clear6,SpectralAverage,,0.006,0.775,0.071,0.071,0.881,0.08,0.08,0,0.84,0.84,0.9;" & vbCrLf &
+            "WindowMaterial:Gas,Air13,Air,0.013;" & vbCrLf &
+            "WindowMaterial:SimpleGlazingSystem,SimpleGlz,2.8,0.6,0.7;" & vbCrLf &
+            "Construction,DoubleGlazing,Clear6,Air13,Clear6;" & vbCrLf &
+            "Construction,SimpleWindow,SimpleGlz;" & vbCrLf &
+            "FenestrationSurface:Detailed,A_Win,Window,DoubleGlazing,A_S,,autocalculate,,1,4,0.5,0,2,0.5,0,1,2.5,0,1,2.5,0,2;" & vbCrLf &
+            "FenestrationSurface:Detailed,B_Win,Window,SimpleWindow,B_E,,autocalculate,,1,4,3,0.5,2,3,0.5,1,3,2.5,1,3,2.5,2;" & vbCrLf
         Dim p = Path.Combine(folder, "model.idf")
         File.WriteAllText(p, idf)
         Return p
