@@ -68,7 +68,7 @@ Module TestData
     End Function
 
     ''' <summary>A simulated plant room with a boiler, a heat-recovery unit between its two fans and a
-    ''' chilled beam on a cooling group, saved at tpdPath.</summary>
+    ''' chilled beam on a cooling and a heating group, saved at tpdPath.</summary>
     Public Function MakePlant(tpdPath As String, tbdPath As String) As TPD.TPDDoc
         Dim doc As New TPD.TPDDoc()
         doc.Create(tpdPath)
@@ -81,6 +81,10 @@ Module TestData
         Dim pipe = room.AddPipe(chiller, 1, cooling, 1)
         pipe.FlowTemperature = 14
         pipe.Fluid.SpecificHeatCapacity = 4180
+        Dim heating = room.AddComponent(New TPD.HeatingGroup With {.Name = "LTHW", .DesignDeltaT = 5})
+        Dim hwPipe = room.AddPipe(boiler, 1, heating, 1)
+        hwPipe.FlowTemperature = 45
+        hwPipe.Fluid.SpecificHeatCapacity = 4180
 
         Dim sys = room.AddSystem("AHU")
         Dim exchanger = sys.AddComponent(New TPD.Exchanger With {.Name = "HR", .InputPortCount = 2, .OutputPortCount = 2})
@@ -93,11 +97,13 @@ Module TestData
 
         Dim zone = sys.AddComponent(New TPD.SystemZone With {.Name = "Zone"})
         zone.AddZoneLoad("Office 1", ZoneGuid)
-        zone.FreshAir.Value = 0.05
+        zone.FreshAir.Value = 40
         Dim beam = zone.AddZoneComponent(New TPD.ChilledBeam With {.Name = "Beam"})
         beam.CoolingDuty.Value = 2000
         beam.CoolingDuty.Type = TPD.tpdSizedVariable.tpdSizedVariableValue
+        beam.HeatingDuty.Value = 1000
         beam.SetGroup(cooling)
+        beam.SetGroup(heating)
         doc.Save()
         Return doc
     End Function

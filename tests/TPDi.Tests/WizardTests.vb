@@ -68,11 +68,15 @@ Public Class WizardTests
         Dim sys = room.GetSystem(1)
         Dim exchanger = CType(sys.GetComponent(1), TPD.Exchanger)
         Assert.Equal("RV-500", exchanger.ProductName)
+        Assert.Equal(0.8, exchanger.SensibleEfficiency.Value, 6)
+        Assert.Equal(0.65, exchanger.LatentEfficiency.Value, 6)
         Assert.True(exchanger.SensibleEfficiency.GetModifierCount() >= 1)
 
         Dim beam = CType(CType(sys.GetComponent(4), TPD.SystemZone).GetZoneComponent(1), TPD.ChilledBeam)
         Assert.Equal("CB-600", beam.ProductName)
         Assert.StartsWith("2No.  2.4m  Cooling: ", beam.Description)
+        Assert.Contains("Heating: ", beam.Description)
+        Assert.NotEqual(0, beam.Flags And TPD.tpdChilledBeamFlag.tpdChilledBeamHeatingEnabled)
 
         ' The chilled-beam schedule written beside the temporary files.
         Dim schedule = Directory.GetFiles(Path.GetTempPath(), "*.csv").
@@ -82,6 +86,6 @@ Public Class WizardTests
         Dim rows = File.ReadAllLines(schedule)
         Assert.Equal(2, rows.Length)
         Assert.Contains("CB-600", rows(1))
-        Assert.EndsWith(", CHW, ", rows(1))
+        Assert.EndsWith(", CHW, LTHW", rows(1))
     End Sub
 End Class

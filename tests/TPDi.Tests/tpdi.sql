@@ -1,5 +1,5 @@
 -- A small manufacturer-data database (.tpdi) for the tests: the tables and columns the plug-in's SQL reads,
--- one boiler, one recovery ventilator, one chilled beam, an air- and a water-source outdoor unit with an indoor unit each.
+-- one boiler, one recovery ventilator (efficiencies in percent), one chilled beam, an air- and a water-source outdoor unit with an indoor unit each.
 CREATE TABLE Version (VersionNo INTEGER);
 CREATE TABLE Images (ImageID INTEGER PRIMARY KEY, Image BLOB);
 CREATE TABLE Manufacturer (ManufacturerID INTEGER PRIMARY KEY, Name TEXT, Images_ImageID INTEGER);
@@ -48,9 +48,9 @@ INSERT INTO HPB_Efficiency VALUES (1, -5, 35, 50, 3.0), (1, -5, 35, 100, 2.8), (
 INSERT INTO HPB_CWF VALUES (1, 0.5, 0.9, 0.95, 10), (1, 1.0, 1.0, 1.0, 25);
 
 INSERT INTO RecoveryVentilator VALUES (1, 'RV-500', 1, 1, 1);
-INSERT INTO RV_Parameters VALUES (1, 'Low', 0.1, 40, 0.8, 0.7, 0.6), (1, 'High', 0.2, 90, 0.75, 0.65, 0.55);
+INSERT INTO RV_Parameters VALUES (1, 'Low', 0.1, 40, 80, 70, 60), (1, 'High', 0.2, 90, 75, 65, 55);
 
-INSERT INTO ChilledBeam VALUES (1, 'CB-600', 'Active beam', 'False', 1, 1, 1, 0.02, 0.1, 0.02, 0.1, 1.2, 3.0, 0.3,
+INSERT INTO ChilledBeam VALUES (1, 'CB-600', 'Active beam', 'True', 1, 1, 1, 0.02, 0.1, 0.02, 0.1, 1.2, 3.0, 0.3,
   1.5, 2000, 300, 0, 100, 1, 1, 1, 1, 0.3);
 
 -- Heat pumps (type 1 air source, 2 water source; mode 1 heating, 2 cooling; variable 1 capacity, 2 power input).
