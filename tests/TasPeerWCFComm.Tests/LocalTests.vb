@@ -56,7 +56,7 @@ Public Class LocalTests
     End Sub
 
     <Fact>
-    Public Sub FileServer_WorkerDownloadsAJobFileAndPushesOneBack()
+    Public Sub FileServer_WorkerDownloadsAJobFileAndPushesItBackUnderTheSameName()
         Dim server As New FileTransferStreamer("localhost")
         server.RootDirectory = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
         Dim job = Guid.NewGuid().ToString()
@@ -69,7 +69,9 @@ Public Class LocalTests
         Assert.Equal("model", File.ReadAllText(p.FilePathToUse))
         Assert.Equal(5, server.GetFileSize(Path.Combine(job, "Diffuse.t3d")))
 
-        server.PushFile(New FileUploadMessage With {.FileName = Path.Combine(job, "back.t3d"), .FileByteStream = New MemoryStream(Text.Encoding.UTF8.GetBytes("result"))})
-        Assert.Equal("result", File.ReadAllText(Path.Combine(server.RootDirectory, job, "back.t3d")))
+        ' its results go back under the same name once it is done with the file
+        File.WriteAllText(p.LocalFilePathWithoutDownloading, "result")
+        p.FinishedWithFile()
+        Assert.Equal("result", File.ReadAllText(Path.Combine(server.RootDirectory, job, "Diffuse.t3d")))
     End Sub
 End Class

@@ -50,7 +50,13 @@ Public Class FileTransferStreamer
     End Function
 
     Public Function GetFile(ByVal filename As String) As Stream Implements iFileTransfer.GetFile
-        Return New FileStream(FullPath(filename), FileMode.Open, IO.FileAccess.Read, FileShare.ReadWrite)
+        ' the file is closed before the reply goes (Mono's WCF disposes no returned stream), so it can be pushed back
+        Using served As New FileStream(FullPath(filename), FileMode.Open, IO.FileAccess.Read, FileShare.ReadWrite)
+            Dim copy As New MemoryStream()
+            served.CopyTo(copy)
+            copy.Position = 0
+            Return copy
+        End Using
     End Function
 
     Public Function GetFileSize(ByVal filename As String) As Integer Implements iFileTransfer.GetFileSize
