@@ -85,6 +85,17 @@ Public Class WorkerTests
     End Sub
 
     <Fact>
+    Public Sub DoWork_RefusesAnItemUnderAnotherKeyWithItsMessage()
+        ' Mono's event log kept in files, so the worker's own entry can be read back
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & NewDir())
+        GetType(logger).GetField("logField", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        Dim w As New Worker()
+        Send(w, w.GUID, MakeItem(NewDir(), "1"), "0therKey")
+        Assert.Equal(0, w.totalJobCount)
+        Assert.Contains(New EventLog("Tas").Entries.Cast(Of EventLogEntry)(), Function(e) e.Message = "Decryption failed due to an invalid key.")
+    End Sub
+
+    <Fact>
     Public Sub AbortAllWork_MarksQueuedItemsOfTheFilesAndTheyAreNotRun()
         Dim dir = NewDir()
         Dim w As New Worker()

@@ -32,17 +32,19 @@ namespace EDSL.Controls.Security
         /// <summary>Decrypts with a key; False when the object is not encrypted or the key does not fit.</summary>
         public bool Decrypt(string key)
         {
-            return Decrypt(new BlowFish.BlowFish(key));
-        }
-
-        public bool Decrypt(BlowFish.BlowFish bfish)
-        {
-            if (!isEncrypted) return false;
-            try { EncryptionImplementation(bfish); }
+            var bfish = new BlowFish.BlowFish(key);
+            try { return Decrypt(bfish); }
             catch (Exception ex) when (ex is EncryptionException || ex is FormatException || ex is ArgumentException)
             {
                 return false;
             }
+        }
+
+        /// <summary>Decrypts with a cipher (an object holding others decrypts them so); a key that does not fit throws, so the holder fails as a whole.</summary>
+        public bool Decrypt(BlowFish.BlowFish bfish)
+        {
+            if (!isEncrypted) return false;
+            EncryptionImplementation(bfish);
             isEncrypted = false;
             return true;
         }

@@ -36,13 +36,13 @@ namespace EDSL.Controls.Security.BlowFish
                 for (int i = 0; i < 256; i += 2) { EncryptBlock(ref l, ref r); s[b, i] = l; s[b, i + 1] = r; }
         }
 
-        /// <summary>Encrypts the text's UTF-8 bytes (zero-padded to whole blocks) in CBC mode under a
+        /// <summary>Encrypts the text's UTF-8 bytes (zero-padded by 1 to 8 bytes to whole blocks) in CBC mode under a
         /// random IV; returns the IV and the cipher text as hex.</summary>
         public string Encrypt_CBC(string plainText)
         {
             if (plainText == null) return null;
             var data = Encoding.UTF8.GetBytes(plainText);
-            var padded = new byte[(data.Length + 7) / 8 * 8];
+            var padded = new byte[(data.Length + 8) / 8 * 8];
             Array.Copy(data, padded, data.Length);
             var iv = new byte[8];
             lock (ivSource) ivSource.NextBytes(iv);
@@ -60,7 +60,8 @@ namespace EDSL.Controls.Security.BlowFish
             return ToHex(output);
         }
 
-        /// <summary>Decrypts what Encrypt_CBC gave; <paramref name="trimPadding"/> drops the zero bytes that filled the last block.</summary>
+        /// <summary>Decrypts what Encrypt_CBC gave; <paramref name="trimPadding"/> drops the zero bytes that filled the last block.
+        /// Under another key the padding or the text does not decode: EncryptionException or DecoderFallbackException.</summary>
         public string Decrypt_CBC(string cipherText, bool trimPadding)
         {
             if (cipherText == null) return null;
@@ -79,8 +80,9 @@ namespace EDSL.Controls.Security.BlowFish
                 prev = cipher;
             }
             int n = plain.Length;
+            if (n == 0 || plain[n - 1] != 0) throw new EncryptionException("The padding is invalid: the key does not fit.");
             if (trimPadding) while (n > 0 && plain[n - 1] == 0) n--;
-            return Encoding.UTF8.GetString(plain, 0, n);
+            return new UTF8Encoding(false, true).GetString(plain, 0, n);
         }
 
         /// <summary>Encrypts one 8-byte block in place (big-endian halves).</summary>
