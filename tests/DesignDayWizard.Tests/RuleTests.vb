@@ -3,8 +3,32 @@ Imports DesignDayWizard.Data.ASHRAE
 Imports DesignDayWizard.Data.ASHRAE.ASHRAEEnums
 
 ''' <summary>The rules the jobs rest on: design-condition months and database columns, station search and
-''' distance, and the ranking of peak days.</summary>
+''' distance, the ranking of peak days, and the wizard's steps over a page it skips.</summary>
 Public Class RuleTests
+
+    ''' <summary>Without a heating day the heating zone page is skipped both ways: Next from the weather page lands on
+    ''' the cooling zone page, Back from there returns to the weather page.</summary>
+    <Fact>
+    Public Sub WithoutAHeatingDay_NextAndBackSkipTheHeatingZonePage()
+        Dim messages As New List(Of String)
+        Dim pages As New List(Of String)
+        Dim note As Func(Of frmMain, Boolean) = Function(form)
+                                                    pages.Add(form.wzdDesignDay.Pages(form.wzdDesignDay.PageIndex).Name)
+                                                    Return True
+                                                End Function
+        RunWizard(MakeTbd(NewDir()), New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage, Choose(False, True, False),
+            Act(Sub(form)
+                    Dim p = Panel(Of pnlCustomWeatherSetup)(form, 2)
+                    p.radTBDAsSource.Checked = True
+                    p.TabControl1.SelectedTab = p.tpgCoolingDesignCondition
+                    form.wzdDesignDay.PerformNext()
+                End Sub), note,
+            Act(Sub(form) form.wzdDesignDay.PerformBack()), note,
+            NextPage, note}, messages)
+        Assert.Empty(messages)
+        Assert.Equal({"pgCDDZoneSetup", "pgCustomWeatherSelection", "pgCDDZoneSetup"}, pages)
+    End Sub
 
     <Fact>
     Public Sub GetMonthIntFromEnum_GivesTheMonthInTheMembersName()

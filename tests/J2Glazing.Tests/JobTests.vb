@@ -30,7 +30,9 @@ Public Class JobTests
         Using form = Open(MakeTbd(NewDir()))
             Click(form, "btnAddStorey")
             Dim node = form.tvaStoreys.AllNodes.Last()
-            form.nodeStoreyName.SetValue(node, "Mezzanine")
+            form.nodeStoreyName.BeginEdit(node)
+            form.tvaStoreys.Controls.OfType(Of TextBox)().Single().Text = "Mezzanine"
+            form.nodeStoreyName.EndEdit(True)
             Assert.Equal("Mezzanine", myJ2Building.Storeys.Last().Name)
 
             DropZones(form, "Mezzanine", "Ground Store")

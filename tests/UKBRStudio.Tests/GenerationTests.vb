@@ -12,7 +12,7 @@ Public Class GenerationTests
 
     ''' <summary>Ticking Actual / Results (TBD generation and simulation come with it) and pressing Generate makes a
     ''' new run "New Run": its actual TBD is the source copied into the run folder with the NCM heating design day
-    ''' added, simulated into a TSD whose results are read back, with the Criterion 3 check written.</summary>
+    ''' added, simulated into a TSD whose results are read back, with the Criterion 3 check written as pdf and as workbook.</summary>
     <Fact>
     Public Sub Generate_ActualTbdSimulateResults_InNewRun()
         ' the workers report back on this thread, as on the program's UI thread
@@ -54,6 +54,9 @@ Public Class GenerationTests
         Assert.Equal(Path.ChangeExtension(actual, ".tsd"), fs.BuildingSet.Single().TSDFiles.Single().FilePath)
         Assert.NotNull(fs.ResultSet)
         Assert.True(IO.File.Exists(Path.Combine(dir, "Runs", "New Run", "Reports", "Criterion 3 Check.pdf")))
+        Dim xls = IO.File.ReadAllText(Path.Combine(dir, "Runs", "New Run", "Reports", "Criterion 3 Check.xlsx"))
+        Assert.StartsWith("Solar Gain Report", xls)
+        Assert.Contains(vbCrLf & "Office 1,", xls)
         doc = New TBD.TBDDocument
         Assert.True(doc.openReadOnly(actual))
         Assert.NotNull(doc.Building.GetHeatingDesignDay(0))
