@@ -3,6 +3,20 @@ Imports DrameTec
 ''' <summary>The rules, branches and refusals the jobs rest on.</summary>
 Public Class RuleTests
 
+    ''' <summary>Closing the explorer with a change not saved asks first; Yes saves it into the setup file.</summary>
+    <Fact>
+    Public Sub Close_WithAnUnsavedChange_AsksAndYesSavesIt()
+        Dim path As String = TempPath(".tbd")
+        Dim doc = MakeTbd(path)
+        Dim messages = RunPlugin(doc, path, Sub(f)
+                                                f.ToolStripButtonAddAir.PerformClick()
+                                                f.AirControl.txtName.Text = "A1"
+                                            End Sub,
+                                 Function(m) If(m = "Do you want to save the current file before closing?", MsgBoxResult.Yes, 0))
+        Assert.Contains("Do you want to save the current file before closing?", messages)
+        Assert.Equal("A1", OpenSetup(IO.Path.ChangeExtension(path, ".pas")).AirscoopCollection.Single().AirscoopName)
+    End Sub
+
     <Fact>
     Public Sub ATbdWithoutZonesOrWeather_IsRefusedWithoutASetupFile()
         Dim path As String = TempPath(".tbd")
