@@ -318,6 +318,7 @@ Partial Class Form1
         'btnOpenFileDialog
         '
         Me.btnOpenFileDialog.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.btnOpenFileDialog.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btnOpenFileDialog.Location = New System.Drawing.Point(846, 3)
         Me.btnOpenFileDialog.Name = "btnOpenFileDialog"
         Me.btnOpenFileDialog.Size = New System.Drawing.Size(94, 24)
@@ -448,6 +449,7 @@ Partial Class Form1
         'btnCalculate
         '
         Me.btnCalculate.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.btnCalculate.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btnCalculate.Font = New System.Drawing.Font("Calibri", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnCalculate.Location = New System.Drawing.Point(480, 660)
         Me.btnCalculate.Name = "btnCalculate"
@@ -545,6 +547,7 @@ Partial Class Form1
         'btnSaveSettings
         '
         Me.btnSaveSettings.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.btnSaveSettings.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btnSaveSettings.Location = New System.Drawing.Point(236, 23)
         Me.btnSaveSettings.Name = "btnSaveSettings"
         Me.btnSaveSettings.Size = New System.Drawing.Size(227, 24)
@@ -555,6 +558,7 @@ Partial Class Form1
         'btnDefaults
         '
         Me.btnDefaults.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.btnDefaults.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btnDefaults.Location = New System.Drawing.Point(236, 53)
         Me.btnDefaults.Name = "btnDefaults"
         Me.btnDefaults.Size = New System.Drawing.Size(227, 24)
@@ -565,6 +569,7 @@ Partial Class Form1
         'btnCancel
         '
         Me.btnCancel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.btnCancel.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btnCancel.Enabled = False
         Me.btnCancel.Location = New System.Drawing.Point(3, 660)
         Me.btnCancel.Name = "btnCancel"

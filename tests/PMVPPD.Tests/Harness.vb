@@ -101,6 +101,47 @@ Friend Module Harness
         End Try
     End Sub
 
+    ''' <summary>Runs the program from its start (its application framework) to its shutdown: onShown works on
+    ''' its window once it is shown and painted, then the window is closed. The window is watched from a
+    ''' thread-pool timer, so nothing of the windowing is set up before the program's start sets its look.</summary>
+    Friend Sub Start(onShown As Action(Of Form1))
+        Dim failure As Exception = Nothing
+        Dim seen As Integer = 0
+        Using poll As New Threading.Timer(
+            Sub(state)
+                Dim shown = Application.OpenForms.OfType(Of Form1)().FirstOrDefault(Function(f) f.Visible)
+                If shown Is Nothing OrElse Threading.Interlocked.Exchange(seen, 1) = 1 Then Return
+                shown.BeginInvoke(New MethodInvoker(
+                    Sub()
+                        For i = 1 To 20
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(10)
+                        Next
+                        Try
+                            onShown(shown)
+                        Catch ex As Exception
+                            failure = ex
+                        End Try
+                        shown.Close()
+                    End Sub))
+            End Sub, Nothing, 300, 300)
+            GetType(Form1).Assembly.EntryPoint.Invoke(Nothing, {New String() {}})
+        End Using
+        If failure IsNot Nothing Then Throw New Exception("the program's window failed", failure)
+    End Sub
+
+    ''' <summary>Runs work in an application domain of its own, as in a new process of the program: the look
+    ''' that the windowing takes at its first window is the program's. Returns what work stored as "result".</summary>
+    Friend Function Apart(work As CrossAppDomainDelegate) As Object
+        Dim domain = AppDomain.CreateDomain("PMVPPD", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            domain.DoCallBack(work)
+            Return domain.GetData("result")
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Function
+
     Friend Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function

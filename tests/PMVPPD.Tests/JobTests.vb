@@ -138,4 +138,55 @@ Public Class JobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Buttons_ShowTheirCaptions()
+        Dim ink = CType(Apart(AddressOf MeasureCaptions), Dictionary(Of String, Integer))
+        Assert.Equal(5, ink.Count)
+        Assert.All(ink, Sub(b) Assert.True(b.Value > 5, b.Key & " shows no caption"))
+    End Sub
+
+    ''' <summary>Starts the program and counts, on the screen, each button's caption pixels: those inside the
+    ''' border that differ from the button's face.</summary>
+    Private Shared Sub MeasureCaptions()
+        Dim ink As New Dictionary(Of String, Integer)
+        Start(Sub(form)
+                  For Each name In {"btnOpenFileDialog", "btnSaveSettings", "btnDefaults", "btnCancel", "btnCalculate"}
+                      Dim btn = Ctl(Of Button)(form, name)
+                      Using bmp As New Drawing.Bitmap(btn.Width, btn.Height), g = Drawing.Graphics.FromImage(bmp)
+                          g.CopyFromScreen(btn.PointToScreen(Drawing.Point.Empty), Drawing.Point.Empty, btn.Size)
+                          Dim face = bmp.GetPixel(5, 5)
+                          ink(name) = 0
+                          For x = 5 To btn.Width - 6
+                              For y = 5 To btn.Height - 6
+                                  Dim c = bmp.GetPixel(x, y)
+                                  If Math.Abs(CInt(c.R) - face.R) + Math.Abs(CInt(c.G) - face.G) + Math.Abs(CInt(c.B) - face.B) > 60 Then ink(name) += 1
+                              Next
+                          Next
+                      End Using
+                  Next
+              End Sub)
+        AppDomain.CurrentDomain.SetData("result", ink)
+    End Sub
+
+    <Fact>
+    Public Sub SaveSettings_AreWhatTheNextStartShows()
+        Dim settings = CType(GetType(Form1).Assembly.GetType("PMV_PPD.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings.Reset()
+        Try
+            Start(Sub(form)
+                      Ctl(Of TextBox)(form, "txtMetRate").Text = "1.6"
+                      Ctl(Of CheckBox)(form, "cbxOutputGraphs").Checked = True
+                      Ctl(Of Button)(form, "btnSaveSettings").PerformClick()
+                  End Sub)
+            ' the next start reads the user's settings file
+            settings.Reload()
+            Using form As New Form1
+                Assert.Equal("1.6", Ctl(Of TextBox)(form, "txtMetRate").Text)
+                Assert.True(Ctl(Of CheckBox)(form, "cbxOutputGraphs").Checked)
+            End Using
+        Finally
+            settings.Reset()
+        End Try
+    End Sub
+
 End Class
