@@ -281,15 +281,15 @@ Public Class JobTests
             Assert.Equal(21.0, CDbl(Cell(frm, 3, "LBL_ColumnGlobalRad")))
             Assert.Equal(22.0, CDbl(Cell(frm, 3, "LBL_ColumnDiffuseRad")))
 
-            ' Copy a cell, then paste it over a selection of cells.
+            ' Copy a cell, then paste it over a selection of cells, through the grid's right-click menu.
             grid.ClearSelection()
             grid.Item(globalCol, 3).Selected = True
-            Click(frm, "CopyToolStripMenuItem_Click")
+            grid.ContextMenuStrip.Items("CopyToolStripMenuItem").PerformClick()
             Assert.Equal("21", Clipboard.GetText().Trim())
             grid.ClearSelection()
             grid.Item(globalCol, 10).Selected = True
             grid.Item(globalCol + 1, 12).Selected = True
-            Invoke(frm, "PasteClipboard")
+            grid.ContextMenuStrip.Items("PasteToolStripMenuItem").PerformClick()
             For r = 10 To 12
                 Assert.Equal(21.0, CDbl(Cell(frm, r, "LBL_ColumnGlobalRad")))
                 Assert.Equal(21.0, CDbl(Cell(frm, r, "LBL_ColumnDiffuseRad")))
