@@ -149,6 +149,7 @@ Partial Class frmMain
         Me.tabStoreys.Controls.Add(Me.btnAddStorey)
         Me.tabStoreys.Controls.Add(Me.btnRemoveStorey)
         Me.tabStoreys.Name = "tabStoreys"
+        Me.tabStoreys.Size = New System.Drawing.Size(852, 454)
         Me.tabStoreys.Text = "Storey Setup"
         '
         'tvaStoreys
@@ -220,6 +221,7 @@ Partial Class frmMain
         Me.tabGlazing.Controls.Add(Me.DataGridView1)
         Me.tabGlazing.Controls.Add(Me.Label3)
         Me.tabGlazing.Name = "tabGlazing"
+        Me.tabGlazing.Size = New System.Drawing.Size(852, 454)
         Me.tabGlazing.Text = "Glazing Setup"
         '
         'DataGridView1
@@ -321,6 +323,7 @@ Partial Class frmMain
         Me.tabResults.Controls.Add(Me.Label4)
         Me.tabResults.Controls.Add(Me.btnExport)
         Me.tabResults.Name = "tabResults"
+        Me.tabResults.Size = New System.Drawing.Size(852, 454)
         Me.tabResults.Text = "Results"
         '
         'tvaResults

@@ -87,6 +87,10 @@ Friend Module Harness
     ''' typed and accepted; any other window is a message, whose title and text are added to messages, and closed.</summary>
     Friend Sub Run(form As frmMain, method As String, args As Object(), Optional fileName As String = Nothing,
                    Optional messages As List(Of String) = Nothing)
+        Run(form, Sub() GetType(frmMain).GetMethod(method, Flags).Invoke(form, args), fileName, messages)
+    End Sub
+
+    Friend Sub Run(form As frmMain, action As Action, Optional fileName As String = Nothing, Optional messages As List(Of String) = Nothing)
         Dim timer As New Timer With {.Interval = 150}
         AddHandler timer.Tick,
             Sub()
@@ -104,7 +108,7 @@ Friend Module Harness
             End Sub
         timer.Start()
         Try
-            GetType(frmMain).GetMethod(method, Flags).Invoke(form, args)
+            action()
             For i = 1 To 10
                 Application.DoEvents()
                 Threading.Thread.Sleep(10)

@@ -26,6 +26,16 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Window_ShowsItsButtonsInsideTheirTabs()
+        Using form As New frmMain
+            Run(form, Sub() form.Show(), MakeTbd(NewDir()))
+            For Each btn In {form.btnAddStorey, form.btnRemoveStorey, form.btnExport}
+                Assert.True(btn.Parent.ClientRectangle.Contains(btn.Bounds), btn.Text & " at " & btn.Bounds.ToString() & " outside " & btn.Parent.ClientRectangle.ToString())
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EditStoreys_AddRenameMoveZoneAndRemove()
         Using form = Open(MakeTbd(NewDir()))
             Click(form, "btnAddStorey")
