@@ -41,6 +41,35 @@ Public Class Form1
         Form2.Dispose()
     End Sub
 
+    '' Exportieren: je Eintrag Funktion, Code und Nummer, Bauteil und Konstruktion, darunter jede Schicht mit
+    '' Dicke und Wärmeleitfähigkeit (wie in Form2); zusammengesetzte Bauteile nur als Platzhalter, ohne Schichten
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+        If tbdBuild Is Nothing Then
+            MsgBox("Bitte zuerst eine TBD öffnen.")
+            Exit Sub
+        End If
+        If SaveFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim sb As New System.Text.StringBuilder
+        sb.AppendLine("Funktion" & vbTab & "Code" & vbTab & "Bauteil" & vbTab & "Konstruktion" & vbTab & "Schicht" & vbTab & "Material" & vbTab & "Beschreibung" & vbTab & "Dicke [mm]" & vbTab & "Lambda [W/mK]")
+        For index = 0 To UBound(strCODE)
+            sb.Append(strCODE(index) & vbTab & FnktToCode(strCODE(index)) & intCodeIndex(index) & vbTab & objBuildElFromTBD(index)(0) & vbTab & strConstructionsFromTBD(index))
+            If objBuildElFromTBD(index)(3) = False Then
+                sb.AppendLine(vbTab & "zusammengesetztes Bauteil (Platzhalter)")
+                Continue For
+            End If
+            sb.AppendLine()
+            Dim con = tbdBuild.GetBuildingElement(CInt(objBuildElFromTBD(index)(1))).GetConstruction()
+            Dim n As Integer = 1
+            Do While con IsNot Nothing AndAlso con.materials(n) IsNot Nothing
+                Dim mat = con.materials(n)
+                sb.AppendLine(vbTab & vbTab & vbTab & vbTab & If(n = 1, "innen", CStr(n)) & vbTab & mat.name & vbTab & mat.description & vbTab & If(mat.type = 3 Or mat.type = 4, mat.width, con.item(n)) * 1000 & vbTab & mat.conductivity)
+                n += 1
+            Loop
+        Next
+        System.IO.File.WriteAllText(SaveFileDialog1.FileName, sb.ToString())
+        MsgBox("Export abgeschlossen: " & SaveFileDialog1.FileName)
+    End Sub
+
     ''' <summary>
     ''' Liest die Bauteile des Gebäudes und ordnet ihnen nach ihrem Typ eine Funktion zu. Bauteile ohne
     ''' Zuordnung bekommen "00" (AW) und werden in missingConstructions aufgeführt.

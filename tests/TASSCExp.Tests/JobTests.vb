@@ -101,4 +101,34 @@ Public Class JobTests
         Assert.Equal(6, frm.objBuildElFromTBD(0)(2))
         Assert.Equal(6, frm.objBuildElFromTBD(3)(2))
     End Sub
+
+    <Fact>
+    Sub Export_WritesEachEntryWithItsLayersAndMarksThePlaceholder()
+        Dim frm = NewMain()
+        OpenTbd(frm, SampleTbd())
+        Choose(frm, 1)
+        WithForm2(frm, Sub(f)
+                           f.ComboBox1.SelectedIndex = 5
+                           f.Button1.PerformClick()
+                       End Sub)
+        Choose(frm, 0, 3)
+        WithForm2(frm, Sub(f) f.Button3.PerformClick())
+        Dim file = Path.Combine(Path.GetTempPath(), "tasscexp_" & Guid.NewGuid().ToString("N") & ".txt")
+        Dim msgs = Run(Sub() Click(frm, "Button3_Click"), fileName:=file)
+
+        Assert.Equal({"Export abgeschlossen: " & file}, msgs)
+        Dim lines = IO.File.ReadAllLines(file).Select(Function(l) l.Replace(vbTab, "|")).ToArray()
+        Assert.Equal({"Funktion|Code|Bauteil|Konstruktion|Schicht|Material|Beschreibung|Dicke [mm]|Lambda [W/mK]",
+                      "00|AW1|Wand Nord|Ziegelwand",
+                      "||||innen|Putz|Innenputz|15|0.7",
+                      "||||2|Ziegel|Hochlochziegel|240|0.45",
+                      "05|IT1|Innenwand West|Leichtbau",
+                      "||||innen|Gips|Gipskarton|100|0.25",
+                      "02|AF1|Fenster|Doppelglas",
+                      "||||innen|Glas|Floatglas|4|1",
+                      "||||2|Luft|Scheibenzwischenraum|16|0.025",
+                      "||||3|Glas|Floatglas|4|1"}, lines.Take(10))
+        Assert.Equal("00|AW4|PLATZHALTER: AW1 + AW2|Ziegelwand|zusammengesetztes Bauteil (Platzhalter)", lines.Last())
+        Assert.Equal(1 + 7 + 3 * 2 + 2 * 1 + 3, lines.Length)    ' header, entries, layers of the walls, inner walls, window
+    End Sub
 End Class

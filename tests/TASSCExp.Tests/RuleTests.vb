@@ -110,4 +110,13 @@ Public Class RuleTests
         Assert.True(stillOpen)
         Assert.Equal(7, frm.ListBox1.Items.Count)
     End Sub
+
+    <Fact>
+    Sub Export_WithoutATbd_AsksForOneAndWritesNothing()
+        Dim frm = NewMain()
+        Dim msgs = Run(Sub() Click(frm, "Button3_Click"), fileName:=Path.Combine(Path.GetTempPath(), "tasscexp_none.txt"))
+
+        Assert.Equal({"Bitte zuerst eine TBD öffnen."}, msgs)
+        Assert.False(IO.File.Exists(Path.Combine(Path.GetTempPath(), "tasscexp_none.txt")))
+    End Sub
 End Class
