@@ -88,150 +88,222 @@ Public Class clsHourlyProfile
     End Property
 
     ''' <summary>
-    ''' These hourly properties go through Value, so temperatures come out in the display unit.
+    ''' These hourly properties go through Value both ways, so temperatures come out in, and are typed in, the display unit.
     ''' </summary>
-    Public ReadOnly Property ValHr0() As String
+    Public Property ValHr0() As String
         Get
             ValHr0 = Value(0)
         End Get
+        Set(ByVal value As String)
+            Me.Value(0) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr1() As String
+    Public Property ValHr1() As String
         Get
             ValHr1 = Value(1)
         End Get
+        Set(ByVal value As String)
+            Me.Value(1) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr2() As String
+    Public Property ValHr2() As String
         Get
             ValHr2 = Value(2)
         End Get
+        Set(ByVal value As String)
+            Me.Value(2) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr3() As String
+    Public Property ValHr3() As String
         Get
             ValHr3 = Value(3)
         End Get
+        Set(ByVal value As String)
+            Me.Value(3) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr4() As String
+    Public Property ValHr4() As String
         Get
             ValHr4 = Value(4)
         End Get
+        Set(ByVal value As String)
+            Me.Value(4) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr5() As String
+    Public Property ValHr5() As String
         Get
             ValHr5 = Value(5)
         End Get
+        Set(ByVal value As String)
+            Me.Value(5) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr6() As String
+    Public Property ValHr6() As String
         Get
             ValHr6 = Value(6)
         End Get
+        Set(ByVal value As String)
+            Me.Value(6) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr7() As String
+    Public Property ValHr7() As String
         Get
             ValHr7 = Value(7)
         End Get
+        Set(ByVal value As String)
+            Me.Value(7) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr8() As String
+    Public Property ValHr8() As String
         Get
             ValHr8 = Value(8)
         End Get
+        Set(ByVal value As String)
+            Me.Value(8) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr9() As String
+    Public Property ValHr9() As String
         Get
             ValHr9 = Value(9)
         End Get
+        Set(ByVal value As String)
+            Me.Value(9) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr10() As String
+    Public Property ValHr10() As String
         Get
             ValHr10 = Value(10)
         End Get
+        Set(ByVal value As String)
+            Me.Value(10) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr11() As String
+    Public Property ValHr11() As String
         Get
             ValHr11 = Value(11)
         End Get
+        Set(ByVal value As String)
+            Me.Value(11) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr12() As String
+    Public Property ValHr12() As String
         Get
             ValHr12 = Value(12)
         End Get
+        Set(ByVal value As String)
+            Me.Value(12) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr13() As String
+    Public Property ValHr13() As String
         Get
             ValHr13 = Value(13)
         End Get
+        Set(ByVal value As String)
+            Me.Value(13) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr14() As String
+    Public Property ValHr14() As String
         Get
             ValHr14 = Value(14)
         End Get
+        Set(ByVal value As String)
+            Me.Value(14) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr15() As String
+    Public Property ValHr15() As String
         Get
             ValHr15 = Value(15)
         End Get
+        Set(ByVal value As String)
+            Me.Value(15) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr16() As String
+    Public Property ValHr16() As String
         Get
             ValHr16 = Value(16)
         End Get
+        Set(ByVal value As String)
+            Me.Value(16) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr17() As String
+    Public Property ValHr17() As String
         Get
             ValHr17 = Value(17)
         End Get
+        Set(ByVal value As String)
+            Me.Value(17) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr18() As String
+    Public Property ValHr18() As String
         Get
             ValHr18 = Value(18)
         End Get
+        Set(ByVal value As String)
+            Me.Value(18) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr19() As String
+    Public Property ValHr19() As String
         Get
             ValHr19 = Value(19)
         End Get
+        Set(ByVal value As String)
+            Me.Value(19) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr20() As String
+    Public Property ValHr20() As String
         Get
             ValHr20 = Value(20)
         End Get
+        Set(ByVal value As String)
+            Me.Value(20) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr21() As String
+    Public Property ValHr21() As String
         Get
             ValHr21 = Value(21)
         End Get
+        Set(ByVal value As String)
+            Me.Value(21) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr22() As String
+    Public Property ValHr22() As String
         Get
             ValHr22 = Value(22)
         End Get
+        Set(ByVal value As String)
+            Me.Value(22) = value
+        End Set
     End Property
 
-    Public ReadOnly Property ValHr23() As String
+    Public Property ValHr23() As String
         Get
             ValHr23 = Value(23)
         End Get
+        Set(ByVal value As String)
+            Me.Value(23) = value
+        End Set
     End Property
 
     ''' <summary>

@@ -185,6 +185,64 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub HourlyProfiles_TypedAndPastedInTheEditor_AreWrittenByGenerate()
+        Dim file = MakeTbd("hourly")
+        Dim doc = Open(file)
+        Dim stage As Integer = 0, typed As Boolean = True
+        RunPlugin(doc, "",
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, False)
+                If TypeOf f Is frmDayTypes Then
+                    Dim d = CType(f, frmDayTypes)
+                    d.lstDays.SetItemChecked(0, True)
+                    d.btnOK.PerformClick()
+                End If
+                Dim m = modMisc.theMainForm
+                Dim p = TryCast(f, frmHrlyProf)
+                If stage = 0 AndAlso TypeOf f Is frmMain AndAlso m.Enabled AndAlso m.dgvZones.DataSource IsNot Nothing Then
+                    stage = 1
+                    m.btnHrlyProf.PerformClick()
+                ElseIf stage = 1 AndAlso p IsNot Nothing Then
+                    stage = 2
+                    p.btnAdd.PerformClick()
+                    p.btnAdd.PerformClick()
+                    Dim grid = p.DataGridView1
+                    Dim row = Function(name As String) grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = name).Index
+                    ' typed: 1 from 9 to 17 in "New Profile 1"
+                    For h = 9 To 16
+                        grid.CurrentCell = grid(grid.Columns("ValHr" & h & "DataGridViewTextBoxColumn").Index, row("New Profile 1"))
+                        typed = typed AndAlso grid.BeginEdit(True)
+                        If typed Then grid.EditingControl.Text = "1"
+                        grid.EndEdit()
+                    Next
+                    ' pasted: a row of 24 values over "New Profile 2", from its first hour
+                    grid.CurrentCell = grid(grid.Columns("ValHr0DataGridViewTextBoxColumn").Index, row("New Profile 2"))
+                    Clipboard.SetText(String.Join(vbTab, Enumerable.Range(0, 24).Select(Function(h) ((h Mod 4) * 0.25).ToString(Globalization.CultureInfo.CurrentCulture))) & vbCrLf)
+                    p.PasteItem.PerformClick()
+                    p.btnClose.PerformClick()
+                    m.dgvZones(m.PersonsPerArea.Index, 0).Value = "0.1"
+                    m.dgvZones(m.OccProfile.Index, 0).Value = "New Profile 1"
+                    m.dgvZones(m.PersonsPerArea.Index, 1).Value = "0.1"
+                    m.dgvZones(m.OccProfile.Index, 1).Value = "New Profile 2"
+                    ClickLater(m.btnGen)
+                ElseIf stage = 2 AndAlso Messages.Contains(FmtStr("STR_NewICsCreated")) Then
+                    stage = 3
+                    m.Close()
+                End If
+            End Sub)
+        doc.save()
+
+        Assert.True(typed, "the hour cells take no typing")
+        Dim back = Open(file)
+        Dim office = Zone(back, "Office").GetIC(1).GetInternalGain().GetProfile(10)
+        Assert.Equal(2, CInt(office.type))
+        Assert.Equal({0F, 1.0F, 1.0F, 0F}, {office.hourlyValues(9), office.hourlyValues(10), office.hourlyValues(17), office.hourlyValues(18)})
+        Dim store = Zone(back, "Store").GetIC(0).GetInternalGain().GetProfile(10)
+        Assert.Equal(2, CInt(store.type))
+        Assert.Equal(Enumerable.Range(0, 24).Select(Function(h) CSng((h Mod 4) * 0.25)), Enumerable.Range(1, 24).Select(Function(i) store.hourlyValues(i)))
+    End Sub
+
+    <Fact>
     Public Sub CsvExport_WritesTheVisibleColumnsOfEveryRow()
         Dim file = MakeTbd("csv")
         Dim csv = Path.Combine(Dir, "grid.csv")
