@@ -56,9 +56,9 @@ namespace TasGenComm.Tests
         }
 
         [Fact]
-        public void InteropPathComesFromTheRegisteredServerOrIsABareName()
+        public void InteropPathComesFromTheRegisteredServerOrTheCurrentFolder()
         {
-            Assert.Equal("Interop.TPD.dll", TasGenExecute.TasTypeLibraries.GetInteropPath(TasExtension.TPD));
+            Assert.Equal(Path.Combine(Directory.GetCurrentDirectory(), "Interop.TPD.dll"), TasGenExecute.TasTypeLibraries.GetInteropPath(TasExtension.TPD));
 
             // as the host's installer would register its server
             string clsid = @"SOFTWARE\Classes\CLSID\{661e4985-c669-4e64-beed-67b8df91c8b1}";

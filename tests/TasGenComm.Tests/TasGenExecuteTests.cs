@@ -10,10 +10,12 @@ namespace TasGenComm.Tests
     /// </summary>
     public class TasGenExecuteTests
     {
-        private static string Run(string script, string variables, out string runDir)
+        private static string Run(string script, string variables, out string runDir, string interop = null)
         {
             string project = TestDir.Make();
             runDir = TestDir.Make();
+            if (interop != null)
+                File.Copy(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, interop + ".dll"), Path.Combine(runDir, "Interop." + interop + ".dll"));
             File.WriteAllText(Path.Combine(project, "Script.txt"), script);
             File.WriteAllText(Path.Combine(project, "model.tbd"), "");
             if (variables != null)
@@ -46,6 +48,25 @@ namespace TasGenComm.Tests
             Assert.Contains("Models::1", Read(dir, "Output.txt"));
             Assert.Contains("Execution Sucessful!", Read(dir, "Info.txt"));
             Assert.Equal("", Read(dir, "Error.txt"));
+        }
+
+        [Fact]
+        public void ScriptUsesTheInteropFoundInTheRunFolder()
+        {
+            // no server registered: the TBD stand-in stands in the run folder as the interop
+            Run("var doc = new TBD.TBDDocument();\n" +
+                "doc.create(System.IO.Path.GetFullPath(\"made.tbd\"));\n" +
+                "doc.Building.name = \"x=\" + Variables[\"x\"].VariableValue;\n" +
+                "doc.save(); doc.close();\n" +
+                "ScriptOutput.SetValue(\"Saved\", System.IO.File.Exists(\"made.tbd\") ? 1 : 0);",
+                "x,3.5,0,10,0.5,System.Double\n", out string dir, "TBD");
+
+            Assert.Equal("", Read(dir, "Error.txt"));
+            Assert.Contains("::Saved::1", Read(dir, "Output.txt"));
+            var doc = new TBD.TBDDocument();
+            Assert.True(doc.openReadOnly(Path.Combine(dir, "made.tbd")));
+            Assert.Equal("x=3.5", doc.Building.name);
+            doc.close();
         }
 
         [Fact]

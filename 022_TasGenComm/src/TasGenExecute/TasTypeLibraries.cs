@@ -63,7 +63,7 @@ namespace TasGenExecute
 
             var system = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, view);
             // A missing key (server not installed) gives an empty folder, so the interop is then
-            // looked for by its bare name and left out of the references when absent.
+            // looked for in the current folder and left out of the references when absent.
             var clskey = system.OpenSubKey(@"SOFTWARE\Classes\CLSID\{" + clsid + @"}\LocalServer32");
             if (clskey == null) return string.Empty;
             // The default value may be quoted when the path holds spaces, so quotes are stripped
@@ -100,7 +100,7 @@ namespace TasGenExecute
                 default:
                     throw new NotImplementedException();
             }
-            return Path.Combine(GetTasDLLPath(ext), dllName);
+            return Path.GetFullPath(Path.Combine(GetTasDLLPath(ext), dllName));
         }
     }
 }
