@@ -1,7 +1,7 @@
 ''' <summary>
-''' Runs the library's jobs as NPOStudio's wizards do: a new project, the proposed TBD imported, the four
-''' rotated baselines built with the constructions library, baseline lighting (building area method,
-''' office) written into each baseline, the project saved.
+''' Runs the library's jobs as NPOStudio's wizards do: a new project, the proposed TBD imported, each element's
+''' component type set from its TBD type, the four rotated baselines built with the constructions library,
+''' baseline lighting (building area method, office) written into each baseline, the project saved.
 ''' Usage: NPODataExample proposed.tbd constructions.tcd project.npo [2007|2010|2013|2016]
 ''' </summary>
 Module Program
@@ -23,7 +23,30 @@ Module Program
         p.WzdGeometry.SourceTBD = New FileDetails(IO.Path.GetFullPath(args(0)))
         p.WzdGeometry.WzdGeometryRegYear = year
         p.WzdGeometry.Building.TCDPath = IO.Path.GetFullPath(args(1))
-        If Not p.WzdGeometry.LoadTBDData(bgw) OrElse Not p.WzdGeometry.CreateBPRM(bgw, False) Then Return 2
+        If Not p.WzdGeometry.LoadTBDData(bgw) Then Return 2
+        ' each element's 90.1 component type, as the geometry wizard's element menu sets it, from its TBD type
+        Dim tbdDoc As New TBD.TBDDocument
+        tbdDoc.openReadOnly(p.WzdGeometry.SourceTBD.FilePath)
+        Dim i As Integer = 0
+        Do While tbdDoc.Building.GetBuildingElement(i) IsNot Nothing
+            Dim tbdBE = tbdDoc.Building.GetBuildingElement(i)
+            Dim be = p.WzdGeometry.Building.BEByGUID(tbdBE.GUID)
+            Select Case CType(tbdBE.BEType, TBD.BuildingElementType)
+                Case TBD.BuildingElementType.EXTERNALWALL : be.ComponentType = ComponentType.WallsAboveGrade_SteelFramed
+                Case TBD.BuildingElementType.UNDERGROUNDWALL : be.ComponentType = ComponentType.WallsBelowGrade_BelowGradeWall
+                Case TBD.BuildingElementType.Roof : be.ComponentType = ComponentType.Roofs_InsulationEntirelyAboveDeck
+                Case TBD.BuildingElementType.EXPOSEDFLOOR : be.ComponentType = ComponentType.Floors_Mass
+                Case TBD.BuildingElementType.SLABONGRADE : be.ComponentType = ComponentType.SlabOnGradeFloors_Unheated
+                Case TBD.BuildingElementType.Door : be.ComponentType = ComponentType.OpaqueDoors_Swinging
+                Case TBD.BuildingElementType.VEHICLEDOOR : be.ComponentType = ComponentType.OpaqueDoors_NonSwinging
+                Case TBD.BuildingElementType.GLAZING, TBD.BuildingElementType.Frame : be.ComponentType = ComponentType.VerticalGlazing_MetalFraming_AllOther
+                Case TBD.BuildingElementType.CURTAINWALL : be.ComponentType = ComponentType.VerticalGlazing_MetalFraming_CurtainWall_StoreFront
+                Case TBD.BuildingElementType.ROOFLIGHT : be.ComponentType = ComponentType.SkylightWithoutCurb_All
+            End Select
+            i += 1
+        Loop
+        tbdDoc.close()
+        If Not p.WzdGeometry.CreateBPRM(bgw, False) Then Return 2
 
         p.WzdLighting.RegYear = year
         p.WzdLighting.Building.BuildingType = LightingBuildingType.Office

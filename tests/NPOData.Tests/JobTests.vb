@@ -119,4 +119,29 @@ Public Class JobTests
         p.CloseProject()
     End Sub
 
+    <Fact>
+    Public Sub Example_TypesEachElementFromItsTBDType_BaselineCarriesCappedGlazing()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        Dim tcd = MakeTcd(dir, "Table 5.5-4-Climate Zone 4", AllConstructions)
+        Dim start As New Diagnostics.ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" ""{2}"" ""{3}"" 2013",
+            Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NPODataExample.exe"), tbd, tcd, Path.Combine(dir, "job.npo"))) With
+            {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim console As String
+        Using proc = Diagnostics.Process.Start(start)
+            console = proc.StandardOutput.ReadToEnd()
+            Assert.True(proc.WaitForExit(120000))
+            Assert.Equal(0, proc.ExitCode)
+        End Using
+
+        Assert.Contains("window-to-wall ratio: proposed 50.0 %, baseline 40.0 %", console)
+        Dim doc As New TBD.TBDDocument
+        Assert.True(doc.openReadOnly(Path.Combine(dir, "proposedBaseline_000.tbd")))
+        Dim win = doc.Building.GetZone(0).GetSurface(1)
+        Assert.Equal(20, win.area, 3)
+        Assert.Equal("CZ4.NR.Vertical Glazing.Metal framing (all other)", win.buildingElement.GetConstruction().name)
+        Assert.Equal("CZ4.NR.Roof.Insulation Entirely above Deck", doc.Building.GetZone(0).GetSurface(2).buildingElement.GetConstruction().name)
+        doc.close()
+    End Sub
+
 End Class
