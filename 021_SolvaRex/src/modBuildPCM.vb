@@ -1505,11 +1505,16 @@ Module modBuildPCM
                 ' outer gets 3–5. With two insertion points and splitLayer2 = 4, the central part
                 ' gets 3–4 and the outer only layer 5. splitLayer1 + 1, and splitLayer2 + 1 when
                 ' there are two points, must be valid layer numbers, or Item throws.
-                myMat1 = tempListbox.Item(myPCM1.splitLayer1)
+                ' The PCM layer substitutes the chosen layer (substitute material: the inner part
+                ' ends before splitLayer1) or the layers up to it (substitute construction: no
+                ' inner layers); inserted, it comes after splitLayer1.
+                Dim innerLast As Long = myPCM1.splitLayer1
+                If myPCM1.pcmSubMat Then innerLast = myPCM1.splitLayer1 - 1
+                If myPCM1.pcmSubCon Then innerLast = 0
                 ' A type 4 layer left as the last inner layer would become a face of the cut. The
                 ' case is reported as an exposed gas layer, and a thin copy of the next layer is
                 ' appended to the inner construction further down.
-                If myMat1.type = 4 Then
+                If innerLast > 0 AndAlso tempListbox.Item(innerLast).type = 4 Then
                     myPCMFirstLayerExposed = True
                     Dim myError1 As New clsErr
                     numErrors = numErrors + 1
@@ -1585,7 +1590,7 @@ Module modBuildPCM
                         myPCMConInner.name = myBE1.name & "_Inner"
                         myPCMConInner.description = myCon.description & "-split inner"
                         Dim m As TBD.material
-                        For x = 1 To myPCM1.splitLayer1
+                        For x = 1 To innerLast
                             m = myPCMConInner.AddMaterial
                             myMat1 = tempListbox.Item(x)
                             With m
@@ -1604,7 +1609,7 @@ Module modBuildPCM
                                 ' The layer at the cut gets emissivity eM on both sides. When a
                                 ' thin cover layer is appended after it, the cover layer carries
                                 ' eM instead and this layer keeps its own values.
-                                If x = myPCM1.splitLayer1 Then
+                                If x = innerLast Then
                                     If myPCMFirstLayerExposed = True Then
                                         .externalEmissivity = myMat1.externalEmissivity
                                         .internalEmissivity = myMat1.internalEmissivity
@@ -1665,7 +1670,7 @@ Module modBuildPCM
                                 .specificHeat = myMat1.specificHeat
                                 .vapourDiffusionFactor = myMat1.vapourDiffusionFactor
                                 .width = 0.00002
-                                myPCMConInner.materialWidth(myPCM1.splitLayer1 + 1) = 0.00002
+                                myPCMConInner.materialWidth(innerLast + 1) = 0.00002
                             End With
                         End If
                         myPCMConInner.GetUValue()

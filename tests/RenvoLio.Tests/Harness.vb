@@ -69,6 +69,17 @@ Module Harness
         Return doc
     End Function
 
+    ''' <summary>The names of a construction's layers, in order.</summary>
+    Function Layers(c As TBD.Construction) As String()
+        Dim names As New List(Of String)
+        Dim i As Integer = 1
+        While c.materials(i) IsNot Nothing
+            names.Add(c.materials(i).name)
+            i += 1
+        End While
+        Return names.ToArray()
+    End Function
+
     Function Element(doc As TBD.TBDDocument, name As String) As TBD.buildingElement
         Return doc.Building.GetBuildingElementByName(name)
     End Function

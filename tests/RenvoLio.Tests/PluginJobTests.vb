@@ -95,14 +95,4 @@ Public Class PluginJobTests
         Assert.Equal("External wall", Element(doc, "Wall_Inner").GetConstruction().name)
         Assert.NotNull(doc.Building.GetConstructionByName("Wall_Inner_DELETE"))
     End Sub
-
-    Private Shared Function Layers(c As TBD.Construction) As String()
-        Dim names As New List(Of String)
-        Dim i As Integer = 1
-        While c.materials(i) IsNot Nothing
-            names.Add(c.materials(i).name)
-            i += 1
-        End While
-        Return names.ToArray()
-    End Function
 End Class
