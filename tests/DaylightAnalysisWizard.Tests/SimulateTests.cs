@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using DaylightAnalysis;
@@ -14,18 +15,57 @@ namespace DaylightAnalysisWizard.Tests
     public class SimulateTests
     {
         [Fact]
-        public void SimulatingWritesTheCsvOfEachCalculationAndTheResultsFile()
+        public void AWeatherYearPickedOnTheSettingsPageLetsApshRunAndSimulatingWritesEveryCsvAndTheResultsFile()
         {
             string dir;
             WizardIO io = Wizard.Open(out dir);
             UserSettings.get().PO_Interval_Minutes = 240;
+            UserSettings.get().LastGALDAVIADirectory = dir;
+            string weather = Path.Combine(dir, "weather.galdavia");
+            var doc = new GALDAVIA.Document();
+            doc.create(weather);
+            var folder = doc.weatherRoot.AddChildFolder();
+            folder.AddWeatherYear().name = "Cloudy";
+            var sunny = folder.AddWeatherYear();
+            sunny.name = "Sunny";
+            for (int d = 1; d <= 365; d++)
+                for (int h = 1; h <= 24; h++) { sunny.weatherDays(d)[h] = 800; sunny.weatherDays(d).set_diffuseRadiation(h, 100); }
+            doc.save();
+            doc.close();
+
+            using (var form = new Form())
+            {
+                var defaults = new ctrlDefaultSettings();
+                form.Controls.Add(defaults);
+                form.Show();
+                defaults.EnterForward();
+                var dlg = Wizard.Get<OpenFileDialog>(defaults, "dlgWeather");
+                var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                timer.Tick += delegate
+                {
+                    // the dialog's own form, name box and Open button are the base class's
+                    Func<string, object> field = name => typeof(FileDialog).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dlg);
+                    var dlgForm = (Form)field("form");
+                    if (dlgForm == null || !dlgForm.Visible) return;
+                    timer.Stop();
+                    Assert.Equal(dir, dlg.InitialDirectory);
+                    ((ComboBox)field("fileNameComboBox")).Text = weather;
+                    ((Button)field("openSaveButton")).PerformClick();
+                };
+                timer.Start();
+                Wizard.Get<Button>(defaults, "btnWeatherFile").PerformClick();
+                timer.Stop();
+                var years = Wizard.Get<ComboBox>(defaults, "cmbWeatherYear");
+                Assert.Equal("Cloudy", io.WeatherYear.Name);
+                years.SelectedIndex = 1;
+                Assert.Equal("Sunny", io.WeatherYear.Name);
+                Assert.True(defaults.isValid());
+            }
+            Assert.Equal(dir, UserSettings.get().LastGALDAVIADirectory);
+
             var calc = new ctrlCalculationSettings();
             calc.EnterForward();
-            // as the page asks: no weather year, so APSH is switched off for every room
-            var tree = Wizard.Get<EDSL.Controls.Tree.TreeViewAdv>(calc, "tvInputs");
-            foreach (var node in tree.AllNodes) node.IsSelected = true;
-            Wizard.Call(calc, "refreshContextMenu");
-            Wizard.Call(calc, "annualProbableSunlightHours_btnOnOff", Wizard.Get<ToolStripMenuItem>(calc, "annualProbableSunlightHoursToolStripMenuItem"), EventArgs.Empty);
+            Assert.True(io.ZonePairs.Single(p => p.Name == "Office").Settings.APSHON);
             Assert.True(calc.isValid());
             ZonePair office = io.ZonePairs.Single(p => p.Name == "Office");
             office.Settings.POON = true;
@@ -56,12 +96,13 @@ namespace DaylightAnalysisWizard.Tests
             Assert.True(File.ReadAllLines(paths.PathEFZ).Length > 1);
             Assert.True(File.ReadAllLines(paths.PathVSC).Length > 1);
             Assert.True(File.ReadAllLines(paths.PathPO).Length > 1);
-            Assert.False(File.Exists(paths.PathAPSH));
+            Assert.True(File.ReadAllLines(paths.PathAPSH).Length > 1);
 
             DAResultDocument.ForceClose();
             DAResultDocument.data.Load(paths.PathResultsFile);
             Assert.NotNull(DAResultDocument.data.getResultSet(CalculationType.DaylightFactor));
             Assert.NotNull(DAResultDocument.data.getResultSet(CalculationType.VSC));
+            Assert.Equal("Sunny", ((resAPSHSet)DAResultDocument.data.getResultSet(CalculationType.APSH)).Weather.Name);
             Assert.True(DAResultDocument.data.ZoneData.ContainsKey("Office"));
         }
     }

@@ -1,5 +1,6 @@
 using System;
 using System.Globalization;
+using System.IO;
 using System.Windows.Forms;
 using DaylightAnalysis;
 
@@ -8,7 +9,8 @@ namespace DaylightAnalysisWizard.WizardControls
     /// <summary>
     /// Wizard page of the user's default settings: working plane height, grid size and area margin of the daylight
     /// factor, distribution and first zone calculations, the first zone sky factor target and method, and the
-    /// permanent overshadowing hours and interval. Accepted values are stored in UserSettings.
+    /// permanent overshadowing hours and interval. Accepted values are stored in UserSettings. The weather year for
+    /// APSH is picked here from a GALDAVIA file.
     /// </summary>
     public class ctrlDefaultSettings : ctrlBase
     {
@@ -18,6 +20,11 @@ namespace DaylightAnalysisWizard.WizardControls
         private TextBox txtSkyFactorTarget = new TextBox();
         private ComboBox cmbEFZMethod = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
         private TextBox txtPOStartHour = new TextBox(), txtPOEndHour = new TextBox(), txtPOInterval = new TextBox();
+        private WizardIO storage = WizardIO.get();
+        private TextBox txtWeatherFile = new TextBox { ReadOnly = true, Width = 300 };
+        private Button btnWeatherFile = new Button { Text = "Browse..." };
+        private ComboBox cmbWeatherYear = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, DisplayMember = "Name", Width = 300 };
+        private OpenFileDialog dlgWeather = new OpenFileDialog { Title = "Weather File", Filter = "GALDAVIA weather files (*.galdavia)|*.galdavia|All files (*.*)|*.*" };
 
         public ctrlDefaultSettings()
         {
@@ -39,7 +46,41 @@ namespace DaylightAnalysisWizard.WizardControls
             addRow(6, "Overshadowing start hour", txtPOStartHour);
             addRow(7, "Overshadowing end hour", txtPOEndHour);
             addRow(8, "Overshadowing interval (minutes)", txtPOInterval);
+            addRow(9, "Weather file (for APSH)", txtWeatherFile);
+            table.Controls.Add(btnWeatherFile, 2, 9);
+            addRow(10, "Weather year", cmbWeatherYear);
+            btnWeatherFile.Click += btnWeatherFile_Click;
+            cmbWeatherYear.SelectedIndexChanged += delegate { storage.WeatherYear = (WeatherYear)cmbWeatherYear.SelectedItem; };
             Controls.Add(table);
+        }
+
+        /// <summary>
+        /// The file dialog starts in the last weather folder and remembers the new one; every year of the file is
+        /// offered, the first one picked.
+        /// </summary>
+        private void btnWeatherFile_Click(object sender, EventArgs e)
+        {
+            dlgWeather.InitialDirectory = settings.LastGALDAVIADirectory;
+            if (dlgWeather.ShowDialog() != DialogResult.OK) return;
+            settings.LastGALDAVIADirectory = Path.GetDirectoryName(dlgWeather.FileName);
+            GALDAVIA.Document weatherdoc = new GALDAVIA.Document();
+            if (!weatherdoc.openReadOnly(dlgWeather.FileName))
+            {
+                MessageBox.Show("Couldn't open weather.", "Weather File", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
+            }
+            txtWeatherFile.Text = dlgWeather.FileName;
+            cmbWeatherYear.Items.Clear();
+            addWeatherYears(weatherdoc.weatherRoot);
+            // The weather document is closed only after each WeatherYear has been built from it.
+            weatherdoc.close();
+            if (cmbWeatherYear.Items.Count > 0) cmbWeatherYear.SelectedIndex = 0;
+        }
+
+        private void addWeatherYears(GALDAVIA.WeatherFolder folder)
+        {
+            for (int i = 1; folder.weatherYears(i) != null; i++) cmbWeatherYear.Items.Add(new WeatherYear(folder.weatherYears(i)));
+            for (int i = 1; folder.childFolders(i) != null; i++) addWeatherYears(folder.childFolders(i));
         }
 
         private void addRow(int row, string text, Control control)
