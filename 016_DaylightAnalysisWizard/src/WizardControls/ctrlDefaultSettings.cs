@@ -21,9 +21,9 @@ namespace DaylightAnalysisWizard.WizardControls
         private ComboBox cmbEFZMethod = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
         private TextBox txtPOStartHour = new TextBox(), txtPOEndHour = new TextBox(), txtPOInterval = new TextBox();
         private WizardIO storage = WizardIO.get();
-        private TextBox txtWeatherFile = new TextBox { ReadOnly = true, Width = 300 };
+        private TextBox txtWeatherFile = new TextBox { ReadOnly = true, Width = 200 };
         private Button btnWeatherFile = new Button { Text = "Browse..." };
-        private ComboBox cmbWeatherYear = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, DisplayMember = "Name", Width = 300 };
+        private ComboBox cmbWeatherYear = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, DisplayMember = "Name", Width = 200 };
         private OpenFileDialog dlgWeather = new OpenFileDialog { Title = "Weather File", Filter = "GALDAVIA weather files (*.galdavia)|*.galdavia|All files (*.*)|*.*" };
 
         public ctrlDefaultSettings()
@@ -47,8 +47,10 @@ namespace DaylightAnalysisWizard.WizardControls
             addRow(7, "Overshadowing end hour", txtPOEndHour);
             addRow(8, "Overshadowing interval (minutes)", txtPOInterval);
             addRow(9, "Weather file (for APSH)", txtWeatherFile);
-            table.Controls.Add(btnWeatherFile, 2, 9);
+            table.Controls.Add(btnWeatherFile, 3, 9);
             addRow(10, "Weather year", cmbWeatherYear);
+            table.SetColumnSpan(txtWeatherFile, 2);
+            table.SetColumnSpan(cmbWeatherYear, 2);
             btnWeatherFile.Click += btnWeatherFile_Click;
             cmbWeatherYear.SelectedIndexChanged += delegate { storage.WeatherYear = (WeatherYear)cmbWeatherYear.SelectedItem; };
             Controls.Add(table);
