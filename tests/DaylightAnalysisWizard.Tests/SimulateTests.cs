@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -98,12 +99,19 @@ namespace DaylightAnalysisWizard.Tests
             Assert.True(File.ReadAllLines(paths.PathPO).Length > 1);
             Assert.True(File.ReadAllLines(paths.PathAPSH).Length > 1);
 
+            // 026 opens the results file as its start does: every calculation in the navigation, the APSH report loads
             DAResultDocument.ForceClose();
-            DAResultDocument.data.Load(paths.PathResultsFile);
-            Assert.NotNull(DAResultDocument.data.getResultSet(CalculationType.DaylightFactor));
-            Assert.NotNull(DAResultDocument.data.getResultSet(CalculationType.VSC));
-            Assert.Equal("Sunny", ((resAPSHSet)DAResultDocument.data.getResultSet(CalculationType.APSH)).Weather.Name);
-            Assert.True(DAResultDocument.data.ZoneData.ContainsKey("Office"));
+            using (var viewer = new DaylightAnalysisResults.frmMain(paths.PathResultsFile))
+            {
+                var nav = Wizard.Get<EDSL.Controls.Tree.TreeViewAdv>(viewer, "treevNav");
+                var label = nav.NodeControls.OfType<EDSL.Controls.Tree.NodeControls.NodeTextBox>().Single();
+                Assert.Equal(6, nav.Root.Children[1].Children.Count);
+                Assert.Contains("Annual Probable Sunlight Hours", nav.Root.Children[1].Children.Select(n => label.GetValue(n)));
+                Assert.Equal("Sunny", ((resAPSHSet)DAResultDocument.data.getResultSet(CalculationType.APSH)).Weather.Name);
+                Assert.True(DAResultDocument.data.ZoneData.ContainsKey("Office"));
+                BackgroundWorker none = null;
+                Assert.True(new DaylightAnalysisResults.ctrls.ctrlRptView(CalculationType.APSH).LoadReport(new DaylightAnalysisResults.ReportCode.LoadReportArgs(ref none, null)));
+            }
         }
     }
 }
