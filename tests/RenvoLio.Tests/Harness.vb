@@ -127,6 +127,9 @@ Module Harness
                         Dim report As errForm = DirectCast(f, errForm)
                         log.Report.Add(report.lbsumErrWrn.Text)
                         AddNodes(report.TreeView1.Nodes, log.Report)
+                        ' the user closes the report with its OK button
+                        report.buttonOK.PerformClick()
+                        Continue For
                     End If
                     f.Close()
                 Next
