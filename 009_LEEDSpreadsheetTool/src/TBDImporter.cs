@@ -148,8 +148,7 @@ namespace LEEDSpreadsheetTool
 
             int zoneIndex = 0;
             zone zone;
-            // Zone indices start at 0, but surface indices below start at 1. The loop stops at the
-            // first null zone.
+            // Zone and surface indices start at 0. The loop stops at the first null zone.
             while ((zone = buildingModel.GetZone(zoneIndex)) != null)
             {
                 zoneIndex++;
@@ -158,7 +157,7 @@ namespace LEEDSpreadsheetTool
                 // through the linked-surface check.
                 if (zone.external == 0)
                 {
-                    int surfaceIndex = 1;
+                    int surfaceIndex = 0;
                     zoneSurface surface;
                     while ((surface = zone.GetSurface(surfaceIndex)) != null)
                     {
@@ -196,7 +195,7 @@ namespace LEEDSpreadsheetTool
 
                 if (zone.external == 0)
                 {
-                    int surfaceIndex = 1;
+                    int surfaceIndex = 0;
                     zoneSurface surface;
                     while ((surface = zone.GetSurface(surfaceIndex)) != null)
                     {

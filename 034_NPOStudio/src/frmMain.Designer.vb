@@ -340,6 +340,8 @@ Partial Class frmMain
         Me.tscMain.TopToolStripPanel.Controls.Add(Me.msMain)
         Me.tscMain.TopToolStripPanel.Controls.Add(Me.tsMain)
         Me.tscMain.TopToolStripPanel.Controls.Add(Me.ToolStrip1)
+        ' Mono sizes an auto-sized panel as one flow line of its strips, which hides all rows but one.
+        Me.tscMain.TopToolStripPanel.AutoSize = False
         '
         'tlpContent
         '

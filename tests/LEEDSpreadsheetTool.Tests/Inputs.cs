@@ -58,7 +58,7 @@ namespace LEEDSpreadsheetTool.Tests
         }
 
         /// <summary>A TBD: weather "Test year"; elements roof (0), south wall, window (glazing, 10 m2) and slab;
-        /// zone "Office" of 100 m2 with the slab (internal), the wall (30 m2), the window and the roof (100 m2); a second zone "Store"
+        /// zone "Office" of 100 m2 with the wall (30 m2, its first surface), the slab (internal), the window and the roof (100 m2); a second zone "Store"
         /// of 50 m2 when asked; one internal condition "Office IC" on every day, heating 21, cooling 24.</summary>
         internal static string MakeTbd(string file, bool twoZones = false)
         {
@@ -81,8 +81,8 @@ namespace LEEDSpreadsheetTool.Tests
             cool.type = TBD.ProfileTypes.Constant; cool.value = 24;
             var z = b.AddZone();
             z.name = "Office"; z.GUID = ZoneGuid; z.floorArea = 100;
-            Surface(z, slab, 180, 0, 100, TBD.SurfaceType.stLink);
             Surface(z, wall, 90, 180, 30);
+            Surface(z, slab, 180, 0, 100, TBD.SurfaceType.stLink);
             Surface(z, win, 90, 180, 10);
             Surface(z, b.GetBuildingElement(0), 0, 0, 100);
             z.AssignIC(ic, true);

@@ -55,6 +55,7 @@ namespace LEEDSpreadsheetTool.Tests
                 Assert.Equal("Tower", wb.Worksheet("General Information").Cell(8, 5).GetString());
                 Assert.Equal("5A", wb.Worksheet("General Information").Cell(48, 3).GetString());
                 Assert.Equal(100.0, wb.Worksheet("General Information").Cell(23, 6).GetDouble());
+                Assert.Equal(40.0, wb.Worksheet("Shading and Fenestration").Cell(23, 6).GetDouble());   // south wall and window
                 Assert.Equal("Office IC", wb.Worksheet("Schedules").Cell(11, 3).GetString());
                 Assert.Equal("Office-Enclosed", wb.Worksheet("Lighting").Cell(41, 3).GetString());
                 Assert.Equal(2.0, wb.Worksheet("Lighting").Cell(21, 26).GetDouble());        // space-by-space

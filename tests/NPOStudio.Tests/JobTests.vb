@@ -36,6 +36,34 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Open_FromTheToolbar_OpensTheProjectChosenInTheDialog()
+        Dim file = SavedProject(NewDir())
+        Using f As New NPOStudio.frmMain()
+            Click(f, "OpenToolStripMenuItem_Click", file)
+            Assert.Equal("NPO files (*.npo)|*.npo|All files (*.*)|*.*", f.OpenFileDialog1.Filter)
+            Assert.Equal("proposed.tbd", f.myProject.ProposedFiles.Single().FileName)
+            f.myProject.CloseProject()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MainWindow_WithAProject_ShowsTheMenuAboveTheContent()
+        Dim dir = NewDir()
+        Using f As New NPOStudio.frmMain()
+            ' Load would open the test host's own first argument as a project
+            GetType(Form).GetEvent("Load").RemoveEventHandler(f, [Delegate].CreateDelegate(GetType(EventHandler), f, "frmMain_Load"))
+            f.Show()
+            Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "menu.npo"))
+            Dim top = f.tscMain.TopToolStripPanel
+            Assert.True(f.msMain.Visible)
+            Assert.True(top.Height >= f.msMain.Bottom AndAlso top.Height >= f.ToolStrip1.Bottom)
+            f.myProject.CloseProject()
+            f.myProject = Nothing
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ZonesEdit_CombosSelectTheZonesStoredValues()
         Dim z As New Zone With {.SpaceType = SpaceType.Semiheated, .ZoneCategory = ZoneCategory.NonResidential, .BuildingAreaType = BuildingAreaType.RetailStripMall}
         Using p As New NPOStudio.pnlZonesEdit(Nothing)
