@@ -112,7 +112,8 @@ Public Class frmGeometryWzd
     Sub InitialisePage(ByVal page As WizardPageBase)
         Dim myWzdGeometry As WzdGeometry = My.Forms.frmMain.myProject.WzdGeometry
 
-        Dim canClickNext As Boolean = False
+        ' Next is offered on every page but the last, which generates with its own Run button.
+        Dim canClickNext As Boolean = page.Index < wzdGeometry.Pages.Count - 1
 
         Select Case True
 

@@ -135,7 +135,7 @@ Public Class JobTests
         Dim dir = NewDir()
         Dim f = MainWithProposed(dir)
         Dim messages As New List(Of String)
-        Dim stage = 0
+        Dim stage = 0, nextOffered = True
         Click(f, "CreateBaselineBuildingWizardToolStripMenuItem_Click", messages:=messages, respond:=
             Function(w)
                 If Not TypeOf w Is NPOStudio.frmGeometryWzd Then Return False
@@ -148,12 +148,16 @@ Public Class JobTests
                     b.TCDPath = MakeTcd(dir, "Table 5.5-4-Climate Zone 4", "Wall, Above-Grade.Steel Framed",
                         "Roof.Insulation Entirely above Deck", "Slab-On-Grade Floors.Unheated", "Vertical Glazing.Metal framing (all other)")
                     b.BEByName("Window-pane").ComponentType = ComponentType.VerticalGlazing_MetalFraming_AllOther
-                    g.TheWizard.PageIndex = g.TheWizard.Pages.Count - 1
+                    Do While g.TheWizard.PageIndex < g.TheWizard.Pages.Count - 1                   ' Next, page by page
+                        nextOffered = nextOffered AndAlso g.TheWizard.WizardButtons.HasFlag(EDSL.Controls.Wizard.WizardForm.TWizardsButtons.Next)
+                        g.TheWizard.PerformNext()
+                    Loop
                     g.BeginInvoke(New Action(Sub() GetType(NPOStudio.frmGeometryWzd).GetMethod("btnRun_Click", Flags).Invoke(g, {Nothing, EventArgs.Empty})))
                 End If
                 Return True
             End Function)
         Assert.Equal(2, stage)
+        Assert.True(nextOffered)
         For Each l In {f.myProject.Baseline0Files, f.myProject.Baseline90Files, f.myProject.Baseline180Files, f.myProject.Baseline270Files}
             Assert.True(IO.File.Exists(l.Single().FilePath))
         Next
