@@ -17,7 +17,9 @@ Partial Public Class frmLightingWzd
         ' whether the stored type was found in this year's list.
         cmbBuildingType.Items.Clear()
         Select Case frmMain.myProject.WzdLighting.RegYear
-            Case regYear.reg2010
+            ' The first year offered (2007) takes this list too: without a list its building type
+            ' combo stays empty and selecting its first entry below throws.
+            Case regYear.reg2007, regYear.reg2010
                 AddBuildingComboItem(LightingBuildingType.Motel)
                 AddBuildingComboItem(LightingBuildingType.Multifamily)
                 AddBuildingComboItem(LightingBuildingType.ConventionCenter)

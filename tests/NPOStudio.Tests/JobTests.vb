@@ -176,7 +176,6 @@ Public Class JobTests
             IO.File.Copy(p.ProposedFiles(0).FilePath, Path.Combine(dir, "b" & i & ".tbd"))     ' a baseline keeps the proposed zones
             lists(i).Add(New FileDetails(Path.Combine(dir, "b" & i & ".tbd")) With {.NPOType = NPOType.Baseline0 + i})
         Next
-        p.WzdLighting.RegYear = regYear.reg2013
         Dim stage = 0
         Dim messages As New List(Of String)
         Click(f, "AdjustBaselineLightingToolStripMenuItem_Click", messages:=messages, respond:=
@@ -187,6 +186,7 @@ Public Class JobTests
                     stage = 1 : g.BeginInvoke(New Action(AddressOf g.TheWizard.PerformNext))      ' the import page reads the proposed TBD
                 ElseIf stage = 1 AndAlso g.Enabled Then
                     stage = 2
+                    g.TheWizard.PerformNext() : g.TheWizard.PerformNext()                         ' the first year offered, then the zones page
                     p.WzdLighting.Method = LightingMethod.BuildingAreaMethod
                     p.WzdLighting.Building.BuildingType = LightingBuildingType.Office
                     g.BeginInvoke(New Action(Sub() GetType(NPOStudio.frmLightingWzd).GetMethod("btnRun_Click", Flags).Invoke(g, {Nothing, EventArgs.Empty})))
