@@ -182,8 +182,6 @@ Partial Class frmBatchSimulate
         Me.tvwBatchSim.LineColor = System.Drawing.SystemColors.ControlDark
         Me.tvwBatchSim.Location = New System.Drawing.Point(20, 49)
         Me.tvwBatchSim.Margin = New System.Windows.Forms.Padding(4)
-        Me.tvwBatchSim.MaximumSize = New System.Drawing.Size(793, 182)
-        Me.tvwBatchSim.MinimumSize = New System.Drawing.Size(793, 182)
         Me.tvwBatchSim.Model = Nothing
         Me.tvwBatchSim.Name = "tvwBatchSim"
         Me.tvwBatchSim.NodeControls.Add(Me.tnodChk)

@@ -207,7 +207,7 @@ Public Class JobTests
 
     ''' <summary>Opens the batch form through handler, presses Simulate and, once it offers Exit, closes it.</summary>
     Private Shared Sub BatchSimulate(f As NPOStudio.frmMain, handler As String)
-        Dim stage = 0
+        Dim stage = 0, buttonsClear = False
         Click(f, handler, respond:=
             Function(w)
                 If Not TypeOf w Is NPOStudio.frmBatchSimulate Then Return False
@@ -215,6 +215,7 @@ Public Class JobTests
                 Dim sim = CType(b.Controls.Find("btnSimulate", True).Single(), Button)
                 Dim cancel = CType(b.Controls.Find("btnCancel", True).Single(), Button)
                 If stage = 0 AndAlso sim.Enabled Then
+                    buttonsClear = b.Controls.Find("tvwBatchSim", True).Single().Bottom <= sim.Top      ' the list leaves them in sight
                     stage = 1 : b.BeginInvoke(New Action(AddressOf sim.PerformClick))
                 ElseIf stage = 1 AndAlso cancel.Text = "Exit" Then
                     stage = 2 : b.Close()
@@ -222,6 +223,7 @@ Public Class JobTests
                 Return True
             End Function)
         Assert.Equal(2, stage)
+        Assert.True(buttonsClear)
     End Sub
 
     <Fact>
