@@ -36,6 +36,34 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Open_FromTheToolbar_OpensTheProjectChosenInTheDialog()
+        Dim file = SavedProject(NewDir())
+        Using f As New NPOStudio.frmMain()
+            Click(f, "OpenToolStripMenuItem_Click", file)
+            Assert.Equal("NPO files (*.npo)|*.npo|All files (*.*)|*.*", f.OpenFileDialog1.Filter)
+            Assert.Equal("proposed.tbd", f.myProject.ProposedFiles.Single().FileName)
+            f.myProject.CloseProject()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MainWindow_WithAProject_ShowsTheMenuAboveTheContent()
+        Dim dir = NewDir()
+        Using f As New NPOStudio.frmMain()
+            ' Load would open the test host's own first argument as a project
+            GetType(Form).GetEvent("Load").RemoveEventHandler(f, [Delegate].CreateDelegate(GetType(EventHandler), f, "frmMain_Load"))
+            f.Show()
+            Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "menu.npo"))
+            Dim top = f.tscMain.TopToolStripPanel
+            Assert.True(f.msMain.Visible)
+            Assert.True(top.Height >= f.msMain.Bottom AndAlso top.Height >= f.ToolStrip1.Bottom)
+            f.myProject.CloseProject()
+            f.myProject = Nothing
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ZonesEdit_CombosSelectTheZonesStoredValues()
         Dim z As New Zone With {.SpaceType = SpaceType.Semiheated, .ZoneCategory = ZoneCategory.NonResidential, .BuildingAreaType = BuildingAreaType.RetailStripMall}
         Using p As New NPOStudio.pnlZonesEdit(Nothing)
@@ -107,7 +135,7 @@ Public Class JobTests
         Dim dir = NewDir()
         Dim f = MainWithProposed(dir)
         Dim messages As New List(Of String)
-        Dim stage = 0
+        Dim stage = 0, nextOffered = True
         Click(f, "CreateBaselineBuildingWizardToolStripMenuItem_Click", messages:=messages, respond:=
             Function(w)
                 If Not TypeOf w Is NPOStudio.frmGeometryWzd Then Return False
@@ -120,12 +148,16 @@ Public Class JobTests
                     b.TCDPath = MakeTcd(dir, "Table 5.5-4-Climate Zone 4", "Wall, Above-Grade.Steel Framed",
                         "Roof.Insulation Entirely above Deck", "Slab-On-Grade Floors.Unheated", "Vertical Glazing.Metal framing (all other)")
                     b.BEByName("Window-pane").ComponentType = ComponentType.VerticalGlazing_MetalFraming_AllOther
-                    g.TheWizard.PageIndex = g.TheWizard.Pages.Count - 1
+                    Do While g.TheWizard.PageIndex < g.TheWizard.Pages.Count - 1                   ' Next, page by page
+                        nextOffered = nextOffered AndAlso g.TheWizard.WizardButtons.HasFlag(EDSL.Controls.Wizard.WizardForm.TWizardsButtons.Next)
+                        g.TheWizard.PerformNext()
+                    Loop
                     g.BeginInvoke(New Action(Sub() GetType(NPOStudio.frmGeometryWzd).GetMethod("btnRun_Click", Flags).Invoke(g, {Nothing, EventArgs.Empty})))
                 End If
                 Return True
             End Function)
         Assert.Equal(2, stage)
+        Assert.True(nextOffered)
         For Each l In {f.myProject.Baseline0Files, f.myProject.Baseline90Files, f.myProject.Baseline180Files, f.myProject.Baseline270Files}
             Assert.True(IO.File.Exists(l.Single().FilePath))
         Next
@@ -144,7 +176,6 @@ Public Class JobTests
             IO.File.Copy(p.ProposedFiles(0).FilePath, Path.Combine(dir, "b" & i & ".tbd"))     ' a baseline keeps the proposed zones
             lists(i).Add(New FileDetails(Path.Combine(dir, "b" & i & ".tbd")) With {.NPOType = NPOType.Baseline0 + i})
         Next
-        p.WzdLighting.RegYear = regYear.reg2013
         Dim stage = 0
         Dim messages As New List(Of String)
         Click(f, "AdjustBaselineLightingToolStripMenuItem_Click", messages:=messages, respond:=
@@ -155,6 +186,7 @@ Public Class JobTests
                     stage = 1 : g.BeginInvoke(New Action(AddressOf g.TheWizard.PerformNext))      ' the import page reads the proposed TBD
                 ElseIf stage = 1 AndAlso g.Enabled Then
                     stage = 2
+                    g.TheWizard.PerformNext() : g.TheWizard.PerformNext()                         ' the first year offered, then the zones page
                     p.WzdLighting.Method = LightingMethod.BuildingAreaMethod
                     p.WzdLighting.Building.BuildingType = LightingBuildingType.Office
                     g.BeginInvoke(New Action(Sub() GetType(NPOStudio.frmLightingWzd).GetMethod("btnRun_Click", Flags).Invoke(g, {Nothing, EventArgs.Empty})))
@@ -175,7 +207,7 @@ Public Class JobTests
 
     ''' <summary>Opens the batch form through handler, presses Simulate and, once it offers Exit, closes it.</summary>
     Private Shared Sub BatchSimulate(f As NPOStudio.frmMain, handler As String)
-        Dim stage = 0
+        Dim stage = 0, buttonsClear = False
         Click(f, handler, respond:=
             Function(w)
                 If Not TypeOf w Is NPOStudio.frmBatchSimulate Then Return False
@@ -183,6 +215,7 @@ Public Class JobTests
                 Dim sim = CType(b.Controls.Find("btnSimulate", True).Single(), Button)
                 Dim cancel = CType(b.Controls.Find("btnCancel", True).Single(), Button)
                 If stage = 0 AndAlso sim.Enabled Then
+                    buttonsClear = b.Controls.Find("tvwBatchSim", True).Single().Bottom <= sim.Top      ' the list leaves them in sight
                     stage = 1 : b.BeginInvoke(New Action(AddressOf sim.PerformClick))
                 ElseIf stage = 1 AndAlso cancel.Text = "Exit" Then
                     stage = 2 : b.Close()
@@ -190,6 +223,7 @@ Public Class JobTests
                 Return True
             End Function)
         Assert.Equal(2, stage)
+        Assert.True(buttonsClear)
     End Sub
 
     <Fact>
