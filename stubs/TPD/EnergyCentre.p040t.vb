@@ -57,40 +57,48 @@ Partial Public Class EnergyCentre
         End If
         Return data
     End Function
+
     ''' <summary>1 in the hours of the year (hour 1 first) in which an internal condition of the zone that applies on the
     ''' calendar's day type has occupants (its occupancy sensible gain profile above 0), else 0.</summary>
     Private Shared Function OccupiedHours(building As Object, zone As Object) As Single()
         Dim hours(8759) As Single
         Dim calendar As Object = building.GetCalendar()
+        Dim dayTypes As New List(Of Object)
         For d = 1 To 365
-            Dim dayType As Object = calendar.days(d).dayType
-            Dim i As Integer = 0
-            While zone.GetIC(i) IsNot Nothing
-                Dim ic As Object = zone.GetIC(i)
-                Dim k As Integer = 0
-                While ic.GetDayType(k) IsNot Nothing AndAlso ic.GetDayType(k) IsNot dayType
-                    k += 1
-                End While
-                If ic.GetDayType(k) IsNot Nothing Then
-                    Dim occupancy As Object = ic.GetInternalGain().GetProfile(10)
+            dayTypes.Add(calendar.days(d).dayType)
+        Next
+        Dim i As Integer = 0
+        While zone.GetIC(i) IsNot Nothing
+            Dim ic As Object = zone.GetIC(i)
+            Dim applies As New List(Of Object)
+            While ic.GetDayType(applies.Count) IsNot Nothing
+                applies.Add(ic.GetDayType(applies.Count))
+            End While
+            Dim occupancy As Object = ic.GetInternalGain().GetProfile(10)
+            Dim kind As Integer = CInt(occupancy.type)
+            Dim factor As Single = occupancy.factor
+            Dim value As Single = occupancy.value
+            Dim values As Array = occupancy.GetYearlyValues()
+            For d = 1 To 365
+                If applies.Contains(dayTypes(d - 1)) Then
                     For h = 1 To 24
                         Dim v As Single
-                        Select Case CInt(occupancy.type)
+                        Select Case kind
                             Case 0 ' no profile
                                 v = 0
                             Case 2 ' 24 hourly values
-                                v = occupancy.hourlyValues(h)
+                                v = CSng(values.GetValue(h))
                             Case 3 ' 8760 values
-                                v = occupancy.hourlyValues((d - 1) * 24 + h)
+                                v = CSng(values.GetValue((d - 1) * 24 + h))
                             Case Else
-                                v = occupancy.value
+                                v = value
                         End Select
-                        If v * occupancy.factor > 0 Then hours((d - 1) * 24 + h - 1) = 1
+                        If v * factor > 0 Then hours((d - 1) * 24 + h - 1) = 1
                     Next
                 End If
-                i += 1
-            End While
-        Next
+            Next
+            i += 1
+        End While
         Return hours
     End Function
 End Class
