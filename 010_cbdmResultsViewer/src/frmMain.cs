@@ -74,12 +74,12 @@ namespace cbdmResultsViewer
 		public frmMain(string[] args)
 			: this()
 		{
-			// The form stays disabled until data is loaded. If the user cancels the file prompt,
-			// it is never enabled.
-			Enabled = false;
-
 			Shown += async (object e, EventArgs s) =>
 			{
+				// The form stays disabled until data is loaded. If the user cancels the file prompt,
+				// it is never enabled. Set here, not before the window exists: Mono never re-enables
+				// a main window that was created disabled.
+				Enabled = false;
 
 				string doubleClickFilePath = null;
 

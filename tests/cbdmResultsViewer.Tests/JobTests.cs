@@ -46,6 +46,25 @@ namespace cbdmResultsViewer.Tests
 		}
 
 		[Fact]
+		public void Open_RunAsTheProgramRunsIt_LeavesTheLoadedWindowTakingInput()
+		{
+			var dir = NewDir();
+			var weather = MakeWeather(dir);
+			var form = new frmMain(new[] { MakeTcbdm(dir) });
+			bool? takesInput = null;
+			form.Load += (s, e) => form.BeginInvoke(new Action(() =>
+			{
+				Pump(form, () => form.Enabled && Get(form, "_data") != null, weather, f => PickYear(f, "London TRY"));
+				// what the windowing layer holds for the window: false there drops every click and key
+				var xplat = typeof(Form).Assembly.GetType("System.Windows.Forms.XplatUI");
+				takesInput = (bool)xplat.GetMethod("IsEnabled", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).Invoke(null, new object[] { form.Handle });
+				form.Close();
+			}));
+			Application.Run(form);
+			Assert.True(takesInput);
+		}
+
+		[Fact]
 		public void Weather_PickingAnotherYear_CalibratesItsMapOnceAndRecalculates()
 		{
 			var form = StartNew(out string dir);
