@@ -60,7 +60,7 @@ namespace Gigasoft.ProEssentials
                     for (int p = 0; p < PeData.Points; p++)
                     {
                         double y = PeData.Y[s, p];
-                        if (!Shown(s) || y == PeData.NullDataValue) continue;
+                        if (!Shown(s) || !PeData.Y.Has(s, p) || y == PeData.NullDataValue) continue;
                         double x = XOf(s, p);
                         minX = Math.Min(minX, x); maxX = Math.Max(maxX, x);
                         minY = Math.Min(minY, y); maxY = Math.Max(maxY, y);
@@ -87,7 +87,7 @@ namespace Gigasoft.ProEssentials
                     {
                         for (int p = 0; p <= PeData.Points; p++)
                         {
-                            bool isNull = p == PeData.Points || PeData.Y[s, p] == PeData.NullDataValue;
+                            bool isNull = p == PeData.Points || !PeData.Y.Has(s, p) || PeData.Y[s, p] == PeData.NullDataValue;
                             if (!isNull)
                             {
                                 float px = (float)(plot.Left + (XOf(s, p) - minX) / (maxX - minX) * plot.Width);
