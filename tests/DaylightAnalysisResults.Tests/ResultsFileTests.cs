@@ -4,6 +4,7 @@ using System.Linq;
 using DaylightAnalysis;
 using DaylightAnalysis.Tests;
 using DaylightAnalysisResults.data;
+using DaylightAnalysisResults.data.Exceptions;
 using Xunit;
 
 namespace DaylightAnalysisResults.Tests
@@ -88,6 +89,26 @@ namespace DaylightAnalysisResults.Tests
             DAResultDocument.data.Load(second);
             Assert.Equal(2, ((resVSCSet)DAResultDocument.data.getResultSet(CalculationType.VSC)).Results.Count);
             Assert.Equal("first run", DAResultDocument.data.FileInfo.Notes);
+        }
+
+        [Fact]
+        public void OpeningAMissingPathOrAFileThatIsNotATdaEndsInInvalidFileException()
+        {
+            DAResultDocument.ForceClose();
+            string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName;
+            string missing = Path.Combine(dir, "missing" + DAResultDocument.docExtension);
+            string text = Path.Combine(dir, "notes.txt");
+            File.WriteAllText(text, "not a results file");
+            string empty = Path.Combine(dir, "empty" + DAResultDocument.docExtension);
+            File.WriteAllBytes(empty, new byte[0]);
+
+            var ex = Assert.Throws<InvalidFileException>(() => DAResultDocument.data.Load(missing));
+            Assert.Contains(missing, ex.Message);
+            Assert.False(File.Exists(missing));
+            Assert.Throws<InvalidFileException>(() => DAResultDocument.data.Load(text));
+            Assert.Equal("not a results file", File.ReadAllText(text));
+            // an empty file opens as a database, but it holds no document information
+            Assert.Throws<InvalidFileException>(() => DAResultDocument.data.Load(empty));
         }
     }
 }

@@ -107,6 +107,9 @@ namespace DaylightAnalysisResults.data
         }
         public void Load(String FilePath)
         {
+            // SQLite would create a missing file, so it is refused before the store is pointed at it.
+            if (!File.Exists(FilePath))
+                throw new InvalidFileException("Cannot find file: " + FilePath);
             //clear current properties.
             clearData();
             persitenceManager.SetFilePath(FilePath);
@@ -120,6 +123,9 @@ namespace DaylightAnalysisResults.data
                 // A file that is not a readable database shows up as an ADO error.
                 throw new InvalidFileException("Not a valid file, or file is corrupt");
             }
+            // A database without a document-info row is not a results file either.
+            if (FileInfo == null)
+                throw new InvalidFileException("Not a valid file, or file is corrupt");
 
             // Any version that differs, older or newer, stops the load with only the doc info set.
             if (FileInfo.Version != currentFileVersion)
