@@ -30,7 +30,7 @@ namespace DaylightAnalysisResults
             Width = 1000; Height = 700;
             treevNav.NodeControls.Add(new NodeIcon { DataPropertyName = "Icon" });
             treevNav.NodeControls.Add(new NodeTextBox { DataPropertyName = "strName" });
-            var split = new SplitContainer { Dock = DockStyle.Fill, SplitterDistance = 250 };
+            var split = new SplitContainer { Dock = DockStyle.Fill };
             split.Panel1.Controls.Add(treevNav);
             split.Panel2.Controls.Add(pnlPage);
             var menu = new MenuStrip();
@@ -43,6 +43,7 @@ namespace DaylightAnalysisResults
             file.DropDownOpening += (s, e) => loadRecentFiles();
             menu.Items.Add(file);
             Controls.Add(split);
+            split.SplitterDistance = 250;   // once docked: before, the container is narrower than that
             Controls.Add(menu);
             MainMenuStrip = menu;
 
