@@ -66,7 +66,7 @@ namespace Microsoft.Reporting.WinForms
             return lines;
         }
 
-        private static object SafeValue(PropertyDescriptor c, object row)
+        internal static object SafeValue(PropertyDescriptor c, object row)
         {
             try { return c.GetValue(row); }
             catch (Exception ex) { return "#" + ex.GetBaseException().Message; }

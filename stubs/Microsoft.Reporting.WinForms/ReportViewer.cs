@@ -69,7 +69,7 @@ namespace Microsoft.Reporting.WinForms
                 foreach (PropertyDescriptor c in cols) grid.Columns.Add(c.Name, c.DisplayName);
                 if (cols.Count > 0)
                     foreach (object row in rows)
-                        grid.Rows.Add(cols.Cast<PropertyDescriptor>().Select(c => (object)PlainRenderer.Cell(c.GetValue(row))).ToArray());
+                        grid.Rows.Add(cols.Cast<PropertyDescriptor>().Select(c => (object)PlainRenderer.Cell(PlainRenderer.SafeValue(c, row))).ToArray());
                 AddTab(ds.Name ?? "", grid);
             }
             OnRenderingComplete();
