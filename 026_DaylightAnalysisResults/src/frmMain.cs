@@ -103,6 +103,7 @@ namespace DaylightAnalysisResults
                         return;
                     DAResultDocument.data.SaveAs(dlg.FileName);
                     RecentFiles.Instance.add(dlg.FileName);
+                    Text = "Daylight Analysis Results - " + Path.GetFileName(dlg.FileName);
                     return;
                 }
             }

@@ -81,5 +81,82 @@ namespace DaylightAnalysisResults.Tests
             RecentFiles.Instance.add("/tmp/run4.tda");
             Assert.Equal(new[] { "/tmp/run4.tda", "/tmp/run6.tda", "/tmp/run5.tda", "/tmp/run3.tda", "/tmp/run2.tda" }, RecentFiles.Instance.FilePaths.Take(5));
         }
+
+        /// <summary>Clicks a File menu item of the viewer while a timer answers its file dialog with the path.</summary>
+        static void ClickFileItem(frmMain form, string text, string path = null)
+        {
+            var file = (ToolStripMenuItem)form.MainMenuStrip.Items[0];
+            file.ShowDropDown();
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += delegate
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToList())
+                {
+                    var name = f == form ? null : All(f).OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
+                    if (name == null || f.AcceptButton == null) continue;
+                    name.Text = path;
+                    f.AcceptButton.PerformClick();
+                }
+            };
+            timer.Start();
+            try { FindItem(file, text).PerformClick(); }
+            finally { timer.Stop(); file.HideDropDown(); }
+        }
+
+        static System.Collections.Generic.IEnumerable<Control> All(Control c)
+        {
+            return c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));
+        }
+
+        static ToolStripItem FindItem(ToolStripMenuItem menu, string text)
+        {
+            return menu.DropDownItems.Cast<ToolStripItem>().Concat(((ToolStripMenuItem)menu.DropDownItems.Cast<ToolStripItem>().Single(i => i.Text == "Recent Files")).DropDownItems.Cast<ToolStripItem>()).First(i => i.Text == text);
+        }
+
+        static string SavedTda()
+        {
+            ResultsFileTests.FillDocument();
+            string path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.Guid.NewGuid() + DAResultDocument.docExtension);
+            DAResultDocument.data.Save(path);
+            DAResultDocument.ForceClose();
+            return path;
+        }
+
+        [Fact]
+        public void FileOpenAndSave_ThroughTheFileMenu_ReadTheChosenTdaAndWriteItBack()
+        {
+            string path = SavedTda();
+            using (var form = new frmMain(null))
+            {
+                form.Show();
+                ClickFileItem(form, "Open...", path);
+                Assert.Equal("Daylight Analysis Results - " + System.IO.Path.GetFileName(path), form.Text);
+                Assert.True(DAResultDocument.data.ZoneData.ContainsKey("Office"));
+                DAResultDocument.data.FileInfo.Notes = "checked";
+                ClickFileItem(form, "Save");
+            }
+            DAResultDocument.ForceClose();
+            DAResultDocument.data.Load(path);
+            Assert.Equal("checked", DAResultDocument.data.FileInfo.Notes);
+        }
+
+        [Fact]
+        public void SaveAsAndRecentFiles_ThroughTheFileMenu_WriteTheCopyAndReopenTheFirstFile()
+        {
+            string first = SavedTda();
+            string second = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.Guid.NewGuid() + DAResultDocument.docExtension);
+            using (var form = new frmMain(first))
+            {
+                form.Show();
+                ClickFileItem(form, "Save As...", second);
+                Assert.True(System.IO.File.Exists(second));
+                Assert.Equal("Daylight Analysis Results - " + System.IO.Path.GetFileName(second), form.Text);
+                Assert.Equal(new[] { second, first }, RecentFiles.Instance.FilePaths.Take(2));
+
+                ClickFileItem(form, first);
+                Assert.Equal(first, DAResultDocument.data.FileInfo.FullPath);
+                Assert.Equal("Daylight Analysis Results - " + System.IO.Path.GetFileName(first), form.Text);
+            }
+        }
     }
 }
