@@ -61,7 +61,7 @@ namespace Microsoft.Reporting.WinForms
                 prm.Rows.Add(p.Name, string.Join("; ", p.Values.Cast<string>()));
             AddTab(string.IsNullOrEmpty(localReport.DisplayName) ? "Report" : localReport.DisplayName, prm);
 
-            foreach (ReportDataSource ds in localReport.DataSources)
+            foreach (ReportDataSource ds in localReport.DataSourcesToRender)
             {
                 DataGridView grid = NewGrid();
                 IList rows = PlainRenderer.Rows(ds.Value);
