@@ -1,0 +1,121 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using DaylightAnalysis;
+using DaylightAnalysisResults.ctrls;
+using DaylightAnalysisResults.ctrls.SettingCtrls;
+using DaylightAnalysisResults.data;
+using DaylightAnalysisResults.ReportCode;
+using DaylightAnalysisWizard.WizardControls;
+using Microsoft.Reporting.WinForms;
+using Xunit;
+
+namespace DaylightAnalysisWizard.Tests
+{
+    /// <summary>A results file written by the wizard with every calculation on (APSH on a weather year made with the
+    /// stand-in's API), opened in the results viewer as its users do.</summary>
+    public class SimulatedResultsFile
+    {
+        public readonly string Path;
+
+        public SimulatedResultsFile()
+        {
+            string dir;
+            WizardIO io = Wizard.Open(out dir);
+            UserSettings.get().PO_Interval_Minutes = 240;
+            var weather = new GALDAVIA.Document();
+            weather.create(System.IO.Path.Combine(dir, "weather.galdavia"));
+            var year = weather.weatherRoot.AddWeatherYear();
+            year.name = "London TRY"; year.latitude = 52; year.longitude = 0; year.year = 2005;
+            for (int d = 1; d <= 365; d++)
+                for (int h = 1; h <= 24; h++) { year.weatherDays(d)[h] = 300; year.weatherDays(d).set_diffuseRadiation(h, 100); }
+            io.WeatherYear = new WeatherYear(year);
+            weather.close();
+            new ctrlCalculationSettings().EnterForward();
+            foreach (var pair in io.ZonePairs) pair.Settings.POON = true;
+            using (var form = new Form())
+            {
+                var page = new ctrlSaveSimulate();
+                bool finishOffered = false;
+                page.ButtonChangeRequestEvent += (s, e) => finishOffered |= (e.Buttons & EDSL.Controls.Wizard.WizardForm.TWizardsButtons.Finish) != 0;
+                form.Controls.Add(page);
+                form.Show();
+                Wizard.AnswerDialogs(form, delegate
+                {
+                    page.EnterForward();
+                    Wizard.PumpUntil(() => !Wizard.Get<Thread>(page, "backgroundThread").IsAlive, 60);
+                    Wizard.Call(page, "btnSimulate_Click", null, EventArgs.Empty);
+                    Wizard.PumpUntil(() => finishOffered, 120);
+                });
+            }
+            Path = io.OutputPaths.PathResultsFile;
+        }
+    }
+
+    [Collection("Wizard")]
+    public class ResultsViewerTests : IClassFixture<SimulatedResultsFile>
+    {
+        readonly string path;
+
+        public ResultsViewerTests(SimulatedResultsFile file) { path = file.Path; }
+
+        static ReportViewer Load(ctrlRptView view)
+        {
+            BackgroundWorker none = null;
+            Assert.True(view.LoadReport(new LoadReportArgs(ref none, view.AssociatedZoneData)));
+            return (ReportViewer)view.Controls.Find("reportViewer2", true).Single();
+        }
+
+        [Theory]
+        [InlineData(CalculationType.APSH, "DaylightAnalysisResults_data_winResAPSH")]       // a row a window
+        [InlineData(CalculationType.VSC, "DaylightAnalysisResults_data_resVSC")]
+        [InlineData(CalculationType.DaylightFactor, "DaylightAnalysisResults_data_resDaylightFactor")]   // a row a room
+        [InlineData(CalculationType.DaylightDistribution, "DaylightAnalysisResults_data_resDaylightDistribution")]
+        [InlineData(CalculationType.EFZ, "DaylightAnalysisResults_data_resEFZ")]
+        [InlineData(CalculationType.PermenantOvershadowing, "DaylightAnalysisResults_data_resPO")]
+        public void EachCalculationsReport_OfTheWizardsResultsFile_HasItsTwoRows(CalculationType type, string source)
+        {
+            DAResultDocument.ForceClose();
+            using (var main = new DaylightAnalysisResults.frmMain(path))
+            {
+                ReportViewer viewer = Load(new ctrlRptView(type));
+                Assert.Equal(2, ((IList)viewer.LocalReport.DataSources[source].Value).Count);
+            }
+        }
+
+        [Fact]
+        public void ZoneReport_GathersTheZonesResultsOfEachCalculation()
+        {
+            DAResultDocument.ForceClose();
+            using (var main = new DaylightAnalysisResults.frmMain(path))
+            {
+                ReportViewer viewer = Load(new ctrlRptView(MiscReportTypes.SingleZoneReport, DAResultDocument.data.ZoneData["Office"]));
+                string text = System.Text.Encoding.UTF8.GetString(viewer.LocalReport.Render("EXCEL"));
+                Assert.Contains("ZoneName,Daylight Results Summary: Office", text);
+                foreach (string sub in new[] { "DaylightFactor", "DaylightDistribution", "PermenantOvershadowing", "EFZ", "APSH", "VSC" })
+                    Assert.Contains("[" + sub + ": DaylightAnalysisResults_data_", text);
+                Assert.Contains("APSH_WeatherName,London TRY", text);
+            }
+        }
+
+        [Fact]
+        public void ReportSettings_LeftOnTheirPage_AreTheReportsParameters()
+        {
+            DAResultDocument.ForceClose();
+            using (var main = new DaylightAnalysisResults.frmMain(path))
+            {
+                var page = new ctrlSettingsASPH();
+                ((CheckBox)page.Controls.Find("chkHideTotalRow", true).Single()).Checked = false;
+                page.pageDeactivated();
+                ReportViewer viewer = Load(new ctrlRptView(CalculationType.APSH));
+                string text = System.Text.Encoding.UTF8.GetString(viewer.LocalReport.Render("EXCEL"));
+                Assert.Contains("HideRowSummary,True", text);
+                Assert.Contains("TotalProbSunnyHours,4187", text);
+            }
+        }
+    }
+}
