@@ -17,7 +17,7 @@ using Xunit;
 namespace DaylightAnalysisWizard.Tests
 {
     /// <summary>A results file written by the wizard with every calculation on (APSH on a weather year made with the
-    /// stand-in's API), opened in the results viewer as its users do.</summary>
+    /// stand-in's API); the tests open it in the results document and load the viewer's report pages.</summary>
     public class SimulatedResultsFile
     {
         public readonly string Path;
@@ -25,6 +25,11 @@ namespace DaylightAnalysisWizard.Tests
         public SimulatedResultsFile()
         {
             string dir;
+            // as in a program of its own: a new results document, and no progress handlers of an earlier test's page
+            DAResultDocument.ForceClose();
+            var statics = System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic;
+            typeof(WizardIO).Assembly.GetType("DaylightAnalysisWizard.ResultsExtraction").GetField("ProgressUpdate", statics).SetValue(null, null);
+            typeof(CSVFactory).GetField("postProgrssUpdateEvent", statics).SetValue(null, null);
             WizardIO io = Wizard.Open(out dir);
             UserSettings.get().PO_Interval_Minutes = 240;
             var weather = new GALDAVIA.Document();
@@ -36,7 +41,8 @@ namespace DaylightAnalysisWizard.Tests
             io.WeatherYear = new WeatherYear(year);
             weather.close();
             new ctrlCalculationSettings().EnterForward();
-            foreach (var pair in io.ZonePairs) pair.Settings.POON = true;
+            foreach (var pair in io.ZonePairs)
+                pair.Settings.DFON = pair.Settings.DDON = pair.Settings.EFZON = pair.Settings.VSCON = pair.Settings.POON = pair.Settings.APSHON = true;
             using (var form = new Form())
             {
                 var page = new ctrlSaveSimulate();
@@ -57,11 +63,13 @@ namespace DaylightAnalysisWizard.Tests
     }
 
     [Collection("Wizard")]
-    public class ResultsViewerTests : IClassFixture<SimulatedResultsFile>
+    public class ResultsViewerTests : IClassFixture<SimulatedResultsFile>, IDisposable
     {
         readonly string path;
 
         public ResultsViewerTests(SimulatedResultsFile file) { path = file.Path; }
+
+        public void Dispose() { DAResultDocument.ForceClose(); }
 
         static ReportViewer Load(ctrlRptView view)
         {
@@ -79,43 +87,34 @@ namespace DaylightAnalysisWizard.Tests
         [InlineData(CalculationType.PermenantOvershadowing, "DaylightAnalysisResults_data_resPO")]
         public void EachCalculationsReport_OfTheWizardsResultsFile_HasItsTwoRows(CalculationType type, string source)
         {
-            DAResultDocument.ForceClose();
-            using (var main = new DaylightAnalysisResults.frmMain(path))
-            {
-                ReportViewer viewer = Load(new ctrlRptView(type));
-                Assert.Equal(2, ((IList)viewer.LocalReport.DataSources[source].Value).Count);
-            }
+            DAResultDocument.data.Load(path);
+            ReportViewer viewer = Load(new ctrlRptView(type));
+            Assert.Equal(2, ((IList)viewer.LocalReport.DataSources[source].Value).Count);
         }
 
         [Fact]
         public void ZoneReport_GathersTheZonesResultsOfEachCalculation()
         {
-            DAResultDocument.ForceClose();
-            using (var main = new DaylightAnalysisResults.frmMain(path))
-            {
-                ReportViewer viewer = Load(new ctrlRptView(MiscReportTypes.SingleZoneReport, DAResultDocument.data.ZoneData["Office"]));
-                string text = System.Text.Encoding.UTF8.GetString(viewer.LocalReport.Render("EXCEL"));
-                Assert.Contains("ZoneName,Daylight Results Summary: Office", text);
-                foreach (string sub in new[] { "DaylightFactor", "DaylightDistribution", "PermenantOvershadowing", "EFZ", "APSH", "VSC" })
-                    Assert.Contains("[" + sub + ": DaylightAnalysisResults_data_", text);
-                Assert.Contains("APSH_WeatherName,London TRY", text);
-            }
+            DAResultDocument.data.Load(path);
+            ReportViewer viewer = Load(new ctrlRptView(MiscReportTypes.SingleZoneReport, DAResultDocument.data.ZoneData["Office"]));
+            string text = System.Text.Encoding.UTF8.GetString(viewer.LocalReport.Render("EXCEL"));
+            Assert.Contains("ZoneName,Daylight Results Summary: Office", text);
+            foreach (string sub in new[] { "DaylightFactor", "DaylightDistribution", "PermenantOvershadowing", "EFZ", "APSH", "VSC" })
+                Assert.Contains("[" + sub + ": DaylightAnalysisResults_data_", text);
+            Assert.Contains("APSH_WeatherName,London TRY", text);
         }
 
         [Fact]
         public void ReportSettings_LeftOnTheirPage_AreTheReportsParameters()
         {
-            DAResultDocument.ForceClose();
-            using (var main = new DaylightAnalysisResults.frmMain(path))
-            {
-                var page = new ctrlSettingsASPH();
-                ((CheckBox)page.Controls.Find("chkHideTotalRow", true).Single()).Checked = false;
-                page.pageDeactivated();
-                ReportViewer viewer = Load(new ctrlRptView(CalculationType.APSH));
-                string text = System.Text.Encoding.UTF8.GetString(viewer.LocalReport.Render("EXCEL"));
-                Assert.Contains("HideRowSummary,True", text);
-                Assert.Contains("TotalProbSunnyHours,4187", text);
-            }
+            DAResultDocument.data.Load(path);
+            var page = new ctrlSettingsASPH();
+            ((CheckBox)page.Controls.Find("chkHideTotalRow", true).Single()).Checked = false;
+            page.pageDeactivated();
+            ReportViewer viewer = Load(new ctrlRptView(CalculationType.APSH));
+            string text = System.Text.Encoding.UTF8.GetString(viewer.LocalReport.Render("EXCEL"));
+            Assert.Contains("HideRowSummary,True", text);
+            Assert.Contains("TotalProbSunnyHours,4187", text);
         }
     }
 }
