@@ -61,7 +61,7 @@ namespace Microsoft.Reporting.WinForms
                 prm.Rows.Add(p.Name, string.Join("; ", p.Values.Cast<string>()));
             AddTab(string.IsNullOrEmpty(localReport.DisplayName) ? "Report" : localReport.DisplayName, prm);
 
-            foreach (ReportDataSource ds in localReport.DataSources)
+            foreach (ReportDataSource ds in localReport.DataSourcesToRender)
             {
                 DataGridView grid = NewGrid();
                 IList rows = PlainRenderer.Rows(ds.Value);
@@ -69,7 +69,7 @@ namespace Microsoft.Reporting.WinForms
                 foreach (PropertyDescriptor c in cols) grid.Columns.Add(c.Name, c.DisplayName);
                 if (cols.Count > 0)
                     foreach (object row in rows)
-                        grid.Rows.Add(cols.Cast<PropertyDescriptor>().Select(c => (object)PlainRenderer.Cell(c.GetValue(row))).ToArray());
+                        grid.Rows.Add(cols.Cast<PropertyDescriptor>().Select(c => (object)PlainRenderer.Cell(PlainRenderer.SafeValue(c, row))).ToArray());
                 AddTab(ds.Name ?? "", grid);
             }
             OnRenderingComplete();
