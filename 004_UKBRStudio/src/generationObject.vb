@@ -640,11 +640,11 @@ Public Class generationObject
                 ri.HVACMonitoring = result.BRUKL_HVACMonitoring
 
                 Select Case result.Type
-                    Case TPDx.ResultCategoryType.HWGEN_DHW
+                    Case TPDx.ResultCategoryType.BoilerDHWConsumption
                         rs.DHW.Add(ri)
-                    Case TPDx.ResultCategoryType.HWGEN_HEATING
+                    Case TPDx.ResultCategoryType.BoilerHeatingConsumption
                         rs.Heating.Add(ri)
-                    Case TPDx.ResultCategoryType.RACEvap_CoolingSOURCE
+                    Case TPDx.ResultCategoryType.ChillerCoolingConsumption
                         rs.Cooling.Add(ri)
                     Case TPDx.ResultCategoryType.RACEvap_HEATING
                         rs.Heating.Add(ri)
@@ -652,7 +652,7 @@ Public Class generationObject
                         rs.Cooling.Add(ri)
                     Case TPDx.ResultCategoryType.HWGEN_DHWSTORAGE
                         rs.DHW.Add(ri)
-                    Case TPDx.ResultCategoryType.EXTELEC_GROUP
+                    Case TPDx.ResultCategoryType.ElecGroupDemand
                         Dim grp As TPDx.ElecGroup = result.Obj
                         Dim d As DemandItem
                         ' Electric groups whose names end in "Direct Electric" count as heating
@@ -682,25 +682,25 @@ Public Class generationObject
                     Case TPDx.ResultCategoryType.SOLARDRY_GROUP
                         ri.ComponentType = ResultComponentType.solardhw
                         rs.DisplacedElectricity.Add(ri)
-                    Case TPDx.ResultCategoryType.SOLARPV_GROUP
+                    Case TPDx.ResultCategoryType.PVGenerated
                         rs.SolarPanel.Add(ri)
-                    Case TPDx.ResultCategoryType.SOLARTHERMAL_GROUP
+                    Case TPDx.ResultCategoryType.SHWGenerated
                         ri.ComponentType = ResultComponentType.solarhw
                         rs.DisplacedElectricity.Add(ri)
-                    Case TPDx.ResultCategoryType.WINDTURBINE_GROUP
+                    Case TPDx.ResultCategoryType.TurbineGenerated
                         ri.ComponentType = ResultComponentType.Turbine
                         rs.DisplacedElectricity.Add(ri)
 
-                    Case TPDx.ResultCategoryType.EXTHEAT_GAIN,
-                        TPDx.ResultCategoryType.EXTHEAT_LOAD,
+                    Case TPDx.ResultCategoryType.HeatingDemand,
+                        TPDx.ResultCategoryType.CoolingDemand,
                         TPDx.ResultCategoryType.CVHC_SOURCE
 
                         ' dt is always set, because only the three outer cases reach this Select.
                         Dim dt As DemandType
                         Select Case result.Type
-                            Case TPDx.ResultCategoryType.EXTHEAT_GAIN
+                            Case TPDx.ResultCategoryType.HeatingDemand
                                 dt = DemandType.Heating
-                            Case TPDx.ResultCategoryType.EXTHEAT_LOAD
+                            Case TPDx.ResultCategoryType.CoolingDemand
                                 dt = DemandType.Cooling
                             Case TPDx.ResultCategoryType.CVHC_SOURCE
                                 dt = DemandType.cvhc

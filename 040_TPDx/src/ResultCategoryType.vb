@@ -24,19 +24,10 @@ Public Enum ResultCategoryType
     CHPCoolingConsumption
     FuelGroupDemand
     Fans
-    HWGEN_DHW
-    HWGEN_HEATING
-    RACEvap_CoolingSOURCE
     RACEvap_HEATING
     RACEvap_CoolingSYSTEM
     HWGEN_DHWSTORAGE
-    EXTELEC_GROUP
     PLANTBOILER_GROUP
     SOLARDRY_GROUP
-    SOLARPV_GROUP
-    SOLARTHERMAL_GROUP
-    WINDTURBINE_GROUP
-    EXTHEAT_GAIN
-    EXTHEAT_LOAD
     CVHC_SOURCE
 End Enum

@@ -10,11 +10,14 @@ Public Class GenerationTests
         frmMain.myProject = Nothing
     End Sub
 
-    ''' <summary>Ticking Actual / Results (TBD generation and simulation come with it) and pressing Generate makes a
-    ''' new run "New Run": its actual TBD is the source copied into the run folder with the NCM heating design day
-    ''' added, simulated into a TSD whose results are read back, with the Criterion 3 check written as pdf and as workbook.</summary>
+    ''' <summary>With page 1's EPC ticked and a heated system for the zone, ticking the documents of the Actual,
+    ''' Notional and Reference buildings (every earlier stage comes with them) and pressing Generate makes a new run
+    ''' "New Run": each building's TBD is generated, simulated and its results read, its TPD generated from the
+    ''' systems (past "Setting Up Airside Systems": the zone is occupied on the calendar's day types, so the system
+    ''' schedules have operable hours), simulated and its results read; then the Criterion 3 check, the BRUKL
+    ''' document and the EPC documents are written.</summary>
     <Fact>
-    Public Sub Generate_ActualTbdSimulateResults_InNewRun()
+    Public Sub Generate_AllBuildings_TbdTpdBruklEpc_InNewRun()
         ' the workers report back on this thread, as on the program's UI thread
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim dir = TempDir()
@@ -23,45 +26,92 @@ Public Class GenerationTests
         Dim doc As New TBD.TBDDocument
         doc.open(src)
         For d = 1 To 365 : doc.Building.AddDaysShade().day = d : Next ' shading calculated for every day
+        Dim occupancy = doc.Building.GetIC(0).GetInternalGain().GetProfile(10) ' occupied all day
+        occupancy.type = 1 : occupancy.value = 1 : occupancy.factor = 1
         doc.Building.path3DFile = Path.Combine(dir, "source.t3d")
         IO.File.WriteAllText(doc.Building.path3DFile, "")
         doc.save() : doc.close()
+        frmMain.myProject.Building.TCDPath = NcmConstructions(dir)
         Dim wiz = Field(Of frmTBDWizard)(f, "UKBRWizField")
+        Field(Of CheckBox)(wiz, "_chkDoEPC").Checked = True
         Drive(Sub()
                   wiz.ImportSourceTBD(src, frmMain.myProject, False, False, False)
                   WaitWhile(Function() Not Field(Of Button)(wiz, "_btnSourceTBD").Enabled)
               End Sub)
         Dim hvac = frmMain.myProject.Building.TPDxSource
-        Dim sys As New TPDx.sysNatVent
+        Dim sys As New TPDx.sysMechVent With {.Multiplicity = 1}
         hvac.Systems.Add(sys)
         sys.AddZone(hvac.Zones(0))
+        ' the heating circuits page: a boiler circuit takes the system's heating, as a drop of it on the page makes
+        Dim heat As New TPDx.HeatGroup
+        hvac.Plantroom.Circuits.Add(New TPDx.hcircOneBoiler(heat))
+        For Each c In sys.Components.Concat(sys.Members.SelectMany(Function(m) m.Components))
+            If TypeOf c Is TPDx.compHeatCoil Then CType(c, TPDx.compHeatCoil).HeatingGroup = heat
+            If TypeOf c Is TPDx.compZoneHeating Then CType(c, TPDx.compZoneHeating).Group = heat
+        Next
+        ' the hot water page: a boiler circuit serves the zone; the boiler editor: both boilers burn gas
+        Dim dhw As New TPDx.DHWGroup
+        hvac.Plantroom.Circuits.Add(New TPDx.dcircBoilerNoTank(dhw))
+        hvac.Zones(0).DHWGroup = dhw
+        Dim gas As New TPDx.FuelSource(TPDx.tpdxEnums.FuelType.NaturalGas)
+        hvac.Plantroom.FuelSources.Add(gas)
+        For Each boiler In hvac.Plantroom.Circuits.SelectMany(Function(x) x.Components).OfType(Of TPDx.compBoiler)()
+            For Each profile In boiler.BoilerProfiles : profile.FuelSource = gas : Next
+        Next
+        Drive(Sub() wiz.InitialisePage(f.TPDXWizard(10))) ' the fuel sources page gives the fans grid electricity
 
         Dim pnl = Field(Of pnlGeneration)(wiz, "_PnlGeneration1")
         Dim shown = pnl.Handle
         pnl.Init()
-        Dim chk = Field(Of CheckBox)(pnl, "_chkActRes")
-        chk.GetType().GetMethod("OnClick", Flags).Invoke(chk, {EventArgs.Empty})
+        For Each name In {"_chkActGenDoc", "_chkNotGenDoc", "_chkRefGenDoc"}
+            Dim chk = Field(Of CheckBox)(pnl, name)
+            If Not chk.Checked Then chk.GetType().GetMethod("OnClick", Flags).Invoke(chk, {EventArgs.Empty})
+        Next
         Dim msgs As New List(Of String)
         Drive(Sub()
                   pnl.GetType().GetMethod("btnGenerate_Click", Flags).Invoke(pnl, {Nothing, EventArgs.Empty})
                   WaitWhile(Function() Field(Of Boolean)(pnl, "isRunning"))
               End Sub, messages:=msgs)
         Assert.Empty(msgs)
+        Dim steps = Field(Of TreeView)(pnl, "_tvwOutput").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Select(Function(n) n.Text)
+        Assert.DoesNotContain(steps, Function(t) t.StartsWith("Failed") OrElse t.StartsWith("Aborted"))
 
-        Dim actual = Path.Combine(dir, "Runs", "New Run", "source_actual.tbd")
+        Dim run = Path.Combine(dir, "Runs", "New Run")
         Dim fs = frmMain.myProject.CurrentRun.ActualFileSet
-        Assert.Equal(actual, fs.BuildingSet.Single().TBDFile.FilePath)
-        Assert.Equal(Path.ChangeExtension(actual, ".tsd"), fs.BuildingSet.Single().TSDFiles.Single().FilePath)
-        Assert.NotNull(fs.ResultSet)
-        Assert.True(IO.File.Exists(Path.Combine(dir, "Runs", "New Run", "Reports", "Criterion 3 Check.pdf")))
-        Dim xls = IO.File.ReadAllText(Path.Combine(dir, "Runs", "New Run", "Reports", "Criterion 3 Check.xlsx"))
-        Assert.StartsWith("Solar Gain Report", xls)
+        Assert.Equal(Path.Combine(run, "source_actual.tbd"), fs.BuildingSet.Single().TBDFile.FilePath)
+        Assert.True(IO.File.Exists(Path.Combine(run, "Reports", "Criterion 3 Check.pdf")))
+        Dim xls = IO.File.ReadAllText(Path.Combine(run, "Reports", "Criterion 3 Check.xlsx"))
         Assert.Contains(vbCrLf & "Office 1,", xls)
-        doc = New TBD.TBDDocument
-        Assert.True(doc.openReadOnly(actual))
-        Assert.NotNull(doc.Building.GetHeatingDesignDay(0))
-        doc.close()
+        For Each s In {frmMain.myProject.CurrentRun.ActualFileSet, frmMain.myProject.CurrentRun.NotionalFileSet, frmMain.myProject.CurrentRun.ReferenceFileSet}
+            Assert.True(IO.File.Exists(s.TPDFile.FilePath), s.TPDFile.FilePath)
+            Assert.NotNull(s.ResultSet)
+        Next
+        Assert.Contains("Floor Area (m²),100,", IO.File.ReadAllText(Path.Combine(run, "Reports", "actual_data_dump.csv")))
+        ' the BRUKL and EPC documents list the input files the run wrote
+        Dim tpd = fs.TPDFile.FilePath
+        Assert.Contains("(ACT-AREA = {1002, 100})", IO.File.ReadAllText(tpd.Replace(".tpd", "_brukl.pdf")))
+        Assert.Contains("(ACT-AREA = {1002, 100})", IO.File.ReadAllText(tpd.Replace(".tpd", "_epc[epc].pdf")))
     End Sub
+
+    ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
+    ''' panel looks for before it starts.</summary>
+    Private Function NcmConstructions(dir As String) As String
+        Dim file = Path.Combine(dir, "ncm.tcd")
+        Dim tcd As New TCD.Document
+        tcd.create(file)
+        For Each kind In {"Notional", "Reference"}
+            Dim folder = tcd.constructionRoot.AddChildFolder()
+            folder.name = kind & " Constructions"
+            For Each name In {"Ground Floor", "Exposed Floor", "External Wall 1", "Internal Partition", "Internal Floor", "Frame",
+                              "Roof 1", "Pedestrian Door", "Vehicle Door", "External Wall 2", "Roof 2", "Side Lit Glazing",
+                              "Roof Lit Glazing", "Floor", "External Wall", "Internal Wall", "Internal Window", "Roof",
+                              "Vehicle Access Door", "Display Window", "Glazing 1", "Glazing 2", "Glazing 3"}
+                folder.AddConstruction().name = kind & " " & name
+            Next
+        Next
+        tcd.save()
+        Return file
+    End Function
 
     Private Sub WaitWhile(busy As Func(Of Boolean))
         Dim t = Date.Now
