@@ -33,8 +33,8 @@ Public Class ComplianceTests
         p.CloseProject()
     End Sub
 
-    ''' <summary>004's finalise step: CreateBRUKL writes the BRUKL input next to the TPD and the ini naming it;
-    ''' brukl.exe (an outside Windows program) is not here, which the run reports.</summary>
+    ''' <summary>004's finalise step: CreateBRUKL writes the BRUKL input next to the TPD and the ini naming it, and
+    ''' runs brukl.exe (its plain stand-in here), whose document it then finds.</summary>
     <Fact>
     Public Sub CreateBRUKL_WritesTheInputAndIni()
         Dim dir As String = Nothing
@@ -49,12 +49,14 @@ Public Class ComplianceTests
         Assert.Contains("""CHECK5"" = CHECK5", inp)
         Dim ini = File.ReadAllLines(Path.Combine(dir, "BRUKL.ini"))
         Assert.Equal(fs.BRUKLIMPFile.FilePath, ini(1))
-        Assert.Equal({"Error: BRUKL not found, cannot proceed."}, msgs.Select(Function(m) m.Trim()).ToArray())
+        NoMessages(msgs)
+        Assert.Equal(fs.BRUKLIMPFile.FilePath.Replace(".inp", ".pdf"), fs.ResultSet.BRUKLPDF.FilePath)
+        Assert.True(File.Exists(fs.ResultSet.BRUKLPDF.FilePath))
         p.CloseProject()
     End Sub
 
-    ''' <summary>004's finalise step: CreateEPC writes the EPC input (*_epc.inp); running EPCgen.exe (an outside
-    ''' Windows program, not here) then fails.</summary>
+    ''' <summary>004's finalise step: CreateEPC writes the EPC input (*_epc.inp) and runs EPCgen.exe (its plain
+    ''' stand-in here), which writes the certificate.</summary>
     <Fact>
     Public Sub CreateEPC_WritesTheEpcInput()
         Dim dir As String = Nothing
@@ -66,9 +68,9 @@ Public Class ComplianceTests
                                  failure = Record.Exception(Sub() p.CreateEPC(fs))
                              End Sub)
         NoMessages(msgs)
-        Assert.IsType(Of FileNotFoundException)(failure)
-        Assert.True(File.Exists(fs.EPCIMPFile.FilePath))
+        Assert.Null(failure)
         Assert.EndsWith("_epc.inp", fs.EPCIMPFile.FilePath)
+        Assert.True(File.Exists(fs.ResultSet.EPCPDF.FilePath))
         p.CloseProject()
     End Sub
 End Class
