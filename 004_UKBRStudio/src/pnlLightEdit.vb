@@ -94,8 +94,8 @@ Public Class pnlLightEdit
 
         'Set up the comboboxes
         cmbAPD.Items.Clear()
-        cmbAPD.Items.Add(New ComboItem(APDType.manual, APDToString(APDType.manual)))
-        cmbAPD.Items.Add(New ComboItem(APDType.automatic, APDToString(APDType.automatic)))
+        cmbAPD.Items.Add(New ComboItem(APDType.None, APDToString(APDType.None)))
+        cmbAPD.Items.Add(New ComboItem(APDType.AutoOn_AutoOff, APDToString(APDType.AutoOn_AutoOff)))
         cmbAPD.Items.Add(New ComboItem(APDType.walkthrough, APDToString(APDType.walkthrough)))
         cmbAPD.Items.Add(New ComboItem(APDType.doorentry, APDToString(APDType.doorentry)))
         cmbAPD.Items.Add(New ComboItem(APDType.entryexit, APDToString(APDType.entryexit)))

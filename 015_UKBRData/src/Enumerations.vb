@@ -237,8 +237,6 @@ Public Enum APDType
     ArchetypePrivate
     doorentry
     entryexit
-    manual
-    automatic
     walkthrough
 End Enum
 

@@ -140,3 +140,50 @@ Public Class ReImportCheckTests
         Assert.DoesNotContain(msgs, Function(m) m.Contains("has changed"))
     End Sub
 End Class
+
+Public Class LightingTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.CloseProject()
+        frmMain.myProject = Nothing
+    End Sub
+
+    ''' <summary>The lighting page on an imported zone: the editor shows the zone's presence detection as the import
+    ''' set it, Apply stores the lamp type picked, and Edit/Undo and Edit/Redo take the change back and again.</summary>
+    <Fact>
+    Public Sub Lighting_ApplyUndoRedo()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(NewSourceTbd(dir), False, w))
+        Dim zone = frmMain.myProject.Building.SourceSets(0).Zones(0)
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Dim shown = pages.Handle
+        Dim msgs As New List(Of String)
+        Drive(Sub()
+                  pages.SelectedItems.Clear()
+                  pages.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Lighting Control").Selected = True
+              End Sub, messages:=msgs)
+        Dim wiz = Field(Of Object)(f, "UKBRWizField")
+        Dim filter = Field(Of ComboBox)(wiz, "_cmbZGTFilter")
+        filter.SelectedIndex = filter.Items.Cast(Of Object)().ToList().FindIndex(Function(x) x.EnumValue = -1) ' all zones
+        Dim tree = Field(Of EDSL.Controls.Tree.TreeViewAdv)(wiz, "_tvaLighting")
+        Drive(Sub() tree.SelectedNode = tree.AllNodes.First(Function(n) n.Tag.GetType().Name = "LightingZoneNode"), messages:=msgs)
+        Assert.Empty(msgs)
+        Dim pnl = Field(Of UKBRStudio.pnlLightEdit)(wiz, "pnlLighting")
+        Assert.Equal(CInt(APDType.None), Field(Of ComboBox)(pnl, "_cmbAPD").SelectedItem.EnumValue)
+        Dim lamps = Field(Of ComboBox)(pnl, "_cmbLampType")
+        Dim before = zone.LampType
+        lamps.SelectedIndex = lamps.Items.Cast(Of Object)().ToList().FindIndex(Function(x) TypeOf x IsNot String AndAlso x.EnumValue <> CInt(before))
+        Dim picked As ZoneLampType = lamps.SelectedItem.EnumValue
+        Drive(pnl, "cmdChanges_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        Assert.Empty(msgs)
+        Assert.Equal(picked, zone.LampType)
+
+        Drive(f, "EditUndoToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        Assert.Equal(before, zone.LampType)
+        Drive(f, "EditRedoToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        Assert.Equal(picked, zone.LampType)
+    End Sub
+End Class
