@@ -1302,6 +1302,9 @@ Partial Public Class frmMain
                         ToolStripMenuItem3.Visible = False
                         ClearRunsToolStripMenuItem.Visible = False
                         DeleteToolStripMenuItem.Visible = False
+                        ExportAllToPdfToolStripMenuItem.Visible = True
+                        ExportAllToExcelToolStripMenuItem.Visible = True
+                        ContextMenuStrip1.Show(New System.Drawing.Point(Cursor.Position.X, Cursor.Position.Y))
                     End If
 
                 Else

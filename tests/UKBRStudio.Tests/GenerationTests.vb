@@ -18,9 +18,78 @@ Public Class GenerationTests
     ''' document and the EPC documents are written.</summary>
     <Fact>
     Public Sub Generate_AllBuildings_TbdTpdBruklEpc_InNewRun()
+        Dim dir = TempDir()
+        Dim pnl = GenerateAll(dir)
+        Dim steps = Field(Of TreeView)(pnl, "_tvwOutput").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Select(Function(n) n.Text)
+        Assert.DoesNotContain(steps, Function(t) t.StartsWith("Failed") OrElse t.StartsWith("Aborted"))
+
+        Dim run = Path.Combine(dir, "Runs", "New Run")
+        Dim fs = frmMain.myProject.CurrentRun.ActualFileSet
+        Assert.Equal(Path.Combine(run, "source_actual.tbd"), fs.BuildingSet.Single().TBDFile.FilePath)
+        Assert.True(IO.File.Exists(Path.Combine(run, "Reports", "Criterion 3 Check.pdf")))
+        Dim xls = IO.File.ReadAllText(Path.Combine(run, "Reports", "Criterion 3 Check.xlsx"))
+        Assert.Contains(vbCrLf & "Office 1,", xls)
+        For Each s In {frmMain.myProject.CurrentRun.ActualFileSet, frmMain.myProject.CurrentRun.NotionalFileSet, frmMain.myProject.CurrentRun.ReferenceFileSet}
+            Assert.True(IO.File.Exists(s.TPDFile.FilePath), s.TPDFile.FilePath)
+            Assert.NotNull(s.ResultSet)
+        Next
+        Assert.Contains("Floor Area (m²),100,", IO.File.ReadAllText(Path.Combine(run, "Reports", "actual_data_dump.csv")))
+        ' the BRUKL and EPC documents list the input files the run wrote
+        Dim tpd = fs.TPDFile.FilePath
+        Assert.Contains("(ACT-AREA = {1002, 100})", IO.File.ReadAllText(tpd.Replace(".tpd", "_brukl.pdf")))
+        Assert.Contains("(ACT-AREA = {1002, 100})", IO.File.ReadAllText(tpd.Replace(".tpd", "_epc[epc].pdf")))
+    End Sub
+
+    ''' <summary>After a run, Export all to pdf on the run's "Actual Building Reports" folder (its context menu in the
+    ''' file tree) writes each of its reports into the run's Reports folder, with the figures of the run.</summary>
+    <Fact>
+    Public Sub ExportAll_WritesTheFolderReports()
+        Dim dir = TempDir()
+        GenerateAll(dir)
+        Dim f = MainForm()
+        Dim files = Field(Of EDSL.Controls.Tree.TreeViewAdv)(f, "_tvwFiles")
+        Dim folder = files.AllNodes.First(Function(n) CType(n.Tag, EDSL.Controls.Tree.Node).Text = "Actual Building Reports")
+        files.SelectedNode = folder
+        f.GetType().GetMethod("ShowContextMenu", Flags).Invoke(f, {folder})
+        Dim menu = Field(Of ToolStripMenuItem)(f, "_ExportAllToPdfToolStripMenuItem")
+        Assert.True(menu.Visible)
+        Field(Of ContextMenuStrip)(f, "_ContextMenuStrip1").Close()
+        menu.PerformClick()
+
+        Dim reports = Path.Combine(dir, "Runs", "New Run", "Reports")
+        Dim written = Directory.GetFiles(reports, "Actual Building Reports - *.pdf").Select(Function(x) Path.GetFileName(x)).ToList()
+        Assert.Equal(CType(folder.Tag, EDSL.Controls.Tree.Node).Nodes.Count, written.Count)
+        Dim consumption = IO.File.ReadAllText(Path.Combine(reports, "Actual Building Reports - Annual Consumption.pdf"))
+        Assert.Contains("(Actual Annual Consumption Report)", consumption)
+        Assert.Contains("( | 100 | ", consumption) ' the zone's area
+    End Sub
+
+    ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
+    ''' panel looks for before it starts.</summary>
+    Private Function NcmConstructions(dir As String) As String
+        Dim file = Path.Combine(dir, "ncm.tcd")
+        Dim tcd As New TCD.Document
+        tcd.create(file)
+        For Each kind In {"Notional", "Reference"}
+            Dim folder = tcd.constructionRoot.AddChildFolder()
+            folder.name = kind & " Constructions"
+            For Each name In {"Ground Floor", "Exposed Floor", "External Wall 1", "Internal Partition", "Internal Floor", "Frame",
+                              "Roof 1", "Pedestrian Door", "Vehicle Door", "External Wall 2", "Roof 2", "Side Lit Glazing",
+                              "Roof Lit Glazing", "Floor", "External Wall", "Internal Wall", "Internal Window", "Roof",
+                              "Vehicle Access Door", "Display Window", "Glazing 1", "Glazing 2", "Glazing 3"}
+                folder.AddConstruction().name = kind & " " & name
+            Next
+        Next
+        tcd.save()
+        Return file
+    End Function
+
+    ''' <summary>A new project (File/New) in dir with a source TBD imported, EPC ticked on page 1, the user's NCM
+    ''' constructions database, a heated mechanically ventilated system for its zone with boiler heating and hot
+    ''' water, and the Actual, Notional and Reference documents generated from the panel's Generate button.</summary>
+    Private Function GenerateAll(dir As String) As pnlGeneration
         ' the workers report back on this thread, as on the program's UI thread
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        Dim dir = TempDir()
         Dim f = NewProject(dir)
         Dim src = NewSourceTbd(dir)
         Dim doc As New TBD.TBDDocument
@@ -33,11 +102,12 @@ Public Class GenerationTests
         doc.save() : doc.close()
         frmMain.myProject.Building.TCDPath = NcmConstructions(dir)
         Dim wiz = Field(Of frmTBDWizard)(f, "UKBRWizField")
-        Field(Of CheckBox)(wiz, "_chkDoEPC").Checked = True
         Drive(Sub()
                   wiz.ImportSourceTBD(src, frmMain.myProject, False, False, False)
                   WaitWhile(Function() Not Field(Of Button)(wiz, "_btnSourceTBD").Enabled)
               End Sub)
+        Drive(Sub() wiz.InitialisePage(f.UKBRWizard.Pages(1))) ' page 2 shows the project's options; EPC is ticked there
+        Field(Of CheckBox)(wiz, "_chkDoEPC").Checked = True
         Dim hvac = frmMain.myProject.Building.TPDxSource
         Dim sys As New TPDx.sysMechVent With {.Multiplicity = 1}
         hvac.Systems.Add(sys)
@@ -73,44 +143,7 @@ Public Class GenerationTests
                   WaitWhile(Function() Field(Of Boolean)(pnl, "isRunning"))
               End Sub, messages:=msgs)
         Assert.Empty(msgs)
-        Dim steps = Field(Of TreeView)(pnl, "_tvwOutput").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Select(Function(n) n.Text)
-        Assert.DoesNotContain(steps, Function(t) t.StartsWith("Failed") OrElse t.StartsWith("Aborted"))
-
-        Dim run = Path.Combine(dir, "Runs", "New Run")
-        Dim fs = frmMain.myProject.CurrentRun.ActualFileSet
-        Assert.Equal(Path.Combine(run, "source_actual.tbd"), fs.BuildingSet.Single().TBDFile.FilePath)
-        Assert.True(IO.File.Exists(Path.Combine(run, "Reports", "Criterion 3 Check.pdf")))
-        Dim xls = IO.File.ReadAllText(Path.Combine(run, "Reports", "Criterion 3 Check.xlsx"))
-        Assert.Contains(vbCrLf & "Office 1,", xls)
-        For Each s In {frmMain.myProject.CurrentRun.ActualFileSet, frmMain.myProject.CurrentRun.NotionalFileSet, frmMain.myProject.CurrentRun.ReferenceFileSet}
-            Assert.True(IO.File.Exists(s.TPDFile.FilePath), s.TPDFile.FilePath)
-            Assert.NotNull(s.ResultSet)
-        Next
-        Assert.Contains("Floor Area (m²),100,", IO.File.ReadAllText(Path.Combine(run, "Reports", "actual_data_dump.csv")))
-        ' the BRUKL and EPC documents list the input files the run wrote
-        Dim tpd = fs.TPDFile.FilePath
-        Assert.Contains("(ACT-AREA = {1002, 100})", IO.File.ReadAllText(tpd.Replace(".tpd", "_brukl.pdf")))
-        Assert.Contains("(ACT-AREA = {1002, 100})", IO.File.ReadAllText(tpd.Replace(".tpd", "_epc[epc].pdf")))
-    End Sub
-
-    ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
-    ''' panel looks for before it starts.</summary>
-    Private Function NcmConstructions(dir As String) As String
-        Dim file = Path.Combine(dir, "ncm.tcd")
-        Dim tcd As New TCD.Document
-        tcd.create(file)
-        For Each kind In {"Notional", "Reference"}
-            Dim folder = tcd.constructionRoot.AddChildFolder()
-            folder.name = kind & " Constructions"
-            For Each name In {"Ground Floor", "Exposed Floor", "External Wall 1", "Internal Partition", "Internal Floor", "Frame",
-                              "Roof 1", "Pedestrian Door", "Vehicle Door", "External Wall 2", "Roof 2", "Side Lit Glazing",
-                              "Roof Lit Glazing", "Floor", "External Wall", "Internal Wall", "Internal Window", "Roof",
-                              "Vehicle Access Door", "Display Window", "Glazing 1", "Glazing 2", "Glazing 3"}
-                folder.AddConstruction().name = kind & " " & name
-            Next
-        Next
-        tcd.save()
-        Return file
+        Return pnl
     End Function
 
     Private Sub WaitWhile(busy As Func(Of Boolean))
