@@ -29,6 +29,9 @@ namespace EDSL.Controls
 
         private static readonly Dictionary<IntPtr, WinMessageInterceptor> open = new Dictionary<IntPtr, WinMessageInterceptor>();
 
+        // the thread the window was made on, where its messages are handled (as a posted window message is)
+        private readonly System.Threading.SynchronizationContext context = System.Threading.SynchronizationContext.Current;
+
         public WinMessageInterceptor()
         {
             CreateHandle(new CreateParams { Caption = "" });
@@ -46,7 +49,10 @@ namespace EDSL.Controls
             lock (open) open.TryGetValue(handle, out target);
             if (target == null) return false;
             var m = Message.Create(handle, msg, wParam, lParam);
-            target.Receive(m);
+            if (target.context != null && System.Threading.SynchronizationContext.Current != target.context)
+                target.context.Post(_ => target.Receive(m), null);
+            else
+                target.Receive(m);
             return true;
         }
 
