@@ -110,7 +110,7 @@ Public Class pnlLightEdit
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.userdefined, ZoneLampTypeToString(ZoneLampType.userdefined)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.fli, ZoneLampTypeToString(ZoneLampType.fli)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.led, ZoneLampTypeToString(ZoneLampType.led)))
-        cmbLampType.Items.Add(New ComboItem(ZoneLampType.mh, ZoneLampTypeToString(ZoneLampType.mh)))
+        cmbLampType.Items.Add(New ComboItem(ZoneLampType.MetalHalide, ZoneLampTypeToString(ZoneLampType.MetalHalide)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.tfhf, ZoneLampTypeToString(ZoneLampType.tfhf)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.tfhf26, ZoneLampTypeToString(ZoneLampType.tfhf26)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.tfhfled, ZoneLampTypeToString(ZoneLampType.tfhfled)))

@@ -425,7 +425,7 @@ Partial Public Class pnlReports
                                                     sPriority = "Heating, DHW, Cooling"
                                             End Select
                                     End Select
-                                Case tpdxEnums.CircuitType.trigenCHPAbs
+                                Case tpdxEnums.CircuitType.HDC_CHP
                                     Dim heatCircuit As BaseCircuit = CType(circuit, trigenCHPAbs).HeatingCircuit
                                     Select Case heatCircuit.Type
                                         Case tpdxEnums.CircuitType.H_BoilerCHPPort
@@ -483,7 +483,7 @@ Partial Public Class pnlReports
                     Case tpdxEnums.CircuitType.C_OneChiller
                         Dim oneChiller As ccircOneChiller = CType(circuit, ccircOneChiller)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Cooling Group", "Distribution Efficiency", CType(oneChiller.CoolGroup, BaseGroup).DistributionEfficiencyConv))
-                    Case tpdxEnums.CircuitType.dcircBoilerNoTank
+                    Case tpdxEnums.CircuitType.D_OneBoiler
                         Dim dhwCircuit As dcircBoilerNoTank = CType(circuit, dcircBoilerNoTank)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(dhwCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.H_OneBoiler
@@ -516,7 +516,7 @@ Partial Public Class pnlReports
                         Dim chpCircuit As hdcircBoilerCHP = CType(circuit, hdcircBoilerCHP)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(chpCircuit.HeatingCircuit.HeatGroup, BaseGroup).DistributionEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(chpCircuit.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
-                    Case tpdxEnums.CircuitType.trigenCHPAbs
+                    Case tpdxEnums.CircuitType.HDC_CHP
                         Dim trigen As trigenCHPAbs = CType(circuit, trigenCHPAbs)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(trigen.HeatingCircuit, hcircBoilerCHPPort).HeatGroup, BaseGroup).DistributionEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Cooling Group", "Distribution Efficiency", CType(trigen.CoolingCircuit.CoolGroup, BaseGroup).DistributionEfficiencyConv))

@@ -290,18 +290,13 @@ Public Enum ZoneLampType
     FluorNoDetails
     JustAnotherAlternative
     Fluorescent
-    CompactFLT
     TungstenFLV
     TungstenGLS
     TungstenHalogen
-    HP
-    HPL
     InductionLampsLT
     LP
     OLED
-    LEDGeneral
     fli
-    mh
     tfhf
     tfhf26
     tfhfled

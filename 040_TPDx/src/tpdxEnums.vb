@@ -214,8 +214,6 @@ Public Module tpdxEnums
         thdcircVRF = 49
         thdcircVRFHRC = 50
         thdcircWaterBodyHP = 51
-        trigenCHPAbs = 52
-        dcircBoilerNoTank = 53
     End Enum
 
     Public Enum ComponentType
