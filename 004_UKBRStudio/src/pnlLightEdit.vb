@@ -94,8 +94,8 @@ Public Class pnlLightEdit
 
         'Set up the comboboxes
         cmbAPD.Items.Clear()
-        cmbAPD.Items.Add(New ComboItem(APDType.manual, APDToString(APDType.manual)))
-        cmbAPD.Items.Add(New ComboItem(APDType.automatic, APDToString(APDType.automatic)))
+        cmbAPD.Items.Add(New ComboItem(APDType.None, APDToString(APDType.None)))
+        cmbAPD.Items.Add(New ComboItem(APDType.AutoOn_AutoOff, APDToString(APDType.AutoOn_AutoOff)))
         cmbAPD.Items.Add(New ComboItem(APDType.walkthrough, APDToString(APDType.walkthrough)))
         cmbAPD.Items.Add(New ComboItem(APDType.doorentry, APDToString(APDType.doorentry)))
         cmbAPD.Items.Add(New ComboItem(APDType.entryexit, APDToString(APDType.entryexit)))
@@ -110,7 +110,7 @@ Public Class pnlLightEdit
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.userdefined, ZoneLampTypeToString(ZoneLampType.userdefined)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.fli, ZoneLampTypeToString(ZoneLampType.fli)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.led, ZoneLampTypeToString(ZoneLampType.led)))
-        cmbLampType.Items.Add(New ComboItem(ZoneLampType.mh, ZoneLampTypeToString(ZoneLampType.mh)))
+        cmbLampType.Items.Add(New ComboItem(ZoneLampType.MetalHalide, ZoneLampTypeToString(ZoneLampType.MetalHalide)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.tfhf, ZoneLampTypeToString(ZoneLampType.tfhf)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.tfhf26, ZoneLampTypeToString(ZoneLampType.tfhf26)))
         cmbLampType.Items.Add(New ComboItem(ZoneLampType.tfhfled, ZoneLampTypeToString(ZoneLampType.tfhfled)))

@@ -237,8 +237,6 @@ Public Enum APDType
     ArchetypePrivate
     doorentry
     entryexit
-    manual
-    automatic
     walkthrough
 End Enum
 
@@ -292,18 +290,13 @@ Public Enum ZoneLampType
     FluorNoDetails
     JustAnotherAlternative
     Fluorescent
-    CompactFLT
     TungstenFLV
     TungstenGLS
     TungstenHalogen
-    HP
-    HPL
     InductionLampsLT
     LP
     OLED
-    LEDGeneral
     fli
-    mh
     tfhf
     tfhf26
     tfhfled
