@@ -1112,6 +1112,9 @@ Public Class frmMain
                     ToolStripMenuItem3.Visible = False
                     ClearRunsToolStripMenuItem.Visible = False
                     DeleteToolStripMenuItem.Visible = False
+                    ExportAllToPdfToolStripMenuItem.Visible = True
+                    ExportAllToExcelToolStripMenuItem.Visible = True
+                    Me.ContextMenuStrip1.Show(New Point(Cursor.Position.X, Cursor.Position.Y))
 
                 Else
                     ' A single run can be copied. On the Runs folder below, Copy is disabled while

@@ -50,12 +50,12 @@ Public Class frmPdfExport
         rptGen = New pnlReports()
         ' Reports go in a Reports folder under the current run directory, created here when it
         ' does not yet exist.
-        If Not System.IO.Directory.Exists(proj.CurrentRun.RunDirectory & "\Reports") Then
-            System.IO.Directory.CreateDirectory(proj.CurrentRun.RunDirectory & "\Reports")
+        If Not System.IO.Directory.Exists(IO.Path.Combine(proj.CurrentRun.RunDirectory, "Reports")) Then
+            System.IO.Directory.CreateDirectory(IO.Path.Combine(proj.CurrentRun.RunDirectory, "Reports"))
         End If
         count = 0
         For Each nd As FileNode In nod.Nodes
-
+            If nd.ReportType <> 0 Then count += 1
         Next
 
         ' ProgressChanged assigns ProgressPercentage straight to Value, so reported values must
@@ -83,7 +83,22 @@ Public Class frmPdfExport
         Dim nod As Node = DirectCast(treeNode.Tag, Node)
         Dim gen As pnlReports = DirectCast(e.Argument, pnlReports)
         Dim cnt As Integer = count
+        Dim worker = CType(sender, System.ComponentModel.BackgroundWorker)
 
+        ' Each report of the node is written as "<folder> - <report>" so the building sets' reports of the same
+        ' name stay apart.
+        Dim done As Integer = 0
+        For Each nd As FileNode In nod.Nodes
+            If nd.ReportType = 0 Then Continue For
+            If worker.CancellationPending Then
+                e.Cancel = True
+                Exit Sub
+            End If
+            worker.ReportProgress(done, "Exporting " & nd.Text & " (" & (done + 1) & " of " & cnt & ")")
+            gen.Export(nd.BuildingType, nd.ReportType, nd.Tag, IO.Path.Combine(proj.CurrentRun.RunDirectory, "Reports", nod.Text & " - " & nd.Text), type)
+            done += 1
+        Next
+        worker.ReportProgress(done, "Done")
     End Sub
 
     ''' <summary>
