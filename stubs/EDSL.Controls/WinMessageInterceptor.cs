@@ -29,8 +29,10 @@ namespace EDSL.Controls
 
         private static readonly Dictionary<IntPtr, WinMessageInterceptor> open = new Dictionary<IntPtr, WinMessageInterceptor>();
 
-        // the thread the window was made on, where its messages are handled (as a posted window message is)
+        // the thread the window was made on, where a message sent from a thread without a window of its own is
+        // handled (as a posted window message is)
         private readonly System.Threading.SynchronizationContext context = System.Threading.SynchronizationContext.Current;
+        private readonly System.Threading.Thread thread = System.Threading.Thread.CurrentThread;
 
         public WinMessageInterceptor()
         {
@@ -49,7 +51,7 @@ namespace EDSL.Controls
             lock (open) open.TryGetValue(handle, out target);
             if (target == null) return false;
             var m = Message.Create(handle, msg, wParam, lParam);
-            if (target.context != null && System.Threading.SynchronizationContext.Current != target.context)
+            if (target.context != null && target.thread.IsAlive && System.Threading.SynchronizationContext.Current == null)
                 target.context.Post(_ => target.Receive(m), null);
             else
                 target.Receive(m);
