@@ -98,6 +98,7 @@ Public Class JobTests
         SaveProject(project, projectPath)
         Dim doc = MakeTpd(dir)
         doc.EnergyCentre.AddTSDData(tsdPath, oldTbd)
+        Dim filter As String = Nothing
         Dim messages = RunWizard(doc, doc.FilePath,
             Function(h)
                 Wizard(h).PerformNext()
@@ -105,6 +106,7 @@ Public Class JobTests
             End Function,
             Function(h)
                 Field(Of RadioButton)(h, "_radOld").Checked = True
+                filter = Dialog(h, "dlgTPDx").Filter
                 Dialog(h, "dlgTPDx").FileName = projectPath
                 Wizard(h).PerformNext()
                 Return True
@@ -114,6 +116,8 @@ Public Class JobTests
                 Wizard(h).PerformNext()
                 Return Wizard(h).PageIndex = 4
             End Function)
+        ' the open dialog's first filter lists the 2021 projects
+        Assert.Equal("*.tpdx2021", filter.Split("|"c)(1))
         ' asked to keep the TSD, told the TBD is missing (then the file dialog in the project folder)
         Assert.Equal(2, messages.Count)
         Dim reopened As Model = Nothing
