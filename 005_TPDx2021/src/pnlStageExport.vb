@@ -291,9 +291,10 @@ Public Class pnlStageExport
                     Case 1000, 1002, 1003, 1004
                         'Do Nothing
                     Case 1005
-                        Call ItemDone()
-                    Case 1006
                         'Do Nothing
+                    Case 1006
+                        ' The host's document is saved once MSG_COMPLETE arrives; -1 is an abort.
+                        If lParam.ToInt64 = 0 Then Call ItemDone()
                     Case 1001, 1007, 1008, 1009, 1010, 1011, 1012, 1013, 1014, 1015
                         Call ItemDone()
 

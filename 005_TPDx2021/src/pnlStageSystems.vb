@@ -1,4 +1,4 @@
-Imports System.Collections.ObjectModel
+﻿Imports System.Collections.ObjectModel
 Imports System.Text
 Imports EDSL.Controls.Tree
 
@@ -54,11 +54,8 @@ Public Class pnlStageSystems
         Me.sysModel.Nodes.Clear()
 
         For Each sys In TheProject.Systems
-            ' Occupied-and-unheated systems get no tree node, so they can't be selected or retyped
-            ' here. A system switched to sysOccupiedUnheated from the menu keeps its node until
-            ' the next PopulateTree, and is filtered out then if its Type is
-            ' sysOccupiedAndUnheated. ValidatePage still checks these systems.
-            If sys.Type <> tpdxEnums.SystemType.sysOccupiedAndUnheated Then
+            ' Systems still of type sysUnassigned get no tree node. ValidatePage still checks them.
+            If sys.Type <> tpdxEnums.SystemType.sysUnassigned Then
 
                 ' System nodes carry the HVACSystem object itself as Tag.
                 Dim sysNode As New SystemNode(sys.Name, sys.TypeStr, True, sys, Me.imgs.Images("system"))
@@ -83,8 +80,7 @@ Public Class pnlStageSystems
         Next
 
         ' Selects the first system node. This needs at least one shown system; an empty project,
-        ' or one with only occupied-and-unheated systems, leaves Children(0) with nothing to
-        ' return.
+        ' or one with only unassigned systems, leaves Children(0) with nothing to return.
         Me.tvwSystems.SelectedNode = Me.tvwSystems.Root.Children(0)
 
     End Sub

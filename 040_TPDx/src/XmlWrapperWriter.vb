@@ -161,7 +161,9 @@
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Overrides Sub Serialise(Of T As {New, IXmlSerialise})(ByVal name As String, ByRef val As T)
-        ' val must not be Nothing; a nested object gets its own child element.
+        ' Nothing is written as no node, which the reader loads back as Nothing; a nested object gets its own child
+        ' element.
+        If val Is Nothing Then Exit Sub
         Dim node As System.Xml.XmlNode = Add(_node, name)
         val.Serialise(New XmlWrapperWriter(_doc, node))
     End Sub

@@ -252,8 +252,10 @@ Public Class pnlStageExport
           Case &H3E8  ' %LPARAM_TC_ACTION_IMPORT_STA Start Conversion
             ' Can be repeated for more than one TSD
 
-          Case &H3ED  ' %LPARAM_TC_ACTION_OPEN_DB_SUC Success
-            Call ItemDone()
+          Case &H3ED  ' MSG_SAVING: the document is still being saved
+
+          Case &H3EE  ' MSG_COMPLETE: saved; lParam -1 is an abort
+            If lParam = 0 Then Call ItemDone()
 
           ' Each of these action codes completes exactly one tree node, in order.
           Case &H3E9, &H3EF, &H3F0, &H3F1, &H3F2, &H3F3, &H3F4, &H3F5, &H3F6, &H3F7

@@ -15,6 +15,8 @@ Public Class ExportTests
         sys.AddZone(office)
         office.System = sys
         TheProject.TSDs.Add(Path.Combine(dir, "results.tsd"))
+        ' a plant group as generation leaves it: no regulations object
+        TheProject.Plantroom.ElectricGroups.Add(New ElecGroup() With {.Name = "Lighting"})
         SaveProject()
         CloseProject()
         Dim before = File.ReadAllBytes(tpdxPath)
@@ -32,6 +34,7 @@ Public Class ExportTests
             Assert.Equal({"TPDx.sysNatVent", "Natural"}, {system.Attribute("__TYPE__").Value, system.Attribute("Name").Value})
             Assert.Null(system.Element("RegulationObject"))
             Assert.Equal(Path.Combine(dir, "results.tsd"), project.Element("TSDses").Element("TSDse").Value)
+            Assert.Null(project.Element("Plantroom").Element("ElecGroups").Element("ElecGroup").Element("RegulationsObject"))
         End Using
     End Sub
 End Class

@@ -39,16 +39,6 @@ Public Class GenerationTests
                   End Select
                   Return False
               End Function, messages)
-        ' the wizard closes on the "saving" message: the creation object's worker saves after it
-        Dim creation = GetField(host.PnlStage31, "tpdxGenObject")
-        If creation IsNot Nothing Then
-            Dim worker = CType(GetField(creation, "__genThread"), ComponentModel.BackgroundWorker)
-            Dim waited = DateTime.Now
-            While worker.IsBusy AndAlso (DateTime.Now - waited).TotalSeconds < 30
-                Application.DoEvents()
-                Threading.Thread.Sleep(50)
-            End While
-        End If
         Return (pages, messages)
     End Function
 

@@ -59,8 +59,30 @@ Public Class JobTests
         Dim tsdPath = MakeTsd(dir)
         Dim doc = MakeTpd(dir)
         Dim steps = NewProjectSteps(tsdPath)
+        ' zones page: the office dropped on the systems tree's empty space makes an occupied-and-unheated system; the
+        ' systems page lists it and retypes it as natural ventilation with zone heating
+        steps.Add(Function(h)
+                      Wizard(h).PerformNext()
+                      Return Wizard(h).PageIndex = 4
+                  End Function)
+        steps.Add(Function(h)
+                      Dim zones = Field(Of pnlStageZones)(h, "_PnlStage11")
+                      Dim zoneTree = Field(Of EDSL.Controls.Tree.TreeViewAdv)(zones, "_tvwZones")
+                      zoneTree.ExpandAll()
+                      Dim row = zoneTree.AllNodes.First(Function(n) TypeOf CallByName(n.Tag, "Tag", CallType.Get) Is Zone AndAlso CStr(CallByName(n.Tag, "Name", CallType.Get)) = "Office")
+                      Dim dragged As Object = Activator.CreateInstance(GetType(Collections.ObjectModel.Collection(Of )).MakeGenericType(row.Tag.GetType()))
+                      dragged.Add(row.Tag)
+                      Dim args As New DragEventArgs(New DataObject(dragged), 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy)
+                      GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Field(Of Control)(zones, "_tvwSystems"), {args})
+                      Wizard(h).PerformNext()
+                      Return Wizard(h).PageIndex = 5
+                  End Function)
+        steps.Add(Function(h)
+                      Field(Of ToolStripMenuItem)(Field(Of pnlStageSystems)(h, "_PnlStage21"), "_ToolStripMenuItem11").PerformClick()
+                      Return True
+                  End Function)
         ' Next through every page to the export page (one press a tick), then Generate; the wizard closes itself
-        ' on the last progress message
+        ' once the document is saved (MSG_COMPLETE), and the host saves it after
         steps.Add(Function(h)
                       Wizard(h).PerformNext()
                       Return Wizard(h).PageIndex = 12
@@ -71,10 +93,12 @@ Public Class JobTests
                   End Function)
         steps.Add(Function(h) False)
         Dim messages = RunWizard(doc, doc.FilePath, steps.ToArray())
+        doc.Save()
         Assert.True(messages.Count = 0, String.Join(" | ", messages))
         Dim tpd As New TPD.TPDDocClass()
         Assert.True(tpd.Open(Path.Combine(dir, "b.tpd")))
         Assert.Equal(1, tpd.EnergyCentre.GetPlantRoomCount())
+        Assert.True(tpd.EnergyCentre.GetPlantRoom(1).GetSystemCount() > 0)
         Dim results = tpd.EnergyCentre.GetTSDData(1)
         Assert.Equal(tsdPath, results.TSDPath)
         Assert.Equal(2, results.GetZoneLoadCount())

@@ -9,7 +9,7 @@ Module TestData
         Return d
     End Function
 
-    ''' <summary>A building (two zones, a heating and a cooling design day) and its results file b.tsd; returns the TSD path.</summary>
+    ''' <summary>A building (two zones, the office in group "Floor 1", a heating and a cooling design day) and its results file b.tsd; returns the TSD path.</summary>
     Function MakeTsd(dir As String) As String
         Dim tbdPath = Path.Combine(dir, "b.tbd")
         Dim tbd As New TBD.TBDDocument()
@@ -25,6 +25,9 @@ Module TestData
             z.volume = 60
             tsd.SimulationData.GetBuildingData().AddZoneData(zoneName, z.GUID, 20)
         Next
+        Dim floor = tbd.Building.AddZoneGroup()
+        floor.name = "Floor 1"
+        floor.InsertZone(tbd.Building.GetZone(0))
         tbd.Building.AddHeatingDesignDay().name = "Winter"
         tbd.Building.AddCoolingDesignDay().name = "Summer"
         tbd.save()
