@@ -177,7 +177,7 @@ Partial Public Class pnlGeneration
 
                 Dim nSet As Run = New Run(ws)
 
-                Dim tName As String = TbdRoot & "Runs\" & CloneName
+                Dim tName As String = TbdRoot & "Runs" & IO.Path.DirectorySeparatorChar & CloneName
                 If Not IO.Directory.Exists(TbdRoot & "Runs") Then IO.Directory.CreateDirectory(TbdRoot & "Runs")
                 If IO.Directory.Exists(tName) Then
                     prepThread.ReportProgress(1)
