@@ -16,32 +16,24 @@ Public Class NotionalHVACAirSide
         ' NullReferenceException.
         Dim theNotionalSystem As HVACSystem = Nothing
         Select Case actualSystemType
-            Case tpdxEnums.SystemType.Unconditioned
+            Case tpdxEnums.SystemType.sysOccupiedAndUnheated
                 theNotionalSystem = New sysOccupiedUnheated(notModel) 'for heating only zones with unconditoned areas (used for sprinklerpump room type zones)
-            Case tpdxEnums.SystemType.naturalVentilation
+            Case tpdxEnums.SystemType.sysNatVent
                 theNotionalSystem = New sysNatVent(notModel) 'for nat vent zones
-            ' Both minimum-ventilation variants, with or without heat recovery, get the same
-            ' mechanical ventilation system.
-            Case tpdxEnums.SystemType.minimumVentilationRate,
-                 tpdxEnums.SystemType.minimumVentilationRateWithHeatRecovery_Enthalpy
+            Case tpdxEnums.SystemType.sysMechVent
                 theNotionalSystem = New sysMechVent(notModel)
 
             'tpd has no effect on the system creation
-            Case tpdxEnums.SystemType.FanCoilsWithCentralPlant,
-                tpdxEnums.SystemType.UnitHeatersWithCentralPlant,
-                tpdxEnums.SystemType.NaturalConvectorsWithCentralPlant,
-                tpdxEnums.SystemType.AirHandlingUnitWithPerimeterReheat,
-                tpdxEnums.SystemType.WaterLoopHeatPumpsWithCentralPlant,
-                tpdxEnums.SystemType.MultizoneAirHandlingUnits,
-                tpdxEnums.SystemType.MultipleFanCoilsWithCentralPlant,
-                tpdxEnums.SystemType.MultiLevelMultipleFanCoilsWithCentralPlant,
-                tpdxEnums.SystemType.FanCoilsWithDistributedHotWaterHeating,
-                tpdxEnums.SystemType.FanCoilsWithLocalWaterChilling
+            Case tpdxEnums.SystemType.sysFancoil,
+                tpdxEnums.SystemType.sysCAVReheat,
+                tpdxEnums.SystemType.sysVRF,
+                tpdxEnums.SystemType.sysVAV,
+                tpdxEnums.SystemType.sysFancoilGrp
                 ' All these central-plant and fan coil types share one notional fan coil system.
                 theNotionalSystem = New sysFancoil(notModel)
-            Case tpdxEnums.SystemType.HeatingOnly
+            Case tpdxEnums.SystemType.sysFancoilHeatingOnly
                 theNotionalSystem = New sysFancoilHeatingOnly(notModel)
-            Case tpdxEnums.SystemType.sysMixedModeVentilationAndMechanicalCooling
+            Case tpdxEnums.SystemType.sysMixedMode
                 theNotionalSystem = New sysMixedMode(notModel)
             Case tpdxEnums.SystemType.sysExtractOnly
                 theNotionalSystem = New sysExtractOnly(notModel)

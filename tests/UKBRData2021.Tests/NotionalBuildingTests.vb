@@ -62,4 +62,12 @@ Public Class NotionalBuildingTests
         Assert.Null(pv(CountryType.England, 100))
         Assert.Null(pv(CountryType.Scotland, 100))
     End Sub
+    <Fact>
+    Public Sub NotionalAirSideSystemFollowsTheActualSystemsType()
+        Dim notional = New Model()
+        Dim airSide = NotionalFactory.CreateNotionalBuilding(CountryType.England).HVACAirSide
+        Assert.IsType(Of sysOccupiedUnheated)(airSide.GenerateNotionalAirSideSystem(New sysOccupiedUnheated(New Model()).Type, notional, False, 1))
+        Assert.IsType(Of sysFancoil)(airSide.GenerateNotionalAirSideSystem(New sysVAV(New Model()).Type, notional, False, 1))
+        Assert.Equal("Notional", airSide.GenerateNotionalAirSideSystem(New sysNatVent(New Model()).Type, notional, False, 2).Name)
+    End Sub
 End Class
