@@ -79,4 +79,12 @@ Public Class ProjectPathTests
         Assert.Equal(Path.Combine(moved, "runs", "run1"), opened.CurrentRun.RunDirectory)
         opened.CloseProject()
     End Sub
+    <Fact>
+    Public Sub HeatingHoursTableHoldsARowForEveryKnownActivity()
+        Dim p As New Project
+        For id = 1000 To 1316
+            If p.ActivityLookupv4_1d(id) Is Nothing Then Continue For
+            Assert.True(p.Sys_Heat_T_HoursLookupv4_1d(id) IsNot Nothing, CStr(id))
+        Next
+    End Sub
 End Class

@@ -70,4 +70,13 @@ Public Class NotionalBuildingTests
         Assert.IsType(Of sysFancoil)(airSide.GenerateNotionalAirSideSystem(New sysVAV(New Model()).Type, notional, False, 1))
         Assert.Equal("Notional", airSide.GenerateNotionalAirSideSystem(New sysNatVent(New Model()).Type, notional, False, 2).Name)
     End Sub
+    <Fact>
+    Public Sub NCMTablesHoldARowForEveryKnownActivity()
+        For id = 1000 To 1320
+            If Project.ActivityLookupv2021(id) Is Nothing Then Continue For
+            Assert.True(Project.Sys_Heat_T_HoursLookupv2021(id) IsNot Nothing, CStr(id))
+            Assert.False(Project.HWS_DemandLookupv2021(id).IsHighDHWDemand())
+        Next
+        Assert.Null(Project.HWS_DemandLookupv2021(1011))
+    End Sub
 End Class
