@@ -24,7 +24,7 @@ Partial Public Class Building
     ''' </summary>
     Public Property DEPRECATED_AirPerm() As Double = -9999
     Public Property DEPRECATED_CIBSEBuildType() As CIBSEBuildingUseType = -9999
-    Public Property DEPRECATED_CIBSEBuildSize() As CIBSEBuildingSizeType = -9999
+    Public Property DEPRECATED_CIBSEBuildSize() As CIBSEBuildingSizeType = 9999
     Public Property WeatherFile As WeatherFile
     ''' <summary>
     ''' The path lives in the current user's registry, not in the building file, so every building

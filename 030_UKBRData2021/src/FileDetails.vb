@@ -34,12 +34,10 @@ Public Class FileDetails
 
     Private FilePathField As String
     ''' <summary>
-    ''' Both paths are lowercased, so the result is always lowercase. Example: "C:\Proj\Runs\A.tsd"
-    ''' against "C:\Proj\" gives ".\runs\a.tsd".
+    ''' The paths keep their case (a lower-cased path names another folder on a case-sensitive file
+    ''' system). Example: "C:\Proj\Runs\A.tsd" against "C:\Proj\" gives ".\Runs\A.tsd".
     ''' </summary>
     Public Shared Function GetRelativePath(FullPath As String, BasePath As String) As String
-        FullPath = FullPath.ToLower
-        BasePath = BasePath.ToLower
         If BasePath.EndsWith(Path.DirectorySeparatorChar) Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
         If FullPath.EndsWith(Path.DirectorySeparatorChar) Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
         If FullPath.IndexOf(BasePath) > -1 Then

@@ -891,6 +891,7 @@ Public Class generationObject
     Private Const GWL_WNDPROC As Int32 = (-4)
 
     Private IsHooked As Boolean = False
+    Private interceptor As EDSL.Controls.WinMessageInterceptor
     Private lpPrevWndProc As IntPtr
     Private gHW As IntPtr
     ''' <summary>
@@ -1293,17 +1294,14 @@ Public Class generationObject
     Public Function Hook() As WindowProcDelegate
         msgCtrl = New System.Windows.Forms.Form
 
-        ' Reading Handle creates the hidden window. gHW is zero until this runs, and it is the
-        ' handle given to the TBD, TPD and TPDx engines as the window to notify, so their progress
-        ' messages reach WindowProc through it.
-        gHW = msgCtrl.Handle
+        ' gHW is the handle given to the TBD, TPD and TPDx engines as the window to notify; their
+        ' progress messages reach WindowProc through a managed message window (no user32 hook).
+        interceptor = New EDSL.Controls.WinMessageInterceptor
+        gHW = interceptor.Handle
         If IsHooked Then
             Console.WriteLine("Already hooked.")
         Else
-            ' With GWL_WNDPROC this replaces the hidden form's window procedure with WindowProc
-            ' and returns the previous one, which WindowProc passes messages on to through
-            ' CallWindowProc.
-            lpPrevWndProc = SetWindowLongPtrA(gHW, GWL_WNDPROC, myDelegate)
+            AddHandler interceptor.WindowMessageReceived, Sub(m) WindowProc(m.HWnd, New IntPtr(m.Msg), m.WParam, m.LParam)
             IsHooked = True
         End If
 
