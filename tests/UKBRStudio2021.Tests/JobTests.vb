@@ -70,4 +70,33 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    <Fact>
+    Public Sub LightingPage_OpensOnTheHeatGainFilterWithItsZoneListed()
+        Dim dir = NewDir()
+        Dim src = SourceTbd(dir)
+        Dim doc As New TBD.TBDDocument
+        doc.open(src)
+        Dim grp = doc.Building.GetZoneGroup(0)
+        grp.type = TBD.ZoneGroupType.HeatGain
+        grp.InsertZone(doc.Building.GetZone(0))
+        doc.save() : doc.close()
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "light.tplp2021"))
+        Click(Wizard(f), "btnSourceTBD_Click", src)
+        Dim tcd = Path.Combine(dir, "NCMConstructions_v6.1e (Part L 2021).tcd")
+        IO.File.WriteAllText(tcd, "")
+        frmMain.myProject.Building.TCDPath = tcd
+        ' the lighting page chosen from the page list, the pages before it validated on the way
+        Dim target = Enumerable.Range(0, f.UKBRWizard.Pages.Count).First(Function(i) f.UKBRWizard.Pages(i).Name = "WizardPageBase7")
+        f.lstPages.SelectedIndex = target
+        Assert.Equal("WizardPageBase7", f.UKBRWizard.Pages(f.UKBRWizard.PageIndex).Name)
+        Dim wiz = Wizard(f)
+        Dim filter = CType(wiz.GetType().GetField("_cmbZGTFilter", Flags).GetValue(wiz), ToolStripComboBox)
+        Assert.Equal(CInt(TBD.ZoneGroupType.HeatGain), CInt(CallByName(filter.SelectedItem, "EnumValue", CallType.Get)))
+        Dim tree = CType(wiz.GetType().GetField("_tvaLighting", Flags).GetValue(wiz), EDSL.Controls.Tree.TreeViewAdv)
+        tree.ExpandAll()
+        Assert.Contains(tree.AllNodes, Function(n) CStr(CallByName(n.Tag, "Text", CallType.Get)) = "WC 1")
+        frmMain.myProject.CloseProject()
+    End Sub
+
 End Class
