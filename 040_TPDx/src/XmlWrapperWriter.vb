@@ -206,7 +206,6 @@
         Dim node As System.Xml.XmlNode = _node
         Dim n As System.Xml.XmlNode = Add(node, name + "s")
         For Each v As T In val
-            Add(n, name + "Type")
             Dim c As System.Xml.XmlNode = Add(n, name)
             Add(c, "__TYPE__", v.GetType.FullName)
             v.Serialise(New XmlWrapperWriter(_doc, c, False))
@@ -218,7 +217,6 @@
         Dim node As System.Xml.XmlNode = _node
         Dim n As System.Xml.XmlNode = Add(node, name + "s")
         For Each v As T In val
-            Add(n, name + "Type")
             Dim c As System.Xml.XmlNode = Add(n, name)
             Add(c, "__TYPE__", v.GetType.FullName)
             v.Serialise(New XmlWrapperWriter(_doc, c, False))

@@ -36,5 +36,21 @@ Public Class ExportTests
             Assert.Equal(Path.Combine(dir, "results.tsd"), project.Element("TSDses").Element("TSDse").Value)
             Assert.Null(project.Element("Plantroom").Element("ElecGroups").Element("ElecGroup").Element("RegulationsObject"))
         End Using
+        ' the 2021 wizard upgrades it and opens it (an error would show in a message box: closed and kept)
+        Dim upgraded As TPDx2021.Model = Nothing
+        Dim messages As New List(Of String)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If f.Visible Then messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            TPDx2021.OpenProject(upgraded, TPDx2021.Evolution.EvolveFile(tpdxPath & "2013"))
+        End Using
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Assert.Equal({"Office"}, upgraded.Zones.Select(Function(z) z.Name))
+        Assert.Equal({"Natural"}, upgraded.Systems.Select(Function(x) x.Name))
+        Assert.Equal({"Lighting"}, upgraded.Plantroom.ElectricGroups.Select(Function(g) g.Name))
     End Sub
 End Class
