@@ -339,6 +339,20 @@ Partial Public Class pnlGeneration
                     Return
                 End If
 
+                'the constructions the notional and reference generation take from the database
+                ws.Building.TCD = New TCDWrapper(ws.Building.TCDPath)
+                ws.Building.NotionalConstructionsDict = ws.Building.TCD.GetConstructionsFromTCDFolder("Notional Constructions 2021",
+                    {"Exposed Floor", "External Wall 1", "External Wall 2", "Frame", "Ground Floor", "Internal Floor/Ceiling", "Internal Partition", "Pedestrian Door", "Roof 1", "Roof 2",
+                     "Side-Lit Glazing Pitched", "Side-Lit Glazing Vertical", "Top-Lit Exposed Floor", "Top-Lit External Wall 1", "Top-Lit External Wall 2", "Top-Lit Glazing Flat",
+                     "Top-Lit Glazing Pitched", "Top-Lit Ground Floor", "Top-Lit Roof 1", "Top-Lit Roof 2", "Vehicle Access Door",
+                     "S6 Exposed Floor", "S6 External Wall Metal", "S6 External Wall", "S6 Frame", "S6 Ground Floor", "S6 High Usage Door", "S6 Internal Floor/Ceiling", "S6 Internal Wall",
+                     "S6 Pedestrian Door", "S6 Roof Metal", "S6 Roof", "S6 Side Lit Glazing", "S6 Top Lit Glazing", "S6 Vehicle Door",
+                     "W2022 Entrance Door", "W2022 Exposed Floor", "W2022 External Wall 0.22", "W2022 External Wall 0.26", "W2022 External Wall Metal", "W2022 Frame", "W2022 Ground Floor",
+                     "W2022 Internal Floor/Ceiling", "W2022 Internal Wall", "W2022 Roof Metal", "W2022 Roof", "W2022 Side Lit Glazing", "W2022 Top Lit Glazing", "W2022 Vehicle Door"}.Select(Function(n) "Notional " & n))
+                ws.Building.ReferenceConstructionsDict = ws.Building.TCD.GetConstructionsFromTCDFolder("Reference Constructions",
+                    {"Display Window", "External Wall", "Floor", "Frame", "Glazing 1", "Glazing 2", "Glazing 3 Flat", "Glazing 3 Pitched", "Ground Floor", "Internal Floor",
+                     "Internal Wall", "Internal Window", "Pedestrian Door", "Roof", "Vehicle Access Door"}.Select(Function(n) "Reference " & n))
+
             End If
 
             Dim unoccupiedViolations As New Collection(Of String)
