@@ -91,8 +91,10 @@ Imports EDSL.Controls
         End If
     End Sub
 
-    ''' <summary>Queues the message to the window's own target on its thread (no user32 here).</summary>
+    ''' <summary>Hands the message to a message window of the controls library, else queues it to the window's own
+    ''' target on its thread (no user32 here).</summary>
     Private Shared Function PostMessage(ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        If EDSL.Controls.WinMessageInterceptor.Send(New IntPtr(hwnd), wMsg, New IntPtr(wParam), New IntPtr(lParam)) Then Return 1
         Dim target As Control = Control.FromHandle(New IntPtr(hwnd))
         If target Is Nothing Then Return 0
         target.BeginInvoke(Sub()
