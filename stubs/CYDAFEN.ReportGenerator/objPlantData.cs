@@ -13,6 +13,15 @@ namespace CYDAFEN.ReportGenerator
             Value = value;
         }
 
+        /// <summary>A point of a plant profile: the group number, the series, then X and Y labels with their values.</summary>
+        public objPlantData(string group, string series, string xLabel, double x, string yLabel, double y)
+        {
+            CircuitNumber = group;
+            Component = series;
+            Property = xLabel + " / " + yLabel;
+            Value = x + " / " + y;
+        }
+
         public string CircuitName { get; set; }
         public string CircuitNumber { get; set; }
         public int CircuitType { get; set; }
