@@ -134,7 +134,6 @@ Public Enum TankInsulation
     UninsulatedVessel = 0
     LooseJacketOfInsulation = 1
     FactoryFittedInsulation = 2
-    BRUKL_2017 = 3 ' 030's name
 End Enum
 
 Public Enum ShellAssumedType

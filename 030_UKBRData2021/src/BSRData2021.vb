@@ -357,8 +357,8 @@ Public Class NotionalSecondaryCirculation
   End Function
 
   Public Function TankLoss() As Double Implements INotionalSecondaryCirculation.TankLoss
-    ' Uses the BRUKL 2017 insulation table with the fixed 50 thickness.
-    Return BRUKLTankLossesCalculator.CalculateTankLoss(TankInsulation.BRUKL_2017, TankInsulationThickness)
+    ' Factory-fitted insulation of the fixed 50 thickness.
+    Return BRUKLTankLossesCalculator.CalculateTankLoss(TankInsulation.FactoryFittedInsulation, TankInsulationThickness)
 
   End Function
 
