@@ -46,4 +46,111 @@ Public Class GenerationTests
         Assert.True(IO.File.Exists(fs.BuildingSet.Single().TSDFiles.Single().FilePath))
         frmMain.myProject.CloseProject()
     End Sub
+
+    ''' <summary>With page 1's EPC ticked, ticking the Notional and Reference results and the Actual system simulation
+    ''' (every earlier stage comes with them) and pressing Generate makes "New Run": each building's TBD generated (the
+    ''' notional and reference ones from the constructions database), simulated and its results read; the actual TPD
+    ''' generated from the systems, simulated and its results read.</summary>
+    <Fact>
+    Public Sub Generate_AllBuildingsTbd_ActualTpd_InNewRun()
+        Dim dir = NewDir()
+        Dim pnl = GenerateAll(dir, {"_chkActSimSys", "_chkNotRes", "_chkRefRes"})
+        Dim steps = Field(Of TreeView)(pnl, "_tvwOutput").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Select(Function(n) n.Text).ToList()
+        Assert.DoesNotContain(steps, Function(t) t.StartsWith("Failed") OrElse t.StartsWith("Aborted"))
+        Dim run = frmMain.myProject.CurrentRun
+        Assert.Equal(Path.Combine(dir, "Runs", "New Run"), run.RunDirectory)
+        Assert.Equal({"source_actual.tbd", "source_notional.tbd", "source_reference.tbd"},
+                     {run.ActualFileSet, run.NotionalFileSet, run.ReferenceFileSet}.Select(Function(s) Path.GetFileName(s.BuildingSet.Single().TBDFile.FilePath)))
+        For Each s In {run.ActualFileSet, run.NotionalFileSet, run.ReferenceFileSet}
+            Assert.True(IO.File.Exists(s.BuildingSet.Single().TSDFiles.Single().FilePath))
+            Assert.NotNull(s.ResultSet)
+        Next
+        Assert.True(IO.File.Exists(run.ActualFileSet.TPDFile.FilePath))
+        Assert.True(run.ActualFileSet.TPDxTemplate.HasSimulated)
+        frmMain.myProject.CloseProject()
+    End Sub
+
+    ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
+    ''' panel looks for before it starts.</summary>
+    Private Function NcmConstructions(dir As String) As String
+        Dim file = Path.Combine(dir, "ncm.tcd")
+        Dim tcd As New TCD.Document
+        tcd.create(file)
+        ' the folders the panel checks, and those the notional (England) and reference generation take theirs from
+        For Each kind In {"Notional Constructions", "Reference Constructions", "Notional Constructions 2021"}
+            Dim folder = tcd.constructionRoot.AddChildFolder()
+            folder.name = kind
+            For Each name In {"Ground Floor", "Exposed Floor", "External Wall 1", "Internal Partition", "Internal Floor", "Frame",
+                              "Roof 1", "Pedestrian Door", "Vehicle Door", "External Wall 2", "Roof 2", "Side Lit Glazing",
+                              "Roof Lit Glazing", "Floor", "External Wall", "Internal Wall", "Internal Window", "Roof",
+                              "Vehicle Access Door", "Display Window", "Glazing 1", "Glazing 2", "Glazing 3", "Glazing 3 Flat", "Glazing 3 Pitched",
+                              "Top-Lit Ground Floor", "Top-Lit Exposed Floor", "Top-Lit External Wall 1", "Top-Lit External Wall 2",
+                              "Internal Floor/Ceiling", "Top-Lit Roof 1", "Top-Lit Roof 2", "Side-Lit Glazing Vertical", "Side-Lit Glazing Pitched",
+                              "Top-Lit Glazing Flat", "Top-Lit Glazing Pitched"}
+                Dim c = folder.AddConstruction()
+                c.name = kind.Split(" "c)(0) & " " & name
+                c.AddMaterial().name = "Layer"
+            Next
+        Next
+        tcd.save()
+        Return file
+    End Function
+
+    ''' <summary>A new project in dir (File/New) with a source TBD imported (shading for every day, occupied all day),
+    ''' EPC ticked on page 1, the user's NCM constructions database, a naturally ventilated system for its zone with boiler
+    ''' heating and hot water on gas, and
+    ''' the boxes ticked and Generate pressed on the panel, one task at a time.</summary>
+    Private Function GenerateAll(dir As String, boxes As String()) As pnlGeneration
+        Dim src = SourceTbd(dir)
+        Dim doc As New TBD.TBDDocument
+        doc.open(src)
+        For d = 1 To 365 : doc.Building.AddDaysShade().day = d : Next
+        Dim occupancy = doc.Building.GetIC(0).GetInternalGain().GetProfile(10)
+        occupancy.type = 1 : occupancy.value = 1 : occupancy.factor = 1
+        doc.save() : doc.close()
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "gen.tplp2021"))
+        Click(Wizard(f), "btnSourceTBD_Click", src)
+        frmMain.myProject.Building.TCDPath = NcmConstructions(dir)
+        Drive(Wizard(f), "InitialisePage", {f.UKBRWizard.Pages(1)})
+        Field(Of CheckBox)(Wizard(f), "_chkDoEPC").Checked = True
+        Dim hvac = frmMain.myProject.Building.TPDxSource
+        Dim sys As New TPDx2021.sysNatVent(hvac) With {.Multiplicity = 1}
+        hvac.Systems.Add(sys)
+        sys.AddZone(hvac.Zones(0))
+        ' the heating circuits page: a boiler circuit takes the zone's heating; hot water from a boiler; both burn gas
+        Dim heat As New TPDx2021.HeatGroup(hvac.Plantroom)
+        hvac.Plantroom.Circuits.Add(New TPDx2021.hcircOneBoiler(hvac.Plantroom, heat))
+        For Each c In sys.Components.Concat(sys.Members.SelectMany(Function(m) m.Components))
+            If TypeOf c Is TPDx2021.compHeatCoil Then CType(c, TPDx2021.compHeatCoil).HeatingGroup = heat
+            If TypeOf c Is TPDx2021.compZoneHeating Then CType(c, TPDx2021.compZoneHeating).Group = heat
+        Next
+        Dim dhw As New TPDx2021.DHWGroup(hvac.Plantroom)
+        hvac.Plantroom.Circuits.Add(New TPDx2021.dcircBoilerNoTank(hvac.Plantroom, dhw))
+        hvac.Zones(0).DHWGroup = dhw
+        Dim gas As New TPDx2021.FuelSourceDefaults(TPDx2021.tpdxEnums.FuelType.NaturalGas)
+        hvac.Plantroom.FuelSources.Add(gas)
+        For Each boiler In hvac.Plantroom.Circuits.SelectMany(Function(x) x.Components).OfType(Of TPDx2021.compBoiler)()
+            For Each profile In boiler.BoilerProfiles : profile.FuelSource = gas : Next
+        Next
+        Drive(Wizard(f), "InitialisePage", {f.TPDXWizard(10)}) ' the fuel sources page gives the fans grid electricity
+
+        Dim pnl = Field(Of pnlGeneration)(Wizard(f), "_PnlGeneration1")
+        Dim shown = pnl.Handle
+        pnl.Init()
+        Field(Of ComboBox)(pnl, "_cmbCores").SelectedIndex = 0 ' one task at a time (see README)
+        For Each name In boxes
+            Dim chk = Field(Of CheckBox)(pnl, name)
+            If Not chk.Checked Then chk.GetType().GetMethod("OnClick", Flags).Invoke(chk, {EventArgs.Empty})
+        Next
+        Dim msgs As New List(Of String)
+        Drive(pnl, "btnGenerate_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        Dim t = Date.Now
+        While Field(Of Boolean)(pnl, "isRunning") AndAlso Date.Now < t.AddSeconds(120)
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.Empty(msgs)
+        Return pnl
+    End Function
 End Class
