@@ -351,7 +351,7 @@ Public Class BRUKL
 
         ' CodeBase is a URI, so Uri.LocalPath turns it into a file system path. The last fallback
         ' is not tested here, only at the Directory.Exists check before launch.
-        strBRUKLPath = New Uri(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath & "\BRUKL2021\"
+        strBRUKLPath = New Uri(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath & IO.Path.DirectorySeparatorChar & "BRUKL2021" & IO.Path.DirectorySeparatorChar
         If Not Directory.Exists(strBRUKLPath) Then
             Dim strAlternativePath = "C:\Program Files (x86)\AlraVex\Tas\BRUKL2021\"
             If Directory.Exists(strAlternativePath) Then

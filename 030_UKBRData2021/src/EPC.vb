@@ -128,9 +128,9 @@ Public Class EPC
         Dim nCount As Integer = 0
 
         ' CodeBase is a file URI, so LocalPath turns it into a plain folder path. The trailing
-        ' backslash is needed because "EPCGEN.exe" is appended directly.
+        ' separator is needed because "EPCGEN.exe" is appended directly.
         aString = System.IO.Path.Combine(New Uri(System.IO.Path.GetDirectoryName(
-        System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath, "EPCgen2021\")
+        System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath, "EPCgen2021" & IO.Path.DirectorySeparatorChar)
 
         If System.IO.Directory.Exists(aString) = False Then
             Dim newPath As String = "C:\Program Files (x86)\Sample Vendor Co\Tas\EPCgen2021\"
