@@ -64,6 +64,57 @@ Public Class GenerationTests
         Assert.Contains("( | 100 | ", consumption) ' the zone's area
     End Sub
 
+    ''' <summary>After a run the run's results documents get non-zero series (the stand-ins' simulations write zeros):
+    ''' 1 kW of lights every hour in the Actual TSD, 2 kW of fuel every hour on each boiler of the Actual TPD. Simulate
+    ''' TPD alone on the existing run (the panel reads the TPD's results) and the report panel's Lighting button (it
+    ''' reads the TSD's) take them in; the reports show the area, the sums and the sums per floor area, and the
+    ''' Input Summary the area-weighted U-value of the source TBD's wall.</summary>
+    <Fact>
+    Public Sub ReportPanel_ShowsTheFiguresOfTheRunResults()
+        Dim dir = TempDir()
+        Dim pnl = GenerateAll(dir)
+        Dim run = frmMain.myProject.CurrentRun
+        For Each file In run.ActualFileSet.BuildingSet.SelectMany(Function(b) b.TSDFiles)
+            Dim tsd As New TSD.TSDDocument
+            tsd.open(file.FilePath)
+            tsd.SimulationData.GetBuildingData().GetZoneData(1).SetHourlyZoneResult(8, Enumerable.Repeat(1000.0F, 8760).ToArray())
+            tsd.save() : tsd.close()
+        Next
+        Dim tpd As New TPD.TPDDocClass
+        tpd.Open(run.ActualFileSet.TPDFile.FilePath)
+        Dim room = tpd.EnergyCentre.GetPlantRoom(1)
+        For Each boiler In Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).OfType(Of TPD.MultiBoiler)()
+            boiler.SetResultsData(5, Enumerable.Repeat(2000.0F, 8760).ToArray()) ' the boiler's consumption
+        Next
+        tpd.Save() : tpd.Close()
+        pnl.Init()
+        Field(Of RadioButton)(pnl, "_radOverwrite").Checked = True
+        Dim sim = Field(Of CheckBox)(pnl, "_chkActSimSys")
+        sim.GetType().GetMethod("OnClick", Flags).Invoke(sim, {EventArgs.Empty})
+        Drive(Sub()
+                  pnl.GetType().GetMethod("btnGenerate_Click", Flags).Invoke(pnl, {Nothing, EventArgs.Empty})
+                  WaitWhile(Function() Field(Of Boolean)(pnl, "isRunning"))
+              End Sub)
+
+        Dim f = MainForm()
+        Drive(f.ReportView, "btnLighting_Click", {Nothing, EventArgs.Empty})
+        Dim usage = CType(f.ReportView.ReportView.ReportViewer.LocalReport.DataSources(0).Value, IEnumerable).Cast(Of Object)().ToDictionary(Function(o) CStr(o.Name), Function(o) CDbl(o.Value))
+        Assert.Equal(17520, usage("Heating"), 3) ' kWh
+        Assert.Equal(8760, usage("Lighting"), 3)
+        Dim files = Field(Of EDSL.Controls.Tree.TreeViewAdv)(f, "_tvwFiles")
+        Dim node = files.AllNodes.First(Function(n) CType(n.Tag, EDSL.Controls.Tree.Node).Text = "Actual Building Reports").Children.First(Function(n) CType(n.Tag, EDSL.Controls.Tree.Node).Text = "Annual Consumption")
+        f.GetType().GetMethod("tvwFiles_NodeMouseClick", Flags).Invoke(f, {files, New EDSL.Controls.Tree.TreeNodeAdvMouseEventArgs(New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), node, Nothing)})
+        Dim annual = CType(f.ReportView.ReportView.ReportViewer.LocalReport.DataSources(0).Value, IEnumerable).Cast(Of Object)().Single()
+        Assert.Equal(100, CDbl(annual.Area), 3)
+        Assert.Equal(175.2, CDbl(annual.Heating), 3) ' kWh/m2
+        Assert.Equal(87.6, CDbl(annual.Lighting), 3)
+        Drive(f, "GenerateInputSummaryToolStripMenuItem_Click", {Nothing, EventArgs.Empty})
+        Dim uValues = CType(f.ReportView.ReportView.ReportViewer.LocalReport.DataSources(2).Value, IEnumerable).Cast(Of WeightedUValueObj)()
+        Dim wall = uValues.Single(Function(u) u.Type = Functions.WeightedUValueObjType.Wall)
+        Assert.Equal(40, wall.TotalArea, 3)
+        Assert.Equal(1 / (0.13 + 0.1 / 0.05 + 0.04), wall.WeightedUValue, 3)
+    End Sub
+
     ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
     ''' panel looks for before it starts.</summary>
     Private Function NcmConstructions(dir As String) As String

@@ -76,8 +76,8 @@ Friend Module Harness
         Return f
     End Function
 
-    ''' <summary>A source TBD (stand-in API): one external wall, one zone group, one output zone (100 m2, 300 m3)
-    ''' with an office internal condition holding the calendar's day type, the London weather year.</summary>
+    ''' <summary>A source TBD (stand-in API): one external wall element (one layer), one zone group, one output zone
+    ''' (100 m2, 300 m3, a 40 m2 wall) with an office internal condition holding the calendar's day type, the London weather year.</summary>
     Friend Function NewSourceTbd(dir As String) As String
         Dim file = Path.Combine(dir, "source.tbd")
         Dim doc As New TBD.TBDDocument
@@ -86,7 +86,10 @@ Friend Module Harness
         b.GUID = Guid.NewGuid().ToString("B")
         Dim be = b.AddBuildingElement()
         be.name = "External Wall"
-        be.AssignConstruction(b.AddConstruction(Nothing))
+        Dim c = b.AddConstruction(Nothing)
+        Dim layer = c.AddMaterial() ' 100 mm at 0.05 W/mK
+        layer.width = 0.1 : layer.conductivity = 0.05
+        be.AssignConstruction(c)
         b.AddZoneGroup().name = "All"
         Dim ic = b.AddIC(Nothing)
         ic.name = "Office"
@@ -98,6 +101,9 @@ Friend Module Harness
         z.floorArea = 100
         z.volume = 300
         z.AssignIC(ic, True)
+        Dim wall = z.AddSurface() ' an exterior wall of 40 m2
+        wall.buildingElement = be
+        wall.area = 40
         b.AddWeatherYear().name = "London TRY"
         Assert.True(doc.save())
         Return file
