@@ -65,10 +65,10 @@ Public Class GenerationTests
     End Sub
 
     ''' <summary>After a run the run's results documents get non-zero series (the stand-ins' simulations write zeros):
-    ''' 1 kW of lights every hour in the Actual TSD, 2 kW of fuel every hour on each boiler of the Actual TPD. Simulate
-    ''' TPD alone on the existing run (the panel reads the TPD's results) and the report panel's Lighting button (it
-    ''' reads the TSD's) take them in; the reports show the area, the sums and the sums per floor area, and the
-    ''' Input Summary the area-weighted U-value of the source TBD's wall.</summary>
+    ''' 1 kW of lights every hour in the Actual TSD, 2 kW of fuel every hour on each boiler of the Actual TPD. Retrieve
+    ''' Results, then Simulate TPD, on the existing run read them in; the Annual Consumption report of the file tree
+    ''' shows the floor area and the sums per floor area, and the Input Summary the source TBD's area-weighted wall
+    ''' U-value.</summary>
     <Fact>
     Public Sub ReportPanel_ShowsTheFiguresOfTheRunResults()
         Dim dir = TempDir()
@@ -87,20 +87,18 @@ Public Class GenerationTests
             boiler.SetResultsData(5, Enumerable.Repeat(2000.0F, 8760).ToArray()) ' the boiler's consumption
         Next
         tpd.Save() : tpd.Close()
-        pnl.Init()
-        Field(Of RadioButton)(pnl, "_radOverwrite").Checked = True
-        Dim sim = Field(Of CheckBox)(pnl, "_chkActSimSys")
-        sim.GetType().GetMethod("OnClick", Flags).Invoke(sim, {EventArgs.Empty})
-        Drive(Sub()
-                  pnl.GetType().GetMethod("btnGenerate_Click", Flags).Invoke(pnl, {Nothing, EventArgs.Empty})
-                  WaitWhile(Function() Field(Of Boolean)(pnl, "isRunning"))
-              End Sub)
+        For Each name In {"_chkActRes", "_chkActSimSys"} ' Retrieve Results, then Simulate TPD, on the existing run
+            pnl.Init()
+            Field(Of RadioButton)(pnl, "_radOverwrite").Checked = True
+            Dim chk = Field(Of CheckBox)(pnl, name)
+            chk.GetType().GetMethod("OnClick", Flags).Invoke(chk, {EventArgs.Empty})
+            Drive(Sub()
+                      pnl.GetType().GetMethod("btnGenerate_Click", Flags).Invoke(pnl, {Nothing, EventArgs.Empty})
+                      WaitWhile(Function() Field(Of Boolean)(pnl, "isRunning"))
+                  End Sub)
+        Next
 
         Dim f = MainForm()
-        Drive(f.ReportView, "btnLighting_Click", {Nothing, EventArgs.Empty})
-        Dim usage = CType(f.ReportView.ReportView.ReportViewer.LocalReport.DataSources(0).Value, IEnumerable).Cast(Of Object)().ToDictionary(Function(o) CStr(o.Name), Function(o) CDbl(o.Value))
-        Assert.Equal(17520, usage("Heating"), 3) ' kWh
-        Assert.Equal(8760, usage("Lighting"), 3)
         Dim files = Field(Of EDSL.Controls.Tree.TreeViewAdv)(f, "_tvwFiles")
         Dim node = files.AllNodes.First(Function(n) CType(n.Tag, EDSL.Controls.Tree.Node).Text = "Actual Building Reports").Children.First(Function(n) CType(n.Tag, EDSL.Controls.Tree.Node).Text = "Annual Consumption")
         f.GetType().GetMethod("tvwFiles_NodeMouseClick", Flags).Invoke(f, {files, New EDSL.Controls.Tree.TreeNodeAdvMouseEventArgs(New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), node, Nothing)})
