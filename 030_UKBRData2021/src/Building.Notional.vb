@@ -373,10 +373,10 @@ Partial Public Class Building
 
 
                                                     highCapHPBoiCalc.NotFuelSource = New FuelSourceDefaults(haveHighBoiFuelSource)
-                                                    ' Bottled LPG keeps the actual source's CO2 and
+                                                    ' LPG keeps the actual source's CO2 and
                                                     ' primary energy factors on the notional fuel
                                                     ' source.
-                                                    If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.Gas_LPG_bottled Then
+                                                    If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.LPG Then
 
                                                         highCapHPBoiCalc.NotFuelSource.SetCustomCO2Factor(boilerProfile.FuelSource.CO2Factor)
                                                         highCapHPBoiCalc.NotFuelSource.SetCustomPEFactor(boilerProfile.FuelSource.AnnualPEFactor)
@@ -390,7 +390,7 @@ Partial Public Class Building
                                                     ' heat-pump flags, so the generator is then treated
                                                     ' as non-heat-pump even where the actual profile is
                                                     ' a heat pump. The system-level pass above applies
-                                                    ' neither this reset nor the bottled LPG factors.
+                                                    ' neither this reset nor the LPG factors.
                                                     If highCapHPBoiCalc.NotGeneratorSCoP <= 101 Then
                                                         highCapHPBoiCalc.ElectricHeatPump = False
                                                         highCapHPBoiCalc.NonElectricHeatPump = False
@@ -483,7 +483,7 @@ Partial Public Class Building
 
                                 highCapHPBoiCalc.NotFuelSource = New FuelSourceDefaults(haveHighBoiFuelSource)
 
-                                If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.Gas_LPG_bottled Then
+                                If boilerProfile.FuelSource.Type = tpdxEnums.FuelType.LPG Then
                                     highCapHPBoiCalc.NotFuelSource.SetCustomCO2Factor(boilerProfile.FuelSource.CO2Factor)
                                     highCapHPBoiCalc.NotFuelSource.SetCustomPEFactor(boilerProfile.FuelSource.AnnualPEFactor)
                                 End If
@@ -767,7 +767,7 @@ Partial Public Class Building
 
 
             ' This Notional fuel source is passed only to the PV panel.
-            Dim electricityPrices As TPDx2021.FuelSourceDefaults = New FuelSourceDefaults(tpdxEnums.FuelType.Notional)
+            Dim electricityPrices As TPDx2021.FuelSourceDefaults = New FuelSourceDefaults(tpdxEnums.FuelType.GridDisplacedElectricity)
             m.Plantroom.FuelSources.Add(electricityPrices)
 
 

@@ -1000,7 +1000,7 @@ Public Module Functions
             Case FuelType.GridDisplacedElectricity : s = "Grid Displaced Electricity"
             Case FuelType.WasteHeat : s = "Waste Heat"
                 'district heating
-            Case FuelType.DistrictHeatingStandard : s = "District Heating: Specified Values"
+            Case FuelType.DistrictHeating : s = "District Heating: Specified Values"
             Case FuelType.DH21_Blr_B30D : s = "District Heating: Boilers that use B30D"
             Case FuelType.DH21_Blr_Biogas : s = "District Heating: Boilers that use biogas (landfill or sewage gas)"
             Case FuelType.DH21_Blr_Biomass : s = "District Heating: Boilers that use biomass"

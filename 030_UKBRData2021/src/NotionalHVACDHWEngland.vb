@@ -20,9 +20,8 @@ Public Class NotionalHVACDHWEngland
     End Sub
 
     ''' <summary>
-    ''' With a heat pump, grid-supplied electricity is kept and every other fuel becomes
-    ''' Electricity. Without one, most fuels keep their type, and the electric and CHP cases depend
-    ''' on highDemandActivity.
+    ''' With a heat pump every fuel becomes grid-supplied electricity. Without one, most fuels keep
+    ''' their type, and the electric and CHP cases become grid-supplied electricity.
     ''' </summary>
     Public Function NotionalDHWFuelSource(actualFuelSource As FuelType, isHeatPump As Boolean, highDemandActivity As Boolean, isNewDH As Boolean) As FuelType Implements INotionalHVACDHW.NotionalDHWFuelSource
         Dim fuelSource As FuelType
@@ -138,7 +137,7 @@ Public Class NotionalHVACDHWEngland
         If actualFuelSource = FuelType.GridSuppliedElectricity Then
             Return FuelType.GridSuppliedElectricity
         Else
-            Return FuelType.Electricity
+            Return FuelType.GridSuppliedElectricity
         End If
     End Function
 
@@ -159,15 +158,12 @@ Public Class NotionalHVACDHWEngland
                     Return FuelType.NaturalGas
                 Case FuelType.LPG
                     Return FuelType.LPG
-                Case FuelType.Electricity,
-                     FuelType.CHP_Gas_Engine,
+                Case FuelType.CHP_Gas_Engine,
                      FuelType.CHP_Gas_Turbine,
                      FuelType.CHP_Gas_Steam,
                      FuelType.CHP_Biomass_Engine,
                      FuelType.PumpedWaterHeating
-                    ' Electric and CHP supplies give Electricity for high-demand activities and
-                    ' GridSuppliedElectricity otherwise.
-                    Return IIf(highDemandActivity, FuelType.Electricity, FuelType.GridSuppliedElectricity)
+                    Return FuelType.GridSuppliedElectricity
                 Case FuelType.FuelOil
                     Return FuelType.FuelOil
                 Case FuelType.Biomethane
@@ -195,8 +191,7 @@ Public Class NotionalHVACDHWEngland
             Throw New ArgumentException("Notional building should be using district heating if district heating is used in Actual")
         End If
         Select Case actualFuelSource
-            Case FuelType.Electricity,
-                 FuelType.CHP_Gas_Engine,
+            Case FuelType.CHP_Gas_Engine,
                  FuelType.CHP_Gas_Steam,
                  FuelType.CHP_Gas_Turbine,
                  FuelType.CHP_Biomass_Engine,
@@ -224,8 +219,7 @@ Public Class NotionalHVACDHWEngland
             Return 100
         Else
             Select Case actualFuelSource
-                Case FuelType.Electricity,
-                     FuelType.CHP_Gas_Engine,
+                Case FuelType.CHP_Gas_Engine,
                      FuelType.CHP_Gas_Turbine,
                      FuelType.CHP_Gas_Steam,
                      FuelType.CHP_Biomass_Engine,
@@ -257,8 +251,7 @@ Public Class NotionalHVACDHWEngland
             Return IIf(highDemandActivity, True, False)
         Else
             Select Case actualFuelSource
-                Case FuelType.Electricity,
-                     FuelType.CHP_Gas_Engine,
+                Case FuelType.CHP_Gas_Engine,
                      FuelType.CHP_Gas_Turbine,
                      FuelType.CHP_Gas_Steam,
                      FuelType.CHP_Biomass_Engine,

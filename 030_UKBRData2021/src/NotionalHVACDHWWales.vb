@@ -188,7 +188,7 @@ Public Class NotionalHVACDHWWales
             Select Case actualFuelSource
                 Case tpdxEnums.FuelType.NaturalGas,
                     tpdxEnums.FuelType.Coal,
-                    tpdxEnums.FuelType.Wood,
+                    tpdxEnums.FuelType.Biomass,
                     tpdxEnums.FuelType.LPG
 
                     ' Case [c]
@@ -272,7 +272,7 @@ Public Class NotionalHVACDHWWales
             Select Case actualFuelSource
                 Case tpdxEnums.FuelType.NaturalGas,
                     tpdxEnums.FuelType.Coal,
-                    tpdxEnums.FuelType.Wood,
+                    tpdxEnums.FuelType.Biomass,
                     tpdxEnums.FuelType.LPG
 
                     ' Case [c]
@@ -325,7 +325,7 @@ Public Class NotionalHVACDHWWales
             Select Case actualFuelSource
                 Case tpdxEnums.FuelType.NaturalGas,
                     tpdxEnums.FuelType.Coal,
-                    tpdxEnums.FuelType.Wood,
+                    tpdxEnums.FuelType.Biomass,
                     tpdxEnums.FuelType.LPG
 
                     ' Case [c]

@@ -76,13 +76,13 @@ Public Class NotionalHVACSpaceHeatingEngland
         If actualFuelSource = FuelType.GridSuppliedElectricity Then
             Return FuelType.GridSuppliedElectricity
         Else
-            Return FuelType.Electricity
+            Return FuelType.GridSuppliedElectricity
         End If
     End Function
 
     ''' <summary>
     ''' District heating is kept unless isNewDH is set. Unlike DHW, the electric and CHP group
-    ''' always maps to Electricity, because there is no demand flag here.
+    ''' always maps to grid-supplied electricity, because there is no demand flag here.
     ''' </summary>
     Private Function NotionalSpaceHeatingFuelSourceIfNotAHeatPump(actualFuelSource As FuelType, isNewDH As Boolean) As FuelType
         If FuelIsDistrictHeating(actualFuelSource) Then
@@ -97,13 +97,12 @@ Public Class NotionalHVACSpaceHeatingEngland
                     Return FuelType.NaturalGas
                 Case FuelType.LPG
                     Return FuelType.LPG
-                Case FuelType.Electricity,
-                     FuelType.CHP_Gas_Engine,
+                Case FuelType.CHP_Gas_Engine,
                      FuelType.CHP_Gas_Turbine,
                      FuelType.CHP_Gas_Steam,
                      FuelType.CHP_Biomass_Engine,
                      FuelType.PumpedWaterHeating
-                    Return FuelType.Electricity
+                    Return FuelType.GridSuppliedElectricity
                 Case FuelType.FuelOil
                     Return FuelType.FuelOil
                 Case FuelType.Biomethane
@@ -127,8 +126,7 @@ Public Class NotionalHVACSpaceHeatingEngland
             Throw New ArgumentException("If the Actual building uses district heating then so should the Notional building.")
         End If
         Select Case actualFuelSource
-            Case FuelType.Electricity,
-                 FuelType.CHP_Gas_Engine,
+            Case FuelType.CHP_Gas_Engine,
                  FuelType.CHP_Gas_Steam,
                  FuelType.CHP_Gas_Turbine,
                  FuelType.CHP_Biomass_Engine,
@@ -152,8 +150,7 @@ Public Class NotionalHVACSpaceHeatingEngland
             Return 100
         Else
             Select Case actualFuelSource
-                Case FuelType.Electricity,
-                     FuelType.CHP_Gas_Engine,
+                Case FuelType.CHP_Gas_Engine,
                      FuelType.CHP_Gas_Steam,
                      FuelType.CHP_Gas_Turbine,
                      FuelType.CHP_Biomass_Engine,

@@ -63,7 +63,7 @@ Public Class NotionalHVACSpaceHeatingScotland
     End Function
 
     ''' <summary>
-    ''' District heating is not rejected here and maps to Electricity.
+    ''' District heating is not rejected here and maps to grid-supplied electricity.
     ''' </summary>
     Private Function NotionalSpaceHeatingFuelSourceIfHeatPump(actualFuelSource As FuelType) As FuelType
         If actualFuelSource = FuelType.GridDisplacedElectricity Then
@@ -73,7 +73,7 @@ Public Class NotionalHVACSpaceHeatingScotland
         If actualFuelSource = FuelType.GridSuppliedElectricity Then
             Return FuelType.GridSuppliedElectricity
         Else
-            Return FuelType.Electricity
+            Return FuelType.GridSuppliedElectricity
         End If
     End Function
 
@@ -85,10 +85,10 @@ Public Class NotionalHVACSpaceHeatingScotland
             Return actualFuelSource
         Else
             Select Case actualFuelSource
-                Case FuelType.NaturalGas, FuelType.LPG, FuelType.FuelOil, FuelType.Electricity,
+                Case FuelType.NaturalGas, FuelType.LPG, FuelType.FuelOil,
                      FuelType.CHP_Gas_Engine, FuelType.CHP_Gas_Steam, FuelType.CHP_Gas_Turbine,
                      FuelType.CHP_Biomass_Engine, FuelType.PumpedWaterHeating, FuelType.Biomethane
-                    Return FuelType.Electricity
+                    Return FuelType.GridSuppliedElectricity
                 Case FuelType.GridSuppliedElectricity
                     Return FuelType.GridSuppliedElectricity
                 Case FuelType.GridDisplacedElectricity
@@ -109,7 +109,7 @@ Public Class NotionalHVACSpaceHeatingScotland
         End If
 
         Select Case actualFuelSource
-            Case FuelType.NaturalGas, FuelType.LPG, FuelType.FuelOil, FuelType.Electricity,
+            Case FuelType.NaturalGas, FuelType.LPG, FuelType.FuelOil,
                  FuelType.CHP_Gas_Engine, FuelType.CHP_Gas_Steam, FuelType.CHP_Gas_Turbine,
                  FuelType.CHP_Biomass_Engine, FuelType.PumpedWaterHeating, FuelType.Biomethane
                 ' A heated-only top-lit activity lowers the value by one, from 93 to 92.
@@ -136,7 +136,6 @@ Public Class NotionalHVACSpaceHeatingScotland
                      FuelType.LPG,
                      FuelType.FuelOil,
                      FuelType.GridSuppliedElectricity,
-                     FuelType.Electricity,
                      FuelType.CHP_Gas_Engine,
                      FuelType.CHP_Gas_Steam,
                      FuelType.CHP_Gas_Turbine,

@@ -40,7 +40,7 @@ Public Class NotionalHVACSpaceHeatingWales
     End Function
 
     ''' <summary>
-    ''' Every non-district fuel, grid-supplied electricity included, maps to Electricity. Any
+    ''' Every non-district fuel, grid-supplied electricity included, maps to grid-supplied electricity. Any
     ''' district heating maps to NewDistrictHeating.
     ''' </summary>
     Public Function NotionalSpaceHeatingFuelSource(actualFuelSource As FuelType, isHeatPump As Boolean, isNewDH As Boolean) As FuelType Implements INotionalHVACSpaceHeating.NotionalSpaceHeatingFuelSource
@@ -51,7 +51,7 @@ Public Class NotionalHVACSpaceHeatingWales
         If FuelIsDistrictHeating(actualFuelSource) Then
             Return FuelType.DH21_NotionalNew
         Else
-            Return FuelType.Electricity
+            Return FuelType.GridSuppliedElectricity
         End If
 
     End Function

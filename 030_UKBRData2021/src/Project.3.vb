@@ -473,7 +473,7 @@ Partial Public Class Project
 
   Public Function CHPQILookup(ByVal TPCMW As Double, ByVal Epower As Double, ByVal Eheat As Double, ByVal fuel As TPDx2021.tpdxEnums.FuelType)
     Select Case fuel
-      Case TPDx2021.tpdxEnums.FuelType.NaturalGasCHP
+      Case TPDx2021.tpdxEnums.FuelType.NaturalGas
         ' Bands are tested top down and each bound is inclusive, so a TPCMW of exactly 1 takes the
         ' first band and anything above 500 takes the last.
         Select Case TPCMW

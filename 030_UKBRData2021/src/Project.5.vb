@@ -103,7 +103,7 @@ Partial Public Class Project
                         fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.FuelOil : resultsHolder.FuelOilResult +=
                         fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.GridDisplacedUnlimited
+                Case tpdxEnums.FuelType.GridDisplacedElectricity
                     ' Unlimited displaced grid electricity is counted in both the limited and
                     ' unlimited totals, and its monthly values feed the displaced array that the
                     ' Scottish correction scales.
@@ -118,7 +118,7 @@ Partial Public Class Project
                         monthlyElecSuppliedForPumpAndFan(monthCount) +=
                             fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Monthly)(monthCount)
                     Next
-                Case tpdxEnums.FuelType.GridSupplyUnlimited
+                Case tpdxEnums.FuelType.GridSuppliedElectricity
                     resultsHolder.GridSuppliedElectricityResult +=
                         fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
                     For monthCount = 0 To 11
@@ -127,7 +127,7 @@ Partial Public Class Project
                     Next
                 Case tpdxEnums.FuelType.LPG : resultsHolder.LPGResult +=
                         fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
-                Case tpdxEnums.FuelType.ManufacturedSemiSmokelessFuel
+                Case tpdxEnums.FuelType.ManufacturedSmokelessFuel
                     resultsHolder.ManufacturedSmokelessFuelResult +=
                     fs.ResultSet.GetConsumptionByFuelSource(fuelSource, ResultTimeStepType.Annual).GetValue(0)
                 Case tpdxEnums.FuelType.MineralOilGasOil_Kerosene : resultsHolder.DualFuelResult +=

@@ -12,9 +12,9 @@ Public Class NotionalBuildingTests
         ' a gas-fired actual building keeps gas in England, goes electric in Scotland and Wales
         Assert.Equal(gas, england.NotionalSpaceHeatingFuelSource(gas, False, False))
         Assert.Equal(63, england.NotionalSpaceHeatingSCOP(gas, False, False))
-        Assert.Equal(tpdxEnums.FuelType.Electricity, scotland.NotionalSpaceHeatingFuelSource(gas, False, False))
+        Assert.Equal(tpdxEnums.FuelType.GridSuppliedElectricity, scotland.NotionalSpaceHeatingFuelSource(gas, False, False))
         Assert.Equal(93, scotland.NotionalSpaceHeatingSCOP(gas, True, False))
-        Assert.Equal(tpdxEnums.FuelType.Electricity, wales.NotionalSpaceHeatingFuelSource(gas, False, False))
+        Assert.Equal(tpdxEnums.FuelType.GridSuppliedElectricity, wales.NotionalSpaceHeatingFuelSource(gas, False, False))
         Assert.Equal(86, wales.NotionalSpaceHeatingSCOP(gas, False, False))
 
         ' district heating stays district heating (new network in England when asked, and in Wales)
