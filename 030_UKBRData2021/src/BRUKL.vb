@@ -351,7 +351,7 @@ Public Class BRUKL
 
         ' CodeBase is a URI, so Uri.LocalPath turns it into a file system path. The last fallback
         ' is not tested here, only at the Directory.Exists check before launch.
-        strBRUKLPath = New Uri(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath & IO.Path.DirectorySeparatorChar & "BRUKL2021" & IO.Path.DirectorySeparatorChar
+        strBRUKLPath = IO.Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).LocalPath) & IO.Path.DirectorySeparatorChar & "BRUKL2021" & IO.Path.DirectorySeparatorChar
         If Not Directory.Exists(strBRUKLPath) Then
             Dim strAlternativePath = "C:\Program Files (x86)\AlraVex\Tas\BRUKL2021\"
             If Directory.Exists(strAlternativePath) Then

@@ -129,8 +129,8 @@ Public Class EPC
 
         ' CodeBase is a file URI, so LocalPath turns it into a plain folder path. The trailing
         ' separator is needed because "EPCGEN.exe" is appended directly.
-        aString = System.IO.Path.Combine(New Uri(System.IO.Path.GetDirectoryName(
-        System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)).LocalPath, "EPCgen2021" & IO.Path.DirectorySeparatorChar)
+        aString = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(New Uri(
+        System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).LocalPath), "EPCgen2021" & IO.Path.DirectorySeparatorChar)
 
         If System.IO.Directory.Exists(aString) = False Then
             Dim newPath As String = "C:\Program Files (x86)\Sample Vendor Co\Tas\EPCgen2021\"

@@ -489,17 +489,17 @@ Partial Public Class pnlGeneration
                 ' A raw dump is written for each result set that exists, whatever the report
                 ' options. The Reports folder is created on first need.
                 If Not au.ResultSet Is Nothing Then
-                    If Not IO.Directory.Exists(rDir & "\Reports") Then IO.Directory.CreateDirectory(rDir & "\Reports")
-                    au.ResultSet.RawDataDump(rDir & "\Reports\actual_data_dump.csv", "Actual Data Dump")
+                    If Not IO.Directory.Exists(IO.Path.Combine(rDir, "Reports")) Then IO.Directory.CreateDirectory(IO.Path.Combine(rDir, "Reports"))
+                    au.ResultSet.RawDataDump(IO.Path.Combine(rDir, "Reports", "actual_data_dump.csv"), EPCAnalysis.Actual)
                 End If
                 If Not nt.ResultSet Is Nothing Then
-                    If Not IO.Directory.Exists(rDir & "\Reports") Then IO.Directory.CreateDirectory(rDir & "\Reports")
-                    nt.ResultSet.RawDataDump(rDir & "\Reports\notional_data_dump.csv", "Notional Data Dump")
+                    If Not IO.Directory.Exists(IO.Path.Combine(rDir, "Reports")) Then IO.Directory.CreateDirectory(IO.Path.Combine(rDir, "Reports"))
+                    nt.ResultSet.RawDataDump(IO.Path.Combine(rDir, "Reports", "notional_data_dump.csv"), EPCAnalysis.Notional)
                 End If
 
                 If Not r.ResultSet Is Nothing Then
-                    If Not IO.Directory.Exists(rDir & "\Reports") Then IO.Directory.CreateDirectory(rDir & "\Reports")
-                    r.ResultSet.RawDataDump(rDir & "\Reports\reference_data_dump.csv", "Reference Data Dump")
+                    If Not IO.Directory.Exists(IO.Path.Combine(rDir, "Reports")) Then IO.Directory.CreateDirectory(IO.Path.Combine(rDir, "Reports"))
+                    r.ResultSet.RawDataDump(IO.Path.Combine(rDir, "Reports", "reference_data_dump.csv"), EPCAnalysis.Reference)
                 End If
 
                 ' Reports need both actual and notional results and both report options ticked.
@@ -525,15 +525,15 @@ Partial Public Class pnlGeneration
                     End If
 
 
-                    If Not IO.Directory.Exists(rDir & "\Reports") Then IO.Directory.CreateDirectory(rDir & "\Reports")
+                    If Not IO.Directory.Exists(IO.Path.Combine(rDir, "Reports")) Then IO.Directory.CreateDirectory(IO.Path.Combine(rDir, "Reports"))
 
 
-                    rpts.Export(4, 5, currentRun, rDir & "\Reports\SBEM Auxiliary Energy Calc", "pdf")
-                    rpts.Export(4, 5, currentRun, rDir & "\Reports\SBEM Auxiliary Energy Calc", "xls")
+                    rpts.Export(4, 5, currentRun, IO.Path.Combine(rDir, "Reports", "SBEM Auxiliary Energy Calc"), "pdf")
+                    rpts.Export(4, 5, currentRun, IO.Path.Combine(rDir, "Reports", "SBEM Auxiliary Energy Calc"), "xls")
                     ' The benchmark report also needs the registry flag, a reference file set and
                     ' the reference document box ticked.
                     If CBool(Application.UserAppDataRegistry.GetValue("Benchmark", False)) AndAlso (Not currentRun.ReferenceFileSet Is Nothing And chkRefGenDoc.CheckState = CheckState.Checked) Then
-                        rpts.Export(4, 101, currentRun, rDir & "\Reports\Benchmark Case Report", "xls")
+                        rpts.Export(4, 101, currentRun, IO.Path.Combine(rDir, "Reports", "Benchmark Case Report"), "xls")
                     End If
 
 

@@ -70,6 +70,25 @@ Public Class GenerationTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>Ticking the Notional and Reference documents (BRUKL and EPC) brings every stage before them: the notional
+    ''' and reference TPDs generated from the actual one, simulated and read, then the BRUKL and EPC checkers run on the
+    ''' run's inputs and their documents kept in the run.</summary>
+    <Fact>
+    Public Sub Generate_NotionalAndReferenceTpd_BruklAndEpc()
+        Dim dir = NewDir()
+        Dim pnl = GenerateAll(dir, {"_chkActGenDoc", "_chkNotGenDoc", "_chkRefGenDoc"})
+        Dim steps = Field(Of TreeView)(pnl, "_tvwOutput").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Select(Function(n) n.Text).ToList()
+        Assert.DoesNotContain(steps, Function(t) t.StartsWith("Failed") OrElse t.StartsWith("Aborted"))
+        Dim run = frmMain.myProject.CurrentRun
+        For Each s In {run.NotionalFileSet, run.ReferenceFileSet}
+            Assert.True(IO.File.Exists(s.TPDFile.FilePath))
+            Assert.True(s.TPDxTemplate.HasSimulated)
+        Next
+        Assert.True(IO.File.Exists(run.ActualFileSet.ResultSet.BRUKLPDF.FilePath))
+        Assert.True(IO.File.Exists(run.ActualFileSet.ResultSet.EPCPDF.FilePath))
+        frmMain.myProject.CloseProject()
+    End Sub
+
     ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
     ''' panel looks for before it starts.</summary>
     Private Function NcmConstructions(dir As String) As String
