@@ -90,7 +90,6 @@ Public Enum ResultTimeStepType
   Weekly = 2
   Monthly = 3
   Annual = 4
-  DailyAverage = 5 ' 043's name
   Quarter = 6 ' 043's name
 End Enum
 

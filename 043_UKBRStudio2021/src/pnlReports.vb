@@ -155,10 +155,10 @@ Public Class pnlReports
                         rptgen.GeneratePeriodicConsumptionReport(group, run, ResultTimeStepType.Monthly)
                     Case 5
                         Dim rptgen As New PeriodicConsumptionAndDemandReportGenerator(ReportView)
-                        rptgen.GeneratePeriodicDemandReport(group, run, ResultTimeStepType.DailyAverage)
+                        rptgen.GeneratePeriodicDemandReport(group, run, ResultTimeStepType.Monthly)
                     Case 6
                         Dim rptgen As New PeriodicConsumptionAndDemandReportGenerator(ReportView)
-                        rptgen.GeneratePeriodicConsumptionReport(group, run, ResultTimeStepType.DailyAverage)
+                        rptgen.GeneratePeriodicConsumptionReport(group, run, ResultTimeStepType.Monthly)
                     Case 7
                         Dim rptgen As New PeriodicConsumptionAndDemandReportGenerator(ReportView)
                         rptgen.GeneratePeriodicDemandReport(group, run, ResultTimeStepType.Hourly)
@@ -181,10 +181,10 @@ Public Class pnlReports
                         rptgen.GenerateAnnualPrimaryEnergyReport(group, run)
                     Case 51
                         Dim rptgen As New PeriodicConsumptionAndDemandReportGenerator(ReportView)
-                        rptgen.GeneratePeriodicCO2Report(group, run, ResultTimeStepType.DailyAverage)
+                        rptgen.GeneratePeriodicCO2Report(group, run, ResultTimeStepType.Monthly)
                     Case 52
                         Dim rptgen As New PeriodicConsumptionAndDemandReportGenerator(ReportView)
-                        rptgen.GeneratePeriodicPEReport(group, run, ResultTimeStepType.DailyAverage)
+                        rptgen.GeneratePeriodicPEReport(group, run, ResultTimeStepType.Monthly)
                 End Select
             Case 4
                 Select Case type

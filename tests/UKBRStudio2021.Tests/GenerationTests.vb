@@ -89,6 +89,41 @@ Public Class GenerationTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>On a generated run, Export all to pdf and to Excel on each report folder of the file list writes each of
+    ''' its reports into the run's Reports folder, named "folder - report".</summary>
+    <Fact>
+    Public Sub ExportAll_EachReportFolderOfAGeneratedRun_WritesItsReports()
+        Dim dir = NewDir()
+        GenerateAll(dir, {"_chkActGenDoc", "_chkNotGenDoc", "_chkRefGenDoc"})
+        Dim f = MainForm()
+        Dim tree = Field(Of EDSL.Controls.Tree.TreeViewAdv)(f, "_tvwFiles")
+        Dim reports = Path.Combine(frmMain.myProject.CurrentRun.RunDirectory, "Reports")
+        Dim expected As New List(Of String)
+        For Each folder In tree.AllNodes.Where(Function(n) CType(n.Tag, EDSL.Controls.Tree.Node).Text.EndsWith("Reports") AndAlso
+                                                   CType(n.Tag, EDSL.Controls.Tree.Node).Nodes.Count > 0).ToList()
+            tree.SelectedNode = folder
+            Drive(f, "ShowContextMenu", {folder}) ' the folder's right-click menu offers the two exports
+            Assert.True(Field(Of ToolStripMenuItem)(f, "_ExportAllToPdfToolStripMenuItem").Available AndAlso Field(Of ToolStripMenuItem)(f, "_ExportAllToExcelToolStripMenuItem").Available)
+            Field(Of ContextMenuStrip)(f, "_ContextMenuStrip1").Close()
+            Dim node = CType(folder.Tag, EDSL.Controls.Tree.Node)
+            For Each report As Object In node.Nodes
+                If report.ReportType <> 0 Then expected.AddRange({".pdf", ".xlsx"}.Select(Function(x) Path.Combine(reports, node.Text & " - " & report.Text & x)))
+            Next
+            For Each handler In {"ExportAllToPdfToolStripMenuItem_Click", "ExportAllToExcelToolStripMenuItem_Click"}
+                Dim msgs As New List(Of String)
+                Click(f, handler, messages:=msgs)
+                Dim t = Date.Now
+                While Application.OpenForms.OfType(Of frmPdfExport)().Any() AndAlso Date.Now < t.AddSeconds(60)
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+            Next
+        Next
+        Assert.Contains(Path.Combine(reports, "Part L & EPC Reports - Tabular Results.pdf"), expected)
+        Assert.Empty(expected.Where(Function(x) Not IO.File.Exists(x)).Select(AddressOf Path.GetFileName))
+        frmMain.myProject.CloseProject()
+    End Sub
+
     ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
     ''' panel looks for before it starts.</summary>
     Private Function NcmConstructions(dir As String) As String
