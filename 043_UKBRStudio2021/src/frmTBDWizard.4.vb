@@ -50,9 +50,9 @@ Partial Public Class frmTBDWizard
           For Each cpt As compBase In mem.Components
             Select Case page
               Case 1
-                If cpt.ComponentType = tpdxEnums.ComponentType.Radiator Then
-                  ' Radiator components are expected to be compHeatCoil, since CType throws for
-                  ' any other type.
+                If cpt.ComponentType = tpdxEnums.ComponentType.HeatCoil Then
+                  ' Heat coil components are compHeatCoil; wet zone heating (compZoneHeating) reports
+                  ' Radiator.
                   Dim h As compHeatCoil = CType(cpt, compHeatCoil)
                   If Not h.HeatingGroup Is Nothing Then
                     If Not h.HeatingGroup.Circuit Is Nothing Then
@@ -74,7 +74,7 @@ Partial Public Class frmTBDWizard
                       End If
                     End If
                   End If
-                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating_Type Then
+                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.Radiator Then
                   Dim c As compZoneHeating = CType(cpt, compZoneHeating)
                   If Not c.Group Is Nothing Then
                     If Not c.Group.Circuit Is Nothing Then
@@ -203,7 +203,7 @@ Partial Public Class frmTBDWizard
             For Each cpt As compBase In mem.Components
               Select Case page
                 Case 1
-                  If cpt.ComponentType = tpdxEnums.ComponentType.Radiator Then
+                  If cpt.ComponentType = tpdxEnums.ComponentType.HeatCoil Then
                     Dim h As compHeatCoil = CType(cpt, compHeatCoil)
                     If Not h.HeatingGroup Is Nothing Then
                       If Not h.HeatingGroup.Circuit Is Nothing Then
@@ -216,7 +216,7 @@ Partial Public Class frmTBDWizard
                         End If
                       End If
                     End If
-                  ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating_Type Then
+                  ElseIf cpt.ComponentType = tpdxEnums.ComponentType.Radiator Then
                     Dim c As compZoneHeating = CType(cpt, compZoneHeating)
                     If Not c.Group Is Nothing Then
                       If Not c.Group.Circuit Is Nothing Then
@@ -281,7 +281,7 @@ Partial Public Class frmTBDWizard
           For Each cpt As compBase In mem.Components
             Select Case page
               Case 1
-                If cpt.ComponentType = tpdxEnums.ComponentType.Radiator Then
+                If cpt.ComponentType = tpdxEnums.ComponentType.HeatCoil Then
                   Dim h As compHeatCoil = CType(cpt, compHeatCoil)
                   If Not h.HeatingGroup Is Nothing Then
                     If Not h.HeatingGroup.Circuit Is Nothing Then
@@ -300,7 +300,7 @@ Partial Public Class frmTBDWizard
                       End If
                     End If
                   End If
-                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.ZoneHeating_Type Then
+                ElseIf cpt.ComponentType = tpdxEnums.ComponentType.Radiator Then
                   Dim c As compZoneHeating = CType(cpt, compZoneHeating)
                   If Not c.Group Is Nothing Then
                     If Not c.Group.Circuit Is Nothing Then

@@ -77,6 +77,8 @@ Public Class GenerationTests
     Public Sub Generate_NotionalAndReferenceTpd_BruklAndEpc()
         Dim dir = NewDir()
         Dim pnl = GenerateAll(dir, {"_chkActGenDoc", "_chkNotGenDoc", "_chkRefGenDoc"})
+        ' Next from the heating circuits page: its monitoring check reads the zone heating on its boiler circuit
+        Assert.True(CBool(Wizard(MainForm()).GetType().GetMethod("HVACMonitoringCheck").Invoke(Wizard(MainForm()), {1})))
         Dim steps = Field(Of TreeView)(pnl, "_tvwOutput").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Select(Function(n) n.Text).ToList()
         Assert.DoesNotContain(steps, Function(t) t.StartsWith("Failed") OrElse t.StartsWith("Aborted"))
         Dim run = frmMain.myProject.CurrentRun
