@@ -53,14 +53,10 @@ Public Class JobTests
             Function(h) Field(Of ListView)(h, "_lvwTSD").Items.Count = 1}
     End Function
 
-    <Fact>
-    Public Sub GenerateTpd_ExportPageBuildsTheDocumentFromTheProject()
-        Dim dir = NewDir()
-        Dim tsdPath = MakeTsd(dir)
-        Dim doc = MakeTpd(dir)
+    ''' <summary>To the systems page: the office dropped on the zones page's empty systems tree makes an
+    ''' occupied-and-unheated system, which the systems page retypes with the menu item named.</summary>
+    Private Shared Function OfficeSystemSteps(tsdPath As String, menuItem As String) As List(Of Func(Of frmHost, Boolean))
         Dim steps = NewProjectSteps(tsdPath)
-        ' zones page: the office dropped on the systems tree's empty space makes an occupied-and-unheated system; the
-        ' systems page lists it and retypes it as natural ventilation with zone heating
         steps.Add(Function(h)
                       Wizard(h).PerformNext()
                       Return Wizard(h).PageIndex = 4
@@ -78,11 +74,31 @@ Public Class JobTests
                       Return Wizard(h).PageIndex = 5
                   End Function)
         steps.Add(Function(h)
-                      Field(Of ToolStripMenuItem)(Field(Of pnlStageSystems)(h, "_PnlStage21"), "_ToolStripMenuItem11").PerformClick()
+                      Field(Of ToolStripMenuItem)(Field(Of pnlStageSystems)(h, "_PnlStage21"), menuItem).PerformClick()
                       Return True
                   End Function)
-        ' Next through every page to the export page (one press a tick), then Generate; the wizard closes itself
-        ' once the document is saved (MSG_COMPLETE), and the host saves it after
+        Return steps
+    End Function
+
+    ''' <summary>On to the systems page with the office on a fan coil system, then on each circuit page (heating,
+    ''' cooling, DHW) the system's first row dropped on the circuits tree's empty space: a new circuit serving it.</summary>
+    Private Shared Function FancoilPlantSteps(tsdPath As String) As List(Of Func(Of frmHost, Boolean))
+        Dim steps = OfficeSystemSteps(tsdPath, "_ToolStripMenuItem5")
+        For Each page In {"_PnlStage32", "_PnlStage41", "_PnlStage51"}
+            steps.Add(Function(h)
+                          Wizard(h).PerformNext()
+                          Dim circuits = Field(Of Control)(h, page)
+                          Dim comps = Field(Of EDSL.Controls.Tree.TreeViewAdv)(circuits, "_tvwComponents")
+                          comps.SelectedNode = comps.Root.Children(0)
+                          DropOn(Field(Of EDSL.Controls.Tree.TreeViewAdv)(circuits, "_tvwCircuits"), comps)
+                          Return True
+                      End Function)
+        Next
+        Return steps
+    End Function
+
+    ''' <summary>Adds: Next to the export page, Generate, and wait for the wizard to close itself (once the document is saved).</summary>
+    Private Shared Function GenerateSteps(steps As List(Of Func(Of frmHost, Boolean))) As List(Of Func(Of frmHost, Boolean))
         steps.Add(Function(h)
                       Wizard(h).PerformNext()
                       Return Wizard(h).PageIndex = 12
@@ -92,6 +108,191 @@ Public Class JobTests
                       Return True
                   End Function)
         steps.Add(Function(h) False)
+        Return steps
+    End Function
+
+    Private Shared Function OpenTpd(dir As String) As TPD.TPDDoc
+        Dim tpd As New TPD.TPDDocClass()
+        Assert.True(tpd.Open(Path.Combine(dir, "b.tpd")))
+        Return tpd
+    End Function
+
+    <Fact>
+    Public Sub CircuitPages_ComponentsDroppedOnEmptyTreesGetNewCircuitsThatAreGenerated()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        Dim messages = RunWizard(doc, doc.FilePath, GenerateSteps(FancoilPlantSteps(tsdPath)).ToArray())
+        doc.Save()
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Dim room = OpenTpd(dir).EnergyCentre.GetPlantRoom(1)
+        Assert.Equal({1, 1, 1}, {room.GetHeatingGroupCount(), room.GetCoolingGroupCount(), room.GetDHWGroupCount()})
+        Dim plant = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).ToList()
+        Assert.Equal({"New Heating Circuit boiler", "New DHW Circuit boiler"}, plant.OfType(Of TPD.MultiBoiler)().Select(Function(b) b.Name))
+        Assert.Single(plant.OfType(Of TPD.MultiChiller)())
+    End Sub
+
+    <Fact>
+    Public Sub CoolingCircuitPage_ChillerProfileEditorOpensFromTheGridAndAddsAChiller()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        Dim steps = FancoilPlantSteps(tsdPath)
+        Dim editorMessages As List(Of String) = Nothing
+        ' the cooling circuit chosen, its chiller profile row chosen in the grid: the editor opens; a chiller added,
+        ' capacities made equal, OK
+        steps.Insert(steps.Count - 1,
+                     Function(h)
+                         Dim page = Field(Of pnlStageCoolCircs)(h, "_PnlStage41")
+                         Dim circuits = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
+                         circuits.SelectedNode = circuits.Root.Children(0)
+                         Dim grid = Field(Of PropertyGrid)(page, "_pgCircuit")
+                         Dim root = grid.SelectedGridItem
+                         While root.Parent IsNot Nothing
+                             root = root.Parent
+                         End While
+                         Dim rows As IEnumerable(Of GridItem) = {root}
+                         For depth = 1 To 3
+                             rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
+                         Next
+                         Dim row = rows.First(Function(g) TypeOf g.Value Is compChiller.ChillerProfilesObject)
+                         Dim editor As New Timer With {.Interval = 100}
+                         AddHandler editor.Tick, Sub()
+                                                     Dim f = Application.OpenForms.OfType(Of frmChillerProfileEditor)().FirstOrDefault()
+                                                     If f Is Nothing OrElse Not f.Visible Then Return
+                                                     editor.Stop()
+                                                     Click(f, "btnAdd")
+                                                     Click(f, "btnEqualCap")
+                                                     Click(f, "btnOK")
+                                                 End Sub
+                         editor.Start()
+                         row.Select()
+                         Return True
+                     End Function)
+        GenerateSteps(steps)
+        Dim messages = RunWizard(doc, doc.FilePath, steps.ToArray())
+        doc.Save()
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Dim room = OpenTpd(dir).EnergyCentre.GetPlantRoom(1)
+        Dim chiller = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).OfType(Of TPD.MultiChiller)().Single()
+        Assert.Equal(2, chiller.Multiplicity)
+    End Sub
+
+    <Fact>
+    Public Sub FuelSourcesPage_BoilerDroppedOnANewSourceTypedNaturalGasIsGeneratedWithIt()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        Dim steps = FancoilPlantSteps(tsdPath)
+        ' renewables page, then the fuel sources page: the heating boiler dropped on empty space makes an unassigned
+        ' source, typed from the menu
+        steps.Add(Function(h)
+                      Wizard(h).PerformNext()
+                      Return Wizard(h).PageIndex = 10
+                  End Function)
+        steps.Add(Function(h)
+                      Dim page = Field(Of pnlStageFuelSources)(h, "_PnlFuelSrcs")
+                      Dim comps = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwComponents")
+                      Dim sources = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
+                      comps.SelectedNode = comps.AllNodes.First(Function(n) CStr(CallByName(n.Tag, "Text", CallType.Get)).StartsWith("New Heating Circuit - Boiler"))
+                      DropOn(sources, comps)
+                      sources.SelectedNode = sources.Root.Children(0)
+                      Field(Of ToolStripMenuItem)(page, "_NaturalGasToolStripMenuItem").PerformClick()
+                      Return True
+                  End Function)
+        Dim messages = RunWizard(doc, doc.FilePath, GenerateSteps(steps).ToArray())
+        doc.Save()
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Dim room = OpenTpd(dir).EnergyCentre.GetPlantRoom(1)
+        Dim boiler = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).OfType(Of TPD.MultiBoiler)().First(Function(b) b.Name = "New Heating Circuit boiler")
+        Assert.Equal("Natural Gas", boiler.GetFuelSource(1).Name)
+    End Sub
+
+    <Fact>
+    Public Sub RenewablesPage_PVPanelGivenARoofSurfaceIsGeneratedOnThatSurface()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        ' the office's roof is put out for solar gain (the zone's output on): a surface eligible for PV
+        Dim tbd As New TBD.TBDDocument()
+        tbd.open(Path.Combine(dir, "b.tbd"))
+        Dim office = tbd.Building.GetZone(0)
+        office.output = -1
+        Dim spec = tbd.Building.AddSurfaceOutputSpec()
+        spec.solarGain = -1
+        Dim roof = office.AddSurface()
+        roof.area = 20
+        spec.AddSurface(roof)
+        tbd.save()
+        tbd.close()
+        Dim doc = MakeTpd(dir)
+        Dim steps = NewProjectSteps(tsdPath)
+        steps.Add(Function(h)
+                      Wizard(h).PerformNext()
+                      Return Wizard(h).PageIndex = 9
+                  End Function)
+        steps.Add(Function(h)
+                      Dim page = Field(Of pnlStageRenewables)(h, "_PnlRenewables")
+                      Field(Of ToolStripButton)(page, "_tsPVAdd").PerformClick()
+                      Dim surfaces = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwComponents")
+                      Dim sources = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
+                      surfaces.ExpandAll()
+                      surfaces.SelectedNode = surfaces.AllNodes.Last()
+                      DropOn(sources, surfaces, sources.Root.Children(0))
+                      Return True
+                  End Function)
+        Dim messages = RunWizard(doc, doc.FilePath, GenerateSteps(steps).ToArray())
+        doc.Save()
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Dim tpd = OpenTpd(dir)
+        Dim room = tpd.EnergyCentre.GetPlantRoom(1)
+        Assert.Equal("New PV Panel", Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).OfType(Of TPD.PVPanel)().Single().Name)
+        Dim load = tpd.EnergyCentre.GetTSDData(1).GetZoneLoad(1)
+        Assert.Equal("Office", load.Name)
+        Assert.Equal(4, load.GetSurface(1).Marked)
+    End Sub
+
+    <Fact>
+    Public Sub OpenProject_RelocatesTheMissingTsdInTheProjectAndTheActiveTpd()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        ' the project and the TPD were made when the results lay in dir/old
+        Dim oldTsd = Path.Combine(dir, "old", "b.tsd")
+        Dim projectPath = Path.Combine(dir, "p.tpdx2021")
+        Dim project As New Model With {.Path = projectPath}
+        project.TSDs.Add(oldTsd)
+        project.TBDFilePaths.Add(Path.Combine(dir, "b.tbd"))
+        SaveProject(project, projectPath)
+        Dim doc = MakeTpd(dir)
+        doc.EnergyCentre.AddTSDData(oldTsd, Path.Combine(dir, "b.tbd"))
+        Dim messages = RunWizard(doc, doc.FilePath,
+            Function(h)
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h)
+                Field(Of RadioButton)(h, "_radOld").Checked = True
+                Dialog(h, "dlgTPDx").FileName = projectPath
+                Wizard(h).PerformNext()
+                Return True
+            End Function,
+            Function(h) Field(Of Label)(h, "_lblImportDone").Visible)
+        ' asked to keep the TSD, told it cannot be accessed (then the file dialog in the project folder)
+        Assert.Equal(2, messages.Count)
+        Assert.Contains(oldTsd, messages(1))
+        Dim reopened As Model = Nothing
+        OpenProject(reopened, projectPath)
+        Assert.Equal({tsdPath}, reopened.TSDs)
+        Assert.Equal(tsdPath, doc.EnergyCentre.GetTSDData(1).TSDPath)
+    End Sub
+
+    <Fact>
+    Public Sub GenerateTpd_ExportPageBuildsTheDocumentFromTheProject()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        ' the office on natural ventilation with zone heating; Next through every page to the export page (one press a
+        ' tick), then Generate; the wizard closes itself once the document is saved (MSG_COMPLETE), and the host saves it after
+        Dim steps = GenerateSteps(OfficeSystemSteps(tsdPath, "_ToolStripMenuItem11"))
         Dim messages = RunWizard(doc, doc.FilePath, steps.ToArray())
         doc.Save()
         Assert.True(messages.Count = 0, String.Join(" | ", messages))
@@ -250,7 +451,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub WizardPages_NewDesignConditionIsKeptInTheProject()
+    Public Sub WizardPages_NewDesignConditionIsEditedAndKeptInTheProject()
         Dim dir = NewDir()
         Dim tsdPath = MakeTsd(dir)
         Dim doc = MakeTpd(dir)
@@ -260,8 +461,15 @@ Public Class JobTests
                       Wizard(h).PerformNext()
                       Return Wizard(h).PageIndex = 11
                   End Function)
+        ' a new condition, chosen and given a name and days 152 to 243
         steps.Add(Function(h)
-                      Field(Of ToolStripButton)(Field(Of pnlStageDesignConds)(h, "_PnlStageDesignConds1"), "_btnNewCirc").PerformClick()
+                      Dim page = Field(Of pnlStageDesignConds)(h, "_PnlStageDesignConds1")
+                      Field(Of ToolStripButton)(page, "_btnNewCirc").PerformClick()
+                      Dim conditions = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
+                      conditions.SelectedNode = conditions.Root.Children.Last()
+                      Field(Of TextBox)(page, "_txtName").Text = "Summer period"
+                      Field(Of TextBox)(page, "_txtStart").Text = "152"
+                      Field(Of TextBox)(page, "_txtEnd").Text = "243"
                       Wizard(h).PerformNext()
                       Return True
                   End Function)
@@ -272,6 +480,7 @@ Public Class JobTests
         Dim added = project.Plantroom.DesignConditions.Last()
         Assert.Equal(3, project.Plantroom.DesignConditions.Count)
         Assert.Equal(tpdxEnums.DesignConditionType.Standard, added.TypeEnum)
-        Assert.Equal({1, 8760}, {added.StartHour, added.EndHour})
+        Assert.Equal("Summer period", added.Name)
+        Assert.Equal({3625, 5832}, {added.StartHour, added.EndHour})
     End Sub
 End Class

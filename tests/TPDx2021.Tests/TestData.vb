@@ -166,6 +166,18 @@ Module TestData
         Return messages
     End Function
 
+    ''' <summary>Drops the source tree's selected rows on the target tree, on the row onto (its middle) or, without one, on empty space.</summary>
+    Sub DropOn(target As EDSL.Controls.Tree.TreeViewAdv, source As EDSL.Controls.Tree.TreeViewAdv, Optional onto As EDSL.Controls.Tree.TreeNodeAdv = Nothing)
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim pt As New Drawing.Point(-5000, -5000)
+        If onto IsNot Nothing Then
+            Dim row As Drawing.Rectangle = target.GetType().GetMethod("GetRowBounds", flags).Invoke(target, {target.GetType().GetMethod("RowIndexOf", flags).Invoke(target, {onto})})
+            pt = target.PointToScreen(New Drawing.Point(row.X + 40, row.Y + row.Height \ 2))
+        End If
+        Dim args As New DragEventArgs(New DataObject(source.SelectedNodes), 0, pt.X, pt.Y, DragDropEffects.All, DragDropEffects.Move)
+        GetType(Control).GetMethod("OnDragDrop", flags).Invoke(target, {args})
+    End Sub
+
     Sub Click(target As Object, buttonName As String)
         Field(Of Button)(target, "_" & buttonName).PerformClick()
     End Sub
