@@ -78,7 +78,7 @@
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Overrides Sub Serialise(ByVal name As String, ByRef val As Integer)
-        Add(_node, name, val)
+        Add(_node, name, System.Xml.XmlConvert.ToString(val))
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
@@ -86,22 +86,22 @@
         TasAssert(GetType(T).IsEnum AndAlso System.Enum.GetUnderlyingType(GetType(T)) Is GetType(System.Int32))
         ' The enum's number, not its name, is saved, so renumbering members changes what existing
         ' files load as.
-        Add(_node, name, System.Convert.ToInt32(val))
+        Add(_node, name, System.Xml.XmlConvert.ToString(System.Convert.ToInt32(val)))
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Overrides Sub Serialise(ByVal name As String, ByRef val As Double)
-        Add(_node, name, val)
+        Add(_node, name, System.Xml.XmlConvert.ToString(val))
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Overrides Sub Serialise(ByVal name As String, ByRef val As Single)
-        Add(_node, name, val)
+        Add(_node, name, System.Xml.XmlConvert.ToString(val))
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Overrides Sub Serialise(ByVal name As String, ByRef val As Boolean)
-        Add(_node, name, val)
+        Add(_node, name, System.Xml.XmlConvert.ToString(val))
     End Sub
 
     'always saves to new format 
@@ -233,7 +233,7 @@
             ' IndexOf uses equality and returns the first match; an object not in list gives -1
             ' and so loads as Nothing.
             Dim index As Integer = list.IndexOf(val)
-            Add(_node, name, index)
+            Add(_node, name, System.Xml.XmlConvert.ToString(index))
         End If
     End Sub
 

@@ -29,7 +29,7 @@ Public Class ExportTests
             Assert.Equal("1", xml.Root.Element("Version").Value)
             Dim project = xml.Root.Element("Project")
             Dim zone = project.Element("Zones").Element("Zone")
-            Assert.Equal({"Office", "0"}, {zone.Attribute("Name").Value, zone.Element("System").Value})
+            Assert.Equal({"Office", "0", "100"}, {zone.Attribute("Name").Value, zone.Attribute("System").Value, zone.Attribute("Area").Value})
             Dim system = project.Element("Systems").Element("System")
             Assert.Equal({"TPDx.sysNatVent", "Natural"}, {system.Attribute("__TYPE__").Value, system.Attribute("Name").Value})
             Assert.Null(system.Element("RegulationObject"))
@@ -51,6 +51,9 @@ Public Class ExportTests
         Assert.True(messages.Count = 0, String.Join(" | ", messages))
         Assert.Equal({"Office"}, upgraded.Zones.Select(Function(z) z.Name))
         Assert.Equal({"Natural"}, upgraded.Systems.Select(Function(x) x.Name))
+        ' numbers and indexes come through as the reader reads them (attributes): the zone's area, its system
+        Assert.Equal(100.0, upgraded.Zones(0).Area)
+        Assert.Same(upgraded.Systems(0), upgraded.Zones(0).System)
         Assert.Equal({"Lighting"}, upgraded.Plantroom.ElectricGroups.Select(Function(g) g.Name))
     End Sub
 End Class
