@@ -97,9 +97,9 @@ Partial Public Class pnlStageHeatCircs
                 ' Only one level up, so a component node must sit directly under its group node.
                 If aNode.IsGroup = False Then aNode = CType(aNode.Parent, CircuitNode)
                 Dim bc As BaseCircuit = aNode.Tag.Circuit
-                ' With no circuit, the comparison is Nothing, which If treats as False. Both
-                ' heating-only and missing circuits leave the property grid empty.
-                If bc?.GroupTypes <> tpdxEnums.GroupType.Heating Then
+                ' With no circuit, the comparison is Nothing, which If treats as False, and the
+                ' property grid is left empty (as on the cooling page).
+                If bc?.GroupTypes <> 0 Then
                     pgCircuit.SelectedObject = bc
                 Else
                     pgCircuit.SelectedObject = Nothing

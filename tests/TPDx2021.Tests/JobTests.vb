@@ -132,50 +132,52 @@ Public Class JobTests
         Assert.Single(plant.OfType(Of TPD.MultiChiller)())
     End Sub
 
+    ''' <summary>On a circuit page: its first circuit chosen, then the grid's profiles row of that type chosen, which
+    ''' opens the profile editor (editorType); in it a unit is added, the capacities made equal, OK.</summary>
+    Private Shared Function AddUnitInProfileEditor(h As frmHost, pageName As String, profilesType As Type, editorType As Type) As Boolean
+        Dim page = Field(Of Control)(h, pageName)
+        Dim circuits = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
+        circuits.SelectedNode = circuits.Root.Children(0)
+        Dim root = Field(Of PropertyGrid)(page, "_pgCircuit").SelectedGridItem
+        While root.Parent IsNot Nothing
+            root = root.Parent
+        End While
+        Dim rows As IEnumerable(Of GridItem) = {root}
+        For depth = 1 To 3
+            rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
+        Next
+        Dim row = rows.First(Function(g) g.Value IsNot Nothing AndAlso g.Value.GetType() Is profilesType)
+        Dim editor As New Timer With {.Interval = 100}
+        AddHandler editor.Tick, Sub()
+                                    Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType() Is editorType)
+                                    If f Is Nothing Then Return
+                                    editor.Stop()
+                                    Click(f, "btnAdd")
+                                    Click(f, "btnEqualCap")
+                                    Click(f, "btnOK")
+                                End Sub
+        editor.Start()
+        row.Select()
+        Return True
+    End Function
+
+    ''' <summary>Each circuit page's profile editor, opened from its grid: a second boiler on the heating circuit, a
+    ''' second chiller on the cooling circuit; both generated.</summary>
     <Fact>
-    Public Sub CoolingCircuitPage_ChillerProfileEditorOpensFromTheGridAndAddsAChiller()
+    Public Sub CircuitPages_ProfileEditorsOpenFromTheGridAndAddAUnit()
         Dim dir = NewDir()
         Dim tsdPath = MakeTsd(dir)
         Dim doc = MakeTpd(dir)
         Dim steps = FancoilPlantSteps(tsdPath)
-        Dim editorMessages As List(Of String) = Nothing
-        ' the cooling circuit chosen, its chiller profile row chosen in the grid: the editor opens; a chiller added,
-        ' capacities made equal, OK
-        steps.Insert(steps.Count - 1,
-                     Function(h)
-                         Dim page = Field(Of pnlStageCoolCircs)(h, "_PnlStage41")
-                         Dim circuits = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
-                         circuits.SelectedNode = circuits.Root.Children(0)
-                         Dim grid = Field(Of PropertyGrid)(page, "_pgCircuit")
-                         Dim root = grid.SelectedGridItem
-                         While root.Parent IsNot Nothing
-                             root = root.Parent
-                         End While
-                         Dim rows As IEnumerable(Of GridItem) = {root}
-                         For depth = 1 To 3
-                             rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
-                         Next
-                         Dim row = rows.First(Function(g) TypeOf g.Value Is compChiller.ChillerProfilesObject)
-                         Dim editor As New Timer With {.Interval = 100}
-                         AddHandler editor.Tick, Sub()
-                                                     Dim f = Application.OpenForms.OfType(Of frmChillerProfileEditor)().FirstOrDefault()
-                                                     If f Is Nothing OrElse Not f.Visible Then Return
-                                                     editor.Stop()
-                                                     Click(f, "btnAdd")
-                                                     Click(f, "btnEqualCap")
-                                                     Click(f, "btnOK")
-                                                 End Sub
-                         editor.Start()
-                         row.Select()
-                         Return True
-                     End Function)
-        GenerateSteps(steps)
-        Dim messages = RunWizard(doc, doc.FilePath, steps.ToArray())
+        steps.Insert(steps.Count - 2, Function(h) AddUnitInProfileEditor(h, "_PnlStage32", GetType(compBoiler.BoilerProfilesObject), GetType(frmBoilerEditor)))
+        steps.Insert(steps.Count - 1, Function(h) AddUnitInProfileEditor(h, "_PnlStage41", GetType(compChiller.ChillerProfilesObject), GetType(frmChillerProfileEditor)))
+        Dim messages = RunWizard(doc, doc.FilePath, GenerateSteps(steps).ToArray())
         doc.Save()
         Assert.True(messages.Count = 0, String.Join(" | ", messages))
         Dim room = OpenTpd(dir).EnergyCentre.GetPlantRoom(1)
-        Dim chiller = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).OfType(Of TPD.MultiChiller)().Single()
-        Assert.Equal(2, chiller.Multiplicity)
+        Dim plant = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).ToList()
+        Assert.Equal(2, plant.OfType(Of TPD.MultiBoiler)().First(Function(b) b.Name = "New Heating Circuit boiler").Multiplicity)
+        Assert.Equal(2, plant.OfType(Of TPD.MultiChiller)().Single().Multiplicity)
     End Sub
 
     <Fact>
