@@ -84,7 +84,7 @@ Public Module Evolution
                                   EI.HasNewWeather = Functions.GetWeatherFromChecksum(WY.CalculateDataChecksum()) <> WeatherFileEnum.Unknown
                                   EI.WeatherName = WY.name
                                   TBD.close()
-                                  Runtime.InteropServices.Marshal.ReleaseComObject(TBD)
+                                  If Runtime.InteropServices.Marshal.IsComObject(TBD) Then Runtime.InteropServices.Marshal.ReleaseComObject(TBD)
                                   Return EI
                               End Function)
 

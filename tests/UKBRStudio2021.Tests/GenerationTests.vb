@@ -70,6 +70,21 @@ Public Class GenerationTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>The notional TBD generated alone: its building elements carry the constructions of the user's NCM
+    ''' constructions database.</summary>
+    <Fact>
+    Public Sub Generate_NotionalTbd_TakesItsElementsFromTheConstructionsDatabase()
+        GenerateAll(NewDir(), {"_chkNotGenTbd"})
+        Dim doc As New TBD.TBDDocument
+        Assert.True(doc.openReadOnly(frmMain.myProject.CurrentRun.NotionalFileSet.BuildingSet.Single().TBDFile.FilePath) <> 0)
+        Dim bes = Enumerable.Range(0, 1000).Select(Function(i) doc.Building.GetBuildingElement(i)).TakeWhile(Function(b) b IsNot Nothing).ToList()
+        Dim con = bes.Single(Function(b) b.name = "Notional External Wall 1").GetConstruction()
+        Assert.Equal("Notional External Wall 1", con.name)
+        Assert.Equal("Layer", con.materials(1).name)
+        doc.close()
+        frmMain.myProject.CloseProject()
+    End Sub
+
     ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
     ''' panel looks for before it starts.</summary>
     Private Function NcmConstructions(dir As String) As String
