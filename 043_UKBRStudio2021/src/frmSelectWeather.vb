@@ -125,7 +125,7 @@ Public Class frmSelectWeather
             GALDAVIAWeather.CopyWeather(tvWeather.SelectedNode.Tag.Tag, tbdDoc.Building.AddWeatherYear())
             tbdDoc.save()
             tbdDoc.close()
-            Runtime.InteropServices.Marshal.ReleaseComObject(tbdDoc)
+            If Runtime.InteropServices.Marshal.IsComObject(tbdDoc) Then Runtime.InteropServices.Marshal.ReleaseComObject(tbdDoc)
 
             DialogResult = DialogResult.OK
             closeDoc()
@@ -143,7 +143,7 @@ Public Class frmSelectWeather
         If doc IsNot Nothing Then
             doc.close()
         End If
-        If doc IsNot Nothing Then
+        If doc IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(doc) Then
             Runtime.InteropServices.Marshal.ReleaseComObject(doc)
         End If
     End Sub

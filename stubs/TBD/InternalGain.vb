@@ -39,10 +39,8 @@ Public Class InternalGain
     End Function
 
     Friend Function Copy() As InternalGain
-        Dim c As New InternalGain()
-        c.nameField = nameField
-        c.targetIlluminanceField = targetIlluminanceField
-        c.personGainField = personGainField
+        ' every value (the other files' too: activityID, hot water ...), each profile copied
+        Dim c As InternalGain = CType(MemberwiseClone(), InternalGain)
         c.profilesField = profilesField.Select(Function(p) p.Copy()).ToList()
         Return c
     End Function

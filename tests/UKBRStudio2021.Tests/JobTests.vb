@@ -132,8 +132,12 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>A 2013 project (this program's save with the 2013 TPDx class names) whose source TBD holds a v5.2.7
+    ''' condition, opened: its .tplp2021 opens, and the source update it offers (accepted) takes the
+    ''' 6.1.b condition from the user's NCM conditions database and the weather year the user picks from a weather
+    ''' database (the stand-ins' files; their paths where the update dialog's Browse keeps them).</summary>
     <Fact>
-    Public Sub Open_ATplp2013_UpgradesItToATplp2021WithItsSource()
+    Public Sub Open_ATplp2013_UpgradesItAndItsSourceTbd()
         Dim dir = NewDir()
         Dim src = SourceTbd(dir)
         Dim f = MainForm()
@@ -143,7 +147,6 @@ Public Class JobTests
         frmMain.myProject.Description = "Old school"
         Click(f, "SaveToolStripMenuItem_Click")
         frmMain.myProject.CloseProject()
-        ' the 2013 file: the same project under the 2013 TPDx class names
         Dim xml As String
         Using zip = Ionic.Zip.ZipFile.Read(current), ms As New MemoryStream()
             zip("database").Extract(ms)
@@ -154,13 +157,67 @@ Public Class JobTests
             zip.AddEntry("database", xml.Replace("__TYPE__=""TPDx2021.", "__TYPE__=""TPDx."))
             zip.Save(old)
         End Using
+        Dim doc As New TBD.TBDDocument
+        doc.open(src)
+        doc.Building.GetIC(0).name = "Toilets_v5.2.7"
+        doc.save()
+        Dim tic = Path.Combine(dir, "ncm.tic")
+        Dim newIc = doc.Building.AddIC(doc.Building.GetIC(0))
+        newIc.name = "Toilets_v6.1.b"
+        Using fs = IO.File.Create(tic)
+            Call New Runtime.Serialization.DataContractSerializer(GetType(List(Of TBD.InternalCondition))).WriteObject(fs, New List(Of TBD.InternalCondition) From {newIc})
+        End Using
+        doc.close()
+        Dim galdavia = Path.Combine(dir, "try.galdavia")
+        Dim weather As New GALDAVIA.Document
+        weather.create(galdavia)
+        weather.weatherRoot.AddWeatherYear().name = "London 2016 TRY"
+        weather.save()
+        Application.UserAppDataRegistry.SetValue("NCMTICDatabase2021", tic)
+        Application.UserAppDataRegistry.SetValue("CIBSE2016TRYDatabase", galdavia)
+
+        ' OK on the update dialog and on every message; the weather database loaded as its Browse does, its year picked
         Dim messages As New List(Of String)
-        Click(f, "OpenToolStripMenuItem_Click", old, messages)
-        ' its source TBD's old conditions and weather: the update is offered (here declined)
-        Assert.Equal("Update TBD Internal Conditions & Weather", Assert.Single(messages).Split(":"c)(0))
+        Dim timer As New Timer With {.Interval = 150}
+        AddHandler timer.Tick,
+            Sub()
+                For Each w In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot f AndAlso x.Visible).ToList()
+                    messages.Add(w.Name & ": " & MessageText(w))
+                    If w.Name = "frmSelectWeather" Then
+                        w.GetType().GetMethod("LoadGALDAVIAData", Flags).Invoke(w, {galdavia})
+                        Dim tree = CType(w.Controls.Find("tvWeather", True)(0), EDSL.Controls.Tree.TreeViewAdv)
+                        tree.ExpandAll()
+                        tree.SelectedNode = tree.AllNodes.Last()
+                    End If
+                    Try
+                        AllControls(w).OfType(Of Button)().First(Function(b) b.Name = "btnContinue" OrElse b.Text = "OK").PerformClick()
+                    Catch ex As Exception
+                        messages.Add(ex.Message)
+                        w.Close()
+                    End Try
+                Next
+            End Sub
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        timer.Start()
+        f.OpenProject(old)
+        Dim t = Date.Now
+        While Date.Now < t.AddSeconds(10)
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        timer.Stop()
+
+        Assert.Equal(3, messages.Count)
+        Assert.StartsWith("frmEvolveTBDDlg", messages(0))
+        Assert.Contains("Failed to update the weather year", messages(1))
+        Assert.StartsWith("frmSelectWeather", messages(2))
         Assert.Equal(Path.Combine(dir, "old.tplp2021"), frmMain.myProject.ProjectFile.FilePath)
         Assert.Equal("Old school", frmMain.myProject.Description)
         Assert.Equal("WC 1", Assert.Single(frmMain.myProject.Building.SourceSets(0).Zones).Name)
+        doc.openReadOnly(src)
+        Assert.Equal("Toilets_v6.1.b", doc.Building.GetZone(0).GetIC(0).name)
+        Assert.Equal("London 2016 TRY", doc.Building.GetWeatherYear().name)
+        doc.close()
         frmMain.myProject.CloseProject()
     End Sub
 
