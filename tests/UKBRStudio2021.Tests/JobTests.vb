@@ -99,6 +99,8 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>The lighting page's Excel buttons, all zones shown: the export (no desktop opener here, so saved as a
+    ''' copy where the user says) imports back into the zone's lighting.</summary>
     <Fact>
     Public Sub LightingExcel_ExportedFromTheLightingPage_ImportsBackIntoItsZone()
         Dim dir = NewDir()
