@@ -1799,7 +1799,7 @@ Public Class frmMain
 
         ' Output goes to TestDirectory under the process's current working directory, not the
         ' project folder.
-        pnlGeneration.Instance.SimulateStudioProject(IO.Directory.GetCurrentDirectory() & "\TestDirectory")
+        pnlGeneration.Instance.SimulateStudioProject(IO.Path.Combine(IO.Directory.GetCurrentDirectory(), "TestDirectory"))
     End Sub
 
     Private Sub SimulateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SimulateToolStripMenuItem.Click

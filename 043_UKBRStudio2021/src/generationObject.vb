@@ -334,21 +334,21 @@ Public Class generationObject
                 ' create directory for outputs
                 If BuildingType = GenBuildingType.Actual Then ' 15/02/11 added, to solve the problem when solar gain check does not produce 2 pdfs.
                     Dim rs As UKBRData2021.Run = fileSetField.ParentRun
-                    If Not IO.Directory.Exists(rs.RunDirectory & "\Reports") Then IO.Directory.CreateDirectory(rs.RunDirectory & "\Reports")
+                    If Not IO.Directory.Exists(IO.Path.Combine(rs.RunDirectory, "Reports")) Then IO.Directory.CreateDirectory(IO.Path.Combine(rs.RunDirectory, "Reports"))
 
                     ' Create the reports, put in folder. Use Actual because TP5A will work codewise
                     SendOutputMessage("Creating Solar Gain Check Documents", OutputInfoType.ImpTSD, ThreadField)
-                    rptGen.Export(ReportType.TBDResults, 30, rs.Parent, rs.RunDirectory & "\Reports\Solar Gain Check", "pdf")
-                    rptGen.Export(ReportType.TBDResults, 30, rs.Parent, rs.RunDirectory & "\Reports\Solar Gain Check", "xls")
+                    rptGen.Export(ReportType.TBDResults, 30, rs.Parent, IO.Path.Combine(rs.RunDirectory, "Reports", "Solar Gain Check"), "pdf")
+                    rptGen.Export(ReportType.TBDResults, 30, rs.Parent, IO.Path.Combine(rs.RunDirectory, "Reports", "Solar Gain Check"), "xls")
 
                     SendOutputMessage("Creating Input Summary", OutputInfoType.ImpTSD, ThreadField)
-                    rptGen.Export(ReportType.TBDResults, -1, rs.Parent, rs.RunDirectory & "\Reports\Input Summary", "pdf")
+                    rptGen.Export(ReportType.TBDResults, -1, rs.Parent, IO.Path.Combine(rs.RunDirectory, "Reports", "Input Summary"), "pdf")
 
                     SendOutputMessage("Creating System and Plant Summary", OutputInfoType.ImpTSD, ThreadField)
-                    rptGen.Export(ReportType.TBDResults, -2, rs.Parent, rs.RunDirectory & "\Reports\System and Plant Summary", "pdf")
+                    rptGen.Export(ReportType.TBDResults, -2, rs.Parent, IO.Path.Combine(rs.RunDirectory, "Reports", "System and Plant Summary"), "pdf")
 
                     SendOutputMessage("Creating Zone and System Assignment Summary", OutputInfoType.ImpTSD, ThreadField)
-                    rptGen.Export(ReportType.TBDResults, -3, rs.Parent, rs.RunDirectory & "\Reports\Zone and System Assignment", "pdf")
+                    rptGen.Export(ReportType.TBDResults, -3, rs.Parent, IO.Path.Combine(rs.RunDirectory, "Reports", "Zone and System Assignment"), "pdf")
 
                 End If
 
