@@ -640,6 +640,9 @@ Partial Public Class pnlGeneration
         Instance.chkRefRes.Checked = True
         Instance.chkRefSimSys.Checked = True
         Instance.chkRefSimTbd.Checked = True
+        ' Mono raises no CheckStateChanged when Checked is set in code: the stages and tasks are set up from the ticks here.
+        SetupStages(Nothing)
+        PopulateTree()
         If frmMain.myProject.CurrentRun Is Nothing Then
             frmMain.myProject.CurrentRun = New Run(frmMain.myProject)
         End If
