@@ -72,7 +72,7 @@ Public Class GenerationTests
 
     ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
     ''' panel looks for before it starts.</summary>
-    Private Function NcmConstructions(dir As String) As String
+    Friend Shared Function NcmConstructions(dir As String) As String
         Dim file = Path.Combine(dir, "ncm.tcd")
         Dim tcd As New TCD.Document
         tcd.create(file)
