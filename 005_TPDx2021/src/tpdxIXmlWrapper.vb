@@ -100,7 +100,6 @@ Public Enum ResultCategoryType
     DistBoundaryHeatingPositive = 26 ' 043's name
     DistBoundaryCoolingPositive = 27 ' 043's name
     DistBoundaryDHWPositive = 28 ' 043's name
-    ElecGroup = 29 ' 043's name
     FanGroup = 30 ' 043's name
     DHWDemand = 31 ' 043's name
     SpaceHeating = 32 ' 043's name

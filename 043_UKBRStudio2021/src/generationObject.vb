@@ -742,7 +742,7 @@ Public Class generationObject
                             .Cooling.Add(rs)
                         Case ResultCategoryType.DistBoundaryDHWPositive
                             .DHW.Add(rs)
-                        Case ResultCategoryType.ElecGroup
+                        Case ResultCategoryType.ElecGroupDemand
                             Dim g As TPDx2021.ElecGroup = CType(r.Obj, TPDx2021.ElecGroup)
                             Dim ds As DemandItem
                             ' An electrical group counts as direct electric heating only if its

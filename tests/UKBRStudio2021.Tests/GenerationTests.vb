@@ -88,6 +88,11 @@ Public Class GenerationTests
         Next
         Assert.True(IO.File.Exists(run.ActualFileSet.ResultSet.BRUKLPDF.FilePath))
         Assert.True(IO.File.Exists(run.ActualFileSet.ResultSet.EPCPDF.FilePath))
+        ' the raw data dumps, one row a result series (written one to a column), the SBEM auxiliary rows last
+        For Each dump In {"actual", "notional", "reference"}
+            Dim head = IO.File.ReadLines(Path.Combine(run.RunDirectory, "Reports", dump & "_data_dump.csv")).Skip(6).First()
+            Assert.Contains(If(dump = "reference", "SBEM Reference", "SBEM Fans"), head)
+        Next
         frmMain.myProject.CloseProject()
     End Sub
 
