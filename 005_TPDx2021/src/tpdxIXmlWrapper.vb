@@ -91,12 +91,8 @@ Public Enum ResultCategoryType
     CHPCoolingConsumption = 17
     FuelGroupDemand = 18
     ResultCatFanElectricity = 19 ' 030's name
-    Solar = 20 ' 043's name
     SpaceCooling = 21 ' 043's name
     DomesticHotWater = 22 ' 043's name
-    Cooling = 23 ' 043's name
-    DHW = 24 ' 043's name
-    Heating = 25 ' 043's name
     DistBoundaryHeatingPositive = 26 ' 043's name
     DistBoundaryCoolingPositive = 27 ' 043's name
     DistBoundaryDHWPositive = 28 ' 043's name

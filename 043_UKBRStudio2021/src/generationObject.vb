@@ -710,7 +710,7 @@ Public Class generationObject
                     limrs.FuelSource = r.FuelSource
                     limrs.SetObject(r.Obj)
                     ' Set hvac monitoring for loads and fans:
-                    If Not (r.Type = ResultCategoryType.Solar Or r.Type = ResultCategoryType.SpaceCooling Or r.Type = ResultCategoryType.DomesticHotWater) Then
+                    If Not (r.Type = ResultCategoryType.PVGenerated Or r.Type = ResultCategoryType.SpaceCooling Or r.Type = ResultCategoryType.DomesticHotWater) Then
                         If (BuildingType = GenBuildingType.Actual) Then
                             rs.HVACMonitoring = r.BRUKL_HVACMonitoring
                         ElseIf BuildingType = GenBuildingType.Notional Then
@@ -729,12 +729,12 @@ Public Class generationObject
                     limrs.HVACMonitoring = rs.HVACMonitoring
 
                     Select Case r.Type
-                        Case ResultCategoryType.DHW
+                        Case ResultCategoryType.BoilerDHWConsumption
                             .DHW.Add(rs)
 
-                        Case ResultCategoryType.Heating
+                        Case ResultCategoryType.BoilerHeatingConsumption
                             .Heating.Add(rs)
-                        Case ResultCategoryType.Cooling
+                        Case ResultCategoryType.ChillerCoolingConsumption
                             .Cooling.Add(rs)
                         Case ResultCategoryType.DistBoundaryHeatingPositive
                             .Heating.Add(rs)
@@ -782,7 +782,7 @@ Public Class generationObject
                             limrs.ComponentType = CircType.DispChillers
                             .DisplacedElectricity.Add(rs)
                             .DisplacedElectricityLimited.Add(limrs)
-                        Case ResultCategoryType.Solar
+                        Case ResultCategoryType.PVGenerated
                             .SolarPanel.Add(rs)
                         Case ResultCategoryType.DomesticHotWater
                             rs.ComponentType = CircType.DHW

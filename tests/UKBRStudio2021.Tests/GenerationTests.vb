@@ -67,6 +67,7 @@ Public Class GenerationTests
         Next
         Assert.True(IO.File.Exists(run.ActualFileSet.TPDFile.FilePath))
         Assert.True(run.ActualFileSet.TPDxTemplate.HasSimulated)
+        Assert.True(run.ActualFileSet.ResultSet.Heating.Count > 0) ' the boiler's consumption read into the run's results
         frmMain.myProject.CloseProject()
     End Sub
 
