@@ -105,7 +105,7 @@ Public Class ToolsMenuTests
         Dim dir = NewDir()
         Dim f = ProjectWithActualRun(dir, False)
         frmMain.myProject.Building.TCDPath = GenerationTests.NcmConstructions(dir)
-        pnlGeneration.Instance = Nothing ' its own panel, as when the generation page was not shown; it stops at the notional TPD
+        pnlGeneration.Instance = Nothing ' its own panel, as when the generation page was not shown; it stops at the notional TPD (zone heating on no circuit)
         Drive(f, "Simulate", {})
         Dim run = Path.Combine(dir, "Runs", "New Run")
         Dim files = {"source_actual.tsd", "source_notional.tsd", "source_actual.tpd"}.Select(Function(n) Path.Combine(run, n))
