@@ -145,14 +145,20 @@ Public Class compZoneObj
             End If
         Else
             'read everything
-            node.SerialiseIndex("HeatGroup", ParentObject.Project.Plantroom.HeatGroups, CType(GroupField, HeatGroup), AddressOf SetGroup)
+            ' Each index is read into a variable of its group's type: a converted GroupField passed
+            ' ByRef is only a copy, so a group found at once (its list already loaded) was lost.
+            Dim hg As HeatGroup = Nothing, eg As ElecGroup = Nothing, fg As FuelGroup = Nothing
+            node.SerialiseIndex("HeatGroup", ParentObject.Project.Plantroom.HeatGroups, hg, AddressOf SetGroup)
+            If hg IsNot Nothing Then GroupField = hg
             If GroupField Is Nothing Then
 
-                node.SerialiseIndex("ElecGroup", ParentObject.Project.Plantroom.ElectricGroups, CType(GroupField, ElecGroup), AddressOf SetGroup)
+                node.SerialiseIndex("ElecGroup", ParentObject.Project.Plantroom.ElectricGroups, eg, AddressOf SetGroup)
+                If eg IsNot Nothing Then GroupField = eg
             End If
             If GroupField Is Nothing Then
 
-                node.SerialiseIndex("FuelGroup", ParentObject.Project.Plantroom.FuelGroups, CType(GroupField, FuelGroup), AddressOf SetGroup)
+                node.SerialiseIndex("FuelGroup", ParentObject.Project.Plantroom.FuelGroups, fg, AddressOf SetGroup)
+                If fg IsNot Nothing Then GroupField = fg
             End If
         End If
 

@@ -147,6 +147,35 @@ Public Class GenerationTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>A project saved (File/Save) with its zone heating on a boiler circuit and opened again: the zone heating
+    ''' is still on that circuit's heat group (the notional preparation reads its circuit), the assessor number kept.</summary>
+    <Fact>
+    Public Sub SaveAndOpen_KeepsTheZoneHeatingOnItsBoilerCircuit()
+        Dim dir = NewDir()
+        Dim file = Path.Combine(dir, "reopen.tplp2021")
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", file)
+        Click(Wizard(f), "btnSourceTBD_Click", SourceTbd(dir))
+        frmMain.myProject.EPCData.GENERAL.C_REG_NUMBER = "ABCD123456"
+        Dim hvac = frmMain.myProject.Building.TPDxSource
+        Dim sys As New TPDx2021.sysNatVent(hvac)
+        hvac.Systems.Add(sys)
+        sys.AddZone(hvac.Zones(0))
+        Dim zoneHeating = Function(s As TPDx2021.HVACSystem) s.Components.Concat(s.Members.SelectMany(Function(m) m.Components)).OfType(Of TPDx2021.compZoneHeating)().Single()
+        Dim heat As New TPDx2021.HeatGroup(hvac.Plantroom)
+        hvac.Plantroom.Circuits.Add(New TPDx2021.hcircOneBoiler(hvac.Plantroom, heat))
+        zoneHeating(sys).Group = heat
+        Click(f, "SaveToolStripMenuItem_Click")
+        frmMain.myProject.CloseProject()
+        Drive(f, "OpenProject", {file})
+        hvac = frmMain.myProject.Building.TPDxSource
+        Dim group = zoneHeating(hvac.Systems.Single()).Group
+        Assert.Same(hvac.Plantroom.HeatGroups.Single(), group)
+        Assert.IsType(Of TPDx2021.hcircOneBoiler)(group.Circuit)
+        Assert.Equal("ABCD123456", frmMain.myProject.EPCData.GENERAL.C_REG_NUMBER)
+        frmMain.myProject.CloseProject()
+    End Sub
+
     ''' <summary>The user's NCM constructions database (stand-in API): the notional and reference constructions the
     ''' panel looks for before it starts.</summary>
     Friend Shared Function NcmConstructions(dir As String) As String
