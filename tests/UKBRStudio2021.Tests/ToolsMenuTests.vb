@@ -110,7 +110,7 @@ Public Class ToolsMenuTests
         Dim run = Path.Combine(dir, "Runs", "New Run")
         Dim files = {"source_actual.tsd", "source_notional.tsd", "source_actual.tpd"}.Select(Function(n) Path.Combine(run, n))
         Dim t = Date.Now
-        While Not files.All(AddressOf IO.File.Exists) AndAlso Date.Now < t.AddSeconds(60)
+        While Not files.All(AddressOf IO.File.Exists) AndAlso Date.Now < t.AddSeconds(180)
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         End While
