@@ -126,19 +126,14 @@ Public Class NotionalHVACDHWEngland
     End Function
 
     ''' <summary>
-    ''' Grid-supplied electricity is kept. Every other accepted fuel, district heating included,
-    ''' becomes Electricity.
+    ''' Every accepted fuel, district heating included, becomes grid-supplied electricity.
     ''' </summary>
     Private Function NotionalDHWFuelSourceIfHeatPump(actualFuelSource As FuelType) As FuelType
         If actualFuelSource = FuelType.GridDisplacedElectricity Then
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for DHW.")
         End If
 
-        If actualFuelSource = FuelType.GridSuppliedElectricity Then
-            Return FuelType.GridSuppliedElectricity
-        Else
-            Return FuelType.GridSuppliedElectricity
-        End If
+        Return FuelType.GridSuppliedElectricity
     End Function
 
     ''' <summary>

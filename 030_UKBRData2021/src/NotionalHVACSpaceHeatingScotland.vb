@@ -70,11 +70,7 @@ Public Class NotionalHVACSpaceHeatingScotland
             Throw New ArgumentException("The actual building cannot use Grid Displaced Electricity as a fuel source for heating.")
         End If
 
-        If actualFuelSource = FuelType.GridSuppliedElectricity Then
-            Return FuelType.GridSuppliedElectricity
-        Else
-            Return FuelType.GridSuppliedElectricity
-        End If
+        Return FuelType.GridSuppliedElectricity
     End Function
 
     ''' <summary>
