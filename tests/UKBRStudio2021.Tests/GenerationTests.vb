@@ -3,10 +3,6 @@ Imports UKBRStudio2021
 ''' <summary>The generation panel run from its own Generate button on a project with one imported source TBD.</summary>
 Public Class GenerationTests
 
-    Private Shared Function Field(Of T)(target As Object, name As String) As T
-        Return CType(target.GetType().GetField(name, Flags).GetValue(target), T)
-    End Function
-
     ''' <summary>A source TBD whose shading is calculated for every day; ticking Actual / Results and pressing Generate
     ''' makes the run "New Run" in the project's Runs folder: the actual TBD, simulated into its TSD.</summary>
     <Fact>

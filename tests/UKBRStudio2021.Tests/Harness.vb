@@ -7,6 +7,10 @@ Friend Module Harness
 
     Friend Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
+    Friend Function Field(Of T)(target As Object, name As String) As T
+        Return CType(target.GetType().GetField(name, Flags).GetValue(target), T)
+    End Function
+
     ''' <summary>Calls method on target while a timer answers the windows that open: a file dialog gets fileName
     ''' typed and accepted (Nothing: cancelled); any other window is a message, whose text is added to messages,
     ''' and closed.</summary>

@@ -3,10 +3,6 @@ Imports UKBRStudio2021
 ''' <summary>The Tools menu's reports and the Dev Settings' Simulate, on a project whose Actual run is generated.</summary>
 Public Class ToolsMenuTests
 
-    Private Shared Function Field(Of T)(target As Object, name As String) As T
-        Return CType(target.GetType().GetField(name, Flags).GetValue(target), T)
-    End Function
-
     ''' <summary>A project in dir (File/New) with a source TBD (shading for every day) and its 3D model (the TBD's zone
     ''' and one more), the zone on a naturally ventilated system "Nat vent", and the Actual results generated from the
     ''' generation panel into "Runs/New Run" (unless generate is False).</summary>
