@@ -48,8 +48,9 @@ Public Class Construction
         If m.type = 4 Then
             Dim e1 As Double = If(i > 0, layers(i - 1).externalEmissivity, 0.9)
             Dim e2 As Double = If(i < layers.Count - 1, layers(i + 1).internalEmissivity, 0.9)
-            Dim hr As Double = 0
-            If e1 > 0 AndAlso e2 > 0 Then hr = Hr0 / (1 / e1 + 1 / e2 - 1)
+            ' hr0/(1/e1 + 1/e2 - 1) written so that it runs on through 0 (and below) instead of stopping there
+            Dim d As Double = e1 + e2 - e1 * e2
+            Dim hr As Double = If(d <> 0, Hr0 * e1 * e2 / d, 0)
             Dim h As Double = m.convectionCoefficient + hr
             Return If(h > 0, 1 / h, 0)
         End If
