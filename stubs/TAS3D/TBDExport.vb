@@ -31,6 +31,7 @@ Friend Module TBDExport
             bes(el) = be
         Next
         Dim panes As New Dictionary(Of window, Object)
+        Dim frames As New Dictionary(Of window, Object)
         For Each w In model.Windows
             Dim pane As Object = If(b.GetBuildingElementByName(w.name & "-pane"), b.AddBuildingElement())
             pane.name = w.name & "-pane"
@@ -41,6 +42,7 @@ Friend Module TBDExport
             frame.name = w.name & "-frame"
             frame.colour = w.colour
             frame.BEType = FrameBEType
+            frames(w) = frame
         Next
 
         Dim zones As New Dictionary(Of Zone, Object)
@@ -51,7 +53,7 @@ Friend Module TBDExport
             tz.name = z.name
             tz.colour = z.colour
             tz.floorArea = z.floorArea
-            tz.volume = Volume(z.Faces.Concat(model.Zones.SelectMany(Function(o) o.Faces).Where(Function(f) f.OtherZone Is z)).ToList())
+            tz.volume = Volume(z)
             Dim room As Object = tz.AddRoom()
             room.name = z.name
             room.floorArea = tz.floorArea
@@ -64,8 +66,12 @@ Friend Module TBDExport
                 Dim be As Object = If(f.Element Is Nothing, Nothing, bes(f.Element))
                 Dim type = If(f.OtherZone IsNot Nothing, 3, If(f.Adiabatic, 4, If(f.Element IsNot Nothing AndAlso f.Element.ground, 1, 0)))
                 Dim ez = AddSurface(zones(z), be, type, f.Points, f.Openings.ConvertAll(Function(o) o.Value))
+                ' each opening as its frame (the opening less the pane, when the window type has a frame width) and its pane,
+                ' both hung on the wall's room surface, the frame just before its pane
                 For Each o In f.Openings
-                    AddSurface(zones(z), panes(o.Key), type, o.Value, New List(Of List(Of Double())))
+                    Dim pane = Inset(o.Value, o.Key.frameWidth)
+                    If o.Key.frameWidth > 0 Then AddSurface(zones(z), frames(o.Key), type, o.Value, New List(Of List(Of Double())) From {pane}, ez)
+                    AddSurface(zones(z), panes(o.Key), type, pane, New List(Of List(Of Double())), ez)
                 Next
                 If f.OtherZone IsNot Nothing Then
                     Dim back As New List(Of Double())(f.Points)
@@ -83,10 +89,10 @@ Friend Module TBDExport
         Return saved
     End Function
 
-    ''' <summary>The volume the faces close (the zone's own and the other sides of internal surfaces facing it): the sum of
-    ''' the pyramids from the mean of their corners to each face (exact for a zone that point sees whole, as a convex one),
-    ''' whichever way round each face is given.</summary>
-    Private Function Volume(faces As List(Of Face)) As Single
+    ''' <summary>The volume the zone's faces close (its own and the other sides of internal surfaces facing it, those turned
+    ''' round): the size of the sum of the signed pyramids from the mean of their corners to each face.</summary>
+    Private Function Volume(z As Zone) As Single
+        Dim faces = z.BoundingFaces()
         Dim all = faces.SelectMany(Function(f) f.Points).ToList()
         If all.Count = 0 Then Return 0
         Dim c = {all.Average(Function(p) p(0)), all.Average(Function(p) p(1)), all.Average(Function(p) p(2))}
@@ -100,13 +106,47 @@ Friend Module TBDExport
                 nz += (p(0) - q(0)) * (p(1) + q(1))
             Next
             Dim p0 = f.Points(0)
-            v += Math.Abs((p0(0) - c(0)) * nx + (p0(1) - c(1)) * ny + (p0(2) - c(2)) * nz) / 6
+            v += If(f.OtherZone Is z, -1, 1) * ((p0(0) - c(0)) * nx + (p0(1) - c(1)) * ny + (p0(2) - c(2)) * nz) / 6
         Next
-        Return CSng(v)
+        Return CSng(Math.Abs(v))
     End Function
 
-    ''' <summary>A zone surface with its room surface, whose perimeter face has the points and one hole per opening.</summary>
-    Private Function AddSurface(tz As Object, be As Object, type As Integer, points As List(Of Double()), holes As List(Of List(Of Double()))) As Object
+    ''' <summary>A polygon's normal, twice its area long (Newell's method; the corners run anticlockwise seen from the side it points to).</summary>
+    Private Function Newell(points As List(Of Double())) As Double()
+        Dim n = {0.0, 0.0, 0.0}
+        For i = 0 To points.Count - 1
+            Dim p = points(i), q = points((i + 1) Mod points.Count)
+            n(0) += (p(1) - q(1)) * (p(2) + q(2))
+            n(1) += (p(2) - q(2)) * (p(0) + q(0))
+            n(2) += (p(0) - q(0)) * (p(1) + q(1))
+        Next
+        Return n
+    End Function
+
+    ''' <summary>The polygon moved in by w from each edge, within its plane (the pane of an opening whose frame is w wide).</summary>
+    Private Function Inset(points As List(Of Double()), w As Double) As List(Of Double())
+        If w <= 0 Then Return points
+        Dim n = Newell(points)
+        Dim inward = Function(a As Double(), b As Double()) As Double()
+                         ' the unit vector in the plane, square to edge a-b, towards the inside
+                         Dim d = {b(0) - a(0), b(1) - a(1), b(2) - a(2)}
+                         Dim v = {n(1) * d(2) - n(2) * d(1), n(2) * d(0) - n(0) * d(2), n(0) * d(1) - n(1) * d(0)}
+                         Dim l = Math.Sqrt(v(0) * v(0) + v(1) * v(1) + v(2) * v(2))
+                         Return {v(0) / l, v(1) / l, v(2) / l}
+                     End Function
+        Dim res As New List(Of Double())
+        For i = 0 To points.Count - 1
+            Dim p = points(i)
+            Dim u1 = inward(points((i + points.Count - 1) Mod points.Count), p), u2 = inward(p, points((i + 1) Mod points.Count))
+            Dim k = w / (1 + u1(0) * u2(0) + u1(1) * u2(1) + u1(2) * u2(2))
+            res.Add({p(0) + k * (u1(0) + u2(0)), p(1) + k * (u1(1) + u2(1)), p(2) + k * (u1(2) + u2(2))})
+        Next
+        Return res
+    End Function
+
+    ''' <summary>A zone surface (its area less its holes') with its room surface, whose perimeter face has the points and one hole per opening; parent:
+    ''' the zone surface whose room surface the new one hangs on.</summary>
+    Private Function AddSurface(tz As Object, be As Object, type As Integer, points As List(Of Double()), holes As List(Of List(Of Double())), Optional parent As Object = Nothing) As Object
         Dim ez As Object = tz.AddSurface()
         If be IsNot Nothing Then ez.buildingElement = be
         Dim nx, ny, nz As Double
@@ -120,7 +160,7 @@ Friend Module TBDExport
             zmax = Math.Max(zmax, p(2))
         Next
         Dim len = Math.Sqrt(nx * nx + ny * ny + nz * nz)
-        ez.area = len / 2
+        ez.area = len / 2 - holes.Sum(Function(h) Newell(h).Sum(Function(c) c * c) ^ 0.5 / 2)
         ez.altitude = (zmin + zmax) / 2
         ez.altitudeRange = zmax - zmin
         If len > 0 Then
@@ -132,6 +172,7 @@ Friend Module TBDExport
         Dim rs As Object = tz.GetRoom(0).AddSurface()
         rs.area = ez.area
         rs.zoneSurface = ez
+        If parent IsNot Nothing Then rs.parentSurface = parent.GetRoomSurface(0)
         rs.CreatePerimeter()
         rs.GetPerimeter.CreateFace()
         For Each p In points
