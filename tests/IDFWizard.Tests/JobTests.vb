@@ -131,6 +131,46 @@ Public Class WindowJobTests
         Assert.Equal(2, ExportedWindows(dir, tbdPath))
     End Sub
 
+    ''' <summary>Simple glazing is fitted by the emissivities of the gap's faces. U 2.0 is met (within the fit's 0.001) at
+    ''' emissivity 0.40. U 1.4 lies under the 1/(0.13 + 2 x 0.006/0.52 + 1/1.965 + 0.04) = 1.425 that the panes and the 12.7 mm
+    ''' air gap give with no radiation across it: the coarse passes run the emissivities below 0 without failing, and the
+    ''' verifying pass sets them back to 0.01, where hr = 5.14 x 0.01^2/(0.02 - 0.0001) = 0.026 and U = 1.438.</summary>
+    <Fact>
+    Public Sub SimpleGlazingIsFittedToItsUValue()
+        For Each fit In {({2.0, 2.0}), ({1.4, 1.438})}
+            Dim dir = NewFolder()
+            Dim tbdPath = Path.Combine(dir, "model.tbd")
+            Dim pm As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+            pm.Import(WriteIdf(dir, True, fit(0).ToString(Globalization.CultureInfo.InvariantCulture)), tbdPath, Path.Combine(dir, "model.t3d"), Nothing)
+            Assert.Equal(fit(1), OpenTbd(tbdPath).Building.GetConstructionByName("SimpleWindow").GetUValue(7), 0.001)
+        Next
+    End Sub
+
+    ''' <summary>IDF -> 3D -> TBD -> IDF with two L-shaped storeys: each zone gets its plan area 6 x 6 - 4 x 4 = 20 m2 (Upper's floor
+    ''' is Ground's ceiling) and the volumes 20 x 3 = 60 and 20 x 2.5 = 50 m3; the framed window goes back out with its frame,
+    ''' (2.1 x 1.1 - 2 x 1) = 0.31 m2 around a 2 x 1 m pane, so 0.05 m wide.</summary>
+    <Fact>
+    Public Sub StoreysThroughTas3DKeepAreasVolumesAndTheWindowFrame()
+        Dim dir = NewFolder()
+        Dim tbdPath = Path.Combine(dir, "storeys.tbd")
+        Dim pm As New clsProjectManager(True, True) With {.Options = ImportOptions()}
+        pm.Import(WriteStoreysIdf(dir), tbdPath, Path.Combine(dir, "storeys.t3d"), Nothing)
+        Dim zs = Zones(OpenTbd(tbdPath).Building)
+        Assert.Equal({20.0F, 20.0F}, zs.Select(Function(z) CSng(Math.Round(z.floorArea, 3))).ToArray())
+        Assert.Equal({60.0F, 50.0F}, zs.Select(Function(z) CSng(Math.Round(z.volume, 3))).ToArray())
+
+        Dim outIdf = Path.Combine(dir, "out.idf")
+        Dim ex As New clsProjectManager(False, True) With {.Options = New clsOptions With {.Automation = True}}
+        ex.Export(tbdPath, outIdf)
+        Dim objs = File.ReadAllText(outIdf).Split(";"c).Select(Function(o) String.Join(",", o.Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Split("!"c)(0).Trim()))).ToList()
+        Dim zoneObjs = objs.Where(Function(o) o.Contains("Zone,,")).Select(Function(o) o.Split(","c).Where(Function(f) f <> "").ToArray()).ToList()
+        Assert.Equal({"Ground 60 20", "Upper 50 20"}, zoneObjs.Select(Function(f) $"{f(1)} {CSng(f(9))} {CSng(f(10))}").ToArray())
+        Dim win = objs.Single(Function(o) o.Contains("FenestrationSurface:Detailed,"))
+        Dim frame = objs.Single(Function(o) o.Contains("WindowProperty:FrameAndDivider,")).Split(","c).Where(Function(f) f <> "").ToArray()
+        Assert.Contains("," & frame(1) & ",", win)
+        Assert.Equal(0.05, CDbl(frame(2)), 3)
+    End Sub
+
     Private Shared Function ExportedWindows(dir As String, tbdPath As String) As Integer
         Dim outIdf = Path.Combine(dir, "out.idf")
         Dim pm As New clsProjectManager(False, True) With {.Options = New clsOptions With {.Automation = True}}
