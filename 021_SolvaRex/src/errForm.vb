@@ -214,8 +214,7 @@ Public Class errForm
     End Sub
 
     Private Sub buttonOK_Click(sender As Object, e As EventArgs) Handles buttonOK.Click
-        ' Close raises the Closing handler above, which cancels the close and hides the form.
+        ' Close raises the Closing handler above, which cancels the close, hides the form and shuts down.
         Me.Close()
-        Call ShutDown()
     End Sub
 End Class

@@ -87,7 +87,7 @@ Module Harness
 
     ''' <summary>
     ''' Runs the plug-in's start on doc; once the explorer has loaded its files, act runs on it. Message boxes are
-    ''' answered by answer (OK when it gives Nothing), the error report is read and closed.
+    ''' answered by answer (OK when it gives Nothing), the error report is read and closed with its OK button.
     ''' </summary>
     Function RunPlugin(doc As TBD.TBDDocument, path As String, act As Action(Of frmExplorer), Optional answer As Func(Of String, DialogResult?) = Nothing) As RunLog
         Return RunUi(Sub()
@@ -115,6 +115,9 @@ Module Harness
                         Dim report As errForm = DirectCast(f, errForm)
                         log.Report.Add(report.lbsumErrWrn.Text)
                         AddNodes(report.TreeView1.Nodes, log.Report)
+                        ' the user closes the report with its OK button
+                        report.buttonOK.PerformClick()
+                        Continue For
                     End If
                     f.Close()
                 Next
