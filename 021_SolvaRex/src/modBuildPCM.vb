@@ -1506,8 +1506,8 @@ Module modBuildPCM
                 ' gets 3–4 and the outer only layer 5. splitLayer1 + 1, and splitLayer2 + 1 when
                 ' there are two points, must be valid layer numbers, or Item throws.
                 ' The PCM layer substitutes the chosen layer (substitute material: the inner part
-                ' ends before splitLayer1) or the layers up to it (substitute construction: no
-                ' inner layers); inserted, it comes after splitLayer1.
+                ' ends before splitLayer1) or the whole construction (substitute construction: no
+                ' inner and no outer layers, so no cut to check); inserted, it comes after splitLayer1.
                 Dim innerLast As Long = myPCM1.splitLayer1
                 If myPCM1.pcmSubMat Then innerLast = myPCM1.splitLayer1 - 1
                 If myPCM1.pcmSubCon Then innerLast = 0
@@ -1529,8 +1529,7 @@ Module modBuildPCM
                 ' part that layer falls into: the central part with two insertion points, the
                 ' outer part otherwise. The part that starts with the type 4 layer later gets a
                 ' thin copy of the layer before the cut placed in front of it.
-                myMat1 = tempListbox.Item(myPCM1.splitLayer1 + 1)
-                If myMat1.type = 4 Then
+                If Not myPCM1.pcmSubCon AndAlso tempListbox.Item(myPCM1.splitLayer1 + 1).type = 4 Then
                     If myPCM1.twoInsertionPoints = True Then
                         myPCMMidLayer1Exposed = True
                     Else
@@ -1716,7 +1715,7 @@ Module modBuildPCM
                         Dim n1 As Long
                         n1 = 0
                         Dim m3 As TBD.material
-                        For x = (myPCM1.splitLayer1 + 1) To (tempListbox.Count)
+                        For x = If(myPCM1.pcmSubCon, tempListbox.Count + 1, myPCM1.splitLayer1 + 1) To (tempListbox.Count)
                             m3 = myPCMConOuter.AddMaterial
                             n1 = n1 + 1
                             myMat1 = tempListbox.Item(x)

@@ -20,7 +20,7 @@ Public Class PluginHostTests
     End Sub
 
     <Fact>
-    Public Sub PluginHost_SubstituteModes_ReplaceTheChosenLayerOrTheLayersUpToItByThePcmLayer()
+    Public Sub PluginHost_SubstituteModes_ReplaceTheChosenLayerOrTheWholeConstructionByThePcmLayer()
         Dim path As String = NewPath()
         Dim made = MakeTbd(path)
         Dim wallGuid As String = Element(made, "Wall").GUID, partGuid As String = Element(made, "Partition").GUID
@@ -38,9 +38,9 @@ Public Class PluginHostTests
         ' the insulation (layer 2) is what the PCM layer substitutes
         Assert.Equal({"Plaster"}, Layers(b.GetConstructionByName("Wall_Inner")))
         Assert.Equal({"Brick"}, Layers(b.GetConstructionByName("Wall_Outer")))
-        ' the partition's first layer is what the PCM layer substitutes
+        ' the whole partition (both boards) is what the PCM layer substitutes: no inner and no outer layer left
         Assert.Empty(Layers(b.GetConstructionByName("Partition_Inner")))
-        Assert.Equal({"Board"}, Layers(b.GetConstructionByName("Partition_Outer")))
+        Assert.Empty(Layers(b.GetConstructionByName("Partition_Outer")))
         ' the PCM layer (zone) is as thick as the product: Rigips board 0.025 on the 10 m2 wall
         Dim wallZone = b.GetZoneByName("Office").GetSurface(0).linkSurface.zone
         Assert.Equal(-4, wallZone.fixedConvectionCoefficient)

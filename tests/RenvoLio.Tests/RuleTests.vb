@@ -124,6 +124,26 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub SubstituteConstruction_OfACavityWall_LeavesNoCutWhoseGasLayerIsReported()
+        Dim doc = MakeTbd(path)
+        Dim cavityCon = doc.Building.AddConstruction(Nothing)
+        cavityCon.name = "Cavity wall"
+        AddLayer(cavityCon, "Brick", 2, 0.1, 0.77)
+        AddLayer(cavityCon, "Cavity", 4, 0.05, 0.3)
+        AddLayer(cavityCon, "Brick", 2, 0.1, 0.77)
+        Element(doc, "Wall").AssignConstruction(cavityCon)
+        doc.save()
+        Dim log = RunPlugin(doc, path, Sub(f)
+                                           DropOnTree(f, Element(doc, "Wall").GUID)
+                                           SetUp(f, "Wall", 2, "SubCon", {})
+                                           f.ToolStripButtonBuild.PerformClick()
+                                       End Sub)
+        ' the cavity (layer 2) would face the cut after layer 1, but the whole wall is substituted
+        Assert.Equal("Summary: 0 error(s) and 0 warning(s)", log.Report.First())
+        Assert.Empty(Layers(doc.Building.GetConstructionByName("Wall_Outer")))
+    End Sub
+
+    <Fact>
     Public Sub Build_WithASetupIncomplete_IsRefused()
         Dim doc = MakeTbd(path)
         Dim log = RunPlugin(doc, path, Sub(f)
