@@ -1014,11 +1014,11 @@ Public Class pnlStageCoolCircs
 
         ' Choosing a chiller profile item opens the matching editor as a modal dialog. This is
         ' suppressed while bInit is set.
-        If pgCircuit.SelectedGridItem.Value.GetType Is GetType(compChiller.ChillerProfilesObject) Then
+        If pgCircuit.SelectedGridItem.Value?.GetType Is GetType(compChiller.ChillerProfilesObject) Then
             Dim pfdlg As New frmChillerProfileEditor(pgCircuit.SelectedGridItem.Value.profiles)
             pfdlg.ShowDialog()
 
-        ElseIf pgCircuit.SelectedGridItem.Value.GetType Is GetType(compAbsChiller.AbsChillerProfilesObject) Then
+        ElseIf pgCircuit.SelectedGridItem.Value?.GetType Is GetType(compAbsChiller.AbsChillerProfilesObject) Then
             Dim acdlg As New frmChillerEditor(DirectCast(pgCircuit.SelectedGridItem.Value.profiles, Generic.List(Of COPPoint)))
             acdlg.ShowDialog()
 

@@ -941,11 +941,11 @@ Public Class pnlStageDHWCircs
         ' Selecting a boiler or CHP profile row opens its editor, except while bInit is set. The
         ' profiles member is resolved at run time.
         If bInit = False Then
-            If pgCircuit.SelectedGridItem.Value.GetType() Is GetType(compBoiler.BoilerProfilesObject) Then
+            If pgCircuit.SelectedGridItem.Value?.GetType() Is GetType(compBoiler.BoilerProfilesObject) Then
                 Dim f As New frmBoilerEditor(pgCircuit.SelectedGridItem.Value.profiles)
                 f.ShowDialog()
             End If
-            If pgCircuit.SelectedGridItem.Value.GetType() Is GetType(compCHP.CHPProfileObject) Then
+            If pgCircuit.SelectedGridItem.Value?.GetType() Is GetType(compCHP.CHPProfileObject) Then
                 Dim f As New frmCHPEditor(pgCircuit.SelectedGridItem.Value.profiles)
                 f.ShowDialog()
             End If

@@ -1344,12 +1344,12 @@ lbl_Next:
     Private Sub pgCircuit_SelectedGridItemChanged(sender As Object, e As SelectedGridItemChangedEventArgs) Handles pgCircuit.SelectedGridItemChanged
         If bInit Then Exit Sub
 
-        If pgCircuit.SelectedGridItem.Value.GetType Is GetType(compBoiler.BoilerProfilesObject) Then
+        If pgCircuit.SelectedGridItem.Value?.GetType Is GetType(compBoiler.BoilerProfilesObject) Then
             Dim frm As New frmBoilerEditor(pgCircuit.SelectedGridItem.Value.profiles)
             frm.ShowDialog()
         End If
 
-        If pgCircuit.SelectedGridItem.Value.GetType Is GetType(compCHP.CHPProfileObject) Then
+        If pgCircuit.SelectedGridItem.Value?.GetType Is GetType(compCHP.CHPProfileObject) Then
             Dim frm As New frmCHPEditor(pgCircuit.SelectedGridItem.Value.profiles)
             frm.ShowDialog()
         End If

@@ -167,4 +167,40 @@ Public Class GenerationTests
         Assert.Single(parts.OfType(Of TPD.MultiBoiler)())
         Assert.Single(parts.OfType(Of TPD.Pump)())
     End Sub
+
+    ''' <summary>Heating circuits page: a single boiler circuit picked in the tree, then a category heading clicked in
+    ''' its property grid (a grid item with no value): the page goes on to Generate with no exception.</summary>
+    <Fact>
+    Public Sub HeatingCircuitGrid_CategoryHeadingClicked_NoException()
+        Dim dir = NewFolder()
+        Dim tsdPath = MakeResults(dir)
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(dir, "plant.tpd"))
+        Dim host As New frmHost()
+        host.SetPointer(doc, Path.Combine(dir, "plant.tpd"))
+        Dim selected As Boolean
+        Dim thrown As Exception = Nothing
+
+        Dim run = RunToGenerate(host, tsdPath,
+            Sub(h, page)
+                If page <> 6 Then Return
+                Dim p = h.PnlStage32
+                p.SingleBoilerToolStripMenuItem1.PerformClick()
+                p.tvwCircuits.SelectedNode = p.tvwCircuits.AllNodes.First()
+                Dim root = p.pgCircuit.SelectedGridItem
+                While root.Parent IsNot Nothing : root = root.Parent : End While
+                Dim category = root.GridItems.Cast(Of GridItem)().First(Function(g) g.GridItemType = GridItemType.Category)
+                Try
+                    p.pgCircuit.SelectedGridItem = category
+                    selected = p.pgCircuit.SelectedGridItem Is category
+                Catch ex As Exception
+                    thrown = ex
+                End Try
+            End Sub)
+
+        Assert.Null(thrown)
+        Assert.True(selected)
+        Assert.Equal("", String.Join(" | ", run.Messages))
+        Assert.True(File.Exists(Path.Combine(dir, "results.tpd")))
+    End Sub
 End Class
