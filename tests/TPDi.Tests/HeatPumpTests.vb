@@ -138,13 +138,36 @@ Public Class HeatPumpTests
         Assert.Equal("Acme", unit.ManufacturerName)
         Assert.Equal(2800.0, unit.CoolingDuty.Value, 6)
         Assert.Equal(3200.0, unit.HeatingDuty.Value, 6)
-        Assert.True(unit.CoolingDuty.GetModifierCount() >= 1)
-        Assert.Equal(0.15, unit.DesignFlowRate.Value, 6)
+        ' Cooling correction, CA over the nominal 2.8 kW: 2.94 kW at 25 degC outdoor = 1.05, 2.8 kW at 35 degC = 1.0.
+        Dim cooling = unit.CoolingDuty.GetModifierTable(1)
+        Assert.Equal(25.0, cooling.GetAxisValue(1, 1))
+        Assert.Equal(1.05, cooling.GetDataValue(1, 1, 1), 6)
+        Assert.Equal(1.0, cooling.GetDataValue(2, 1, 1), 6)
+        ' Heating correction, SHC over the nominal 3.2 kW by outdoor wet bulb: 2.56 kW at -5 degC = 0.8, 3.2 kW at 6 degC = 1.0.
+        Dim heating = unit.HeatingDuty.GetModifierTable(1)
+        Assert.Equal(-5.0, heating.GetAxisValue(1, 1))
+        Assert.Equal(0.8, heating.GetDataValue(1, 1, 1), 6)
+        Assert.Equal(1.0, heating.GetDataValue(2, 1, 1), 6)
+        ' Fan: the largest flow, 150 l/s; pressure 30 W / 150 l/s x 1000 = 200 Pa.
+        Assert.Equal(150.0, unit.DesignFlowRate.Value, 6)
+        Assert.Equal(200.0, unit.Pressure, 6)
+        ' Bypass at 27/19 degC entering (0.01036 kg/kg) and 150 l/s (182.16 W/K): at 25 degC outdoor 2.16 kW sensible
+        ' leaves 15.14 degC, 0.78 kW latent 0.00859 kg/kg, RH 80.2 %, bypass 0.198; at 35 degC 15.80 degC, 0.00864 kg/kg,
+        ' RH 77.3 %, bypass 0.227; the mean is set.
+        Assert.Equal(0.2124, unit.BypassFactor.Value, 4)
 
         Dim coil = Enumerable.Range(1, sys.GetComponentCount()).Select(Function(i) sys.GetComponent(i)).OfType(Of TPD.DXCoil)().Single()
         Assert.Equal("IW-36", coil.ProductName)
         Assert.Equal(3600.0, coil.CoolingDuty.Value, 6)
         Assert.Equal(4000.0, coil.HeatingDuty.Value, 6)
-        Assert.True(coil.CoolingDuty.GetModifierCount() >= 1)
+        ' 3.78 kW over 3.6 kW at 25 degC; 3.2 kW over 4.0 kW at -5 degC.
+        Assert.Equal(1.05, coil.CoolingDuty.GetModifierTable(1).GetDataValue(1, 1, 1), 6)
+        Assert.Equal(0.8, coil.HeatingDuty.GetModifierTable(1).GetDataValue(1, 1, 1), 6)
+        ' The coil's fan: 200 l/s, 80 W / 200 l/s x 1000 = 400 Pa.
+        Dim fan = Enumerable.Range(1, sys.GetComponentCount()).Select(Function(i) sys.GetComponent(i)).OfType(Of TPD.Fan)().Single(Function(f) f.Name = "DX fan")
+        Assert.Equal(200.0, fan.DesignFlowRate.Value, 6)
+        Assert.Equal(400.0, fan.Pressure, 6)
+        ' Bypass at 200 l/s (242.88 W/K): 2.7 and 1.08 kW at 25 degC give 0.241, 2.6 and 1.0 kW at 35 degC 0.249.
+        Assert.Equal(0.2450, coil.BypassFactor.Value, 4)
     End Sub
 End Class

@@ -71,6 +71,11 @@ Public Class WizardTests
         Assert.Equal(0.8, exchanger.SensibleEfficiency.Value, 6)
         Assert.Equal(0.65, exchanger.LatentEfficiency.Value, 6)
         Assert.True(exchanger.SensibleEfficiency.GetModifierCount() >= 1)
+        ' Both fans run at the largest flow, 140 l/s; the largest power, 90 W, over it is 642.86 Pa, half on each fan.
+        For Each fan In {CType(sys.GetComponent(2), TPD.Fan), CType(sys.GetComponent(3), TPD.Fan)}
+            Assert.Equal(140.0, fan.DesignFlowRate.Value, 6)
+            Assert.Equal(321.43, fan.Pressure, 2)
+        Next
 
         Dim beam = CType(CType(sys.GetComponent(4), TPD.SystemZone).GetZoneComponent(1), TPD.ChilledBeam)
         Assert.Equal("CB-600", beam.ProductName)

@@ -1,5 +1,7 @@
 -- A small manufacturer-data database (.tpdi) for the tests: the tables and columns the plug-in's SQL reads,
 -- one boiler, one recovery ventilator (efficiencies in percent), one chilled beam, an air- and a water-source outdoor unit with an indoor unit each.
+-- Units as the plug-in reads them: capacities (also the indoor units' correction CA/SHC) in kW, air flows in l/s,
+-- indoor-unit fan power in kW, recovery-ventilator fan power in W.
 CREATE TABLE Version (VersionNo INTEGER);
 CREATE TABLE Images (ImageID INTEGER PRIMARY KEY, Image BLOB);
 CREATE TABLE Manufacturer (ManufacturerID INTEGER PRIMARY KEY, Name TEXT, Images_ImageID INTEGER);
@@ -48,7 +50,7 @@ INSERT INTO HPB_Efficiency VALUES (1, -5, 35, 50, 3.0), (1, -5, 35, 100, 2.8), (
 INSERT INTO HPB_CWF VALUES (1, 0.5, 0.9, 0.95, 10), (1, 1.0, 1.0, 1.0, 25);
 
 INSERT INTO RecoveryVentilator VALUES (1, 'RV-500', 1, 1, 1);
-INSERT INTO RV_Parameters VALUES (1, 'Low', 0.1, 40, 80, 70, 60), (1, 'High', 0.2, 90, 75, 65, 55);
+INSERT INTO RV_Parameters VALUES (1, 'Low', 70, 40, 80, 70, 60), (1, 'High', 140, 90, 75, 65, 55);
 
 INSERT INTO ChilledBeam VALUES (1, 'CB-600', 'Active beam', 'True', 1, 1, 1, 0.02, 0.1, 0.02, 0.1, 1.2, 3.0, 0.3,
   1.5, 2000, 300, 0, 100, 1, 1, 1, 1, 0.3);
@@ -71,10 +73,12 @@ INSERT INTO OU_CWV VALUES (2, 2, 1, 0.8, 0.95, 1.0, 10), (2, 2, 1, 1.2, 1.0, 1.0
   (2, 1, 1, 0.8, 0.95, 1.0, 10), (2, 1, 1, 1.2, 1.0, 1.0, 15);
 INSERT INTO IndoorUnit VALUES (1, 'IU-28', 1, 3, 1, 2.8, 0.05, 3.2, 0.05), (2, 'IW-36', 1, 3, 1, 3.6, 0.06, 4.0, 0.06);
 INSERT INTO OU_IU_Pair VALUES (1, 1, 1), (2, 2, 2);
-INSERT INTO IU_CT VALUES (1, 2, 1, 25, NULL, 27, 19, 1.0, 0.7), (2, 2, 1, 35, NULL, 27, 19, 0.9, 0.7),
-  (3, 1, 1, NULL, 6, 20, NULL, 1.0, 1.0), (4, 1, 1, NULL, -5, 20, NULL, 0.8, 0.8);
-INSERT INTO OU_IU_Pair_CapacityLookUp VALUES (1, 1), (1, 2), (1, 3), (1, 4), (2, 1), (2, 2), (2, 3), (2, 4);
-INSERT INTO IU_Fan VALUES (1, 'Low', 0.1, 20), (1, 'High', 0.15, 30), (2, 'Low', 0.1, 20), (2, 'High', 0.15, 30);
+INSERT INTO IU_CT VALUES (1, 2, 1, 25, NULL, 27, 19, 2.94, 2.16), (2, 2, 1, 35, NULL, 27, 19, 2.8, 2.04),
+  (3, 1, 1, NULL, 6, 20, NULL, 3.2, 3.2), (4, 1, 1, NULL, -5, 20, NULL, 2.56, 2.56),
+  (5, 2, 1, 25, NULL, 27, 19, 3.78, 2.7), (6, 2, 1, 35, NULL, 27, 19, 3.6, 2.6),
+  (7, 1, 1, NULL, 6, 20, NULL, 4.0, 4.0), (8, 1, 1, NULL, -5, 20, NULL, 3.2, 3.2);
+INSERT INTO OU_IU_Pair_CapacityLookUp VALUES (1, 1), (1, 2), (1, 3), (1, 4), (2, 5), (2, 6), (2, 7), (2, 8);
+INSERT INTO IU_Fan VALUES (1, 'Low', 100, 0.02), (1, 'High', 150, 0.03), (2, 'Low', 140, 0.04), (2, 'High', 200, 0.08);
 INSERT INTO OU_CRPL VALUES (1, 2, 1, 7.5, NULL, 1.0), (1, 2, 1, 50, NULL, 0.9), (1, 1, 1, 7.5, NULL, 1.0), (1, 1, 1, 50, NULL, 0.95),
   (2, 2, 1, 7.5, NULL, 1.0), (2, 2, 1, 50, NULL, 0.9), (2, 1, 1, 7.5, NULL, 1.0), (2, 1, 1, 50, NULL, 0.95);
 INSERT INTO OU_CFD VALUES (1, 1, 1, -5, 0.9), (1, 1, 1, 7, 1.0);
