@@ -34,6 +34,7 @@ namespace TasGenOpt.GenOpt
 
         private String _projectDirectory;
         Dictionary<int, GenOptOutputRow> _genOptOutput;
+        readonly object _parseLock = new object();
 
         FileSystemWatcher _watcher;
         TasGenCommSettings _settings = TasGenCommSettings.Default;
@@ -96,7 +97,8 @@ namespace TasGenOpt.GenOpt
             Console.WriteLine(e.FullPath);
             if (e.Name == _settings.GenOptOutputFileName)
             {
-                ParseFile(OutputFilePath);
+                // Notices can come on several threads at once: one parse at a time keeps each row reported once.
+                lock (_parseLock) { ParseFile(OutputFilePath); }
             }
 
             // Any file whose name contains "Error" is treated as an error file, including ones
