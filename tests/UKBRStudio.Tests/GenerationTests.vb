@@ -40,6 +40,36 @@ Public Class GenerationTests
         Assert.Contains("(ACT-AREA = {1002, 100})", IO.File.ReadAllText(tpd.Replace(".tpd", "_epc[epc].pdf")))
     End Sub
 
+    ''' <summary>A source whose two output zones are each in an output group (zone group type 2): each building's
+    ''' simulation gives one results file per group, numbered from 1, holding the group's zone, and its TPD imports both.</summary>
+    <Fact>
+    Public Sub Generate_TwoOutputGroups_OneTsdPerGroup()
+        GenerateAll(TempDir(), Sub(b)
+                                   Dim z = b.AddZone()
+                                   z.name = "Office 2" : z.output = -1 : z.floorArea = 50 : z.volume = 150
+                                   z.AssignIC(b.GetIC(0), True)
+                                   For Each member In {b.GetZone(0), z}
+                                       Dim g = b.AddZoneGroup()
+                                       g.name = member.name : g.type = TBD.ZoneGroupType.Output : g.InsertZone(member)
+                                   Next
+                               End Sub)
+        Dim run = frmMain.myProject.CurrentRun
+        For Each s In {run.ActualFileSet, run.NotionalFileSet, run.ReferenceFileSet}
+            Dim bs = s.BuildingSet.Single()
+            Assert.Equal({1, 2}.Select(Function(i) bs.TBDFile.FilePath.Replace(".tbd", " " & i & ".tsd")), bs.TSDFiles.Select(Function(f) f.FilePath))
+            For i = 1 To 2
+                Dim tsd As New TSD.TSDDocument
+                tsd.openReadOnly(bs.TSDFiles(i - 1).FilePath)
+                Assert.Equal({"Office " & i}, {tsd.SimulationData.GetBuildingData().GetZoneData(1).name, tsd.SimulationData.GetBuildingData().GetZoneData(2)?.name}.Where(Function(n) n IsNot Nothing))
+                tsd.close()
+            Next
+            Dim tpd As New TPD.TPDDocClass
+            tpd.Open(s.TPDFile.FilePath)
+            Assert.Equal(2, tpd.EnergyCentre.GetTSDDataCount())
+            tpd.Close()
+        Next
+    End Sub
+
     ''' <summary>After a run, Export all to pdf on the run's "Actual Building Reports" folder (its context menu in the
     ''' file tree) writes each of its reports into the run's Reports folder, with the figures of the run.</summary>
     <Fact>
@@ -135,8 +165,9 @@ Public Class GenerationTests
 
     ''' <summary>A new project (File/New) in dir with a source TBD imported, EPC ticked on page 1, the user's NCM
     ''' constructions database, a heated mechanically ventilated system for its zone with boiler heating and hot
-    ''' water, and the Actual, Notional and Reference documents generated from the panel's Generate button.</summary>
-    Private Function GenerateAll(dir As String) As pnlGeneration
+    ''' water, and the Actual, Notional and Reference documents generated from the panel's Generate button; source
+    ''' changes the source TBD's building first.</summary>
+    Private Function GenerateAll(dir As String, Optional source As Action(Of TBD.Building) = Nothing) As pnlGeneration
         ' the workers report back on this thread, as on the program's UI thread
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim f = NewProject(dir)
@@ -148,6 +179,7 @@ Public Class GenerationTests
         occupancy.type = 1 : occupancy.value = 1 : occupancy.factor = 1
         doc.Building.path3DFile = Path.Combine(dir, "source.t3d")
         IO.File.WriteAllText(doc.Building.path3DFile, "")
+        If source IsNot Nothing Then source(doc.Building)
         doc.save() : doc.close()
         frmMain.myProject.Building.TCDPath = NcmConstructions(dir)
         Dim wiz = Field(Of frmTBDWizard)(f, "UKBRWizField")
