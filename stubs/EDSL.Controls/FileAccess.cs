@@ -11,11 +11,11 @@ namespace EDSL.Controls
     /// <summary>File-in-use checks and release of document objects.</summary>
     public static class FileAccess
     {
-        /// <summary>True when the file can be opened for writing; while another holder keeps it,
-        /// asks the user to retry or give up.</summary>
+        /// <summary>True when the file can be opened (a holder that denies sharing keeps it; other probes, readers
+        /// and copies let it through); while such a holder keeps it, asks the user to retry or give up.</summary>
         public static bool TryOpenFile(string path)
         {
-            return TryOpen(path, System.IO.FileAccess.ReadWrite, FileShare.None, false);
+            return TryOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite, false);
         }
 
         /// <summary>True when the file can be opened for reading; <paramref name="automated"/> gives up
@@ -25,10 +25,10 @@ namespace EDSL.Controls
             return TryOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite, automated);
         }
 
-        /// <summary>True when the file exists and another holder keeps it from being opened for writing.</summary>
+        /// <summary>True when the file exists and a holder that denies sharing keeps it.</summary>
         public static bool IsFileOpen(string path)
         {
-            return File.Exists(path) && !CanOpen(path, System.IO.FileAccess.ReadWrite, FileShare.None);
+            return File.Exists(path) && !CanOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite);
         }
 
         /// <summary>True when the file exists and cannot even be opened for reading.</summary>
@@ -37,10 +37,10 @@ namespace EDSL.Controls
             return File.Exists(path) && !CanOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite);
         }
 
-        /// <summary>True when the file exists and can be opened for writing now.</summary>
+        /// <summary>True when the file exists and no holder that denies sharing keeps it now.</summary>
         public static bool CheckFileOpenable(string path)
         {
-            return File.Exists(path) && CanOpen(path, System.IO.FileAccess.ReadWrite, FileShare.None);
+            return File.Exists(path) && CanOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite);
         }
 
         /// <summary>Releases a document object; a COM object is released fully, any other object is left to the collector.</summary>

@@ -182,7 +182,6 @@ Public Class GenerationTests
         Dim pnl = Field(Of pnlGeneration)(wiz, "_PnlGeneration1")
         Dim shown = pnl.Handle
         pnl.Init()
-        Field(Of ComboBox)(pnl, "_cmbCores").SelectedIndex = 0 ' one task at a time (see README)
         For Each name In {"_chkActGenDoc", "_chkNotGenDoc", "_chkRefGenDoc"}
             Dim chk = Field(Of CheckBox)(pnl, name)
             If Not chk.Checked Then chk.GetType().GetMethod("OnClick", Flags).Invoke(chk, {EventArgs.Empty})
