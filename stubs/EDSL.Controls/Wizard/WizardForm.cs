@@ -116,14 +116,17 @@ namespace EDSL.Controls.Wizard
         /// <summary>Moves to the next page without raising Next.</summary>
         public void MoveNextStep() { MoveTo(PageIndex + 1); }
 
-        /// <summary>What the Next button does: raises Next, then moves by the Step the handlers left.</summary>
+        /// <summary>What the Next button does: raises Next, then moves by the Step the handlers left; on the last
+        /// page it raises Next and stays, unless that page is a finish page, where Next does nothing.</summary>
         public void PerformNext()
         {
-            if (Pages.Count == 0 || PageIndex >= Pages.Count - 1) return;
+            if (Pages.Count == 0) return;
+            bool last = PageIndex >= Pages.Count - 1;
+            if (last && Pages[PageIndex].FinishPage) return;
             var e = new EventNextArgs(Pages[PageIndex], 1);
             int set = buttonsSet;
             Next?.Invoke(this, e);
-            if (e.Step != 0) MoveTo(PageIndex + e.Step, set != buttonsSet ? wizardButtons : (TWizardsButtons?)null);
+            if (e.Step != 0 && !last) MoveTo(PageIndex + e.Step, set != buttonsSet ? wizardButtons : (TWizardsButtons?)null);
         }
 
         /// <summary>What the Back button does: raises Back, then moves back by the Step the handlers left.</summary>
