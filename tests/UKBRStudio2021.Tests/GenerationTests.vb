@@ -201,7 +201,7 @@ Public Class GenerationTests
     ''' <summary>A new project in dir (File/New) with a source TBD imported (shading for every day, occupied all day),
     ''' EPC ticked on page 1, the user's NCM constructions database, a naturally ventilated system for its zone with boiler
     ''' heating and hot water on gas, and
-    ''' the boxes ticked and Generate pressed on the panel, one task at a time.</summary>
+    ''' the boxes ticked and Generate pressed on the panel, with its default task count.</summary>
     Private Function GenerateAll(dir As String, boxes As String()) As pnlGeneration
         Dim src = SourceTbd(dir)
         Dim doc As New TBD.TBDDocument
@@ -240,7 +240,6 @@ Public Class GenerationTests
         Dim pnl = Field(Of pnlGeneration)(Wizard(f), "_PnlGeneration1")
         Dim shown = pnl.Handle
         pnl.Init()
-        Field(Of ComboBox)(pnl, "_cmbCores").SelectedIndex = 0 ' one task at a time (see README)
         For Each name In boxes
             Dim chk = Field(Of CheckBox)(pnl, name)
             If Not chk.Checked Then chk.GetType().GetMethod("OnClick", Flags).Invoke(chk, {EventArgs.Empty})
