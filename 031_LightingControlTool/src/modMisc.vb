@@ -185,7 +185,8 @@ Module modMisc
     End Function
 
     Public Sub ExitLCT()
-        theMainForm.Close()
+        ' The modal form closes on its DialogResult, also while disabled (a failed import in Load), where Close is ignored.
+        theMainForm.DialogResult = DialogResult.Cancel
         theMainForm = Nothing
         GC.Collect()
     End Sub

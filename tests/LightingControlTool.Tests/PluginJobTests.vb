@@ -13,6 +13,34 @@ Public Class PluginJobTests
     End Sub
 
     <Fact>
+    Public Sub NoInternalConditions_SaysSoAndReturnsToTheHost()
+        Dim doc As New TBD.TBDDocument()
+        doc.create(path)
+        Dim msgs As New List(Of String)
+        Dim ticksUp As Integer = 0
+        ' the message is answered; a window still up a second later has stayed (enabled here, so that it can be closed)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                For Each m As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                    msgs.Add(CStr(m.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m)))
+                    m.Close()
+                Next
+                Dim main As frmMain = Application.OpenForms.OfType(Of frmMain)().FirstOrDefault()
+                If main Is Nothing OrElse Not main.Visible Then Return
+                ticksUp += 1
+                If ticksUp = 10 Then main.Enabled = True : main.Close()
+            End Sub
+        timer.Start()
+        Dim app As New LCTApp()
+        app.SetPointer(doc)
+        app.RunLightingControlTool()
+        timer.Stop()
+        Assert.Equal({"The building has no internal conditions."}, msgs.ToArray())
+        Assert.True(ticksUp < 10)
+    End Sub
+
+    <Fact>
     Public Sub Apply_WritesEditedSettingsAsFunctionStrings()
         Dim doc = MakeTbd(path)
         Dim msgs = RunPlugin(doc, Sub(f)
