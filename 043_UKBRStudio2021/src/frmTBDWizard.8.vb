@@ -310,11 +310,11 @@ Partial Public Class frmTBDWizard
 
   Private Sub chkEPCgenkey_CheckedChanged(sender As Object, e As EventArgs) Handles chkEPCgenkey.CheckedChanged, chkEPCgenkey.EnabledChanged
 
-    ' HaveEAC follows the tick alone. The code box is shown only when the checkbox is both ticked
-    ' and enabled.
+    ' HaveEAC follows the tick alone (no project while an open fails: Mono raises this as a message disables the
+    ' form). The code box is shown only when the checkbox is both ticked and enabled.
     Dim UsingEPCGenKey As Boolean = chkEPCgenkey.Checked And chkEPCgenkey.Enabled
 
-    frmMain.myProject.EPCData.HaveEAC = chkEPCgenkey.Checked
+    If frmMain.myProject IsNot Nothing Then frmMain.myProject.EPCData.HaveEAC = chkEPCgenkey.Checked
     txtEPCgenCode.Enabled = UsingEPCGenKey
     txtEPCgenCode.Visible = UsingEPCGenKey
     lblEPCGenCode.Visible = UsingEPCGenKey

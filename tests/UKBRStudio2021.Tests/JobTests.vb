@@ -223,4 +223,20 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    <Fact>
+    Public Sub Open_AnAlreadyConvertedTplp2013_WithAProjectOpen_SaysSoAndStays()
+        Dim dir = NewDir()
+        Dim f = MainForm()
+        ' shown, as the program is (its Load takes the test host's arguments for files and says it can't open them)
+        Drive(f, "SetVisibleCore", {True})
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "current.tplp2021"))
+        IO.File.Copy(Path.Combine(dir, "current.tplp2021"), Path.Combine(dir, "old.tplp2021"))
+        IO.File.Copy(Path.Combine(dir, "current.tplp2021"), Path.Combine(dir, "old.tplp2013"))
+        Dim messages As New List(Of String)
+        Drive(f, "OpenProject", {Path.Combine(dir, "old.tplp2013")}, messages:=messages)
+        f.Hide()
+        Assert.Contains(messages, Function(m) m.Contains("Has already been converted for use in the UKBR2021 studio."))
+        Assert.Null(frmMain.myProject)
+    End Sub
+
 End Class
