@@ -317,6 +317,12 @@ Public Class frmMain
                     ' page and lands on the weather page.
                     e.Step = 2
                 End If
+            Case e.CurrentPage Is pgGenerate
+                If Not createCDD Then
+                    ' Going back from generation with no cooling day skips the cooling zone page
+                    ' and lands on the heating zone page, as Next skipped it.
+                    e.Step = 2
+                End If
             Case e.CurrentPage Is pgFinish
                 wzdDesignDay.WizardButtons = EDSL.Controls.Wizard.WizardForm.TWizardsButtons.tbBack
         End Select

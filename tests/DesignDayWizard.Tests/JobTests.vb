@@ -51,6 +51,29 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub HeatingOnly_BackFromTheGeneratePage_SkipsTheCoolingZonePage()
+        Dim messages As New List(Of String)
+        Dim landedOn As Object = Nothing
+        Dim heatingZonePage As Object = Nothing
+        RunWizard(MakeTbd(NewDir()), New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(True, False, False),
+            NextPage,
+            SetHeatingZones("21", "0.25", "1", "1.2"),
+            AddressOf ReportsShown,
+            Act(Sub(form) form.wzdDesignDay.PerformBack()),
+            Act(Sub(form)
+                    form.wzdDesignDay.PerformBack()
+                    landedOn = form.wzdDesignDay.Pages(form.wzdDesignDay.PageIndex)
+                    heatingZonePage = form.pgHDDZoneSetup
+                End Sub),
+            WaitFor(Function() landedOn IsNot Nothing)}, messages)
+
+        Assert.Empty(messages)
+        Assert.Same(heatingZonePage, landedOn)
+    End Sub
+
+    <Fact>
     Public Sub AshraeWeather_StationPickedOnTheMap_DesignConditionsGenerateAndExportToExcel()
         Dim dir = NewDir()
         Dim tbd = MakeTbd(dir)
