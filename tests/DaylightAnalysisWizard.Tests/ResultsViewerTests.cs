@@ -25,11 +25,8 @@ namespace DaylightAnalysisWizard.Tests
         public SimulatedResultsFile()
         {
             string dir;
-            // as in a program of its own: a new results document, and no progress handlers of an earlier test's page
+            // as in a program of its own: a new results document
             DAResultDocument.ForceClose();
-            var statics = System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic;
-            typeof(WizardIO).Assembly.GetType("DaylightAnalysisWizard.ResultsExtraction").GetField("ProgressUpdate", statics).SetValue(null, null);
-            typeof(CSVFactory).GetField("postProgrssUpdateEvent", statics).SetValue(null, null);
             WizardIO io = Wizard.Open(out dir);
             UserSettings.get().PO_Interval_Minutes = 240;
             var weather = new GALDAVIA.Document();

@@ -19,6 +19,9 @@ namespace DaylightAnalysisWizard.Tests
         public static WizardIO Open(out string dir)
         {
             typeof(WizardIO).GetField("WizardIOSingleton", Any).SetValue(null, null);
+            // as in a program of its own: no progress handlers of an earlier test's save and simulate page
+            typeof(WizardIO).Assembly.GetType("DaylightAnalysisWizard.ResultsExtraction").GetField("ProgressUpdate", Any).SetValue(null, null);
+            typeof(CSVFactory).GetField("postProgrssUpdateEvent", Any).SetValue(null, null);
             dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
             Directory.CreateDirectory(dir);
             WizardIO io = WizardIO.get();
