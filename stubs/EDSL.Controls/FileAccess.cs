@@ -15,7 +15,7 @@ namespace EDSL.Controls
         /// and copies let it through); while such a holder keeps it, asks the user to retry or give up.</summary>
         public static bool TryOpenFile(string path)
         {
-            return TryOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite, false);
+            return TryOpenFileReadOnly(path, false);
         }
 
         /// <summary>True when the file can be opened for reading; <paramref name="automated"/> gives up
@@ -28,7 +28,7 @@ namespace EDSL.Controls
         /// <summary>True when the file exists and a holder that denies sharing keeps it.</summary>
         public static bool IsFileOpen(string path)
         {
-            return File.Exists(path) && !CanOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite);
+            return IsFileOpenReadOnly(path);
         }
 
         /// <summary>True when the file exists and cannot even be opened for reading.</summary>
@@ -40,7 +40,7 @@ namespace EDSL.Controls
         /// <summary>True when the file exists and no holder that denies sharing keeps it now.</summary>
         public static bool CheckFileOpenable(string path)
         {
-            return File.Exists(path) && CanOpen(path, System.IO.FileAccess.Read, FileShare.ReadWrite);
+            return File.Exists(path) && !IsFileOpenReadOnly(path);
         }
 
         /// <summary>Releases a document object; a COM object is released fully, any other object is left to the collector.</summary>

@@ -98,15 +98,9 @@ Friend Module TBDExport
         Dim c = {all.Average(Function(p) p(0)), all.Average(Function(p) p(1)), all.Average(Function(p) p(2))}
         Dim v As Double = 0
         For Each f In faces
-            Dim nx As Double = 0, ny As Double = 0, nz As Double = 0
-            For i = 0 To f.Points.Count - 1
-                Dim p = f.Points(i), q = f.Points((i + 1) Mod f.Points.Count)
-                nx += (p(1) - q(1)) * (p(2) + q(2))
-                ny += (p(2) - q(2)) * (p(0) + q(0))
-                nz += (p(0) - q(0)) * (p(1) + q(1))
-            Next
+            Dim n = Newell(f.Points)
             Dim p0 = f.Points(0)
-            v += If(f.OtherZone Is z, -1, 1) * ((p0(0) - c(0)) * nx + (p0(1) - c(1)) * ny + (p0(2) - c(2)) * nz) / 6
+            v += If(f.OtherZone Is z, -1, 1) * ((p0(0) - c(0)) * n(0) + (p0(1) - c(1)) * n(1) + (p0(2) - c(2)) * n(2)) / 6
         Next
         Return CSng(Math.Abs(v))
     End Function
@@ -149,16 +143,9 @@ Friend Module TBDExport
     Private Function AddSurface(tz As Object, be As Object, type As Integer, points As List(Of Double()), holes As List(Of List(Of Double())), Optional parent As Object = Nothing) As Object
         Dim ez As Object = tz.AddSurface()
         If be IsNot Nothing Then ez.buildingElement = be
-        Dim nx, ny, nz As Double
-        Dim zmin = Double.MaxValue, zmax = Double.MinValue
-        For i = 0 To points.Count - 1
-            Dim p = points(i), q = points((i + 1) Mod points.Count)
-            nx += (p(1) - q(1)) * (p(2) + q(2))
-            ny += (p(2) - q(2)) * (p(0) + q(0))
-            nz += (p(0) - q(0)) * (p(1) + q(1))
-            zmin = Math.Min(zmin, p(2))
-            zmax = Math.Max(zmax, p(2))
-        Next
+        Dim n = Newell(points)
+        Dim nx = n(0), ny = n(1), nz = n(2)
+        Dim zmin = points.Min(Function(p) p(2)), zmax = points.Max(Function(p) p(2))
         Dim len = Math.Sqrt(nx * nx + ny * ny + nz * nz)
         ez.area = len / 2 - holes.Sum(Function(h) Newell(h).Sum(Function(c) c * c) ^ 0.5 / 2)
         ez.altitude = (zmin + zmax) / 2
