@@ -5,6 +5,7 @@ using Microsoft.CodeAnalysis.Scripting.Hosting;
 using System;
 using System.Collections.Immutable;
 using System.Threading.Tasks;
+using TasGenComm;
 
 namespace TasGenOpt.TabControls.tcScripting
 {
@@ -20,7 +21,7 @@ namespace TasGenOpt.TabControls.tcScripting
         public async Task<CompilationResult> CompileAsync(string Text, System.Threading.CancellationTokenSource t)
         {
             ImmutableArray<Diagnostic> compilationResult = ImmutableArray<Diagnostic>.Empty;
-            Script script = CSharpScript.Create(Text, null);
+            Script script = csScriptFactory.CreateCSSCript(Text + "\r\nScriptOutput.Instance");
 
             Task compileTask = Task.Run(() => {
                 try

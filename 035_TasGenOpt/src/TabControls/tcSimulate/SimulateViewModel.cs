@@ -289,7 +289,8 @@ namespace TasGenOpt.TabControls.tcSimulate
                 var x = JsonConvert.SerializeObject(this, Formatting.Indented, new JsonSerializerSettings
                 {
                     TypeNameHandling = TypeNameHandling.Objects,
-                    TypeNameAssemblyFormat = FormatterAssemblyStyle.Simple
+                    TypeNameAssemblyFormat = FormatterAssemblyStyle.Simple,
+                    PreserveReferencesHandling = PreserveReferencesHandling.Objects
                 });
                 sw.Write(x);
             }
