@@ -72,7 +72,7 @@ namespace WindowSunDurationCalculator.Pages
             {
                 var rvm = e.NewValue as WizardViewModel;
                 if (rvm == null) { return; }
-                rvm.PropertyChanged += Rvm_PropertyChanged;
+                rvm.Results.PropertyChanged += Rvm_PropertyChanged;
                 if (rvm.Results.ReportZoneResults != null)
                 {
                     var rview = _host.Child as Microsoft.Reporting.WinForms.ReportViewer;
@@ -87,11 +87,10 @@ namespace WindowSunDurationCalculator.Pages
             // when new results arrive.
             if (e.PropertyName == "ReportZoneResults")
             {
-                // Reads the current DataContext rather than the sender, so it always loads from
-                // the view model this page is showing.
-                WizardViewModel rvm = this.DataContext as WizardViewModel;
+                // Raised on the analysis thread: loads from the sender, as the page's DataContext
+                // can only be read on the UI thread.
                 var rview = _host.Child as Microsoft.Reporting.WinForms.ReportViewer;
-                rvm.Results.LoadReportIntoReportViewer(rview);
+                ((ResultsViewModel)sender).LoadReportIntoReportViewer(rview);
             }
         } 
         #endregion Private Methods
