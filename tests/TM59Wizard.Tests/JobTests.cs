@@ -66,6 +66,7 @@ namespace TM59Wizard.Tests
                 ThroughGains(host);
                 ThroughOptions(host, "Near 2020", "Near DSY");
                 CreateAndSimulate(host);
+                Assert.Equal(new[] { "TBD File", "Simulation Stage", "Start Time", "End Time" }, Field<EDSL.Controls.Tree.TreeViewAdv>(host.wizardControls[3], "tvwProgress").Columns.Select(c => c.Header));
             });
 
             Assert.Equal(new[] { "flat.xlsx", "flat_Near 2020.tbd", "flat_Near 2020.tsd", "flat_Near 2020_noBlinds.tbd", "flat_Near 2020_noBlinds.tsd",
