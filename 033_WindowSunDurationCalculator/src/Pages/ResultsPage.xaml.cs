@@ -87,10 +87,14 @@ namespace WindowSunDurationCalculator.Pages
             // when new results arrive.
             if (e.PropertyName == "ReportZoneResults")
             {
-                // Raised on the analysis thread: loads from the sender, as the page's DataContext
-                // can only be read on the UI thread.
-                var rview = _host.Child as Microsoft.Reporting.WinForms.ReportViewer;
-                ((ResultsViewModel)sender).LoadReportIntoReportViewer(rview);
+                // Raised on the analysis thread: the page's DataContext and viewer are read on the UI
+                // thread, so it always loads from the view model this page is showing.
+                Dispatcher.Invoke(() =>
+                {
+                    WizardViewModel rvm = this.DataContext as WizardViewModel;
+                    var rview = _host.Child as Microsoft.Reporting.WinForms.ReportViewer;
+                    rvm.Results.LoadReportIntoReportViewer(rview);
+                });
             }
         } 
         #endregion Private Methods
