@@ -68,6 +68,8 @@ Module DesignDayGlobals
 
         reportBWCompleted = 0
         Dim Building As TBD.Building = theTBD.Building
+        ' Each run starts from a building without an earlier run's design days, as the load does.
+        removeDesignDays(Building)
         userPreCon = Building.GetGeneralDetails.numPreconDays
 
         ' The user's preconditioning day count is kept in userPreCon and set to 1 for the run. It

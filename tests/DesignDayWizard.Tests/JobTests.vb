@@ -74,6 +74,35 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub SecondRunAfterBack_CompletesWithTheNewTemperature()
+        Dim tbd = MakeTbd(NewDir())
+        Dim messages As New List(Of String)
+        RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(True, False, False),
+            NextPage,
+            SetHeatingZones("21", "0.25", "1", "1.2"),
+            AddressOf ReportsShown,
+            Act(Sub(form) form.wzdDesignDay.PerformBack()),
+            Act(Sub(form) form.wzdDesignDay.PerformBack()),
+            Act(Sub(form)
+                    Dim p = Panel(Of pnlHDDZoneSetup)(form, 3)
+                    For Each n In p.tvwSizedZones.AllNodes.ToList() : n.IsSelected = True : Next
+                    p.ntxtZoneTemperature.Text = "18"
+                    p.btnSet.PerformClick()
+                    form.wzdDesignDay.PerformNext()
+                End Sub),
+            AddressOf ReportsShown,
+            Finish}, messages)
+
+        Assert.Empty(messages)
+        Dim doc As New TBD.TBDDocument : doc.open(tbd)
+        Assert.Null(doc.Building.GetHeatingDesignDay(1))
+        Assert.Null(doc.Building.GetICByName("HDD - 21, 0.25, 1, 0"))
+        Assert.Equal(18, doc.Building.GetICByName("HDD - 18, 0.25, 1, 0").GetThermostat().GetProfile(2).value, 3)
+    End Sub
+
+    <Fact>
     Public Sub AshraeWeather_StationPickedOnTheMap_DesignConditionsGenerateAndExportToExcel()
         Dim dir = NewDir()
         Dim tbd = MakeTbd(dir)
