@@ -138,7 +138,7 @@ Friend Module TBDExport
         Return res
     End Function
 
-    ''' <summary>A zone surface (its area less its holes') with its room surface, whose perimeter face has the points and one hole per opening; parent:
+    ''' <summary>A zone surface (its area less its holes') with its room surface, whose perimeter face has the points and one hole per opening, each stored in reverse order as the parts' own TBD writers store them; parent:
     ''' the zone surface whose room surface the new one hangs on.</summary>
     Private Function AddSurface(tz As Object, be As Object, type As Integer, points As List(Of Double()), holes As List(Of List(Of Double())), Optional parent As Object = Nothing) As Object
         Dim ez As Object = tz.AddSurface()
@@ -162,12 +162,12 @@ Friend Module TBDExport
         If parent IsNot Nothing Then rs.parentSurface = parent.GetRoomSurface(0)
         rs.CreatePerimeter()
         rs.GetPerimeter.CreateFace()
-        For Each p In points
+        For Each p In Enumerable.Reverse(points)
             rs.GetPerimeter.GetFace.AddCoordinate(p(0), p(1), p(2))
         Next
         For h = 0 To holes.Count - 1
             rs.GetPerimeter.AddHole()
-            For Each p In holes(h)
+            For Each p In Enumerable.Reverse(holes(h))
                 rs.GetPerimeter.GetHole(h).AddCoordinate(p(0), p(1), p(2))
             Next
         Next
