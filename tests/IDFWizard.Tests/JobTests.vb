@@ -148,7 +148,7 @@ Public Class WindowJobTests
 
     ''' <summary>IDF -> 3D -> TBD -> IDF with two L-shaped storeys: each zone gets its plan area 6 x 6 - 4 x 4 = 20 m2 (Upper's floor
     ''' is Ground's ceiling) and the volumes 20 x 3 = 60 and 20 x 2.5 = 50 m3; the framed window goes back out with its frame,
-    ''' (2.1 x 1.1 - 2 x 1) = 0.31 m2 around a 2 x 1 m pane, so 0.05 m wide.</summary>
+    ''' (2.1 x 1.1 - 2 x 1) = 0.31 m2 around a 2 x 1 m pane, so 0.05 m wide; the IDF read back gives the same floor areas.</summary>
     <Fact>
     Public Sub StoreysThroughTas3DKeepAreasVolumesAndTheWindowFrame()
         Dim dir = NewFolder()
@@ -169,6 +169,10 @@ Public Class WindowJobTests
         Dim frame = objs.Single(Function(o) o.Contains("WindowProperty:FrameAndDivider,")).Split(","c).Where(Function(f) f <> "").ToArray()
         Assert.Contains("," & frame(1) & ",", win)
         Assert.Equal(0.05, CDbl(frame(2)), 3)
+        ' read back by the program, each zone counts its own floor only (an inside-out IDF's ceilings and roofs face down)
+        Dim back As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        back.Import(outIdf, Path.Combine(dir, "back.tbd"), Path.Combine(dir, "back.t3d"), Nothing)
+        Assert.Equal({20.0F, 20.0F}, Zones(OpenTbd(Path.Combine(dir, "back.tbd")).Building).Select(Function(z) CSng(Math.Round(z.floorArea, 3))).ToArray())
     End Sub
 
     Private Shared Function ExportedWindows(dir As String, tbdPath As String) As Integer
