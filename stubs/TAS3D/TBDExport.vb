@@ -90,17 +90,21 @@ Friend Module TBDExport
     End Function
 
     ''' <summary>The volume the zone's faces close (its own and the other sides of internal surfaces facing it, those turned
-    ''' round): the size of the sum of the signed pyramids from the mean of their corners to each face.</summary>
+    ''' round): the size of the sum over their triangles of the signed plan area times the depth below the zone's top. Walls
+    ''' add nothing and a flat roof at the top nothing, so a zone the input leaves without them still takes its floor up to its top.</summary>
     Private Function Volume(z As Zone) As Single
         Dim faces = z.BoundingFaces()
         Dim all = faces.SelectMany(Function(f) f.Points).ToList()
         If all.Count = 0 Then Return 0
-        Dim c = {all.Average(Function(p) p(0)), all.Average(Function(p) p(1)), all.Average(Function(p) p(2))}
+        Dim top = all.Max(Function(p) p(2))
         Dim v As Double = 0
         For Each f In faces
-            Dim n = Newell(f.Points)
             Dim p0 = f.Points(0)
-            v += If(f.OtherZone Is z, -1, 1) * ((p0(0) - c(0)) * n(0) + (p0(1) - c(1)) * n(1) + (p0(2) - c(2)) * n(2)) / 6
+            For i = 1 To f.Points.Count - 2
+                Dim a = f.Points(i), b = f.Points(i + 1)
+                Dim plan = ((a(0) - p0(0)) * (b(1) - p0(1)) - (a(1) - p0(1)) * (b(0) - p0(0))) / 2
+                v += If(f.OtherZone Is z, -1, 1) * plan * (top - (p0(2) + a(2) + b(2)) / 3)
+            Next
         Next
         Return CSng(Math.Abs(v))
     End Function
