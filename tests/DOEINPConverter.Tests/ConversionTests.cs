@@ -80,6 +80,10 @@ namespace DOEINPConverter.Tests
             var b = OpenTbd(pm.PathTBD).Building;
             Assert.Equal(pm.GUID3D, b.GUID);
             Assert.Equal(2, All(b.GetZone, 0).Count);
+            // East Office is 20 x 20 ft by 10 ft high (113.27 m3), as West Office; its south wall and the window in it face south.
+            var east = All(b.GetZone, 0).Single(z => z.name == "East Office");
+            Assert.Equal(new[] { 113.27, 180, 180 }, new[] { Math.Round(east.volume, 2) }.Concat(
+                All(east.GetSurface, 0).Where(s => Math.Round(s.inclination) == 90 && s.linkSurface == null).Select(s => Math.Round((double)s.orientation))));
         }
 
         [Fact]
