@@ -110,7 +110,7 @@ Friend Module TBDExport
     End Function
 
     ''' <summary>A polygon's normal, twice its area long (Newell's method; the corners run anticlockwise seen from the side it points to).</summary>
-    Private Function Newell(points As List(Of Double())) As Double()
+    Friend Function Newell(points As List(Of Double())) As Double()
         Dim n = {0.0, 0.0, 0.0}
         For i = 0 To points.Count - 1
             Dim p = points(i), q = points((i + 1) Mod points.Count)

@@ -17,9 +17,12 @@ Public Class WrImportIDF
         queued.Add(New KeyValuePair(Of Zone, Face)(zone, New Face With {.Element = element, .OtherZone = otherZone, .Reversed = reversed, .Points = Face.PointsOf(coords)}))
     End Sub
 
-    ''' <summary>An opening of window type w in the surface added last.</summary>
+    ''' <summary>An opening of window type w in the surface added last: it faces as that surface, its corners wound as the surface's whichever way they come.</summary>
     Public Sub AddOpening(w As window, coords As Double(,))
-        queued(queued.Count - 1).Value.Openings.Add(New KeyValuePair(Of window, List(Of Double()))(w, Face.PointsOf(coords)))
+        Dim f = queued(queued.Count - 1).Value, pts = Face.PointsOf(coords)
+        Dim a = Newell(f.Points), b = Newell(pts)
+        If a(0) * b(0) + a(1) * b(1) + a(2) * b(2) < 0 Then pts.Reverse()
+        f.Openings.Add(New KeyValuePair(Of window, List(Of Double()))(w, pts))
     End Sub
 
     ''' <summary>Puts every queued surface into its zone.</summary>

@@ -138,8 +138,7 @@ namespace DOE_INP_Converter.Classes
 
         /// <summary>
         /// Corners 0 and 1 take the bottom level Z[0], and corners 2 and 3 take the top level Z[1].
-        /// For example, Z = {0, 2} gives corner heights 0, 0, 2, 2. Each level's two corners are
-        /// swapped, so the corners run anticlockwise seen from outside, as the surface's do.
+        /// For example, Z = {0, 2} gives corner heights 0, 0, 2, 2.
         /// </summary>
         public double[,] Tas3DInputArray()
         {
@@ -147,8 +146,8 @@ namespace DOE_INP_Converter.Classes
 
             for (int c = 0; c < 4; c++)
             {
-                coords[0, c] = X[c ^ 1];
-                coords[1, c] = Y[c ^ 1];
+                coords[0, c] = X[c];
+                coords[1, c] = Y[c];
                 coords[2, c] = Z[(c < 2 ? 0 : 1)];
             }
 
