@@ -385,6 +385,7 @@ Public Class frmMain
     End Sub
 
     Private Sub ClosefrmMain_Event(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        e.Cancel = False ' Mono comes in cancelled by the wizard's empty hidden boxes; only this handler's Cancel keeps the window
         If Not myProject Is Nothing Then
             ' OkCancel (1) Or YesNoCancel (3) gives 3, so the box shows Yes, No and Cancel. The
             ' cast works because the MsgBoxResult values for Yes (6) and Cancel (2) equal the

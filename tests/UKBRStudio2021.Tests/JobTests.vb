@@ -239,4 +239,18 @@ Public Class JobTests
         Assert.Null(frmMain.myProject)
     End Sub
 
+    ''' <summary>File/Exit on a new project (the wizard's first-page boxes empty), No to saving: the main window closes.</summary>
+    <Fact>
+    Public Sub Exit_OnANewProject_ClosesTheMainWindow()
+        Dim f = MainForm()
+        Drive(f, "SetVisibleCore", {True})
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(NewDir(), "exit.tplp2021"))
+        Dim timer As New Timer With {.Interval = 150}
+        AddHandler timer.Tick, Sub() AllControls(Application.OpenForms.Cast(Of Form)().Last()).OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "No")?.PerformClick()
+        timer.Start()
+        f.ExitToolStripMenuItem.PerformClick()
+        timer.Stop()
+        Assert.True(f.IsDisposed)
+    End Sub
+
 End Class
