@@ -23,8 +23,8 @@ Partial Class frmTBDWizard
     Friend WithEvents ncPCMTextBox As EDSL.Controls.Tree.NodeControls.NodeTextBox
     Friend WithEvents AddPCMToolStripMenuItem As Windows.Forms.ToolStripMenuItem
     Friend WithEvents RemovePCMToolStripMenuItem As Windows.Forms.ToolStripMenuItem
-    Friend WithEvents btnUndo As Windows.Forms.Button
-    Friend WithEvents btnRedo As Windows.Forms.Button
+    Public WithEvents btnUndo As Windows.Forms.Button
+    Public WithEvents btnRedo As Windows.Forms.Button
     Friend WithEvents SplitContainer1 As Windows.Forms.SplitContainer
     Friend WithEvents TableLayoutPanel4 As Windows.Forms.TableLayoutPanel
     Friend WithEvents NodeTextBox16 As EDSL.Controls.Tree.NodeControls.NodeTextBox

@@ -150,7 +150,7 @@ Public Class LightingTests
     End Sub
 
     ''' <summary>The lighting page on an imported zone: the editor shows the zone's presence detection as the import
-    ''' set it, Apply stores the lamp type picked, and Edit/Undo and Edit/Redo take the change back and again.</summary>
+    ''' set it, Apply stores the lamp type picked, and the page's Undo and Redo buttons take the change back and again.</summary>
     <Fact>
     Public Sub Lighting_ApplyUndoRedo()
         Dim dir = TempDir()
@@ -158,6 +158,8 @@ Public Class LightingTests
         Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
         Assert.True(frmMain.myProject.Building.LoadSourceSet(NewSourceTbd(dir), False, w))
         Dim zone = frmMain.myProject.Building.SourceSets(0).Zones(0)
+        IO.File.WriteAllText(Path.Combine(dir, "ncm.tcd"), "")
+        frmMain.myProject.Building.TCDPath = Path.Combine(dir, "ncm.tcd") ' located, so the pages before lighting pass
         Dim pages = Field(Of ListView)(f, "_lstPages")
         Dim shown = pages.Handle
         Dim msgs As New List(Of String)
@@ -181,9 +183,12 @@ Public Class LightingTests
         Assert.Empty(msgs)
         Assert.Equal(picked, zone.LampType)
 
-        Drive(f, "EditUndoToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        Dim undo = Field(Of Button)(wiz, "_btnUndo"), redo = Field(Of Button)(wiz, "_btnRedo")
+        Assert.True(undo.Enabled)
+        undo.GetType().GetMethod("OnClick", Flags).Invoke(undo, {EventArgs.Empty}) ' clicked (PerformClick needs the form shown)
         Assert.Equal(before, zone.LampType)
-        Drive(f, "EditRedoToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        Assert.True(redo.Enabled)
+        redo.GetType().GetMethod("OnClick", Flags).Invoke(redo, {EventArgs.Empty})
         Assert.Equal(picked, zone.LampType)
     End Sub
 End Class
