@@ -617,7 +617,7 @@ Partial Public Class frmTBDWizard
         ' Checked alone. A hidden checkbox can therefore leave HaveEAC True.
         Dim vis As Boolean = chkEPCgenkey.Checked And chkEPCgenkey.Enabled
 
-        frmMain.myProject.EPCData.HaveEAC = chkEPCgenkey.Checked
+        If frmMain.myProject IsNot Nothing Then frmMain.myProject.EPCData.HaveEAC = chkEPCgenkey.Checked
         txtEPCgenCode.Enabled = vis
         txtEPCgenCode.Visible = vis
         lblEPCGenCode.Visible = vis

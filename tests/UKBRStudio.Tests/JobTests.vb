@@ -60,6 +60,25 @@ Public Class JobTests
         Assert.Empty(msgs)
         Assert.Equal(1, f.UKBRWizard.PageIndex)
     End Sub
+
+    ''' <summary>File/Open of a file that is no project says it failed; Help/About then shows (the EPC generator box's
+    ''' handler, which Mono raises as the dialog disables the form, read the project left closed and the program died).</summary>
+    <Fact>
+    Public Sub Open_AFileThatIsNoProject_SaysSoAndAboutStillShows()
+        Dim dir = TempDir()
+        Drive(MainForm(), "SetVisibleCore", {True}) ' on screen, as in the program (its Load fails on the test host's arguments)
+        Dim f = NewProject(dir)
+        Dim bad = Path.Combine(dir, "notes.tplp")
+        IO.File.WriteAllText(bad, "not a project")
+        Dim msgs As New List(Of String)
+        Drive(f, "OpenToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, bad, msgs)
+        Assert.Contains(msgs, Function(m) m.Contains("Failed to open specified project file."))
+        Assert.Null(frmMain.myProject)
+        msgs.Clear()
+        Drive(f, "AboutToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        f.Hide()
+        Assert.Contains(msgs, Function(m) m.Contains("UKBRStudio"))
+    End Sub
 End Class
 
 Public Class AirPermeabilityTests
