@@ -3,11 +3,6 @@ Public Class TasUnit
     Private systemField As Integer
     Private unitTypeField As Integer
 
-    Public Sub Init(system As Integer, unitType As Integer)
-        systemField = system
-        unitTypeField = unitType
-    End Sub
-
     Public Function GetUnitString() As String
         Return UnitTable.Name(unitTypeField, If(systemField = -1, New TasConverter().GetGeneralSystem(), systemField))
     End Function

@@ -2,33 +2,39 @@
 Friend Module UnitTable
     ' code: (SI name, IP name, factor SI -> IP); temperature is handled apart
     Private ReadOnly table As New Dictionary(Of Integer, Tuple(Of String, String, Double)) From {
+        {13, Tuple.Create("km", "mi", 0.621371192)},
+        {31, Tuple.Create("m/s", "mph", 2.23693629)},
         {32, Tuple.Create("m/s", "mph", 2.23693629)},
+        {53, Tuple.Create("W", "Btu/h", 3.41214163)},
         {71, Tuple.Create("W/m²", "W/ft²", 0.09290304)},
+        {72, Tuple.Create("W/m²", "Btu/h·ft²", 0.316998331)},
         {81, Tuple.Create("m²", "ft²", 10.7639104)},
         {82, Tuple.Create("m³", "ft³", 35.3146667)},
         {101, Tuple.Create("W", "Btu/h", 3.41214163)},
         {102, Tuple.Create("l", "gal", 0.264172052)},
         {103, Tuple.Create("l/s", "cfm", 2.11888)},
+        {104, Tuple.Create("l/s/m²", "cfm/ft²", 0.196850394)},
         {111, Tuple.Create("lux", "fc", 0.09290304)},
         {112, Tuple.Create("lm/W", "lm/W", 1.0)},
         {113, Tuple.Create("W/m²/100lux", "W/ft²/100fc", 1.0)},
         {121, Tuple.Create("g/h", "lb/h", 0.00220462262)},
         {131, Tuple.Create("W/m²K", "Btu/h·ft²·°F", 0.176110176)},
         {132, Tuple.Create("W/m·K", "Btu/h·ft·°F", 0.577789317)},
-        {153, Tuple.Create("l/s/m²", "cfm/ft²", 0.196850394)}}
+        {153, Tuple.Create("l/s/m²", "cfm/ft²", 0.196850394)},
+        {212, Tuple.Create("ach", "ach", 1.0)}}
 
     Function ToIP(value As Double, unitType As Integer) As Double
-        If unitType = Temperature.TC_C Then Return value * 9 / 5 + 32
+        If unitType = Temperature.TC_C OrElse unitType = UnitTypes.Temparature Then Return value * 9 / 5 + 32
         Return value * Factor(unitType)
     End Function
 
     Function FromIP(value As Double, unitType As Integer) As Double
-        If unitType = Temperature.TC_C Then Return (value - 32) * 5 / 9
+        If unitType = Temperature.TC_C OrElse unitType = UnitTypes.Temparature Then Return (value - 32) * 5 / 9
         Return value / Factor(unitType)
     End Function
 
     Function Name(unitType As Integer, system As Integer) As String
-        If unitType = Temperature.TC_C Then Return If(system = 1, "°F", "°C")
+        If unitType = Temperature.TC_C OrElse unitType = UnitTypes.Temparature Then Return If(system = 1, "°F", "°C")
         If Not table.ContainsKey(unitType) Then Return ""
         Return If(system = 1, table(unitType).Item2, table(unitType).Item1)
     End Function

@@ -145,6 +145,7 @@ Public Class JobTests
         Dim files = Directory.GetFiles(reports).OrderBy(Function(f) f).ToArray()
         Assert.Equal({hdd.name & ".csv", cdd.name & ".csv"}.OrderBy(Function(f) f), files.Select(Function(f) Path.GetFileName(f)))
         Assert.True(files.All(Function(f) New FileInfo(f).Length > 0))
+        Assert.Contains("External Dry Bulb (°C)", File.ReadAllText(Path.Combine(reports, hdd.name & ".csv")))
     End Sub
 
     <Fact>
