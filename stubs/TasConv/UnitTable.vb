@@ -20,7 +20,8 @@ Friend Module UnitTable
         {121, Tuple.Create("g/h", "lb/h", 0.00220462262)},
         {131, Tuple.Create("W/m²K", "Btu/h·ft²·°F", 0.176110176)},
         {132, Tuple.Create("W/m·K", "Btu/h·ft·°F", 0.577789317)},
-        {153, Tuple.Create("l/s/m²", "cfm/ft²", 0.196850394)},
+        {153, Tuple.Create("l/s", "cfm", 2.11888)},
+        {202, Tuple.Create("%", "%", 1.0)},
         {212, Tuple.Create("ach", "ach", 1.0)}}
 
     Function ToIP(value As Double, unitType As Integer) As Double
