@@ -24,18 +24,23 @@ Friend Module UnitTable
         {202, Tuple.Create("%", "%", 1.0)},
         {212, Tuple.Create("ach", "ach", 1.0)}}
 
+    ' both codes the callers pass for a temperature
+    Private Function IsTemperature(unitType As Integer) As Boolean
+        Return unitType = Temperature.TC_C OrElse unitType = UnitTypes.Temparature
+    End Function
+
     Function ToIP(value As Double, unitType As Integer) As Double
-        If unitType = Temperature.TC_C OrElse unitType = UnitTypes.Temparature Then Return value * 9 / 5 + 32
+        If IsTemperature(unitType) Then Return value * 9 / 5 + 32
         Return value * Factor(unitType)
     End Function
 
     Function FromIP(value As Double, unitType As Integer) As Double
-        If unitType = Temperature.TC_C OrElse unitType = UnitTypes.Temparature Then Return (value - 32) * 5 / 9
+        If IsTemperature(unitType) Then Return (value - 32) * 5 / 9
         Return value / Factor(unitType)
     End Function
 
     Function Name(unitType As Integer, system As Integer) As String
-        If unitType = Temperature.TC_C OrElse unitType = UnitTypes.Temparature Then Return If(system = 1, "°F", "°C")
+        If IsTemperature(unitType) Then Return If(system = 1, "°F", "°C")
         If Not table.ContainsKey(unitType) Then Return ""
         Return If(system = 1, table(unitType).Item2, table(unitType).Item1)
     End Function
