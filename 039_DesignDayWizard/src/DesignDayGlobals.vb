@@ -416,9 +416,10 @@ Module DesignDayGlobals
 
         Dim HeatingZonesList As New List(Of pnlHDDZoneSetup.ZoneItem)
         For Each tbditem In HeatingZonesDict
-            Dim HDDZoneItem As pnlHDDZoneSetup.ZoneItem = tbditem.Value
+            ' A copy takes the SI temperature for the report and the XML, so the page keeps the value it shows.
+            Dim HDDZoneItem As pnlHDDZoneSetup.ZoneItem = tbditem.Value.Clone()
             If HDDZoneItem.Export = True Then
-                ReportedHDDZones.Add(tbditem.Key, tbditem.Value)
+                ReportedHDDZones.Add(tbditem.Key, HDDZoneItem)
                 If Not orderedZoneNameList.Contains(HDDZoneItem.Name) Then orderedZoneNameList.Add(HDDZoneItem.Name)
                 HeatingZonesList.Add(HDDZoneItem)
 

@@ -296,6 +296,9 @@ Public Class GenerateHeatSizingReport
                 TuVolume.SetSIVal(theBRes.volume)
                 theBRes.volume = TuVolume.GetDisplayVal()
 
+                TuTemp.SetSIVal(theBRes.DesignZoneDB)
+                theBRes.DesignZoneDB = TuTemp.GetDisplayVal()
+
                 TuArea.SetSIVal(theBRes.SurfaceArea)
                 theBRes.SurfaceArea = TuArea.GetDisplayVal()
 

@@ -1036,6 +1036,10 @@ System.Text.RegularExpressions.Regex.Escape(filterString), System.Text.RegularEx
                 Return ModelItemType.Zone
             End Get
         End Property
+
+        Public Function Clone() As ZoneItem
+            Return CType(MemberwiseClone(), ZoneItem)
+        End Function
     End Class
 
     Public Enum ModelItemType

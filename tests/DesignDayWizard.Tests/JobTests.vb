@@ -103,6 +103,38 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub InIP_SecondRunAfterBack_KeepsTheShownTemperature_AndTheReportShowsIt()
+        Dim tbd = MakeTbd(NewDir())
+        Dim messages As New List(Of String)
+        Dim zoneDB As New List(Of Double)
+        Dim readReport = Act(Sub(form)
+                                 Dim rows = Panel(Of pnlReports)(form, 6).rpvReports.LocalReport.DataSources.First(Function(d) d.Name = "DesignDayWizard_BEresults").Value
+                                 zoneDB.AddRange(CType(rows, Microsoft.VisualBasic.Collection).Cast(Of BEresults)().Select(Function(r) r.DesignZoneDB))
+                             End Sub)
+        Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units").SetValue("System", 1)
+        Try
+            RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+                NextPage,
+                Choose(True, False, False),
+                NextPage,
+                SetHeatingZones("68", "0.25", "1", "1.2"),
+                AddressOf ReportsShown, readReport,
+                Act(Sub(form) form.wzdDesignDay.PerformBack()),
+                Act(Sub(form) form.wzdDesignDay.PerformBack()),
+                NextPage,
+                AddressOf ReportsShown, readReport,
+                Finish}, messages)
+        Finally
+            Registry.CurrentUser.DeleteSubKey("Software\CYDAFEN\TasManager\Units")
+        End Try
+
+        Assert.Empty(messages)
+        Assert.Equal({68.0, 68, 68, 68}, zoneDB.Select(Function(t) Math.Round(t, 3)))
+        Dim doc As New TBD.TBDDocument : doc.open(tbd)
+        Assert.Equal(20, doc.Building.GetICByName("HDD - 68, 0.25, 1, 0").GetThermostat().GetProfile(2).value, 3)
+    End Sub
+
+    <Fact>
     Public Sub AshraeWeather_StationPickedOnTheMap_DesignConditionsGenerateAndExportToExcel()
         Dim dir = NewDir()
         Dim tbd = MakeTbd(dir)
