@@ -182,18 +182,22 @@ Partial Public Class frmMain
         tpdxWizField.InitModel(mdl)
     End Sub
 	''' <summary>
-	''' Enables the GUI once a project has been opened
+	''' Enables the GUI once a project has been opened; enable False puts it back as frmMain_Load leaves it
 	''' </summary>
-	Private Sub EnableForm()
-		spltMain.Panel1Collapsed = False
-        SaveToolStripMenuItem.Enabled = True
-        GenerateInputSummaryToolStripMenuItem.Enabled = True
-        GenerateSystemAndPlantSummaryToolStripMenuItem.Enabled = True
-        RecolourSourceT3dToolStripMenuItem.Enabled = True
-        Criterion3CheckToolStripMenuItem.Enabled = True
-        ZoneAndSystemAssignmentsToolStripMenuItem.Enabled = True
+	Private Sub EnableForm(Optional ByVal enable As Boolean = True)
+		spltMain.Panel1Collapsed = Not enable
+        SaveToolStripMenuItem.Enabled = enable
+        GenerateInputSummaryToolStripMenuItem.Enabled = enable
+        GenerateSystemAndPlantSummaryToolStripMenuItem.Enabled = enable
+        RecolourSourceT3dToolStripMenuItem.Enabled = enable
+        Criterion3CheckToolStripMenuItem.Enabled = enable
+        ZoneAndSystemAssignmentsToolStripMenuItem.Enabled = enable
 
         spltMain.Panel2.Controls.Clear()
+        If Not enable Then
+            spltMain.Panel2.Controls.Add(PnlDefault1)
+            Exit Sub
+        End If
         spltMain.Panel2.Controls.Add(UKBRWizard)
         PopulatePageList()
         PopulateFileList()
@@ -256,7 +260,7 @@ Partial Public Class frmMain
 		myProject = myProject.OpenProject(strFileName)
 
 
-		' When opening fails, myProject is left Nothing and the form is not re-enabled.
+		' When opening fails, myProject is left Nothing and the form is put back as with no project open.
 		If Not (myProject Is Nothing) Then
             EnableForm()
             tpdxWizField.InitModel(myProject.Building.TPDxSource)
@@ -275,6 +279,8 @@ Partial Public Class frmMain
                 CheckUpdated()
             End If
 
+        Else
+            EnableForm(False)
         End If
     End Sub
     ''' <summary>

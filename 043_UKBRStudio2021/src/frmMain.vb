@@ -154,18 +154,22 @@ Public Class frmMain
 
     ''' <summary>
     ''' Shows the navigation panel, enables the project menus and puts the wizard in place of the
-    ''' main panel's default content.
+    ''' main panel's default content; enable False puts the form back as frmMain_Load leaves it.
     ''' </summary>
-    Private Sub EnableForm()
-        Me.spltMain.Panel1Collapsed = False
-        Me.SaveToolStripMenuItem.Enabled = True
-        Me.GenerateInputSummaryToolStripMenuItem.Enabled = True
-        Me.GenerateSystemAndPlantSummaryToolStripMenuItem.Enabled = True
-        Me.RecolourSourceT3dToolStripMenuItem.Enabled = True
-        Me.Criterion3CheckToolStripMenuItem.Enabled = True
-        Me.ZoneAndSystemAssignmentsToolStripMenuItem.Enabled = True
+    Private Sub EnableForm(Optional ByVal enable As Boolean = True)
+        Me.spltMain.Panel1Collapsed = Not enable
+        Me.SaveToolStripMenuItem.Enabled = enable
+        Me.GenerateInputSummaryToolStripMenuItem.Enabled = enable
+        Me.GenerateSystemAndPlantSummaryToolStripMenuItem.Enabled = enable
+        Me.RecolourSourceT3dToolStripMenuItem.Enabled = enable
+        Me.Criterion3CheckToolStripMenuItem.Enabled = enable
+        Me.ZoneAndSystemAssignmentsToolStripMenuItem.Enabled = enable
 
         spltMain.Panel2.Controls.Clear()
+        If Not enable Then
+            spltMain.Panel2.Controls.Add(PnlDefault1)
+            Exit Sub
+        End If
         spltMain.Panel2.Controls.Add(UKBRWizard)
 
         PopulatePageList()
@@ -211,7 +215,7 @@ Public Class frmMain
         Cursor.Current = Cursors.WaitCursor
 
         ' The previous project is closed and dropped before any conversion. If conversion fails,
-        ' the form is left with no project.
+        ' the form is put back as with no project open.
         If Not myProject Is Nothing Then
             myProject.CloseProject()
         End If
@@ -230,6 +234,7 @@ Public Class frmMain
             ' A failed conversion shows its message and abandons the open, with the wait cursor
             ' reset.
             MsgBox(ex.Message)
+            EnableForm(False)
             Cursor.Current = Cursors.Default
             Exit Sub
         End Try
@@ -253,6 +258,7 @@ Public Class frmMain
         End If
 
         If myProject Is Nothing Then
+            EnableForm(False)
             Cursor.Current = Cursors.Default
             Exit Sub
         End If

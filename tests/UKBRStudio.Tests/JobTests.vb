@@ -61,10 +61,11 @@ Public Class JobTests
         Assert.Equal(1, f.UKBRWizard.PageIndex)
     End Sub
 
-    ''' <summary>File/Open of a file that is no project says it failed; Help/About then shows (the EPC generator box's
-    ''' handler, which Mono raises as the dialog disables the form, read the project left closed and the program died).</summary>
+    ''' <summary>File/Open of a file that is no project says it failed and puts the window back as at the start: File/Save
+    ''' off and no wizard (their handlers read the project left closed and the program died); Help/About then shows (the EPC
+    ''' generator box's handler, which Mono raises as the dialog disables the form, read it too), and File/New works.</summary>
     <Fact>
-    Public Sub Open_AFileThatIsNoProject_SaysSoAndAboutStillShows()
+    Public Sub Open_AFileThatIsNoProject_SaysSoAndLeavesTheWindowAsAtTheStart()
         Dim dir = TempDir()
         Drive(MainForm(), "SetVisibleCore", {True}) ' on screen, as in the program (its Load fails on the test host's arguments)
         Dim f = NewProject(dir)
@@ -74,10 +75,15 @@ Public Class JobTests
         Drive(f, "OpenToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, bad, msgs)
         Assert.Contains(msgs, Function(m) m.Contains("Failed to open specified project file."))
         Assert.Null(frmMain.myProject)
+        Assert.False(Field(Of ToolStripMenuItem)(f, "_SaveToolStripMenuItem").Enabled)
+        Assert.False(f.Contains(f.UKBRWizard))
         msgs.Clear()
         Drive(f, "AboutToolStripMenuItem_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
-        f.Hide()
         Assert.Contains(msgs, Function(m) m.Contains("UKBRStudio"))
+        NewProject(dir, "again.tplp")
+        f.Hide()
+        Assert.Equal(Path.Combine(dir, "again.tplp"), frmMain.myProject.ProjectFile.FilePath)
+        Assert.True(f.Contains(f.UKBRWizard))
     End Sub
 End Class
 

@@ -223,8 +223,10 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>A failed conversion says so and puts the window back as at the start: File/Save off and no wizard (their
+    ''' handlers read the project left closed and the program died); File/New then works.</summary>
     <Fact>
-    Public Sub Open_AnAlreadyConvertedTplp2013_WithAProjectOpen_SaysSoAndStays()
+    Public Sub Open_AnAlreadyConvertedTplp2013_WithAProjectOpen_SaysSoAndLeavesTheWindowAsAtTheStart()
         Dim dir = NewDir()
         Dim f = MainForm()
         ' shown, as the program is (its Load takes the test host's arguments for files and says it can't open them)
@@ -234,9 +236,15 @@ Public Class JobTests
         IO.File.Copy(Path.Combine(dir, "current.tplp2021"), Path.Combine(dir, "old.tplp2013"))
         Dim messages As New List(Of String)
         Drive(f, "OpenProject", {Path.Combine(dir, "old.tplp2013")}, messages:=messages)
-        f.Hide()
         Assert.Contains(messages, Function(m) m.Contains("Has already been converted for use in the UKBR2021 studio."))
         Assert.Null(frmMain.myProject)
+        Assert.False(f.SaveToolStripMenuItem.Enabled)
+        Assert.False(f.Contains(f.UKBRWizard))
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "again.tplp2021"))
+        f.Hide()
+        Assert.Equal(Path.Combine(dir, "again.tplp2021"), frmMain.myProject.ProjectFile.FilePath)
+        Assert.True(f.Contains(f.UKBRWizard))
+        frmMain.myProject.CloseProject()
     End Sub
 
     ''' <summary>File/Exit on a new project (the wizard's first-page boxes empty), No to saving: the main window closes.</summary>
