@@ -68,6 +68,7 @@ namespace WindowSunDurationCalculator.Pages
 
         private void ResultsPage_DataContextChanged(object sender, DependencyPropertyChangedEventArgs e)
         {
+            if (e.OldValue is WizardViewModel old) { old.Results.PropertyChanged -= Rvm_PropertyChanged; }
             if (e.NewValue != null)
             {
                 var rvm = e.NewValue as WizardViewModel;
