@@ -41,6 +41,7 @@ Public Class ICGenApp
             Exit Sub
         End If
 
+        myUnitsSystem = Converter.GetGeneralSystem()
         theMainForm = New frmMain
         theMainForm.ShowDialog()
         theMainForm.Close()

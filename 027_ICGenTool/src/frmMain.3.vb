@@ -115,9 +115,9 @@ Partial Class frmMain
             myTBDProfile = myTBDIC.GetThermostat().GetProfile(TBD.thermostatPurposes.heating)
             Dim minTemp As Single = myTBDProfile.GetExtremeValue(True)
             Dim minTempConv As Single = minTemp
-            ' Converted only when the units system is SI, then rounded by Rnd3 before being passed
-            ' as the profile value.
-            If myUnitsSystem = TUnits.ut_SI Then
+            ' Converted to the user's IP units for the profile's name (SI needs no conversion),
+            ' then rounded by Rnd3.
+            If myUnitsSystem = TUnits.ut_IP Then
                 minTempConv = CSng(Converter.GetValueByValue(minTempConv, TasConv.Temperature.TC_C, 0, -1))
             End If
             minTempConv = Rnd3(minTempConv)
@@ -137,7 +137,7 @@ Partial Class frmMain
             ' cooling.
             Dim maxTemp As Single = myTBDProfile.GetExtremeValue(False)
             Dim maxTempConv As Single = maxTemp
-            If myUnitsSystem = TUnits.ut_SI Then
+            If myUnitsSystem = TUnits.ut_IP Then
                 maxTempConv = CSng(Converter.GetValueByValue(maxTempConv, TasConv.Temperature.TC_C, 0, -1))
             End If
             maxTempConv = Rnd3(maxTempConv)

@@ -39,6 +39,29 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Import_InIPUnits_HeadsTheGridInIP_AndNamesTheThermostatProfilesInFahrenheit()
+        Dim doc = Open(MakeTbd("ip"))
+        Dim key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units")
+        key.SetValue("System", 1)
+        Dim shown As String = Nothing
+        Try
+            RunPlugin(doc, "",
+                Sub(f)
+                    If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), 0, False, False)
+                    Dim m = TryCast(f, frmMain)
+                    If m IsNot Nothing AndAlso m.Enabled AndAlso m.dgvZones.DataSource IsNot Nothing AndAlso shown Is Nothing Then
+                        shown = String.Join("|", m.Area.HeaderText, m.dgvZones(m.Area.Index, 0).Value, m.dgvZones(m.ThermLLProfile.Index, 0).Value)
+                        m.Close()
+                    End If
+                End Sub)
+        Finally
+            key.DeleteValue("System")
+        End Try
+        ' 100 m² and 21 °C from 7 to 19, in the user's IP units
+        Assert.Equal("Area (ft²)|1076.39|69.8, 7 to 19", shown)
+    End Sub
+
+    <Fact>
     Public Sub Generate_WritesICGainsThermostatAndSchedules_AssignsThemAndReplacesTheOldIC()
         Dim file = MakeTbd("generate")
         Dim doc = Open(file)
