@@ -63,9 +63,9 @@ Public Class frmProgress
                 Me.Cursor = Cursors.WaitCursor
                 lbl.Text = rm.GetString("LBL_Generating901CostComparisonDocument")
                 prgBar.Value = 0
-                ' DocumentComplete adds one per finished report and the chain finishes eight, so
-                ' the value stays within this maximum. A value above it would throw
-                ' ArgumentOutOfRangeException.
+                ' DocumentComplete adds one per finished report and the chain finishes eight and
+                ' the spreadsheet, so the value stays within this maximum. A value above it would
+                ' throw ArgumentOutOfRangeException.
                 prgBar.Maximum = 9 '1 for each report type plus spreadsheet
                 docIndex = 0
                 ' Only the first report is started here. Each ExportComplete calls
@@ -448,8 +448,8 @@ jump_over270:
             Me.Close()
         Else
             ' Reports run in this order: cost, regulated cost, regulated cost per area,
-            ' consumption, consumption per area, carbon, carbon per area, unmet hours. The eighth
-            ' completion lands in Case Else.
+            ' consumption, consumption per area, carbon, carbon per area, unmet hours, then the
+            ' spreadsheet. The ninth completion lands in Case Else.
             Select Case docIndex
                 Case 1
                     lbl.Text = rm.GetString("LBL_Generating901CostComparisonRegulatedOnlyDocument")
@@ -472,6 +472,9 @@ jump_over270:
                 Case 7
                     lbl.Text = rm.GetString("LBL_GeneratingUnmetHoursReport")
                     DoDocument(CYDAFEN.ReportGenerator.reportEnums.ReportType.UnmetHoursReport, False)
+                Case 8
+                    lbl.Text = rm.GetString("LBL_Generating901XLSOutputDocument")
+                    DoNPOXLS()
                 Case Else
                     Me.Cursor = Cursors.Default
                     lbl.Text = rm.GetString("LBL_GenerationComplete")
@@ -664,8 +667,12 @@ jump_over270:
         frmMain.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objNPOxls("146", rm.GetString("LBL_DataCenterAndServerRoomLoads")))
         frmMain.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objNPOxls("146", rm.GetString("LBL_ProcessLoads")))
         frmMain.ExportReportAsXLS(XLSPath)
-        ' Opens the file with its associated application before the file is registered.
-        Process.Start(XLSPath)
+        ' Opens the file with its associated application. Where no program opens it, the file is still
+        ' registered and the chain completes.
+        Try
+            Process.Start(XLSPath)
+        Catch ex As System.ComponentModel.Win32Exception
+        End Try
         Dim bExists As Boolean = False
         For Each fdet In projField.ReportFiles
             If fdet.FilePath = XLSPath Then

@@ -355,6 +355,7 @@ Public Class JobTests
         Dim f = MainWithProposed(dir)
         Dim p = f.myProject
         p.Name = "Tower" : p.Client = "Client A"
+        p.WzdGeometry.proposedWindowArea = 37.5
         SaveSetting("NPOStudio", "Details", "Company", "Firm")
         SaveSetting("NPOStudio", "Details", "Engineer", "Eng")
         Dim lists = {p.ProposedFiles, p.Baseline0Files, p.Baseline90Files, p.Baseline180Files, p.Baseline270Files}
@@ -368,9 +369,10 @@ Public Class JobTests
         Dim messages As New List(Of String)
         Click(f, "GenerateDocumentationToolStripMenuItem_Click", messages:=messages, respond:=Function(w) TypeOf w Is NPOStudio.frmProgress)
         Assert.Equal({"Tas901 Studio: OK"}, messages)      ' the documents-generated box
-        Assert.Equal(8, p.ReportFiles.Count)
+        Assert.Equal(9, p.ReportFiles.Count)
         Assert.All(p.ReportFiles, Sub(r) Assert.True(IO.File.Exists(r.FilePath), r.FilePath))
         Assert.Contains(p.ReportFiles, Function(r) r.FileName = "job_Unmet Hours.pdf")
+        Assert.Contains("37.5 %", IO.File.ReadAllText(Path.Combine(dir, "job_Spreadsheet.xls")))   ' the proposed fenestration
         p.CloseProject()
         f.Dispose()
     End Sub
