@@ -9,8 +9,9 @@ namespace CYDAFEN.ReportGenerator
     {
         /// <summary>
         /// One line per room surface of the zone whose building element is of the asked kind
-        /// (WALL: element types naming a wall; WINDOW: glazing), from the two plan points of its face
-        /// that lie farthest apart. The result is a list of the controls library's TasLine.
+        /// (WALL: the TBD's wall element types, internal 1, external 2, underground 6 and curtain wall 16;
+        /// WINDOW: glazing 12), from the two plan points of its face that lie farthest apart. The result is
+        /// a list of the controls library's TasLine.
         /// </summary>
         public static dynamic FindSurfaces(object zone, object surfaceType)
         {
@@ -22,8 +23,8 @@ namespace CYDAFEN.ReportGenerator
             {
                 object surface = Late.Call(zone, "GetSurface", i);
                 if (surface == null) break;
-                string beType = Convert.ToString(Late.Get(Late.Get(surface, "buildingElement"), "BEType")).ToUpperInvariant();
-                bool match = wanted == "WINDOW" ? beType.Contains("GLAZING") : beType.Contains(wanted);
+                int beType = (int)Late.Number(Late.Get(Late.Get(surface, "buildingElement"), "BEType"));
+                bool match = wanted == "WINDOW" ? beType == 12 : beType == 1 || beType == 2 || beType == 6 || beType == 16;
                 if (!match) continue;
                 for (int j = 0; ; j++)
                 {

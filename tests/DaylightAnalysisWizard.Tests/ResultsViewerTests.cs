@@ -102,6 +102,14 @@ namespace DaylightAnalysisWizard.Tests
         }
 
         [Fact]
+        public void ZoneData_OfTheWizardsResultsFile_HoldsThePlanLinesOfTheOfficesGlazing()
+        {
+            DAResultDocument.data.Load(path);
+            var lines = DAResultDocument.data.ZoneData["Office"].WindowLines;
+            Assert.Equal(new[] { "1-3 at 0", "1-3 at 5" }, lines.Select(l => Math.Min(l.x0, l.x1) + "-" + Math.Max(l.x0, l.x1) + " at " + l.y0).OrderBy(s => s));
+        }
+
+        [Fact]
         public void ReportSettings_LeftOnTheirPage_AreTheReportsParameters()
         {
             DAResultDocument.data.Load(path);
