@@ -84,7 +84,7 @@ namespace Microsoft.Reporting.WinForms
             objects.Add("<< /Type /Catalog /Pages 2 0 R >>");
             string kids = string.Join(" ", Enumerable.Range(0, pages.Count).Select(i => (4 + 2 * i) + " 0 R"));
             objects.Add("<< /Type /Pages /Kids [" + kids + "] /Count " + pages.Count + " >>");
-            objects.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Courier >>");
+            objects.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Courier /Encoding /WinAnsiEncoding >>");
             foreach (List<string> page in pages)
             {
                 int contentNo = objects.Count + 2;
@@ -118,6 +118,7 @@ namespace Microsoft.Reporting.WinForms
             foreach (char c in s ?? "")
             {
                 if (c == '(' || c == ')' || c == '\\') sb.Append('\\').Append(c);
+                else if (c >= 160 && c <= 255) sb.Append('\\').Append(Convert.ToString(c, 8)); // Latin-1 is WinAnsi's code here
                 else if (c < 32 || c > 126) sb.Append(c == '\t' ? ' ' : '?');
                 else sb.Append(c);
             }

@@ -48,6 +48,8 @@ Public Class JobTests
         Assert.Equal(2, tsd.SimulationData.GetBuildingData().zoneCount)
         ' the two reports, as PDF
         Assert.Equal({"Custom cooling design day.pdf", "Custom heating design day.pdf"}, Directory.GetFiles(reports).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray())
+        ' with their units in the font's WinAnsi encoding (the degree sign is \260)
+        Assert.Contains("External Dry Bulb \(\260C\)", File.ReadAllText(Path.Combine(reports, "Custom heating design day.pdf")))
     End Sub
 
     <Fact>
