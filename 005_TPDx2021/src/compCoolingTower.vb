@@ -277,7 +277,7 @@ Public Class compCoolingTower
             If DesignWaterFlowRateField = -1000 Then
                 Return tpdxGlobals.RM.GetString("LBL_AsPumpDesignFlowRate")
             Else
-                Return tpdxGlobals.Converter.GetStringByValue(DesignWaterFlowRateField, 153, -1, 0)
+                Return tpdxGlobals.Converter.GetStringByValue(DesignWaterFlowRateField, 153, 0, -1)
             End If
         End Get
         Set(value As String)
@@ -286,7 +286,7 @@ Public Class compCoolingTower
                 ' Return early so the label text never reaches the converter.
                 Return
             End If
-            DesignWaterFlowRateField = tpdxGlobals.Converter.GetValueByString(value, 153, 0, -1)
+            DesignWaterFlowRateField = tpdxGlobals.Converter.GetValueByString(value, 153, -1, 0)
         End Set
     End Property
 

@@ -284,7 +284,7 @@ Public Class compCoolingTower
             If DesignWaterFlowRateField = -1000 Then
                 Return rm.GetString("LBL_AsPumpDesignFlowRate")
             Else
-                Return Converter.GetStringByValue(DesignWaterFlowRateField, 153, -1, 0)
+                Return Converter.GetStringByValue(DesignWaterFlowRateField, 153, 0, -1)
             End If
         End Get
         Set(ByVal Value As String)
@@ -294,7 +294,7 @@ Public Class compCoolingTower
                 DesignWaterFlowRateField = -1000
             Else
                 Dim v As Double
-                v = Converter.GetValueByString(Value, 153, 0, -1)
+                v = Converter.GetValueByString(Value, 153, -1, 0)
                 DesignWaterFlowRateField = v
             End If
         End Set

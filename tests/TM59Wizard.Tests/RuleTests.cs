@@ -170,6 +170,37 @@ namespace TM59Wizard.Tests
         }
 
         [Fact]
+        public void WindSpeed_InIPUnits_IsShownInMphAndStoredBackInMetresPerSecond()
+        {
+            var doc = MakeTbd(TbdPath);
+            object shown = null;
+            int page = -1;
+            ZoneData living = null;
+            Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\CYDAFEN\TasManager\Units").SetValue("System", 1);
+            try
+            {
+                RunPlugin(doc, TbdPath, host =>
+                {
+                    living = MainTBD.ZoneDataDict.Values.Single(z => z.ZoneName == "Living 2");
+                    living.WindSpeed = 0.5;
+                    var wzd = Wizard(host);
+                    wzd.PerformNext();
+                    var zones = Grid(host).Worksheets[0];
+                    shown = zones[ZoneRow(zones, "Living 2"), 15];
+                    wzd.PerformNext();
+                    page = wzd.PageIndex;
+                });
+            }
+            finally
+            {
+                Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\CYDAFEN\TasManager\Units");
+            }
+            Assert.Equal(1.12, Convert.ToDouble(shown), 2);
+            Assert.Equal(2, page);
+            Assert.Equal(0.5, living.WindSpeed, 6);
+        }
+
+        [Fact]
         public void Report_TellsRoomUsesAndVentilationApart_AndFlagsCustomWindSpeeds()
         {
             var doc = MakeTbd(TbdPath);

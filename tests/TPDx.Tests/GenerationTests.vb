@@ -5,8 +5,8 @@ Imports TPDx
 Public Class GenerationTests
 
     ''' <summary>Runs the wizard from its start to the export page, calls onPage(host, page) on each page, then Generate, and waits
-    ''' until the wizard closes itself. Returns the pages passed and the message boxes shown.</summary>
-    Public Shared Function RunToGenerate(host As frmHost, tsdPath As String, Optional onPage As Action(Of frmHost, Integer) = Nothing) As (Pages As List(Of Integer), Messages As List(Of String))
+    ''' until the wizard closes itself (or closes it on page closeAt). Returns the pages passed and the message boxes shown.</summary>
+    Public Shared Function RunToGenerate(host As frmHost, tsdPath As String, Optional onPage As Action(Of frmHost, Integer) = Nothing, Optional closeAt As Integer = -1) As (Pages As List(Of Integer), Messages As List(Of String))
         Dim messages As New List(Of String)
         Dim pages As New List(Of Integer)
         Dim stage = 0
@@ -29,7 +29,10 @@ Public Class GenerationTests
                       Case 3
                           pages.Add(Wizard(host).PageIndex)
                           If onPage IsNot Nothing Then onPage(host, Wizard(host).PageIndex)
-                          If Wizard(host).PageIndex = 12 Then
+                          If Wizard(host).PageIndex = closeAt Then
+                              host.Close()
+                              stage = 5
+                          ElseIf Wizard(host).PageIndex = 12 Then
                               host.PnlStage31.btnGenerate.PerformClick()
                               stage = 5
                           Else
@@ -202,5 +205,42 @@ Public Class GenerationTests
         Assert.True(selected)
         Assert.Equal("", String.Join(" | ", run.Messages))
         Assert.True(File.Exists(Path.Combine(dir, "results.tpd")))
+    End Sub
+
+    ''' <summary>In IP units, the office's system set as baseline "VAV with Reheat", whose cooling circuit has a cooling
+    ''' tower; cooling circuits page: the tower's "Design Water Flow Rate" typed as 10 (cfm) in the circuit's grid.
+    ''' The project's tower keeps 4.72 l/s.</summary>
+    <Fact>
+    Public Sub CoolingCircuitGrid_TowerWaterFlowTypedInIPUnits_IsStoredInLitresPerSecond()
+        Dim dir = NewFolder()
+        Dim tsdPath = MakeResults(dir)
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(dir, "plant.tpd"))
+        Dim host As New frmHost()
+        host.SetPointer(doc, Path.Combine(dir, "plant.tpd"))
+        Dim tower As compCoolingTower = Nothing
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units").SetValue("System", 1)
+        Try
+            RunToGenerate(host, tsdPath,
+                Sub(h, page)
+                    If page = 4 Then DropOnNewSystem(h.PnlStage11, "Office")
+                    If page = 5 Then h.PnlStage21.VAVWithReheatToolStripMenuItem.PerformClick()
+                    If page <> 7 Then Return
+                    Dim p = h.PnlStage41
+                    p.tvwCircuits.SelectedNode = p.tvwCircuits.AllNodes.First()
+                    Dim root = p.pgCircuit.SelectedGridItem
+                    While root.Parent IsNot Nothing : root = root.Parent : End While
+                    Dim rows As IEnumerable(Of GridItem) = {root}
+                    For depth = 1 To 3
+                        rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
+                    Next
+                    Dim row = rows.First(Function(g) g.Label = "Design Water Flow Rate")
+                    tower = CType(row.Parent.Value, compCoolingTower)
+                    row.PropertyDescriptor.SetValue(tower, "10")
+                End Sub, closeAt:=7)
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKey("Software\CYDAFEN\TasManager\Units")
+        End Try
+        Assert.Equal(4.72, tower.DesignWaterFlowRate, 2)
     End Sub
 End Class

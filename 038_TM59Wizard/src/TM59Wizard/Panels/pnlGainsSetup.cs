@@ -28,6 +28,8 @@ namespace TM59Wizard.Panels
         private unvell.ReoGrid.ReoGridControl readInControl = new unvell.ReoGrid.ReoGridControl();
 
         private TasUnit _defaultWindSpeed = new TasUnitClass();
+        // Converts a zone's wind speed between the stored m/s and the user's units of the sheet.
+        private TasUnit _windSpeed = new TasUnitClass();
 
 
         /// <summary>
@@ -39,6 +41,7 @@ namespace TM59Wizard.Panels
             // The default wind speed object supplies both the column header unit and the minimum
             // wind speed allowed per zone.
             _defaultWindSpeed.Init(0.1, 32);
+            _windSpeed.Init(0.1, 32);
         }
         
         public override bool Initialise()
@@ -222,7 +225,8 @@ namespace TM59Wizard.Panels
                     workSheet[currentRow, 14] = criteriaOptions.First();
                 }
 
-                workSheet[currentRow, 15] = zone.Value.WindSpeed;
+                _windSpeed.SetSIVal(zone.Value.WindSpeed);
+                workSheet[currentRow, 15] = _windSpeed.GetDisplayVal();
 
                 currentRow = currentRow + 1;
             }
@@ -862,7 +866,8 @@ namespace TM59Wizard.Panels
                     // An empty wind speed cell falls back to the minimum display value. Text that
                     // cannot be parsed is also stored as that minimum.
                     object windSpeedText = ZonesSheet[currentRow, 15] == null ? _defaultWindSpeed.GetDisplayVal() : ZonesSheet[currentRow, 15];
-                    currentZone.WindSpeed = double.TryParse(windSpeedText.ToString(), out currentWindSpeed) ? currentWindSpeed : _defaultWindSpeed.GetDisplayVal();
+                    _windSpeed.SetDisplayVal(double.TryParse(windSpeedText.ToString(), out currentWindSpeed) ? currentWindSpeed : _defaultWindSpeed.GetDisplayVal());
+                    currentZone.WindSpeed = _windSpeed.GetSIVal();
                     // This compares currentWindSpeed, which TryParse sets to 0 on failure, so
                     // unparseable text is stored as the minimum and then still throws here.
                     if (currentWindSpeed < _defaultWindSpeed.GetDisplayVal())
