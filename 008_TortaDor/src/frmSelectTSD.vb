@@ -15,8 +15,8 @@ Public Class frmSelectTSD
     End Sub
 
     Public Sub userClose(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Only a close by the user shuts the main tool down.
-        If e.CloseReason = CloseReason.UserClosing AndAlso Not IsDisposed Then
+        ' Only a close by the user (not Continue) shuts the main tool down.
+        If e.CloseReason = CloseReason.UserClosing AndAlso Not IsDisposed AndAlso DialogResult <> DialogResult.OK Then
             frmMain.closeAll()
             frmMain.Dispose()
         End If
@@ -48,6 +48,6 @@ Public Class frmSelectTSD
 
     Private Sub btnContinue_Click(sender As Object, e As EventArgs) Handles btnContinue.Click
         frmMain.fpathTBD = CStr(lbxTSDs.SelectedItem)
-        Me.Dispose()
+        DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -78,7 +78,8 @@ Friend Module Harness
 
     ''' <summary>Runs the program's frmMain on tpdFile: the open dialog gets the file, the results-set dialog
     ''' (if it comes) gets the entry chooseTbd selected and Continue, every other window is a message, added to
-    ''' messages and closed. Returns when the worker has finished (or the form closed itself).</summary>
+    ''' messages and closed; a main window left disabled is a message too. Returns when the worker has finished
+    ''' (or the form closed itself).</summary>
     Friend Function RunJob(tpdFile As String, Optional chooseTbd As String = Nothing) As List(Of String)
         Dim messages As New List(Of String)
         ' the host keeps its current project folder here; the open dialog starts in it
@@ -117,6 +118,7 @@ Friend Module Harness
                 Application.DoEvents()
                 Threading.Thread.Sleep(10)
             Next
+            If Not form.IsDisposed AndAlso Not form.Enabled Then messages.Add("Main window disabled")
         Finally
             timer.Stop()
             If Not form.IsDisposed Then

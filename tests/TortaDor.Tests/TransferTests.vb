@@ -82,6 +82,7 @@ Public Class TransferTests
 
         Dim messages = RunJob(tpdFile, chooseTbd:=otherTbd)
 
+        ' the choice, and no "Main window disabled": the window takes input once the dialog has ended
         Assert.Equal({"Select: " & tbdFile & "|" & otherTbd}, messages)
         Assert.Equal(3500.0F, ReadZone(otherTbd, "Office").maxHeatingLoad)
         Assert.Equal(0.0F, ReadZone(tbdFile, "Office").maxHeatingLoad)
