@@ -9,6 +9,6 @@ Partial Public Class TasUnit
 
     ''' <summary>The value in the user's general system followed by its unit, e.g. "0.1 m/s".</summary>
     Public Function GetDisplayString() As String
-        Return GetDisplayVal().ToString() & " " & GetUnitString()
+        Return GetDisplayVal().ToString("G7") & " " & GetUnitString()
     End Function
 End Class

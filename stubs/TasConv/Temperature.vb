@@ -1,4 +1,4 @@
 ' Stand-in for the host's TasConv type library: temperature unit codes.
 Public Enum Temperature
-    TC_C = 11
+    TC_C = 21
 End Enum

@@ -1,4 +1,4 @@
 ' Stand-in for the host's TasConv type library: unit kinds.
 Public Enum UnitTypeEnum
-    kTemperatureUnitType = 11
+    kTemperatureUnitType = 21
 End Enum

@@ -149,6 +149,31 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub AshraeWeather_InIPUnits_CoolingRangesShowInFahrenheitDegrees()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        MakeAshraeDb(dir, {37720, "Near station", 51.6, -0.2, -3.0})
+        Dim header As String = Nothing, ranges As String() = Nothing
+        Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units").SetValue("System", 1)
+        Try
+            RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+                NextPage,
+                Choose(False, True, True),
+                Act(Sub(form)
+                        Dim p = Panel(Of pnlASHRAEWeatherSetup)(form, 102)
+                        header = p.tvwCoolingConditions.Columns(3).Header
+                        ranges = p.tvwCoolingConditions.AllNodes.Select(Function(n) CType(n.Tag, ASHRAECoolingDCNode).MeanCoincidentDryBulbRange).ToArray()
+                    End Sub)}, New List(Of String))
+        Finally
+            Registry.CurrentUser.DeleteSubKey("Software\CYDAFEN\TasManager\Units")
+        End Try
+
+        Assert.Equal("Drybulb Range (°F)", header)
+        ' the database's ranges of 8 K (design dry bulb) and 7 K (design wet bulb)
+        Assert.Equal({"12.6", "14.4"}, ranges.Distinct().OrderBy(Function(r) r))
+    End Sub
+
+    <Fact>
     Public Sub CustomWeatherFromGaldavia_ThenFromTheLastRunsXml()
         Dim dir = NewDir()
         Dim tbd = MakeTbd(dir)
