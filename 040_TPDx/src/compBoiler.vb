@@ -54,7 +54,7 @@ Public Class compBoiler
         ' 50 afterwards leaves 60 unchanged.
         Setpoint = 60
         ' A duty of -1 means "sized by the engine"; any other value is a specified duty.
-        Duty = -1
+        DutyField = -1
         PressureDropField = 25
         DesignDeltaT = 11
         ControlStrategy = tpdxEnums.BoilerControlStrategy.Parallel

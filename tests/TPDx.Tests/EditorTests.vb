@@ -65,4 +65,16 @@ Public Class EditorTests
         ' the first chiller's single point is padded out to 0 and 100 % part load
         Assert.Equal({"0:3", "50:3", "100:3"}, profiles(0).EfficiencyProfile.Select(Function(p) p.X & ":" & p.Y))
     End Sub
+
+    ''' <summary>A boiler made in IP units (the Systems client, which takes typed duties) starts sized, as in SI.</summary>
+    <Fact>
+    Public Sub NewBoiler_InIPUnits_IsSized()
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units").SetValue("System", 1)
+        Try
+            Model.ForceClient(LaunchClientType.Systems)
+            Assert.Equal("Sized", New compBoiler().Duty)
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKey("Software\CYDAFEN\TasManager\Units")
+        End Try
+    End Sub
 End Class
