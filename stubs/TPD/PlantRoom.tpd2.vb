@@ -6,8 +6,11 @@ Partial Public Class PlantRoom
         Return AddChild(New PlantJunction)
     End Function
 
+    ''' <summary>A new pump; its part load comes with one table modifier (empty), which the callers clear and fill.</summary>
     Public Function AddPump() As Pump
-        Return AddChild(New Pump)
+        Dim pump = AddChild(New Pump)
+        pump.PartLoad.AddModifierTable()
+        Return pump
     End Function
 
     Public Function AddTank() As Tank

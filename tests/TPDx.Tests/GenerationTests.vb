@@ -243,4 +243,35 @@ Public Class GenerationTests
         End Try
         Assert.Equal(4.72, tower.DesignWaterFlowRate, 2)
     End Sub
+
+    ''' <summary>Systems page: the office's system set as baseline "7: VAV with Reheat". Generate completes and the
+    ''' document's system holds its fans, coils and optimiser, and the group of the office's damper and zone.</summary>
+    <Fact>
+    Public Sub Generate_BaselineVAVWithReheat_ExportsTheSystem()
+        Dim dir = NewFolder()
+        Dim tsdPath = MakeResults(dir)
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(dir, "plant.tpd"))
+        Dim host As New frmHost()
+        host.SetPointer(doc, Path.Combine(dir, "plant.tpd"))
+
+        Dim run = RunToGenerate(host, tsdPath,
+            Sub(h, page)
+                If page = 4 Then DropOnNewSystem(h.PnlStage11, "Office")
+                If page = 5 Then h.PnlStage21.VAVWithReheatToolStripMenuItem.PerformClick()
+            End Sub)
+
+        Assert.Equal("", String.Join(" | ", run.Messages))
+        Dim back As New TPD.TPDDoc()
+        Assert.True(back.Open(Path.Combine(dir, "results.tpd")))
+        Dim sys = back.EnergyCentre.GetPlantRoom(1).GetSystem(1)
+        Dim parts = Enumerable.Range(1, sys.GetComponentCount()).Select(Function(i) sys.GetComponent(i)).ToList()
+        Assert.Equal(2, parts.OfType(Of TPD.Fan)().Count())
+        Assert.Single(parts.OfType(Of TPD.CoolingCoil)())
+        Assert.Single(parts.OfType(Of TPD.Optimiser)())
+        Dim group = parts.OfType(Of TPD.ComponentGroup)().Single()
+        Dim members = Enumerable.Range(1, group.GetComponentCount()).Select(Function(i) group.GetComponent(i)).ToList()
+        Assert.Single(members.OfType(Of TPD.Damper)())
+        Assert.Equal({ZoneGuid1}, members.OfType(Of TPD.SystemZone)().Select(Function(z) z.GetZoneLoad(1).GUID))
+    End Sub
 End Class

@@ -308,6 +308,25 @@ Public Class JobTests
         Assert.Equal({"Winter", "Summer"}, Enumerable.Range(1, tpd.EnergyCentre.GetDesignConditionCount()).Select(Function(i) tpd.EnergyCentre.GetDesignCondition(i).Name))
     End Sub
 
+    ''' <summary>The office on baseline "7: VAV with Reheat" (its group of damper and zone, its chilled-water circuit with
+    ''' pumps), then Generate: the document's system holds the group with the office's damper and zone.</summary>
+    <Fact>
+    Public Sub GenerateTpd_BaselineVAVWithReheatExportsTheSystemAndItsCircuit()
+        Dim dir = NewDir()
+        Dim tsdPath = MakeTsd(dir)
+        Dim doc = MakeTpd(dir)
+        Dim messages = RunWizard(doc, doc.FilePath, GenerateSteps(OfficeSystemSteps(tsdPath, "_VAVWithReheatToolStripMenuItem")).ToArray())
+        doc.Save()
+        Assert.True(messages.Count = 0, String.Join(" | ", messages))
+        Dim room = OpenTpd(dir).EnergyCentre.GetPlantRoom(1)
+        Dim sys = room.GetSystem(1)
+        Dim group = Enumerable.Range(1, sys.GetComponentCount()).Select(Function(i) sys.GetComponent(i)).OfType(Of TPD.ComponentGroup)().Single()
+        Dim members = Enumerable.Range(1, group.GetComponentCount()).Select(Function(i) group.GetComponent(i)).ToList()
+        Assert.Single(members.OfType(Of TPD.Damper)())
+        Assert.Equal({"Office"}, members.OfType(Of TPD.SystemZone)().Select(Function(z) z.GetZoneLoad(1).Name))
+        Assert.Equal(1, room.GetCoolingGroupCount())
+    End Sub
+
     <Fact>
     Public Sub OpenProject_RelocatesTheMissingTbdAndTiesTheProjectToTheActiveTpd()
         Dim dir = NewDir()
