@@ -437,8 +437,9 @@ Public Class pnlCustomWeatherSetup
                 'fix the changing data model for upgraded files
                 savedDataFromXML.HDDData.weatherData = GenerateHeatingDesignCondition(savedDataFromXML.HDDData.extDB)
             End If
-            ' All 24 hours hold the same drybulb, so hour 1 is the design temperature.
-            ntxtExtDB.Text = savedDataFromXML.HDDData.weatherData.DryBulb(1)
+            ' All 24 hours hold the same drybulb, so hour 1 is the design temperature (SI, shown in the user's unit).
+            TuTemp.SetSIVal(savedDataFromXML.HDDData.weatherData.DryBulb(1))
+            ntxtExtDB.Text = TuTemp.GetDisplayVal
         End If
 
 

@@ -105,10 +105,11 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub InIP_SecondRunAfterBack_KeepsTheShownTemperature_AndTheReportShowsIt()
+    Public Sub InIP_SecondRunAfterBack_KeepsTheShownTemperature_AndTheReportShowsIt_AndTheWizardReopenedShowsTheSavedDay()
         Dim tbd = MakeTbd(NewDir())
         Dim messages As New List(Of String)
         Dim zoneDB As New List(Of Double)
+        Dim shownExtDB As String = Nothing
         Dim readReport = Act(Sub(form)
                                  Dim rows = Panel(Of pnlReports)(form, 6).rpvReports.LocalReport.DataSources.First(Function(d) d.Name = "DesignDayWizard_BEresults").Value
                                  zoneDB.AddRange(CType(rows, Microsoft.VisualBasic.Collection).Cast(Of BEresults)().Select(Function(r) r.DesignZoneDB))
@@ -118,7 +119,10 @@ Public Class JobTests
             RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
                 NextPage,
                 Choose(True, False, False),
-                NextPage,
+                Act(Sub(form)
+                        Panel(Of pnlCustomWeatherSetup)(form, 2).ntxtExtDB.Text = "26.6"
+                        form.wzdDesignDay.PerformNext()
+                    End Sub),
                 SetHeatingZones("68", "0.25", "1", "1.2"),
                 AddressOf ReportsShown, readReport,
                 Act(Sub(form) form.wzdDesignDay.PerformBack()),
@@ -126,14 +130,27 @@ Public Class JobTests
                 NextPage,
                 AddressOf ReportsShown, readReport,
                 Finish}, messages)
+            ' reopened on the same TBD: the saved heating day (-3 °C) is shown in °F and written again
+            RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+                NextPage,
+                Choose(True, False, False),
+                Act(Sub(form)
+                        shownExtDB = Panel(Of pnlCustomWeatherSetup)(form, 2).ntxtExtDB.Text
+                        form.wzdDesignDay.PerformNext()
+                    End Sub),
+                NextPage,
+                AddressOf ReportsShown,
+                Finish}, messages)
         Finally
             Registry.CurrentUser.DeleteSubKey("Software\CYDAFEN\TasManager\Units")
         End Try
 
         Assert.Empty(messages)
         Assert.Equal({68.0, 68, 68, 68}, zoneDB.Select(Function(t) Math.Round(t, 3)))
+        Assert.Equal("26.6", shownExtDB)
         Dim doc As New TBD.TBDDocument : doc.open(tbd)
         Assert.Equal(20, doc.Building.GetICByName("HDD - 68, 0.25, 1, 0").GetThermostat().GetProfile(2).value, 3)
+        Assert.Equal(-3, doc.Building.GetHeatingDesignDay(0).GetDesignDay(0).GetWeatherDay().dryBulb(1), 3)
     End Sub
 
     <Fact>
