@@ -245,8 +245,13 @@ Public Class frmMain
 
 
         ' OpenProject returns the instance to use, which replaces the one just created. It can be
-        ' Nothing, which is checked further down.
+        ' Nothing, which is checked before the evolution step reads it.
         myProject = myProject.OpenProject(strFileName)
+        If myProject Is Nothing Then
+            EnableForm(False)
+            Cursor.Current = Cursors.Default
+            Exit Sub
+        End If
 
         Dim evo As TBDEvolveInfo = Nothing
         If doEvolution Then
@@ -255,12 +260,6 @@ Public Class frmMain
             ' projects get EvolveSourceTBD with the evolved weather name, instead of the full
             ' source update or the change check.
             skipUpdateCheck = (evo.HasNewICs = False OrElse evo.HasNewWeather = False)
-        End If
-
-        If myProject Is Nothing Then
-            EnableForm(False)
-            Cursor.Current = Cursors.Default
-            Exit Sub
         End If
 
         Project.SetModularGlobals(myProject)

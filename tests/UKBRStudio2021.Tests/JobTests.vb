@@ -223,8 +223,9 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
-    ''' <summary>A failed conversion says so and puts the window back as at the start: File/Save off and no wizard (their
-    ''' handlers read the project left closed and the program died); File/New then works.</summary>
+    ''' <summary>A failed conversion (of a converted project, or of a .tplp2013 that is no zip) says so and puts the window
+    ''' back as at the start: File/Save off and no wizard (their handlers read the project left closed and the program
+    ''' died); File/New then works.</summary>
     <Fact>
     Public Sub Open_AnAlreadyConvertedTplp2013_WithAProjectOpen_SaysSoAndLeavesTheWindowAsAtTheStart()
         Dim dir = NewDir()
@@ -237,6 +238,14 @@ Public Class JobTests
         Dim messages As New List(Of String)
         Drive(f, "OpenProject", {Path.Combine(dir, "old.tplp2013")}, messages:=messages)
         Assert.Contains(messages, Function(m) m.Contains("Has already been converted for use in the UKBR2021 studio."))
+        Assert.Null(frmMain.myProject)
+        Assert.False(f.SaveToolStripMenuItem.Enabled)
+        Assert.False(f.Contains(f.UKBRWizard))
+        ' a .tplp2013 that is no zip: its message, and no project for the evolution step to read (the program died)
+        IO.File.WriteAllText(Path.Combine(dir, "x.tplp2013"), "not a project")
+        messages.Clear()
+        Drive(f, "OpenProject", {Path.Combine(dir, "x.tplp2013")}, messages:=messages)
+        Assert.Contains(messages, Function(m) m.Contains("Cannot read that as a ZipFile"))
         Assert.Null(frmMain.myProject)
         Assert.False(f.SaveToolStripMenuItem.Enabled)
         Assert.False(f.Contains(f.UKBRWizard))
