@@ -903,14 +903,12 @@ Public Class ZoneIC
     End Property
     Public Property PollutantPerArea As String
         Get
-            Dim val As Double
-            If noConvert Then
-                val = PollutantPerAreaField
-            Else
-                val = Converter.GetValueByValue(PollutantPerAreaField, 121, 0, -1)
-            End If
+            Dim val As Double = PollutantPerAreaField
             If PollutantByVolume Then
                 val = val * 0.02405526 / 0.0440095
+            End If
+            If noConvert = False Then
+                val = Converter.GetValueByValue(val, If(PollutantByVolume, 122, 121), 0, -1) / Converter.GetValueByValue(1, 81, 0, -1)
             End If
             Return Rnd4(val)
         End Get
@@ -920,7 +918,7 @@ Public Class ZoneIC
                     MsgBox(FmtStr("STR_ValueCannotBeNegative"), MsgBoxStyle.OkOnly, FmtStr("LBL_InternalConditionGenerationTool"))
                 Else
                     If noConvert = False Then
-                        value = Converter.GetValueByValue(value, 121, -1, 0)
+                        value = Converter.GetValueByValue(value, If(PollutantByVolume, 122, 121), -1, 0) * Converter.GetValueByValue(1, 81, 0, -1)
                     End If
                     If PollutantByVolume Then
                         PollutantPerAreaField = 0.0440095 * value / 0.02405526
@@ -935,14 +933,12 @@ Public Class ZoneIC
     End Property
     Public Property PollutantPerPerson As String
         Get
-            Dim val As Double
-            If noConvert Then
-                val = PollutantPerPersonField
-            Else
-                val = Converter.GetValueByValue(PollutantPerPersonField, 121, 0, -1)
-            End If
+            Dim val As Double = PollutantPerPersonField
             If PollutantByVolume Then
                 val = val * 0.02405526 / 0.0440095
+            End If
+            If noConvert = False Then
+                val = Converter.GetValueByValue(val, If(PollutantByVolume, 122, 121), 0, -1)
             End If
             Return Rnd4(val)
         End Get
@@ -951,7 +947,7 @@ Public Class ZoneIC
                 ' Here the unit conversion runs before the negative check, so the check tests the
                 ' converted value. PollutantPerArea checks the raw entry first.
                 If noConvert = False Then
-                    value = Converter.GetValueByValue(value, 121, -1, 0)
+                    value = Converter.GetValueByValue(value, If(PollutantByVolume, 122, 121), -1, 0)
                 End If
                 If value < 0 Then
                     MsgBox(FmtStr("STR_ValueCannotBeNegative"), MsgBoxStyle.OkOnly, FmtStr("LBL_InternalConditionGenerationTool"))

@@ -25,6 +25,7 @@ Friend Module UnitTable
         {112, Tuple.Create("lm/W", "lm/W", 1.0)},
         {113, Tuple.Create("W/m²/100lux", "W/ft²/100fc", 1.0)},
         {121, Tuple.Create("g/h", "lb/h", 0.00220462262)},
+        {122, Tuple.Create("l/h", "ft³/h", 0.0353146667)},
         {131, Tuple.Create("W/m²K", "Btu/h·ft²·°F", 0.176110176)},
         {132, Tuple.Create("W/m·K", "Btu/h·ft·°F", 0.577789317)},
         {133, Tuple.Create("J/kg·K", "Btu/lb·°F", 0.000238845897)},

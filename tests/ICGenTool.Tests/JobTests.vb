@@ -39,26 +39,54 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Import_InIPUnits_HeadsTheGridInIP_AndNamesTheThermostatProfilesInFahrenheit()
-        Dim doc = Open(MakeTbd("ip"))
+    Public Sub InIPUnits_TheGridIsHeadedInIP_AndTypedGainsAndPollutantsAreWrittenInSI()
         Dim key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units")
         key.SetValue("System", 1)
         Dim shown As String = Nothing
+        Dim written As New List(Of Double)
+        Dim figure = Function(p As TBD.profile) Math.Round(CDbl(p.factor * p.value), 2)
         Try
-            RunPlugin(doc, "",
-                Sub(f)
-                    If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), 0, False, False)
-                    Dim m = TryCast(f, frmMain)
-                    If m IsNot Nothing AndAlso m.Enabled AndAlso m.dgvZones.DataSource IsNot Nothing AndAlso shown Is Nothing Then
-                        shown = String.Join("|", m.Area.HeaderText, m.dgvZones(m.Area.Index, 0).Value, m.dgvZones(m.ThermLLProfile.Index, 0).Value)
-                        m.Close()
-                    End If
-                End Sub)
+            For Each pollutantType In {1, 0}                ' by volume, by mass
+                key.SetValue("PollutantType", pollutantType)
+                Dim doc = Open(MakeTbd("ip"))
+                Dim clicked As Boolean = False, finished As Boolean = False
+                RunPlugin(doc, "",
+                    Sub(f)
+                        If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), 0, False, False)
+                        If TypeOf f Is frmDayTypes Then
+                            CType(f, frmDayTypes).lstDays.SetItemChecked(0, True)
+                            CType(f, frmDayTypes).btnOK.PerformClick()
+                        End If
+                        Dim m = TryCast(f, frmMain)
+                        If m Is Nothing OrElse Not m.Enabled OrElse m.dgvZones.DataSource Is Nothing Then Return
+                        If Not clicked Then
+                            clicked = True
+                            shown = String.Join("|", m.Area.HeaderText, m.dgvZones(m.Area.Index, 0).Value, m.dgvZones(m.ThermLLProfile.Index, 0).Value, m.EquipmentSensibleGainArea.HeaderText, m.EquipmentLatentGainArea.HeaderText)
+                            ' 1 of equipment gain and pollutant per area in the office; 1 pollutant per person for 50 people on the store's 50 m²
+                            For Each col In {m.EquipmentSensibleGainArea, m.EquipmentLatentGainArea, m.PollutantPerArea}
+                                m.dgvZones(col.Index, 0).Value = "1"
+                            Next
+                            m.dgvZones(m.NumPeopleDataGridViewTextBoxColumn.Index, 1).Value = "50"
+                            m.dgvZones(m.PollutantPerPerson.Index, 1).Value = "1"
+                            m.checkBoxSimpleSchedules.Checked = True
+                            ClickLater(m.btnGen)
+                        ElseIf Messages.Contains(FmtStr("STR_NewICsCreated")) AndAlso Not finished Then
+                            finished = True
+                            m.Close()
+                        End If
+                    End Sub)
+                Dim office = Zone(doc, "Office").GetIC(1).GetInternalGain()
+                written.AddRange({figure(office.GetProfile(12)), figure(office.GetProfile(13)), figure(office.GetProfile(18)), figure(Zone(doc, "Store").GetIC(0).GetInternalGain().GetProfile(18))})
+            Next
         Finally
             key.DeleteValue("System")
+            key.DeleteValue("PollutantType")
         End Try
         ' 100 m² and 21 °C from 7 to 19, in the user's IP units
-        Assert.Equal("Area (ft²)|1076.39|69.8, 7 to 19", shown)
+        Assert.Equal("Area (ft²)|1076.39|69.8, 7 to 19|Equipment Sensible Gain (W/ft²)|Equipment Latent Gain (W/ft²)", shown)
+        ' 1 W/ft² = 10.76 W/m²; 1 ft³/h/ft² = 28.3168 l/h / 0.092903 m² = 304.8 l/h/m², 1 ft³/h = 28.32 l/h;
+        ' 1 lb/h/ft² = 453.592 g/h / 0.092903 m² = 4882.43 g/h/m², 1 lb/h = 453.59 g/h
+        Assert.Equal({10.76, 10.76, 304.8, 28.32, 10.76, 10.76, 4882.43, 453.59}, written)
     End Sub
 
     <Fact>
