@@ -9,7 +9,8 @@ namespace CYDAFEN.ReportGenerator
     {
         /// <summary>
         /// One line per room surface of the zone whose building element is of the asked kind
-        /// (WALL: the TBD's wall element types, internal 1, external 2, underground 6 and curtain wall 16;
+        /// (WALL: the TBD's wall element types, internal 1, external 2, underground 6 and curtain wall 16, and a
+        /// vertical surface (inclination 90) whose element is of no type 0 or the null type 17, as one shared by both sides;
         /// WINDOW: glazing 12), from the two plan points of its face that lie farthest apart. The result is
         /// a list of the controls library's TasLine.
         /// </summary>
@@ -24,7 +25,8 @@ namespace CYDAFEN.ReportGenerator
                 object surface = Late.Call(zone, "GetSurface", i);
                 if (surface == null) break;
                 int beType = (int)Late.Number(Late.Get(Late.Get(surface, "buildingElement"), "BEType"));
-                bool match = wanted == "WINDOW" ? beType == 12 : beType == 1 || beType == 2 || beType == 6 || beType == 16;
+                bool match = wanted == "WINDOW" ? beType == 12 : beType == 1 || beType == 2 || beType == 6 || beType == 16
+                    || (beType == 0 || beType == 17) && Late.Number(Late.Get(surface, "inclination")) == 90;
                 if (!match) continue;
                 for (int j = 0; ; j++)
                 {

@@ -20,7 +20,7 @@ namespace DaylightAnalysisWizard.Tests
     /// stand-in's API); the tests open it in the results document and load the viewer's report pages.</summary>
     public class SimulatedResultsFile
     {
-        public readonly string Path;
+        public readonly string Path, EfzCsv;
 
         public SimulatedResultsFile()
         {
@@ -28,6 +28,8 @@ namespace DaylightAnalysisWizard.Tests
             // as in a program of its own: a new results document
             DAResultDocument.ForceClose();
             WizardIO io = Wizard.Open(out dir);
+            // the walls' one element is of the null type, as 028 types a construction both external and internal walls use
+            io.ExistingT3D.nativeT3DDocument.Building.GetElement(1).BEType = 17;
             UserSettings.get().PO_Interval_Minutes = 240;
             var weather = new GALDAVIA.Document();
             weather.create(System.IO.Path.Combine(dir, "weather.galdavia"));
@@ -56,15 +58,16 @@ namespace DaylightAnalysisWizard.Tests
                 });
             }
             Path = io.OutputPaths.PathResultsFile;
+            EfzCsv = io.OutputPaths.PathEFZ;
         }
     }
 
     [Collection("Wizard")]
     public class ResultsViewerTests : IClassFixture<SimulatedResultsFile>, IDisposable
     {
-        readonly string path;
+        readonly string path, efzCsv;
 
-        public ResultsViewerTests(SimulatedResultsFile file) { path = file.Path; }
+        public ResultsViewerTests(SimulatedResultsFile file) { path = file.Path; efzCsv = file.EfzCsv; }
 
         public void Dispose() { DAResultDocument.ForceClose(); }
 
@@ -90,6 +93,17 @@ namespace DaylightAnalysisWizard.Tests
         }
 
         [Fact]
+        public void EFZReport_OfTheWizardsResultsFile_ShowsTheLitAreasOfTheWizardsEFZCsv()
+        {
+            DAResultDocument.data.Load(path);
+            ReportViewer viewer = Load(new ctrlRptView(CalculationType.EFZ));
+            var rows = ((IList)viewer.LocalReport.DataSources["DaylightAnalysisResults_data_resEFZ"].Value).Cast<resEFZ>();
+            // the lit areas are read first, as the report's columns come
+            Assert.Equal(File.ReadAllLines(efzCsv).Skip(1).Select(l => l.Split(',')).Select(c => c[2] + ": " + double.Parse(c[5]) + " / " + double.Parse(c[6])).OrderBy(s => s),
+                rows.Select(r => r.RoomReference + ": " + r.LitAreaExisting + " / " + r.LitAreaProposed).OrderBy(s => s));
+        }
+
+        [Fact]
         public void ZoneReport_GathersTheZonesResultsOfEachCalculation()
         {
             DAResultDocument.data.Load(path);
@@ -102,11 +116,12 @@ namespace DaylightAnalysisWizard.Tests
         }
 
         [Fact]
-        public void ZoneData_OfTheWizardsResultsFile_HoldsThePlanLinesOfTheOfficesGlazing()
+        public void ZoneData_OfTheWizardsResultsFile_HoldsThePlanLinesOfTheOfficesWallsAndGlazing()
         {
             DAResultDocument.data.Load(path);
-            var lines = DAResultDocument.data.ZoneData["Office"].WindowLines;
-            Assert.Equal(new[] { "1-3 at 0", "1-3 at 5" }, lines.Select(l => Math.Min(l.x0, l.x1) + "-" + Math.Max(l.x0, l.x1) + " at " + l.y0).OrderBy(s => s));
+            Func<System.Collections.Generic.IEnumerable<wrTasLine>, string[]> plan = lines => lines.Select(l => Math.Min(l.x0, l.x1) + "-" + Math.Max(l.x0, l.x1) + " at " + l.y0).OrderBy(s => s).ToArray();
+            Assert.Equal(new[] { "0-4 at 0", "0-4 at 5" }, plan(DAResultDocument.data.ZoneData["Office"].Walls));
+            Assert.Equal(new[] { "1-3 at 0", "1-3 at 5" }, plan(DAResultDocument.data.ZoneData["Office"].WindowLines));
         }
 
         [Fact]

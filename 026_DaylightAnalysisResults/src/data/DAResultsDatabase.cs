@@ -590,13 +590,17 @@ public class resDaylightDistribution : resGenericLitAreaResult, IXMLSerialise
 
         private double litAreaExisting;
         /// <summary>
-        /// Hides the base lit-area properties. These values are only filled in by
-        /// setSkyFactorTarget and stay 0 until that has run.
+        /// Hides the base lit-area properties. These values are filled in by setSkyFactorTarget,
+        /// which a read runs as the loss reads do.
         /// </summary>
         public virtual double LitAreaExisting 
         {
             get
             {
+                if (!isRefreshed)
+                {
+                    setSkyFactorTarget(targetPercentSkyFactor, groundLux);
+                }
                 return litAreaExisting;
             }
         }
@@ -606,6 +610,10 @@ public class resDaylightDistribution : resGenericLitAreaResult, IXMLSerialise
         {
             get
             {
+                if (!isRefreshed)
+                {
+                    setSkyFactorTarget(targetPercentSkyFactor, groundLux);
+                }
                 return litAreaProposed;
             }
         }
