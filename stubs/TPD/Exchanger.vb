@@ -10,4 +10,10 @@ Public Class Exchanger
     Public Property ManufacturerName As String = ""
     Public Property ProductName As String = ""
     Public Property ManufacturerLogo As Integer
+
+    ' Two air streams: supply through ports 1, extract through ports 2.
+    Public Sub New()
+        InputPortCount = 2
+        OutputPortCount = 2
+    End Sub
 End Class

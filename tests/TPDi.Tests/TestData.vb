@@ -68,7 +68,8 @@ Module TestData
     End Function
 
     ''' <summary>A simulated plant room with a boiler, a heat-recovery unit between its two fans and a
-    ''' chilled beam on a cooling and a heating group, saved at tpdPath.</summary>
+    ''' chilled beam on a cooling and a heating group, saved at tpdPath. As 040 exports it: the exchanger's
+    ''' ports and the water's specific heat are left as the document gives them.</summary>
     Public Function MakePlant(tpdPath As String, tbdPath As String) As TPD.TPDDoc
         Dim doc As New TPD.TPDDoc()
         doc.Create(tpdPath)
@@ -80,14 +81,12 @@ Module TestData
         Dim cooling = room.AddComponent(New TPD.CoolingGroup With {.Name = "CHW", .DesignDeltaT = 3})
         Dim pipe = room.AddPipe(chiller, 1, cooling, 1)
         pipe.FlowTemperature = 14
-        pipe.Fluid.SpecificHeatCapacity = 4180
         Dim heating = room.AddComponent(New TPD.HeatingGroup With {.Name = "LTHW", .DesignDeltaT = 5})
         Dim hwPipe = room.AddPipe(boiler, 1, heating, 1)
         hwPipe.FlowTemperature = 45
-        hwPipe.Fluid.SpecificHeatCapacity = 4180
 
         Dim sys = room.AddSystem("AHU")
-        Dim exchanger = sys.AddComponent(New TPD.Exchanger With {.Name = "HR", .InputPortCount = 2, .OutputPortCount = 2})
+        Dim exchanger = sys.AddComponent(New TPD.Exchanger With {.Name = "HR"})
         Dim supply = sys.AddComponent(New TPD.Fan With {.Name = "Supply fan"})
         Dim extract = sys.AddComponent(New TPD.Fan With {.Name = "Extract fan"})
         supply.DesignFlowRate.Value = 0.15
