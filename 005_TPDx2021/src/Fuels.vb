@@ -381,9 +381,7 @@ Public Class hcHeatPumpCT
   Public Overrides Sub Export(plnt As TPD.PlantRoom, offset As System.Drawing.Point)
     HeatPump.Name = FmtStr("FMT_NameHeatPump", Name)
     Pump.Name = FmtStr("FMT_NamePump", Name)
-    ' The cooling tower is created directly on the plant room rather than exported from the
-    ' CoolingTower component, and no name is set on it here.
-    Dim cl As TPD.CoolingTower = plnt.AddCoolingTower
+    Dim cl As TPD.CoolingTower = CoolingTower.Export(plnt, True)
     Dim p As TPD.Pump = Pump.Export(plnt, True)
     Dim rg As TPD.RefrigerantGroup = RefrigerantGroup.TPDObject
     Dim hp As TPD.HeatPump = HeatPump.Export(plnt, True)

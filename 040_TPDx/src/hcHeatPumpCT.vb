@@ -150,7 +150,7 @@ Public Class hcHeatPumpCT
         HeatPump.Name = String.Format(rm.GetString("FMT_NameHeatPump"), Name)
         Pump.Name = String.Format(rm.GetString("FMT_NamePump"), Name)
 
-        Dim ct As TPD.CoolingTower = plnt.AddCoolingTower()
+        Dim ct As TPD.CoolingTower = Me.CoolingTower.Export(plnt, True)
         Dim pmp As TPD.Pump = Me.Pump.Export(plnt, True)
         ' The group is not exported here. Its existing TPDObject is used.
         Dim refgrp As TPD.RefrigerantGroup = RefrigerantGroup.TPDObject

@@ -145,8 +145,9 @@ Public Class GenerationTests
         Assert.Equal(4, office.GetSurface(1).Marked)
     End Sub
 
-    ''' <summary>Heating circuits page: "single boiler" from its toolbar. The plant room gets the circuit: a heating
-    ''' group fed by a boiler with its pump.
+    ''' <summary>Heating circuits page: "single boiler" from its toolbar, then "Heat Pump, Cooling Tower(s)" with its
+    ''' tower's design water flow typed in the circuit's grid. The plant room gets the circuits: a heating group fed
+    ''' by a boiler with its pump, and the circuit's own tower with its name and the typed flow.
     <Fact>
     Public Sub Generate_SingleBoilerCircuit_ExportsHeatingGroupAndBoiler()
         Dim dir = NewFolder()
@@ -158,7 +159,17 @@ Public Class GenerationTests
 
         Dim run = RunToGenerate(host, tsdPath,
             Sub(h, page)
-                If page = 6 Then h.PnlStage32.SingleBoilerToolStripMenuItem1.PerformClick()
+                If page <> 6 Then Return
+                h.PnlStage32.SingleBoilerToolStripMenuItem1.PerformClick()
+                h.PnlStage32.HeatPumpCoolingTowersToolStripMenuItem.PerformClick()
+                Dim root = h.PnlStage32.pgCircuit.SelectedGridItem
+                While root.Parent IsNot Nothing : root = root.Parent : End While
+                Dim rows As IEnumerable(Of GridItem) = {root}
+                For depth = 1 To 3
+                    rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
+                Next
+                Dim row = rows.First(Function(g) g.Label = "Design Water Flow Rate")
+                row.PropertyDescriptor.SetValue(row.Parent.Value, "3.5")
             End Sub)
 
         Assert.Equal("", String.Join(" | ", run.Messages))
@@ -168,7 +179,10 @@ Public Class GenerationTests
         Dim parts = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).ToList()
         Assert.Single(parts.OfType(Of TPD.HeatingGroup)())
         Assert.Single(parts.OfType(Of TPD.MultiBoiler)())
-        Assert.Single(parts.OfType(Of TPD.Pump)())
+        Assert.Equal(2, parts.OfType(Of TPD.Pump)().Count())
+        Dim tower = parts.OfType(Of TPD.CoolingTower)().Single()
+        Assert.Equal("Cooling Tower", tower.Name)
+        Assert.Equal(3.5, tower.DesignWaterFlowRate)
     End Sub
 
     ''' <summary>Heating circuits page: a single boiler circuit picked in the tree, then a category heading clicked in

@@ -117,12 +117,30 @@ Public Class JobTests
         Return tpd
     End Function
 
+    ''' <summary>The fan coil plant's circuits; on the heating page also a "Heat Pump, Cooling Tower(s)" circuit whose
+    ''' tower's design range is typed in its grid: the document's tower is the circuit's own, with that range.</summary>
     <Fact>
     Public Sub CircuitPages_ComponentsDroppedOnEmptyTreesGetNewCircuitsThatAreGenerated()
         Dim dir = NewDir()
         Dim tsdPath = MakeTsd(dir)
         Dim doc = MakeTpd(dir)
-        Dim messages = RunWizard(doc, doc.FilePath, GenerateSteps(FancoilPlantSteps(tsdPath)).ToArray())
+        Dim steps = FancoilPlantSteps(tsdPath)
+        steps.Insert(steps.Count - 2, Function(h)
+                                          Dim page = Field(Of Control)(h, "_PnlStage32")
+                                          Field(Of ToolStripMenuItem)(page, "_HeatPumpCoolingTowersToolStripMenuItem").PerformClick()
+                                          Dim root = Field(Of PropertyGrid)(page, "_pgCircuit").SelectedGridItem
+                                          While root.Parent IsNot Nothing
+                                              root = root.Parent
+                                          End While
+                                          Dim rows As IEnumerable(Of GridItem) = {root}
+                                          For depth = 1 To 3
+                                              rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
+                                          Next
+                                          Dim row = rows.First(Function(g) g.Label = "Design Range")
+                                          row.PropertyDescriptor.SetValue(row.Parent.Value, "6")
+                                          Return True
+                                      End Function)
+        Dim messages = RunWizard(doc, doc.FilePath, GenerateSteps(steps).ToArray())
         doc.Save()
         Assert.True(messages.Count = 0, String.Join(" | ", messages))
         Dim room = OpenTpd(dir).EnergyCentre.GetPlantRoom(1)
@@ -130,6 +148,9 @@ Public Class JobTests
         Dim plant = Enumerable.Range(1, room.GetComponentCount()).Select(Function(i) room.GetComponent(i)).ToList()
         Assert.Equal({"New Heating Circuit boiler", "New DHW Circuit boiler"}, plant.OfType(Of TPD.MultiBoiler)().Select(Function(b) b.Name))
         Assert.Single(plant.OfType(Of TPD.MultiChiller)())
+        Dim tower = plant.OfType(Of TPD.CoolingTower)().Single()
+        Assert.Equal("Cooling Tower", tower.Name)
+        Assert.Equal(6.0, tower.DesignRange)
     End Sub
 
     ''' <summary>On a circuit page: its first circuit chosen, then the grid's profiles row of that type chosen, which
