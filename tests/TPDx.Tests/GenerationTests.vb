@@ -162,13 +162,7 @@ Public Class GenerationTests
                 If page <> 6 Then Return
                 h.PnlStage32.SingleBoilerToolStripMenuItem1.PerformClick()
                 h.PnlStage32.HeatPumpCoolingTowersToolStripMenuItem.PerformClick()
-                Dim root = h.PnlStage32.pgCircuit.SelectedGridItem
-                While root.Parent IsNot Nothing : root = root.Parent : End While
-                Dim rows As IEnumerable(Of GridItem) = {root}
-                For depth = 1 To 3
-                    rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
-                Next
-                Dim row = rows.First(Function(g) g.Label = "Design Water Flow Rate")
+                Dim row = GridRows(h.PnlStage32.pgCircuit).First(Function(g) g.Label = "Design Water Flow Rate")
                 row.PropertyDescriptor.SetValue(row.Parent.Value, "3.5")
             End Sub)
 
@@ -242,13 +236,7 @@ Public Class GenerationTests
                     If page <> 7 Then Return
                     Dim p = h.PnlStage41
                     p.tvwCircuits.SelectedNode = p.tvwCircuits.AllNodes.First()
-                    Dim root = p.pgCircuit.SelectedGridItem
-                    While root.Parent IsNot Nothing : root = root.Parent : End While
-                    Dim rows As IEnumerable(Of GridItem) = {root}
-                    For depth = 1 To 3
-                        rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
-                    Next
-                    Dim row = rows.First(Function(g) g.Label = "Design Water Flow Rate")
+                    Dim row = GridRows(p.pgCircuit).First(Function(g) g.Label = "Design Water Flow Rate")
                     tower = CType(row.Parent.Value, compCoolingTower)
                     row.PropertyDescriptor.SetValue(tower, "10")
                 End Sub, closeAt:=7)
@@ -288,4 +276,15 @@ Public Class GenerationTests
         Assert.Single(members.OfType(Of TPD.Damper)())
         Assert.Equal({ZoneGuid1}, members.OfType(Of TPD.SystemZone)().Select(Function(z) z.GetZoneLoad(1).GUID))
     End Sub
+
+    ''' <summary>The rows of a property grid (three levels from its root).</summary>
+    Private Shared Function GridRows(grid As PropertyGrid) As IEnumerable(Of GridItem)
+        Dim root = grid.SelectedGridItem
+        While root.Parent IsNot Nothing : root = root.Parent : End While
+        Dim rows As IEnumerable(Of GridItem) = {root}
+        For depth = 1 To 3
+            rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
+        Next
+        Return rows
+    End Function
 End Class

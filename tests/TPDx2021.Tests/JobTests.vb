@@ -128,15 +128,7 @@ Public Class JobTests
         steps.Insert(steps.Count - 2, Function(h)
                                           Dim page = Field(Of Control)(h, "_PnlStage32")
                                           Field(Of ToolStripMenuItem)(page, "_HeatPumpCoolingTowersToolStripMenuItem").PerformClick()
-                                          Dim root = Field(Of PropertyGrid)(page, "_pgCircuit").SelectedGridItem
-                                          While root.Parent IsNot Nothing
-                                              root = root.Parent
-                                          End While
-                                          Dim rows As IEnumerable(Of GridItem) = {root}
-                                          For depth = 1 To 3
-                                              rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
-                                          Next
-                                          Dim row = rows.First(Function(g) g.Label = "Design Range")
+                                          Dim row = GridRows(Field(Of PropertyGrid)(page, "_pgCircuit")).First(Function(g) g.Label = "Design Range")
                                           row.PropertyDescriptor.SetValue(row.Parent.Value, "6")
                                           Return True
                                       End Function)
@@ -153,13 +145,9 @@ Public Class JobTests
         Assert.Equal(6.0, tower.DesignRange)
     End Sub
 
-    ''' <summary>On a circuit page: its first circuit chosen, then the grid's profiles row of that type chosen, which
-    ''' opens the profile editor (editorType); in it a unit is added, the capacities made equal, OK.</summary>
-    Private Shared Function AddUnitInProfileEditor(h As frmHost, pageName As String, profilesType As Type, editorType As Type) As Boolean
-        Dim page = Field(Of Control)(h, pageName)
-        Dim circuits = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
-        circuits.SelectedNode = circuits.Root.Children(0)
-        Dim root = Field(Of PropertyGrid)(page, "_pgCircuit").SelectedGridItem
+    ''' <summary>The rows of a property grid (three levels from its root).</summary>
+    Private Shared Function GridRows(grid As PropertyGrid) As IEnumerable(Of GridItem)
+        Dim root = grid.SelectedGridItem
         While root.Parent IsNot Nothing
             root = root.Parent
         End While
@@ -167,7 +155,16 @@ Public Class JobTests
         For depth = 1 To 3
             rows = rows.SelectMany(Function(g) {g}.Concat(g.GridItems.Cast(Of GridItem)())).ToList()
         Next
-        Dim row = rows.First(Function(g) g.Value IsNot Nothing AndAlso g.Value.GetType() Is profilesType)
+        Return rows
+    End Function
+
+    ''' <summary>On a circuit page: its first circuit chosen, then the grid's profiles row of that type chosen, which
+    ''' opens the profile editor (editorType); in it a unit is added, the capacities made equal, OK.</summary>
+    Private Shared Function AddUnitInProfileEditor(h As frmHost, pageName As String, profilesType As Type, editorType As Type) As Boolean
+        Dim page = Field(Of Control)(h, pageName)
+        Dim circuits = Field(Of EDSL.Controls.Tree.TreeViewAdv)(page, "_tvwCircuits")
+        circuits.SelectedNode = circuits.Root.Children(0)
+        Dim row = GridRows(Field(Of PropertyGrid)(page, "_pgCircuit")).First(Function(g) g.Value IsNot Nothing AndAlso g.Value.GetType() Is profilesType)
         Dim editor As New Timer With {.Interval = 100}
         AddHandler editor.Tick, Sub()
                                     Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType() Is editorType)
