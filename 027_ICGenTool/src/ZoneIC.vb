@@ -247,7 +247,7 @@ Public Class ZoneIC
             If noConvert Then
                 val = DHWPerAreaField
             Else
-                val = Converter.GetValueByValue(DHWPerAreaField, 102, 0, -1)
+                val = Converter.GetValueByValue(DHWPerAreaField, 102, 0, -1) / Converter.GetValueByValue(1, 81, 0, -1)
             End If
             Return Rnd4(val)
         End Get
@@ -258,7 +258,7 @@ Public Class ZoneIC
                     value = 0
                 End If
                 If noConvert = False Then
-                    value = Converter.GetValueByValue(value, 102, -1, 0)
+                    value = Converter.GetValueByValue(value, 102, -1, 0) * Converter.GetValueByValue(1, 81, 0, -1)
                 End If
                 DHWPerAreaField = value
                 If value = 0 Then

@@ -286,8 +286,8 @@ Partial Public Class frmMain
                     End If
 
                     ' Section J sets only domestic hot water at this point. Ventilation,
-                    ' emitters, pollutant and humidity profiles are written only for MZIC in
-                    ' this branch.
+                    ' equipment latent gain, emitters, pollutant and humidity profiles are
+                    ' written only for MZIC in this branch.
                     If isSectionJ Then
 
                         ' Domestic hot water is set only for Section J.
@@ -316,6 +316,23 @@ Partial Public Class frmMain
                             vIG.GetProfile(8).type = 2
                             For lHourIndex = 0 To 23
                                 vIG.GetProfile(8).hourlyValues(lHourIndex + 1) = vPolluProf.Value(lHourIndex)
+                            Next lHourIndex
+                        End If
+
+                        ' equipment latent gain, per area alone as profile 12
+                        vPolluProf = myGainProfForm.ProfFromGUID(vZoneIC.EqLatGUID)
+                        vIG.GetProfile(13).factor = vZoneIC.EquipmentLatentGainArea
+                        vIG.GetProfile(13).setbackValue = 0
+                        If vPolluProf.AllIdentical Then
+                            vIG.GetProfile(13).value = vPolluProf.Value(0)
+                        ElseIf checkBoxSimpleSchedules.Checked AndAlso vPolluProf.IsSimple Then
+                            vIG.GetProfile(13).setbackValue = vPolluProf.MinValue
+                            vIG.GetProfile(13).value = vPolluProf.MaxValue
+                            vIG.GetProfile(13).schedule = CreateSchedule(vPolluProf, False)
+                        Else
+                            vIG.GetProfile(13).type = 2
+                            For lHourIndex = 0 To 23
+                                vIG.GetProfile(13).hourlyValues(lHourIndex + 1) = vPolluProf.Value(lHourIndex)
                             Next lHourIndex
                         End If
 
@@ -466,8 +483,7 @@ Partial Public Class frmMain
 
                     ' equipment latent gain
                     vPolluProf = myGainProfForm.ProfFromGUID(vZoneIC.EqLatGUID)
-                    ' The equipment latent profile (13) is written only in this branch.
-                    ' Section J and MZIC leave it untouched.
+                    ' Section J leaves the equipment latent profile (13) untouched.
                     vIG.GetProfile(13).factor = vZoneIC.EquipmentLatentGain / vZoneIC.Area + vZoneIC.EquipmentLatentGainArea
                     vIG.GetProfile(13).setbackValue = 0
                     If vPolluProf.AllIdentical Then

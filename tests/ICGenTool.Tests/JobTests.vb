@@ -147,39 +147,89 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub SectionJ_OffersSectionJProfiles_AndWritesDomesticHotWater()
-        Dim file = MakeTbd("sectionj")
-        Dim doc = Open(file)
+    Public Sub MultiZoneICs_WriteEachTypedEquipmentLatentGainPerAreaWithItsProfile()
+        Dim doc = Open(MakeTbd("mzic"))
         Dim clicked As Boolean = False, finished As Boolean = False
-        Dim humidButtonShown As Boolean = True
         RunPlugin(doc, "",
             Sub(f)
-                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, True)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, True, False)
                 If TypeOf f Is frmDayTypes Then
-                    Dim d = CType(f, frmDayTypes)
-                    d.lstDays.SetItemChecked(0, True)
-                    d.btnOK.PerformClick()
+                    CType(f, frmDayTypes).lstDays.SetItemChecked(0, True)
+                    CType(f, frmDayTypes).btnOK.PerformClick()
                 End If
                 Dim m = TryCast(f, frmMain)
                 If m Is Nothing OrElse Not m.Enabled OrElse m.dgvZones.DataSource Is Nothing Then Return
                 If Not clicked Then
                     clicked = True
-                    humidButtonShown = m.btn_HumidProf.Visible
-                    m.dgvZones(m.PersonsPerArea.Index, 0).Value = "0.1"
-                    m.dgvZones(m.OccProfile.Index, 0).Value = "Section J Occupancy"
-                    m.dgvZones(m.DHWPerArea.Index, 0).Value = "2"
-                    m.dgvZones(m.Ignore.Index, 1).Value = True
+                    m.btnAddIC.PerformClick()
+                    m.dgvZones(m.EquipmentLatentGainArea.Index, 0).Value = "3"
+                    m.dgvZones(m.EquipmentLatentGainArea.Index, 1).Value = "5"
+                    m.dgvZones(m.EqLatProfile.Index, 1).Value = FmtStr("LBL_8to6")
+                    m.checkBoxSimpleSchedules.Checked = True
                     ClickLater(m.btnGen)
                 ElseIf Messages.Contains(FmtStr("STR_NewICsCreated")) AndAlso Not finished Then
                     finished = True
                     m.Close()
                 End If
             End Sub)
-        doc.save()
+        Dim latent As New List(Of String)
+        Dim i As Integer = 1                              ' 0 is the TBD's own office IC
+        While doc.Building.GetIC(i) IsNot Nothing
+            Dim p = doc.Building.GetIC(i).GetInternalGain().GetProfile(13)
+            latent.Add(doc.Building.GetIC(i).name & "|" & p.factor * p.value & "|" & p.schedule.name)
+            i += 1
+        End While
+        Assert.Equal({FmtStr("LBL_NewCondition") & "|3|9 to 17", FmtStr("FMT_NewConditionNum", "1") & "|5|8 to 18"}, latent)
+    End Sub
+
+    <Fact>
+    Public Sub SectionJ_OffersSectionJProfiles_AndWritesDomesticHotWater()
+        Dim key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units")
+        Dim file As String = Nothing
+        Dim humidButtonShown As Boolean = True
+        Dim dhw As New List(Of Single), ipPerPerson As Object = Nothing
+        Try
+            For Each units In {1, 0}                        ' IP, then SI
+                key.SetValue("System", units)
+                file = MakeTbd("sectionj")
+                Dim doc = Open(file)
+                Dim clicked As Boolean = False, finished As Boolean = False
+                RunPlugin(doc, "",
+                    Sub(f)
+                        If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, True)
+                        If TypeOf f Is frmDayTypes Then
+                            Dim d = CType(f, frmDayTypes)
+                            d.lstDays.SetItemChecked(0, True)
+                            d.btnOK.PerformClick()
+                        End If
+                        Dim m = TryCast(f, frmMain)
+                        If m Is Nothing OrElse Not m.Enabled OrElse m.dgvZones.DataSource Is Nothing Then Return
+                        If Not clicked Then
+                            clicked = True
+                            humidButtonShown = m.btn_HumidProf.Visible
+                            m.dgvZones(m.PersonsPerArea.Index, 0).Value = If(units = 1, "0.01", "0.1")
+                            m.dgvZones(m.OccProfile.Index, 0).Value = "Section J Occupancy"
+                            m.dgvZones(m.DHWPerArea.Index, 0).Value = If(units = 1, "1", "2")
+                            ipPerPerson = If(units = 1, m.dgvZones(m.DHWPerPerson.Index, 0).Value, ipPerPerson)
+                            m.dgvZones(m.Ignore.Index, 1).Value = True
+                            ClickLater(m.btnGen)
+                        ElseIf Messages.Contains(FmtStr("STR_NewICsCreated")) AndAlso Not finished Then
+                            finished = True
+                            m.Close()
+                        End If
+                    End Sub)
+                doc.save()
+                dhw.Add(Zone(Open(file), "Office").GetIC(1).GetInternalGain().domesticHotWater)
+            Next
+        Finally
+            key.DeleteValue("System")
+        End Try
 
         Assert.False(humidButtonShown)
+        ' 1 gal/day/ft² = 3.78541 l / 0.092903 m² = 40.7458 l/day/m², at 0.01 persons/ft² 100 gal/day/person
+        Assert.Equal({40.7458F, 2.0F}, dhw.Select(Function(v) CSng(Math.Round(v, 4))))
+        Assert.Equal("100", ipPerPerson)
         Dim ic = Zone(Open(file), "Office").GetIC(1)
-        Assert.Equal(2.0F, ic.GetInternalGain().domesticHotWater)
         Dim occ = ic.GetInternalGain().GetProfile(10)
         Assert.Equal(7.5F, occ.factor, 3)               ' 0.1 persons/m² × 75 W
         Assert.Equal(2, CInt(occ.type))                 ' hourly values from the Section J profile
