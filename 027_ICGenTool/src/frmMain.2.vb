@@ -294,9 +294,14 @@ Partial Public Class frmMain
         If selectedDayType.Count > 0 Then
             lblProg.Text = FmtStr("STR_StartingGeneration")
             progBar.Value = 0
-            ' Item 1 is the grid's zone list and item 2 is the selected day types.
+            ' Item 1 is a copy of the grid's zone list (the same ZoneICs in the same order), so the
+            ' worker never walks the Collection that the grid paints from; item 2 is the selected day types.
+            Dim zonesToGenerate As New Collection
+            For Each zn As ZoneIC In dgvZones.DataSource
+                zonesToGenerate.Add(zn)
+            Next
             Dim args As New Collection
-            args.Add(dgvZones.DataSource)
+            args.Add(zonesToGenerate)
             args.Add(selectedDayType)
 
             bgwGenerate.RunWorkerAsync(args)
