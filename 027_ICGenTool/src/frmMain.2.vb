@@ -304,6 +304,8 @@ Partial Public Class frmMain
             args.Add(zonesToGenerate)
             args.Add(selectedDayType)
 
+            ' Input stays off while the worker runs; RunWorkerCompleted re-enables the form.
+            Me.Enabled = False
             bgwGenerate.RunWorkerAsync(args)
         End If
     End Sub
