@@ -319,7 +319,7 @@ Partial Public Class frmMain
                             Next lHourIndex
                         End If
 
-                        ' equipment latent gain, per area alone as profile 12
+                        ' equipment latent gain (profile 13), per area alone, as profile 12 is
                         vPolluProf = myGainProfForm.ProfFromGUID(vZoneIC.EqLatGUID)
                         vIG.GetProfile(13).factor = vZoneIC.EquipmentLatentGainArea
                         vIG.GetProfile(13).setbackValue = 0
