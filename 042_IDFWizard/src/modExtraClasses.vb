@@ -62,7 +62,7 @@ Module modExtraClasses
         End Function
 
     End Class
-    Public Class FlatParrot
+    Public Class FlatPolygon
         Private myX As New List(Of Single)
         Private myY As New List(Of Single)
 
@@ -285,7 +285,7 @@ Module modExtraClasses
             DelY = myY(Ind1) - myY(Ind2)
             Return Hypot(DelX, DelY)
         End Function
-        Public Sub CopyPoly(othPol As FlatParrot)
+        Public Sub CopyPoly(othPol As FlatPolygon)
             For I As Long = 0 To othPol.NumVerts - 1
                 AddCoord(othPol.X(I), othPol.Y(I))
             Next
@@ -295,7 +295,7 @@ Module modExtraClasses
         ''' in reverse order.
         ''' </summary>
         Public Sub Reverse()
-            Dim othPolX As New FlatParrot
+            Dim othPolX As New FlatPolygon
             othPolX.CopyPoly(Me)
             Do While NumVerts() > 0
                 DropCoord(0)
@@ -674,7 +674,7 @@ Module modExtraClasses
                 HoleNumVerts += 1
             Loop
 
-            Dim FullPoly As New FlatParrot
+            Dim FullPoly As New FlatPolygon
             ' Converts the angle from degrees to radians (pi / 180).
             Dim Dim2 As Single = (JustAngles(VH)(0) * 0.017453292519943295)
             FullPoly = TwoDPolyFromVH(PM, VH, Dim2, False)
@@ -683,7 +683,7 @@ Module modExtraClasses
             ' from the same first vertex as FullPoly. It is removed again once the projection is
             ' done.
             SmallVH.InsertVertex(0, VH(0, 0), VH(0, 1), VH(0, 2))
-            Dim SmallPoly As FlatParrot
+            Dim SmallPoly As FlatPolygon
             Dim Point3(1) As Single
             Dim Point4(1) As Single
 
@@ -692,7 +692,7 @@ Module modExtraClasses
                 SmallVH.InsertVertex(A + 1, CoordHold.x, CoordHold.y, CoordHold.z)
             Next
 
-            SmallPoly = New FlatParrot
+            SmallPoly = New FlatPolygon
             SmallPoly = TwoDPolyFromVH(PM, SmallVH, Dim2, False)
             SmallVH.DropVertex(0, False)
             SmallPoly.DropCoord(0)
@@ -835,7 +835,7 @@ Module modExtraClasses
         Do
             Passed = True
 
-            Dim TestPoly As New FlatParrot
+            Dim TestPoly As New FlatPolygon
             TestPoly = TwoDPolyFromVH(PM, theVH, OrientVal, False)
             Point1(0) = TestPoly.X(Index1)
             Point1(1) = TestPoly.Y(Index1)

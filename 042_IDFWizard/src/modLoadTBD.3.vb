@@ -89,7 +89,7 @@ Partial Module modLoadTBD
         Dim angles(1) As Single
         Dim neworientation As Single
         Dim newinclination As Single
-        Dim Parr As modExtraClasses.FlatParrot = Nothing
+        Dim FlatPoly As modExtraClasses.FlatPolygon = Nothing
         Dim Degree As Long
         Dim discount As Long
         Dim srfcnt As Long
@@ -127,13 +127,13 @@ Partial Module modLoadTBD
                         Degree += 1
                         UntangledOK = False
 
-                        Parr = New modExtraClasses.FlatParrot
-                        Parr = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
+                        FlatPoly = New modExtraClasses.FlatPolygon
+                        FlatPoly = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
 
                         ' A non-planar surface is cut to two vertices so later stages, which need
                         ' three or more, pass over it. The jump then skips the rest of this
                         ' surface.
-                        If Parr Is Nothing Then
+                        If FlatPoly Is Nothing Then
                             If Not modPlane.AllPointsCoPlanar(srf.VH) Then
                                 Do While srf.noVertices > 2
                                     srf.VH.DropVertex(0)
@@ -147,7 +147,7 @@ Partial Module modLoadTBD
 
                         Kit = New modExtraClasses.SmallRepairKit
                         ' The second argument is the last vertex index.
-                        Kit = modPlane.CutOffSimpleTwists(Parr, srf.noVertices - 1)
+                        Kit = modPlane.CutOffSimpleTwists(FlatPoly, srf.noVertices - 1)
                         If Not Kit Is Nothing Then
                             If Degree > 1 Then Call modMisc.DBGMSG(PM, "Secondary small twist")
                             For vrtx = 0 To Kit.KitSize
@@ -163,7 +163,7 @@ Partial Module modLoadTBD
 
                         KitX = New modExtraClasses.BigRepairKit
 
-                        KitX = modPlane.CutOffBigTwists(PM, Parr, srf.noVertices - 1)
+                        KitX = modPlane.CutOffBigTwists(PM, FlatPoly, srf.noVertices - 1)
                         If Not KitX Is Nothing Then
                             If Degree > 1 Then Call modMisc.DBGMSG(PM, "Secondary big twist")
                             For vrtx = 0 To KitX.KitSize
@@ -176,13 +176,13 @@ Partial Module modLoadTBD
                                 Next
                             Next vrtx
                             srf.VH.PurgeRedundant() : UntangledOK = True
-                            Parr = New modExtraClasses.FlatParrot
-                            Parr = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
+                            FlatPoly = New modExtraClasses.FlatPolygon
+                            FlatPoly = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
                         End If
 
                     Loop
 
-                    Parr = Nothing
+                    FlatPoly = Nothing
                 End If
 
             End If

@@ -373,7 +373,7 @@ hourGlass1:
 
         OldVn = myVH.NumVerts - 1
 
-        Dim my2DPoly As FlatParrot
+        Dim my2DPoly As FlatPolygon
 
         my2DPoly = TwoDPolyFromVH(PM, myVH, Orientation, jumpOut)
         If my2DPoly Is Nothing Then
@@ -457,7 +457,7 @@ hourGlass1:
     End Function
 
 
-    Public Function Area2DPoly(ByVal PM As clsProjectManager, ByVal my2DPoly As FlatParrot, ByVal Limit As Long, Optional ByVal RunTot As Single = -1) As Single
+    Public Function Area2DPoly(ByVal PM As clsProjectManager, ByVal my2DPoly As FlatPolygon, ByVal Limit As Long, Optional ByVal RunTot As Single = -1) As Single
         ' seems to think that the polygon is going clockwise, which is correct for facing points
         ' when looking at the outside of the poly.  It does not like anticlockwise polygons!!
         ' flipped orders will usually go anti-clockwise, so points may need to be attacked
@@ -495,7 +495,7 @@ hourGlass1:
                 RunTot = RunTot + OldV
             Next v
         End If
-        Dim my2DmyPoly As New FlatParrot
+        Dim my2DmyPoly As New FlatPolygon
         ' IsPolygonEar rejects any vertex with a positive heading change, so the clipping needs a
         ' total of -360 (left turns, anticlockwise with x right and y up). A positive total is fed
         ' in reverse order.
@@ -521,7 +521,7 @@ hourGlass1:
     ''' rotated about z by Orientation, and the y and z parts are merged into one 2D y. Returns
     ''' Nothing only when jumpOut is set and the closing check fails.
     ''' </summary>
-    Public Function TwoDPolyFromVH(ByVal PM As clsProjectManager, ByVal myVH As clsIDFVertexHolder, ByVal Orientation As Single, Optional ByVal jumpOut As Boolean = False) As FlatParrot
+    Public Function TwoDPolyFromVH(ByVal PM As clsProjectManager, ByVal myVH As clsIDFVertexHolder, ByVal Orientation As Single, Optional ByVal jumpOut As Boolean = False) As FlatPolygon
 
         ' Anything beyond ±10 only logs a message and is still used.
         If Orientation > 10 Or Orientation < -10 Then
@@ -579,7 +579,7 @@ hourGlass1:
             DBGMSG(PM, "DEBUG Message: Equivalent 3d polygon calculation failed:" & vbCrLf & vbCrLf & myVH.ReportedName)
         End If
 
-        Dim my2DPoly As New FlatParrot
+        Dim my2DPoly As New FlatPolygon
 
         my2DPoly.AddCoord(0, 0)
 
@@ -647,7 +647,7 @@ hourGlass1:
     ''' RepIndex 1 and RepDist ≈0.707 (from (1,1) to the crossing). Returns Nothing when no cut was
     ''' made.
     ''' </summary>
-    Function CutOffSimpleTwists(ByRef my2DPoly As FlatParrot, ByVal Limit As Long) As SmallRepairKit
+    Function CutOffSimpleTwists(ByRef my2DPoly As FlatPolygon, ByVal Limit As Long) As SmallRepairKit
         Dim point2(0 To 1) As Single
         Dim point3(0 To 1) As Single
         Dim point4(0 To 1) As Single
@@ -726,7 +726,7 @@ hourGlass1:
     ''' CornerPrep (which calls back here), and replaces my2DPoly with the larger. Only one crossing
     ''' is handled per call, and Nothing means none was found.
     ''' </summary>
-    Function CutOffBigTwists(ByVal PM As clsProjectManager, ByRef my2DPoly As FlatParrot, ByVal VLimit As Long) As BigRepairKit
+    Function CutOffBigTwists(ByVal PM As clsProjectManager, ByRef my2DPoly As FlatPolygon, ByVal VLimit As Long) As BigRepairKit
         Dim A As Long
         Dim BStart As Long
         Dim BEnd As Long
@@ -739,8 +739,8 @@ hourGlass1:
         Dim CrossX As Single
         Dim CrossY As Single
 
-        Dim myGoodPoly As FlatParrot
-        Dim myCutOffs As FlatParrot
+        Dim myGoodPoly As FlatPolygon
+        Dim myCutOffs As FlatPolygon
         Dim WentRound As Long
         Dim Success As Boolean
         Dim CutArea As Single
@@ -774,8 +774,8 @@ hourGlass1:
                     lazyXaxe = lazyXaxe + 1
                     If CutsAndHacks Is Nothing Then CutsAndHacks = New BigRepairKit
 
-                    myGoodPoly = New FlatParrot
-                    myCutOffs = New FlatParrot
+                    myGoodPoly = New FlatPolygon
+                    myCutOffs = New FlatPolygon
 
                     myGoodPoly.AddCoord(CrossX, CrossY)
 
@@ -867,7 +867,7 @@ hourGlass1:
                         distXY = CSng(Math.Sqrt(distXY))
                         CutsAndHacks.RepDist.Add(distXY)
 
-                        my2DPoly = New FlatParrot
+                        my2DPoly = New FlatPolygon
                         my2DPoly.CopyPoly(myGoodPoly)
                     Else
                         CutsAndHacks.RepIndex.Add(A)
@@ -877,7 +877,7 @@ hourGlass1:
                         distXY = CSng(Math.Sqrt(distXY))
                         CutsAndHacks.RepDist.Add(distXY)
 
-                        my2DPoly = New FlatParrot
+                        my2DPoly = New FlatPolygon
                         my2DPoly.CopyPoly(myCutOffs)
                     End If
 
@@ -896,7 +896,7 @@ hourGlass1:
     ''' Mutually recursive with CutOffBigTwists, since each big twist found splits into loops that
     ''' come back through here.
     ''' </summary>
-    Sub CornerPrep(ByVal PM As clsProjectManager, ByRef my2DPoly As FlatParrot)
+    Sub CornerPrep(ByVal PM As clsProjectManager, ByRef my2DPoly As FlatPolygon)
         my2DPoly.Magnetise(0.0001)
         my2DPoly.Iron(0.0001)
         my2DPoly.PurgeRedundant(0.0001)
@@ -1103,7 +1103,7 @@ hourGlass1:
     ''' remain. Expects the -360 order that Area2DPoly produces. A total of zero or less, including
     ''' from fewer than three vertices, is reported as an error.
     ''' </summary>
-    Public Function PlanAreaComplexShape(ByVal PM As clsProjectManager, ByVal my2DPoly As FlatParrot) As Single
+    Public Function PlanAreaComplexShape(ByVal PM As clsProjectManager, ByVal my2DPoly As FlatPolygon) As Single
         ' This line area procedure uses triangles to work out the area
 
         Dim v As Long
@@ -1187,7 +1187,7 @@ hourGlass1:
         End If
     End Function
 
-    Public Function IsPolygonEar(ByVal PM As clsProjectManager, ByVal my2DPoly As FlatParrot, ByVal myVertNo As Long, ByVal allowContact As Boolean) As Boolean
+    Public Function IsPolygonEar(ByVal PM As clsProjectManager, ByVal my2DPoly As FlatPolygon, ByVal myVertNo As Long, ByVal allowContact As Boolean) As Boolean
         Dim v1(0 To 1) As Single
         Dim v2(0 To 1) As Single
         Dim v3(0 To 1) As Single
