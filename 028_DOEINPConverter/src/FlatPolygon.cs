@@ -6,12 +6,12 @@ namespace DOE_INP_Converter
     /// Keeps a flat polygon as parallel X and Y lists, so vertex i is (X[i], Y[i]) and both lists
     /// always change together.
     /// </summary>
-    public class FlatParrot
+    public class FlatPolygon
     {
         List<float> X = new List<float>();
         List<float> Y = new List<float>();
 
-        public FlatParrot()
+        public FlatPolygon()
         {
 
         }
