@@ -3,7 +3,7 @@ Partial Public Class clsSGVertexHolder
     Private myNumVerts As Long
     Private myReportedName As String
     Private myVert(,) As Single 'enter 0 or 1 or 2 here, and 0 thru numverts-1 here
-    Private my2DPoly As New clsFlatParrot
+    Private my2DPoly As New clsFlatPolygon
     'I can enforce a 2D only mode with this one
     Default Public Property Coord(VIndex As Long, DIndex As Long) As Single
         Get
@@ -43,11 +43,11 @@ Partial Public Class clsSGVertexHolder
         End Set
     End Property
 
-    Public Property TwoDPoly As clsFlatParrot
+    Public Property TwoDPoly As clsFlatPolygon
         Get
             TwoDPoly = my2DPoly
         End Get
-        Set(value As clsFlatParrot)
+        Set(value As clsFlatPolygon)
             my2DPoly = value
         End Set
     End Property

@@ -368,14 +368,14 @@ Partial Module modAnalyse
             ' The parent and the hole are projected together and then split. Both therefore
             ' share one 2-D frame, so distances and crossings measured between them are
             ' comparable.
-            Dim ExpandedFP As New clsFlatParrot()
+            Dim ExpandedFP As New clsFlatPolygon()
             ExpandedFP = TwoDPolyFromVH(ExpandedVH)
             ' split the vertices into polyparent and polychild for efficiency
-            Dim myPP As New clsFlatParrot()
+            Dim myPP As New clsFlatPolygon()
             For i1 = 0 To nParentVerts
                 myPP.AddCoord(ExpandedFP.X(i1), ExpandedFP.Y(i1))
             Next
-            Dim myPCH As New clsFlatParrot()
+            Dim myPCH As New clsFlatPolygon()
             For i1 = 0 To nChildVerts
                 myPCH.AddCoord(ExpandedFP.X(i1 + nParentVerts + 1), ExpandedFP.Y(i1 + nParentVerts + 1))
             Next
@@ -1194,7 +1194,7 @@ Partial Module modAnalyse
                 ' Deduct the area of any holes in the floor.
                 If mySurf.NumHoles > 0 Then
                     For hi574 = 0 To mySurf.NumHoles() - 1
-                        Dim holepoly As clsFlatParrot = TwoDPolyFromVH(mySurf.Holes(hi574))
+                        Dim holepoly As clsFlatPolygon = TwoDPolyFromVH(mySurf.Holes(hi574))
                         mySurfaceArea -= Area2DPoly(holepoly)
                         If mySurfaceArea <= 0 Then
                             ErrorAndExit("Failed to analyse surface.")
@@ -1528,7 +1528,7 @@ Partial Module modAnalyse
             ' Take away the area of any holes in this surface.
             If mysurf.NumHoles > 0 Then
                 For i As Integer = 0 To mysurf.NumHoles - 1
-                    Dim holepoly As clsFlatParrot = TwoDPolyFromVH(mysurf.Holes(i))
+                    Dim holepoly As clsFlatPolygon = TwoDPolyFromVH(mysurf.Holes(i))
                     ' *** This may mean we are deducting chunks of the ceiling rather than floor – but such a case 
                     ' is rare, so we deduct the whole thing which is at least an order of magnitude better than deducting 
                     ' the whole space.
@@ -1741,7 +1741,7 @@ Partial Module modAnalyse
             ' Exterior wall can have a small window hole that needs to be deducted.
             If mj_Surf.NumHoles > 0 Then
                 For i As Integer = 0 To mj_Surf.NumHoles - 1
-                    Dim holepoly As clsFlatParrot = TwoDPolyFromVH(mj_Surf.Holes(i))
+                    Dim holepoly As clsFlatPolygon = TwoDPolyFromVH(mj_Surf.Holes(i))
                     mySurfaceArea -= Area2DPoly(holepoly)
                     If mySurfaceArea <= 0 Then
                         ErrorAndExit("Failed to analyse surface.")
@@ -2744,17 +2744,17 @@ Partial Module modAnalyse
         Dim combo As Short = 2
         While status = False
             status = True
-            Dim myPolyParrot As New clsFlatParrot()
-            myPolyParrot = TwoDPolyFromVH(theVH)
-            ParentAnchor1(0) = myPolyParrot.X(MinIndexF)
-            ParentAnchor1(1) = myPolyParrot.Y(MinIndexF)
-            ParentAnchor2(0) = myPolyParrot.X(ID2)
-            ParentAnchor2(1) = myPolyParrot.Y(ID2)
+            Dim myFlatPoly As New clsFlatPolygon()
+            myFlatPoly = TwoDPolyFromVH(theVH)
+            ParentAnchor1(0) = myFlatPoly.X(MinIndexF)
+            ParentAnchor1(1) = myFlatPoly.Y(MinIndexF)
+            ParentAnchor2(0) = myFlatPoly.X(ID2)
+            ParentAnchor2(1) = myFlatPoly.Y(ID2)
             ' Only the cut edge between MinIndexF and ID2 is tested against the rest of the
             ' projected outline. A combination passes as soon as that edge crosses nothing.
             ' The polygon is re-projected on every attempt because the retracted positions
             ' change it.
-            If myPolyParrot.CountLineCross(ParentAnchor1, ParentAnchor2, MinIndexF, ID2) > 0 Then status = False
+            If myFlatPoly.CountLineCross(ParentAnchor1, ParentAnchor2, MinIndexF, ID2) > 0 Then status = False
             '   Put the vertices back and try the next combination
             If status = False Then
                 theVH.AbsorbCoords(MinIndexF, ParentFrom1X, ParentFrom1Y, ParentFrom1Z)

@@ -5,17 +5,17 @@ Partial Module modRoomGeom
     ''' and Y. Any other is shifted so vertex 0 is at the origin and rotated about a horizontal axis
     ''' until its normal points along Z, so vertex 0 maps to (0,0).
     ''' </summary>
-    Function TwoDPolyFromVH(ByVal myVH As clsSGVertexHolder) As clsFlatParrot
+    Function TwoDPolyFromVH(ByVal myVH As clsSGVertexHolder) As clsFlatPolygon
         Dim UpperLimit As Long = myVH.NumVerts - 1
-        Dim myFlatParrot As New clsFlatParrot
+        Dim myFlatPolygon As New clsFlatPolygon
         Dim myAngles() As Single = JustAngles(myVH)
         Dim UnitVector() As Single = UnitVectorFromDegAngles(myAngles(0), myAngles(1))
 
         If IsWithin(0.000001, Math.Abs(UnitVector(2)), 1) Then
             For v As Long = 0 To UpperLimit
-                myFlatParrot.AddCoord(myVH.Coord(v, 0), myVH.Coord(v, 1))
+                myFlatPolygon.AddCoord(myVH.Coord(v, 0), myVH.Coord(v, 1))
             Next
-            Return myFlatParrot
+            Return myFlatPolygon
         End If
 
         Dim mySafeVH As New clsSGVertexHolder
@@ -31,14 +31,14 @@ Partial Module modRoomGeom
         Dim UnitRot() As Single = {a, AxisX * s, AxisY * s, 0}
         Dim UnitRotRev() As Single = {a, -AxisX * s, -AxisY * s, 0}
 
-        myFlatParrot.AddCoord(0, 0)
+        myFlatPolygon.AddCoord(0, 0)
         For v As Long = 1 To UpperLimit
             Dim q() As Single = {0, mySafeVH.Coord(v, 0), mySafeVH.Coord(v, 1), mySafeVH.Coord(v, 2)}
             q = HamiltonProduct(HamiltonProduct(UnitRot, q), UnitRotRev)
             If Not IsWithin(0.001, q(3), 0) Then DBGMSG("2D vertex failure: " & myVH.ReportedName)
-            myFlatParrot.AddCoord(q(1), q(2))
+            myFlatPolygon.AddCoord(q(1), q(2))
         Next
-        Return myFlatParrot
+        Return myFlatPolygon
     End Function
 
     ''' <summary>
@@ -47,7 +47,7 @@ Partial Module modRoomGeom
     ''' logged in the kit (the dropped index and the distance from vertex i-3 to the crossing).
     ''' Returns Nothing when nothing was cut.
     ''' </summary>
-    Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatParrot, ByVal Limit As Long) As SmallRepairKit
+    Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatPolygon, ByVal Limit As Long) As SmallRepairKit
         Dim UpperLimit As Long = Limit
         Dim iVert As Long = 1
         Dim myRepKit As SmallRepairKit = Nothing
@@ -89,7 +89,7 @@ Partial Module modRoomGeom
     ''' splits the outline there into two loops that both start at the crossing, tidies each with
     ''' CornerPrep and keeps the larger in my2DPoly. One crossing per call; Nothing when none.
     ''' </summary>
-    Function CutOffBigTwists(ByRef my2DPoly As clsFlatParrot, ByVal VLimit As Long) As clsBigRepairKit
+    Function CutOffBigTwists(ByRef my2DPoly As clsFlatPolygon, ByVal VLimit As Long) As clsBigRepairKit
         Dim CrossX As Single, CrossY As Single
         For A As Long = 0 To VLimit - 2
             Dim BStart As Long = A - 1
@@ -101,8 +101,8 @@ Partial Module modRoomGeom
                 Dim BPoint1() As Single = my2DPoly.GetPoint(BEnd)
                 Dim BPoint2() As Single = my2DPoly.GetPoint(BEnd + 1)
                 If LinesCross(APreStart, AStart, BPoint1, BPoint2, CrossX, CrossY) Then
-                    Dim myGoodPoly As New clsFlatParrot
-                    Dim myCutOffs As New clsFlatParrot
+                    Dim myGoodPoly As New clsFlatPolygon
+                    Dim myCutOffs As New clsFlatPolygon
                     myGoodPoly.AddCoord(CrossX, CrossY)
                     WalkRound(my2DPoly, myGoodPoly, A, BEnd, VLimit)
                     myCutOffs.AddCoord(CrossX, CrossY)
@@ -116,7 +116,7 @@ Partial Module modRoomGeom
                     If myCutOffs.NumVerts >= 3 Then CutArea = Area2DPoly(myCutOffs)
                     If GoodArea = -10 AndAlso CutArea = -10 Then ErrorAndExit("Failed to interpret room geometry.")
                     Dim CutsAndHacks As New clsBigRepairKit
-                    my2DPoly = New clsFlatParrot
+                    my2DPoly = New clsFlatPolygon
                     If GoodArea > CutArea Then
                         CutsAndHacks.Add(BEnd + 1, Scrap2, Hypot(CrossX - BPoint1(0), CrossY - BPoint1(1)))
                         my2DPoly.CopyPoly(myGoodPoly)
@@ -132,7 +132,7 @@ Partial Module modRoomGeom
     End Function
 
     ' Appends the vertices from index First forward to Last, wrapping from VLimit to 0.
-    Private Sub WalkRound(source As clsFlatParrot, target As clsFlatParrot, First As Long, Last As Long, VLimit As Long)
+    Private Sub WalkRound(source As clsFlatPolygon, target As clsFlatPolygon, First As Long, Last As Long, VLimit As Long)
         Dim i As Long = First
         For n As Long = 0 To VLimit
             If i > VLimit Then i = 0

@@ -279,7 +279,7 @@ Partial Module modRoomGeom
     End Function
 
     'For now I will assume that the other array is set up in counterclockwise order
-    Function Area2DPoly(ByVal my2DPoly As clsFlatParrot, Optional ByVal RunTot As Single = -1) As Single
+    Function Area2DPoly(ByVal my2DPoly As clsFlatPolygon, Optional ByVal RunTot As Single = -1) As Single
 
         Dim ix As Long
         Dim lastVert As Integer
@@ -288,7 +288,7 @@ Partial Module modRoomGeom
         Dim myAft() As Single
         Dim thisHeading As Single
 
-        Dim myFlatParrot As clsFlatParrot
+        Dim myFlatPolygon As clsFlatPolygon
         Dim myArea As Single
 
         lastVert = CInt(my2DPoly.NumVerts - 1)
@@ -344,7 +344,7 @@ Partial Module modRoomGeom
         End If
 
         'create a new polygon
-        myFlatParrot = New clsFlatParrot
+        myFlatPolygon = New clsFlatPolygon
 
         ' Headings are compass bearings (0 along +y, 90 along +x), so a positive total turn means
         ' the outline runs clockwise. Such an outline is copied in reverse, so
@@ -354,26 +354,26 @@ Partial Module modRoomGeom
 
             'create a new polygon and add the coords in CCW order
             For ix = 0 To lastVert
-                myFlatParrot.AddCoord(my2DPoly(lastVert - ix), my2DPoly.Y(lastVert - ix))
+                myFlatPolygon.AddCoord(my2DPoly(lastVert - ix), my2DPoly.Y(lastVert - ix))
             Next ix
 
         Else
 
             'create a new polygon and add the coords in CCW order
             For ix = 0 To lastVert
-                myFlatParrot.AddCoord(my2DPoly(ix), my2DPoly.Y(ix))
+                myFlatPolygon.AddCoord(my2DPoly(ix), my2DPoly.Y(ix))
             Next ix
 
         End If
 
         'make sure that there aren't any parallel lines with one length very small
-        If myFlatParrot.AllowCoLocation Then
-            myFlatParrot.Magnetise(0.0001)
-            myFlatParrot.Iron(0.0001)
+        If myFlatPolygon.AllowCoLocation Then
+            myFlatPolygon.Magnetise(0.0001)
+            myFlatPolygon.Iron(0.0001)
         End If
 
         'locate the planar area of this sucker
-        myArea = PlanAreaComplexShape(myFlatParrot)
+        myArea = PlanAreaComplexShape(myFlatPolygon)
 
         'all done
         Area2DPoly = myArea
@@ -381,7 +381,7 @@ Partial Module modRoomGeom
     End Function
 
     '(Assume that the complex shape has already been cleansed of all co-located points, double-back segments and vertex contacts)
-    Function PlanAreaComplexShape(ByVal my2DPoly As clsFlatParrot) As Single
+    Function PlanAreaComplexShape(ByVal my2DPoly As clsFlatPolygon) As Single
 
         ' DropCoord and PurgeRedundant change the polygon passed in, so the caller's object is
         ' left with three or fewer vertices. Area2DPoly passes a fresh copy for this reason.
@@ -503,10 +503,10 @@ Partial Module modRoomGeom
         ' The 2D polygon is built only if it is empty. If that fails and the points are not
         ' coplanar, False is returned without raising an error.
         If myVH.TwoDPoly.NumVerts < 1 Then
-            Dim myParrot As clsFlatParrot
-            myParrot = TwoDPolyFromVH(myVH)
-            myVH.TwoDPoly = myParrot
-            If myParrot Is Nothing Then
+            Dim myFlatPoly As clsFlatPolygon
+            myFlatPoly = TwoDPolyFromVH(myVH)
+            myVH.TwoDPoly = myFlatPoly
+            If myFlatPoly Is Nothing Then
                 If Not AllPointsCoPlanar(myVH) Then
                     DBGMSG("Not all points are coplanar for VH.")
                     Return False
@@ -754,7 +754,7 @@ Partial Module modRoomGeom
     End Function
 
     'A point constitutes an "ear" if the point lies within the interior angle of a polygon, OR, if its direct neighbour vertices form an angle which does not intersect the polygon's edges.
-    Function IsPolygonEar(ByVal my2DPoly As clsFlatParrot, ByVal myVertNo As Long, ByVal allowContact As Boolean) As Boolean
+    Function IsPolygonEar(ByVal my2DPoly As clsFlatPolygon, ByVal myVertNo As Long, ByVal allowContact As Boolean) As Boolean
 
         Dim i0 As Long
         Dim i2 As Long
@@ -889,7 +889,7 @@ rThis:
 
     End Function
 
-    Sub CornerPrep(ByRef my2DPoly As clsFlatParrot)
+    Sub CornerPrep(ByRef my2DPoly As clsFlatPolygon)
 
         'miscellaneous helper subs to figure out if there is an awkward corner which must be cut off
         'first make sure that there aren't any funny-shaped bits which need to be cut off

@@ -27,7 +27,7 @@ Public Class GeometryRuleTests
     <Fact>
     Public Sub Twists_AreCutOutOrLeftAlone()
         ' a bow-tie (0,0),(2,2),(2,0),(0,2): the crossing (1,1) replaces (2,2) and (2,0) goes
-        Dim bowtie As New clsFlatParrot()
+        Dim bowtie As New clsFlatPolygon()
         For Each p In {({0F, 0F}), ({2F, 2F}), ({2F, 0F}), ({0F, 2F})} : bowtie.AddCoord(p(0), p(1)) : Next
         bowtie.AddCoord(0, 1)
         Dim kit = modRoomGeom.CutOffSimpleTwists(bowtie, bowtie.NumVerts - 1)
@@ -36,7 +36,7 @@ Public Class GeometryRuleTests
         Assert.Equal(4L, bowtie.NumVerts)
         Assert.Equal({1.0F, 1.0F}, bowtie.GetPoint(1))
         ' a plain square has no twist of either kind
-        Dim square As New clsFlatParrot()
+        Dim square As New clsFlatPolygon()
         For Each p In {({0F, 0F}), ({1F, 0F}), ({1F, 1F}), ({0F, 1F})} : square.AddCoord(p(0), p(1)) : Next
         Assert.Null(modRoomGeom.CutOffSimpleTwists(square, 3))
         Assert.Null(modRoomGeom.CutOffBigTwists(square, 3))

@@ -2,7 +2,7 @@
 ''' A flat (2D) polygon: X and Y are parallel arrays sharing one upper limit, -1 when empty.
 ''' Writing either past the limit grows both.
 ''' </summary>
-Public Class clsFlatParrot
+Public Class clsFlatPolygon
     Private myX() As Single
     Private myY() As Single
     Private myUpperLimit As Long = -1
@@ -176,7 +176,7 @@ Public Class clsFlatParrot
     ''' <summary>
     ''' Appends to whatever this polygon already holds.
     ''' </summary>
-    Public Sub CopyPoly(otherPol As clsFlatParrot)
+    Public Sub CopyPoly(otherPol As clsFlatPolygon)
         For I As Long = 0 To otherPol.NumVerts - 1
             AddCoord(otherPol.X(I), otherPol.Y(I))
         Next
