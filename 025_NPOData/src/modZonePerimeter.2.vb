@@ -5,7 +5,7 @@ Partial Module modZonePerimeter
     ''' splits the outline there into two loops that both start at the crossing, tidies each with
     ''' CornerPrep and keeps the larger in my2DPoly. One crossing per call; Nothing when none.
     ''' </summary>
-    Private Function CutOffBigTwists(ByRef my2DPoly As clsFlatParrot, VLimit As Long) As clsBigRepairKit
+    Private Function CutOffBigTwists(ByRef my2DPoly As clsFlatPolygon, VLimit As Long) As clsBigRepairKit
         Dim CrossX As Single, CrossY As Single
         For A As Long = 0 To VLimit - 2
             Dim BStart As Long = A - 1
@@ -17,8 +17,8 @@ Partial Module modZonePerimeter
                 Dim BPoint1() As Single = my2DPoly.GetPoint(BEnd)
                 Dim BPoint2() As Single = my2DPoly.GetPoint(BEnd + 1)
                 If LinesCross(APreStart, AStart, BPoint1, BPoint2, CrossX, CrossY) Then
-                    Dim myGoodPoly As New clsFlatParrot
-                    Dim myCutOffs As New clsFlatParrot
+                    Dim myGoodPoly As New clsFlatPolygon
+                    Dim myCutOffs As New clsFlatPolygon
                     myGoodPoly.AddCoord(CrossX, CrossY)
                     WalkRound(my2DPoly, myGoodPoly, A, BEnd, VLimit)
                     myCutOffs.AddCoord(CrossX, CrossY)
@@ -32,7 +32,7 @@ Partial Module modZonePerimeter
                     CornerPrep(myCutOffs)
                     If myCutOffs.NumVerts >= 3 Then CutArea = Area2DPoly(myCutOffs) Else DBGMSG("Forfeit")
                     Dim CutsAndHacks As New clsBigRepairKit
-                    my2DPoly = New clsFlatParrot
+                    my2DPoly = New clsFlatPolygon
                     If GoodArea > CutArea Then
                         CutsAndHacks(0) = BEnd + 1
                         CutsAndHacks.SevIndex(0) = Scrap2
@@ -52,7 +52,7 @@ Partial Module modZonePerimeter
     End Function
 
     ' Appends the vertices from index First forward to Last, wrapping from VLimit to 0.
-    Private Sub WalkRound(source As clsFlatParrot, target As clsFlatParrot, First As Long, Last As Long, VLimit As Long)
+    Private Sub WalkRound(source As clsFlatPolygon, target As clsFlatPolygon, First As Long, Last As Long, VLimit As Long)
         Dim i As Long = First
         For n As Long = 0 To VLimit
             If i > VLimit Then i = 0

@@ -524,7 +524,7 @@ Partial Module modZonePerimeter
         'needed since surfaces may be reflected and have to be processed in 3D
         Private myNumVerts As Long
         Private myVert(,) As Single
-        Private my2DPoly As New clsFlatParrot
+        Private my2DPoly As New clsFlatPolygon
 
         ''' <summary>
         ''' The array is stored as (dimension, vertex) while the indexer takes (vertex, dimension).
@@ -558,12 +558,12 @@ Partial Module modZonePerimeter
             End Set
         End Property
 
-        Public Property TwoDPoly() As clsFlatParrot
+        Public Property TwoDPoly() As clsFlatPolygon
             'stores or returns a 2D version of the vertexholder
             Get
                 Return my2DPoly
             End Get
-            Set(value As clsFlatParrot)
+            Set(value As clsFlatPolygon)
                 my2DPoly = value
             End Set
         End Property
@@ -1025,7 +1025,7 @@ Partial Module modZonePerimeter
     ''' X and Y are parallel arrays that share one upper limit. Writing either past the limit grows
     ''' both, and skipped entries stay at 0. An upper limit of -1 means empty.
     ''' </summary>
-    Private Class clsFlatParrot
+    Private Class clsFlatPolygon
         'private array to store 2D points... does basic math handling
         Private myX() As Single
         Private myY() As Single
@@ -1181,7 +1181,7 @@ Partial Module modZonePerimeter
         End Function
 
         Public Function Separation(Ind1 As Long, Ind2 As Long) As Single
-            'return the distance between Ind1 and Ind2 as defined by the two axes in the flatparrot
+            'return the distance between Ind1 and Ind2 as defined by the two axes in the flat polygon
 
             Dim dX As Single
             Dim dY As Single
@@ -1195,7 +1195,7 @@ Partial Module modZonePerimeter
         ''' <summary>
         ''' Appends to whatever this polygon already holds.
         ''' </summary>
-        Public Sub CopyPoly(otherPol As clsFlatParrot)
+        Public Sub CopyPoly(otherPol As clsFlatPolygon)
             Dim iPoint As Long
             For iPoint = 0 To otherPol.NumVerts - 1
                 Me.AddCoord(otherPol.X(iPoint), otherPol.Y(iPoint))
@@ -1318,7 +1318,7 @@ Partial Module modZonePerimeter
     ''' The order is purge, then simple twists, then big twists, with another purge after each kind
     ''' that made a repair.
     ''' </summary>
-    Private Sub CornerPrep(ByRef my2DPoly As clsFlatParrot)
+    Private Sub CornerPrep(ByRef my2DPoly As clsFlatPolygon)
         'tidy a 2D polygon by removing redundant coordinates and any twists nested within it
         my2DPoly.PurgeRedundant(0.001)
         Dim myRepKit As SmallRepairKit = New SmallRepairKit
@@ -1340,7 +1340,7 @@ Partial Module modZonePerimeter
     ''' segment (i-3, i-2) crosses segment (i-1, i), vertex i-2 is moved onto the crossing and
     ''' vertex i-1 is dropped, which turns the small loop into a straight path.
     ''' </summary>
-    Private Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatParrot, Limit As Long) As SmallRepairKit
+    Private Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatPolygon, Limit As Long) As SmallRepairKit
         'try to find and remove simple twists... i.e. those that have a simple mistraversal of the surface
         Dim OuterLoopVPrev() As Single
         Dim OuterLoopVCurr() As Single
@@ -1564,13 +1564,13 @@ Partial Module modZonePerimeter
         End If
     End Function
 
-    Private Function Area2DPoly(my2DPoly As clsFlatParrot, Optional RunTot As Single = -1) As Single
+    Private Function Area2DPoly(my2DPoly As clsFlatPolygon, Optional RunTot As Single = -1) As Single
         Dim myLimit As Integer
         Dim myVert As Long
         Dim Coord0() As Single
         Dim Coord1() As Single
         Dim Coord2() As Single
-        Dim NewPoly As clsFlatParrot
+        Dim NewPoly As clsFlatPolygon
 
         myLimit = my2DPoly.NumVerts - 1
 
@@ -1621,7 +1621,7 @@ Partial Module modZonePerimeter
 
         'given the direction of the polygon, create a new one to feed into the
         'internal polygon calculation function
-        NewPoly = New clsFlatParrot
+        NewPoly = New clsFlatPolygon
         ' A positive total means a clockwise outline, which is reversed so that
         ' PlanAreaComplexShape always receives anticlockwise order. A new polygon is built, so the
         ' caller's polygon is left as it was.
@@ -1642,7 +1642,7 @@ Partial Module modZonePerimeter
     ''' Ear clipping: repeatedly finds an ear, adds its triangle and drops the ear vertex, so the
     ''' polygon passed in is consumed. It expects the anticlockwise order that Area2DPoly supplies.
     ''' </summary>
-    Private Function PlanAreaComplexShape(my2DPoly As clsFlatParrot) As Single
+    Private Function PlanAreaComplexShape(my2DPoly As clsFlatPolygon) As Single
         'given a 2D Polygon, calculate its area
         Dim EarFound As Boolean
         Dim EarNum As Long
@@ -2014,16 +2014,16 @@ Partial Module modZonePerimeter
     ''' axis in the XY plane, so vertex 0 maps to (0,0). The distance checks only send debug
     ''' messages, and the coordinates are kept either way.
     ''' </summary>
-    Private Function TwoDPolyFromVH(myVH As clsZPVertexHolder) As clsFlatParrot
+    Private Function TwoDPolyFromVH(myVH As clsZPVertexHolder) As clsFlatPolygon
         'convert the geometry of a V-H that is (at least approx CoPlanar) to two dimensions
         Dim UpperLimit As Long
         Dim myTempArr() As Single
         Dim UnitVector() As Single
-        Dim myFlatParrot As clsFlatParrot
+        Dim myFlatPolygon As clsFlatPolygon
         Dim myVerts As Long
 
         UpperLimit = myVH.NumVerts - 1
-        myFlatParrot = New clsFlatParrot
+        myFlatPolygon = New clsFlatPolygon
 
         'get angles
         myTempArr = JustAngles(myVH)
@@ -2034,8 +2034,8 @@ Partial Module modZonePerimeter
         If UnitVector(2) = 1 OrElse UnitVector(2) = -1 Then
             'the surface is already flat and does not need to be lowered
             For myVerts = 0 To UpperLimit
-                myFlatParrot.X(myVerts) = myVH.Coord(myVerts, 0)
-                myFlatParrot.Y(myVerts) = myVH.Coord(myVerts, 1)
+                myFlatPolygon.X(myVerts) = myVH.Coord(myVerts, 0)
+                myFlatPolygon.Y(myVerts) = myVH.Coord(myVerts, 1)
             Next myVerts
 
         Else
@@ -2077,7 +2077,7 @@ Partial Module modZonePerimeter
             Dim UnitRotQATU0Rev() As Single = {aKoeff, -iKoeff, -jKoeff, -kKoeff}
 
             'key new point for reflection
-            myFlatParrot.AddCoord(0, 0)
+            myFlatPolygon.AddCoord(0, 0)
 
             Dim myQATU0 As Single()
             Dim myQATUNext As Single()
@@ -2110,7 +2110,7 @@ Partial Module modZonePerimeter
                     End If
                 End If
                 'save X and Y, ignoring Z since it should be pinned at zero by the maths
-                myFlatParrot.AddCoord(myQATUNext(1), myQATUNext(2))
+                myFlatPolygon.AddCoord(myQATUNext(1), myQATUNext(2))
                 'check that this has actually done a conversion
                 Dim mySepSafeVH As Single
                 ' Rotation keeps distances, so each flat edge, and each distance to vertex 0,
@@ -2118,7 +2118,7 @@ Partial Module modZonePerimeter
                 mySepSafeVH = mySafeVH.Separation(myVerts, myVerts - 1)
                 If mySepSafeVH < 0 Then mySepSafeVH = -mySepSafeVH
                 Dim mySepFP As Single
-                mySepFP = myFlatParrot.Separation(myVerts, myVerts - 1)
+                mySepFP = myFlatPolygon.Separation(myVerts, myVerts - 1)
                 If mySepFP < 0 Then mySepFP = -mySepSafeVH
                 If Not IsWithin(0.01, mySepSafeVH, mySepFP) Then
                     'the vertices should be the same distance apart...
@@ -2127,7 +2127,7 @@ Partial Module modZonePerimeter
                 'check that the geometry matches the root vertex
                 mySepSafeVH = mySafeVH.Separation(myVerts, 0)
                 If mySepSafeVH < 0 Then mySepSafeVH = -mySepSafeVH
-                mySepFP = myFlatParrot.Separation(myVerts, 0)
+                mySepFP = myFlatPolygon.Separation(myVerts, 0)
                 If mySepFP < 0 Then mySepFP = -mySepSafeVH
                 If Not IsWithin(0.01, mySepSafeVH, mySepFP) Then
                     'the vertices should be the same distance apart...
@@ -2137,7 +2137,7 @@ Partial Module modZonePerimeter
 
         End If
 
-        Return myFlatParrot
+        Return myFlatPolygon
     End Function
 
 #End Region
@@ -2167,7 +2167,7 @@ Partial Module modZonePerimeter
         'make sure that the vertex holder has its own 2D surface
         If myVH.TwoDPoly.NumVerts < 1 Then
             'the vh yet has not had its own 2D surface handled
-            Dim FPTemp As clsFlatParrot
+            Dim FPTemp As clsFlatPolygon
             FPTemp = TwoDPolyFromVH(myVH)
 
             myVH.TwoDPoly = FPTemp
@@ -2339,7 +2339,7 @@ Partial Module modZonePerimeter
 
     End Function
 
-    Private Function IsPolygonEar(my2DPoly As clsFlatParrot, myVertNo As Long, allowContact As Boolean) As Boolean
+    Private Function IsPolygonEar(my2DPoly As clsFlatPolygon, myVertNo As Long, allowContact As Boolean) As Boolean
         Dim VPrev() As Single
         Dim VEar() As Single
         Dim VNext() As Single
