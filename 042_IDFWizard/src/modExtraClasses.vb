@@ -9,7 +9,7 @@ Module modExtraClasses
     'These classes are those which are exclusively used by one other class,
     'and which could as easily be used inside that other class.
 
-    Public Class SmallRepairKit
+    Public Class SimpleTwistCuts
         Private myRepIndex As New List(Of Long)
         Private myRepDist As New List(Of Single)
 
@@ -33,7 +33,7 @@ Module modExtraClasses
 
     End Class
 
-    Public Class BigRepairKit
+    Public Class BigTwistCuts
         Private myRepIndex As New List(Of Long)
         Private myRepDist As New List(Of Single) 'Theis VH's distance from target
         Private mySevIndex As New List(Of Long)

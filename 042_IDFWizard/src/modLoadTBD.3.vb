@@ -83,8 +83,8 @@ Partial Module modLoadTBD
     Public Sub TI_UntangleSurfaces(PM As clsProjectManager)
 
         Dim srf As clsIDFSurface
-        Dim Kit As modExtraClasses.SmallRepairKit
-        Dim KitX As modExtraClasses.BigRepairKit
+        Dim Kit As modExtraClasses.SimpleTwistCuts
+        Dim KitX As modExtraClasses.BigTwistCuts
         Dim vrtx As Long
         Dim angles(1) As Single
         Dim neworientation As Single
@@ -145,7 +145,7 @@ Partial Module modLoadTBD
                             End If
                         End If
 
-                        Kit = New modExtraClasses.SmallRepairKit
+                        Kit = New modExtraClasses.SimpleTwistCuts
                         ' The second argument is the last vertex index.
                         Kit = modPlane.CutOffSimpleTwists(FlatPoly, srf.noVertices - 1)
                         If Not Kit Is Nothing Then
@@ -161,7 +161,7 @@ Partial Module modLoadTBD
                             UntangledOK = True
                         End If
 
-                        KitX = New modExtraClasses.BigRepairKit
+                        KitX = New modExtraClasses.BigTwistCuts
 
                         KitX = modPlane.CutOffBigTwists(PM, FlatPoly, srf.noVertices - 1)
                         If Not KitX Is Nothing Then

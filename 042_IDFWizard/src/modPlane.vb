@@ -385,7 +385,7 @@ hourGlass1:
             End If
         End If
 
-        Dim CutsAndHacks As New SmallRepairKit
+        Dim CutsAndHacks As New SimpleTwistCuts
         ' get the number of changes to the points, and the relevant vertex
         CutsAndHacks = CutOffSimpleTwists(my2DPoly, OldVn)
 
@@ -647,7 +647,7 @@ hourGlass1:
     ''' RepIndex 1 and RepDist ≈0.707 (from (1,1) to the crossing). Returns Nothing when no cut was
     ''' made.
     ''' </summary>
-    Function CutOffSimpleTwists(ByRef my2DPoly As FlatPolygon, ByVal Limit As Long) As SmallRepairKit
+    Function CutOffSimpleTwists(ByRef my2DPoly As FlatPolygon, ByVal Limit As Long) As SimpleTwistCuts
         Dim point2(0 To 1) As Single
         Dim point3(0 To 1) As Single
         Dim point4(0 To 1) As Single
@@ -661,7 +661,7 @@ hourGlass1:
         Dim v4 As Long
         Dim CrossX As Single
         Dim CrossY As Single
-        Dim CutsAndHacks As SmallRepairKit
+        Dim CutsAndHacks As SimpleTwistCuts
         Dim lazyBugger As Long
         lazyBugger = 0
         Dim distXY As Single
@@ -703,7 +703,7 @@ hourGlass1:
             If LinesCross(point2, point3, point4, point1, CrossX, CrossY) Then
                 lazyBugger = lazyBugger + 1
 
-                If CutsAndHacks Is Nothing Then CutsAndHacks = New SmallRepairKit
+                If CutsAndHacks Is Nothing Then CutsAndHacks = New SimpleTwistCuts
                 distXY = (CrossX - point2(0)) * (CrossX - point2(0))
                 distXY = distXY + (CrossY - point2(1)) * (CrossY - point2(1))
                 distXY = CSng(Math.Sqrt(distXY))
@@ -726,7 +726,7 @@ hourGlass1:
     ''' CornerPrep (which calls back here), and replaces my2DPoly with the larger. Only one crossing
     ''' is handled per call, and Nothing means none was found.
     ''' </summary>
-    Function CutOffBigTwists(ByVal PM As clsProjectManager, ByRef my2DPoly As FlatPolygon, ByVal VLimit As Long) As BigRepairKit
+    Function CutOffBigTwists(ByVal PM As clsProjectManager, ByRef my2DPoly As FlatPolygon, ByVal VLimit As Long) As BigTwistCuts
         Dim A As Long
         Dim BStart As Long
         Dim BEnd As Long
@@ -746,7 +746,7 @@ hourGlass1:
         Dim CutArea As Single
         Dim GoodArea As Single
 
-        Dim CutsAndHacks As BigRepairKit
+        Dim CutsAndHacks As BigTwistCuts
         Dim lazyXaxe As Long
         Dim distXY As Single
         lazyXaxe = 0
@@ -772,7 +772,7 @@ hourGlass1:
                 End If
                 If LinesCross(APreStart, AStart, BPoint1, BPoint2, CrossX, CrossY) Then
                     lazyXaxe = lazyXaxe + 1
-                    If CutsAndHacks Is Nothing Then CutsAndHacks = New BigRepairKit
+                    If CutsAndHacks Is Nothing Then CutsAndHacks = New BigTwistCuts
 
                     myGoodPoly = New FlatPolygon
                     myCutOffs = New FlatPolygon
@@ -901,13 +901,13 @@ hourGlass1:
         my2DPoly.Iron(0.0001)
         my2DPoly.PurgeRedundant(0.0001)
 
-        Dim CutsAndHacks As New SmallRepairKit
+        Dim CutsAndHacks As New SimpleTwistCuts
         CutsAndHacks = CutOffSimpleTwists(my2DPoly, my2DPoly.NumVerts - 1)
         If Not CutsAndHacks Is Nothing Then
             DBGMSG(PM, "Small twist within a big twist")
             my2DPoly.PurgeRedundant(0.0001)
         End If
-        Dim BigCutsAndHacks As New BigRepairKit
+        Dim BigCutsAndHacks As New BigTwistCuts
         BigCutsAndHacks = CutOffBigTwists(PM, my2DPoly, my2DPoly.NumVerts - 1)
         If Not BigCutsAndHacks Is Nothing Then
             DBGMSG(PM, "Big twist within a big twist")
