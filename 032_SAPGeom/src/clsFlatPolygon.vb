@@ -189,7 +189,7 @@ End Class
 ''' (RepIndex), how far along its edge (RepDist), and how many vertices after it went (SevIndex + 1).
 ''' KitSize is the last index, -1 when empty.
 ''' </summary>
-Public Class clsBigRepairKit
+Public Class clsBigTwistCuts
     Private myRepIndex As New List(Of Long)
     Private myRepDist As New List(Of Single)
     Private mySevIndex As New List(Of Long)

@@ -582,7 +582,7 @@ End Class
 ''' Two parallel arrays, index and distance, that always have the same length because both setters
 ''' resize both arrays together.
 ''' </summary>
-Public Class SmallRepairKit
+Public Class SimpleTwistCuts
     Private myRepIndex() As Long
     Private myRepDist() As Single
     Default Public Property RepIndex(Index As Long) As Long

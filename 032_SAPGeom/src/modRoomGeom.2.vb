@@ -47,10 +47,10 @@ Partial Module modRoomGeom
     ''' logged in the kit (the dropped index and the distance from vertex i-3 to the crossing).
     ''' Returns Nothing when nothing was cut.
     ''' </summary>
-    Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatPolygon, ByVal Limit As Long) As SmallRepairKit
+    Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatPolygon, ByVal Limit As Long) As SimpleTwistCuts
         Dim UpperLimit As Long = Limit
         Dim iVert As Long = 1
-        Dim myRepKit As SmallRepairKit = Nothing
+        Dim myRepKit As SimpleTwistCuts = Nothing
         Dim myNumFound As Long = 0
         Dim X12 As Single, Y12 As Single
         Do While iVert <= UpperLimit + 2
@@ -70,7 +70,7 @@ Partial Module modRoomGeom
             Dim P1() As Single = my2DPoly.GetPoint(iPrev)
             If LinesCross(P1, my2DPoly.GetPoint(iDPrev), my2DPoly.GetPoint(iCurr), my2DPoly.GetPoint(dCurr), X12, Y12) Then
                 myNumFound += 1
-                If myRepKit Is Nothing Then myRepKit = New SmallRepairKit
+                If myRepKit Is Nothing Then myRepKit = New SimpleTwistCuts
                 myRepKit(myNumFound - 1) = iCurr
                 myRepKit.RepDist(myNumFound - 1) = Hypot(X12 - P1(0), Y12 - P1(1))
                 my2DPoly(iDPrev) = X12
@@ -89,7 +89,7 @@ Partial Module modRoomGeom
     ''' splits the outline there into two loops that both start at the crossing, tidies each with
     ''' CornerPrep and keeps the larger in my2DPoly. One crossing per call; Nothing when none.
     ''' </summary>
-    Function CutOffBigTwists(ByRef my2DPoly As clsFlatPolygon, ByVal VLimit As Long) As clsBigRepairKit
+    Function CutOffBigTwists(ByRef my2DPoly As clsFlatPolygon, ByVal VLimit As Long) As clsBigTwistCuts
         Dim CrossX As Single, CrossY As Single
         For A As Long = 0 To VLimit - 2
             Dim BStart As Long = A - 1
@@ -115,7 +115,7 @@ Partial Module modRoomGeom
                     CornerPrep(myCutOffs)
                     If myCutOffs.NumVerts >= 3 Then CutArea = Area2DPoly(myCutOffs)
                     If GoodArea = -10 AndAlso CutArea = -10 Then ErrorAndExit("Failed to interpret room geometry.")
-                    Dim CutsAndHacks As New clsBigRepairKit
+                    Dim CutsAndHacks As New clsBigTwistCuts
                     my2DPoly = New clsFlatPolygon
                     If GoodArea > CutArea Then
                         CutsAndHacks.Add(BEnd + 1, Scrap2, Hypot(CrossX - BPoint1(0), CrossY - BPoint1(1)))
