@@ -5,7 +5,7 @@ Partial Module modZonePerimeter
     ''' splits the outline there into two loops that both start at the crossing, tidies each with
     ''' CornerPrep and keeps the larger in my2DPoly. One crossing per call; Nothing when none.
     ''' </summary>
-    Private Function CutOffBigTwists(ByRef my2DPoly As clsFlatPolygon, VLimit As Long) As clsBigRepairKit
+    Private Function CutOffBigTwists(ByRef my2DPoly As clsFlatPolygon, VLimit As Long) As clsBigTwistCuts
         Dim CrossX As Single, CrossY As Single
         For A As Long = 0 To VLimit - 2
             Dim BStart As Long = A - 1
@@ -31,7 +31,7 @@ Partial Module modZonePerimeter
                     If myGoodPoly.NumVerts >= 3 Then GoodArea = Area2DPoly(myGoodPoly) Else DBGMSG("Forfeit")
                     CornerPrep(myCutOffs)
                     If myCutOffs.NumVerts >= 3 Then CutArea = Area2DPoly(myCutOffs) Else DBGMSG("Forfeit")
-                    Dim CutsAndHacks As New clsBigRepairKit
+                    Dim CutsAndHacks As New clsBigTwistCuts
                     my2DPoly = New clsFlatPolygon
                     If GoodArea > CutArea Then
                         CutsAndHacks(0) = BEnd + 1

@@ -1209,7 +1209,7 @@ Partial Module modZonePerimeter
     ''' its predecessor. KitSize is the last index, -1 when empty, so the entry count is KitSize +
     ''' 1.
     ''' </summary>
-    Private Class SmallRepairKit
+    Private Class SimpleTwistCuts
         'private class to apply small repair kit to allow for simple twists to be cut out
         Private myRepIndex() As Long
         Private myRepDist() As Single
@@ -1253,7 +1253,7 @@ Partial Module modZonePerimeter
     ''' SevIndex is kept per entry; DisentangleVH drops SevIndex + 1 vertices after RepIndex for
     ''' each entry.
     ''' </summary>
-    Private Class clsBigRepairKit
+    Private Class clsBigTwistCuts
         'private class to apply big repair kit to allow for complex twists to be cut out
         Private myRepIndex() As Long
         Private myRepDist() As Single
@@ -1321,13 +1321,13 @@ Partial Module modZonePerimeter
     Private Sub CornerPrep(ByRef my2DPoly As clsFlatPolygon)
         'tidy a 2D polygon by removing redundant coordinates and any twists nested within it
         my2DPoly.PurgeRedundant(0.001)
-        Dim myRepKit As SmallRepairKit = New SmallRepairKit
+        Dim myRepKit As SimpleTwistCuts = New SimpleTwistCuts
         myRepKit = CutOffSimpleTwists(my2DPoly, my2DPoly.NumVerts - 1)
         If Not myRepKit Is Nothing Then
             DBGMSG("Small twist within a big twist")
             my2DPoly.PurgeRedundant(0.001)
         End If
-        Dim myBigRepKit As clsBigRepairKit = New clsBigRepairKit
+        Dim myBigRepKit As clsBigTwistCuts = New clsBigTwistCuts
         myBigRepKit = CutOffBigTwists(my2DPoly, my2DPoly.NumVerts - 1)
         If Not myBigRepKit Is Nothing Then
             DBGMSG("Big twist within a big twist")
@@ -1340,7 +1340,7 @@ Partial Module modZonePerimeter
     ''' segment (i-3, i-2) crosses segment (i-1, i), vertex i-2 is moved onto the crossing and
     ''' vertex i-1 is dropped, which turns the small loop into a straight path.
     ''' </summary>
-    Private Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatPolygon, Limit As Long) As SmallRepairKit
+    Private Function CutOffSimpleTwists(ByRef my2DPoly As clsFlatPolygon, Limit As Long) As SimpleTwistCuts
         'try to find and remove simple twists... i.e. those that have a simple mistraversal of the surface
         Dim OuterLoopVPrev() As Single
         Dim OuterLoopVCurr() As Single
@@ -1359,7 +1359,7 @@ Partial Module modZonePerimeter
         Dim dCurrVert As Long
         Dim X12 As Single
         Dim Y12 As Single
-        Dim myRepKit As SmallRepairKit = Nothing
+        Dim myRepKit As SimpleTwistCuts = Nothing
         Dim myNumFound As Long = 0
         Dim myTempNum As Single = 0
 
@@ -1401,7 +1401,7 @@ Partial Module modZonePerimeter
             If LinesCross(OuterLoopVPrev, OuterLoopVCurr, InnerLoopVPrev, InnerLoopVCurr, X12, Y12) Then
                 myNumFound += 1
                 'a simple twist has been located!
-                If myRepKit Is Nothing Then myRepKit = New SmallRepairKit
+                If myRepKit Is Nothing Then myRepKit = New SimpleTwistCuts
 
                 'extract magnitude between point 1 and the new crossing point
                 myTempNum = (X12 - OuterLoopVPrev(0)) * (X12 - OuterLoopVPrev(0))
@@ -2152,8 +2152,8 @@ Partial Module modZonePerimeter
     Private Function DisentangleVH(ByRef myVH As clsZPVertexHolder, jumpOut As Boolean) As Boolean
         'if jumpOut is true then give up if you cannot analyse the polygon
         Dim lng_AnyRetract As Boolean
-        Dim myRepKit As SmallRepairKit
-        Dim myBigRepKit As clsBigRepairKit
+        Dim myRepKit As SimpleTwistCuts
+        Dim myBigRepKit As clsBigTwistCuts
         Dim UpperLimit As Integer
         Dim RunTot As Single
         Dim VPrevX() As Single
@@ -2197,7 +2197,7 @@ Partial Module modZonePerimeter
 
             'remove simple twists
             'run the two loop sequence until no extra projections have been extinguished by the retraction process
-            myRepKit = New SmallRepairKit
+            myRepKit = New SimpleTwistCuts
             myRepKit = CutOffSimpleTwists(myVH.TwoDPoly, UpperLimit)
             If Not myRepKit Is Nothing Then
                 'at least one simple twist has been cut and a repair kit was issued
@@ -2223,7 +2223,7 @@ Partial Module modZonePerimeter
             Else
                 'remove big twists
                 'run the two loop sequence until no extra projections have been extinguished by the retraction process
-                myBigRepKit = New clsBigRepairKit
+                myBigRepKit = New clsBigTwistCuts
                 ' Big twists are only sought in a pass that found no simple twist.
                 myBigRepKit = CutOffBigTwists(myVH.TwoDPoly, UpperLimit)
                 'cut off the big twist projection if present
