@@ -662,8 +662,8 @@ hourGlass1:
         Dim CrossX As Single
         Dim CrossY As Single
         Dim CutsAndHacks As SimpleTwistCuts
-        Dim lazyBugger As Long
-        lazyBugger = 0
+        Dim NumFound As Long
+        NumFound = 0
         Dim distXY As Single
         distXY = 0
 
@@ -701,7 +701,7 @@ hourGlass1:
                 End If
             End If
             If LinesCross(point2, point3, point4, point1, CrossX, CrossY) Then
-                lazyBugger = lazyBugger + 1
+                NumFound = NumFound + 1
 
                 If CutsAndHacks Is Nothing Then CutsAndHacks = New SimpleTwistCuts
                 distXY = (CrossX - point2(0)) * (CrossX - point2(0))
@@ -747,9 +747,9 @@ hourGlass1:
         Dim GoodArea As Single
 
         Dim CutsAndHacks As BigTwistCuts
-        Dim lazyXaxe As Long
+        Dim NumFound As Long
         Dim distXY As Single
-        lazyXaxe = 0
+        NumFound = 0
 
         For A = 0 To VLimit - 2
             BStart = A - 1
@@ -771,7 +771,7 @@ hourGlass1:
                     End If
                 End If
                 If LinesCross(APreStart, AStart, BPoint1, BPoint2, CrossX, CrossY) Then
-                    lazyXaxe = lazyXaxe + 1
+                    NumFound = NumFound + 1
                     If CutsAndHacks Is Nothing Then CutsAndHacks = New BigTwistCuts
 
                     myGoodPoly = New FlatPolygon
@@ -1281,13 +1281,13 @@ hourGlass1:
                         If MyE <> MyRoof Then
                             If MyE <> 2 Or allowContact Then
                                 allClear = True
-                                GoTo chunderTheBlunder
+                                GoTo ClearChecked
                             End If
                         End If
                         If TheirE <> TheirRoof Then
                             If TheirE <> 2 Or allowContact Then
                                 allClear = True
-                                GoTo chunderTheBlunder
+                                GoTo ClearChecked
                             End If
                         End If
                         If FloorE <> MyFloor Then
@@ -1295,7 +1295,7 @@ hourGlass1:
                                 allClear = True
                             End If
                         End If
-chunderTheBlunder:
+ClearChecked:
                         If Not allClear Then
                             IsPolygonEar = False
                             Exit Function
