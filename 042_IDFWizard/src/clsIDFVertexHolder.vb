@@ -292,11 +292,11 @@ Public Class clsIDFVertexHolder
         Dim ia As Long
         Dim ib As Long
         Dim TriArea As Single
-        Dim AreaTipper As Single
+        Dim LargestArea As Single
 
         n = NumVerts - 1
         TipLargestTriangle = -10
-        AreaTipper = -9999999.0!
+        LargestArea = -9999999.0!
 
         For i = 0 To n
             ia = i - 1
@@ -304,8 +304,8 @@ Public Class clsIDFVertexHolder
             ib = i + 1
             If ib > n Then ib = 0
             TriArea = AreaVertexTriangle(ia, i, ib)
-            If TriArea > AreaTipper Then
-                AreaTipper = TriArea
+            If TriArea > LargestArea Then
+                LargestArea = TriArea
                 TipLargestTriangle = i
             End If
         Next
@@ -343,7 +343,7 @@ Public Class clsIDFVertexHolder
         Dim z1 As Single
         Dim l12 As Single
         Dim Index2 As Long
-        Dim Splat As Boolean
+        Dim Stuck As Boolean
 
         If Forwards Then
             Index2 = Index + 1
@@ -361,14 +361,14 @@ Public Class clsIDFVertexHolder
         y12 = y12 * (Distance / l12)
         z12 = z12 * (Distance / l12)
 
-        Splat = True
+        Stuck = True
 
         x1 = myVert(0, Index)
         y1 = myVert(1, Index)
         z1 = myVert(2, Index)
 
-        Do While Splat
-            Splat = False
+        Do While Stuck
+            Stuck = False
             myVert(0, Index) = myVert(0, Index) + x12
             myVert(1, Index) = myVert(1, Index) + y12
             myVert(2, Index) = myVert(2, Index) + z12
@@ -379,7 +379,7 @@ Public Class clsIDFVertexHolder
                myVert(1, Index) = y1 AndAlso
                myVert(2, Index) = z1 Then
                 DBGMSG(PM, "Stronger retraction needed")
-                Splat = True
+                Stuck = True
                 x12 = (x12 * 1.5)
                 y12 = y12 * 1.5
                 z12 = z12 * 1.5
