@@ -2488,18 +2488,18 @@ Module modTBD
         myMat.externalLightReflectance = externalLightRefl
 
         'Gas layer
-        Dim myOctopusCrystals As TBD.material
+        Dim myGasLayer As TBD.material
 
-        myOctopusCrystals = newConstr.AddMaterial
+        myGasLayer = newConstr.AddMaterial
 
         'Air, 12.7mm
-        myOctopusCrystals.name = FmtStr("LBL_Air12p7mm")
-        myOctopusCrystals.type = 4
-        myOctopusCrystals.width = 0.0127
+        myGasLayer.name = FmtStr("LBL_Air12p7mm")
+        myGasLayer.type = 4
+        myGasLayer.width = 0.0127
 
-        myOctopusCrystals.vapourDiffusionFactor = 1 'Gas
+        myGasLayer.vapourDiffusionFactor = 1 'Gas
         ' For this 12.7 mm air gap, GetConvCoeff works out to about 1.97 W/m²K.
-        myOctopusCrystals.convectionCoefficient = GetConvCoeff("Air", 12.7)
+        myGasLayer.convectionCoefficient = GetConvCoeff("Air", 12.7)
 
         'Second pane
         Dim myMat2 As TBD.material
