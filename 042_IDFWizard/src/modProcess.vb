@@ -1086,7 +1086,7 @@ PC100:  ErrorOhHeck(PM, "0132")
         '3rd is the ordinal days (last Monday in May)
         Dim mystring() As String
         Dim mymonthstart As Long
-        Dim carrier As Long
+        Dim weekdayCount As Long
 
         Dim myTwoPart As Boolean
         Dim mySlashDate As Boolean
@@ -1186,15 +1186,15 @@ PC100:  ErrorOhHeck(PM, "0132")
                     Else                                                                    '2nd Monday (number two included).
                         ' Steps forward one day at a time from mymonthstart, counting matching
                         ' weekdays until the requested ordinal is reached.
-                        carrier = 0
+                        weekdayCount = 0
                         Do
                             If mymonthstart Mod 7 = 0 AndAlso mylsd.StartWeekDay = 7 Then
-                                carrier += 1
-                                If carrier = mylsd.StartOrdinal Then Exit Do
+                                weekdayCount += 1
+                                If weekdayCount = mylsd.StartOrdinal Then Exit Do
                             End If
                             If mymonthstart Mod 7 = mylsd.StartWeekDay Then
-                                carrier += 1
-                                If carrier = mylsd.StartOrdinal Then Exit Do
+                                weekdayCount += 1
+                                If weekdayCount = mylsd.StartOrdinal Then Exit Do
                             End If
                             mymonthstart += 1
                         Loop
@@ -1288,16 +1288,16 @@ PC100:  ErrorOhHeck(PM, "0132")
 
             'Obtaining a reverse polygon will return the polygon oriented in the dirction of face normal 
             'and recalculate the inclination to standard
-            Dim stui As Boolean = False
+            Dim mustReverse As Boolean = False
             ' Type 2 surfaces at inclination 0 and type 3 surfaces at 180 have their vertex order
             ' reversed. Their inclination becomes 180 or 0 respectively.
             If myS.SurfaceType = 2 AndAlso myS.Inclination = 0 Then
-                stui = True
+                mustReverse = True
             ElseIf myS.SurfaceType = 3 AndAlso myS.Inclination = 180 Then
-                stui = True
+                mustReverse = True
             End If
 
-            If stui Then
+            If mustReverse Then
                 DBGMSG(PM, "Had to reverse a surface")
                 myS.Inclination = 180 - myS.Inclination
                 ReverseVertices(myS.VH)
