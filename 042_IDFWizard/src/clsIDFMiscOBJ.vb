@@ -295,18 +295,18 @@ Public Class clsIDFConstruction
     ''' </summary>
     Public Function ThicknessM(PM As clsProjectManager) As Single
         If IsIRT OrElse IsSimpleGlazing Then Return 0.0F
-        Dim myth As Single = 0.0F
+        Dim totalThick As Single = 0.0F
         Dim mymat As clsIDFMaterial
         For idx As Integer = 0 To Me.myMaterialIndex.Count - 1
             Dim MInd As Long = Me.myMaterialIndex(idx)
             If IsGlass Then
-                myth += If(idx Mod 2 = 0, PM.IDF.Panes(MInd).Thickness, PM.IDF.WindowGases(MInd).Thickness)
+                totalThick += If(idx Mod 2 = 0, PM.IDF.Panes(MInd).Thickness, PM.IDF.WindowGases(MInd).Thickness)
                 Continue For
             End If
             mymat = PM.IDF.Materials(MInd)
-            If Not mymat.IsIRT Then myth += mymat.Thickness
+            If Not mymat.IsIRT Then totalThick += mymat.Thickness
         Next idx
-        Return myth
+        Return totalThick
 
     End Function
 End Class
