@@ -712,7 +712,7 @@ Partial Public Class clsSGVertexHolder
         Dim a1, a2 As Single
         a1 = h1 + h2
         a2 = w1 + w2
-        Dim pentacle As clsSGVertexHolder = Nothing
+        Dim peeledLoop As clsSGVertexHolder = Nothing
         If a1 > a2 Then
             'The bisecting line is vertical
             'Swap the indexes
@@ -723,23 +723,23 @@ Partial Public Class clsSGVertexHolder
             If w1 > h1 Then DBGVITAL("Algorithm fail")
             If w2 > h2 Then DBGVITAL("Algorithm fail")
             ' Each pass snaps and cleans the piece, then peels one self-touching loop off into
-            ' pentacle. The rest is recorded as a hole when its flat area exceeds 1. A peeled loop
+            ' peeledLoop. The rest is recorded as a hole when its flat area exceeds 1. A peeled loop
             ' becomes the piece for the next pass, and any piece left with fewer than 3 vertices
             ' is discarded.
             Do 'Perform the split
-                If pentacle IsNot Nothing Then
-                    subVH1 = pentacle
-                    pentacle = Nothing
+                If peeledLoop IsNot Nothing Then
+                    subVH1 = peeledLoop
+                    peeledLoop = Nothing
                 End If
                 subVH1.Magnetise(MagPow)
                 subVH1.PurgeRedundant(False, 0.01, 0.01)
                 If subVH1.NumVerts < 3 Then Exit Do
-                subVH1.SplitVHJoint(pentacle)
+                subVH1.SplitVHJoint(peeledLoop)
                 DisentangleVH(subVH1, True)
                 subVH1.Magnetise(MagPow)
                 subVH1.PurgeRedundant(False, 0.01, 0.01)
                 If subVH1.NumVerts < 3 Then
-                    If pentacle Is Nothing Then
+                    If peeledLoop Is Nothing Then
                         Exit Do 'Finished
                     Else
                         Continue Do
@@ -749,26 +749,26 @@ Partial Public Class clsSGVertexHolder
                     DBGIMPORTANT("Detected and recorded a hole in a surface.")
                     mySurf.AddHoleLast(subVH1)
                 End If
-                If pentacle Is Nothing Then Exit Do 'Finished
+                If peeledLoop Is Nothing Then Exit Do 'Finished
             Loop
         Else
             'The bisecting line is horizontal or straightener
             If h1 > w1 Then DBGVITAL("Algorithm fail")
             If h2 > w2 Then DBGVITAL("Algorithm fail")
             Do 'Perform the split
-                If pentacle IsNot Nothing Then
-                    subVH2 = pentacle
-                    pentacle = Nothing
+                If peeledLoop IsNot Nothing Then
+                    subVH2 = peeledLoop
+                    peeledLoop = Nothing
                 End If
                 subVH2.Magnetise(MagPow)
                 subVH2.PurgeRedundant(False, 0.01, 0.01)
                 If subVH2.NumVerts < 3 Then Exit Do
-                subVH2.SplitVHJoint(pentacle)
+                subVH2.SplitVHJoint(peeledLoop)
                 DisentangleVH(subVH2, True)
                 subVH2.Magnetise(MagPow)
                 subVH2.PurgeRedundant(False, 0.01, 0.01)
                 If subVH2.NumVerts < 3 Then
-                    If pentacle Is Nothing Then
+                    If peeledLoop Is Nothing Then
                         Exit Do 'Finished
                     Else
                         Continue Do
@@ -778,7 +778,7 @@ Partial Public Class clsSGVertexHolder
                     DBGIMPORTANT("Detected and recorded a hole in a surface.")
                     mySurf.AddHoleLast(subVH2)
                 End If
-                If pentacle Is Nothing Then Exit Do 'Finished
+                If peeledLoop Is Nothing Then Exit Do 'Finished
             Loop
         End If
         ' Counts the vertices strictly between SVert2 and SVert3, walking backwards with
