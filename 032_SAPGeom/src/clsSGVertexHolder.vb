@@ -848,12 +848,12 @@ Partial Public Class clsSGVertexHolder
     ''' them to one value.
     ''' </summary>
     Public Function HasColocation() As Boolean
-        Dim herebar As Long = NumVerts
+        Dim vertCount As Long = NumVerts
         Dim j As Long = 0
         Dim k As Long = 0
-        While j < herebar
+        While j < vertCount
             k = j + 1
-            While k < herebar
+            While k < vertCount
                 If myVert(0, j) = myVert(0, k) AndAlso myVert(1, j) = myVert(1, k) AndAlso myVert(2, j) = myVert(2, k) Then
                     Return True
                 End If
@@ -874,18 +874,18 @@ Partial Public Class clsSGVertexHolder
             otherVH = Nothing
             Exit Sub
         End If
-        Dim herebar As Long = NumVerts
+        Dim vertCount As Long = NumVerts
         Dim j As Long = 0
         Dim k As Long = 0
         Dim thisVH, thatVH As clsSGVertexHolder
-        While j < herebar
+        While j < vertCount
             k = j + 1
-            While k < herebar
+            While k < vertCount
                 If myVert(0, j) = myVert(0, k) AndAlso myVert(1, j) = myVert(1, k) AndAlso myVert(2, j) = myVert(2, k) Then
                     If GoodSplit(j, k) Then
                         thisVH = New clsSGVertexHolder
                         thatVH = New clsSGVertexHolder
-                        For idx = 0 To herebar - 1
+                        For idx = 0 To vertCount - 1
                             If idx >= j AndAlso idx <= k Then thisVH.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
                             If idx <= j OrElse idx >= k Then thatVH.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
                         Next
@@ -914,9 +914,9 @@ Partial Public Class clsSGVertexHolder
     ''' </summary>
     Public Function GoodSplit(Ind1 As Integer, Ind2 As Integer) As Boolean
         Dim vh1, vh2 As New clsSGVertexHolder
-        Dim herebar As Long = NumVerts
+        Dim vertCount As Long = NumVerts
         Dim idx As Long
-        For idx = 0 To herebar - 1
+        For idx = 0 To vertCount - 1
             If idx >= Ind1 AndAlso idx <= Ind2 Then vh1.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
             If idx <= Ind1 OrElse idx >= Ind2 Then vh2.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
         Next
