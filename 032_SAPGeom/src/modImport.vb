@@ -664,14 +664,14 @@ FoundZone:
 
             For Each guid As String In Dwelling.GUIDs
                 If ErrorState Then Exit Sub
-                Dim myScreznTBDzone As TBD.zone
-                myScreznTBDzone = Building.FindZone(guid)
+                Dim myTBDzone As TBD.zone
+                myTBDzone = Building.FindZone(guid)
                 curZone = New clsSurveyZone
                 ' myLivingGUIDs is searched by key.
                 If myLivingGUIDs.Contains(guid) Then
                     curZone.LivingArea = True
                 End If
-                ConductZoneSurvey(myScreznTBDzone, curZone, myIbexDwelling.Name)
+                ConductZoneSurvey(myTBDzone, curZone, myIbexDwelling.Name)
                 If ErrorState Then Exit Sub
                 ' A zone is added only after ConductZoneSurvey has run without setting ErrorState.
                 myIbexDwelling.Zones.Add(curZone)
