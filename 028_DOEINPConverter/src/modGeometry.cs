@@ -1519,7 +1519,7 @@ namespace DOE_INP_Converter
         public static void CalculateSurfaceCoordinates(clsProjectManager PM)
         {
             clsINPPolygon polyRef;
-            float myAzimuth, dozi;
+            float myAzimuth, rotAzimuth;
             float prevX = 0, prevY = 0;
 
             int numSurfaces = PM.INP.Surfaces.Count;
@@ -1552,7 +1552,7 @@ namespace DOE_INP_Converter
                     sRef.NumGeomPoints = numVertices;
 
                     //== x and y of first point are relative to parent space=
-                    dozi = myAzimuth;
+                    rotAzimuth = myAzimuth;
                     float myPtForX = spaceA.XCoord;
                     float myPtForY = spaceA.YCoord;
                     if (myTilt == 0 || myTilt == 90 && (!sRef.FileDefinedXY || polyRef.Vertices.Count == 4))
@@ -1573,7 +1573,7 @@ namespace DOE_INP_Converter
                         }
                         else
                         {
-                            dozi = sRef.Azimuth;
+                            rotAzimuth = sRef.Azimuth;
                             myPtForX += sRef.XCoord * modMisc.DegCos(spaceA.BaseAzimuth) + sRef.YCoord * modMisc.DegSin(spaceA.BaseAzimuth);
                             myPtForY += -sRef.XCoord * modMisc.DegSin(spaceA.BaseAzimuth) + sRef.YCoord * modMisc.DegCos(spaceA.BaseAzimuth);
                             prevX = -polyRef.Vertices[0].X;
@@ -1582,13 +1582,13 @@ namespace DOE_INP_Converter
                     }
                     else
                     {
-                        dozi = spaceA.BaseAzimuth;
+                        rotAzimuth = spaceA.BaseAzimuth;
                         prevX = sRef.XCoord;
                         prevY = sRef.YCoord;
                     }
 
-                    sRef.X.Add(myPtForX + prevX * modMisc.DegCos(dozi) + prevY * modMisc.DegSin(dozi));
-                    sRef.Y.Add(myPtForY - prevX * modMisc.DegSin(dozi) + prevY * modMisc.DegCos(dozi));
+                    sRef.X.Add(myPtForX + prevX * modMisc.DegCos(rotAzimuth) + prevY * modMisc.DegSin(rotAzimuth));
+                    sRef.Y.Add(myPtForY - prevX * modMisc.DegSin(rotAzimuth) + prevY * modMisc.DegCos(rotAzimuth));
                     // The first point sits at the bottom edge: TasAltitude is the mid-height, so
                     // half the height is subtracted.
                     sRef.Z.Add(sRef.TasAltitude - sRef.Height / 2);
@@ -1627,17 +1627,17 @@ namespace DOE_INP_Converter
                     myAzimuth = sRef.Azimuth + spaceA.BaseAzimuth;
                 }
 
-                dozi = spaceA.BaseAzimuth;
+                rotAzimuth = spaceA.BaseAzimuth;
                 // A rectangle is built from the bottom corner, going along the width and then up
                 // the height. Surfaces with zero width or height get no points.
                 if (sRef.Width > 0 && sRef.Height > 0)
                 {
                     sRef.NumGeomPoints = 4;
-                    sRef.X.Add(spaceA.XCoord + sRef.XCoord * modMisc.DegCos(dozi) + sRef.YCoord * modMisc.DegSin(dozi));
+                    sRef.X.Add(spaceA.XCoord + sRef.XCoord * modMisc.DegCos(rotAzimuth) + sRef.YCoord * modMisc.DegSin(rotAzimuth));
                     sRef.X.Add(sRef.X[0] - sRef.Width * modMisc.DegCos(myAzimuth));
                     sRef.X.Add(sRef.X[1] - sRef.Height * modMisc.DegCos(myTilt) * modMisc.DegSin(myAzimuth));
                     sRef.X.Add(sRef.X[2] + sRef.Width * modMisc.DegCos(myAzimuth));
-                    sRef.Y.Add(spaceA.YCoord - sRef.XCoord * modMisc.DegSin(dozi) + sRef.YCoord * modMisc.DegCos(dozi));
+                    sRef.Y.Add(spaceA.YCoord - sRef.XCoord * modMisc.DegSin(rotAzimuth) + sRef.YCoord * modMisc.DegCos(rotAzimuth));
                     sRef.Y.Add(sRef.Y[0] + sRef.Width * modMisc.DegSin(myAzimuth));
                     sRef.Y.Add(sRef.Y[1] - sRef.Height * modMisc.DegCos(myTilt) * modMisc.DegCos(myAzimuth));
                     sRef.Y.Add(sRef.Y[2] - sRef.Width * modMisc.DegSin(myAzimuth));
@@ -1655,7 +1655,7 @@ namespace DOE_INP_Converter
         /// </summary>
         public static void CalculateWindowCoordinates(clsProjectManager PM)
         {
-            float myAzimuth, dozi;
+            float myAzimuth, rotAzimuth;
             float link1X, link1Y, link2X, link2Y, link3X, link3Y, link4X, link4Y, link5X, link5Y, link6X, link7X, link8X, myZ;
 
             int numWin = PM.INP.Windows.Count;
@@ -1677,9 +1677,9 @@ namespace DOE_INP_Converter
                 if (sRef.Tilt == 0) myAzimuth += 180;
 
                 float tilt = sRef.Tilt;
-                dozi = spaceA.BaseAzimuth;
-                link1X = spaceA.XCoord + sRef.XCoord * modMisc.DegCos(dozi) + sRef.YCoord * modMisc.DegSin(dozi);
-                link2Y = spaceA.YCoord + sRef.YCoord * modMisc.DegCos(dozi) - sRef.XCoord * modMisc.DegSin(dozi);
+                rotAzimuth = spaceA.BaseAzimuth;
+                link1X = spaceA.XCoord + sRef.XCoord * modMisc.DegCos(rotAzimuth) + sRef.YCoord * modMisc.DegSin(rotAzimuth);
+                link2Y = spaceA.YCoord + sRef.YCoord * modMisc.DegCos(rotAzimuth) - sRef.XCoord * modMisc.DegSin(rotAzimuth);
                 link1Y = link1X - sRef.Width * modMisc.DegCos(myAzimuth);
                 link2X = link2Y + sRef.Width * modMisc.DegSin(myAzimuth);
 
