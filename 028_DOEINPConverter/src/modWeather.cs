@@ -58,8 +58,8 @@ namespace DOE_INP_Converter
             myIndex = 1;
             while (myFolder.childFolders(myIndex) != null)
             {
-                GALDAVIA.WeatherYear schmeather = FindWeatherYearFromName(myFolder.childFolders(myIndex), theName);
-                if (schmeather != null) { return schmeather; }
+                GALDAVIA.WeatherYear foundYear = FindWeatherYearFromName(myFolder.childFolders(myIndex), theName);
+                if (foundYear != null) { return foundYear; }
                 myIndex += 1;
             }
             return null;
