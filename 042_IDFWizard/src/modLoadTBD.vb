@@ -7,7 +7,7 @@ Imports TBD
 
 Partial Module modLoadTBD
 
-    Private SplitThickMaterialLayers As Boolean = True '*** Change to True once we figure out a fix to tt-sdk-1 issue 9 - in the meantime this flag needs setting September 2019
+    Private SplitThickMaterialLayers As Boolean = True
 
     Public Sub ExportTBDtoIDF(ByVal PM As clsProjectManager)
 
