@@ -99,7 +99,7 @@ Public Class clsSurveyStorey
     ''' Temporary holder used while storey names are renumbered; -1 means unset.
     ''' </summary>
     Private VerticalIndexField As Integer = -1
-    ' Vertical index: For safekeeping temporarily when renumbering storey names after #8014
+    ' Vertical index: For safekeeping temporarily when renumbering storey names
     Public Property VerticalIndex As Integer
         Get
             Return VerticalIndexField
