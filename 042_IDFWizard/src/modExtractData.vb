@@ -1219,7 +1219,7 @@ hell:
         Dim tmpString As String = ""
         ' One flag per DSchedNames slot: 0 weekdays, 1 to 5 Monday to Friday, 6 Saturday, 7
         ' Sunday, 8 holidays, 9 all days.
-        Dim AlliBob(9) As Boolean
+        Dim SlotFilled(9) As Boolean
         Dim Loop3Ended As Boolean = False
         Dim j As Long = 0
         Dim DaySchedName As String
@@ -1260,53 +1260,53 @@ hell:
                 Select Case LCase(StrSplit(CInt(j)))
                     Case "weekdays", "weekday", "wkdays", "wkday"
                         tmpSchedWkOth.DSchedNames(0) = DaySchedName
-                        AlliBob(0) = True
+                        SlotFilled(0) = True
                     Case "mondays", "monday", "mons", "mon"
                         tmpSchedWkOth.DSchedNames(1) = DaySchedName
-                        AlliBob(1) = True
+                        SlotFilled(1) = True
                         ' SplitWeekdays lives on PM.IDF and is never cleared here. One schedule
                         ' naming a single weekday sets it for the whole file.
                         PM.IDF.SplitWeekdays = True
                     Case "tuesdays", "tuesday", "tues", "tue"
                         tmpSchedWkOth.DSchedNames(2) = DaySchedName
-                        AlliBob(2) = True
+                        SlotFilled(2) = True
                         PM.IDF.SplitWeekdays = True
                     Case "wednesdays", "wednesday", "weds", "wed"
                         tmpSchedWkOth.DSchedNames(3) = DaySchedName
-                        AlliBob(3) = True
+                        SlotFilled(3) = True
                         PM.IDF.SplitWeekdays = True
                     Case "thursdays", "thursday", "thus", "thu"
                         tmpSchedWkOth.DSchedNames(4) = DaySchedName
-                        AlliBob(4) = True
+                        SlotFilled(4) = True
                         PM.IDF.SplitWeekdays = True
                     Case "fridays", "friday", "fris", "fri"
                         tmpSchedWkOth.DSchedNames(5) = DaySchedName
-                        AlliBob(5) = True
+                        SlotFilled(5) = True
                         PM.IDF.SplitWeekdays = True
                     Case "saturdays", "saturday", "sats", "sat"
                         tmpSchedWkOth.DSchedNames(6) = DaySchedName
-                        AlliBob(6) = True
+                        SlotFilled(6) = True
                     Case "sundays", "sunday", "suns", "sun"
                         tmpSchedWkOth.DSchedNames(7) = DaySchedName
-                        AlliBob(7) = True
+                        SlotFilled(7) = True
                     Case "holidays", "holiday", "hols", "hol"
                         tmpSchedWkOth.DSchedNames(8) = DaySchedName
-                        AlliBob(8) = True
+                        SlotFilled(8) = True
                     Case "weekends", "weekend", "wkends", "wkend"
                         tmpSchedWkOth.DSchedNames(6) = DaySchedName 'technically only allows one schedule for both weekend days, but not an issue for the module level
                         tmpSchedWkOth.DSchedNames(7) = DaySchedName
-                        AlliBob(6) = True
-                        AlliBob(7) = True
+                        SlotFilled(6) = True
+                        SlotFilled(7) = True
                     Case "alldays", "all"
                         tmpSchedWkOth.DSchedNames(9) = DaySchedName
-                        AlliBob(9) = True
+                        SlotFilled(9) = True
                     ' Fills only the slots 0 to 8 that are not yet flagged, so the result depends
                     ' on the pairs read before it. Slot 9 is never filled here.
                     Case "allotherdays", "allothdays", "otherdays", "othdays", "allother", "alloth"
                         For i2 As Short = 0 To 8
-                            If AlliBob(i2) = False Then
+                            If SlotFilled(i2) = False Then
                                 tmpSchedWkOth.DSchedNames(i2) = DaySchedName
-                                AlliBob(i2) = True
+                                SlotFilled(i2) = True
                             End If
                         Next
                 End Select
@@ -1316,14 +1316,14 @@ hell:
             If tmpSchedWkOth.DSchedNames(0) <> "" Then
                 For j = 1 To 5
                     tmpSchedWkOth.DSchedNames(j) = tmpSchedWkOth.DSchedNames(0)
-                    AlliBob(j) = True
+                    SlotFilled(j) = True
                 Next
             End If
             ' Likewise, a name in slot 9 overwrites slots 0 to 8 after every pair.
             If tmpSchedWkOth.DSchedNames(9) <> "" Then
                 For j = 0 To 8
                     tmpSchedWkOth.DSchedNames(j) = tmpSchedWkOth.DSchedNames(9)
-                    AlliBob(j) = True
+                    SlotFilled(j) = True
                 Next
             End If
             ' Steps past the schedule name to the next day-type field.
