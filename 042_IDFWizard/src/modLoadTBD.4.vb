@@ -301,7 +301,7 @@ Partial Module modLoadTBD
         Dim RadiantFraction As Single = -1
         Dim ProfileValue As Single
         Dim ProfileInterimValue As Single
-        Dim LaDiDa As TBD.InternalCondition
+        Dim ZoneIC As TBD.InternalCondition
         Dim ICMaxPeoplePerArea As Single = 0
         Dim DesLvlCalcMethodName As String
         Dim SensibleHeatFraction As Single
@@ -334,17 +334,17 @@ Partial Module modLoadTBD
         'If the zone has no internal gains, also send back an empty string.
         For iIndex = 0 To ICCodes.Count - 1
 
-            LaDiDa = TBDFileZone.GetIC(ICCodes(iIndex))
+            ZoneIC = TBDFileZone.GetIC(ICCodes(iIndex))
 
             ' ICMaxPeoplePerArea keeps the largest personGain over the zone's ICs.
             If myProfType = IDFGainEnum.Occupancy Then
-                ZoneGainValue = LaDiDa.GetInternalGain().personGain
+                ZoneGainValue = ZoneIC.GetInternalGain().personGain
                 If ZoneGainValue > ICMaxPeoplePerArea Then ICMaxPeoplePerArea = ZoneGainValue
             End If
 
             ' If any IC has a yearly or schedule profile, all ICs go to the file-schedule path.
             ' Value, hourly, function and no-profile types leave the compact path in use.
-            Select Case LaDiDa.GetInternalGain.GetProfile(MyProfile).type
+            Select Case ZoneIC.GetInternalGain.GetProfile(MyProfile).type
                 Case TBD.ProfileTypes.ticValueProfile
                 Case TBD.ProfileTypes.ticHourlyProfile
                 Case TBD.ProfileTypes.ticFunctionProfile
@@ -365,8 +365,8 @@ Partial Module modLoadTBD
             If myProfType = IDFGainEnum.Occupancy Then
                 For iIndex = 0 To ICCodes.Count - 1
 
-                    LaDiDa = TBDFileZone.GetIC(ICCodes(iIndex))
-                    Select Case LaDiDa.GetInternalGain.GetProfile(TBD.Profiles.ticOLG).type
+                    ZoneIC = TBDFileZone.GetIC(ICCodes(iIndex))
+                    Select Case ZoneIC.GetInternalGain.GetProfile(TBD.Profiles.ticOLG).type
                         Case TBD.ProfileTypes.ticValueProfile
                         Case TBD.ProfileTypes.ticHourlyProfile
                         Case TBD.ProfileTypes.ticFunctionProfile
