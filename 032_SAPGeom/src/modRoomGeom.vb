@@ -774,7 +774,7 @@ Partial Module modRoomGeom
         Dim incl23 As Long
         Dim incl31 As Long
         Dim ix As Long
-        Dim areech As Boolean
+        Dim allClear As Boolean
 
         LastVert = my2DPoly.NumVerts - 1
         If myVertNo = 0 Then
@@ -838,28 +838,28 @@ Partial Module modRoomGeom
                 i0 = CompareCoordToLine(LineEq12, my2DPoly(ix), my2DPoly.Y(ix))
                 i2 = CompareCoordToLine(LineEq23, my2DPoly(ix), my2DPoly.Y(ix))
                 i3 = CompareCoordToLine(LineEq31, my2DPoly(ix), my2DPoly.Y(ix))
-                areech = False
+                allClear = False
                 If i0 <> incl12 Then
                     ' A vertex exactly on an edge line (result 2) only counts as outside when
                     ' contact is allowed. Otherwise it is treated as inside for that edge.
                     If i0 <> 2 OrElse allowContact Then
-                        areech = True
+                        allClear = True
                         GoTo rThis
                     End If
                 End If
                 If i2 <> incl23 Then
                     If i2 <> 2 OrElse allowContact Then
-                        areech = True
+                        allClear = True
                         GoTo rThis
                     End If
                 End If
                 If i3 <> incl31 Then
                     If i3 <> 2 OrElse allowContact Then
-                        areech = True
+                        allClear = True
                     End If
                 End If
 rThis:
-                If areech = False Then Return False
+                If allClear = False Then Return False
             End If
         Next
 
