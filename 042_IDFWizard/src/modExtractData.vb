@@ -315,7 +315,7 @@ hell:
             tmpString = RemovePunctuation(myArray(Index))
             If Not IsNumeric(tmpString) Then
                 ' A blank or non-numeric multiplier becomes 1, and the substitution is logged.
-                tmpZone.Multiplier = CLng(1)
+                tmpZone.Multiplier = 1
                 AddCommentToLogFile(PM, FmtStr("FMT_BadMissingMultiplierZone", tmpZone.Name))
             Else
                 tmpZone.Multiplier = CLng(tmpString)
