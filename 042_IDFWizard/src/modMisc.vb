@@ -472,7 +472,7 @@ Module modMisc
 
     'Finds number of day in year by interpreting a string in format "mm/dd" or "dd month"
     Public Function EndDayStringToNum(ByVal PM As clsProjectManager, ByVal myString As String) As Long
-        Dim JJJ As Short
+        Dim DD As Short
         Dim MM As Short
 
         'Using the Date class to find the day of year turned out less efficient than this approach
@@ -484,13 +484,13 @@ Module modMisc
         If UBound(DateParts) > 1 Then
             ErrorAndExit(PM, FmtStr("STR_FailedToAnalyseStringEndDay"), "0094")
         ElseIf UBound(DateParts) = 1 Then
-            JJJ = CShort(DateParts(1))
+            DD = CShort(DateParts(1))
             MM = CShort(DateParts(0))
         Else
             DateParts = Split(myString, " ")
             If UBound(DateParts) <> 1 Then ErrorAndExit(PM, FmtStr("STR_FailedToAnalyseStringEndDay"), "0094")
             If Not IsNumeric(DateParts(0)) Then ErrorAndExit(PM, FmtStr("STR_FailedToAnalyseStringEndDay"), "0094")
-            JJJ = CShort(DateParts(0))
+            DD = CShort(DateParts(0))
             ' Only the first three letters of the month word are compared, case-insensitively, so
             ' "15 February" and "15 feb" both give 31 + 15 = 46.
             Select Case LCase(Left(DateParts(1), 3))
@@ -523,7 +523,7 @@ Module modMisc
             End Select
         End If
 
-        Dim D As Long = JJJ
+        Dim D As Long = DD
         Dim M As Long = DaysBeforeMonthStart(PM, MM)
         ' Any day above 31 is rejected, whatever the month. The result counts from a 28-day
         ' February.
