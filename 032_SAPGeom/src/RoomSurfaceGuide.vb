@@ -128,7 +128,7 @@ Public Class RoomSurfaceGuide
         Dim i As Long, j As Long
         Dim x() As Single, y() As Single
 
-        Dim outer2d As New SAPGeom.clsFlatPolygon
+        Dim outer2d As SAPGeom.clsFlatPolygon
 
         outer2d = modRoomGeom.TwoDPolyFromVH(sgvh)
 
@@ -142,7 +142,7 @@ Public Class RoomSurfaceGuide
             sgvhHole.InsertVertex(j + 1, TP.x, TP.y, TP.z)
         Next
 
-        Dim inner2d As New SAPGeom.clsFlatPolygon
+        Dim inner2d As SAPGeom.clsFlatPolygon
         inner2d = modRoomGeom.TwoDPolyFromVH(sgvhHole)
         sgvhHole.DropVertex(0)
         inner2d.DropCoord(0)

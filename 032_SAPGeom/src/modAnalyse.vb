@@ -368,7 +368,7 @@ Partial Module modAnalyse
             ' The parent and the hole are projected together and then split. Both therefore
             ' share one 2-D frame, so distances and crossings measured between them are
             ' comparable.
-            Dim ExpandedFP As New clsFlatPolygon()
+            Dim ExpandedFP As clsFlatPolygon
             ExpandedFP = TwoDPolyFromVH(ExpandedVH)
             ' split the vertices into polyparent and polychild for efficiency
             Dim myPP As New clsFlatPolygon()
@@ -2744,7 +2744,7 @@ Partial Module modAnalyse
         Dim combo As Short = 2
         While status = False
             status = True
-            Dim myFlatPoly As New clsFlatPolygon()
+            Dim myFlatPoly As clsFlatPolygon
             myFlatPoly = TwoDPolyFromVH(theVH)
             ParentAnchor1(0) = myFlatPoly.X(MinIndexF)
             ParentAnchor1(1) = myFlatPoly.Y(MinIndexF)

@@ -531,7 +531,7 @@ Partial Module modRoomGeom
             numVerts = CInt(myVH.TwoDPoly.NumVerts - 1)
 
             'see if there is a small twist
-            Dim SmallRK As New SimpleTwistCuts
+            Dim SmallRK As SimpleTwistCuts
             SmallRK = CutOffSimpleTwists(myVH.TwoDPoly, numVerts)
             If Not SmallRK Is Nothing Then
 
@@ -548,7 +548,7 @@ Partial Module modRoomGeom
 
             Else
                 'so far so good, see if there is a large twist
-                Dim BigRK As New clsBigTwistCuts
+                Dim BigRK As clsBigTwistCuts
                 BigRK = CutOffBigTwists(myVH.TwoDPoly, numVerts)
                 If Not BigRK Is Nothing Then
 
@@ -895,7 +895,7 @@ rThis:
         'first make sure that there aren't any funny-shaped bits which need to be cut off
         my2DPoly.PurgeRedundant(0.001)
 
-        Dim SmallRK As New SimpleTwistCuts
+        Dim SmallRK As SimpleTwistCuts
         SmallRK = CutOffSimpleTwists(my2DPoly, my2DPoly.NumVerts - 1)
         ' A twist found here is only logged, and the polygon is purged again.
         If Not SmallRK Is Nothing Then
@@ -903,7 +903,7 @@ rThis:
             my2DPoly.PurgeRedundant(0.001)
         End If
 
-        Dim BigRK As New clsBigTwistCuts
+        Dim BigRK As clsBigTwistCuts
         BigRK = CutOffBigTwists(my2DPoly, my2DPoly.NumVerts - 1)
         If Not BigRK Is Nothing Then
             DBGMSG("Big twist within a big twist")
