@@ -674,7 +674,7 @@ Module modExtraClasses
                 HoleNumVerts += 1
             Loop
 
-            Dim FullPoly As New FlatPolygon
+            Dim FullPoly As FlatPolygon
             ' Converts the angle from degrees to radians (pi / 180).
             Dim Dim2 As Single = (JustAngles(VH)(0) * 0.017453292519943295)
             FullPoly = TwoDPolyFromVH(PM, VH, Dim2, False)
@@ -692,7 +692,6 @@ Module modExtraClasses
                 SmallVH.InsertVertex(A + 1, CoordHold.x, CoordHold.y, CoordHold.z)
             Next
 
-            SmallPoly = New FlatPolygon
             SmallPoly = TwoDPolyFromVH(PM, SmallVH, Dim2, False)
             SmallVH.DropVertex(0, False)
             SmallPoly.DropCoord(0)
@@ -835,7 +834,7 @@ Module modExtraClasses
         Do
             Passed = True
 
-            Dim TestPoly As New FlatPolygon
+            Dim TestPoly As FlatPolygon
             TestPoly = TwoDPolyFromVH(PM, theVH, OrientVal, False)
             Point1(0) = TestPoly.X(Index1)
             Point1(1) = TestPoly.Y(Index1)

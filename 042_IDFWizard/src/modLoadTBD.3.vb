@@ -127,7 +127,6 @@ Partial Module modLoadTBD
                         Degree += 1
                         UntangledOK = False
 
-                        FlatPoly = New modExtraClasses.FlatPolygon
                         FlatPoly = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
 
                         ' A non-planar surface is cut to two vertices so later stages, which need
@@ -176,7 +175,6 @@ Partial Module modLoadTBD
                                 Next
                             Next vrtx
                             srf.VH.PurgeRedundant() : UntangledOK = True
-                            FlatPoly = New modExtraClasses.FlatPolygon
                             FlatPoly = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
                         End If
 

@@ -385,7 +385,7 @@ hourGlass1:
             End If
         End If
 
-        Dim CutsAndHacks As New SimpleTwistCuts
+        Dim CutsAndHacks As SimpleTwistCuts
         ' get the number of changes to the points, and the relevant vertex
         CutsAndHacks = CutOffSimpleTwists(my2DPoly, OldVn)
 
@@ -901,13 +901,13 @@ hourGlass1:
         my2DPoly.Iron(0.0001)
         my2DPoly.PurgeRedundant(0.0001)
 
-        Dim CutsAndHacks As New SimpleTwistCuts
+        Dim CutsAndHacks As SimpleTwistCuts
         CutsAndHacks = CutOffSimpleTwists(my2DPoly, my2DPoly.NumVerts - 1)
         If Not CutsAndHacks Is Nothing Then
             DBGMSG(PM, "Small twist within a big twist")
             my2DPoly.PurgeRedundant(0.0001)
         End If
-        Dim BigCutsAndHacks As New BigTwistCuts
+        Dim BigCutsAndHacks As BigTwistCuts
         BigCutsAndHacks = CutOffBigTwists(PM, my2DPoly, my2DPoly.NumVerts - 1)
         If Not BigCutsAndHacks Is Nothing Then
             DBGMSG(PM, "Big twist within a big twist")
