@@ -3,7 +3,7 @@ Partial Public Class clsSGVertexHolder
     Private myNumVerts As Long
     Private myReportedName As String
     Private myVert(,) As Single 'enter 0 or 1 or 2 here, and 0 thru numverts-1 here
-    Private my2DPoly As New clsFlatParrot
+    Private my2DPoly As New clsFlatPolygon
     'I can enforce a 2D only mode with this one
     Default Public Property Coord(VIndex As Long, DIndex As Long) As Single
         Get
@@ -43,11 +43,11 @@ Partial Public Class clsSGVertexHolder
         End Set
     End Property
 
-    Public Property TwoDPoly As clsFlatParrot
+    Public Property TwoDPoly As clsFlatPolygon
         Get
             TwoDPoly = my2DPoly
         End Get
-        Set(value As clsFlatParrot)
+        Set(value As clsFlatPolygon)
             my2DPoly = value
         End Set
     End Property
@@ -712,7 +712,7 @@ Partial Public Class clsSGVertexHolder
         Dim a1, a2 As Single
         a1 = h1 + h2
         a2 = w1 + w2
-        Dim pentacle As clsSGVertexHolder = Nothing
+        Dim peeledLoop As clsSGVertexHolder = Nothing
         If a1 > a2 Then
             'The bisecting line is vertical
             'Swap the indexes
@@ -723,23 +723,23 @@ Partial Public Class clsSGVertexHolder
             If w1 > h1 Then DBGVITAL("Algorithm fail")
             If w2 > h2 Then DBGVITAL("Algorithm fail")
             ' Each pass snaps and cleans the piece, then peels one self-touching loop off into
-            ' pentacle. The rest is recorded as a hole when its flat area exceeds 1. A peeled loop
+            ' peeledLoop. The rest is recorded as a hole when its flat area exceeds 1. A peeled loop
             ' becomes the piece for the next pass, and any piece left with fewer than 3 vertices
             ' is discarded.
             Do 'Perform the split
-                If pentacle IsNot Nothing Then
-                    subVH1 = pentacle
-                    pentacle = Nothing
+                If peeledLoop IsNot Nothing Then
+                    subVH1 = peeledLoop
+                    peeledLoop = Nothing
                 End If
                 subVH1.Magnetise(MagPow)
                 subVH1.PurgeRedundant(False, 0.01, 0.01)
                 If subVH1.NumVerts < 3 Then Exit Do
-                subVH1.SplitVHJoint(pentacle)
+                subVH1.SplitVHJoint(peeledLoop)
                 DisentangleVH(subVH1, True)
                 subVH1.Magnetise(MagPow)
                 subVH1.PurgeRedundant(False, 0.01, 0.01)
                 If subVH1.NumVerts < 3 Then
-                    If pentacle Is Nothing Then
+                    If peeledLoop Is Nothing Then
                         Exit Do 'Finished
                     Else
                         Continue Do
@@ -749,26 +749,26 @@ Partial Public Class clsSGVertexHolder
                     DBGIMPORTANT("Detected and recorded a hole in a surface.")
                     mySurf.AddHoleLast(subVH1)
                 End If
-                If pentacle Is Nothing Then Exit Do 'Finished
+                If peeledLoop Is Nothing Then Exit Do 'Finished
             Loop
         Else
             'The bisecting line is horizontal or straightener
             If h1 > w1 Then DBGVITAL("Algorithm fail")
             If h2 > w2 Then DBGVITAL("Algorithm fail")
             Do 'Perform the split
-                If pentacle IsNot Nothing Then
-                    subVH2 = pentacle
-                    pentacle = Nothing
+                If peeledLoop IsNot Nothing Then
+                    subVH2 = peeledLoop
+                    peeledLoop = Nothing
                 End If
                 subVH2.Magnetise(MagPow)
                 subVH2.PurgeRedundant(False, 0.01, 0.01)
                 If subVH2.NumVerts < 3 Then Exit Do
-                subVH2.SplitVHJoint(pentacle)
+                subVH2.SplitVHJoint(peeledLoop)
                 DisentangleVH(subVH2, True)
                 subVH2.Magnetise(MagPow)
                 subVH2.PurgeRedundant(False, 0.01, 0.01)
                 If subVH2.NumVerts < 3 Then
-                    If pentacle Is Nothing Then
+                    If peeledLoop Is Nothing Then
                         Exit Do 'Finished
                     Else
                         Continue Do
@@ -778,7 +778,7 @@ Partial Public Class clsSGVertexHolder
                     DBGIMPORTANT("Detected and recorded a hole in a surface.")
                     mySurf.AddHoleLast(subVH2)
                 End If
-                If pentacle Is Nothing Then Exit Do 'Finished
+                If peeledLoop Is Nothing Then Exit Do 'Finished
             Loop
         End If
         ' Counts the vertices strictly between SVert2 and SVert3, walking backwards with
@@ -848,12 +848,12 @@ Partial Public Class clsSGVertexHolder
     ''' them to one value.
     ''' </summary>
     Public Function HasColocation() As Boolean
-        Dim herebar As Long = NumVerts
+        Dim vertCount As Long = NumVerts
         Dim j As Long = 0
         Dim k As Long = 0
-        While j < herebar
+        While j < vertCount
             k = j + 1
-            While k < herebar
+            While k < vertCount
                 If myVert(0, j) = myVert(0, k) AndAlso myVert(1, j) = myVert(1, k) AndAlso myVert(2, j) = myVert(2, k) Then
                     Return True
                 End If
@@ -874,18 +874,18 @@ Partial Public Class clsSGVertexHolder
             otherVH = Nothing
             Exit Sub
         End If
-        Dim herebar As Long = NumVerts
+        Dim vertCount As Long = NumVerts
         Dim j As Long = 0
         Dim k As Long = 0
         Dim thisVH, thatVH As clsSGVertexHolder
-        While j < herebar
+        While j < vertCount
             k = j + 1
-            While k < herebar
+            While k < vertCount
                 If myVert(0, j) = myVert(0, k) AndAlso myVert(1, j) = myVert(1, k) AndAlso myVert(2, j) = myVert(2, k) Then
                     If GoodSplit(j, k) Then
                         thisVH = New clsSGVertexHolder
                         thatVH = New clsSGVertexHolder
-                        For idx = 0 To herebar - 1
+                        For idx = 0 To vertCount - 1
                             If idx >= j AndAlso idx <= k Then thisVH.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
                             If idx <= j OrElse idx >= k Then thatVH.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
                         Next
@@ -914,9 +914,9 @@ Partial Public Class clsSGVertexHolder
     ''' </summary>
     Public Function GoodSplit(Ind1 As Integer, Ind2 As Integer) As Boolean
         Dim vh1, vh2 As New clsSGVertexHolder
-        Dim herebar As Long = NumVerts
+        Dim vertCount As Long = NumVerts
         Dim idx As Long
-        For idx = 0 To herebar - 1
+        For idx = 0 To vertCount - 1
             If idx >= Ind1 AndAlso idx <= Ind2 Then vh1.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
             If idx <= Ind1 OrElse idx >= Ind2 Then vh2.AddVertex(myVert(0, idx), myVert(1, idx), myVert(2, idx))
         Next

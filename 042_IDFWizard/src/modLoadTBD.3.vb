@@ -83,13 +83,13 @@ Partial Module modLoadTBD
     Public Sub TI_UntangleSurfaces(PM As clsProjectManager)
 
         Dim srf As clsIDFSurface
-        Dim Kit As modExtraClasses.SmallRepairKit
-        Dim KitX As modExtraClasses.BigRepairKit
+        Dim Kit As modExtraClasses.SimpleTwistCuts
+        Dim KitX As modExtraClasses.BigTwistCuts
         Dim vrtx As Long
         Dim angles(1) As Single
         Dim neworientation As Single
         Dim newinclination As Single
-        Dim Parr As modExtraClasses.FlatParrot = Nothing
+        Dim FlatPoly As modExtraClasses.FlatPolygon = Nothing
         Dim Degree As Long
         Dim discount As Long
         Dim srfcnt As Long
@@ -127,13 +127,12 @@ Partial Module modLoadTBD
                         Degree += 1
                         UntangledOK = False
 
-                        Parr = New modExtraClasses.FlatParrot
-                        Parr = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
+                        FlatPoly = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
 
                         ' A non-planar surface is cut to two vertices so later stages, which need
                         ' three or more, pass over it. The jump then skips the rest of this
                         ' surface.
-                        If Parr Is Nothing Then
+                        If FlatPoly Is Nothing Then
                             If Not modPlane.AllPointsCoPlanar(srf.VH) Then
                                 Do While srf.noVertices > 2
                                     srf.VH.DropVertex(0)
@@ -145,9 +144,9 @@ Partial Module modLoadTBD
                             End If
                         End If
 
-                        Kit = New modExtraClasses.SmallRepairKit
+                        Kit = New modExtraClasses.SimpleTwistCuts
                         ' The second argument is the last vertex index.
-                        Kit = modPlane.CutOffSimpleTwists(Parr, srf.noVertices - 1)
+                        Kit = modPlane.CutOffSimpleTwists(FlatPoly, srf.noVertices - 1)
                         If Not Kit Is Nothing Then
                             If Degree > 1 Then Call modMisc.DBGMSG(PM, "Secondary small twist")
                             For vrtx = 0 To Kit.KitSize
@@ -161,9 +160,9 @@ Partial Module modLoadTBD
                             UntangledOK = True
                         End If
 
-                        KitX = New modExtraClasses.BigRepairKit
+                        KitX = New modExtraClasses.BigTwistCuts
 
-                        KitX = modPlane.CutOffBigTwists(PM, Parr, srf.noVertices - 1)
+                        KitX = modPlane.CutOffBigTwists(PM, FlatPoly, srf.noVertices - 1)
                         If Not KitX Is Nothing Then
                             If Degree > 1 Then Call modMisc.DBGMSG(PM, "Secondary big twist")
                             For vrtx = 0 To KitX.KitSize
@@ -176,13 +175,12 @@ Partial Module modLoadTBD
                                 Next
                             Next vrtx
                             srf.VH.PurgeRedundant() : UntangledOK = True
-                            Parr = New modExtraClasses.FlatParrot
-                            Parr = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
+                            FlatPoly = modPlane.TwoDPolyFromVH(PM, srf.VH, newinclination * 0.017453292519943295, True)
                         End If
 
                     Loop
 
-                    Parr = Nothing
+                    FlatPoly = Nothing
                 End If
 
             End If

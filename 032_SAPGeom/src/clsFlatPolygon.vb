@@ -2,7 +2,7 @@
 ''' A flat (2D) polygon: X and Y are parallel arrays sharing one upper limit, -1 when empty.
 ''' Writing either past the limit grows both.
 ''' </summary>
-Public Class clsFlatParrot
+Public Class clsFlatPolygon
     Private myX() As Single
     Private myY() As Single
     Private myUpperLimit As Long = -1
@@ -176,7 +176,7 @@ Public Class clsFlatParrot
     ''' <summary>
     ''' Appends to whatever this polygon already holds.
     ''' </summary>
-    Public Sub CopyPoly(otherPol As clsFlatParrot)
+    Public Sub CopyPoly(otherPol As clsFlatPolygon)
         For I As Long = 0 To otherPol.NumVerts - 1
             AddCoord(otherPol.X(I), otherPol.Y(I))
         Next
@@ -189,7 +189,7 @@ End Class
 ''' (RepIndex), how far along its edge (RepDist), and how many vertices after it went (SevIndex + 1).
 ''' KitSize is the last index, -1 when empty.
 ''' </summary>
-Public Class clsBigRepairKit
+Public Class clsBigTwistCuts
     Private myRepIndex As New List(Of Long)
     Private myRepDist As New List(Of Single)
     Private mySevIndex As New List(Of Long)
