@@ -118,21 +118,21 @@ Class EvolveTBDThread
                 If newIC Is Nothing Then
                     missingNewIC.Add(k.name)
                 Else
-                    Dim thicType = newTIC.ToGlobalMem(newIC)
-                    Dim thewic As TBD.InternalCondition = newTBD.Building.AddInternalConditionFromGlobal(thicType)
+                    Dim icGlobalMem = newTIC.ToGlobalMem(newIC)
+                    Dim addedIC As TBD.InternalCondition = newTBD.Building.AddInternalConditionFromGlobal(icGlobalMem)
                     Dim i As Integer = 0
                     Dim dt As TBD.dayType = k.GetDayType(i)
                     Do Until dt Is Nothing
                         ' Day types and zones must be copied before the old conditions are removed
                         ' in the next step.
-                        thewic.SetDayType(dt, True)
+                        addedIC.SetDayType(dt, True)
                         i += 1
                         dt = k.GetDayType(i)
                     Loop
                     i = 0
                     Dim Zne As TBD.zone = k.GetZone(i)
                     Do Until Zne Is Nothing
-                        Zne.AssignIC(thewic, True)
+                        Zne.AssignIC(addedIC, True)
                         i += 1
                         Zne = k.GetZone(i)
                     Loop
