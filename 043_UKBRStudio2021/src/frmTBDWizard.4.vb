@@ -618,11 +618,11 @@ Partial Public Class frmTBDWizard
     If Not tvwHVACSetups.SelectedNode Is Nothing Then
       Dim srcmdl As TPDx2021.Model = CType(tvwHVACSetups.SelectedNode.Tag, HVACSetupNode).Model
       ' 1) find current active model
-      Dim looseSource As TPDx2021.Model = Nothing
+      Dim activeModel As TPDx2021.Model = Nothing
       Dim sn As HVACSetupNode
       For Each sn In hvacModelField.Nodes
         If sn.Active Then
-          looseSource = sn.Model
+          activeModel = sn.Model
           Exit For
         End If
       Next
@@ -636,9 +636,9 @@ Partial Public Class frmTBDWizard
       ' 3) add it to the setups
       frmMain.myProject.Building.TPDxSetups.Add(mdl)
       ' 4) Switch back
-      If Not looseSource Is Nothing AndAlso (Not frmMain.myProject.Building.TPDxSource Is looseSource) Then
+      If Not activeModel Is Nothing AndAlso (Not frmMain.myProject.Building.TPDxSource Is activeModel) Then
         lblName.Text = srcmdl.Name               ' required for hvac geometry assignment
-        frmMain.SetTPDxModel(looseSource)
+        frmMain.SetTPDxModel(activeModel)
       End If
       ' 5) update the tree
       PopulateHVACSetups()
