@@ -68,8 +68,8 @@ Public Class NCMConstructionsDBLocator
                                                                          ' A trailing letter becomes an extra numeric part
                                                                          ' equal to its alphabet position, so "6.1e" gives
                                                                          ' "6.1.5" and "6.1" sorts below "6.1a".
-                                                                         Dim letterReduction = AscW(version.Last) - AscW("a") + 1
-                                                                         version = version.Substring(0, version.Length - 1) & "." & letterReduction.ToString
+                                                                         Dim letterPosition = AscW(version.Last) - AscW("a") + 1
+                                                                         version = version.Substring(0, version.Length - 1) & "." & letterPosition.ToString
                                                                      End If
 
                                                                      Return version
