@@ -328,15 +328,15 @@ Partial Public Class Project
 
         'HelperClasses.Sys_Heat_T_Hours
         'Returns hours that are based on the active usage
-        Dim lap12hrs = Sys_Heat_T_HoursLookupv2021(ukZone.ActivityID)
+        Dim sht = Sys_Heat_T_HoursLookupv2021(ukZone.ActivityID)
         Dim iActiveHrs As Integer
 
         ' If no hours are found for the zone's activity, nothing is added for this member.
-        If Not lap12hrs Is Nothing Then
+        If Not sht Is Nothing Then
 
             For m = 0 To 11
                 'Number of active hours
-                iActiveHrs = lap12hrs.bl(m)
+                iActiveHrs = sht.bl(m)
 
                 ' Fan energy is hours × FPS × multiplicity, so 300 h × 2 × 3 gives 1800. Pump
                 ' energy also multiplies by zone area and ppd, so 300 h × 100 m2 × 0.5 × 3 gives

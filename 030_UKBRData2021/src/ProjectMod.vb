@@ -322,9 +322,9 @@ Partial Public Class Project
 
                                                         FanSpec = actzone.NotionalFPS
 
-                                                        Dim SysHourDomainObject = Sys_Heat_T_HoursLookupv2021(actzone.ActivityID)
-                                                        If SysHourDomainObject IsNot Nothing Then
-                                                            TotalNOH += SysHourDomainObject.GetAnnualHours
+                                                        Dim sht = Sys_Heat_T_HoursLookupv2021(actzone.ActivityID)
+                                                        If sht IsNot Nothing Then
+                                                            TotalNOH += sht.GetAnnualHours
                                                         End If
 
                                                         combinefanpower = False
