@@ -19,16 +19,16 @@ Partial Public Class Project
     Public Sub UpdateActualRegsData(ByVal fs As FileSet, Optional ByVal isbrukl As Boolean = True, Optional ByVal activeRun As Run = Nothing)
         Dim bdata As BRUKL = BRUKLData
         Dim edata As EPC = EPCData
-        Dim revent As Run = Me.CurrentRun
+        Dim localRun As Run = Me.CurrentRun
         ' An active run replaces the project's current run. Its own BRUKL and EPC records replace
         ' the project's records only where they exist.
         If activeRun IsNot Nothing Then
-            revent = activeRun
-            If revent.BRUKLData IsNot Nothing Then
-                bdata = revent.BRUKLData
+            localRun = activeRun
+            If localRun.BRUKLData IsNot Nothing Then
+                bdata = localRun.BRUKLData
             End If
-            If revent.EPCData IsNot Nothing Then
-                edata = revent.EPCData
+            If localRun.EPCData IsNot Nothing Then
+                edata = localRun.EPCData
             End If
         End If
         ' The compliance header is written only for BRUKL output.
