@@ -715,28 +715,28 @@ Partial Public Class Project
         res.CopyConsumptionResultsToBRUKLBuildingData(bld)
 
         Dim total_fuel_prim_actual As Double = 0
-        Dim incblue As Boolean = False
+        Dim dispLimited As Boolean = False
         ' Only Scotland includes the extra term in the BRUKL CO2 and primary energy figures. The
         ' EPC figures always leave it out.
-        If (Me.Country = CountryType.Scotland) Then incblue = True
-        Dim eee As Single = 0
+        If (Me.Country = CountryType.Scotland) Then dispLimited = True
+        Dim co2PerM2 As Single = 0
         ' A zero total floor area makes this division give infinity or NaN rather than throw; the
         ' same holds for the divisions below.
-        eee = CSng(fs.ResultSet.TotalCO2(EPCAnalysis.Actual, Me.Building, incblue) / Me.Building.Areas.TotalFloorArea) ' A_SBEMCarbonDioxideEmissionsForFuelTypeKGPerM2
+        co2PerM2 = CSng(fs.ResultSet.TotalCO2(EPCAnalysis.Actual, Me.Building, dispLimited) / Me.Building.Areas.TotalFloorArea) ' A_SBEMCarbonDioxideEmissionsForFuelTypeKGPerM2
 
         Dim co2akgm2 As Single = 0
         co2akgm2 = CSng(fs.ResultSet.TotalCO2(EPCAnalysis.Actual, Me.Building, False) / Me.Building.Areas.TotalFloorArea)
 
         Dim total_fuel_prim_actualkwh As Double = 0
-        total_fuel_prim_actual = fs.ResultSet.TotalPrimaryEnergyConsumption(EPCAnalysis.Actual, incblue) / Me.Building.Areas.TotalFloorArea ' A_SBEMPrimaryEnergyConsumptionPerSquareMetre
+        total_fuel_prim_actual = fs.ResultSet.TotalPrimaryEnergyConsumption(EPCAnalysis.Actual, dispLimited) / Me.Building.Areas.TotalFloorArea ' A_SBEMPrimaryEnergyConsumptionPerSquareMetre
         ' This figure, without the extra term, is the one used for the EPC record.
         total_fuel_prim_actualkwh = fs.ResultSet.TotalPrimaryEnergyConsumption(EPCAnalysis.Actual, False) / Me.Building.Areas.TotalFloorArea ' A_SBEMPrimaryEnergyConsumption?kWh/m2
 
         If isbrukl Then
-            bdata.Building_DataActual.KGPerM2_CO2 = eee
+            bdata.Building_DataActual.KGPerM2_CO2 = co2PerM2
             bdata.Building_DataActual.PRIM_KWHperM2 = total_fuel_prim_actual
             With bdata.Check1
-                .BER = eee
+                .BER = co2PerM2
                 ' These two fields are always written as fixed text.
                 .strIF = "0.0"
                 .RB = "0.0"
