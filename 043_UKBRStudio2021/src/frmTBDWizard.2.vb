@@ -21,7 +21,6 @@ Partial Public Class frmTBDWizard
         Dim wpColl As WizardForm.WizardPagesCollection
         wpColl = frmMain.TPDXWizard
 
-        Dim scratchColl As New Collection
         For Each wp As WizardPageBase In Me.WizardForm1.Pages
             If wp Is WizardPageBase10 Then
                 ' Indexes are counted against the combined page total after the main wizard's
