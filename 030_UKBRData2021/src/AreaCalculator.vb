@@ -67,7 +67,7 @@ Public Class AreaCalculator
                 If z.ActivityID >= 1000 And z.ActivityID <= 1320 Then
                     Dim zoneSystem = model.ZoneByGUID(z.GUID).System
                     If zoneSystem IsNot Nothing Then
-                        '23/2/10 Bug2217 do not calculate ventilation requirements or energy demand for spaces  
+                        '23/2/10 do not calculate ventilation requirements or energy demand for spaces  
                         'that have dynamic  source sets or are served by an hvac system which is exluded from TPD 
                         'exports 
                         NoOfDups = zoneSystem.Multiplicity
@@ -75,7 +75,7 @@ Public Class AreaCalculator
                         ZoneArea = z.Area * NoOfDups
                         ' Shell-and-core area also takes zones whose system is excluded from
                         ' export; total floor area below does not.
-                        _ShellAndCoreFloorArea += ZoneArea 'Bug 2411
+                        _ShellAndCoreFloorArea += ZoneArea
                         If Not zoneSystem.ExcludeFromExport Then
                             _TotalFloorArea += ZoneArea
                             If z.TopLitSideLit = LitType.Roof_Lit Then

@@ -123,13 +123,11 @@ Partial Public Class Building
                         myZone.CurrentLights.LampGeneralPowerDensity = 5.2 * (myZone.CurrentLights.DesignIlluminance / 100)
                     End If
 
-                    ' <CR46>
                     If zActivityData.DisplayLighting > 0 Then
                         myZone.CurrentLights.DisplayLightingLampEfficacy = 95
                     Else
                         myZone.CurrentLights.DisplayLightingLampEfficacy = 0
                     End If
-                    ' </CR46>
                     myZone.CurrentLights.DisplayLightingATS = False
                     myZone.IsCorridorCirculationArea = zActivityData.isCorridororCirculation
                     myZone.IsExternal = False
@@ -239,13 +237,11 @@ Partial Public Class Building
                         myZone.CurrentLights.LampGeneralPowerDensity = 5.2 * (myZone.CurrentLights.DesignIlluminance / 100)
                     End If
 
-                    ' <CR46>
                     If zActivityData.DisplayLighting > 0 Then
                         myZone.CurrentLights.DisplayLightingLampEfficacy = 95
                     Else
                         myZone.CurrentLights.DisplayLightingLampEfficacy = 0
                     End If
-                    ' </CR46>
                     myZone.CurrentLights.DisplayLightingATS = False
                     myZone.IsCorridorCirculationArea = zActivityData.isCorridororCirculation
                     myZone.IsExternal = False
