@@ -109,28 +109,28 @@ Public Module Evolution
     Private Function EvolveTPLP(fpath As String, ExecutablePath As String) As String
         ' Path.GetFullPath resolves against the working directory, so both DLLs are looked for
         ' there first and then beside the executable.
-        Dim DllName As String = Path.GetFullPath("UKBRData.dll")
-        Dim UKBRDataDll As String = Path.GetFullPath("TPDx.dll")
-        If (Not File.Exists(DllName)) Then
+        Dim ukbrDataDllPath As String = Path.GetFullPath("UKBRData.dll")
+        Dim tpdxDllPath As String = Path.GetFullPath("TPDx.dll")
+        If (Not File.Exists(ukbrDataDllPath)) Then
             ' Keeps the folder of ExecutablePath including its trailing backslash, e.g.
             ' "C:\App\x.exe" -> "C:\App\UKBRData.dll".
-            DllName = ExecutablePath.Substring(0, ExecutablePath.LastIndexOf("\") + 1) & "UKBRData.dll"
-            If (Not File.Exists(DllName)) Then Throw New FileNotFoundException("UKBRData.dll file not found")
+            ukbrDataDllPath = ExecutablePath.Substring(0, ExecutablePath.LastIndexOf("\") + 1) & "UKBRData.dll"
+            If (Not File.Exists(ukbrDataDllPath)) Then Throw New FileNotFoundException("UKBRData.dll file not found")
         End If
 
-        If (Not File.Exists(UKBRDataDll)) Then
-            UKBRDataDll = ExecutablePath.Substring(0, ExecutablePath.LastIndexOf("\") + 1) & "TPDx.dll"
-            If (Not File.Exists(UKBRDataDll)) Then Throw New FileNotFoundException("TPDx.dll file not found")
+        If (Not File.Exists(tpdxDllPath)) Then
+            tpdxDllPath = ExecutablePath.Substring(0, ExecutablePath.LastIndexOf("\") + 1) & "TPDx.dll"
+            If (Not File.Exists(tpdxDllPath)) Then Throw New FileNotFoundException("TPDx.dll file not found")
         End If
         'Must load in a new application domain otherwise cannot unload
         'the UKBRDataDLL which will prevent the overwriting of the
         'file when it saves
         Dim dom As AppDomain = AppDomain.CreateDomain("UKBRData2010")
         Dim asn As New AssemblyName()
-        asn.CodeBase = UKBRDataDll
+        asn.CodeBase = tpdxDllPath
         dom.Load(asn)
         Dim tplpFile As AssemblyName = New AssemblyName()
-        tplpFile.CodeBase = DllName
+        tplpFile.CodeBase = ukbrDataDllPath
         Dim proj As Assembly = dom.Load(tplpFile)
         ' GetTypes throws if any type in the assembly cannot be loaded, so a broken DLL fails here
         ' before Export runs.
