@@ -63,7 +63,7 @@ Partial Public Class Project
             isource = fs.TPDxTemplate.Plantroom.FuelSources(i)
             Select Case isource.Type
                 Case TPDx2021.tpdxEnums.FuelType.GridSuppliedElectricity
-                    With CType(isource, TPDx2021.IFuelSource)
+                    With isource
                         Dim pfc As Double = Me.Building.CalcPowerFactionManagementFactor
                         .PowerFactorCorrection = pfc
                     End With
