@@ -578,7 +578,7 @@ Public Class generationObject
                         Next
                         ' Dictionary.Add throws on a duplicate key, so each circuit may appear
                         ' only once in Plantroom.Circuits.
-                        trialCollection.Add(CType(bc, BaseCircuit), results) 'add to results dictionary
+                        trialCollection.Add(bc, results) 'add to results dictionary
 
                     Next
 
