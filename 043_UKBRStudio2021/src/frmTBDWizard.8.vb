@@ -22,8 +22,8 @@ Partial Public Class frmTBDWizard
     ' time.
     cmbProjBuildType.Items.Clear()
     For nIndex = 0 To 22
-      Dim foo As ComboItem = New ComboItem(nIndex, ThisBRUKL.General.B_TypeToString(nIndex))
-      cmbProjBuildType.Items.Add(foo)
+      Dim cItem As ComboItem = New ComboItem(nIndex, ThisBRUKL.General.B_TypeToString(nIndex))
+      cmbProjBuildType.Items.Add(cItem)
     Next
     ' Items are matched by EnumValue, not by position. If nothing matches, the index stays at -1
     ' from the Clear above.
@@ -44,8 +44,8 @@ Partial Public Class frmTBDWizard
     cmbProjBuildCat.Items.Clear()
 
     For nIndex = 0 To 2
-      Dim foo As ComboItem = New ComboItem(nIndex, Functions.BuildingCategoryTypeToString(nIndex))
-      Me.cmbProjBuildCat.Items.Add(foo)
+      Dim cItem As ComboItem = New ComboItem(nIndex, Functions.BuildingCategoryTypeToString(nIndex))
+      Me.cmbProjBuildCat.Items.Add(cItem)
     Next
     For nIndex = 0 To cmbProjBuildCat.Items.Count - 1
       If CType(cmbProjBuildCat.Items(nIndex), ComboItem).EnumValue = ThisBRUKL.Compliance.eBR_S6_BTYPE Then
@@ -56,8 +56,8 @@ Partial Public Class frmTBDWizard
     cmbProjBuildStage.Items.Clear()
 
     For nIndex = 0 To 1
-      Dim foo As ComboItem = New ComboItem(nIndex, Functions.brStageTypeToString(nIndex))
-      cmbProjBuildStage.Items.Add(foo)
+      Dim cItem As ComboItem = New ComboItem(nIndex, Functions.brStageTypeToString(nIndex))
+      cmbProjBuildStage.Items.Add(cItem)
     Next
     For nIndex = 0 To cmbProjBuildStage.Items.Count - 1
       If CType(Me.cmbProjBuildStage.Items(nIndex), ComboItem).EnumValue = ThisBRUKL.Compliance.eBR_STAGE Then
