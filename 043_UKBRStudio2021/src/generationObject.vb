@@ -567,7 +567,7 @@ Public Class generationObject
                     ' Add compliance monitoring
                     SendOutputMessage("Retrieving BRUKL information", OutputInfoType.Info, ResultThreadField)
 
-                    Dim trialCollection As New Dictionary(Of BaseCircuit, Collection(Of ResultContainer))
+                    Dim circuitResults As New Dictionary(Of BaseCircuit, Collection(Of ResultContainer))
 
                     For Each bc As BaseCircuit In fileSetField.TPDxTemplate.Plantroom.Circuits
                         Dim results As Collection(Of ResultContainer) = bc.RetrieveResults(tpddoc)
@@ -578,7 +578,7 @@ Public Class generationObject
                         Next
                         ' Dictionary.Add throws on a duplicate key, so each circuit may appear
                         ' only once in Plantroom.Circuits.
-                        trialCollection.Add(bc, results) 'add to results dictionary
+                        circuitResults.Add(bc, results) 'add to results dictionary
 
                     Next
 
@@ -588,7 +588,7 @@ Public Class generationObject
                             ' update data
                             strLastTask = "updating actual brukl/epc"
                             If projectField.Building.DoBuildingRegsCalcs Then
-                                projectField.UpdateActualBRUKLDataFromTPD(tpddoc, trialCollection, Nothing)
+                                projectField.UpdateActualBRUKLDataFromTPD(tpddoc, circuitResults, Nothing)
                                 ' Reads a per-user application setting. If the value is absent the
                                 ' default False is used, and the equivalent SFP is not calculated.
                                 If System.Windows.Forms.Application.UserAppDataRegistry.GetValue("FanCalc", False) Then
@@ -596,17 +596,17 @@ Public Class generationObject
                                 End If
                             End If
                             If projectField.Building.DoEPCCalcs Then
-                                projectField.UpdateActualEPCDataFromTPD(tpddoc, trialCollection, Nothing)
+                                projectField.UpdateActualEPCDataFromTPD(tpddoc, circuitResults, Nothing)
                             End If
 
                         Case GenBuildingType.Notional
                             ' update data
                             strLastTask = "updating notional brukl/epc"
                             If projectField.Building.DoBuildingRegsCalcs Then
-                                projectField.UpdateBRUKLDataFromTPD(EPCAnalysis.Notional, tpddoc, trialCollection, Nothing)
+                                projectField.UpdateBRUKLDataFromTPD(EPCAnalysis.Notional, tpddoc, circuitResults, Nothing)
                             End If
                             If projectField.Building.DoEPCCalcs Then
-                                projectField.UpdateEPCDataFromTPD(EPCAnalysis.Notional, tpddoc, trialCollection, Nothing)
+                                projectField.UpdateEPCDataFromTPD(EPCAnalysis.Notional, tpddoc, circuitResults, Nothing)
                             End If
 
                         Case GenBuildingType.Reference
@@ -614,7 +614,7 @@ Public Class generationObject
 
                             strLastTask = "updating reference epc"
                             If projectField.Building.DoEPCCalcs Then
-                                projectField.UpdateEPCDataFromTPD(EPCAnalysis.Reference, tpddoc, trialCollection, Nothing)
+                                projectField.UpdateEPCDataFromTPD(EPCAnalysis.Reference, tpddoc, circuitResults, Nothing)
                             End If
 
                     End Select
