@@ -260,7 +260,7 @@ Public Class SystemConverter
                        list.Add(pd)
                    Case RM.GetString("LBL_ZoneHeating")
                        list.Add(pd)
-                   Case RM.GetString("LBL_ChilledBeam")    '#5014
+                   Case RM.GetString("LBL_ChilledBeam")
                        list.Add(pd)
                    Case RM.GetString("LBL_DXCoolingCoil")
                        list.Add(pd)

@@ -491,7 +491,7 @@ Imports EDSL.Controls
                     lightingEg = pRoom.AddElectricalGroup
                     lightingEg.Name = RM.GetString("LBL_ElectricalGroupLighting")
                     lightingEg.ElectricalGroupType = TPD.tpdElectricalGroupType.tpdElectricalGroupLighting
-                    'BUG26895: the components (eg in this case), no longer inherit the icon positions from the old engine. We may have to 
+                    'The components (eg in this case), no longer inherit the icon positions from the old engine. We may have to 
                     'set the icon positions of the components once they have been created on the plantroom. ZoneGroups etc, maybe OK but will have to test. 
                     lightingEg.SetPosition(startpt.X, startpt.Y)
                 End If
@@ -572,7 +572,6 @@ Imports EDSL.Controls
             Dim ZoneSchedule As TPD.PlantSchedule = Nothing
 
             If LCUKBR() Then
-                'UKBR-1164
                 pRoom.GenerateSystemSchedules()
 
                 ZoneSchedule = pRoom.GetEnergyCentre.AddSchedule(TPD.tpdScheduleType.tpdAHUSchedule)
@@ -610,7 +609,6 @@ Imports EDSL.Controls
                                 '// Terminal systems apply the occupancy and operable hours from within the parent system. The zone schedule will 
                                 '// handle control of the terminals and so the terminals will not have custom schedules applied.
 
-                                'SR-159
                                 'apply the zone schedule to the parent after applying the occupancy profile (which exists in the TSD already)
                                 OccupancySchedule = tpdDoc.EnergyCentre.GetSchedule(hvacSys.TypeStr & " - " & hvacSys.Name & " - Occupancy Schedule")
                                 tasAssert(OccupancySchedule IsNot Nothing)
@@ -620,7 +618,6 @@ Imports EDSL.Controls
                                 tasAssert(SystemSchedule IsNot Nothing)
                                 hvacSys.SetOperableHours(SystemSchedule)
 
-                                'SR-159
                                 For Each member In hvacSys.Members
                                     ' Terminal members get the one shared ZoneSchedule created
                                     ' above, not a schedule of their own.

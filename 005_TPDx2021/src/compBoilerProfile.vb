@@ -73,7 +73,7 @@ Public Class compBoilerProfile
     End Property
     Private FuelSourceField As IFuelSource = Nothing
     ''' <summary>
-    ''' log 16617 - change Natural Gas to Fuel
+    ''' change Natural Gas to Fuel
     ''' </summary>
     <OurDisplayName("LBL_FuelSource")>
     <Browsable(False)>

@@ -140,7 +140,7 @@ Public Class compChilledBeam
                         DutyField = Converter.GetValueByString(value, 51, -1, 0)
                     End If
                 Case tpdxEnums.LaunchClientType.UKBRStudio
-                    'HACK!!, Regs impact log 11432
+                    'HACK!!, Regs impact
                     '5000 is correct default, but if the default is not sized on the plant panel, 
                     'but a value (5000) is used, then as a result, the value passed should be "-1" for the regs.
                     DutyField = -1
@@ -227,7 +227,7 @@ Public Class compChilledBeam
                         HeatingDutyField = Converter.GetValueByString(value, 51, -1, 0)
                     End If
                 Case tpdxEnums.LaunchClientType.UKBRStudio
-                    'HACK!!, Regs impact log 11432
+                    'HACK!!, Regs impact
                     '5000 is correct default, but if the default is not sized on the plant panel, 
                     'but a value (5000) is used, then as a result, the value passed should be "-1" for the regs.
                     HeatingDutyField = -1

@@ -81,7 +81,7 @@ Public Class hdcircBoiler1TankSHW
         SHWCircuit.Port.PortNumber = 2
 
         HeatingCircuit.Boiler.MinTemp = 60
-        HeatingCircuit.Boiler.Setpoint = 71 '#4710
+        HeatingCircuit.Boiler.Setpoint = 71
 
         HeatingCircuit.Pump.Name = tpdxGlobals.RM.GetString("LBL_HeatSidePump")
         DHWCircuit.GroupPump.Name = tpdxGlobals.RM.GetString("LBL_DHWSidePump")

@@ -483,7 +483,7 @@ Public Class sysCAVRooftop : Inherits HVACSystem
          cm.Optimiser = m.Optimiser.Clone(cm, dcs, grps)
          cm.PreHeatCoil = m.PreHeatCoil.Clone(cm, dcs, grps)
          m.CopyAdditionalExtractOptionsToArgObject(cm, grps, dcs)
-         cm.InitComponents()                                       'ADDED TO FIX BUG 4420
+         cm.InitComponents()
          cm.Zone.System = cpy
       Next
 

@@ -391,7 +391,7 @@ Public Class sysChilledCeilingChilledBeam
                 Me.PropertyTransferStore.ExchangerSensEff = .Exchanger.SensibleEfficiency
                 Me.PropertyTransferStore.ExchangerLateEff = .Exchanger.LatentEfficiency
 
-                ''2019.1.66 #6377 Flag to copy all properties UKBR
+                ''2019.1.66 Flag to copy all properties UKBR
                 If tpdxMisc.LCUKBR() Then
                     'transfer additional things in case any features are introduced after release.
                     PropertyTransferStore.AmendForUKBR()

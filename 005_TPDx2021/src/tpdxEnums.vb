@@ -106,11 +106,11 @@ Public Module tpdxEnums
         PlantExchanger = 13
         AbsChiller = 14
         Optimiser = 15
-        ASHP = 16 '90.3 scr-347
-        WSHP = 17 'SCR-347 1.89.2 slab hp
-        VerticalBorehole = 18 'SCR-347 1.89.2
-        CoolingTower = 19 'SCR-347 1.89.2
-        Slinky = 20 'SCR-347 1.89.2
+        ASHP = 16 '90.3
+        WSHP = 17 '1.89.2 slab hp
+        VerticalBorehole = 18 '1.89.2
+        CoolingTower = 19 '1.89.2
+        Slinky = 20 '1.89.2
         DryCooler = 21
         ChilledBeam = 22
         WSChiller = 23
@@ -120,14 +120,13 @@ Public Module tpdxEnums
         ctHeatingEquipment = 103 ' 030's name
     End Enum
 
-    'SCR-347 1.89.2
+    '1.89.2
     Public Enum ASHPType
         SingleSplit = 0 '198.1
         MultiSplit = 1 '198.1
         VRF = 2 '198.1
     End Enum
 
-    'scr - 347
     Public Enum HPRatioType
         CoolingOnly = 0
         HeatingOnly = -1000
@@ -179,48 +178,34 @@ Public Module tpdxEnums
         HD_BoilerTank = 8
         H_BoilerPort = 9
         D_Tank = 10
-        'scr-368
         D_2Tank = 11
         HD_Boiler2TankSHW = 12
         SHW_Port = 13
-        'scr-364
         HD_BoilerTankSHW = 14
-        'scr-364
         H_BoilerCHPPort = 15
         D_BoilerExch = 16
-        'scr-366
         HD_BoilerCHP = 17
-        'scr-454
         HDC_CHP = 18
 
-        'scr-453
         H_BoilerCHP2Port = 19 '169.1
 
-        'scr-391
         C_Abs = 20
-        'scr-51
         HC_HP = 21
         HC_GSHP = 22
 
-        'SCR-346
         HC_HPCoolTower = 23
-        'SCR-347
         HC_HPDryCooler = 24
-        'SCR-347 1.89.2
+        '1.89.2
         HC_HPSlinky = 25
 
-        'SCR-378
         C_NPOWSChiller = 26
         H_NPOBoiler = 27
 
-        'SCR-416
         C_NPOWSEconomiser = 28
-        HC_NPOASHP = 29 'SCR-347 1.89.2
+        HC_NPOASHP = 29 '1.89.2
 
-        'TD395
         D_BoilerTank = 30
 
-        'scr-1430
         D_BoilerTankSHW = 31
         D_Boiler2TankSHW = 32
         HD_BoilerCHPTank = 33   '182.1
@@ -476,7 +461,7 @@ Public Module tpdxEnums
         DH21_Recover_WasteCombust = 60
 
         'Additional district heat items
-        '1.118.2 District Heating changes (scr-361)
+        '1.118.2 District Heating changes
         'Note: 
         'the name of the district heat item is displayed in brackets in PublicationValue 
         '(will appear as 'Network' - heat)
@@ -616,7 +601,7 @@ Public Module tpdxEnums
         sysFancoil = 6
         sysFATVAV = 7
         sysMechVent = 8
-        sysExtractOnly = 9 'SCR-346
+        sysExtractOnly = 9
         sysMechVentRecirc = 10
         sysMixedMode = 11
         sysNatVent = 12
@@ -627,7 +612,7 @@ Public Module tpdxEnums
         sysFancoilHeatingOnly = 17
         sysPFPVAV = 18
         sysVRFGrpMechVent = 19
-        sysChilledBeamGrp = 20 'v1.83.1 scr-370
+        sysChilledBeamGrp = 20 'v1.83.1
         sysFancoilGrp = 31 'v1.93
         sysBaseline1 = 21
         sysBaseline2 = 22
@@ -827,7 +812,7 @@ Public Module tpdxEnums
         End Select
     End Function
 
-    'v1.83.1 scr-370
+    'v1.83.1
     Public Enum ChilledBeamType
         Passive = 0
         Active = 1
