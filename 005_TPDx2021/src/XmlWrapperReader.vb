@@ -126,7 +126,7 @@ Public Class XmlWrapperReader
             While ch IsNot Nothing
                 ' Each entry element must contain text, because an empty one has no
                 ' FirstChild.
-                val.Add(DirectCast(ch.FirstChild.Value, String))
+                val.Add(ch.FirstChild.Value)
                 ch = ch.NextSibling
             End While
         End If

@@ -193,7 +193,7 @@ Public Class Zone
         ' A DHW group that is not in the map is dropped. The clone is left with no DHW group.
         Dim clonedZone = Clone(proj)
         If DHWGroup IsNot Nothing Then
-            If grps.ContainsKey(DirectCast(DHWGroup, BaseGroup)) Then
+            If grps.ContainsKey(DHWGroup) Then
                 clonedZone.DHWGroup = DirectCast(grps(DHWGroup), DHWGroup)
             Else
                 clonedZone.DHWGroup = Nothing

@@ -112,7 +112,7 @@ Public Class compPump
         ' srcs must map every source fuel source to its copy. A missing key makes the Dictionary
         ' indexer throw KeyNotFoundException.
         If FuelSource IsNot Nothing Then
-            mdl.FuelSource = CType(srcs(FuelSource), IFuelSource)
+            mdl.FuelSource = srcs(FuelSource)
         End If
 
         Return mdl

@@ -232,7 +232,7 @@ Public Class sysOccupiedUnheatedMember
     Private ZoneField As Zone = Nothing
 
     Public Sub New(ByVal parent As sysOccupiedUnheated)
-        MyBase.New(CType(parent, TPDx2021.HVACSystem))
+        MyBase.New(parent)
         Init()
     End Sub
 

@@ -536,7 +536,7 @@ Public Sub ExportOther(ByVal plant As TPD.PlantRoom)
     Dim m2 As sysFancoilMember
 
     For Each member As sysFancoilMember In Members
-        m2 = CType(member, sysFancoilMember)
+        m2 = member
 
         ' Extract flow is made equal to fresh-air flow before the fans are exported.
         m2.ExtractFan.FlowRate = m2.FreshAirFan.FlowRate

@@ -20,7 +20,7 @@ Public Class sysFancoilHeatingOnlyMember
 
 
     Public Sub New(ByVal parent As sysFancoilHeatingOnly)
-        MyBase.New(CType(parent, TPDx2021.HVACSystem))
+        MyBase.New(parent)
         Init()
     End Sub
 
