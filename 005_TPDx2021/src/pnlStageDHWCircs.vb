@@ -57,8 +57,7 @@ Public Class pnlStageDHWCircs
             ' node here means at least one zone is not on a circuit. When LCUKBR() is False,
             ' unassigned zones are let through.
             If componentModelField.Nodes.Count > 0 Then
-                Dim sdummy As String = RM.GetString("STR_NotAllZonesAppliedToADHWCircuit")
-                MsgBox(sdummy)
+                MsgBox(RM.GetString("STR_NotAllZonesAppliedToADHWCircuit"))
                 Return False
             End If
         End If
@@ -71,8 +70,7 @@ Public Class pnlStageDHWCircs
                 Dim circ As BaseCircuit = DirectCast(N.Tag, DHWGroup).Circuit
                 ' Imported circuits without zones are not reported
                 If Not circ.AlreadyExported Then
-                    Dim sdummy As String = FmtStr("FMT_NameDoesNotServeAnyZones", N.Text)
-                    MsgBox(sdummy)
+                    MsgBox(FmtStr("FMT_NameDoesNotServeAnyZones", N.Text))
                     Return False
                 End If
             End If
@@ -95,71 +93,58 @@ Public Class pnlStageDHWCircs
                     Case CircuitType.D_OneBoiler
                         Dim N As dcircBoilerNoTank = DirectCast(circ, dcircBoilerNoTank)
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.Pump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.Pump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
 
                     Case CircuitType.D_BoilerTank
                         Dim N As dcircBoilerTank = DirectCast(circ, dcircBoilerTank)
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.BoilerPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.BoilerPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.Tank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         ' When insulation is Sized, only the heat loss figure must be
@@ -167,189 +152,156 @@ Public Class pnlStageDHWCircs
                         ' and the heat loss is not checked.
                         If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.Tank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.Tank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.Tank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
 
                     Case CircuitType.D_BoilerTankSHW
                         Dim N As dcircBoiler1TankSHW = DirectCast(circ, dcircBoiler1TankSHW)
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.BoilerPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.BoilerPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.Tank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.Tank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.Tank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.Tank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
 
                     Case CircuitType.D_Boiler2TankSHW
                         Dim N As dcircBoiler2TankSHW = DirectCast(circ, dcircBoiler2TankSHW)
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.BoilerPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.BoilerPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.BoilerTank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.BoilerTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.BoilerTank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.BoilerTank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.BoilerTank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.BoilerTank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.shwTank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.shwTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.shwTank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.shwTank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.shwTank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.shwTank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
 
@@ -358,239 +310,198 @@ Public Class pnlStageDHWCircs
                         ' circuit, while the messages still name the outer circuit.
                         Dim N As dcircTank = DirectCast(circ, hdcircBoilerTank).DHWCircuit
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.Tank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.Tank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.Tank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.Tank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
 
                     Case CircuitType.HD_BoilerTankSHW
                         Dim N As dcircTank = DirectCast(circ, hdcircBoiler1TankSHW).DHWCircuit
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.Tank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.Tank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.Tank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.Tank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
 
                     Case CircuitType.HD_Boiler2TankSHW
                         Dim N As dcirc2Tank = DirectCast(circ, hdcircBoiler2TankSHW).DHWCircuit
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.GroupPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         ' Height and volume of the two tanks use their own Primary and Secondary
                         ' messages. The insulation checks share the single-tank messages, so those
                         ' do not say which tank failed.
                         If N.PrimaryTank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PrimaryTankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PrimaryTankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.PrimaryTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.PrimaryTank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.PrimaryTank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.PrimaryTank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.PrimaryTank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PrimaryTankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PrimaryTankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.SecondaryTank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_SecondaryTankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_SecondaryTankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.SecondaryTank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.SecondaryTank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.SecondaryTank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.SecondaryTank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.SecondaryTank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_SecondaryTankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_SecondaryTankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
 
                     Case CircuitType.HD_BoilerCHP
                         Dim N As dcircBoilerExch = DirectCast(circ, hdcircBoilerCHP).DHWCircuit
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.Pump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.Pump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         ' The setpoint is checked only when the exchanger has a bypass; without
                         ' one any setpoint passes.
                         If N.Exchanger.Bypass <> tpdxEnums.HeatExchangerBypassType.None Then
                             If N.Exchanger.Setpoint <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_ExchangerSetpointForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_ExchangerSetpointForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
@@ -598,74 +509,61 @@ Public Class pnlStageDHWCircs
                     Case CircuitType.HD_BoilerCHPTank
                         Dim N As dcircBoilerExchTank = DirectCast(circ, hdcircBoilerCHPTank).DHWCircuit
                         If N.CircuitLength < 0 Then
-                            Dim sdummy As String = FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_CircuitLengthForNameShouldBeNoLessThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.DHWGroup.DistributionEfficiency > 100 Then
-                            Dim sdummy As String = FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_DistributionEfficiencyForNameShouldBeNoGreaterThan100", circ.Name))
                             Return False
                         End If
                         If N.PrimaryPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.PrimaryPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.SecondaryPump.Efficiency <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.SecondaryPump.Efficiency > 1 Then
-                            Dim sdummy As String = FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_PumpEfficiencyForNameShouldBeNoGreaterThan1", circ.Name))
                             Return False
                         End If
                         If N.Exchanger.Bypass <> tpdxEnums.HeatExchangerBypassType.None Then
                             If N.Exchanger.Setpoint <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_ExchangerSetpointForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_ExchangerSetpointForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.Tank.Height <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankHeightForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
                         If N.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.Sized Then
                             If N.Tank.HeatLossForInsulationSizing <= 0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankHeatLossForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         Else
                             If N.Tank.InsulationConductivity <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsCondForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
 
                             If N.Tank.InsulationThickness <= 0.0 Then
-                                Dim sdummy As String = FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name)
-                                MsgBox(sdummy)
+                                MsgBox(FmtStr("FMT_TankInsThicknessForNameShouldBeGreaterThan0", circ.Name))
                                 Return False
                             End If
                         End If
                         If N.Tank.Volume <= 0 Then
-                            Dim sdummy As String = FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name)
-                            MsgBox(sdummy)
+                            MsgBox(FmtStr("FMT_TankVolumeForNameShouldBeGreaterThan0", circ.Name))
                             Return False
                         End If
 
