@@ -386,7 +386,7 @@ Public Class clsExchangerInfo
             Case NPORegsVersion.v2010
                 Return False
             Case NPORegsVersion.v2013
-                If HasFlag(256) Then
+                If HasFlag(NPOExchFlags.eYrly8000Hrs) Then
                     Select Case myClimateZone
                         Case NPOClimateZone.z4A, NPOClimateZone.z5A, NPOClimateZone.z6A, NPOClimateZone.z6B, NPOClimateZone.z7, NPOClimateZone.z8
                             Return True
@@ -406,47 +406,47 @@ Public Class clsExchangerInfo
         Select Case myRegsVersion
             Case NPORegsVersion.v2007
                 ' ASHRAE 90.1_2007 Exceptions 6.5.3.4.3
-                If Not (HasFlag(16) OrElse HasFlag(32)) Then Return True
+                If Not (HasFlag(NPOExchFlags.eHasCooling) OrElse HasFlag(NPOExchFlags.eHeatingTo60F)) Then Return True
 
                 ' In the 2007 rules, bits 2, 4 and 512 count as exceptions only while bit 1 is
                 ' clear. The later versions accept them unconditionally.
-                If HasFlag(2) AndAlso Not HasFlag(1) Then Return True
+                If HasFlag(NPOExchFlags.eToxicExhaust) AndAlso Not HasFlag(NPOExchFlags.eHRInProposed) Then Return True
 
-                If HasFlag(4) AndAlso Not HasFlag(1) Then Return True
+                If HasFlag(NPOExchFlags.eGreasyKitchen) AndAlso Not HasFlag(NPOExchFlags.eHRInProposed) Then Return True
 
                 Select Case ClimateZone
                     Case 11, 12, 21, 22, 31, 32, 33 'Zone1 To 3
-                        If HasFlag(32) Then Return True
+                        If HasFlag(NPOExchFlags.eHeatingTo60F) Then Return True
                 End Select
 
                 ' Zone 33 is in both lists, so for that zone either bit 32 or bit 16 gives an
                 ' exception.
                 Select Case ClimateZone
                     Case 33, 43, 52, 53, 62, 70, 80 'Zone3 4 to 8
-                        If HasFlag(16) Then Return True
+                        If HasFlag(NPOExchFlags.eHasCooling) Then Return True
                 End Select
 
-                If HasFlag(512) AndAlso Not HasFlag(1) Then Return True
+                If HasFlag(NPOExchFlags.eDehumInSeries) AndAlso Not HasFlag(NPOExchFlags.eHRInProposed) Then Return True
 
             Case NPORegsVersion.v2010
                 ' ASHRAE 90.1_2010 Exceptions 6.5.3.4.3
-                If HasFlag(8) Then Return True
+                If HasFlag(NPOExchFlags.eIsLab) Then Return True
 
-                If Not (HasFlag(16) OrElse HasFlag(32)) Then Return True
+                If Not (HasFlag(NPOExchFlags.eHasCooling) OrElse HasFlag(NPOExchFlags.eHeatingTo60F)) Then Return True
 
-                If HasFlag(2) Then Return True
+                If HasFlag(NPOExchFlags.eToxicExhaust) Then Return True
 
-                If HasFlag(4) Then Return True
+                If HasFlag(NPOExchFlags.eGreasyKitchen) Then Return True
 
-                If HasFlag(64) Then Return True
+                If HasFlag(NPOExchFlags.ePC60HtngFromSite) Then Return True
 
-                If HasFlag(512) Then Return True
+                If HasFlag(NPOExchFlags.eDehumInSeries) Then Return True
 
-                If HasFlag(128) Then Return True
+                If HasFlag(NPOExchFlags.eWeeklyHrsLess20) Then Return True
 
             Case NPORegsVersion.v2013
                 ' ASHRAE 90.1_2013
-                If HasFlag(256) Then
+                If HasFlag(NPOExchFlags.eYrly8000Hrs) Then
                     Select Case myClimateZone
                         Case NPOClimateZone.z3C
                             Return True
@@ -458,27 +458,27 @@ Public Class clsExchangerInfo
                     End Select
                 End If
 
-                If HasFlag(8) Then Return True
+                If HasFlag(NPOExchFlags.eIsLab) Then Return True
 
-                If Not (HasFlag(16) OrElse HasFlag(32)) Then Return True
+                If Not (HasFlag(NPOExchFlags.eHasCooling) OrElse HasFlag(NPOExchFlags.eHeatingTo60F)) Then Return True
 
-                If HasFlag(2) Then Return True
+                If HasFlag(NPOExchFlags.eToxicExhaust) Then Return True
 
-                If HasFlag(4) Then Return True
+                If HasFlag(NPOExchFlags.eGreasyKitchen) Then Return True
 
-                If HasFlag(64) Then Return True
+                If HasFlag(NPOExchFlags.ePC60HtngFromSite) Then Return True
 
-                If HasFlag(512) Then Return True
+                If HasFlag(NPOExchFlags.eDehumInSeries) Then Return True
 
-                If HasFlag(128) Then Return True
+                If HasFlag(NPOExchFlags.eWeeklyHrsLess20) Then Return True
 
             Case NPORegsVersion.v2016
                 ' ASHRAE 90.1_2016
-                If Not (HasFlag(16) OrElse HasFlag(32)) Then Return True
+                If Not (HasFlag(NPOExchFlags.eHasCooling) OrElse HasFlag(NPOExchFlags.eHeatingTo60F)) Then Return True
 
-                If HasFlag(2) Then Return True
+                If HasFlag(NPOExchFlags.eToxicExhaust) Then Return True
 
-                If HasFlag(4) Then Return True
+                If HasFlag(NPOExchFlags.eGreasyKitchen) Then Return True
 
                 ' ClimateZone is compared with plain numbers here, against the same field that the
                 ' other branches compare with NPOClimateZone values.
@@ -491,7 +491,7 @@ Public Class clsExchangerInfo
                         If HasCooling Then Return True
                 End Select
 
-                If HasFlag(512) Then Return True
+                If HasFlag(NPOExchFlags.eDehumInSeries) Then Return True
         End Select
 
         Return False
