@@ -415,14 +415,14 @@ Public Class clsExchangerInfo
                 If HasFlag(NPOExchFlags.eGreasyKitchen) AndAlso Not HasFlag(NPOExchFlags.eHRInProposed) Then Return True
 
                 Select Case ClimateZone
-                    Case 11, 12, 21, 22, 31, 32, 33 'Zone1 To 3
+                    Case NPOClimateZone.z1A, NPOClimateZone.z1B, NPOClimateZone.z2A, NPOClimateZone.z2B, NPOClimateZone.z3A, NPOClimateZone.z3B, NPOClimateZone.z3C 'Zone1 To 3
                         If HasFlag(NPOExchFlags.eHeatingTo60F) Then Return True
                 End Select
 
                 ' Zone 33 is in both lists, so for that zone either bit 32 or bit 16 gives an
                 ' exception.
                 Select Case ClimateZone
-                    Case 33, 43, 52, 53, 62, 70, 80 'Zone3 4 to 8
+                    Case NPOClimateZone.z3C, NPOClimateZone.z4C, NPOClimateZone.z5B, NPOClimateZone.z5C, NPOClimateZone.z6B, NPOClimateZone.z7, NPOClimateZone.z8 'Zone3 4 to 8
                         If HasFlag(NPOExchFlags.eHasCooling) Then Return True
                 End Select
 
@@ -453,7 +453,7 @@ Public Class clsExchangerInfo
                     End Select
                 Else
                     Select Case myClimateZone
-                        Case 32, 33, 42, 43, NPOClimateZone.z5B
+                        Case NPOClimateZone.z3B, NPOClimateZone.z3C, NPOClimateZone.z4B, NPOClimateZone.z4C, NPOClimateZone.z5B
                             Return True
                     End Select
                 End If
@@ -480,14 +480,12 @@ Public Class clsExchangerInfo
 
                 If HasFlag(NPOExchFlags.eGreasyKitchen) Then Return True
 
-                ' ClimateZone is compared with plain numbers here, against the same field that the
-                ' other branches compare with NPOClimateZone values.
                 Select Case ClimateZone
-                    Case 5, 11, 12, 21, 22, 31, 32, 33
+                    Case NPOClimateZone.z0, NPOClimateZone.z1A, NPOClimateZone.z1B, NPOClimateZone.z2A, NPOClimateZone.z2B, NPOClimateZone.z3A, NPOClimateZone.z3B, NPOClimateZone.z3C
                         Return True
                     ' These zones give an exception only when the cooling bit is set. The zones in
                     ' the list above give one regardless.
-                    Case 43, 52, 53, 62, 70, 80
+                    Case NPOClimateZone.z4C, NPOClimateZone.z5B, NPOClimateZone.z5C, NPOClimateZone.z6B, NPOClimateZone.z7, NPOClimateZone.z8
                         If HasCooling Then Return True
                 End Select
 
