@@ -190,7 +190,7 @@ Public Class frmHrlyProf
                 Dim item As String
                 Dim rr As Integer     '   Current row for pasting, this will increment by 1 for each lll
                 Dim cc As Integer     '   Current column for pasting, this is held each lll constant, except when jumping known hidden cells
-                Dim iSkipHiddenVertMime As Integer      '   Increment read column by this amount to account for known hidden rows
+                Dim iSkipHiddenVertCount As Integer      '   Increment read column by this amount to account for known hidden rows
 
                 '   Start cell that is selected may not be the first cell in selectedCells,
                 '   which will now likely not be contaguous and not have a defined order, based on row/column index
@@ -201,7 +201,7 @@ Public Class frmHrlyProf
                     line = lines(j)
                     ' The hidden-column offset restarts on every line, so each pasted row lines up
                     ' under the same start column.
-                    iSkipHiddenVertMime = 0
+                    iSkipHiddenVertCount = 0
                     If rr < Me.DataGridView1.RowCount AndAlso line.Length > 0 Then
                         '   If the row in which to paste - do these things for each row
                         items = line.Split(vbTab)
@@ -210,16 +210,16 @@ Public Class frmHrlyProf
                             item = items(k).Trim()
 
                             '   Check that next cell is not beyond last column
-                            If (cc + k + iSkipHiddenVertMime) >= Me.DataGridView1.ColumnCount Then
+                            If (cc + k + iSkipHiddenVertCount) >= Me.DataGridView1.ColumnCount Then
                                 Exit For
                             End If
 
-                            Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenVertMime).Visible = True
-                                iSkipHiddenVertMime += 1
+                            Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenVertCount).Visible = True
+                                iSkipHiddenVertCount += 1
                             Loop
 
                             Dim dgvC As DataGridViewCell
-                            dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenVertMime, rr)
+                            dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenVertCount, rr)
 
                             ' A read-only cell stops the whole paste. Cells already written stay
                             ' changed.
@@ -250,7 +250,7 @@ Public Class frmHrlyProf
                 Dim item As String
                 Dim rr As Integer     '   Current row for pasting, this will increment by 1 for each lll
                 Dim cc As Integer     '   Current column for pasting, this is held each lll constant, except when jumping known hidden cells
-                Dim iSkipHiddenHorizMime As Integer     '   Increment read column by this amount to account for known hidden columns
+                Dim iSkipHiddenHorizCount As Integer     '   Increment read column by this amount to account for known hidden columns
 
                 '   Start cell that is selected may not be the first cell in selectedCells,
                 '   which will now likely not be contaguous and not have a defined order, based on row/column index
@@ -268,21 +268,21 @@ Public Class frmHrlyProf
                 ' leftmost selected column.
                 lines = s.Split(vbTab)
                 For rr = cr To iEndCR
-                    iSkipHiddenHorizMime = 0                                                '   New row
+                    iSkipHiddenHorizCount = 0                                                '   New row
                     For k = 0 To lines.GetLength(0) - 1
                         '   For each column to which a value is to be pasted, do these things for each row and each column
                         item = lines(k).Trim()
 
                         '   Check that next cell is not beyond last column
-                        If (cc + k + iSkipHiddenHorizMime) >= Me.DataGridView1.ColumnCount Then
+                        If (cc + k + iSkipHiddenHorizCount) >= Me.DataGridView1.ColumnCount Then
                             Exit For
                         End If
 
-                        Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenHorizMime).Visible = True
-                            iSkipHiddenHorizMime += 1
+                        Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenHorizCount).Visible = True
+                            iSkipHiddenHorizCount += 1
                         Loop
                         Dim dgvC As DataGridViewCell
-                        dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenHorizMime, rr)
+                        dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenHorizCount, rr)
 
                         If dgvC.ReadOnly Then
                             MsgBox(FmtStr("STR_DataCannotBePastedHere"), , FmtStr("LBL_InternalConditionGenerationTool"))
