@@ -317,7 +317,7 @@ Module modFileHandling
 
 #Region "Threading"
     Private Sub ChecksAirThread_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles ChecksAirThread.DoWork
-        Dim DelegatedComponent As TBD.buildingElement
+        Dim thisElement As TBD.buildingElement
         Dim i As Long
 
         ' Any exception from GetDiffRatio is treated as a missing weather file.
@@ -334,9 +334,9 @@ Module modFileHandling
         ' Elements are indexed from 0 until GetBuildingElement returns Nothing, which fetches each
         ' element twice.
         Do While Not myBuilding.GetBuildingElement(i) Is Nothing
-            DelegatedComponent = myBuilding.GetBuildingElement(i)
+            thisElement = myBuilding.GetBuildingElement(i)
             ' A housing counts only when it is red and its name matches exactly.
-            If DelegatedComponent.colour = RGB(255, 0, 0) And DelegatedComponent.name = "Airscoop housing" Then
+            If thisElement.colour = RGB(255, 0, 0) And thisElement.name = "Airscoop housing" Then
                 AlreadyCreatedAir = True
             End If
             i += 1
