@@ -40,7 +40,7 @@ Public Class ctlTBDBE
 
                         End If
 
-                        ' #226 Add check for existing PCMs with same GUID
+                        ' Add check for existing PCMs with same GUID
                         Dim PCMalreadyExists As Boolean = False
 
                         ' This check is separate from the list check, so an element already listed
@@ -155,7 +155,7 @@ Public Class ctlTBDBE
                         Next Activepcm
                     End If
 
-                End If 'End #1005-010
+                End If
             Else
                 item.ForeColor = Color.Black
             End If
