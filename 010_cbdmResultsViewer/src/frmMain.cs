@@ -371,16 +371,16 @@ namespace cbdmResultsViewer
 		{
 			if (rbAuto.Checked)
 			{
-				TimeSpan basket = dpEnd.Value.Subtract(dpStart.Value);
+				TimeSpan span = dpEnd.Value.Subtract(dpStart.Value);
 				// Auto mode picks the scale from the span: under 30 days is daily, under 180 is
 				// weekly, otherwise monthly. For example, 1 Jan to 15 Feb is 45 days, which gives
 				// weekly.
-				if (basket < new TimeSpan(30, 0, 0, 0, 0))
+				if (span < new TimeSpan(30, 0, 0, 0, 0))
 				{
 					return TimeScale.Daily;
 				}
 
-				if (basket < new TimeSpan(180, 0, 0, 0, 0))
+				if (span < new TimeSpan(180, 0, 0, 0, 0))
 				{
 					return TimeScale.Weekly;
 				}
