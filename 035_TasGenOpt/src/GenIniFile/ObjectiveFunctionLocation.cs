@@ -12,11 +12,11 @@ namespace TasGenOpt.GenIniFile
             b.AppendLine("ObjectiveFunctionLocation {");
 
             // Entries are numbered from 1 in list order; an empty list gives an empty block.
-            int robinNum = 1;
+            int entryNumber = 1;
             foreach (var s in TasOutputNames)
             {
-                b.AppendLine(string.Format("Name{0} = {1};", robinNum, s));
-                b.AppendLine(string.Format("Delimiter{0} = \"{1}::\";", robinNum++, s));
+                b.AppendLine(string.Format("Name{0} = {1};", entryNumber, s));
+                b.AppendLine(string.Format("Delimiter{0} = \"{1}::\";", entryNumber++, s));
             }
 
             b.AppendLine("}\r\n");
