@@ -178,7 +178,7 @@ namespace LEEDSpreadsheetTool
             // The screen is unlocked only on the normal path; an exception thrown while writing
             // skips unlockScreen.
             writer.lockScreen();
-            writer.allWriteOnTheNight(options);
+            writer.writeCheckedTopics(options);
             writer.unlockScreen();
 
             summaryStrings = writer.getSummaryStrings();

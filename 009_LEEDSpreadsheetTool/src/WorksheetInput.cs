@@ -49,7 +49,7 @@ namespace LEEDSpreadsheetTool
             }
         }
 
-        public bool allWriteOnTheNight(List<String> checkedItems)
+        public bool writeCheckedTopics(List<String> checkedItems)
         {
             this.LogMessage(this.getMessageSummaryString("Starting to write data to workbook."));
             // Rows and columns are added before any values are written. Entries are placed by
