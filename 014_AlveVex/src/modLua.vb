@@ -171,7 +171,7 @@ Module modLua
 				If PE.LargeArea = True Then
 					BoilerLuaString &= vbCrLf & vbTab & "capacity = capacity / 2"
 				End If
-				If PE.Fuel = 1 Then
+				If PE.Fuel = PlantHeatingType.Gas Then
 					' For fuel 1 and fuel 2 the results differ only above 300000. Any fuel value
 					' other than 1 or 2 reaches UnexpectedError.
 					BoilerLuaString &= vbCrLf & vbTab & "if capacity < 300000 then"
@@ -183,7 +183,7 @@ Module modLua
 					BoilerLuaString &= vbCrLf & vbTab & "else"
 					BoilerLuaString &= vbCrLf & vbTab & vbTab & "return 82"
 					BoilerLuaString &= vbCrLf & vbTab & "end"
-				ElseIf PE.Fuel = 2 Then
+				ElseIf PE.Fuel = PlantHeatingType.Oil Then
 					BoilerLuaString &= vbCrLf & vbTab & "if capacity < 300000 then"
 					BoilerLuaString &= vbCrLf & vbTab & vbTab & "return 80"
 					BoilerLuaString &= vbCrLf & vbTab & "elseif capacity <= 2500000 then"
@@ -198,7 +198,7 @@ Module modLua
 				If PE.LargeArea = True Then
 					BoilerLuaString &= vbCrLf & vbTab & "capacity = capacity / 2"
 				End If
-				If PE.Fuel = 1 Then
+				If PE.Fuel = PlantHeatingType.Gas Then
 					BoilerLuaString &= vbCrLf & vbTab & "if capacity < 300000 then"
 					BoilerLuaString &= vbCrLf & vbTab & vbTab & "return 82"
 					BoilerLuaString &= vbCrLf & vbTab & "elseif capacity <= 2500000 then"
@@ -206,7 +206,7 @@ Module modLua
 					BoilerLuaString &= vbCrLf & vbTab & "else"
 					BoilerLuaString &= vbCrLf & vbTab & vbTab & "return 82"
 					BoilerLuaString &= vbCrLf & vbTab & "end"
-				ElseIf PE.Fuel = 2 Then
+				ElseIf PE.Fuel = PlantHeatingType.Oil Then
 					BoilerLuaString &= vbCrLf & vbTab & "if capacity < 300000 then"
 					BoilerLuaString &= vbCrLf & vbTab & vbTab & "return 84"
 					BoilerLuaString &= vbCrLf & vbTab & "elseif capacity <= 2500000 then"
@@ -380,7 +380,7 @@ Module modLua
 		RoofTopHPLuaStringCooling &= vbCrLf & vbTab & "local EER"
 		Select Case PE.RegsVersion
 			Case 2007, 2010
-				If PE.Fuel = 3 Then
+				If PE.Fuel = PlantHeatingType.ElectricOrNone Then
 					RoofTopHPLuaStringCooling &= vbCrLf & vbTab & "if category < 65000 then"
 					RoofTopHPLuaStringCooling &= vbCrLf & vbTab & vbTab & "local SEER = 13.0"
 					' With SEER 13 this gives EER = -0.02*169 + 1.12*13 = 11.18, so COPcooling =
@@ -412,7 +412,7 @@ Module modLua
 					RoofTopHPLuaStringCooling &= vbCrLf & vbTab & "return demand / COPcooling"
 				End If
 			Case 2013, 2016
-				If PE.Fuel = 3 Then
+				If PE.Fuel = PlantHeatingType.ElectricOrNone Then
 					RoofTopHPLuaStringCooling &= vbCrLf & vbTab & "if category < 65000 then"
 					RoofTopHPLuaStringCooling &= vbCrLf & vbTab & vbTab & "local SEER = 14.0"
 					' SEER 14 gives COPcooling = -0.0076*196 + 0.3796*14 = 3.82. This band returns
@@ -769,7 +769,7 @@ Module modLua
 		RoofTopACLuaStringCooling &= vbCrLf & vbTab & "local EER"
 		Select Case PE.RegsVersion
 			Case 2007, 2010
-				If PE.Fuel = 3 Then
+				If PE.Fuel = PlantHeatingType.ElectricOrNone Then
 					' This table adds a 760000 band above 240000, which the heat pump tables do
 					' not have.
 					RoofTopACLuaStringCooling &= vbCrLf & vbTab & "if category < 65000 then"
@@ -803,7 +803,7 @@ Module modLua
 					RoofTopACLuaStringCooling &= vbCrLf & vbTab & "return demand / COPcooling"
 				End If
 			Case 2013, 2016
-				If PE.Fuel = 3 Then
+				If PE.Fuel = PlantHeatingType.ElectricOrNone Then
 					RoofTopACLuaStringCooling &= vbCrLf & vbTab & "if category < 65000 then"
 					RoofTopACLuaStringCooling &= vbCrLf & vbTab & vbTab & "local SEER = 13.0"
 					' SEER 13 gives COPcooling = -0.0076*169 + 0.3796*13 = 3.65, and the script
