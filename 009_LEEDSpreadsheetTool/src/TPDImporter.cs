@@ -748,7 +748,7 @@ namespace LEEDSpreadsheetTool
             double extractPower = 0;
 
             // count
-            int handleMe = 0; //count
+            int systemCount = 0; //count
 
             // AS
             foreach (AirSideSystem aSys in airsideSystems)
@@ -763,12 +763,12 @@ namespace LEEDSpreadsheetTool
                     freshAir += aSys.FAR;
                     supplyPower += aSys.SupplyPower;
                     extractPower += aSys.ExtractPower;
-                    handleMe++;
+                    systemCount++;
                 }
             }
 
             controller.entBLASHVAC.Add(new SpreadsheetEntry(11 + columnNudge, 11, Misc.BaselineSystemTypeToString(BLtype), Conversion.ConversionType.NoConversion, "system type"));
-            controller.entBLASHVAC.Add(new SpreadsheetEntry(11 + columnNudge, 15, handleMe, Conversion.ConversionType.NoConversion, "count"));
+            controller.entBLASHVAC.Add(new SpreadsheetEntry(11 + columnNudge, 15, systemCount, Conversion.ConversionType.NoConversion, "count"));
             controller.entBLASHVAC.Add(new SpreadsheetEntry(6, 17, "kW", Conversion.ConversionType.NoConversion, "Total cooling capacity - unit"));
             controller.entBLASHVAC.Add(new SpreadsheetEntry(6, 21, "kW", Conversion.ConversionType.NoConversion, "Total heating capacity - unit"));
             // Capacities are in W and written as kW in both unit modes; only airflow and fresh air
