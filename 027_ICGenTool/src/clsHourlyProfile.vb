@@ -45,7 +45,7 @@ Public Class clsHourlyProfile
     ''' </summary>
     Default Public Property Value(ByVal Index As Short) As Single
         Get
-            If noConvert OrElse myHPType = 1 OrElse myHPType = 3 Then   'noConvert is used to display the unit, as defined in the registry
+            If noConvert OrElse myHPType = HrlyProfType.GainProf OrElse myHPType = HrlyProfType.HumidPrf Then   'noConvert is used to display the unit, as defined in the registry
                 Value = myValues(Index)
             Else
                 ' Temperatures are stored in the internal unit and converted for display here
@@ -56,13 +56,13 @@ Public Class clsHourlyProfile
         Set(ByVal value As Single)
             ' Types 1 and 3 are stored as given, apart from clamping. Any other HPType ignores the
             ' write.
-            If myHPType = 1 Then
+            If myHPType = HrlyProfType.GainProf Then
                 If value < 0 Then
                     myValues(Index) = 0
                 Else
                     myValues(Index) = value
                 End If
-            ElseIf myHPType = 2 Then
+            ElseIf myHPType = HrlyProfType.ThermoPrf Then
                 If noConvert = False Then   'noConvert is used to display the unit, as defined in the registry
                     ' Converting before clamping makes the -50 to 150 limits apply in the stored
                     ' unit, not the display unit.
@@ -75,7 +75,7 @@ Public Class clsHourlyProfile
                 Else
                     myValues(Index) = value
                 End If
-            ElseIf myHPType = 3 Then
+            ElseIf myHPType = HrlyProfType.HumidPrf Then
                 If value < 0 Then
                     myValues(Index) = 0
                 ElseIf value > 100 Then

@@ -75,16 +75,16 @@ Public Class frmHrlyProf
     ''' thermostat (2) and humidistat (3). The grid must already hold at least 2 or 3 rows.
     ''' </summary>
     Public Sub HideNone()
-        If formType = 1 Then
+        If formType = HrlyProfType.GainProf Then
             ' The current cell is moved off the rows first because a DataGridView cannot hide the
             ' row holding its current cell.
             DataGridView1.CurrentCell = DataGridView1.Rows(1).Cells(1)
             DataGridView1.Rows.Item(0).Visible = False
-        ElseIf formType = 2 Then
+        ElseIf formType = HrlyProfType.ThermoPrf Then
             DataGridView1.CurrentCell = DataGridView1.Rows(2).Cells(1)
             DataGridView1.Rows.Item(0).Visible = False
             DataGridView1.Rows.Item(1).Visible = False
-        ElseIf formType = 3 Then
+        ElseIf formType = HrlyProfType.HumidPrf Then
             DataGridView1.CurrentCell = DataGridView1.Rows(2).Cells(1)
             DataGridView1.Rows.Item(0).Visible = False
             DataGridView1.Rows.Item(1).Visible = False
@@ -389,11 +389,11 @@ Public Class frmHrlyProf
             If Not bSpecialWorkflow Then MsgBox(FmtStr("STR_DBImportSuccess"), , FmtStr("LBL_InternalConditionGenerationTool"))
         Else
             Select Case formType
-                Case 1
+                Case HrlyProfType.GainProf
                     MsgBox(FmtStr("STR_DBImportFailGain"), , FmtStr("LBL_InternalConditionGenerationTool"))
-                Case 2
+                Case HrlyProfType.ThermoPrf
                     MsgBox(FmtStr("STR_DBImportFailThermostat"), , FmtStr("LBL_InternalConditionGenerationTool"))
-                Case 3
+                Case HrlyProfType.HumidPrf
                     MsgBox(FmtStr("STR_DBImportFailHumidistat"), , FmtStr("LBL_InternalConditionGenerationTool"))
             End Select
 
@@ -431,7 +431,7 @@ Public Class frmHrlyProf
                 ' form's kind. Exit For leaves only this zone loop.
                 For Each testZoneIC As ZoneIC In theMainForm.zoneDataList
                     Select Case formType
-                        Case 1
+                        Case HrlyProfType.GainProf
                             If testZoneIC.OccGUID = ICP.GUID Then
                                 bFlag = True
                                 Exit For
@@ -456,7 +456,7 @@ Public Class frmHrlyProf
                                 bFlag = True
                                 Exit For
                             End If
-                        Case 2
+                        Case HrlyProfType.ThermoPrf
                             If testZoneIC.ThermLLGUID = ICP.GUID Then
                                 bFlag = True
                                 Exit For
@@ -465,7 +465,7 @@ Public Class frmHrlyProf
                                 bFlag = True
                                 Exit For
                             End If
-                        Case 3
+                        Case HrlyProfType.HumidPrf
                             If testZoneIC.HumGUID = ICP.GUID Then
                                 bFlag = True
                                 Exit For
@@ -489,7 +489,7 @@ Public Class frmHrlyProf
                 For Each testGUID As String In purgeCol
                     '   We want to check that not deleting last profile from gain
                     Select Case formType
-                        Case 1
+                        Case HrlyProfType.GainProf
                             ' The check runs before each removal, so deleting stops once 2 (gain)
                             ' or 3 (thermostat, humidistat) profiles remain. The remaining unused
                             ' profiles stay. For example, a thermostat list of 5 with 3 unused
@@ -498,7 +498,7 @@ Public Class frmHrlyProf
                                 MsgBox(FmtStr("STR_CannotDeleteLastProfile"), , FmtStr("LBL_InternalConditionGenerationTool"))
                                 Exit For
                             End If
-                        Case 2, 3
+                        Case HrlyProfType.ThermoPrf, HrlyProfType.HumidPrf
                             If profileList.Count = 3 Then
                                 MsgBox(FmtStr("STR_CannotDeleteLastProfile"), , FmtStr("LBL_InternalConditionGenerationTool"))
                                 Exit For
@@ -518,17 +518,17 @@ Public Class frmHrlyProf
             ' That second check skips the built-in names.
             For Each ICP As clsHourlyProfile In profileList
                 Select Case formType
-                    Case 1
+                    Case HrlyProfType.GainProf
                         If theMainForm.UsedGainProfileName(ICP.Name) Then
                         Else
                             UnexpectedError("0002", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                         End If
-                    Case 2
+                    Case HrlyProfType.ThermoPrf
                         If theMainForm.UsedThermostatProfileName(ICP.Name) Then
                         Else
                             UnexpectedError("0002", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                         End If
-                    Case 3
+                    Case HrlyProfType.HumidPrf
                         If theMainForm.UsedHumidistatProfileName(ICP.Name) Then
                         Else
                             UnexpectedError("0002", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
@@ -544,17 +544,17 @@ Public Class frmHrlyProf
                    ICP.Name <> FmtStr("LBL_NoDehumidification") AndAlso _
                    ICP.Name <> FmtStr("LBL_NoHumidification") Then
                     Select Case formType
-                        Case 1
+                        Case HrlyProfType.GainProf
                             If theMainForm.UsedGainProfileName(ICP.Name) Then
                             Else
                                 UnexpectedError("0003", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                             End If
-                        Case 2
+                        Case HrlyProfType.ThermoPrf
                             If theMainForm.UsedThermostatProfileName(ICP.Name) Then
                             Else
                                 UnexpectedError("0003", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                             End If
-                        Case 3
+                        Case HrlyProfType.HumidPrf
                             If theMainForm.UsedHumidistatProfileName(ICP.Name) Then
                             Else
                                 UnexpectedError("0003", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))

@@ -321,7 +321,7 @@ Partial Class frmMain
     ''' </summary>
     Private Sub ImportSchedule(ByVal tbdSchedule As TBD.schedule)
         Dim newProf As New clsHourlyProfile
-        newProf.HPType = 1
+        newProf.HPType = HrlyProfType.GainProf
         newProf.Name = tbdSchedule.name
         For i As Short = 0 To 23
             newProf.Value(i) = tbdSchedule.values(i + 1)

@@ -45,11 +45,11 @@ Module modProfileDB
 			profType = ""
 			' An HPType outside 1 to 3 is written with an empty type field.
 			Select Case aProfile.HPType
-				Case 1
+				Case HrlyProfType.GainProf
 					profType = "Gain"
-				Case 2
+				Case HrlyProfType.ThermoPrf
 					profType = "Thermostat"
-				Case 3
+				Case HrlyProfType.HumidPrf
 					profType = "Humidistat"
 			End Select
 			thisline = thisline & profType & delim & vbCrLf
