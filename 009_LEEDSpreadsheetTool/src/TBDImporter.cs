@@ -222,13 +222,13 @@ namespace LEEDSpreadsheetTool
 
         private bool BEisGlazing(buildingElement be, Building buil)
         {
-            if (be.BEType == 12)    //bFENESTRATION
+            if (be.BEType == (int)TBD.BuildingElementType.GLAZING)    //bFENESTRATION
                 return true;
-            if (be.BEType == 13)    //bSKYLIGHT
+            if (be.BEType == (int)TBD.BuildingElementType.ROOFLIGHT)    //bSKYLIGHT
                 return true;
             // The type check comes first, so the name test is only run for type 15. Element names
             // must end in "-frame", compared without case.
-            if (be.BEType == 15 && be.name.ToLowerInvariant().EndsWith("-frame"))   //bFILING
+            if (be.BEType == (int)TBD.BuildingElementType.FRAMEELEMENT && be.name.ToLowerInvariant().EndsWith("-frame"))   //bFILING
             {
                 //getBE looking for pane
                 string frame_be_name = be.name;
@@ -244,9 +244,9 @@ namespace LEEDSpreadsheetTool
                 }
                 else
                 {
-                    if (win_be.BEType == 12)    //bFENESTRATION
+                    if (win_be.BEType == (int)TBD.BuildingElementType.GLAZING)    //bFENESTRATION
                         return true;
-                    if (win_be.BEType == 13)    //bSKYLIGHT
+                    if (win_be.BEType == (int)TBD.BuildingElementType.ROOFLIGHT)    //bSKYLIGHT
                         return true;
                 }
             }
@@ -348,7 +348,7 @@ namespace LEEDSpreadsheetTool
             buildingElement beItem;
             while ((beItem = buildingModel.GetBuildingElement(beCount)) != null)
             {
-                if (beItem.BEType == 12) //12 = vertical glazing distinguisher.
+                if (beItem.BEType == (int)TBD.BuildingElementType.GLAZING) //12 = vertical glazing distinguisher.
                 {
                     if (beItem.GetConstruction() != null)
                     {
@@ -411,7 +411,7 @@ namespace LEEDSpreadsheetTool
             buildingElement beItem;
             while ((beItem = buildingModel.GetBuildingElement(beCount)) != null)
             {
-                if (beItem.BEType == 13) //13 = horizontal glazing distinguisher.
+                if (beItem.BEType == (int)TBD.BuildingElementType.ROOFLIGHT) //13 = horizontal glazing distinguisher.
                 {
                     if (beItem.GetConstruction() != null)
                     {
