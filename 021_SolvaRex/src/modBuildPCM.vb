@@ -1334,7 +1334,7 @@ Module modBuildPCM
                     PCMConst = .AddMaterial
                 End With
                 With PCMConst
-                    .type = 1
+                    .type = TBD.MaterialTypes.tbdInsulating
                     .name = "PCM_Ins"
                     .description = "PCM_Insulation layer"
                     .width = 1.0#
@@ -1514,7 +1514,7 @@ Module modBuildPCM
                 ' A type 4 layer left as the last inner layer would become a face of the cut. The
                 ' case is reported as an exposed gas layer, and a thin copy of the next layer is
                 ' appended to the inner construction further down.
-                If innerLast > 0 AndAlso tempListbox.Item(innerLast).type = 4 Then
+                If innerLast > 0 AndAlso tempListbox.Item(innerLast).type = TBD.MaterialTypes.tbdGas Then
                     myPCMFirstLayerExposed = True
                     Dim myError1 As New clsErr
                     numErrors = numErrors + 1
@@ -1529,7 +1529,7 @@ Module modBuildPCM
                 ' part that layer falls into: the central part with two insertion points, the
                 ' outer part otherwise. The part that starts with the type 4 layer later gets a
                 ' thin copy of the layer before the cut placed in front of it.
-                If Not myPCM1.pcmSubCon AndAlso tempListbox.Item(myPCM1.splitLayer1 + 1).type = 4 Then
+                If Not myPCM1.pcmSubCon AndAlso tempListbox.Item(myPCM1.splitLayer1 + 1).type = TBD.MaterialTypes.tbdGas Then
                     If myPCM1.twoInsertionPoints = True Then
                         myPCMMidLayer1Exposed = True
                     Else
@@ -1556,7 +1556,7 @@ Module modBuildPCM
                 ' to the outer part.
                 If myPCM1.twoInsertionPoints = True Then
                     myMat1 = tempListbox.Item(myPCM1.splitLayer2)
-                    If myMat1.type = 4 Then
+                    If myMat1.type = TBD.MaterialTypes.tbdGas Then
                         myPCMLastLayerExposed = True
                         Dim myError1 As New clsErr
                         numErrors = numErrors + 1
@@ -1567,7 +1567,7 @@ Module modBuildPCM
                         myErrorCol.Add(myError1, myError1.ErrRef)
                     End If
                     myMat1 = tempListbox.Item(myPCM1.splitLayer2 + 1)
-                    If myMat1.type = 4 Then
+                    If myMat1.type = TBD.MaterialTypes.tbdGas Then
                         myPCMMidLayerExposed = True
                         Dim myError1 As New clsErr
                         numErrors = numErrors + 1
@@ -1596,8 +1596,8 @@ Module modBuildPCM
                                 ' Layers of type 1 are copied as type 2; every other type is
                                 ' copied unchanged. The same rule is repeated for every layer
                                 ' copied in this sub.
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1647,8 +1647,8 @@ Module modBuildPCM
                             Dim m1 As TBD.material = myPCMConInner.AddMaterial
                             myMat1 = tempListbox.Item(myPCM1.splitLayer1 + 1)
                             With m1
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1687,8 +1687,8 @@ Module modBuildPCM
                             m2 = myPCMConOuter.AddMaterial
                             myMat1 = tempListbox.Item(myPCM1.splitLayer1)
                             With m2
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1720,8 +1720,8 @@ Module modBuildPCM
                             n1 = n1 + 1
                             myMat1 = tempListbox.Item(x)
                             With m3
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1773,8 +1773,8 @@ Module modBuildPCM
                             m = myPCMConInner.AddMaterial
                             myMat1 = tempListbox.Item(x)
                             With m
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1816,8 +1816,8 @@ Module modBuildPCM
                             Dim m1 As TBD.material = myPCMConInner.AddMaterial
                             myMat1 = tempListbox.Item(myPCM1.splitLayer1 + 1)
                             With m1
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1856,8 +1856,8 @@ Module modBuildPCM
                             m0 = myPCMConCentral.AddMaterial
                             myMat1 = tempListbox.Item(myPCM1.splitLayer1)
                             With m0
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1892,8 +1892,8 @@ Module modBuildPCM
                             n = n + 1
                             myMat1 = tempListbox.Item(x)
                             With m
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1948,8 +1948,8 @@ Module modBuildPCM
                             Dim m4 As TBD.material = myPCMConCentral.AddMaterial
                             myMat1 = tempListbox.Item(myPCM1.splitLayer2 + 1)
                             With m4
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -1987,8 +1987,8 @@ Module modBuildPCM
                             m2 = myPCMConOuter.AddMaterial
                             myMat1 = tempListbox.Item(myPCM1.splitLayer2)
                             With m2
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
@@ -2023,8 +2023,8 @@ Module modBuildPCM
                             n1 = n1 + 1
                             myMat1 = tempListbox.Item(x)
                             With m3
-                                If myMat1.type = 1 Then
-                                    .type = 2
+                                If myMat1.type = TBD.MaterialTypes.tbdInsulating Then
+                                    .type = TBD.MaterialTypes.tbdNonInsulating
                                 Else
                                     .type = myMat1.type
                                 End If
