@@ -189,8 +189,8 @@ namespace TM59Wizard.Data
                 profile infProf = gainObject.GetProfile(7);
                 profile ventProf = gainObject.GetProfile(8);
                 profile lightProf = gainObject.GetProfile(9);
-                profile peopleProfLatent = gainObject.GetProfile(10);
-                profile peopleProfSensi = gainObject.GetProfile(11);
+                profile peopleProfSensi = gainObject.GetProfile(10);
+                profile peopleProfLatent = gainObject.GetProfile(11);
                 profile equipProf = gainObject.GetProfile(12);
 
                 // Set the profile data
@@ -198,11 +198,11 @@ namespace TM59Wizard.Data
                 infProf.value = (float) thisZoneData.Infiltration;
                 setProfileData(ventProf, thisZoneData.VentSchedule.ObtainProfile, (float)thisZoneData.Ventilation, 0);
                 setProfileData(lightProf, thisZoneData.LightingSchedule.ObtainProfile, (float)thisZoneData.LightingLoad, 0);
-                // People gains are a fixed 75 (latent) and 55 (sensible) spread over the floor
+                // People gains are a fixed 75 (sensible) and 55 (latent) spread over the floor
                 // area. For example, on 20 m² the factors are 3.75 and 2.75. A zero floor area
                 // gives an infinite factor here.
-                setProfileData(peopleProfLatent, thisZoneData.OccupancyProfile.ObtainProfile, 75f / thisZoneData.FloorArea, 0);
-                setProfileData(peopleProfSensi, thisZoneData.OccupancyProfile.ObtainProfile, 55f / thisZoneData.FloorArea, 0);
+                setProfileData(peopleProfSensi, thisZoneData.OccupancyProfile.ObtainProfile, 75f / thisZoneData.FloorArea, 0);
+                setProfileData(peopleProfLatent, thisZoneData.OccupancyProfile.ObtainProfile, 55f / thisZoneData.FloorArea, 0);
                 // Equipment uses a factor of 1, and pipework loss per area is added to every hour.
                 // For example, a 40 W loss on 20 m² adds 2 to each of the 24 values.
                 setProfileData(equipProf, thisZoneData.EquipmentProfileArrayPerFloorArea, 1,
