@@ -684,17 +684,17 @@ Module modMain
     ''' </summary>
     Public Sub UpdateZone(_InGuid As String)
         If Not myScoopDoc Is Nothing Then
-            Dim thediddle As TasScoopLib.Zone = Nothing
+            Dim thisZone As TasScoopLib.Zone = Nothing
             For Each d As TasScoopLib.Zone In myScoopDoc.ZoneCollection
                 If d.ZoneGUID = _InGuid Then
-                    thediddle = d
+                    thisZone = d
                     Exit For
                 End If
             Next
-            If Not thediddle Is Nothing Then
+            If Not thisZone Is Nothing Then
                 With theExplorerForm.ZoneControl
-                    thediddle.HasVents = .chkFacadeOpenings.Checked
-                    thediddle.HasExistingDF = .chkExistingDF.Checked
+                    thisZone.HasVents = .chkFacadeOpenings.Checked
+                    thisZone.HasExistingDF = .chkExistingDF.Checked
                 End With
             End If
         End If
@@ -706,32 +706,32 @@ Module modMain
     ''' </summary>
     Public Sub UpdateAirscoop(_InGuid As String)
         If Not myScoopDoc Is Nothing Then
-            Dim theaddy As TasScoopLib.Airscoop = Nothing
+            Dim thisAir As TasScoopLib.Airscoop = Nothing
             If theExplorerForm.AirControl.Tag = _InGuid Then
                 For Each a As TasScoopLib.Airscoop In myScoopDoc.AirscoopCollection
                     If a.AirscoopGUID = _InGuid Then
-                        theaddy = a
+                        thisAir = a
                     End If
                 Next
-                If Not theaddy Is Nothing Then
+                If Not thisAir Is Nothing Then
                     With theExplorerForm.AirControl
-                        theaddy.AirscoopName = .txtName.Text
-                        theaddy.Model = .cmbModel.SelectedIndex
-                        theaddy.Height = CSng(.txtHeight.Text)
-                        theaddy.Porting = .cmbPortingType.SelectedIndex
-                        theaddy.Favourable(0) = .CheckBox1.Checked
-                        theaddy.Favourable(1) = .CheckBox2.Checked
-                        theaddy.Favourable(2) = .CheckBox3.Checked
-                        theaddy.Favourable(3) = .CheckBox4.Checked
-                        theaddy.Favourable(4) = .CheckBox5.Checked
-                        theaddy.Favourable(5) = .CheckBox6.Checked
-                        theaddy.Favourable(6) = .CheckBox7.Checked
-                        theaddy.Favourable(7) = .CheckBox8.Checked
-                        theaddy.NorthAngle = CSng(.txtNorthAngle.Text)
+                        thisAir.AirscoopName = .txtName.Text
+                        thisAir.Model = .cmbModel.SelectedIndex
+                        thisAir.Height = CSng(.txtHeight.Text)
+                        thisAir.Porting = .cmbPortingType.SelectedIndex
+                        thisAir.Favourable(0) = .CheckBox1.Checked
+                        thisAir.Favourable(1) = .CheckBox2.Checked
+                        thisAir.Favourable(2) = .CheckBox3.Checked
+                        thisAir.Favourable(3) = .CheckBox4.Checked
+                        thisAir.Favourable(4) = .CheckBox5.Checked
+                        thisAir.Favourable(5) = .CheckBox6.Checked
+                        thisAir.Favourable(6) = .CheckBox7.Checked
+                        thisAir.Favourable(7) = .CheckBox8.Checked
+                        thisAir.NorthAngle = CSng(.txtNorthAngle.Text)
                     End With
                     'update copies of scoop that may have already been assigned to a zone
                     For Each z As TasScoopLib.ZoneAirAssociation In myScoopDoc.ZoneAirCol
-                        If z.AirscoopGUID = theaddy.AirscoopGUID Then z.AirscoopName = theaddy.AirscoopName
+                        If z.AirscoopGUID = thisAir.AirscoopGUID Then z.AirscoopName = thisAir.AirscoopName
                     Next
                 End If
             End If
@@ -744,29 +744,29 @@ Module modMain
     ''' </summary>
     Public Sub UpdateSunscoop(_InGuid As String)
         If Not myScoopDoc Is Nothing Then
-            Dim theaddy As TasScoopLib.Sunscoop = Nothing
+            Dim thisSun As TasScoopLib.Sunscoop = Nothing
             If theExplorerForm.SunControl.Tag = _InGuid Then
                 For Each a As TasScoopLib.Sunscoop In myScoopDoc.SunscoopCollection
                     If a.SunscoopGUID = _InGuid Then
-                        theaddy = a
+                        thisSun = a
                     End If
                 Next
-                If Not theaddy Is Nothing Then
+                If Not thisSun Is Nothing Then
                     With theExplorerForm.SunControl
-                        theaddy.SunscoopName = .txtName.Text
-                        theaddy.Diameter = .cmbModel.SelectedIndex
-                        theaddy.Length = CSng(.txtLength.Text)
-                        theaddy.CleanlinessFactor = CSng(.txtCleanliness.Text)
-                        theaddy.TwinDome = .cmbDomeType.SelectedIndex
-                        theaddy.HighReflectance = .RadioButtonR98.Checked
-                        If .RadioButtonNoBends.Checked Then theaddy.Bends = 0
-                        If .RadioButtonOneBend.Checked Then theaddy.Bends = 1
-                        If .RadioButtonTwoBends.Checked Then theaddy.Bends = 2
-                        theaddy.BendAngle = CSng(.txtBenDangle.Text)
+                        thisSun.SunscoopName = .txtName.Text
+                        thisSun.Diameter = .cmbModel.SelectedIndex
+                        thisSun.Length = CSng(.txtLength.Text)
+                        thisSun.CleanlinessFactor = CSng(.txtCleanliness.Text)
+                        thisSun.TwinDome = .cmbDomeType.SelectedIndex
+                        thisSun.HighReflectance = .RadioButtonR98.Checked
+                        If .RadioButtonNoBends.Checked Then thisSun.Bends = 0
+                        If .RadioButtonOneBend.Checked Then thisSun.Bends = 1
+                        If .RadioButtonTwoBends.Checked Then thisSun.Bends = 2
+                        thisSun.BendAngle = CSng(.txtBenDangle.Text)
                     End With
                     'update copies of scoop that may have already been assigned to a zone
                     For Each z As TasScoopLib.ZoneSunAssociation In myScoopDoc.ZoneSunCol
-                        If z.SunscoopGUID = theaddy.SunscoopGUID Then z.SunscoopName = theaddy.SunscoopName
+                        If z.SunscoopGUID = thisSun.SunscoopGUID Then z.SunscoopName = thisSun.SunscoopName
                     Next
                 End If
             End If
