@@ -229,7 +229,7 @@ namespace WindowSunDurationCalculator.Analysis
         public bool IsSunny(DateTime time)
         {
             // Both radiation values are interpolated at the same moment before the sunshine test.
-            return SunnyTest.isSunny((float)GetWeatherValue(WeatherDataType.Global, time), (float)GetWeatherValue(WeatherDataType.Diffuse, time), time, (double)latitude, (double)longitude, timeZone);
+            return SunnyTest.isSunny((float)GetWeatherValue(WeatherDataType.Global, time), (float)GetWeatherValue(WeatherDataType.Diffuse, time), time, latitude, longitude, timeZone);
         }
     }
 }
