@@ -75,16 +75,16 @@ Public Class frmHrlyProf
     ''' thermostat (2) and humidistat (3). The grid must already hold at least 2 or 3 rows.
     ''' </summary>
     Public Sub HideNone()
-        If formType = 1 Then
+        If formType = HrlyProfType.GainProf Then
             ' The current cell is moved off the rows first because a DataGridView cannot hide the
             ' row holding its current cell.
             DataGridView1.CurrentCell = DataGridView1.Rows(1).Cells(1)
             DataGridView1.Rows.Item(0).Visible = False
-        ElseIf formType = 2 Then
+        ElseIf formType = HrlyProfType.ThermoPrf Then
             DataGridView1.CurrentCell = DataGridView1.Rows(2).Cells(1)
             DataGridView1.Rows.Item(0).Visible = False
             DataGridView1.Rows.Item(1).Visible = False
-        ElseIf formType = 3 Then
+        ElseIf formType = HrlyProfType.HumidPrf Then
             DataGridView1.CurrentCell = DataGridView1.Rows(2).Cells(1)
             DataGridView1.Rows.Item(0).Visible = False
             DataGridView1.Rows.Item(1).Visible = False
@@ -190,7 +190,7 @@ Public Class frmHrlyProf
                 Dim item As String
                 Dim rr As Integer     '   Current row for pasting, this will increment by 1 for each lll
                 Dim cc As Integer     '   Current column for pasting, this is held each lll constant, except when jumping known hidden cells
-                Dim iSkipHiddenVertMime As Integer      '   Increment read column by this amount to account for known hidden rows
+                Dim iSkipHiddenVertCount As Integer      '   Increment read column by this amount to account for known hidden rows
 
                 '   Start cell that is selected may not be the first cell in selectedCells,
                 '   which will now likely not be contaguous and not have a defined order, based on row/column index
@@ -201,7 +201,7 @@ Public Class frmHrlyProf
                     line = lines(j)
                     ' The hidden-column offset restarts on every line, so each pasted row lines up
                     ' under the same start column.
-                    iSkipHiddenVertMime = 0
+                    iSkipHiddenVertCount = 0
                     If rr < Me.DataGridView1.RowCount AndAlso line.Length > 0 Then
                         '   If the row in which to paste - do these things for each row
                         items = line.Split(vbTab)
@@ -210,16 +210,16 @@ Public Class frmHrlyProf
                             item = items(k).Trim()
 
                             '   Check that next cell is not beyond last column
-                            If (cc + k + iSkipHiddenVertMime) >= Me.DataGridView1.ColumnCount Then
+                            If (cc + k + iSkipHiddenVertCount) >= Me.DataGridView1.ColumnCount Then
                                 Exit For
                             End If
 
-                            Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenVertMime).Visible = True
-                                iSkipHiddenVertMime += 1
+                            Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenVertCount).Visible = True
+                                iSkipHiddenVertCount += 1
                             Loop
 
                             Dim dgvC As DataGridViewCell
-                            dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenVertMime, rr)
+                            dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenVertCount, rr)
 
                             ' A read-only cell stops the whole paste. Cells already written stay
                             ' changed.
@@ -250,7 +250,7 @@ Public Class frmHrlyProf
                 Dim item As String
                 Dim rr As Integer     '   Current row for pasting, this will increment by 1 for each lll
                 Dim cc As Integer     '   Current column for pasting, this is held each lll constant, except when jumping known hidden cells
-                Dim iSkipHiddenHorizMime As Integer     '   Increment read column by this amount to account for known hidden columns
+                Dim iSkipHiddenHorizCount As Integer     '   Increment read column by this amount to account for known hidden columns
 
                 '   Start cell that is selected may not be the first cell in selectedCells,
                 '   which will now likely not be contaguous and not have a defined order, based on row/column index
@@ -268,21 +268,21 @@ Public Class frmHrlyProf
                 ' leftmost selected column.
                 lines = s.Split(vbTab)
                 For rr = cr To iEndCR
-                    iSkipHiddenHorizMime = 0                                                '   New row
+                    iSkipHiddenHorizCount = 0                                                '   New row
                     For k = 0 To lines.GetLength(0) - 1
                         '   For each column to which a value is to be pasted, do these things for each row and each column
                         item = lines(k).Trim()
 
                         '   Check that next cell is not beyond last column
-                        If (cc + k + iSkipHiddenHorizMime) >= Me.DataGridView1.ColumnCount Then
+                        If (cc + k + iSkipHiddenHorizCount) >= Me.DataGridView1.ColumnCount Then
                             Exit For
                         End If
 
-                        Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenHorizMime).Visible = True
-                            iSkipHiddenHorizMime += 1
+                        Do Until Me.DataGridView1.Columns.Item(cc + k + iSkipHiddenHorizCount).Visible = True
+                            iSkipHiddenHorizCount += 1
                         Loop
                         Dim dgvC As DataGridViewCell
-                        dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenHorizMime, rr)
+                        dgvC = Me.DataGridView1.Item(cc + k + iSkipHiddenHorizCount, rr)
 
                         If dgvC.ReadOnly Then
                             MsgBox(FmtStr("STR_DataCannotBePastedHere"), , FmtStr("LBL_InternalConditionGenerationTool"))
@@ -389,11 +389,11 @@ Public Class frmHrlyProf
             If Not bSpecialWorkflow Then MsgBox(FmtStr("STR_DBImportSuccess"), , FmtStr("LBL_InternalConditionGenerationTool"))
         Else
             Select Case formType
-                Case 1
+                Case HrlyProfType.GainProf
                     MsgBox(FmtStr("STR_DBImportFailGain"), , FmtStr("LBL_InternalConditionGenerationTool"))
-                Case 2
+                Case HrlyProfType.ThermoPrf
                     MsgBox(FmtStr("STR_DBImportFailThermostat"), , FmtStr("LBL_InternalConditionGenerationTool"))
-                Case 3
+                Case HrlyProfType.HumidPrf
                     MsgBox(FmtStr("STR_DBImportFailHumidistat"), , FmtStr("LBL_InternalConditionGenerationTool"))
             End Select
 
@@ -431,7 +431,7 @@ Public Class frmHrlyProf
                 ' form's kind. Exit For leaves only this zone loop.
                 For Each testZoneIC As ZoneIC In theMainForm.zoneDataList
                     Select Case formType
-                        Case 1
+                        Case HrlyProfType.GainProf
                             If testZoneIC.OccGUID = ICP.GUID Then
                                 bFlag = True
                                 Exit For
@@ -456,7 +456,7 @@ Public Class frmHrlyProf
                                 bFlag = True
                                 Exit For
                             End If
-                        Case 2
+                        Case HrlyProfType.ThermoPrf
                             If testZoneIC.ThermLLGUID = ICP.GUID Then
                                 bFlag = True
                                 Exit For
@@ -465,7 +465,7 @@ Public Class frmHrlyProf
                                 bFlag = True
                                 Exit For
                             End If
-                        Case 3
+                        Case HrlyProfType.HumidPrf
                             If testZoneIC.HumGUID = ICP.GUID Then
                                 bFlag = True
                                 Exit For
@@ -489,7 +489,7 @@ Public Class frmHrlyProf
                 For Each testGUID As String In purgeCol
                     '   We want to check that not deleting last profile from gain
                     Select Case formType
-                        Case 1
+                        Case HrlyProfType.GainProf
                             ' The check runs before each removal, so deleting stops once 2 (gain)
                             ' or 3 (thermostat, humidistat) profiles remain. The remaining unused
                             ' profiles stay. For example, a thermostat list of 5 with 3 unused
@@ -498,7 +498,7 @@ Public Class frmHrlyProf
                                 MsgBox(FmtStr("STR_CannotDeleteLastProfile"), , FmtStr("LBL_InternalConditionGenerationTool"))
                                 Exit For
                             End If
-                        Case 2, 3
+                        Case HrlyProfType.ThermoPrf, HrlyProfType.HumidPrf
                             If profileList.Count = 3 Then
                                 MsgBox(FmtStr("STR_CannotDeleteLastProfile"), , FmtStr("LBL_InternalConditionGenerationTool"))
                                 Exit For
@@ -518,17 +518,17 @@ Public Class frmHrlyProf
             ' That second check skips the built-in names.
             For Each ICP As clsHourlyProfile In profileList
                 Select Case formType
-                    Case 1
+                    Case HrlyProfType.GainProf
                         If theMainForm.UsedGainProfileName(ICP.Name) Then
                         Else
                             UnexpectedError("0002", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                         End If
-                    Case 2
+                    Case HrlyProfType.ThermoPrf
                         If theMainForm.UsedThermostatProfileName(ICP.Name) Then
                         Else
                             UnexpectedError("0002", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                         End If
-                    Case 3
+                    Case HrlyProfType.HumidPrf
                         If theMainForm.UsedHumidistatProfileName(ICP.Name) Then
                         Else
                             UnexpectedError("0002", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
@@ -544,17 +544,17 @@ Public Class frmHrlyProf
                    ICP.Name <> FmtStr("LBL_NoDehumidification") AndAlso _
                    ICP.Name <> FmtStr("LBL_NoHumidification") Then
                     Select Case formType
-                        Case 1
+                        Case HrlyProfType.GainProf
                             If theMainForm.UsedGainProfileName(ICP.Name) Then
                             Else
                                 UnexpectedError("0003", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                             End If
-                        Case 2
+                        Case HrlyProfType.ThermoPrf
                             If theMainForm.UsedThermostatProfileName(ICP.Name) Then
                             Else
                                 UnexpectedError("0003", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
                             End If
-                        Case 3
+                        Case HrlyProfType.HumidPrf
                             If theMainForm.UsedHumidistatProfileName(ICP.Name) Then
                             Else
                                 UnexpectedError("0003", FmtStr("FMT_InvalidProfileNameDetected", ICP.Name))
