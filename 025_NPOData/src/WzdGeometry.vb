@@ -629,7 +629,7 @@ Public Class WzdGeometry
         Dim skylightArea As Double
 
         Dim nx As Boolean
-        Dim makeNewBasUfbazos As Boolean
+        Dim skylightCapExceeded As Boolean
 
         ' Surfaces are rebuilt from the document of this rotation. Lists from the previous
         ' rotation would point at COM objects that have already been released.
@@ -823,7 +823,7 @@ Public Class WzdGeometry
             ' With no roof area, the skylight ratio is not computed, bTwoPercent stays False, and
             ' the skylight cap is not applied.
             If RoofTot = 0 Then
-                makeNewBasUfbazos = False
+                skylightCapExceeded = False
             Else
                 weightedSkylightArea = skylightTot / RoofTot
                 proposedRooflightArea = weightedSkylightArea * 100
@@ -839,7 +839,7 @@ Public Class WzdGeometry
                     skylightArea = SkyRAdv / weightedSkylightArea
                     baselineRooflightArea = SkyRAdv * 100
 
-                    makeNewBasUfbazos = True
+                    skylightCapExceeded = True
                 End If
             End If
 
@@ -850,7 +850,7 @@ Public Class WzdGeometry
             Dim winPercent As Double
 
             ' if a window or skylight cap is exceeded, reduce the glazed areas
-            If nx OrElse makeNewBasUfbazos Then
+            If nx OrElse skylightCapExceeded Then
                 For Each npoSurface In kvp.Value
                     If npoSurface.tbdSurface Is Nothing Then Continue For
 
@@ -884,7 +884,7 @@ Public Class WzdGeometry
                                 ElseIf tbdZoneSurface.inclination < 60 AndAlso tbdZoneSurface.inclination >= 0 Then
                                     'Check building elements that are below 60 degrees
 
-                                    If makeNewBasUfbazos = True AndAlso tbdZoneSurface.area * skylightArea > 0.05 Then
+                                    If skylightCapExceeded = True AndAlso tbdZoneSurface.area * skylightArea > 0.05 Then
                                         ' Skylights are reduced with the skylight factor and the
                                         ' roof element, just as windows use the wall factor and
                                         ' the wall element.
