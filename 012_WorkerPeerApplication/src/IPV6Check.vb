@@ -15,8 +15,8 @@ Public Class IPV6Check
         Dim result As DependencyCheckResult = New DependencyCheckResult
         Dim ipv6addr As String = getIPV6Address()
         Dim ip As System.Net.IPAddress = Nothing
-        Dim isalid As Boolean = System.Net.IPAddress.TryParse(ipv6addr, ip)
-        If ipv6addr Is Nothing Or Not isalid Then
+        Dim isValid As Boolean = System.Net.IPAddress.TryParse(ipv6addr, ip)
+        If ipv6addr Is Nothing Or Not isValid Then
             result.pass = False
             result.ProblemDescription = My.Resources.Resources.str_NOIPV6
             Dim dq As DomainQuery = New DomainQuery
