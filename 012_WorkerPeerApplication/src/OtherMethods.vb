@@ -49,11 +49,11 @@ Module OtherMethods
 
             ' An Abort result means the user cannot start without solving the problem, so the
             ' application exits.
-            Dim userWantsToContinue As Boolean = (PF.DialogResult = DialogResult.Abort)
+            Dim userCannotContinue As Boolean = (PF.DialogResult = DialogResult.Abort)
             ' Clearing this lets the next call create a fresh form.
             PF = Nothing
 
-            If userWantsToContinue Then
+            If userCannotContinue Then
                 'if a form returns 'abort', we'll take this to mean the user cannot start
                 'an app without solving the problem. We'll just shut down
                 Application.Exit()
