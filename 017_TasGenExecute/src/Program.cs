@@ -237,15 +237,13 @@ namespace TasGenExecute
         {
             foreach (StreamWriter s in _streamWriters.Values)
             {
-                TextWriter w = s as TextWriter;
-                w.Flush();
-                w.Close();
+                s.Flush();
+                s.Close();
             }
             foreach (FileStream s in _fileStreams.Values)
             {
-                Stream w = s as Stream;
-                w.Flush();
-                w.Close();
+                s.Flush();
+                s.Close();
             }
         }
     }
