@@ -89,8 +89,7 @@ Public Class EncryptionKey
     Public Shared Function RandomString(ByVal length As Integer) As String
         Dim chars = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789"
         Dim stringChars = Enumerable.Repeat(chars, length).[Select](Function(s) s(NextIndex(s.Length))).ToArray()
-        Dim finalString = New String(stringChars)
-        Return finalString
+        Return New String(stringChars)
     End Function
 
     ''' <summary>
