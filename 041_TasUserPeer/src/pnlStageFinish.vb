@@ -19,7 +19,6 @@ Public Class pnlStageFinish
     End Function
     Public Overrides Function ValidatePage() As Boolean
         ValidatePage = True
-        Dim foo As Boolean = bOutputSpreadsheet
     End Function
     Public Property bOutputSpreadsheet As Boolean = True
     Private Function prepareReport() As Boolean
