@@ -147,9 +147,9 @@ Public MustInherit Class BaseReport
 
         ' TuBTU and TuPower share one setting, as do TuHeatGainBTU and TuPowerPerArea, so each
         ' pair converts and labels identically.
-        TuTemp.Init(0, 21)
-        TuRad.Init(0, 71)
-        TuSpeed.Init(0, 31)
+        TuTemp.Init(0, UnitTypes.Temparature)
+        TuRad.Init(0, UnitTypes.Radiation)
+        TuSpeed.Init(0, UnitTypes.Wind_Speed)
         TuHeatGainBTU.Init(0, 72)
         TuArea.Init(0, 81)
         TuVolume.Init(0, 82)

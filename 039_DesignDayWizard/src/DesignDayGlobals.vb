@@ -412,7 +412,7 @@ Module DesignDayGlobals
         Dim HeatingZonesDict As Dictionary(Of String, pnlHDDZoneSetup.ZoneItem) = HeatingDDZones.First.zones
         Dim HDD_IC_Dict As New Dictionary(Of String, TBD.InternalCondition)
         Dim unit As TasConv.TasUnit = New TasConv.TasUnit
-        unit.Init(0, 21)
+        unit.Init(0, UnitTypes.Temparature)
 
         Dim HeatingZonesList As New List(Of pnlHDDZoneSetup.ZoneItem)
         For Each tbditem In HeatingZonesDict

@@ -8,8 +8,8 @@ Public Module GraphMethods
         Dim UtilRad = New TasConv.TasUnit()
 
         ' Keep one converter per quantity so each unit string matches its plotted values.
-        UtilTemp.Init(0, 21)
-        UtilRad.Init(0, 71)
+        UtilTemp.Init(0, UnitTypes.Temparature)
+        UtilRad.Init(0, UnitTypes.Radiation)
 
         PegoWeather.PeString.MainTitle = RM.GetString("pnlCDDWeather_GraphTitle") & " " & graphTitle
         PegoWeather.PeString.SubTitle = ""

@@ -128,10 +128,10 @@ Public Class pnlASHRAEWeatherSetup
             End Try
 
             ' units unction
-            TuTemp.Init(0.0, 21)
-            TuRad.Init(0.0, 71)
+            TuTemp.Init(0.0, UnitTypes.Temparature)
+            TuRad.Init(0.0, UnitTypes.Radiation)
             TuWind.Init(0.0, 32)
-            TuTempDiff.Init(0.0, 22)
+            TuTempDiff.Init(0.0, UnitTypes.Temperature_Difference)
 
             tpgWeatherStation.Text = RM.GetString("pnlASHRAEWeatherSetup_tpgWeatherSelection")
             tpgHeatingConditions.Text = RM.GetString("pnlASHRAEWeatherSetup_tpgHeatingConditions")

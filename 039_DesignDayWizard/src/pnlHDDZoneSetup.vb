@@ -39,7 +39,7 @@ Public Class pnlHDDZoneSetup
         ' text.
         Dim tempSI As Double = 20
         Dim conv1 As New TasUnit()
-        conv1.Init(Nothing, 21)
+        conv1.Init(Nothing, UnitTypes.Temparature)
         conv1.SetSIVal(tempSI)
         ntxtZoneTemperature.Text = conv1.GetDisplayVal()
 
@@ -743,7 +743,7 @@ System.Text.RegularExpressions.Regex.Escape(filterString), System.Text.RegularEx
         Dim tempZone As TasUnit
 
         tempZone = New TasUnit()
-        tempZone.Init(20, 21)
+        tempZone.Init(20, UnitTypes.Temparature)
         Dim tempZoneDefault As Double = tempZone.GetDisplayVal
         tempZone.SetSIVal(-50)
         minimum = tempZone.GetDisplayVal
