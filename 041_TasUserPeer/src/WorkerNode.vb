@@ -7,7 +7,7 @@ Public Class workerNode
         RecentlyAdded = 3
     End Enum
     Private NameField As String
-    Private statusField As TasPeerWCFComm.TasPeerWCFComm.WorkerState = CType(&H100, TasPeerWCFComm.TasPeerWCFComm.WorkerState)
+    Private statusField As TasPeerWCFComm.TasPeerWCFComm.WorkerState = TasPeerWCFComm.TasPeerWCFComm.WorkerState.Validating
     Private totalJobsField As Integer
     Private currentJobProgressField As Integer
     Public workerNumber As Integer = 0 'keeps count of current # of cores in this pc
