@@ -241,18 +241,18 @@ Public Class pnlStageCalcDistrib
 
         While pendingWorkQueue.Count > 0
 
-            Dim btnext As WorkItem = pendingWorkQueue.Dequeue 'dequeue a job from the pendingWorkQueue
+            Dim nextJob As WorkItem = pendingWorkQueue.Dequeue 'dequeue a job from the pendingWorkQueue
             Dim jobSent As Boolean = True
 
             Dim IdleWorkerStatus As WorkerStatus = Nothing
-            btnext.isAborted = False
+            nextJob.isAborted = False
 
             While jobSent And Not pendingWorker.CancellationPending
                 IdleWorkerStatus = GetIdleWorker(Nothing) ' check if there is an idleWorker available
                 If Not IdleWorkerStatus Is Nothing AndAlso (IdleWorkerStatus.State = WorkerState.Available Or WorkerState.Queued) Then
 
                     SyncLock (_workers)
-                        sendDoWork(IdleWorkerStatus.WorkerID, btnext)
+                        sendDoWork(IdleWorkerStatus.WorkerID, nextJob)
                         _workers(IdleWorkerStatus.WorkerID).PendingWorkItemCount += 1
                         jobSent = False
                     End SyncLock
