@@ -242,23 +242,23 @@ Public Class pnlStageCalcDistrib
         While pendingWorkQueue.Count > 0
 
             Dim nextJob As WorkItem = pendingWorkQueue.Dequeue 'dequeue a job from the pendingWorkQueue
-            Dim jobSent As Boolean = True
+            Dim jobWaiting As Boolean = True
 
             Dim IdleWorkerStatus As WorkerStatus = Nothing
             nextJob.isAborted = False
 
-            While jobSent And Not pendingWorker.CancellationPending
+            While jobWaiting And Not pendingWorker.CancellationPending
                 IdleWorkerStatus = GetIdleWorker(Nothing) ' check if there is an idleWorker available
                 If Not IdleWorkerStatus Is Nothing AndAlso (IdleWorkerStatus.State = WorkerState.Available Or WorkerState.Queued) Then
 
                     SyncLock (_workers)
                         sendDoWork(IdleWorkerStatus.WorkerID, nextJob)
                         _workers(IdleWorkerStatus.WorkerID).PendingWorkItemCount += 1
-                        jobSent = False
+                        jobWaiting = False
                     End SyncLock
                 Else
                     'no idle worker.
-                    jobSent = True
+                    jobWaiting = True
                     Threading.Thread.Sleep(1000)
 
                 End If
