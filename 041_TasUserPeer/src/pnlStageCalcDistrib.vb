@@ -489,7 +489,7 @@ TerminateLoops:
                         If theApp.shadingModel.isShadingCalcComplete Then
                             Dim consolidatedTBDfile As TBD.TBDDocument = Nothing
                             consolidatedTBDfile = New TBD.TBDDocument
-                            Dim tmr As Boolean = consolidatedTBDfile.open(theApp.WzdData.tbdRootPath)
+                            Dim opened As Boolean = consolidatedTBDfile.open(theApp.WzdData.tbdRootPath)
                             For Each shadCalcObj As CalcObj In theApp.shadingModel.CalcObjCol
 
                                 If File.Exists(shadCalcObj.WorkerItem.PathTBD.FilePathToUse) Then
