@@ -628,7 +628,7 @@ Public Class WzdGeometry
         Dim weightedSkylightArea As Double
         Dim skylightArea As Double
 
-        Dim nx As Boolean
+        Dim windowCapExceeded As Boolean
         Dim skylightCapExceeded As Boolean
 
         ' Surfaces are rebuilt from the document of this rotation. Lists from the previous
@@ -799,7 +799,7 @@ Public Class WzdGeometry
             ' With no vertical exterior area, the window ratio is not computed and the window cap
             ' is not applied.
             If surfTot = 0 Then
-                nx = False
+                windowCapExceeded = False
             Else
                 ' The ratio is glazed external area over all vertical external area of this
                 ' building area type, with both taken from GetExternalArea. For example, 500 of
@@ -815,7 +815,7 @@ Public Class WzdGeometry
                     ' area and the whole area type lands exactly on the cap.
                     fenestrationArea = WWR / weightedFenestrationArea
                     baselineWindowArea = WWR * 100
-                    nx = True
+                    windowCapExceeded = True
                 End If
             End If
 
@@ -850,7 +850,7 @@ Public Class WzdGeometry
             Dim winPercent As Double
 
             ' if a window or skylight cap is exceeded, reduce the glazed areas
-            If nx OrElse skylightCapExceeded Then
+            If windowCapExceeded OrElse skylightCapExceeded Then
                 For Each npoSurface In kvp.Value
                     If npoSurface.tbdSurface Is Nothing Then Continue For
 
@@ -873,7 +873,7 @@ Public Class WzdGeometry
 
                                 If tbdZoneSurface.inclination >= 60 AndAlso tbdZoneSurface.inclination <= 120 Then
                                     'wall surface
-                                    If nx AndAlso tbdZoneSurface.area * fenestrationArea > 0.05 Then
+                                    If windowCapExceeded AndAlso tbdZoneSurface.area * fenestrationArea > 0.05 Then
                                         ' Only surfaces whose reduced area would exceed 0.05 are
                                         ' split. Smaller glazed surfaces keep their full area.
                                         ReduceSurfArea(tbdZoneSurface,
@@ -912,7 +912,7 @@ Public Class WzdGeometry
 
             If WzdGeometryRegYear = regYear.reg2016 Then
                 winPercent = weightedFenestrationArea * 100
-                If nx = True Then winPercent = WWR * 100
+                If windowCapExceeded = True Then winPercent = WWR * 100
 
                 ' round fenestration percent
                 winPercent = Math.Round(winPercent, 1)
