@@ -72,8 +72,8 @@ Public Class BECollection
     MyBase.new()
     ' A Nothing source gives an empty collection. The items are shared references, not copies.
     If (Not rhs Is Nothing) Then
-      For Each dwg As BuildingElement In rhs.InnerList
-        Add(dwg)
+      For Each be As BuildingElement In rhs.InnerList
+        Add(be)
       Next
     End If
   End Sub
@@ -146,19 +146,19 @@ Public Class BECollection
   ''' <param name="GUID">The GUID of the requested Item</param>
   ''' <returns>The BuildingElement based on the supplied GUID</returns>
   Public Function FindByID(ByVal GUID As String) As BuildingElement Implements _BECollection.FindByID
-    Dim dwg As BuildingElement = Nothing
+    Dim be As BuildingElement = Nothing
     ' Returns the first element whose GUID matches, or Nothing. An exception during the scan, such
     ' as reading GUID from a Nothing entry, is discarded and Nothing is returned.
     Try
       For Each element As BuildingElement In Me.InnerList
         If element.GUID = GUID Then
-          dwg = element
+          be = element
           Exit For
         End If
       Next
     Catch ex As Exception
     End Try
-    Return dwg
+    Return be
   End Function
 
 #End Region

@@ -67,8 +67,8 @@ Public Class ErrorCollection
         MyBase.New()
         ' A Nothing source gives an empty collection. Errors are shared by reference.
         If (Not rhs Is Nothing) Then
-            For Each dwg As ErrorObject In rhs.InnerList
-                Add(dwg)
+            For Each errorObj As ErrorObject In rhs.InnerList
+                Add(errorObj)
             Next
         End If
     End Sub

@@ -71,8 +71,8 @@ Public Class ZoneCollection
     MyBase.new()
     ' Passing Nothing yields an empty collection. Zones are copied by reference only.
     If (Not rhs Is Nothing) Then
-      For Each dwg As Zone In rhs.InnerList
-        Add(dwg)
+      For Each zn As Zone In rhs.InnerList
+        Add(zn)
       Next
     End If
   End Sub
@@ -147,19 +147,19 @@ Public Class ZoneCollection
   ''' <param name="GUID">The GUID of the requested Item</param>
   ''' <returns>The Zone based on the supplied GUID</returns>
   Public Function FindByID(ByVal GUID As String) As Zone Implements _ZoneCollection.FindByID
-    Dim dwg As Zone = Nothing
+    Dim zn As Zone = Nothing
     ' Returns the first Zone with a matching GUID. If the scan throws, for instance on a Nothing
     ' entry, the exception is discarded and Nothing is returned.
     Try
       For Each element As Zone In Me.InnerList
         If element.GUID = GUID Then
-          dwg = element
+          zn = element
           Exit For
         End If
       Next
     Catch ex As Exception
     End Try
-    Return dwg
+    Return zn
   End Function
 
 #End Region
