@@ -241,24 +241,24 @@ Public Class pnlStageCalcDistrib
 
         While pendingWorkQueue.Count > 0
 
-            Dim btnext As WorkItem = pendingWorkQueue.Dequeue 'dequeue a job from the pendingWorkQueue
-            Dim jobSent As Boolean = True
+            Dim nextJob As WorkItem = pendingWorkQueue.Dequeue 'dequeue a job from the pendingWorkQueue
+            Dim jobWaiting As Boolean = True
 
             Dim IdleWorkerStatus As WorkerStatus = Nothing
-            btnext.isAborted = False
+            nextJob.isAborted = False
 
-            While jobSent And Not pendingWorker.CancellationPending
+            While jobWaiting And Not pendingWorker.CancellationPending
                 IdleWorkerStatus = GetIdleWorker(Nothing) ' check if there is an idleWorker available
                 If Not IdleWorkerStatus Is Nothing AndAlso (IdleWorkerStatus.State = WorkerState.Available Or WorkerState.Queued) Then
 
                     SyncLock (_workers)
-                        sendDoWork(IdleWorkerStatus.WorkerID, btnext)
+                        sendDoWork(IdleWorkerStatus.WorkerID, nextJob)
                         _workers(IdleWorkerStatus.WorkerID).PendingWorkItemCount += 1
-                        jobSent = False
+                        jobWaiting = False
                     End SyncLock
                 Else
                     'no idle worker.
-                    jobSent = True
+                    jobWaiting = True
                     Threading.Thread.Sleep(1000)
 
                 End If
@@ -489,7 +489,7 @@ TerminateLoops:
                         If theApp.shadingModel.isShadingCalcComplete Then
                             Dim consolidatedTBDfile As TBD.TBDDocument = Nothing
                             consolidatedTBDfile = New TBD.TBDDocument
-                            Dim tmr As Boolean = consolidatedTBDfile.open(theApp.WzdData.tbdRootPath)
+                            Dim opened As Boolean = consolidatedTBDfile.open(theApp.WzdData.tbdRootPath)
                             For Each shadCalcObj As CalcObj In theApp.shadingModel.CalcObjCol
 
                                 If File.Exists(shadCalcObj.WorkerItem.PathTBD.FilePathToUse) Then
