@@ -347,10 +347,10 @@ Partial Public Class frmTBDWizard
                 Dim returnStr As String
 
                 ' With efficacy-based lighting, the user-entered efficacy is used only for
-                ' JustAnotherAlternative. Every other lamp type is looked up from lamp type
+                ' Other. Every other lamp type is looked up from lamp type
                 ' and lit type.
                 If zoneField.bEfficacyLightingFunc Then
-                    If zoneField.LampType = UKBRData.ZoneLampType.JustAnotherAlternative Then
+                    If zoneField.LampType = UKBRData.ZoneLampType.Other Then
                         returnStr = zoneField.LampEfficacy
                     Else
                         returnStr = Functions.LampTypeEfficacyLookup(zoneField.LampType, zoneField.TopLitSideLit)

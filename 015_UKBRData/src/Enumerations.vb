@@ -288,7 +288,7 @@ Public Enum ZoneLampType
     HPSodium
     T5FluorTriHigh
     FluorNoDetails
-    JustAnotherAlternative
+    Other
     Fluorescent
     TungstenFLV
     TungstenGLS
