@@ -565,15 +565,15 @@ Partial Public Class Building
 
     Sub CheckZonebRemove(ByRef mySourceSet As SourceSet)
 
-        Dim townZ As Zone = Nothing
+        Dim myZone As Zone = Nothing
         Dim tpdZ As TPDx.Zone
 
         For i As Integer = mySourceSet.Zones.Count - 1 To 0 Step -1
-            townZ = mySourceSet.Zones.Item(i)
-            If townZ.bRemove Then
+            myZone = mySourceSet.Zones.Item(i)
+            If myZone.bRemove Then
                 ' A removed zone is also taken out of the TPD source, and its system goes with it
                 ' once it has no zones left.
-                tpdZ = TPDxSource.ZoneByGUID(townZ.GUID)
+                tpdZ = TPDxSource.ZoneByGUID(myZone.GUID)
                 If tpdZ IsNot Nothing Then
                     If tpdZ.System IsNot Nothing Then
                         ' The system is held in a local so it can still be checked and removed
@@ -588,8 +588,8 @@ Partial Public Class Building
                     mySourceSet.Building.TPDxSource.Zones.Remove(tpdZ)
                     tpdZ = Nothing
                 End If
-                mySourceSet.Zones.Remove(townZ)
-                townZ = Nothing
+                mySourceSet.Zones.Remove(myZone)
+                myZone = Nothing
             End If
         Next
 
@@ -812,33 +812,33 @@ Partial Public Class Building
     ''' </summary>
     Function NewSourceSetZone(ByRef mySourceSet As SourceSet, ByVal tbdZone As TBD.zone, ByVal tbdBuilding As TBD.Building, ByVal thread As BackgroundWorker) As Zone
 
-        Dim townZ As Zone = Nothing
+        Dim myZone As Zone = Nothing
 
         Try
 
-            townZ = New Zone
+            myZone = New Zone
 
             ' TotalVolume grows with every zone built, which relies on FindSourceSet having reset
             ' it to 0.
             mySourceSet.TotalVolume += tbdZone.volume
-            townZ.GUID = tbdZone.GUID
-            townZ.Name = tbdZone.name
-            townZ.Area = tbdZone.floorArea
-            townZ.Volume = tbdZone.volume
-            townZ.WallFloorAreaRatio = tbdZone.wallFloorAreaRatio
-            townZ.bRemove = False
+            myZone.GUID = tbdZone.GUID
+            myZone.Name = tbdZone.name
+            myZone.Area = tbdZone.floorArea
+            myZone.Volume = tbdZone.volume
+            myZone.WallFloorAreaRatio = tbdZone.wallFloorAreaRatio
+            myZone.bRemove = False
 
-            townZ.UserDaylightFactor = tbdZone.daylightFactor
+            myZone.UserDaylightFactor = tbdZone.daylightFactor
 
 
-            If townZ.UserDaylightFactor > 0 Then
+            If myZone.UserDaylightFactor > 0 Then
 
-                townZ.bUserDaylightFactor = True
+                myZone.bUserDaylightFactor = True
 
             Else
 
-                townZ.UserDaylightFactor = 0
-                townZ.bUserDaylightFactor = False
+                myZone.UserDaylightFactor = 0
+                myZone.bUserDaylightFactor = False
 
             End If
 
@@ -848,94 +848,94 @@ Partial Public Class Building
 
             If tbdIC IsNot Nothing Then
 
-                townZ.ActivityID = tbdIC.GetInternalGain.activityID
-                townZ.dhw = tbdIC.GetInternalGain.domesticHotWater
+                myZone.ActivityID = tbdIC.GetInternalGain.activityID
+                myZone.dhw = tbdIC.GetInternalGain.domesticHotWater
 
                 Dim MyActivityData As ActivityData = Nothing
 
                 ' Look-up activity data
-                MyActivityData = Project.ActivityLookupv4_1d(townZ.ActivityID)
+                MyActivityData = Project.ActivityLookupv4_1d(myZone.ActivityID)
 
                 If MyActivityData IsNot Nothing Then
 
-                    townZ.TopLitSideLit = MyActivityData.TopLitSideLit
+                    myZone.TopLitSideLit = MyActivityData.TopLitSideLit
 
-                    If townZ.TopLitSideLit = LitType.Roof_Lit Then
-                        townZ.bBackSpaceSensor = True
+                    If myZone.TopLitSideLit = LitType.Roof_Lit Then
+                        myZone.bBackSpaceSensor = True
                     Else
-                        townZ.bBackSpaceSensor = False
+                        myZone.bBackSpaceSensor = False
                     End If
 
-                    townZ.APD = APDType.None
-                    townZ.AreaCutOff = 30
+                    myZone.APD = APDType.None
+                    myZone.AreaCutOff = 30
 
                     If MyActivityData.intSolarGainCheck = 0 Then
 
-                        townZ.bSolarGainCheck = False
+                        myZone.bSolarGainCheck = False
                     Else
 
-                        townZ.bSolarGainCheck = True
+                        myZone.bSolarGainCheck = True
 
                     End If
 
-                    townZ.TargetIlluminance = tbdIC.GetInternalGain.targetIlluminance
+                    myZone.TargetIlluminance = tbdIC.GetInternalGain.targetIlluminance
 
                     If MyActivityData.bDimming = True Then
 
-                        townZ.DaylightControl = DaylightControlType.PhotocellDimming
-                        townZ.NotionalParasiticPower = CalcNotionalParasiticPower(tbdZone, tbdIC.GetInternalGain.targetIlluminance)
-                        townZ.MinIlluminance = 0.0
+                        myZone.DaylightControl = DaylightControlType.PhotocellDimming
+                        myZone.NotionalParasiticPower = CalcNotionalParasiticPower(tbdZone, tbdIC.GetInternalGain.targetIlluminance)
+                        myZone.MinIlluminance = 0.0
 
-                        If townZ.bBackSpaceSensor = True Then
-                            townZ.MinimumPercentage = 0
+                        If myZone.bBackSpaceSensor = True Then
+                            myZone.MinimumPercentage = 0
                         Else
-                            townZ.MinimumPercentage = 50
+                            myZone.MinimumPercentage = 50
                         End If
 
                     Else
 
                         If MyActivityData.isCorridororCirculation = True Then
-                            townZ.DaylightControl = DaylightControlType.None
-                            townZ.NotionalParasiticPower = 0
+                            myZone.DaylightControl = DaylightControlType.None
+                            myZone.NotionalParasiticPower = 0
                             ' Without dimming, the minimum percentage is 100.
-                            townZ.MinimumPercentage = 100
+                            myZone.MinimumPercentage = 100
                         Else
-                            townZ.DaylightControl = DaylightControlType.Manual
-                            townZ.NotionalParasiticPower = 0
-                            townZ.MinimumPercentage = 100
+                            myZone.DaylightControl = DaylightControlType.Manual
+                            myZone.NotionalParasiticPower = 0
+                            myZone.MinimumPercentage = 100
                         End If
 
                     End If
 
-                    townZ.bEfficacyLightingFunc = True
-                    townZ.LampType = ZoneLampType.UserDefined
-                    townZ.LampEfficacy = 55
+                    myZone.bEfficacyLightingFunc = True
+                    myZone.LampType = ZoneLampType.UserDefined
+                    myZone.LampEfficacy = 55
 
                     If MyActivityData.isOfficeStorageSpace = True Then
-                        townZ.LampEfficiencyPer100Lux = 3.75
+                        myZone.LampEfficiencyPer100Lux = 3.75
                     Else
-                        townZ.LampEfficiencyPer100Lux = 5.2
+                        myZone.LampEfficiencyPer100Lux = 5.2
                     End If
 
                     If MyActivityData.DisplayLighting > 0 Then
-                        townZ.DisplayLightingLampEfficacy = 22
+                        myZone.DisplayLightingLampEfficacy = 22
                     Else
-                        townZ.DisplayLightingLampEfficacy = 0
+                        myZone.DisplayLightingLampEfficacy = 0
                     End If
 
-                    townZ.DisplayLightingATS = False
+                    myZone.DisplayLightingATS = False
 
-                    townZ.IsCorridorCirculationArea = MyActivityData.isCorridororCirculation
-                    townZ.IsExternal = False
-                    townZ.IsOfficeStorageSpace = MyActivityData.isOfficeStorageSpace
+                    myZone.IsCorridorCirculationArea = MyActivityData.isCorridororCirculation
+                    myZone.IsExternal = False
+                    myZone.IsOfficeStorageSpace = MyActivityData.isOfficeStorageSpace
 
-                    townZ.ParasiticPower = CalcNotionalParasiticPower(tbdZone, tbdIC.GetInternalGain.targetIlluminance)
+                    myZone.ParasiticPower = CalcNotionalParasiticPower(tbdZone, tbdIC.GetInternalGain.targetIlluminance)
 
-                    townZ.PhotocellOnTimerClock = False
+                    myZone.PhotocellOnTimerClock = False
 
                     ' Fresh air rate from people density and floor area
-                    townZ.FARmax = tbdIC.GetInternalGain.freshAirRate * (MyActivityData.PeopleDensity * tbdZone.floorArea)
-                    townZ.FARlower = townZ.FARmax * 0.6
+                    myZone.FARmax = tbdIC.GetInternalGain.freshAirRate * (MyActivityData.PeopleDensity * tbdZone.floorArea)
+                    myZone.FARlower = myZone.FARmax * 0.6
 
 
                 Else
@@ -948,7 +948,7 @@ Partial Public Class Building
 
             End If
 
-            mySourceSet.Zones.Add(townZ)
+            mySourceSet.Zones.Add(myZone)
 
         Catch ex As Exception
 
@@ -956,7 +956,7 @@ Partial Public Class Building
 
         End Try
 
-        Return townZ
+        Return myZone
 
     End Function
 
