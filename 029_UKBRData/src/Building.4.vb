@@ -637,11 +637,11 @@ Partial Public Class Building
                 If myZone.facadeLength = -1 Then
                     mySourceSet.HasExternalZones = True
                     mySourceSet.ReExport = True
-                    Dim videZoneTemp As Zone = mySourceSet.ZoneByGUID(myZone.GUID)
-                    If videZoneTemp IsNot Nothing Then videZoneTemp.IsExternal = True
+                    Dim sourceSetZone As Zone = mySourceSet.ZoneByGUID(myZone.GUID)
+                    If sourceSetZone IsNot Nothing Then sourceSetZone.IsExternal = True
                 Else
-                    Dim videZoneTemp As Zone = mySourceSet.ZoneByGUID(myZone.GUID)
-                    If videZoneTemp IsNot Nothing Then videZoneTemp.IsExternal = False
+                    Dim sourceSetZone As Zone = mySourceSet.ZoneByGUID(myZone.GUID)
+                    If sourceSetZone IsNot Nothing Then sourceSetZone.IsExternal = False
                 End If
             End If
             i += 1
