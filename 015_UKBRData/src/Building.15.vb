@@ -90,9 +90,9 @@ Partial Public Class Building
                             Select Case VentZoneObj.System.Type
 
                                 Case tpdxEnums.SystemType.sysMechVent
-                                    Dim blahVent As TPDx.sysMechVent = VentZoneObj.System
-                                    FreshAirIsHeated = blahVent.FreshAirIsHeated
-                                    TypeExtractFan = blahVent.ExtractFanType
+                                    Dim mechVentSystem As TPDx.sysMechVent = VentZoneObj.System
+                                    FreshAirIsHeated = mechVentSystem.FreshAirIsHeated
+                                    TypeExtractFan = mechVentSystem.ExtractFanType
 
                                 Case tpdxEnums.SystemType.sysMixedMode
                                     FreshAirIsHeated = True
