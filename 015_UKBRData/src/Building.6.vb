@@ -477,73 +477,73 @@ Partial Public Class Building
                         constructions = folders.constructions(i2)
                         ' A database construction is used only if its name exactly matches one
                         ' of the names below. Unmatched constructions are ignored.
-                        Dim foundFround As Boolean = False
+                        Dim constructionFound As Boolean = False
                         If constructions.name = "Reference External Wall" Then
                             ' Each match adds a new blank construction, which is filled from
                             ' the database entry at 481.
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceExtWall.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Ground Floor" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceGroundFloor.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Floor" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceFloor.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Frame" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceFrame.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Glazing 1" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceGlazing1.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Glazing 2" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceGlazing2.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Glazing 3" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceGlazing3.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Internal Floor" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceIntFloor.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Internal Wall" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceIntWall.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Internal Window" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceIntWindow.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Pedestrian Door" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferencePedDoor.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Roof" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceRoof.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         If constructions.name = "Reference Vehicle Access Door" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceVehDoor.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         ' The database entry is matched as "Reference Display Window". This
                         ' differs from the element name set earlier, and the construction
@@ -551,11 +551,11 @@ Partial Public Class Building
                         If constructions.name = "Reference Display Window" Then
                             viFoundConstruction = tbdBuilding.AddConstruction(Nothing)
                             tbdBuildingElementReferenceDisplay.AssignConstruction(viFoundConstruction)
-                            foundFround = True
+                            constructionFound = True
                         End If
                         ' Copies every construction property listed. Properties not listed
                         ' keep whatever AddConstruction gave them.
-                        If foundFround Then
+                        If constructionFound Then
                             viFoundConstruction.name = constructions.name
                             viFoundConstruction.description = constructions.name
 
