@@ -149,14 +149,14 @@ Partial Class Project
 
 
             Using zip1 As ZipFile = New ZipFile
-                Using KMS As MemoryStream = New MemoryStream
+                Using xmlStream As MemoryStream = New MemoryStream
 
-                    xdoc.Save(KMS)
+                    xdoc.Save(xmlStream)
 
 
                     ' Rewound so the entry is read from the start of the saved XML.
-                    KMS.Seek(0, SeekOrigin.Begin)
-                    zip1.AddEntry("database", KMS)
+                    xmlStream.Seek(0, SeekOrigin.Begin)
+                    zip1.AddEntry("database", xmlStream)
                     zip1.Save(db4)
                 End Using
             End Using
