@@ -56,11 +56,11 @@ Public Class FileSet : Implements IXmlSerialise
         End If
 
         'Copy all BuildingSets
-        For Each boi In toCopy.BuildingSet
+        For Each sourceBS In toCopy.BuildingSet
             ' BuildingSets and the ResultSet are rebuilt against the new parent run, not shared
             ' with toCopy.
-            Dim boy = New BuildingSet(boi, parent)
-            Me.BuildingSet.Add(boy)
+            Dim newBS = New BuildingSet(sourceBS, parent)
+            Me.BuildingSet.Add(newBS)
         Next
 
         'Copy the resultset
