@@ -161,7 +161,7 @@ Partial Public Class Building
     ''' </summary>
     Public Sub CalcBuildingAlpha(ByVal tbdBuilding As TBD.Building, ByVal buildType As BuildFileType, ByVal mySourceSet As SourceSet)
 
-        'Exposed External Wall Alpha - ISSUE 682
+        'Exposed External Wall Alpha
 
         'Tests to be applied to zones:
         '	isUnderground = false
@@ -311,7 +311,7 @@ Partial Public Class Building
                 ' inner area, then scaled by 1.15. Example: area 1000 and internalArea 900 give 2
                 ' * (100 / 900) * 100 = 22.22, and 22.22 * 1.15 = 25.553, stored as 25.55.
                 mySourceSet.ActualAlpha = Round(2 * ((aSurfaceArea - aWallArea) / aWallArea) * 100, 2)
-                mySourceSet.ActualAlpha = Round(mySourceSet.ActualAlpha * 1.15, 2) 'fudge factor - ISSUE 779
+                mySourceSet.ActualAlpha = Round(mySourceSet.ActualAlpha * 1.15, 2) 'fudge factor
 
             Case BuildFileType.Notional
 
@@ -320,7 +320,7 @@ Partial Public Class Building
                 mySourceSet.NotionalWPerM2K = Round(aSurfaceUA / aSurfaceArea, 2)
 
                 mySourceSet.NotionalAlpha = Round(2 * ((aSurfaceArea - aWallArea) / aWallArea) * 100, 2)
-                mySourceSet.NotionalAlpha = Round(mySourceSet.NotionalAlpha * 1.15, 2) 'fudge factor - ISSUE 779
+                mySourceSet.NotionalAlpha = Round(mySourceSet.NotionalAlpha * 1.15, 2) 'fudge factor
 
             Case BuildFileType.Reference
 
@@ -329,7 +329,7 @@ Partial Public Class Building
                 mySourceSet.ReferenceWPerM2K = Round(aSurfaceUA / aSurfaceArea, 2)
 
                 mySourceSet.ReferenceAlpha = Round(2 * ((aSurfaceArea - aWallArea) / aWallArea) * 100, 2)
-                mySourceSet.ReferenceAlpha = Round(mySourceSet.ReferenceAlpha * 1.15, 2) 'fudge factor - ISSUE 779
+                mySourceSet.ReferenceAlpha = Round(mySourceSet.ReferenceAlpha * 1.15, 2) 'fudge factor
 
         End Select
 
