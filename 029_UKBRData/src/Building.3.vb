@@ -832,7 +832,7 @@ Partial Public Class Building
 
 			Dim tbdIC As TBD.InternalCondition = Nothing
 
-			'Replaced with new GetNCMIC function (ticket #11123).
+			'Replaced with new GetNCMIC function.
 			tbdIC = GetNCMIC(tbdBuilding, tbdZone, dayTypes, thread)
 
 			Dim myAct As HelperClasses.ActivityData = Nothing
