@@ -96,20 +96,20 @@ Partial Public Class Project
         Dim AIR1 As Double
         Dim AIR2 As Double
         Dim v As Double
-        Dim Tables As Integer
+        Dim apColumn As Integer
         Dim x As Integer
         Dim y As Integer
         ' The table is rebuilt on every call before it is read.
         FillLookupTable()
-        Tables = -1 ' -1 flag value
+        apColumn = -1 ' -1 flag value
         ' These are exact Double comparisons. A value such as 20.0001 goes through the
         ' interpolation below instead.
-        If (AP = 20) Then Tables = 1
-        If (AP = 10) Then Tables = 2
-        If (AP = 7) Then Tables = 3
-        If (AP = 5) Then Tables = 4
-        If (AP = 3) Then Tables = 5
-        If (Tables = -1) Then
+        If (AP = 20) Then apColumn = 1
+        If (AP = 10) Then apColumn = 2
+        If (AP = 7) Then apColumn = 3
+        If (AP = 5) Then apColumn = 4
+        If (AP = 3) Then apColumn = 5
+        If (apColumn = -1) Then
             ' Above 20 there is no higher point, so the 10 to 20 line is extended. Sub-table 0
             ' with AP 25 gives slope 1.5 and 1.5 * 0.45 + 0.45 = 1.125.
             If (AP > 20) Then
@@ -149,7 +149,7 @@ Partial Public Class Project
             AIR2 = LookupTable(intSubTable, y).AIR
             AverageInfiltrationRate = slope * (AIR2 - AIR1) + AIR1
         Else
-            AverageInfiltrationRate = LookupTable(intSubTable, Tables).AIR
+            AverageInfiltrationRate = LookupTable(intSubTable, apColumn).AIR
         End If
 
     End Function
