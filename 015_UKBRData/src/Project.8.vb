@@ -488,9 +488,9 @@ Partial Public Class Project
                         ' Fuel is summed across all of the boiler's result containers before the
                         ' ratio is taken.
                         Dim overallAnnualFuel As Double = 0
-                        For car = 0 To resC.Count - 1
+                        For containerIndex = 0 To resC.Count - 1
 
-                            overallAnnualFuel += resC.Item(car).GetAnnualValue
+                            overallAnnualFuel += resC.Item(containerIndex).GetAnnualValue
 
                         Next
                         Dim resCDemand = CType(myCirc.Boiler.GetDemand(), Collection(Of TPDx.ResultContainer))
@@ -521,8 +521,8 @@ Partial Public Class Project
                         Dim hgrp = myParentCirc.HeatingCircuit.HeatGroup
                         Dim resC = CType(myParentCirc.HeatingCircuit.Boiler.GetResults(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualFuel As Double = 0
-                        For car = 0 To resC.Count - 1
-                            overallAnnualFuel += resC.Item(car).GetAnnualValue
+                        For containerIndex = 0 To resC.Count - 1
+                            overallAnnualFuel += resC.Item(containerIndex).GetAnnualValue
                         Next
                         Dim resCDemand = CType(myParentCirc.HeatingCircuit.Boiler.GetDemand(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualDemand As Double = 0
@@ -559,8 +559,8 @@ Partial Public Class Project
                         Dim hgrp = myParentCirc.HeatingCircuit.HeatGroup
                         Dim resC = CType(myParentCirc.HeatingCircuit.Boiler.GetResults(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualFuel As Double = 0
-                        For car = 0 To resC.Count - 1
-                            overallAnnualFuel += resC.Item(car).GetAnnualValue
+                        For containerIndex = 0 To resC.Count - 1
+                            overallAnnualFuel += resC.Item(containerIndex).GetAnnualValue
                         Next
                         Dim resCDemand = CType(myParentCirc.HeatingCircuit.Boiler.GetDemand(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualDemand As Double = 0
@@ -593,8 +593,8 @@ Partial Public Class Project
                         Dim hgrp = myParentCirc.HeatingCircuit.HeatGroup
                         Dim resC = CType(myParentCirc.HeatingCircuit.Boiler.GetResults(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualFuel As Double = 0
-                        For car = 0 To resC.Count - 1
-                            overallAnnualFuel += resC.Item(car).GetAnnualValue
+                        For containerIndex = 0 To resC.Count - 1
+                            overallAnnualFuel += resC.Item(containerIndex).GetAnnualValue
                         Next
                         Dim resCDemand = CType(myParentCirc.HeatingCircuit.Boiler.GetDemand(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualDemand As Double = 0
@@ -627,8 +627,8 @@ Partial Public Class Project
                         Dim myCirc = CType(grp.Circuit, TPDx.dcircBoilerExch)
                         Dim resC = CType(myCirc.Boiler.GetResults(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualFuel As Double = 0
-                        For car = 0 To resC.Count - 1
-                            overallAnnualFuel += resC.Item(car).GetAnnualValue
+                        For containerIndex = 0 To resC.Count - 1
+                            overallAnnualFuel += resC.Item(containerIndex).GetAnnualValue
                         Next
                         Dim resCDemand = CType(myCirc.Boiler.GetDemand(), Collection(Of TPDx.ResultContainer))
                         Dim overallAnnualDemand As Double = 0
