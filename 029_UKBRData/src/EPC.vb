@@ -58,9 +58,9 @@ Public Class EPC
         Next
 
         newEPC.RECOMMENDATIONCol.Clear()
-        For Each fout As EPC_RECOMMENDATION In Me.RECOMMENDATIONCol
+        For Each recommendation As EPC_RECOMMENDATION In Me.RECOMMENDATIONCol
             Dim newRecommendation As New EPC_RECOMMENDATION
-            fout.Clone(newRecommendation)
+            recommendation.Clone(newRecommendation)
             newEPC.RECOMMENDATIONCol.Add(newRecommendation)
         Next
 
@@ -171,8 +171,8 @@ Public Class EPC
             GENERAL.WriteComponent(oWrite, bo.TYPE)
             bo.WriteComponent(oWrite)
             REC_PROJECT.WriteComponent(oWrite)
-            For Each bkr As EPC_RECOMMENDATION In RECOMMENDATIONCol
-                bkr.WriteComponent(oWrite)
+            For Each recommendation As EPC_RECOMMENDATION In RECOMMENDATIONCol
+                recommendation.WriteComponent(oWrite)
             Next
             ' Each building's primary energy is set just before that building is written: the
             ' actual building uses the caller's factor, the notional building 0.975 and the
