@@ -11,54 +11,54 @@ Partial Public Class Project : Implements IXmlSerialise
     ''' False when the zone's GUID is not among the TPDx zones.
     ''' </summary>
     Public Function IsZoneHeatedOnly(ByVal myZone As Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         ' The dictionary is rebuilt on every call, and ToDictionary throws if two TPDx zones share
         ' a GUID.
         Dim my_tpdxSource As Dictionary(Of String, TPDx.Zone) = myProject.Building.TPDxSource.Zones.ToDictionary(Function(x) x.GUID)
         Dim myZn As TPDx.Zone = Nothing
         If my_tpdxSource.ContainsKey(myZone.GUID) Then
-            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then myond = IsTPDxZoneHeatedOnly(myZn)
+            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then bResult = IsTPDxZoneHeatedOnly(myZn)
         End If
-        Return myond
+        Return bResult
     End Function
     ''' <summary>
     ''' Returns True only for natural ventilation or no system, so every zone that passes this test
     ''' also passes IsZoneHeatedOnly.
     ''' </summary>
     Public Function IsZoneHeatedAndNatVent(ByVal myZone As Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         Dim my_tpdxSource As Dictionary(Of String, TPDx.Zone) = myProject.Building.TPDxSource.Zones.ToDictionary(Function(x) x.GUID)
         Dim myZn As TPDx.Zone = Nothing
         If my_tpdxSource.ContainsKey(myZone.GUID) Then
-            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then myond = IsTPDxZoneHeatedAndNatVent(myZn)
+            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then bResult = IsTPDxZoneHeatedAndNatVent(myZn)
         End If
-        Return myond
+        Return bResult
     End Function
     Public Function IsTPDxZoneHeatedOnly(ByVal tpdxZone As TPDx.Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         If IsNothing(tpdxZone.System) = False Then
             With tpdxZone.System
                 Select Case .Type
                     Case (tpdxEnums.SystemType.MechVent), (tpdxEnums.SystemType.ExtractOnly), (tpdxEnums.SystemType.MechVentRecirc), (tpdxEnums.SystemType.NatVent), (tpdxEnums.SystemType.None), (tpdxEnums.SystemType.HeatingOnly)
-                        myond = True
+                        bResult = True
                     Case Else
                 End Select
             End With
         End If
-        Return myond
+        Return bResult
     End Function
     Public Function IsTPDxZoneHeatedAndNatVent(ByVal tpdxZone As TPDx.Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         If IsNothing(tpdxZone.System) = False Then
             With tpdxZone.System
                 Select Case .Type
                     Case (tpdxEnums.SystemType.NatVent), (tpdxEnums.SystemType.None)
-                        myond = True
+                        bResult = True
                     Case Else
                 End Select
             End With
         End If
-        Return myond
+        Return bResult
     End Function
 
     ''' <summary>
