@@ -316,9 +316,9 @@ Partial Public Class Project : Implements IXmlSerialise
         ' Only boiler, boiler port and boiler-CHP port circuits give a fuel. Every other circuit
         ' type gives None.
         Select Case myHG.Circuit.Type
-            Case tpdxEnums.CircuitType.cBoilerPort : myFuel = CType(CType(CType(myHG, TPDx.HeatGroup).Circuit, TPDx.hcircBoilerPort), TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case tpdxEnums.CircuitType.hBoiler : myFuel = CType(CType(CType(myHG, TPDx.HeatGroup).Circuit, TPDx.hcircOneBoiler), TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case tpdxEnums.CircuitType.cBoilerCHPPort : myFuel = CType(CType(CType(myHG, TPDx.HeatGroup).Circuit, TPDx.hcircBoilerCHPPort), TPDx.hcircBoilerCHPPort).CHP.FuelSource.Type
+            Case tpdxEnums.CircuitType.cBoilerPort : myFuel = CType(CType(myHG.Circuit, TPDx.hcircBoilerPort), TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
+            Case tpdxEnums.CircuitType.hBoiler : myFuel = CType(myHG.Circuit, TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
+            Case tpdxEnums.CircuitType.cBoilerCHPPort : myFuel = CType(myHG.Circuit, TPDx.hcircBoilerCHPPort).CHP.FuelSource.Type
             Case Else : Return tpdxEnums.FuelType.None
         End Select
         Return myFuel
@@ -353,7 +353,7 @@ Partial Public Class Project : Implements IXmlSerialise
         If IsNothing(myCG) Then Return tpdxEnums.FuelType.None
         ' Only a single-chiller circuit gives a fuel. Every other cooling circuit gives None.
         Select Case myCG.Circuit.Type
-            Case tpdxEnums.CircuitType.cChiller : myFuel = CType(CType(CType(myCG, TPDx.CoolGroup).Circuit, TPDx.ccircOneChiller), TPDx.ccircOneChiller).Chiller.ChillerProfiles(0).FuelSource.Type
+            Case tpdxEnums.CircuitType.cChiller : myFuel = CType(myCG.Circuit, TPDx.ccircOneChiller).Chiller.ChillerProfiles(0).FuelSource.Type
             Case Else : Return tpdxEnums.FuelType.None
         End Select
         Return myFuel
