@@ -65,7 +65,7 @@ Partial Public Class Building
             ' GetType Is compares the exact runtime type, so a subclass of Run passed as runData
             ' is ignored and the project's current run is used instead.
             If runData IsNot Nothing AndAlso runData.GetType Is GetType(Run) Then
-                cRun = DirectCast(runData, Run)
+                cRun = runData
             End If
 
             For Each SYS As TPDx.HVACSystem In tpdxModel.Systems
