@@ -186,7 +186,7 @@ Partial Public Class Building
     ''' </summary>
     Private Function foundXYpair(ByVal xMin As Single, ByVal yMin As Single, ByVal xMax As Single, ByVal yMax As Single, ByRef doorXYCol As Collection, ByRef TempTotalDoorWidth As Single) As Boolean
 
-        Dim visited As Boolean = False
+        Dim found As Boolean = False
         Dim i As Integer = 0
 
         ' The Collection is 1-based and is walked from the last item down, so Remove(i) does not
@@ -215,7 +215,7 @@ Partial Public Class Building
 
                 If (reachedMin And reachedMax) Then
                     'Exit the loop
-                    visited = True
+                    found = True
                     Exit For
                 End If
 
@@ -235,7 +235,7 @@ Partial Public Class Building
                 End If
             Next
 
-            If visited = False Then
+            If found = False Then
                 Dim tempDx1 As Double = TempChildxMax - TempChildxMin
                 Dim tempDy1 As Double = TempChildyMax - TempChildyMin
 
@@ -294,14 +294,14 @@ Partial Public Class Building
                     ' the stored door already covers this one
                     If (TempUpperX = True And TempUpperY = True) Then
                         ' Ends the scan at the first covering door.
-                        visited = True
+                        found = True
                     End If
 
                 End If
 
             End If
 
-            If visited = True Then
+            If found = True Then
                 Exit Do
             End If
 
@@ -309,7 +309,7 @@ Partial Public Class Building
 
         Loop
 
-        foundXYpair = visited
+        foundXYpair = found
     End Function
 #End Region
 
