@@ -667,10 +667,10 @@ Partial Public Class Building
                         myZone.TargetIlluminance = tbdIC.GetInternalGain.targetIlluminance
 
                         ' Fresh air rate from people density and floor area
-                        Dim thisy As Double = (MyActivityData.PeopleDensity * tbdZone.floorArea)
+                        Dim dPeople As Double = (MyActivityData.PeopleDensity * tbdZone.floorArea)
                         ' For example, a fresh air rate of 10, people density 0.1 and floor area
                         ' 50 give FARmax 10 * 5 = 50 and FARlower 30.
-                        myZone.FARmax = tbdIC.GetInternalGain.freshAirRate * thisy
+                        myZone.FARmax = tbdIC.GetInternalGain.freshAirRate * dPeople
                         myZone.FARlower = myZone.FARmax * 0.6
 
                         If MyActivityData.bDimming = True Then
