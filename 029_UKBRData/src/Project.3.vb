@@ -11,54 +11,54 @@ Partial Public Class Project : Implements IXmlSerialise
     ''' False when the zone's GUID is not among the TPDx zones.
     ''' </summary>
     Public Function IsZoneHeatedOnly(ByVal myZone As Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         ' The dictionary is rebuilt on every call, and ToDictionary throws if two TPDx zones share
         ' a GUID.
         Dim my_tpdxSource As Dictionary(Of String, TPDx.Zone) = myProject.Building.TPDxSource.Zones.ToDictionary(Function(x) x.GUID)
         Dim myZn As TPDx.Zone = Nothing
         If my_tpdxSource.ContainsKey(myZone.GUID) Then
-            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then myond = IsTPDxZoneHeatedOnly(myZn)
+            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then bResult = IsTPDxZoneHeatedOnly(myZn)
         End If
-        Return myond
+        Return bResult
     End Function
     ''' <summary>
     ''' Returns True only for natural ventilation or no system, so every zone that passes this test
     ''' also passes IsZoneHeatedOnly.
     ''' </summary>
     Public Function IsZoneHeatedAndNatVent(ByVal myZone As Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         Dim my_tpdxSource As Dictionary(Of String, TPDx.Zone) = myProject.Building.TPDxSource.Zones.ToDictionary(Function(x) x.GUID)
         Dim myZn As TPDx.Zone = Nothing
         If my_tpdxSource.ContainsKey(myZone.GUID) Then
-            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then myond = IsTPDxZoneHeatedAndNatVent(myZn)
+            myZn = my_tpdxSource(myZone.GUID) : If Not IsNothing(myZn) Then bResult = IsTPDxZoneHeatedAndNatVent(myZn)
         End If
-        Return myond
+        Return bResult
     End Function
     Public Function IsTPDxZoneHeatedOnly(ByVal tpdxZone As TPDx.Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         If IsNothing(tpdxZone.System) = False Then
             With tpdxZone.System
                 Select Case .Type
                     Case (tpdxEnums.SystemType.MechVent), (tpdxEnums.SystemType.ExtractOnly), (tpdxEnums.SystemType.MechVentRecirc), (tpdxEnums.SystemType.NatVent), (tpdxEnums.SystemType.None), (tpdxEnums.SystemType.HeatingOnly)
-                        myond = True
+                        bResult = True
                     Case Else
                 End Select
             End With
         End If
-        Return myond
+        Return bResult
     End Function
     Public Function IsTPDxZoneHeatedAndNatVent(ByVal tpdxZone As TPDx.Zone) As Boolean
-        Dim myond As Boolean = False
+        Dim bResult As Boolean = False
         If IsNothing(tpdxZone.System) = False Then
             With tpdxZone.System
                 Select Case .Type
                     Case (tpdxEnums.SystemType.NatVent), (tpdxEnums.SystemType.None)
-                        myond = True
+                        bResult = True
                     Case Else
                 End Select
             End With
         End If
-        Return myond
+        Return bResult
     End Function
 
     ''' <summary>
@@ -316,9 +316,9 @@ Partial Public Class Project : Implements IXmlSerialise
         ' Only boiler, boiler port and boiler-CHP port circuits give a fuel. Every other circuit
         ' type gives None.
         Select Case myHG.Circuit.Type
-            Case tpdxEnums.CircuitType.cBoilerPort : myFuel = CType(CType(CType(myHG, TPDx.HeatGroup).Circuit, TPDx.hcircBoilerPort), TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case tpdxEnums.CircuitType.hBoiler : myFuel = CType(CType(CType(myHG, TPDx.HeatGroup).Circuit, TPDx.hcircOneBoiler), TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
-            Case tpdxEnums.CircuitType.cBoilerCHPPort : myFuel = CType(CType(CType(myHG, TPDx.HeatGroup).Circuit, TPDx.hcircBoilerCHPPort), TPDx.hcircBoilerCHPPort).CHP.FuelSource.Type
+            Case tpdxEnums.CircuitType.cBoilerPort : myFuel = CType(CType(myHG.Circuit, TPDx.hcircBoilerPort), TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
+            Case tpdxEnums.CircuitType.hBoiler : myFuel = CType(myHG.Circuit, TPDx.hcircOneBoiler).Boiler.BoilerProfiles(0).FuelSource.Type
+            Case tpdxEnums.CircuitType.cBoilerCHPPort : myFuel = CType(myHG.Circuit, TPDx.hcircBoilerCHPPort).CHP.FuelSource.Type
             Case Else : Return tpdxEnums.FuelType.None
         End Select
         Return myFuel
@@ -353,7 +353,7 @@ Partial Public Class Project : Implements IXmlSerialise
         If IsNothing(myCG) Then Return tpdxEnums.FuelType.None
         ' Only a single-chiller circuit gives a fuel. Every other cooling circuit gives None.
         Select Case myCG.Circuit.Type
-            Case tpdxEnums.CircuitType.cChiller : myFuel = CType(CType(CType(myCG, TPDx.CoolGroup).Circuit, TPDx.ccircOneChiller), TPDx.ccircOneChiller).Chiller.ChillerProfiles(0).FuelSource.Type
+            Case tpdxEnums.CircuitType.cChiller : myFuel = CType(myCG.Circuit, TPDx.ccircOneChiller).Chiller.ChillerProfiles(0).FuelSource.Type
             Case Else : Return tpdxEnums.FuelType.None
         End Select
         Return myFuel
