@@ -69,12 +69,12 @@ Friend Class ChilledBeamNode
     ''' Starts with a default object so the display properties have data before any assignment.
     ''' Setting Nothing makes them throw.
     ''' </summary>
-    Private ChilledBeamDataField As New ChilledBeamZalmezo
-    Public Property ChilledBeamData As ChilledBeamZalmezo
+    Private ChilledBeamDataField As New ChilledBeamSizer
+    Public Property ChilledBeamData As ChilledBeamSizer
         Get
             Return ChilledBeamDataField
         End Get
-        Set(value As ChilledBeamZalmezo)
+        Set(value As ChilledBeamSizer)
             ChilledBeamDataField = value
         End Set
     End Property

@@ -192,10 +192,10 @@ End Class
 Public Class ChilledBeamComp
     Inherits Comp
 
-    Private CoolingGroupParentField As CompGroup, HeatingGroupParentField As CompGroup, ChilledBeamDataField As ChilledBeamZalmezo
+    Private CoolingGroupParentField As CompGroup, HeatingGroupParentField As CompGroup, ChilledBeamDataField As ChilledBeamSizer
     Sub New()
         MyBase.New()
-        ChilledBeamDataField = New ChilledBeamZalmezo
+        ChilledBeamDataField = New ChilledBeamSizer
     End Sub
     Property CoolingGroupParent As CompGroup
         Get
@@ -213,11 +213,11 @@ Public Class ChilledBeamComp
             HeatingGroupParentField = value
         End Set
     End Property
-    Property ChilledBeamData As ChilledBeamZalmezo
+    Property ChilledBeamData As ChilledBeamSizer
         Get
             Return ChilledBeamDataField
         End Get
-        Set(value As ChilledBeamZalmezo)
+        Set(value As ChilledBeamSizer)
             ChilledBeamDataField = value
         End Set
     End Property

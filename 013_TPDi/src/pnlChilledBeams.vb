@@ -750,7 +750,7 @@ Public Class pnlChilledBeams
             Dim nc As CompBaseNode = CType(n.Tag, CompBaseNode)
 
             If (nc.Type = tpdiEnums.ComponentType.chilledbeam) Then
-                Dim lm As ChilledBeamZalmezo
+                Dim lm As ChilledBeamSizer
                 lm = CType(nc, ChilledBeamCompNode).ChilledBeamComp.ChilledBeamData
 
                 ' The first node seeds the values, and later nodes only move them one way. The
@@ -802,7 +802,7 @@ Public Class pnlChilledBeams
 
         For Each n As TreeNodeAdv In flatList2
             Dim nc As ChilledBeamNode = CType(n.Tag, ChilledBeamNode)
-            Dim dataNode As ChilledBeamZalmezo = nc.ChilledBeamData
+            Dim dataNode As ChilledBeamSizer = nc.ChilledBeamData
             dataNode.tpdZoneCoolingLoad = designZoneCoolingLoad
             dataNode.tpdZoneHeatingLoad = designZoneHeatingLoad
             dataNode.tpdZoneSupplyAirVolume = designZoneSupplyAirVolume

@@ -4,7 +4,7 @@ Imports System.Resources
 ''' Sizes one chilled beam type for one zone. Callers fill the public inputs, call
 ''' CalcBeamDesignValues, then read the outputs, bValid and strStatus, or ScheduleString.
 ''' </summary>
-Public Class ChilledBeamZalmezo
+Public Class ChilledBeamSizer
 
     ''' <summary>
     ''' Status messages and schedule labels are looked up by key from the project's resources.
