@@ -14,7 +14,7 @@ Partial Public Class frmMain
         ' returns -1.
         _ashp.ProductName = _outunit
         Dim intcorrected As Integer = 0
-        Dim intasururnds As Integer = 0
+        Dim intMaxIndoorUnits As Integer = 0
         Dim isHVRF As Boolean = False
         Dim isHeatRecovery As Boolean = False
 
@@ -33,7 +33,7 @@ Partial Public Class frmMain
             _ashp.ManufacturerLogo = GetManufacturerIconIndex(_ashp.ManufacturerName)
             ' The database value is scaled by 1000 before storing, so 0.025 becomes 25.
             _ashp.StandbyPower = rdrOU.GetValue(1) * 1000
-            intasururnds = rdrOU.GetValue(2)
+            intMaxIndoorUnits = rdrOU.GetValue(2)
             ' The flag is read as text and only "true" in any letter case counts. Any other value,
             ' including "1", leaves it False.
             If LCase(rdrOU.GetString(3)) = "true" Then
@@ -51,7 +51,7 @@ Partial Public Class frmMain
         Dim iHeatPumpType As TPD.tpdHeatPumpType = TPD.tpdHeatPumpType.HeatPump
         ' A unit allowing only one indoor unit is MonoSplit even when HeatRecovery is true,
         ' because this test comes first. Only multi-unit heat-recovery systems become ComData.
-        If intasururnds = 1 Then
+        If intMaxIndoorUnits = 1 Then
             iHeatPumpType = TPD.tpdHeatPumpType.MonoSplit
         ElseIf isHeatRecovery = True Then
             iHeatPumpType = TPD.tpdHeatPumpType.ComData
@@ -115,7 +115,7 @@ Partial Public Class frmMain
 
         _wshp.ProductName = _outunit
         Dim intcorrected As Integer = 0
-        Dim intwsururnds As Integer = 0
+        Dim intMaxIndoorUnits As Integer = 0
         Dim isHeatRecovery As Boolean = False
 
         Dim cmdOU As New SQLiteCommand("SELECT m.Name, ou.WaterFlowRate, ou.PressureDrop, " & _
@@ -133,7 +133,7 @@ Partial Public Class frmMain
             ' is column 3.
             _wshp.DesignPressureDrop = rdrOU.GetValue(2)
             _wshp.StandbyPower = rdrOU.GetValue(3) * 1000
-            intwsururnds = rdrOU.GetValue(4)
+            intMaxIndoorUnits = rdrOU.GetValue(4)
             If LCase(rdrOU.GetString(5)) = "true" Then isHeatRecovery = True
         Else
             strDebugMessages.Add("Outdoor unit '" & _outunit & "' not found in database - aborted")
@@ -141,7 +141,7 @@ Partial Public Class frmMain
         End If
 
         Dim iHeatPumpType As TPD.tpdHeatPumpType = TPD.tpdHeatPumpType.HeatPump
-        If intwsururnds = 1 Then
+        If intMaxIndoorUnits = 1 Then
             iHeatPumpType = TPD.tpdHeatPumpType.MonoSplit
         ElseIf isHeatRecovery = True Then
             iHeatPumpType = TPD.tpdHeatPumpType.ComData
