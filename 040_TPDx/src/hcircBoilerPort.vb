@@ -101,33 +101,33 @@ Public Class hcircBoilerPort : Inherits hcircOneBoiler
 
     Public Overrides Sub Export(ByVal plnt As TPD.PlantRoom, ByVal offset As Point)
         ' The heat group and Port.Parent must already have plant objects.
-        Dim HGJQ As TPD.HeatingGroup = HeatGroup.TPDObject
+        Dim heatgrp As TPD.HeatingGroup = HeatGroup.TPDObject
 
-        Dim PumpJY As TPD.Pump = CObj(Me.Pump.Export(plnt, True))
-        Dim BoilerJY As TPD.MultiBoiler = CObj(Me.Boiler.Export(plnt, True))
+        Dim tpdPump As TPD.Pump = CObj(Me.Pump.Export(plnt, True))
+        Dim tpdBoiler As TPD.MultiBoiler = CObj(Me.Boiler.Export(plnt, True))
         Dim pparent As TPD.PlantComponent = Port.Parent.TPDObject
 
-        BoilerJY.SetPosition(offset.X, offset.Y)
-        PumpJY.SetPosition(offset.X + 100, offset.Y)
+        tpdBoiler.SetPosition(offset.X, offset.Y)
+        tpdPump.SetPosition(offset.X + 100, offset.Y)
 
-        HGJQ.SetPosition(offset.X + 100, offset.Y + 120)
-        HGJQ.SetDirection(CType(2, TPD.tpdDirection))
+        heatgrp.SetPosition(offset.X + 100, offset.Y + 120)
+        heatgrp.SetDirection(CType(2, TPD.tpdDirection))
 
         ' Priority decides which load sees the boiler's flow first. Case 0 pipes the heat group
         ' before the port, and DHW pipes the port before the heat group. Any other value adds no
         ' pipes.
         Select Case Priority
             Case 0
-                plnt.AddPipe(BoilerJY, 1, PumpJY, 1)
-                plnt.AddPipe(PumpJY, 1, HGJQ, 1)
-                plnt.AddPipe(HGJQ, 1, pparent, Port.PortNumber)
-                plnt.AddPipe(pparent, Port.PortNumber, BoilerJY, 1)
+                plnt.AddPipe(tpdBoiler, 1, tpdPump, 1)
+                plnt.AddPipe(tpdPump, 1, heatgrp, 1)
+                plnt.AddPipe(heatgrp, 1, pparent, Port.PortNumber)
+                plnt.AddPipe(pparent, Port.PortNumber, tpdBoiler, 1)
 
             Case tpdxEnums.PriorityType.DHW
-                plnt.AddPipe(BoilerJY, 1, PumpJY, 1)
-                plnt.AddPipe(PumpJY, 1, pparent, Port.PortNumber)
-                plnt.AddPipe(pparent, Port.PortNumber, HGJQ, 1)
-                plnt.AddPipe(HGJQ, 1, BoilerJY, 1)
+                plnt.AddPipe(tpdBoiler, 1, tpdPump, 1)
+                plnt.AddPipe(tpdPump, 1, pparent, Port.PortNumber)
+                plnt.AddPipe(pparent, Port.PortNumber, heatgrp, 1)
+                plnt.AddPipe(heatgrp, 1, tpdBoiler, 1)
         End Select
 
 
