@@ -48,7 +48,7 @@ Public Class compPort
             ' When the parent is a plant exchanger, the exchanger's efficiency wins over the
             ' port's stored value.
             If Parent IsNot Nothing AndAlso Parent.ComponentType = tpdxEnums.ComponentType.PlantExchanger Then
-                d = CType(CObj(Parent), compPlantExchanger).Efficiency
+                d = CType(Parent, compPlantExchanger).Efficiency
             End If
             Return d
         End Get
@@ -56,7 +56,7 @@ Public Class compPort
             ' This writes both the exchanger and the local field, so the two match after every set
             ' through this property.
             If Parent IsNot Nothing AndAlso Parent.ComponentType = tpdxEnums.ComponentType.PlantExchanger Then
-                CType(CObj(Parent), compPlantExchanger).Efficiency = value
+                CType(Parent, compPlantExchanger).Efficiency = value
             End If
             EfficiencyField = value
         End Set

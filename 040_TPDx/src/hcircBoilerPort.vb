@@ -103,8 +103,8 @@ Public Class hcircBoilerPort : Inherits hcircOneBoiler
         ' The heat group and Port.Parent must already have plant objects.
         Dim heatgrp As TPD.HeatingGroup = HeatGroup.TPDObject
 
-        Dim tpdPump As TPD.Pump = CObj(Me.Pump.Export(plnt, True))
-        Dim tpdBoiler As TPD.MultiBoiler = CObj(Me.Boiler.Export(plnt, True))
+        Dim tpdPump As TPD.Pump = Me.Pump.Export(plnt, True)
+        Dim tpdBoiler As TPD.MultiBoiler = Me.Boiler.Export(plnt, True)
         Dim pparent As TPD.PlantComponent = Port.Parent.TPDObject
 
         tpdBoiler.SetPosition(offset.X, offset.Y)
