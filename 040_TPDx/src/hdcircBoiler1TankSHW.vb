@@ -199,7 +199,7 @@ Public Class hdcircBoiler1TankSHW
         ' rewiring.
         Dim dhwgrp = CType(Me.DHWCircuit.DHWGroup.TPDObject, TPD.DHWGroup)
         Dim htgpump = CType(Me.HeatingCircuit.Pump.TPDObject, TPD.Pump)
-        Dim hturngrp = CType(Me.HeatingCircuit.HeatGroup.TPDObject, TPD.HeatingGroup)
+        Dim htggrp = CType(Me.HeatingCircuit.HeatGroup.TPDObject, TPD.HeatingGroup)
         Dim newPump = CType(Me.SHWCircuit.Pump.TPDObject, TPD.Pump)
         Dim mytank = CType(Me.DHWCircuit.Tank.TPDObject, TPD.Tank)
 
@@ -234,7 +234,7 @@ Public Class hdcircBoiler1TankSHW
 
         'Add the sensors
         Dim dhwflowsensor = ctrstFLTank1.AddSensorArcToComponent(dhwgrp, 1)
-        Dim htgflowsensor = ctrstFLtank2.AddSensorArcToComponent(hturngrp, 1)
+        Dim htgflowsensor = ctrstFLtank2.AddSensorArcToComponent(htggrp, 1)
         Dim shwFLSensor = ctrlschw.AddSensorArc(newPump.GetOutputPipe(1, 1))
         Dim htgTankFLSensor = ctrlschw.AddSensorArc(mytank.GetOutputPipe(1, 1))
         Dim tank2DHW = ctrlBoolControl.AddSensorArc(dhwgrp.GetOutputPipe(1, 1))
