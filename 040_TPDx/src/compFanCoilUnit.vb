@@ -168,7 +168,7 @@ Public Class compFanCoilUnit
                 End If
                 ' A zero SFP replaces the fan's own values with a pressure of 1000 and a heat gain
                 ' factor of zero.
-                If fanField.SFP = 0 Then ' feat #205
+                If fanField.SFP = 0 Then
                     aDXFanCoilUnit.Pressure = 1000
                     aDXFanCoilUnit.HeatGainFactor = 0
                 Else
@@ -186,7 +186,7 @@ Public Class compFanCoilUnit
                 If fanField.ElecGroup IsNot Nothing Then
                     aFanCoilUnit.SetElectricalGroup1(fanField.ElecGroup.TPDObject)
                 End If
-                If fanField.SFP = 0 Then ' feat #205
+                If fanField.SFP = 0 Then
                     aFanCoilUnit.Pressure = 1000
                     aFanCoilUnit.HeatGainFactor = 0
                 Else
@@ -198,7 +198,6 @@ Public Class compFanCoilUnit
                 lp = aFanCoilUnit.PartLoad.AddModifierTable()
             End If
 
-            ' #203
             lp.Name = rm.GetString("LBL_PartLoad")
             ' Variable 1 of the table is time of day, and its values are read as percentages.
             lp.SetVariable(1, TPD.tpdProfileDataVariableType.tpdptTimeOfDay)

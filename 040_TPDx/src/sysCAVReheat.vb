@@ -18,7 +18,7 @@ Public Class sysCAVReheat
 
     Private CoolingCoilField As compCoolCoil = Nothing
 
-    ' + VSTS 21465  - Add support for UKBR PH Label
+    ' Add support for UKBR PH Label
     Private PreHeatCoilField As compPreHeat = Nothing
 
     Private rm As System.Resources.ResourceManager = My.Resources.ResourceManager
@@ -63,16 +63,15 @@ Public Class sysCAVReheat
         Components.Add(HeatingCoilField)
         Components.Add(CoolingCoilField)
 
-        ' - VSTS 16051 - heating, cooling coil always has a setpoint
+        ' heating, cooling coil always has a setpoint
         HeatingCoilField.HasSetpoint = True
         CoolingCoilField.HasSetpoint = True
-        ' - End VSTS 16051
 
         If CoolingCoil.ParentObject IsNot Me Then
-            CoolingCoil.ParentObject = Me ' see VSTS16369  - ParentObject is used by compbase.DesignParams
+            CoolingCoil.ParentObject = Me ' ParentObject is used by compbase.DesignParams
         End If
         If HeatingCoil.ParentObject IsNot Me Then
-            HeatingCoil.ParentObject = Me ' see VSTS16369 - ParentObject is used by compbase.DesignParams
+            HeatingCoil.ParentObject = Me ' ParentObject is used by compbase.DesignParams
         End If
 
         MyBase.InitComponents()
@@ -102,7 +101,6 @@ Public Class sysCAVReheat
         Next
     End Sub
 
-    ' + VSTS 18344 
     Public Property PreHeatCoil() As compPreHeat
         Get
             If PreHeatCoilField Is Nothing Then
@@ -222,7 +220,7 @@ Public Class sysCAVReheat
     Public Overrides Sub AddZone(_zone As Zone)
         If Zones.Contains(_zone) = False Then
             Zones.Add(_zone)
-            _zone.System = Me  ' VSTS 16321
+            _zone.System = Me
 
             Dim found = False
 
@@ -240,10 +238,8 @@ Public Class sysCAVReheat
 
                 mem.Zone = _zone
                 If Members.Count > 0 Then
-                    'VSTS 18831
                     Dim mem1 = CType(Members.First, sysCAVReheatMember)
                     mem.Description = mem1.Description
-                    'VSTS 19314, 19315
                     mem.Radiator = CType(mem1.Radiator.Clone(Me, Nothing, Nothing, Nothing), compZoneHeating)
                     mem.Damper = CType(mem1.Damper.Clone(Me, Nothing, Nothing, Nothing), compDamper)
                     ' The radiator group is shared by reference, not copied, so the new
@@ -283,7 +279,7 @@ Public Class sysCAVReheat
         Dim sys = plant.AddSystem
         GUID = sys.GUID
 
-        ' VSTS 16368 - Ahu doesn't rename system properly
+        ' Ahu doesn't rename system properly
         Dim ctrlPassThru As TPD.Controller = Nothing
         sys.Name = TypeStr & " - " & Name
 
@@ -315,7 +311,7 @@ Public Class sysCAVReheat
         j3.SetDirection(TPD.tpdDirection.tpdDirRight)
 
         Dim d2 As TPD.Duct
-        ' + VSTS 21465  - Add support for UKBR PH Label
+        ' Add support for UKBR PH Label
         If PreHeatCoil.Enabled Then
             Dim prehc = CType(PreHeatCoil.Export(sys, True), TPD.HeatingCoil)
             prehc.SetPosition(130, 100)
@@ -325,7 +321,6 @@ Public Class sysCAVReheat
             sys.AddDuct(CType(j1, TPD.SystemComponent), 1, CType(excg, TPD.SystemComponent), 1)
         End If
 
-        ' - End VSTS 21465
 
         sys.AddDuct(CType(excg, TPD.SystemComponent), 1, CType(opt, TPD.SystemComponent), 1)
         sys.AddDuct(CType(opt, TPD.SystemComponent), 1, CType(cc, TPD.SystemComponent), 1)
@@ -513,7 +508,7 @@ Public Class sysCAVReheat
                 ctrl10.Name = rm.GetString("LBL_PassThroughOp")
 
             Else
-                ctrlPassThru.ControlType = TPD.tpdControlType.tpdPI ' VSTS 16368 - Ahu doesn't rename system properly
+                ctrlPassThru.ControlType = TPD.tpdControlType.tpdPI ' Ahu doesn't rename system properly
                 ' With Min and Max both 1 the output is pinned at 1 whatever the sensed value.
                 ctrl10.Min = 1
                 ctrl10.Max = 1
@@ -557,7 +552,7 @@ Public Class sysCAVReheat
 
         If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
             If Model.RegsCountry = tpdxEnums.RegsType.NI Then
-                excg.Flags = excg.Flags Or 1 ' VSTS 15615 
+                excg.Flags = excg.Flags Or 1
             End If
         End If
 
@@ -573,9 +568,8 @@ Public Class sysCAVReheat
             Dim zn = m.Zone.Export(grp.GetComponent(2 + (Members.IndexOf(m) * 2) + 2), False)
             Dim rad As TPD.ZoneComponent = CType(m.Radiator.Export(zn, True), TPD.ZoneComponent)
 
-            '' + VSTS19188 - Add DC Page to Zone Radiator
-            '' + vsts 13587
-            ' - VSTS 15649 - Issue with zone radiator sizing in UKBR
+            '' Add DC Page to Zone Radiator
+            ' Issue with zone radiator sizing in UKBR
             If CoolingCoil.DesignCondition IsNot Nothing Then
                 CType(CType(rad, TPD.Radiator).Duty, TPD.SizedVariable).AddDesignCondition(CType(CoolingCoil.DesignCondition.TPDObject, TPD.DesignConditionLoad))
             End If
@@ -594,11 +588,9 @@ Public Class sysCAVReheat
             End If
         Next
 
-        If LaunchClient <> tpdxEnums.LaunchClientType.UKBRStudio Then ' vsts 13909
+        If LaunchClient <> tpdxEnums.LaunchClientType.UKBRStudio Then
             If (Optimiser.FlowType = tpdxEnums.FanType.Sized) Then
-                ' - VSTS 16733
-                opt.MinFreshAirType = TPD.tpdFlowRateType.tpdAllAttachedZonesFreshAir ' see VSTS16613
-                ' - End VSTS 16733
+                opt.MinFreshAirType = TPD.tpdFlowRateType.tpdAllAttachedZonesFreshAir
             End If
 
             If FreshAirFan.FanType = tpdxEnums.FanType.Sized Then
@@ -613,12 +605,11 @@ Public Class sysCAVReheat
         Optimiser.TPDObject.SetSchedule(sched)
         Optimiser.TPDObject.ScheduleMode = TPD.tpdOptimiserScheduleMode.tpdFreshAirOverride
 
-        ' - VSTS15961 - remove mixing box schedule if has one (and removed from System)
+        ' remove mixing box schedule if has one (and removed from System)
         If Not LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio And Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then
             'UKBR doesn't allow Schedule to be removed from MB
             Optimiser.TPDObject.RemoveSchedule()
         End If
-        ' - End VSTS15961
     End Sub
 
     ''' <summary>
@@ -670,7 +661,7 @@ Public Class sysCAVReheat
     End Function
 
     ''' <summary>
-    ''' See VSTS20597 - PropertyTransferStore. See derived HVACSystem class
+    ''' PropertyTransferStore. See derived HVACSystem class
     ''' </summary>
     Public Overrides Sub UpdatePropertyTransferStore()
         ' The flags are set before the reads. If anything throws, the base version runs over
@@ -686,12 +677,10 @@ Public Class sysCAVReheat
             PropertyTransferStore.ExchangerSensEff = Me.Exchanger.SensibleEfficiency
             PropertyTransferStore.ExchangerLateEff = Me.Exchanger.LatentEfficiency
 
-            ' + VSTS 16629
             If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
                 ' Adjusted only after all values are filled.
                 PropertyTransferStore.AmendForUKBR()
             End If
-            ' - VSTS 16629
         Catch ex As Exception
             MyBase.UpdatePropertyTransferStore()
         End Try
@@ -727,7 +716,6 @@ Public Class sysCAVReheat
         End Try
     End Sub
 
-    'VSTS 18126
     Public Overrides Sub Serialise(ByVal node As XmlWrapper)
         ' Ensures a pre-heat coil exists and is in Components, so an entry is always written.
         If PreHeatCoilField Is Nothing Then

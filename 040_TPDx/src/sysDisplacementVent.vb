@@ -331,7 +331,6 @@ Public Class sysDisplacementVent
             ctrlTemp.AddDayType(dt)
             ctrlRH.AddDayType(dt)
         Next
-        'for issue 4818
         If tpdxGlobals.LaunchClient <> LaunchClientType.UKBRStudio Then
             If lMember.FreshAirFan.FanType = FanType.Sized Then
                 supplyFan.DesignFlowType = 2
@@ -355,12 +354,11 @@ Public Class sysDisplacementVent
         ' Per-member values are written into each copy in the loop below.
         compGrp.SetMultiplicity(Members.Count)
 
-        'Issue 2608
         'Properties must be set in SECOND pass through list of
         'members
         For Each mbr As sysDisplacementVentMember In Members
 
-            'BHCD-24 - fan air flow rate to match between
+            'fan air flow rate to match between
             'exhaust and supply fans
             mbr.ExtractFan.FlowRate = mbr.FreshAirFan.FlowRate
 

@@ -248,7 +248,7 @@ Public Class sysFATVAV
         'for a FATVAV system the Extract fan must be approximately equal to the Fresh Air fan 
         ExtractFan.FlowRate = FreshAirFan.FlowRate
 
-        'DSTPD-794 Optimiser max flow is equal to the fresh air fan flow
+        'Optimiser max flow is equal to the fresh air fan flow
         Optimiser.MaxFreshAir = FreshAirFan.FlowRate
 
         ' Start values sit outside any room range so the first zone replaces them. MinHeatTemp

@@ -211,7 +211,6 @@ Public Class sysFancoil
     ' the extract fan in the member itself, so the model keeps the balanced flow after export, not
     ' only the TPD copy.
     For Each member As sysFancoilMember In Members
-      'Fix for TFS-11240
       member.ExtractFan.FlowRate = member.FreshAirFan.FlowRate
 
 
@@ -427,7 +426,6 @@ Public Class sysFancoil
     ' As in ExportUKBR, each member gets its own TPD system, and the extract fan flow is set equal
     ' to the fresh air fan flow on the member itself.
     For Each member As sysFancoilMember In Members
-      'Fix for TFS-11240
       member.ExtractFan.FlowRate = member.FreshAirFan.FlowRate
       ' Create the UKBR Template
       sys = plant.AddSystem()
@@ -828,7 +826,6 @@ Public Class sysFancoil
       Dim mZone As TPD.SystemZone
       For Each mem As sysFancoilMember In Members
 
-        'Fix for TFS-11240
         mem.ExtractFan.FlowRate = mem.FreshAirFan.FlowRate
 
         ' Export Multiple Instances

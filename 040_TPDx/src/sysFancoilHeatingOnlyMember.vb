@@ -70,7 +70,6 @@ Public Class sysFancoilHeatingOnlyMember
     InitComponents()
 
 
-    ' PT-4110
     If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio AndAlso Parent.Zones.Count = 1 Then
       InitBRUKL()
     End If

@@ -20,7 +20,6 @@ Public Class sysOccupiedUnheatedMember
     InitComponents()
 
 
-    ' PT-4110
     If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio AndAlso Parent.Zones.Count = 1 Then
       InitBRUKL()
     End If

@@ -429,7 +429,6 @@ Public Class SystemConverter
                     addFanType = True
                     addShellAssumed = True
             End Select
-            'UKBR-38
             Select Case CType(CType(value, HVACBase).RegsObject, BRUKL_System).DemandControlType.Type
                 Case DemandControlType.None, DemandControlType.EnhancedNaturalVentilation
                     addAirFlowRegulation = False                ' No air flow regulation without demand control.
@@ -486,7 +485,6 @@ Public Class SystemConverter
 
             End Select
 
-            'UKBR-38
             Select Case PD.DisplayName
                 ' These labels come from rm, so they follow the current UI culture. They match
                 ' only if the display names were localized from the same resources.
@@ -544,7 +542,6 @@ Public Class SystemConverter
                     Pds.Add(PD)
             End Select
 
-            'UKBR-328
             Select Case PD.DisplayName
                 ' Name, Description, Multiplicity and the ECVAV entry are kept for every
                 ' client and member type.
