@@ -395,7 +395,7 @@ Imports System.ComponentModel
             'Create the collection that the results will be stored in
             Dim col As New ObjectModel.Collection(Of ResultContainer)
 
-            ' update 22.mar.2015 bug report 310 : need to calculate load based on annual boiler load.
+            ' update 22.mar.2015: need to calculate load based on annual boiler load.
             'Call the methods of the component that will fill out the ResultContainers
             Dim boilerresults As ObjectModel.Collection(Of ResultContainer) = Boiler.GetResults
             Dim boilerdemand As ObjectModel.Collection(Of ResultContainer) = Boiler.GetDemand
