@@ -406,7 +406,7 @@ Partial Public Class frmMain
 
         Dim iCorrectOK As Integer = 0
 
-        'initialise efficiency to zero - JIRA:EN-836.
+        'initialise efficiency to zero.
         _boiler.Efficiency.Value = 0
         _boiler.Efficiency.ClearModifiers()
 
