@@ -770,8 +770,8 @@ Public Class sysPFPVAV
             'Now the only thing that really varies from member to member are the zone and its primaries - the others follow through
             Dim TDamp As TPD.Damper = hmem.Damper.Export(grp.GetComponent(2 + Me.Members.IndexOf(hmem) * 2 + 1), False)
             Dim TZn As TPD.SystemZone = hmem.Zone.Export(grp.GetComponent(2 + Me.Members.IndexOf(hmem) * 2 + 2), False)
-            Dim TVInta As TPD.FanCoilUnit = (New compFanCoilUnit(hmem, hmem.TerminalFan, hmem.Radiator, Nothing, tpdxEnums.ZoneCompPositionType.ParrallelTerminal)).Export(TZn, True)
-            If CoolingCoil.DesignCondition IsNot Nothing Then TVInta.HeatingDuty.AddDesignCondition(CoolingCoil.DesignCondition.TPDObject)
+            Dim TFanCoil As TPD.FanCoilUnit = (New compFanCoilUnit(hmem, hmem.TerminalFan, hmem.Radiator, Nothing, tpdxEnums.ZoneCompPositionType.ParrallelTerminal)).Export(TZn, True)
+            If CoolingCoil.DesignCondition IsNot Nothing Then TFanCoil.HeatingDuty.AddDesignCondition(CoolingCoil.DesignCondition.TPDObject)
             TDamp.Capacity = hmem.Zone.GetZoneLoad(TSys.GetPlantRoom.GetEnergyCentre).FloorArea
 
             ' Each pass overwrites this, so the system ends with the last member's multiplicity.
@@ -786,15 +786,15 @@ Public Class sysPFPVAV
                 If IsAshrae Then
                     Dim TestEnergyCentre As TPD.EnergyCentre = TSys.GetPlantRoom.GetEnergyCentre
                     For i As Integer = 1 To TestEnergyCentre.GetDesignConditionCount
-                        TVInta.DesignFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
-                        TVInta.MinimumFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
+                        TFanCoil.DesignFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
+                        TFanCoil.MinimumFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
                     Next i
 
-                    TVInta.DesignFlowRate.SizeValue1 = HeatingCoilField.DeltaT
-                    TVInta.DesignFlowRate.SizeValue2 = CoolingCoilField.DeltaT
+                    TFanCoil.DesignFlowRate.SizeValue1 = HeatingCoilField.DeltaT
+                    TFanCoil.DesignFlowRate.SizeValue2 = CoolingCoilField.DeltaT
 
-                    TVInta.MinimumFlowRate.SizeValue1 = HeatingCoilField.DeltaT
-                    TVInta.MinimumFlowRate.SizeValue2 = CoolingCoilField.DeltaT
+                    TFanCoil.MinimumFlowRate.SizeValue1 = HeatingCoilField.DeltaT
+                    TFanCoil.MinimumFlowRate.SizeValue2 = CoolingCoilField.DeltaT
 
                 End If
 
@@ -1433,8 +1433,8 @@ Public Class sysPFPVAV
             'Now the only thing that really varies from member to member are the zone and its primaries - the others follow through
             Dim TDamp As TPD.Damper = hmem.Damper.Export(grp.GetComponent(2 + Me.Members.IndexOf(hmem) * 2 + 1), False)
             Dim TZn As TPD.SystemZone = hmem.Zone.Export(grp.GetComponent(2 + Me.Members.IndexOf(hmem) * 2 + 2), False)
-            Dim TVInta As TPD.FanCoilUnit = (New compFanCoilUnit(hmem, hmem.TerminalFan, hmem.Radiator, Nothing, tpdxEnums.ZoneCompPositionType.ParrallelTerminal)).Export(TZn, True)
-            If CoolingCoil.DesignCondition IsNot Nothing Then TVInta.HeatingDuty.AddDesignCondition(CoolingCoil.DesignCondition.TPDObject)
+            Dim TFanCoil As TPD.FanCoilUnit = (New compFanCoilUnit(hmem, hmem.TerminalFan, hmem.Radiator, Nothing, tpdxEnums.ZoneCompPositionType.ParrallelTerminal)).Export(TZn, True)
+            If CoolingCoil.DesignCondition IsNot Nothing Then TFanCoil.HeatingDuty.AddDesignCondition(CoolingCoil.DesignCondition.TPDObject)
             TDamp.Capacity = hmem.Zone.GetZoneLoad(TSys.GetPlantRoom.GetEnergyCentre).FloorArea
             ' Every member damper receives the same reconciled supply damper drop as the template
             ' damper.
@@ -1452,15 +1452,15 @@ Public Class sysPFPVAV
             If IsAshrae Then
                 Dim TestEnergyCentre As TPD.EnergyCentre = TSys.GetPlantRoom.GetEnergyCentre
                 For i As Integer = 1 To TestEnergyCentre.GetDesignConditionCount
-                    TVInta.DesignFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
-                    TVInta.MinimumFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
+                    TFanCoil.DesignFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
+                    TFanCoil.MinimumFlowRate.AddDesignCondition(TestEnergyCentre.GetDesignCondition(i))
                 Next i
 
-                TVInta.DesignFlowRate.SizeValue1 = HeatingCoilField.DeltaT
-                TVInta.DesignFlowRate.SizeValue2 = CoolingCoilField.DeltaT
+                TFanCoil.DesignFlowRate.SizeValue1 = HeatingCoilField.DeltaT
+                TFanCoil.DesignFlowRate.SizeValue2 = CoolingCoilField.DeltaT
 
-                TVInta.MinimumFlowRate.SizeValue1 = HeatingCoilField.DeltaT
-                TVInta.MinimumFlowRate.SizeValue2 = CoolingCoilField.DeltaT
+                TFanCoil.MinimumFlowRate.SizeValue1 = HeatingCoilField.DeltaT
+                TFanCoil.MinimumFlowRate.SizeValue2 = CoolingCoilField.DeltaT
 
             End If
 
