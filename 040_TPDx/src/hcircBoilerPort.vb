@@ -113,11 +113,11 @@ Public Class hcircBoilerPort : Inherits hcircOneBoiler
         heatgrp.SetPosition(offset.X + 100, offset.Y + 120)
         heatgrp.SetDirection(CType(2, TPD.tpdDirection))
 
-        ' Priority decides which load sees the boiler's flow first. Case 0 pipes the heat group
+        ' Priority decides which load sees the boiler's flow first. Heating pipes the heat group
         ' before the port, and DHW pipes the port before the heat group. Any other value adds no
         ' pipes.
         Select Case Priority
-            Case 0
+            Case tpdxEnums.PriorityType.Heating
                 plnt.AddPipe(tpdBoiler, 1, tpdPump, 1)
                 plnt.AddPipe(tpdPump, 1, heatgrp, 1)
                 plnt.AddPipe(heatgrp, 1, pparent, Port.PortNumber)
