@@ -359,7 +359,7 @@ Public Class compChiller
         node.Serialise(Of compChillerProfile)("ChillerProfile", ChillerProfilesField)
         node.Serialise("Sequence", SequenceField)
         ' After the profiles are serialised, each one is given this chiller as its parent again.
-        If node.Type = 0 Then
+        If node.Type = XmlWrapper.WRType.Read Then
             For Each cp As compChillerProfile In ChillerProfilesField
                 cp.Parent = Me
             Next

@@ -240,7 +240,7 @@ Public Class npoPSZHPMember
 
         ' When node.Type is 0, Components is rebuilt so it holds the instances now in the fields
         ' rather than any it held before these calls.
-        If node.Type = 0 Then
+        If node.Type = XmlWrapper.WRType.Read Then
             Call InitComponents()
         End If
     End Sub

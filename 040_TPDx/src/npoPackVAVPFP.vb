@@ -266,7 +266,7 @@ Public Class npoPackVAVPFP
         node.SerialiseIndex("heatCirc", TheProject.Plantroom.ElectricGroups, heatCircField, AddressOf Me.SetHeatCirc)
 
         ' Only mimic post-creation on read
-        If node.Type = 0 Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Invoke the same initialisation code
             InitComponents()
         End If

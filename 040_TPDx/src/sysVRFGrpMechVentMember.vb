@@ -250,7 +250,7 @@ Public Class sysVRFGrpMechVentMember
         node.SerialiseIndex("Zone", TheProject.Zones, ZoneField, AddressOf Me.SetZone)
 
         ' Only mimic post-creation on read
-        If node.Type = 0 Then
+        If node.Type = XmlWrapper.WRType.Read Then
             ' Invoke the same initialisation code
             InitComponents()
         End If
