@@ -451,7 +451,7 @@ Partial Public Class npoPSZAC
                 ' Behaviour 0 is a hard shutoff, and a minimum output of 1 holds the damper at
                 ' full output while inactive. A soft shutoff with no temperature forces the output
                 ' to 0.
-                If CInt(mem.Optimiser.Behaviour) = 0 Then       'hard shutoff
+                If mem.Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then       'hard shutoff
                     .Min = 1                                        'Minimum output when inactive
                 ElseIf mem.Optimiser.HighLimitShutoff = -1000 Then       'Soft.  If no control temperature defined - inactive
                     .Setpoint = 0                                   'Controller sensor reading always less than setpoint

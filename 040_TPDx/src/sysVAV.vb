@@ -701,8 +701,8 @@ Public Class sysVAV
             THighLimitController.Band = 0.01
             THighLimitController.Gradient = 1
             THighLimitController.SensorArc1 = TSensArcHighLimit
-            ' With Behaviour 0 the high-limit output is held at no less than 1.
-            If Optimiser.Behaviour = 0 Then
+            ' With Behaviour MixingBox the high-limit output is held at no less than 1.
+            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then
                 THighLimitController.Min = 1
             End If
             TReturnMonitorController.ControlType = TPD.tpdControlType.tpdPassThrough
@@ -1358,7 +1358,7 @@ Public Class sysVAV
             THighLimitController.Band = 0.01
             THighLimitController.Gradient = 1
             THighLimitController.SensorArc1 = TSensArcHighLimit
-            If Optimiser.Behaviour = 0 Then
+            If Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then
                 THighLimitController.Min = 1
             End If
             TReturnMonitorController.ControlType = TPD.tpdControlType.tpdPassThrough
@@ -1414,7 +1414,7 @@ Public Class sysVAV
                 TOptimiserController.AddDayType(TDayType)
                 TReturnMonitorController.AddDayType(TDayType)
                 TSupplyMonitorController.AddDayType(TDayType)
-            ElseIf Optimiser.Behaviour <> 0 Then
+            ElseIf Optimiser.Behaviour <> tpdxEnums.MixingBoxType.MixingBox Then
                 TMixingController.AddDayType(TDayType)
             End If
         Next
