@@ -166,9 +166,9 @@ Partial Public Class pnlStageZones
             systemModelField.Nodes.Clear()
             Dim systemNodeDictionary As New Dictionary(Of HVACSystem, SystemNode)
             For Each system As HVACSystem In TheProject.Systems
-                ' Systems whose Type is 0 are never listed. ValidatePage skips them too, and their
+                ' Systems whose Type is sysUnassigned are never listed. ValidatePage skips them too, and their
                 ' zones fall back to their groups below.
-                If CInt(system.Type) <> 0 Then
+                If system.Type <> tpdxEnums.SystemType.sysUnassigned Then
                     Dim systemNode As New SystemNode
                     systemNode.Tag = system
                     systemNode.Name = system.Name
@@ -275,7 +275,7 @@ Partial Public Class pnlStageZones
         End If
 
         For Each system As HVACSystem In TheProject.Systems
-            If CInt(system.Type) <> 0 Then
+            If system.Type <> tpdxEnums.SystemType.sysUnassigned Then
                 If system.Zones.Count = 0 Then
                     MsgBox(tpdxMisc.FmtStr("FMT_SystemNameHasNoZonesAppliedToIt", system.Name))
                     res = False
