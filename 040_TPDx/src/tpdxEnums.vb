@@ -267,14 +267,14 @@ Public Module tpdxEnums
         EnthLowZero
     End Enum
 
-    Public Enum ZoneCompPositionType  'UPWIN35 added 26jan15
+    Public Enum ZoneCompPositionType
         InZone
         Terminal 'type Boolean originally
         ParrallelTerminal
     End Enum
 
 
-    Public Enum DesignConditionType  'This is an UPWIN35 change
+    Public Enum DesignConditionType
         Standard
         HeatingDay
         CoolingDay
@@ -339,7 +339,7 @@ Public Module tpdxEnums
         Group1
     End Enum
 
-    Enum GroupType                 'UPWIN45-GasTurbine added 02oct14 "FlowMeasurementType" and codes values.
+    Enum GroupType                 'GasTurbine added 02oct14 "FlowMeasurementType" and codes values.
         ''' <summary>
         ''' Each value is a distinct bit: Heating 1, Cooling 2 implicitly, DHW 4, up to Electrical
         ''' 64. A value made by Or-ing them can be split back into members.
@@ -353,14 +353,13 @@ Public Module tpdxEnums
         Electrical = 64
     End Enum
 
-    ' UPWIN35: Enumerations for Gain_Source tables and Zone screen
+    ' Enumerations for Gain_Source tables and Zone screen
     Public Enum PanelCalcType
         UseZoneSurface
         SpecifyValues
     End Enum
-    ' end of UPWIN35
 
-    ' UPWIN40 - options for testing regulations
+    ' options for testing regulations
     Public Enum RegsType
         ''' <summary>
         ''' Numbers are explicit and skip 3. A member added without a value would follow ROI at 8.
@@ -373,7 +372,6 @@ Public Module tpdxEnums
         Wales = 6
         ROI = 7
     End Enum
-    ' end of UPWIN40
 
     Public Enum FanSizeMethod
         DeltaT
@@ -395,14 +393,13 @@ Public Module tpdxEnums
     End Enum
 
     '----------------------------------------------------
-    'UPWIN45-Unitary heat pumps
+    'Unitary heat pumps
     Public Enum ASHPType        '07feb17
         SingleSplit = 0
         MultiSplit = 1
         VRF = 2
     End Enum
 
-    'UPWIN45
     Public Enum TrigenPriorityType
         CoolingHeatingDHW
         CoolingDHWHeating
@@ -421,7 +418,6 @@ Public Module tpdxEnums
         NotUsed = -2000
     End Enum
 
-    'UPWIN45
     Public Enum PriorityType
         Heating
         DHW
@@ -440,7 +436,7 @@ Public Module tpdxEnums
     Public Enum ChilledBeamType
         Passive
         Active
-        ActiveWithHeating 'UPWIN45 Active beam with Additional Heating system (Passive with an auxillary terminal heat rejection unit or slot diffuser)
+        ActiveWithHeating 'Active beam with Additional Heating system (Passive with an auxillary terminal heat rejection unit or slot diffuser)
     End Enum
 
     Public Enum RenewableType
@@ -512,7 +508,7 @@ Public Module tpdxEnums
             Case CircuitType.HC_HPCoolTower
                 result = rm.GetString("LBL_RefrigerantHeatPumpCoolingTowers")
             Case CircuitType.HC_HPDryCooler
-                result = rm.GetString("LBL_RefrigerantHeatPumpDryCoolers") 'UPWIN45
+                result = rm.GetString("LBL_RefrigerantHeatPumpDryCoolers")
             Case CircuitType.HC_HPSlinky
                 result = rm.GetString("LBL_RefrigerantHeatPumpSlinkyCoil")
             Case CircuitType.Unassigned
@@ -528,7 +524,6 @@ Public Module tpdxEnums
     ''' this one instance.
     ''' </summary>
     Friend rm As System.Resources.ResourceManager = My.Resources.Resources.ResourceManager
-    ' UPWIN40
     Public Function SystemTypeStrToEnum(ByVal type As String) As SystemType
         Dim result As SystemType = SystemType.sysUnassigned
         type = type.ToLower
