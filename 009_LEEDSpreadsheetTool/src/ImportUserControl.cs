@@ -156,10 +156,16 @@ namespace LEEDSpreadsheetTool {
             // import.
             importController = new TasImportController(npoPath, unitType, leedVersion, xlsPath);
             
-            completeImport = true;
-            // If fullImport throws, nothing after this line runs, so the controls and the wizard
-            // stay locked.
-            completeImport = importController.fullImport(this);
+            completeImport = false;
+            // If fullImport throws, the import is treated as failed and the controls and the
+            // wizard are unlocked below.
+            try {
+                completeImport = importController.fullImport(this);
+            }
+            catch (Exception ex) {
+                completeImport = false;
+                UpdateProgress(0, ex.Message);
+            }
 
             // On failure the controller's resources are closed and the reference is dropped, so
             // getTasImportController returns null.
