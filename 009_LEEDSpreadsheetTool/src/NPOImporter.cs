@@ -29,7 +29,8 @@ namespace LEEDSpreadsheetTool
             npoDoc = new Project();
             try
             {
-                while (!npoDoc.CheckFileOpenable(filePath));
+                if (!npoDoc.CheckFileOpenable(filePath))
+                    return false;
                 npoDoc = npoDoc.OpenProject(filePath);
                 ClimateZone = npoDoc.myProject.ClimateZone;
 
