@@ -184,9 +184,9 @@ namespace LEEDSpreadsheetTool
                             // unitType 1 converts litres to US gallons (1 L = 0.264172 gal);
                             // otherwise the raw model volume is kept.
                             if(unitType == 1)
-                                volume = (float)component.Volume * 0.264172;
+                                volume += (float)component.Volume * 0.264172;
                             else
-                                volume = (float)component.Volume;
+                                volume += (float)component.Volume;
                         }
                     }
                 }
@@ -206,11 +206,10 @@ namespace LEEDSpreadsheetTool
                     {
                         if (component.GetComponentType() == "Tank")
                         {
-                            // Compares the raw tank volume with a value that may already be in
-                            // gallons, so in imperial mode later tanks are measured against a
-                            // scaled figure; the temperature of the tank that wins this comparison
-                            // is returned.
-                            if (volume < component.Volume)
+                            // Compares each tank volume, in the same units as the stored value,
+                            // with the largest so far; the temperature of the tank that wins this
+                            // comparison is returned.
+                            if (volume < (unitType == 1 ? (float)component.Volume * 0.264172 : (float)component.Volume))
                             {
                                 if (unitType == 1)
                                     volume = (float)component.Volume * 0.264172;
