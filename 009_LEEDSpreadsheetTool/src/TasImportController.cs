@@ -178,7 +178,6 @@ namespace LEEDSpreadsheetTool
             // The opaque assemblies and fenestration are read from the proposed model and from the
             // 0-degree baseline only. The three rotated baselines are used solely for their energy
             // results.
-            getOpaqueAssemblies(proposedTBD, baseline0TBD);
             getShadingAndFenestration(proposedTBD, baseline0TBD);
 
             iuc.UpdateProgress(50, "Progress: Importing TSD Data");
@@ -193,6 +192,7 @@ namespace LEEDSpreadsheetTool
             // GUID.
             getZoneLists(proposedTBD, proposedTSD);
             getGeneralInformation(proposedTBD, npoIm);
+            getOpaqueAssemblies(proposedTBD, baseline0TBD);
             getLighting(npoIm, proposedTSD);
             getEquipment(proposedTSD);
 
@@ -234,6 +234,7 @@ namespace LEEDSpreadsheetTool
             TPD.TPDDoc doc90 = GetOpenedTPDDoc(npoFilePaths["Baseline90.tpd"]);
             TPD.TPDDoc doc180 = GetOpenedTPDDoc(npoFilePaths["Baseline180.tpd"]);
             TPD.TPDDoc doc270 = GetOpenedTPDDoc(npoFilePaths["Baseline270.tpd"]);
+            if (doc90 == null || doc180 == null || doc270 == null) return false;
 
             wrsProposed = proposedTPD.GetResultsSet();
             GetPerformanceOutput(wrsProposed, 171, 8, "Proposed");
@@ -264,7 +265,7 @@ namespace LEEDSpreadsheetTool
         }
 
         /// <summary>
-        /// Returns null when opening fails for any reason. The exception itself is discarded.
+        /// Returns null when opening fails for any reason. The exception message is shown to the user.
         /// </summary>
         private TPD.TPDDoc GetOpenedTPDDoc(string path)
         {
@@ -273,8 +274,9 @@ namespace LEEDSpreadsheetTool
             {
                 ret.OpenReadOnly(path);
                 return ret;
-            } catch
+            } catch (Exception ex)
             {
+                System.Windows.Forms.MessageBox.Show(Path.GetFileName(path) + " could not be opened: " + ex.Message);
                 return null;
             }
         }
@@ -1055,9 +1057,9 @@ namespace LEEDSpreadsheetTool
             for (int i = 0; i < glazingStats.Length; i++)
             {
                 baselineHorizontalGlazingStatisticsCount++;
-                entBLFE.Add(new SpreadsheetEntry(6, 6, row + baselineHorizontalGlazingStatisticsCount, row + baselineVerticalGlazingStatisticsCount, glazingStats[i].buildingElementName, Conversion.ConversionType.NoConversion, "Baseline Horizontal Glazing Description " + baselineHorizontalGlazingStatisticsCount));
-                entBLFE.Add(new SpreadsheetEntry(7, 7, row + baselineHorizontalGlazingStatisticsCount, row + baselineVerticalGlazingStatisticsCount, glazingStats[i].uValue, Conversion.ConversionType.UValue, "Baseline Horizontal Glazing U-Value " + baselineHorizontalGlazingStatisticsCount));
-                entBLFE.Add(new SpreadsheetEntry(8, 8, row + baselineHorizontalGlazingStatisticsCount, row + baselineVerticalGlazingStatisticsCount, glazingStats[i].gValue, Conversion.ConversionType.NoConversion, "Baseline Horizontal Glazing SHGC " + baselineHorizontalGlazingStatisticsCount));
+                entBLFE.Add(new SpreadsheetEntry(6, 6, row + baselineHorizontalGlazingStatisticsCount, row + baselineHorizontalGlazingStatisticsCount, glazingStats[i].buildingElementName, Conversion.ConversionType.NoConversion, "Baseline Horizontal Glazing Description " + baselineHorizontalGlazingStatisticsCount));
+                entBLFE.Add(new SpreadsheetEntry(7, 7, row + baselineHorizontalGlazingStatisticsCount, row + baselineHorizontalGlazingStatisticsCount, glazingStats[i].uValue, Conversion.ConversionType.UValue, "Baseline Horizontal Glazing U-Value " + baselineHorizontalGlazingStatisticsCount));
+                entBLFE.Add(new SpreadsheetEntry(8, 8, row + baselineHorizontalGlazingStatisticsCount, row + baselineHorizontalGlazingStatisticsCount, glazingStats[i].gValue, Conversion.ConversionType.NoConversion, "Baseline Horizontal Glazing SHGC " + baselineHorizontalGlazingStatisticsCount));
             }
         }
         #endregion
@@ -1121,9 +1123,9 @@ namespace LEEDSpreadsheetTool
                 entLI.Add(new SpreadsheetEntry(3, row + proposedLightingCount, spaceTypeName, Conversion.ConversionType.NoConversion, "Lighting Space Type " + proposedLightingCount));
                 entLI.Add(new SpreadsheetEntry(4, row + proposedLightingCount, combinedZoneFloorArea, Conversion.ConversionType.m2_ft2, "Lighting Space Type Area " + proposedLightingCount));
                 entLI.Add(new SpreadsheetEntry(9, 13, row + proposedLightingCount, row + proposedLightingCount, combinedZonePeakLightPower / combinedZoneFloorArea, Conversion.ConversionType.per_m2_per_ft2, "Lighting Power Density " + proposedLightingCount));
-                // Reads the schedule's name, so every zone reaching here must have a schedule. A
-                // zone with a null schedule throws.
-                entLI.Add(new SpreadsheetEntry(30, row + proposedLightingCount, currentZoneLighting.schedule.name + " - " + spaceTypeName, Conversion.ConversionType.NoConversion, "Lighting Space Type Description " + proposedLightingCount));
+                // Reads the schedule's name when the zone has a schedule. A zone with a null
+                // schedule gets the space type name alone.
+                entLI.Add(new SpreadsheetEntry(30, row + proposedLightingCount, (currentZoneLighting.schedule != null ? currentZoneLighting.schedule.name + " - " : "") + spaceTypeName, Conversion.ConversionType.NoConversion, "Lighting Space Type Description " + proposedLightingCount));
 
                 proposedEquipmentCount++;
                 entPRLO.Add(new SpreadsheetEntry(3, row2 + proposedEquipmentCount, spaceTypeName, Conversion.ConversionType.NoConversion, "Equipment Space Type " + proposedEquipmentCount));
