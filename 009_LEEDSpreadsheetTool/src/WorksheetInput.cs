@@ -55,7 +55,8 @@ namespace LEEDSpreadsheetTool
             // Rows and columns are added before any values are written. Entries are placed by
             // fixed row and column numbers, so they must land on the layout as it is after the
             // inserts.
-            this.addAllAdditionalRowsAndColumns();
+            if (!this.addAllAdditionalRowsAndColumns())
+                return false;
             // The sheets are unlocked by a macro in the workbook before writing starts. Each later
             // insert also calls lockScreen, which runs the same unlock macro again.
             this.wkBook.Application.Run("unlocksheets");
