@@ -73,11 +73,11 @@ namespace cbdmResultsViewer
 
 		public void SetAllOn()
 		{
-			foreach (var kp in _dataPoints)
+			foreach (var key in _dataPoints.Keys.ToList())
 			{
-				// Assigning to an existing key while enumerating changes the dictionary's version,
-				// so this loop throws on .NET Framework whenever it has a point to visit.
-				_dataPoints[kp.Key] = true;
+				// The keys are copied first, since assigning to an existing key changes the
+				// dictionary's version and would break a live enumeration on .NET Framework.
+				_dataPoints[key] = true;
 			}
 		}
 
