@@ -141,8 +141,8 @@ namespace cbdmResultsViewer
 					});
 					while (true)
 					{
-						// Any status other than these ends the loop, so a faulted task also exits,
-						// and the map it had reached is cached anyway.
+						// Any status other than these ends the loop, so a faulted task also exits;
+						// its exception is rethrown below before anything is cached.
 						if (task.Status == TaskStatus.Running ||
 							task.Status == TaskStatus.WaitingToRun ||
 							task.Status == TaskStatus.WaitingForActivation ||
@@ -155,8 +155,9 @@ namespace cbdmResultsViewer
 					}
 					// Only the direct value is cached; on a cache hit it is applied to both direct
 					// and diffuse, which matches setWeatherMap giving both the same value.
-					data.WeatherMapCache.AddMap(data.WeatherData.Name, data.WizardData.MapDirectEff);
 					progressGUI.ForceClose();
+					task.GetAwaiter().GetResult();
+					data.WeatherMapCache.AddMap(data.WeatherData.Name, data.WizardData.MapDirectEff);
 				}
 				else
 				{
