@@ -45,13 +45,25 @@ namespace cbdmResultsViewer.Report
             LoadReport(_ReportArgs);
             System.Threading.Tasks.Task.Run(() =>
                 {
-                    // This runs on the worker thread; the viewer is refreshed only after the data
-                    // source is set.
-                    ReportTableRowBindingSource.DataSource = GetData();
-                    rptViewer.SafeInvoke(() =>
+                    // The rows are built on the worker thread; the viewer is refreshed only after
+                    // the data source is set.
+                    try
                     {
-                        rptViewer.RefreshReport();
-                    });
+                        List<ReportTableRow> data = GetData();
+                        rptViewer.SafeInvoke(() =>
+                        {
+                            ReportTableRowBindingSource.DataSource = data;
+                            rptViewer.RefreshReport();
+                        });
+                    }
+                    catch (Exception ex)
+                    {
+                        this.SafeInvoke(() =>
+                        {
+                            ProgressBar.Visible = false;
+                            MessageBox.Show(this, ex.Message, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        });
+                    }
                 } );
             
         }
