@@ -81,6 +81,7 @@ namespace cbdmResultsViewer
 		private void makeTable(AnalysisPeriod array)
 		{
 			grid.Rows.Clear();
+			grid.Columns.Clear();
 			DataGridViewColumn col1 = new DataGridViewTextBoxColumn();
 			DataGridViewColumn col2 = new DataGridViewTextBoxColumn();
 			grid.Columns.Add(col1);
@@ -120,8 +121,8 @@ namespace cbdmResultsViewer
 				}
 			}
 
-			// Rebuilding the table adds two more columns each time, while values are written only
-			// to columns 0 and 1.
+			// Rebuilding the table recreates the two columns, and values are written only to
+			// columns 0 and 1.
 			makeTable(array);
 
 			for (int count = 0; count < array.TotalPoints; count++)
@@ -178,8 +179,8 @@ namespace cbdmResultsViewer
 		{
 			foreach (DataGridViewCell c in grid.SelectedCells)
 			{
-				// Cells in column 0 hold time strings, so stringToBool throws if a time cell is in
-				// the selection.
+				// Cells in column 0 hold time strings, so time cells in the selection are skipped.
+				if (c.ColumnIndex == 0) continue;
 				c.Value = boolToString(!this.stringToBool((string)c.Value));
 			}
 		}
@@ -217,12 +218,11 @@ namespace cbdmResultsViewer
 			if (endTime > new TimeSpan(_array.LastDaylightSimulationHour, 0, 0)) return;
 			if (startTime < new TimeSpan(_array.FirstDaylightSimulationHour, 0, 0)) return;
 
-			// The intervals are computed from the old start and end, before the new ones are
-			// assigned below.
-			updateIntervalUI(_array.AllowedIntervals);
-
+			// The intervals are computed from the new start and end, after they are assigned.
 			_array.StartTime = startTime;
 			_array.EndTime = endTime;
+
+			updateIntervalUI(_array.AllowedIntervals);
 
 			populateTable(_array);
 
