@@ -59,6 +59,7 @@ namespace cbdmResultsViewer
 		#endregion
 
 		CancellationTokenSource _udiUpdateTokenSource = new CancellationTokenSource();
+		Task _udiUpdateTask = Task.FromResult(0);
 
 		#region Constructors
 		public frmMain()
@@ -330,6 +331,12 @@ namespace cbdmResultsViewer
 			calcArgs.TimeSpan = scale;
 			_CurrentScale = scale;
 
+			// Cancel any calculation still running and wait for it to finish before starting this one.
+			while (!_udiUpdateTask.IsCompleted)
+			{
+				_udiUpdateTokenSource.Cancel();
+				await _udiUpdateTask.ContinueWith(t => { });
+			}
 
 			// The counter must restart at 1 for each calculation, because updateProgress derives
 			// the shown day and percentage from how many times it has been called.
@@ -338,16 +345,17 @@ namespace cbdmResultsViewer
 			// A fresh source per run means an Escape pressed during an earlier run does not cancel
 			// this one.
 			_udiUpdateTokenSource = new CancellationTokenSource();
+			CancellationToken token = _udiUpdateTokenSource.Token;
 
 			using (new HourGlass())
 			{
 				chart.Enabled = false; // Disable the chart while the calculations happen
-			    await Task.Run(() =>
+			    _udiUpdateTask = Task.Run(() =>
 			    {
 			        try
 			        {
 			            DateTime StartTime = DateTime.Now;
-			            zone.CalculateAnnualMetrics(calcArgs, _udiUpdateTokenSource.Token);
+			            zone.CalculateAnnualMetrics(calcArgs, token);
 			            Console.WriteLine($"Took {DateTime.Now.Subtract(StartTime).TotalMinutes} mins with {calcArgs.AnalysisPeriod.IntervalMinutes} mins intervals.");
 			        }
 			        catch (AggregateException ae)
@@ -358,7 +366,8 @@ namespace cbdmResultsViewer
 			        {
 			            Console.WriteLine("Exception: " + ex.Message);
 			        }
-			    }, _udiUpdateTokenSource.Token);
+			    }, token);
+			    await _udiUpdateTask;
 			    chart.Enabled = true; // Re-enable
 			}
 			// Each selection subscribes again, so this removal keeps repeated selections of the
