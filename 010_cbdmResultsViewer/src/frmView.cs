@@ -49,8 +49,8 @@ namespace cbdmResultsViewer
             pesgo1.PeString.YAxisLabel = "%";
 
 
-            // Points is fixed at 13, but each band list holds one entry per working hour of all
-            // 365 days.
+            // Points starts at 13 and is set below to the band list length, one entry per working
+            // hour of all 365 days.
             pesgo1.PeData.Points = 13;
             pesgo1.PeData.UsingXDataii = true;
 
@@ -58,6 +58,7 @@ namespace cbdmResultsViewer
             // Item1 feeds subset 0, Item2 subset 1 and Item3 subset 2; swapping the tuple order
             // would put the wrong band under each label.
             var metrics = calcAverageMetrics();
+            pesgo1.PeData.Points = metrics.Item1.Count;
             double avg = 0;
             for (int point = 0; point < metrics.Item1.Count; point++)
             {
@@ -172,6 +173,7 @@ namespace cbdmResultsViewer
                     // Only the first entry in the archive is read; the zone data is taken from
                     // that entry alone.
                     z.First().Extract(fs);
+                    fs.Position = 0;
                     zone.Load(fs);
                 }
             }
@@ -234,6 +236,7 @@ namespace cbdmResultsViewer
                 using (MemoryStream fs = new MemoryStream())
                 {
                     z.First().Extract(fs);
+                    fs.Position = 0;
                     zone.Load(fs);
                 }
             }
@@ -301,6 +304,7 @@ namespace cbdmResultsViewer
                 using (MemoryStream fs = new MemoryStream())
                 {
                     z.First().Extract(fs);
+                    fs.Position = 0;
                     zone.Load(fs);
                 }
             }
