@@ -439,6 +439,7 @@ namespace cbdmResultsViewer
             Parallel.For(1, 366, day =>
             {
                 RaiseProgressUpdateEvent(day);
+                double[] startHourMinLux = Enumerable.Repeat(double.MaxValue, _cbdmZone.Coordinates[0].Length).ToArray();
 
                 // The bound uses EndTime rounded to the hour and is exclusive, so the last rounded
                 // hour is left out here.
@@ -461,7 +462,7 @@ namespace cbdmResultsViewer
                     for (int pointI = 0; pointI < _cbdmZone.Coordinates[0].Length; pointI++)
                     {
                         HourlyPointResult calcHourlyAvg = calculateHourlyAverages(pointResults, pointI, day, hour);
-                        double partAlteringMinLux = double.MaxValue;
+                        double partAlteringMinLux = startHourMinLux[pointI];
 
                         // StartHour and EndHour come from the zone, not from AnalysisPeriod. Hours
                         // other than these two always count in full.
@@ -485,10 +486,11 @@ namespace cbdmResultsViewer
                             }
                             else if (combinedStartEndHoursCount)
                             {
-                                // partAlteringMinLux is reset for every point and every hour, so a
-                                // value set at StartHour is not carried over to EndHour.
+                                // partAlteringMinLux is kept per point for the day, so a
+                                // value set at StartHour is carried over to EndHour.
                                 if (calcHourlyAvg.Lux < partAlteringMinLux)
                                     partAlteringMinLux = calcHourlyAvg.Lux;
+                                startHourMinLux[pointI] = partAlteringMinLux;
                             }
                         }
                         else if (hour == EndHour)
@@ -510,7 +512,7 @@ namespace cbdmResultsViewer
                                     Interlocked.Increment(ref hoursPassed[pointI]);
 
                                 if (partAlteringMinLux < minLux)
-                                    minLux = calcHourlyAvg.Lux;
+                                    minLux = partAlteringMinLux;
                             }
                         }
                     }
