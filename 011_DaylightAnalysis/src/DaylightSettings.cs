@@ -29,11 +29,12 @@ namespace DaylightAnalysis
 
         /// <summary>
         /// Rebuilds the zone set against a new document by zone name, so zones are re-keyed by the
-        /// new document's GUIDs. Zones with no match are dropped. CalcTypes keeps the old GUIDs.
+        /// new document's GUIDs. Zones with no match are dropped. CalcTypes is re-keyed the same way.
         /// </summary>
         public void T3DDocumentChange(T3DDocument toMatch)
         {
             Dictionary<Guid, Zone> nextZones = new Dictionary<Guid, Zone>();
+            Dictionary<Guid, List<CalculationTypes>> nextCalcTypes = new Dictionary<Guid, List<CalculationTypes>>();
             Zone matchedZone;
             foreach (Zone z in this.Zones.Values)
             {
@@ -42,6 +43,10 @@ namespace DaylightAnalysis
                 {
                     // Add throws if two old zones resolve to the same new zone.
                     nextZones.Add(matchedZone.GUID, matchedZone);
+                    if (CalcTypes.ContainsKey(z.GUID))
+                    {
+                        nextCalcTypes[matchedZone.GUID] = CalcTypes[z.GUID];
+                    }
                 }
                 else
                 {
@@ -49,6 +54,7 @@ namespace DaylightAnalysis
                 }
             }
             zonesField = nextZones;
+            calcTypesField = nextCalcTypes;
         }
 
         /// <summary>
@@ -84,7 +90,7 @@ namespace DaylightAnalysis
             if (!Zones.ContainsKey(zone.GUID))
             {
                 Zones.Add(zone.GUID, zone);
-                CalcTypes.Add(zone.GUID, new List<CalculationTypes>());
+                CalcTypes[zone.GUID] = new List<CalculationTypes>();
             }
             CalcTypes[zone.GUID].Add(calcType);
         }
