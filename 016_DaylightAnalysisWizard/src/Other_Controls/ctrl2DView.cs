@@ -199,7 +199,7 @@ namespace DaylightAnalysisWizard.Other_Controls
 
                 }
             }
-            return double.MinValue;
+            return 0;
         }
     }
 
