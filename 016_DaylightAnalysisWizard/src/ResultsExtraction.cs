@@ -126,10 +126,11 @@ namespace DaylightAnalysisWizard {
                 cSet.Weather = new WeatherSet(data.WeatherYear);
 
                 // The totals are read from the first window with sunny hours in the first pair's
-                // existing zone, on the basis that they match for every window.
+                // existing zone, or its proposed zone when it has no existing zone, on the basis
+                // that they match for every window.
                 if (ZonePairs != null && ZonePairs.Values.Count > 0) { //Get some meta data about the whole thing first. Will be displayed together on results
                     //Grab the first window and check - all this data should be identical for all windows
-                    foreach (Window cWindow in ZonePairs.First().Value.ExistingZone.Windows.Values) {
+                    foreach (Window cWindow in (ZonePairs.First().Value.ExistingZone ?? ZonePairs.First().Value.ProposedZone).Windows.Values) {
                         if (cWindow.APSH.SunnyHours != null) {
                             cSet.TotalAnnualSunnyHours = cWindow.APSH.TotalPotentialSunnyHours;
                             cSet.PotentialAnnualSunnyHours = cWindow.APSH.PotentialAnnualSunnyHours;
@@ -171,7 +172,7 @@ namespace DaylightAnalysisWizard {
                     }
 
                     //Don't even both if there are no results in either window
-                    if ((existingWin != null) && (existingWin.APSH.AnnualSunnyHoursCount == null) && (proposedWin != null) && (proposedWin.APSH.AnnualSunnyHoursCount == null)) {
+                    if ((existingWin == null || existingWin.APSH.AnnualSunnyHoursCount == null) && (proposedWin == null || proposedWin.APSH.AnnualSunnyHoursCount == null)) {
                         continue;
                     }
 
