@@ -129,6 +129,18 @@ namespace DaylightAnalysisWizard.WizardControls
                     }
                 }
             }
+            if (storage.WeatherYear == null && treeModelField != null)
+            {
+                foreach (Node node in treeModelField.Nodes)
+                {
+                    zoneCalcNode z = node as zoneCalcNode;
+                    if (z != null && z.Settings.APSHON)
+                    {
+                        MessageBox.Show("APSH Calculations require weather data; please go back and select some, before continuing.", "No Weather Set", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
+                        return false; // scream if no weather data but APSH has been selected
+                    }
+                }
+            }
             // Async property loading is stopped before the wizard moves on, so loaded events stop
             // repainting this page after it is left.
             zoneCalcNode.killAsyncLoading();
@@ -170,6 +182,7 @@ namespace DaylightAnalysisWizard.WizardControls
             if (treeModelField == null)
             {
                 treeModelField = new EDSL.Controls.Tree.TreeModel();
+                this.defaultOrder = null;
                 this.tvInputs.Model = treeModelField;
                 if (storage.ExistingT3D != null)
                 {
@@ -495,8 +508,8 @@ namespace DaylightAnalysisWizard.WizardControls
             {
                 pairs.Add((zoneCalcNode)n);
             }
-            // The default order is captured the first time any column is clicked and then kept for
-            // the life of the control. Later "default" restores use this list, ordered by Index,
+            // The default order is captured the first time any column is clicked and then kept
+            // until the tree is rebuilt. Later "default" restores use this list, ordered by Index,
             // rather than the current tree.
             if (this.defaultOrder == null)
             {
