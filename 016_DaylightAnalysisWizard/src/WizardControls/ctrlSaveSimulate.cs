@@ -621,6 +621,7 @@ namespace DaylightAnalysisWizard.WizardControls
 
         private void startCalcs()
         {
+            this.postProcessingStarted = false;
             RaiseButtonChangeRequest(this, new ButtonChangeRequestEventArgs(EDSL.Controls.Wizard.WizardForm.TWizardsButtons.None));
             //subscribe to the completion of all job
             //assign a job to each free thread.
