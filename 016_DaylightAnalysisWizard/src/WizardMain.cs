@@ -111,11 +111,12 @@ namespace DaylightAnalysisWizard
 
         private void WizardNextPressed(object sender, EventArgs e)
         {   
-            // A page that fails validation is stepped back one page before the leave and enter
-            // calls below run.
+            // A page that fails validation is stepped back one page and the leave and enter
+            // calls below are skipped.
             if (!wizardControls[wizardForm.PageIndex].isValid())
             {
                 wizardForm.StepBack(1);
+                return;
             }
 
             wizardControls[wizardForm.PageIndex].LeavingPanel();
@@ -209,18 +210,20 @@ namespace DaylightAnalysisWizard
         {
             #region get path to existing .t3d files
             RegistryKey key = Registry.CurrentUser.OpenSubKey(@"Software\EDSL\TasManager\CurrentProject");
-            Object projecttest = key.GetValue("Path");
+            Object projecttest = key != null ? key.GetValue("Path") : null;
+            if (key != null) { key.Close(); }
             string path = "";
             if (projecttest != null) { path = projecttest.ToString(); }
 
             RegistryKey key3 = Registry.CurrentUser.OpenSubKey(@"Software\EDSL\TasManager");
             // When Arch is 0 or missing, the last T3D directory from user settings replaces the
             // project path, but only if that directory still exists.
-            if ((int)key3.GetValue("Arch", 0) == 0)
+            if (key3 == null || (int)key3.GetValue("Arch", 0) == 0)
             {
                 string LastT3D = settings.LastT3DDirectory;
                 if (LastT3D != null && Directory.Exists(LastT3D)) { path = LastT3D; }
             }
+            if (key3 != null) { key3.Close(); }
 
             string existingPath = Path.Combine(path, "existing.t3d");
             string proposedPath = Path.Combine(path, "proposed.t3d");
