@@ -20,7 +20,8 @@ namespace DaylightAnalysisWizard.job_objects
             startTimeField = DateTime.Now;
             isStartedField = true;
 
-            // Added on every start and never removed, so a second start sends each event twice.
+            // Removed first so a second start does not send each event twice; removed again when the job finishes.
+            t3dDocumentField.DaylightEvent -= DaylightEventHandler;
             t3dDocumentField.DaylightEvent += DaylightEventHandler;
 
 
@@ -36,6 +37,7 @@ namespace DaylightAnalysisWizard.job_objects
             else
             {
                 statusField = "Failed: No weather set.";
+                t3dDocumentField.DaylightEvent -= DaylightEventHandler;
                 progressField = 0;
                 isFinishedField = true;
                 isErrorField = true;
@@ -63,6 +65,7 @@ namespace DaylightAnalysisWizard.job_objects
             {
                 progressField = 100;
                 statusField = "Finished.";
+                t3dDocumentField.DaylightEvent -= DaylightEventHandler;
                 isFinishedField = true;
                 endTimeField = DateTime.Now;
 
@@ -72,9 +75,9 @@ namespace DaylightAnalysisWizard.job_objects
 
             if (e.EventType == DaylightEventType.Error)
             {
-                // Errors finish the job even if it already completed, and RaiseJobFinishedEvent
-                // can then fire twice.
+                // Errors finish the job as well, and the handler is removed as on completion.
                 statusField = "Error: " + e.value + " " + e.message;
+                t3dDocumentField.DaylightEvent -= DaylightEventHandler;
                 isFinishedField = true;
                 isErrorField = true;
 
