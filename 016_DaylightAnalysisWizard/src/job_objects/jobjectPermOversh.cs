@@ -73,6 +73,7 @@ namespace DaylightAnalysisWizard.job_objects
                 }
                 else
                 {
+                    t3dDocumentField.DaylightEvent -= this.daylightEventHandler;
                     isFinishedField = true;
                     endTimeField = DateTime.Now;
                     IsError = false;
