@@ -28,20 +28,27 @@ namespace DaylightAnalysisWizard {
       zonePairOrSingleField = ZoneTVRep;
       // Each new node joins a static queue. Only one loader thread runs at a time, and it drains
       // the queue.
-      queue_load_async.Enqueue(this);
+      lock (queue_lock) {
+        queue_load_async.Enqueue(this);
+      }
       start_async_load_if_required();
     }
 
     private static Queue<zoneCalcNode> queue_load_async = new Queue<zoneCalcNode>();
+    private static readonly object queue_lock = new object();
 
     private static bool async_load_in_progress = false;
     private static System.Threading.Thread async_thread = null;
 
     public static void start_async_load_if_required() {
-      if (!async_load_in_progress) {
-        async_thread = new System.Threading.Thread(new System.Threading.ParameterizedThreadStart(async_load_proc));
+      lock (queue_lock) {
+        if (async_thread == null) {
+          async_thread = new System.Threading.Thread(new System.Threading.ParameterizedThreadStart(async_load_proc));
+          async_load_in_progress = true;
+          async_thread.Start();
+        }
+        // A worker that was told to stop but is still finishing a node carries on instead.
         async_load_in_progress = true;
-        async_thread.Start();
       }
     }
 
@@ -50,8 +57,16 @@ namespace DaylightAnalysisWizard {
     /// handlers must marshal to the UI thread.
     /// </summary>
     private static void async_load_proc(object stateInfo) {
-      while (queue_load_async.Count > 0 && async_load_in_progress) {
-        zoneCalcNode node = queue_load_async.Dequeue();
+      while (true) {
+        zoneCalcNode node;
+        lock (queue_lock) {
+          if (queue_load_async.Count == 0 || !async_load_in_progress) {
+            async_load_in_progress = false;
+            async_thread = null;
+            return;
+          }
+          node = queue_load_async.Dequeue();
+        }
         try {
           node.floorRef = node.zonePairOrSingleField.FloorRef;
         } catch (Exception e) {
@@ -61,7 +76,6 @@ namespace DaylightAnalysisWizard {
         }
         if (PropertyLoaded!=null) PropertyLoaded();
       }
-      async_load_in_progress = false;
     }
 
     /// <summary>
@@ -69,8 +83,10 @@ namespace DaylightAnalysisWizard {
     /// still queued stays in the queue.
     /// </summary>
     public static void killAsyncLoading() {
-      if (async_thread != null && async_thread.IsAlive) {
-        async_load_in_progress = false;
+      lock (queue_lock) {
+        if (async_thread != null && async_thread.IsAlive) {
+          async_load_in_progress = false;
+        }
       }
     }
 
