@@ -213,14 +213,11 @@ namespace TasGenComm.RefImportManager
             Dictionary<TasExtension, string> tlbOverride = getReferences(RefImportType.TasTLBOverride);
             foreach (TasExtension e in Enum.GetValues(typeof(TasExtension)))
             {
-                // Once any override exists, the default interop path is used for no extension:
-                // extensions without an override get no reference at all.
-                if (tlbOverride != null)
+                // An override replaces the default interop path for its own extension only:
+                // extensions without an override use the default interop path.
+                if (tlbOverride != null && tlbOverride.ContainsKey(e))
                 {
-                    if (tlbOverride.ContainsKey(e))
-                    {
-                        returnm.Add(MetadataReference.CreateFromFile(tlbOverride[e]));
-                    }
+                    returnm.Add(MetadataReference.CreateFromFile(tlbOverride[e]));
                 }
                 else
                 {
