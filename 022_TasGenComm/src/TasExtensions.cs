@@ -6,14 +6,14 @@ namespace TasGenComm
     public static class TasExtensions
     {
         /// <summary>
-        /// The existence check runs before File.Copy, so an existing target throws whatever
-        /// overwrite says.
+        /// The existence check runs before File.Copy, so an existing target throws unless
+        /// overwrite is set.
         /// </summary>
         public static string CopyToCurrentDirectory(string FilePath, bool overwrite)
         {
             string outFile = Path.Combine(Directory.GetCurrentDirectory(), Path.GetFileName(FilePath));
 
-            if (File.Exists(outFile))
+            if (!overwrite && File.Exists(outFile))
             {
                 throw new Exception("File already exists in the current directory.");
             }
