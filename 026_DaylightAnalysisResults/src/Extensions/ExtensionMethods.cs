@@ -57,10 +57,9 @@ namespace DaylightAnalysisResults.Extensions
         /// <param name="action"></param>
         public static void InvokeIfRequired(this Control control, MethodInvoker action)
         {
-            // Blocks the calling thread, polling every 50 ms, until the control is visible. A
-            // control that never shows keeps it waiting forever, and calling this on the UI thread
-            // itself will not return.
-            while (!control.Visible)
+            // Blocks a thread without a UI context, polling every 50 ms, until the control has a
+            // handle to invoke on. A control whose handle is never created keeps it waiting forever.
+            while (!control.IsHandleCreated && !(SynchronizationContext.Current is WindowsFormsSynchronizationContext))
             {
                 Thread.Sleep(50);
             }
