@@ -99,10 +99,10 @@ namespace DaylightAnalysisResults.ReportCode.ReportSettings
                 case "PermenantOvershadowing":
                     reportDataSource = new ReportDataSource("DaylightAnalysisResults_data_resPO", new List<resPO>());
 
-                    // Runs before the null check on the result set, so it needs LoadReport to have
-                    // found settings. An interval of 0 divides by zero. E.g. 120 / 10 gives 12
+                    // Runs before the null check on the result set, so it is 0 when LoadReport
+                    // found no settings. An interval of 0 divides by zero. E.g. 120 / 10 gives 12
                     // steps, and an interval over 120 gives 0.
-                    int POVisualisationLength = 120 / poSettings.Interval_Minutes;//120 minutes is the length of the preview.
+                    int POVisualisationLength = poSettings != null ? 120 / poSettings.Interval_Minutes : 0;//120 minutes is the length of the preview.
                     var POSet = (resPOSet)DAResultDocument.data.getResultSet(CalculationType.PermenantOvershadowing);
                     if (POSet != null && POSet.Results.ContainsKey(associatedZoneData.Name))
                         rptPermenantOvershadowing.Instance.CreateZoneReportObject(false, false, POSet.Results[associatedZoneData.Name], reportDataSource, POVisualisationLength);
