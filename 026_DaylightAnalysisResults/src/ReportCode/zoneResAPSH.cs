@@ -98,7 +98,7 @@ namespace DaylightAnalysisResults.ReportCode
 
 
         /// <summary>
-        /// Only the annual caches are cleared here; winter totals already worked out are not.
+        /// The annual and winter caches are cleared here.
         /// </summary>
         public void addWindow(winResAPSH window)
         {
@@ -107,6 +107,8 @@ namespace DaylightAnalysisResults.ReportCode
             zoneAnnualHoursExistingField = null;
             zoneAnnualHoursProposedArray = null;
             zoneAnnualHoursProposedField = null;
+            zoneWinterHoursExistingField = null;
+            zoneWinterHoursProposedField = null;
 
             windows.Add(window);
         }
