@@ -272,8 +272,8 @@ namespace DaylightAnalysisResults
             if (n == null)
                 return;
             // Nothing is written into val when the attribute is absent. When the attribute is
-            // present, its text is parsed as a double.
-            val = n.Value == null ? new Nullable<double>() : XmlConvert.ToDouble(n.Value);
+            // present, empty text loads as null and any other text is parsed as a double.
+            val = n.Value == "" ? new Nullable<double>() : XmlConvert.ToDouble(n.Value);
         }
 
         /// <summary>
@@ -513,11 +513,11 @@ namespace DaylightAnalysisResults
                 while (j != -1)
                 {
                     string sss = ss.Substring(i, j - i);
-                    val.Add(XmlConvert.ToSingle(sss));
+                    val.Add(XmlConvert.ToDouble(sss));
                     i = j + 1;
                     j = ss.IndexOf(" ", i);
                 }
-                val.Add(XmlConvert.ToSingle(ss.Substring(i)));
+                val.Add(XmlConvert.ToDouble(ss.Substring(i)));
                 return;
 
             }
@@ -529,7 +529,7 @@ namespace DaylightAnalysisResults
 
             for (XmlNode cnode = n.FirstChild; cnode != null; cnode = cnode.NextSibling)
             {
-                val.Add(XmlConvert.ToSingle(cnode.FirstChild.Value));
+                val.Add(XmlConvert.ToDouble(cnode.FirstChild.Value));
             }
 
         }
@@ -921,18 +921,19 @@ namespace DaylightAnalysisResults
         /// <summary>
         /// Resolves queued references after the lists they point into have loaded. Each pass runs
         /// every entry and keeps the ones that returned false, and the loop repeats until none are
-        /// left.
+        /// left. A pass that resolves nothing is reported as an IOException.
         /// </summary>
         public void Finalise()
         {
-            List<XmlWrapperDelayLoadBase> toKeep = new List<XmlWrapperDelayLoadBase>();
             while (_delayLoad.Count > 0)
             {
+                List<XmlWrapperDelayLoadBase> toKeep = new List<XmlWrapperDelayLoadBase>();
                 foreach (XmlWrapperDelayLoadBase dl in _delayLoad)
                 {
                     if (!dl.DoIt())
                         toKeep.Add(dl);
                 }
+                TasAssert(toKeep.Count < _delayLoad.Count);
                 _delayLoad = toKeep;
             }
 
