@@ -442,6 +442,10 @@ namespace DaylightAnalysisResults
 			_node.AppendChild(e);
 			foreach (KeyValuePair<string, T> a in val)
 			{
+				if (a.Value == null)
+				{
+					continue;
+				}
 				XmlWrapperWriter w = new XmlWrapperWriter(_doc, _doc.CreateElement(name));
 				e.AppendChild(w._node);
 				string v = a.Value.GetType().FullName;
