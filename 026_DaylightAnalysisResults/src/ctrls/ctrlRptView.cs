@@ -85,8 +85,8 @@ namespace DaylightAnalysisResults.ctrls
         }
 
         /// <summary>
-        /// Cancelling only sets the worker's cancellation flag; the worker reference is dropped
-        /// here, so a load still running finishes on its own.
+        /// Cancelling only sets the worker's cancellation flag; a load still running keeps its
+        /// worker reference until its completion handler releases it.
         /// </summary>
         public override void pageDeactivated()
         {
@@ -94,8 +94,8 @@ namespace DaylightAnalysisResults.ctrls
             {
                 if (rptLoader.IsBusy)
                     rptLoader.CancelAsync();
-
-                rptLoader = null;
+                else
+                    rptLoader = null;
             }
 
             base.pageDeactivated();
