@@ -175,9 +175,10 @@ namespace DaylightAnalysisResults.data
         /// </summary>
         public virtual byte[] CurrentReportImage
         {
-            // A fresh PNG encoding is made on every read, so each call returns a new array; there
-            // is no setter, and the image can only be changed through setCurrentReportImage.
-            get { return ImageToByte2(currentReportImage); }
+            // A fresh PNG encoding is made on every read of a set image, so each call returns a new
+            // array (null when no image was set); there is no setter, and the image can only be
+            // changed through setCurrentReportImage.
+            get { return currentReportImage == null ? null : ImageToByte2(currentReportImage); }
         }
         /// <summary>
         /// Sets the current report image - IE called when the current zone is selected and we need an image
