@@ -105,7 +105,7 @@ namespace DOE_INP_Converter
 			// text is typed.
 			addhtString = "10";
             // The default latitude and longitude are only replaced for comma-decimal cultures so
-            // Convert.ToSingle can parse them at import.
+            // they can be parsed at import.
             if (CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator == ",")
             {
                 ucMain1.tbLatitude.Text = "51,48";
@@ -515,10 +515,9 @@ namespace DOE_INP_Converter
 
             if (doTBD == true && useGALDAVIAYear == false && useEPWYear == false)
 			{
-				// Convert.ToSingle parses with the current culture, so "51,48" is accepted only
-				// where comma is the decimal separator; unparsable text throws here rather than
-				// showing a message.
-				if (Convert.ToSingle(ucMain1.tbLatitude.Text) > 90 || Convert.ToSingle(ucMain1.tbLatitude.Text) < -90)
+				// Parsing uses the current culture, so "51,48" is accepted only where comma is the
+				// decimal separator; unparsable text is reported as outside the limits.
+				if (!float.TryParse(ucMain1.tbLatitude.Text, out float latValue) || latValue > 90 || latValue < -90)
 				{
                     modMisc.MsgBox(Properties.Strings.STR_LatitudeMustBeWithinLimits, MessageBoxIcon.Asterisk, Properties.Strings.LBL_CannotContinue);
                     return;
@@ -529,7 +528,7 @@ namespace DOE_INP_Converter
 			{
 				// Longitude is accepted across -360 to 360, a wider range than the usual -180 to
 				// 180.
-				if (Convert.ToSingle(ucMain1.tbLongitude.Text) > 360 || Convert.ToSingle(ucMain1.tbLongitude.Text) < -360)
+				if (!float.TryParse(ucMain1.tbLongitude.Text, out float lonValue) || lonValue > 360 || lonValue < -360)
 				{
                     modMisc.MsgBox(Properties.Strings.STR_LongitudeMustBeWithinLimits, MessageBoxIcon.Asterisk, Properties.Strings.LBL_CannotContinue);
                     return;
@@ -539,7 +538,7 @@ namespace DOE_INP_Converter
             if (doTBD == true && useGALDAVIAYear == false && useEPWYear == false)
 			{
 				// Time zone is limited to hours ahead of GMT from -12 to +14.
-				if (Convert.ToSingle(ucMain1.tbTimeZone.Text) > 14 || Convert.ToSingle(ucMain1.tbTimeZone.Text) < -12)
+				if (!float.TryParse(ucMain1.tbTimeZone.Text, out float tzoValue) || tzoValue > 14 || tzoValue < -12)
 				{
                     modMisc.MsgBox(Properties.Strings.STR_TimeZoneMustBeWithinLimits, MessageBoxIcon.Asterisk, Properties.Strings.LBL_CannotContinue);
                     return;
