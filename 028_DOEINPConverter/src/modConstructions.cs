@@ -198,11 +198,12 @@ namespace DOE_INP_Converter
                                     EtcAlreadyExists = false;
                                     for (j = uboldGTs; j < ubGTs; j++)
                                     {
-                                        // The search compares against the formatted name of myGT.
-                                        // Once myGT has been renamed, a later match must still
+                                        // The search compares against the formatted glass type
+                                        // name held by the window, which keeps the pre-rename name
+                                        // until step 3. Once myGT has been renamed, a later match must still
                                         // find the clone built from its pre-rename name, so the
                                         // naming format and this lookup must stay consistent.
-                                        if (PM.INP.GlassTypes[j].Name == modMisc.FmtStr(DOE_INP_Converter.Properties.Strings.FMT_Ext, myGT.Name))
+                                        if (PM.INP.GlassTypes[j].Name == modMisc.FmtStr(DOE_INP_Converter.Properties.Strings.FMT_Ext, Windw.GlassTypeName))
                                         {
                                             Windw.GlassTypeIndex = j;
                                             EtcAlreadyExists = true;
