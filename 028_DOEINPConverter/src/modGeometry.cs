@@ -1706,7 +1706,7 @@ namespace DOE_INP_Converter
                         // The window's position along the wall is the fraction XCoord/Width of the
                         // wall's bottom edge.
                         link3X = link1X + wRef.XCoord / sRef.Width * (link1Y - link1X) - wRef.YCoord * modMisc.DegCos(tilt) * modMisc.DegSin(myAzimuth);
-                        link3Y = link2Y + wRef.XCoord / sRef.Width * (link2X - link2Y) - wRef.YCoord * modMisc.DegCos(tilt) * modMisc.DegSin(myAzimuth);
+                        link3Y = link2Y + wRef.XCoord / sRef.Width * (link2X - link2Y) - wRef.YCoord * modMisc.DegCos(tilt) * modMisc.DegCos(myAzimuth);
                         myZ = sRef.TasAltitude + (wRef.YCoord - sRef.Height / 2) * modMisc.DegSin(tilt);
                     }
                 }
@@ -3203,7 +3203,7 @@ namespace DOE_INP_Converter
                 pChanged = poly1;
                 pOther = poly2;
                 bisectingIsHorizontal = true;
-                cutPoint = yMin1;
+                cutPoint = yMax1;
             }
             else
             {
