@@ -1235,11 +1235,11 @@ namespace DOE_INP_Converter
                     {
                         modMisc.ErrorAndExit(PM, Properties.Strings.STR_UnexpectedError, "1107");
                     }
-                    // The placeholder equipment line has no schedule and zero power, sensible
+                    // The placeholder equipment line has no schedule and the space's power, sensible
                     // fraction 1 and latent fraction 0.
                     newAct.EquipSchedName.Add("");
                     newAct.EquipSchedIndex.Add(-1);
-                    newAct.EquipWattsPerArea.Add(0.0f);
+                    newAct.EquipWattsPerArea.Add(wpa);
                     newAct.EquipSensible.Add(1.0f);
                     newAct.EquipLatent.Add(0.0f);
                     newAct.InfACH = infACH;
