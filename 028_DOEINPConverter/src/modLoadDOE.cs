@@ -779,7 +779,7 @@ namespace DOE_INP_Converter
             {
                 float dTheta = angle * Convert.ToSingle(Math.PI / (double)180);
                 newWindow.OverhangOffset = newWindow.OverhangOffset * Convert.ToSingle(Math.Sin(dTheta));
-                newWindow.OverhangDepth = newWindow.OverhangDepth - Convert.ToSingle(Math.Cos(dTheta));
+                newWindow.OverhangDepth = newWindow.OverhangDepth * Convert.ToSingle(Math.Sin(dTheta));
             }
 
             // A frame with a width but no conductance gets a fixed conductance, and this is
@@ -1358,9 +1358,9 @@ namespace DOE_INP_Converter
 
                     case "D":
                         {
-                            // D and W are used only for the BOX polygon and are not converted to
-                            // metric.
-                            D = Convert.ToSingle(cString);
+                            // D and W are used only for the BOX polygon and are converted to
+                            // metric like other lengths.
+                            D = modMisc.ConvertLength(cString, PM.INP.UseMetric);
                             break;
                         }
 
@@ -1423,7 +1423,7 @@ namespace DOE_INP_Converter
 
                     case "W":
                         {
-                            W = Convert.ToSingle(cString);
+                            W = modMisc.ConvertLength(cString, PM.INP.UseMetric);
                             break;
                         }
 
