@@ -660,7 +660,7 @@ namespace DOE_INP_Converter
                     {
                         tempSurf2.orientation = tempSurf2.orientation + 180f;
                     }
-                    tempSurf2.inclination = tempSurf2.inclination - 180f;
+                    tempSurf2.inclination = 180f - tempSurf2.inclination;
                     tempSurf2.reversed = !tempSurf2.reversed;
                 }
                 else
@@ -670,7 +670,7 @@ namespace DOE_INP_Converter
                 }
                 // Adiabatic walls get a surface in each zone, but the two surfaces are not tied to
                 // each other.
-                if (mySurface.IntWallType != modEnums.IntWallType.Adiabatic)
+                if (mySurface.IntWallType != modEnums.IntWallType.Adiabatic && tempSurf != null)
                 {
                     LinkTheSurfaces(tempSurf, tempSurf2);
                 }
