@@ -124,6 +124,8 @@ namespace WindowSunDurationCalculator.Analysis
             //Thread that performs the analysis
             var thread1 = new Thread(() =>
             {
+                try
+                {
                 //Query Tas for data
                 RefreshAnalysisModel();
 
@@ -133,6 +135,11 @@ namespace WindowSunDurationCalculator.Analysis
 
                 //Get the window information at a point in the analysis
                 ExtractWindowInformation();
+                }
+                catch (OperationCanceledException)
+                {
+                    // Cancellation is reported on the calling thread after the worker ends
+                }
             });
             // The work runs on a dedicated thread so it can be aborted. The loop polls the token
             // continuously. Cancellation surfaces as an OperationCanceledException, so Finished is
@@ -154,6 +161,8 @@ namespace WindowSunDurationCalculator.Analysis
                         _token.ThrowIfCancellationRequested();
                     }
                 }
+                //The worker may have stopped on its own token check
+                _token.ThrowIfCancellationRequested();
             }
             catch (ThreadAbortException)
             {
