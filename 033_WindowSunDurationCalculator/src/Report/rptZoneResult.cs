@@ -142,6 +142,10 @@ namespace WindowSunDurationCalculator.Report
                     {
                         ori = 0;
                     }
+                    if (ori >= 315)
+                    {
+                        ori -= 360;
+                    }
                     ori += 720;
                     // Each facing covers a half-open 90° range. A window at exactly 45 counts as
                     // East, not North, because 45 + 720 = 765 is the East lower bound and the
