@@ -175,12 +175,13 @@ namespace WindowSunDurationCalculator.ViewModel
         _viewer = viewer;
       }
 
-      //Create a background worker to generate this as it take a few seconds.
-      System.Threading.Tasks.Task.Run(() =>
+      //Queue the load on the UI thread after layout, when the host has made the viewer's handle, as it takes a few seconds to generate.
+      System.Windows.Application.Current.Dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Loaded, (Action)(() =>
       {
         var reportViewer = viewer.LocalReport;
         viewer.ProcessingMode = Microsoft.Reporting.WinForms.ProcessingMode.Local;
         reportViewer.ReportEmbeddedResource = "WindowSunDurationCalculator.Report.rptSunnyTime.rdlc";
+        reportViewer.DataSources.Clear();
         reportViewer.DataSources.Add(new Microsoft.Reporting.WinForms.ReportDataSource("ZoneReportObjects", ReportZoneResults));
         reportViewer.DataSources.Add(new Microsoft.Reporting.WinForms.ReportDataSource("WindowReportObjects", ReportWindowResults));
 
@@ -196,7 +197,7 @@ namespace WindowSunDurationCalculator.ViewModel
         {
           viewer.RefreshReport();
         }));
-      });
+      }));
     }
 
     private void SetReportParameters(Microsoft.Reporting.WinForms.ReportViewer viewer)
