@@ -205,12 +205,22 @@ namespace WindowSunDurationCalculator.ViewModel
                 return WeatherDocument.openReadOnly(Path);
             });
 
-            await LoadDocTask;
-
-            LoadingWeatherPicker = false;
+            bool opened;
+            try
+            {
+                opened = await LoadDocTask;
+            }
+            catch (Exception)
+            {
+                opened = false;
+            }
+            finally
+            {
+                LoadingWeatherPicker = false;
+            }
 
             // A failed open shows a message and leaves the previous year cleared.
-            if (LoadDocTask.Result != true)
+            if (opened != true)
             {
                 System.Windows.MessageBox.Show(Properties.Strings.STR_CouldntOpenGALDAVIA);
                 return;
