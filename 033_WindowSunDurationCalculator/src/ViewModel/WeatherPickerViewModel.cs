@@ -65,7 +65,7 @@ namespace WindowSunDurationCalculator.ViewModel
                 });
                 // Raises with an empty name so every binding, including IsLoadingData, is
                 // refreshed once loading ends.
-                PropertyChanged.Invoke(this, new PropertyChangedEventArgs(string.Empty));
+                PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(string.Empty));
             });
 
             OnFinishCommand = new GalaSoft.MvvmLight.Command.RelayCommand(OnFinish, FinishEnabled);
