@@ -50,7 +50,7 @@ namespace WindowSunDurationCalculator.Windows
         TreeView tv = sender as TreeView;
         // Only nodes whose exact type is rWeatherYear select a year. Choosing any other node sets
         // the selection back to null.
-        rWeatherYear item = tv.SelectedItem.GetType() == typeof(rWeatherYear) ? 
+        rWeatherYear item = tv.SelectedItem?.GetType() == typeof(rWeatherYear) ? 
           (rWeatherYear) tv.SelectedItem : null;
         vm.SelectedWeatherYear = item;
       }
