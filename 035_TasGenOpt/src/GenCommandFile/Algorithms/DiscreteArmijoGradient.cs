@@ -18,7 +18,7 @@ namespace TasGenOpt.GenCommandFile.Algorithms
         public int K0 { get; set; }
         public int KStar { get; set; }
         /// <summary>
-        /// LMax is never written; only K0, KStar and Kappa of the integer settings reach the file.
+        /// LMax is written together with K0, KStar and Kappa as an integer setting.
         /// </summary>
         public int LMax { get; set; }
         public int Kappa { get; set; }
@@ -36,6 +36,7 @@ namespace TasGenOpt.GenCommandFile.Algorithms
             // digits.
             b.AppendLine(string.Format("K0 = {0};", K0));
             b.AppendLine(string.Format("KStar = {0};", KStar));
+            b.AppendLine(string.Format("LMax = {0};", LMax));
             b.AppendLine(string.Format("Kappa = {0};", Kappa));
             // The two epsilon tolerances are written in fixed point, so small values never turn
             // into exponent notation.
