@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Globalization;
 using System.Text;
 using TasGenComm;
 
@@ -61,12 +62,12 @@ namespace TasGenOpt.GenConfigFile
         {
             b.AppendLine("Parameter {");
             b.AppendLine("Name = " + var.VariableName + ";");
-            // These values use default formatting, so under a comma-decimal culture non-integer
-            // values get a comma that the optimiser may misread.
-            b.AppendLine(string.Format("Min =  {0};", var.MinValue));
-            b.AppendLine(string.Format("Ini =  {0};", var.VariableValue));
-            b.AppendLine(string.Format("Max =  {0};", var.MaxValue));
-            b.AppendLine(string.Format("Step =  {0};", var.Step));
+            // These values use invariant formatting, so non-integer values always get a
+            // decimal point whatever the machine culture.
+            b.AppendLine(string.Format(CultureInfo.InvariantCulture, "Min =  {0};", var.MinValue));
+            b.AppendLine(string.Format(CultureInfo.InvariantCulture, "Ini =  {0};", var.VariableValue));
+            b.AppendLine(string.Format(CultureInfo.InvariantCulture, "Max =  {0};", var.MaxValue));
+            b.AppendLine(string.Format(CultureInfo.InvariantCulture, "Step =  {0};", var.Step));
             b.AppendLine("}\r\n");
         }
 
