@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 
 namespace TasGenOpt.GenOpt
 {
@@ -46,7 +47,7 @@ namespace TasGenOpt.GenOpt
             res.MainIteration = int.Parse(splitted[1]);
             res.SubIteration = int.Parse(splitted[2]);
             res.StepNumber = int.Parse(splitted[3]);
-            res.Result = double.Parse(splitted[4]);
+            res.Result = double.Parse(splitted[4], CultureInfo.InvariantCulture);
 
             if (res.VariableValues == null)
             {
@@ -58,7 +59,7 @@ namespace TasGenOpt.GenOpt
             {
                 // The caller supplies each variable's column index; a duplicate name throws and an
                 // index past the end throws.
-                res.VariableValues.Add(v.Key, double.Parse(splitted[v.Value]));
+                res.VariableValues.Add(v.Key, double.Parse(splitted[v.Value], CultureInfo.InvariantCulture));
             }
 
             // Takes the field at 5 plus the number of variables, so with four variables the text
