@@ -4,6 +4,7 @@ using System.Diagnostics;
 using System.IO;
 using System.Reflection;
 using System.Runtime.CompilerServices;
+using System.Threading;
 using TasGenComm;
 
 namespace TasGenOpt.GenOpt
@@ -16,6 +17,7 @@ namespace TasGenOpt.GenOpt
     {
         Process process;
         int exitCode;
+        int closedStreams;
         TasGenCommSettings _settings = TasGenCommSettings.Default;
 
         #region Events
@@ -97,6 +99,7 @@ namespace TasGenOpt.GenOpt
         {
             // Must be set before PathToGenOptJar is read, because the fallback copy uses it.
             WorkingDirectory = workingDirectory;
+            closedStreams = 0;
             if (SimulationStarted != null)
             {
                 SimulationStarted();
@@ -115,13 +118,19 @@ namespace TasGenOpt.GenOpt
             process.StartInfo.CreateNoWindow = true;
             try
             {
-                // A start failure is only written to the console; SimulationStarted has already
-                // fired and no finish event follows.
+                // A start failure is written to the console and reported as an error line,
+                // followed by the finish event.
                 process.Start();
             }
             catch (Exception ex)
             {
                 Console.WriteLine("Error running: " +  ex.Message);
+                RaiseErrorDataRecievedEvent("Error running: " + ex.Message);
+                process = null;
+                if (SimulationFinished != null)
+                {
+                    SimulationFinished();
+                }
                 return;
             }
             // Asynchronous reading starts only after Start; calling these earlier throws.
@@ -172,11 +181,11 @@ namespace TasGenOpt.GenOpt
 
         private void Process_ErrorDataReceived(object sender, DataReceivedEventArgs e)
         {
-            // A null line marks the end of that stream, so finishing raises SimulationFinished
-            // once for stdout and once for stderr.
+            // A null line marks the end of that stream; SimulationFinished is raised once both
+            // stdout and stderr have ended.
             if (e.Data == null)
             {
-                if (SimulationFinished != null)
+                if (Interlocked.Increment(ref closedStreams) == 2 && SimulationFinished != null)
                 {
                     SimulationFinished();
                 }
@@ -191,7 +200,7 @@ namespace TasGenOpt.GenOpt
         {
             if (e.Data == null)
             {
-                if (SimulationFinished != null)
+                if (Interlocked.Increment(ref closedStreams) == 2 && SimulationFinished != null)
                 {
                     SimulationFinished();
                 }
