@@ -93,7 +93,7 @@ namespace TasGenOpt.TabControls.tcScripting
             // answers.
             var result = myService.GetCompletionsAsync(doc, curPos, CompletionTrigger.CreateInsertionTrigger('.')).Result;
 
-            if (result != null)
+            if (result != null && result.Items.Count() > 4)
             {
                 var foo = myService.GetDescriptionAsync(doc, result.Items[4]).Result;
 
