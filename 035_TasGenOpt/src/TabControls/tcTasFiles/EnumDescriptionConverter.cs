@@ -25,9 +25,9 @@ namespace TasGenOpt.TabControls.tcTasFiles
             else
             {
                 // If the first attribute is not a DescriptionAttribute, attrib is null and the
-                // next line throws.
+                // member name is returned instead.
                 var attrib = attribArray[0] as System.ComponentModel.DescriptionAttribute;
-                return attrib.Description;
+                return attrib != null ? attrib.Description : enumObj.ToString();
             }
         }
 
