@@ -436,7 +436,7 @@ namespace TM59Wizard.Data
         public void Simulate()
         {
             // Generate a name for the TSD file
-            TSDFilepathField = filepathField.Replace(".tbd", ".tsd");
+            TSDFilepathField = Path.ChangeExtension(filepathField, ".tsd");
             // Listen for progress messages from the simulation.
             watcher.WindowMessageReceived += watcher_WindowMessageReceived;
 
