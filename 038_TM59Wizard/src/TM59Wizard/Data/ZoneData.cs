@@ -114,8 +114,8 @@ namespace TM59Wizard.Data
                 }
                 else
                 {
-                    // Example: 0.5 ACH with Volume 20 gives 0.5 * 20 * 1000 = 10000.
-                    return ventFieldACH * Volume * 1000;
+                    // Example: 0.5 ACH with Volume 20 gives 0.5 * 20 * 1000 / 3600, about 2.78.
+                    return ventFieldACH * Volume * 1000 / 3600;
                 }
             }
             set
@@ -130,7 +130,7 @@ namespace TM59Wizard.Data
                     {
                         // If Volume is 0 this divides by zero, which gives infinity or NaN for
                         // doubles rather than an exception.
-                        ventFieldACH = value / (Volume * 1000);
+                        ventFieldACH = value * 3600 / (Volume * 1000);
                     }
                 }
                 else
