@@ -95,7 +95,7 @@ namespace TM59Wizard.Panels
                 newTBD.Save();
 
                 DataStorage.simulateList.Add(newTBD);
-                this.model.Nodes.Add(new SimulationNode(newTBD));
+                this.Invoke((MethodInvoker)(() => this.model.Nodes.Add(new SimulationNode(newTBD))));
 
                 newTBD.ProgressChanged += new HelperTBD.HelperTBDProgressChangedEventHandler(newTBD_ProgressChanged);
                 newTBD.Done += new HelperTBD.HelperTBDAllSimulationsDoneEventHandler(newTBD_Done);
@@ -111,7 +111,7 @@ namespace TM59Wizard.Panels
                     newTBDNoBlinds.Save();
 
                     DataStorage.simulateList.Add(newTBDNoBlinds);
-                    this.model.Nodes.Add(new SimulationNode(newTBDNoBlinds));
+                    this.Invoke((MethodInvoker)(() => this.model.Nodes.Add(new SimulationNode(newTBDNoBlinds))));
 
                     newTBDNoBlinds.ProgressChanged += new HelperTBD.HelperTBDProgressChangedEventHandler(newTBD_ProgressChanged);
                     newTBDNoBlinds.Done += new HelperTBD.HelperTBDAllSimulationsDoneEventHandler(newTBD_Done);
@@ -128,6 +128,10 @@ namespace TM59Wizard.Panels
             if (e.Error != null)
             {
                 MessageBox.Show(e.Error.Message.ToString(), Other.RM.GetString("Error_Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
+                DataStorage.simulateList.Clear();
+                this.model.Nodes.Clear();
+                this.btnStart.Enabled = true;
+                RaiseButtonChangeRequest(this, new WzdEventArgs.ButtonChangeRequestEventArgs(EDSL.Controls.Wizard.WizardForm.TWizardsButtons.Run));
                 return;
             }
             
