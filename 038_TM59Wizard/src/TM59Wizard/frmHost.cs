@@ -65,12 +65,12 @@ namespace TM59Wizard
             //Check for validity
             try
             {
-                // The produceReports check below runs after validation and sets its own Step
-                // regardless of the Validate result.
+                // The produceReports check below runs only when validation passes, and then sets
+                // its own Step.
                 if (!wizardControls[e.CurrentPage.Index].Validate())
                     e.Step = 0; //Stay on page
                 //If don't make reports, the navigation shouldn't go to "Reports" page. Skip them and GO on "Simulation and Reporting"
-                if (e.CurrentPage == pgCreationAndSimulation && !DataStorage.optionsArgs.produceReports)
+                else if (e.CurrentPage == pgCreationAndSimulation && !DataStorage.optionsArgs.produceReports)
                     e.Step = 2;
             }
             catch (Exception ex)
