@@ -30,9 +30,11 @@ Public Class frmGroundTemp
         myTempValue = meanDB
 
         If radioDBGR.Checked Then
-            ' The factor text converts to Single under the current culture. Example: meanDB 10,
-            ' meanGR 150, factor 0.02 gives 10 + 3 = 13.
-            myTempValue += (meanGR * TextBox1.Text)
+            ' The factor text is read with a point as decimal separator, else under the current
+            ' culture. Example: meanDB 10, meanGR 150, factor 0.02 gives 10 + 3 = 13.
+            Dim factor As Single
+            If Not Single.TryParse(TextBox1.Text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, factor) Then factor = TextBox1.Text
+            myTempValue += (meanGR * factor)
         End If
         myTempValue = Math.Round(myTempValue, 3)
 
