@@ -299,6 +299,7 @@ Module modMisc
             Dim mRegKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Language")
             If Not mRegKey Is Nothing Then
                 l_lng = mRegKey.GetValue("Language", 0)
+                mRegKey.Close()
             End If
 
             ' Only the low byte selects the language. 0 and unlisted codes fall back to en-GB.
