@@ -350,7 +350,7 @@ Public Class FuelSource
                 ' The library copy is added before the old reference is released, since it is
                 ' the argument here. GUID keeps the library identity so the lookup still
                 ' matches, and the energy centre copy's GUID goes to ExportGUID.
-                Dim libSource = ec.AddFuelSourceFromLib(TPDObject)
+                Dim libSource = ec.AddFuelSourceFromLib(COMObject)
                 FileAccess.ClearCOMObject(TPDObject) 'Release COM object in TPDX
                 ExportGUID = CType(libSource, TPD.IFuelSource).GUID
                 TPDObject = libSource
