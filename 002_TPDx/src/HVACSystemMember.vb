@@ -386,12 +386,12 @@ Public Class HVACSystemMember
 	End Function
 
 	''' <summary>
-	''' This returns 0 whenever MonthlyHeating is Nothing, even when the parent has AHU heating.
-	''' The annual figure still counts the AHU share in that case.
+	''' This returns 0 when neither MonthlyHeating nor the parent's AHU heating is set.
+	''' Otherwise it counts the AHU share, as the annual figure does.
 	''' </summary>
 	Public Function CaclculateMonthlyIntegralFanEnergy(ByVal month As Integer)
 		Dim integralFanEnergy As Integer = 0
-		If MonthlyHeating Is Nothing Then Return integralFanEnergy
+		If (MonthlyHeating Is Nothing) AndAlso (Parent.MonthlyAHUHeating Is Nothing) Then Return integralFanEnergy
 		If (HVACType.Type = TPDx.hvacType.Chuwc) Or (HVACType.Type = TPDx.hvacType.Olrhf) Then
                integralFanEnergy = IntegralFanRatioField * GetMonthlyHeatingDemand(month) / 1000
 		End If
