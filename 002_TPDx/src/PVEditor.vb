@@ -19,8 +19,9 @@ Public Class PVEditor
 
             ' value is passed as Object, so profiles is resolved at run time. The form edits the
             ' list in place.
-            Dim frm As New frmPVEditor(value.profiles)
-            service.ShowDialog(frm)
+            Using frm As New frmPVEditor(value.profiles)
+                service.ShowDialog(frm)
+            End Using
         End If
 
         ' The same object is returned, so the grid keeps the same reference and the edits live in
