@@ -76,9 +76,9 @@ Public Class ResultContainer
 
         ' NOTE: Here prop represents % (e.g. 30, 40, 30 for three heating FuelUses and there vals are expressed in KWh
         For i As Integer = 0 To 8759
-            ' This scales the caller's array in place, for example 10 x 30 = 300. Both arrays need
+            ' This scales the caller's array in place, for example 10 x 30 / 100 = 3. Both arrays need
             ' at least 8760 entries.
-            vals(i) *= prop(i)
+            vals(i) *= prop(i) / 100.0F
         Next
 
         'store results
