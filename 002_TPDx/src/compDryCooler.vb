@@ -232,7 +232,7 @@ Public Class compDryCooler
 			End If
 		Else
 			cooler.MaxFlowRate.Type = tpdSizedVariable.tpdSizedVariable_Value
-			cooler.MaxFlowRate.Method = CType(pMaxFlowRate, tpdSizeMethod)
+			cooler.MaxFlowRate.Value = pMaxFlowRate
 		End If
 
 		If FuelSource IsNot Nothing Then
