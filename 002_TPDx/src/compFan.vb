@@ -515,6 +515,9 @@ Public Class compFan
         c.Pressure = Pressure
         c.SFP = SFP
         c.FanType = FanType
+        c.SizeFraction = SizeFraction
+        c.SizingDeltaT = SizingDeltaT
+        c.TerminalFanSizeType = TerminalFanSizeType
         c.showFlowField = Me.showFlowField
         c.allowSizedField = Me.allowSizedField
         c.isFreshAirField = Me.isFreshAirField
