@@ -328,11 +328,11 @@ Public Class frmHost
                 Dim Suffix As Integer = 0
                 ' The project file is named after the TSD, with a bracketed counter if taken.
                 ' Example: run.tsd gives run.tpdx2013, then run(1).tpdx2013, then run(2).tpdx2013.
-                While File.Exists(opath.Replace(".tsd", BaseFileName & ".tpdx2013"))
+                While File.Exists(Path.ChangeExtension(opath, Nothing) & BaseFileName & ".tpdx2013")
                     Suffix += 1
                     BaseFileName = "(" & (Suffix).ToString & ")"
                 End While
-                Dim Filename As String = opath.Replace(".tsd", BaseFileName & ".tpdx2013")
+                Dim Filename As String = Path.ChangeExtension(opath, Nothing) & BaseFileName & ".tpdx2013"
                 NewProject(TheProject, Filename)
             Else
                 ' The same TSD path cannot be added twice.
@@ -548,7 +548,8 @@ Public Class frmHost
                 'add the zone group, the system and the zone!
                 zGrp = New ZoneGroup(NewModel, tpdSystem.Name, True, tpdSystem.GUID)
                 NewModel.ZoneGroups.Add(zGrp)
-
+            End If
+            If zGrp.System Is Nothing Then
                 newSystem = New HVACSystem(NewModel)
                 newSystem.Name = tpdSystem.Name
                 zGrp.System = newSystem
@@ -911,27 +912,30 @@ Public Class frmHost
 
                     ' execute the component in a separate AppDomain
                     Dim ad As AppDomain = AppDomain.CreateDomain("TPDx2010")
+                    Try
+                        ' create assembly name and initialize codebase
+                        Dim ayn As AssemblyName = New AssemblyName
+                        ayn.CodeBase = LibFilePath
 
-                    ' create assembly name and initialize codebase
-                    Dim ayn As AssemblyName = New AssemblyName
-                    ayn.CodeBase = LibFilePath
-
-                    ' load the comp lib assembly into the domain
-                    Dim tpdXObject As Object = ad.Load(ayn).CreateInstance("TPDx.frmHost")
-                    ' This is a late-bound call on the object from the other domain.
-                    tpdXObject.Export(dlgTPDx.FileName)
+                        ' load the comp lib assembly into the domain
+                        Dim tpdXObject As Object = ad.Load(ayn).CreateInstance("TPDx.frmHost")
+                        ' This is a late-bound call on the object from the other domain.
+                        tpdXObject.Export(dlgTPDx.FileName)
 
 
-                    dlgTPDx.FileName += "2013"
-                    ' Unloading the domain releases the loaded library once the conversion is
-                    ' done.
-                    AppDomain.Unload(ad)
+                        dlgTPDx.FileName += "2013"
+                    Finally
+                        ' Unloading the domain releases the loaded library once the conversion is
+                        ' done or has failed.
+                        AppDomain.Unload(ad)
+                    End Try
 
                 End If
             Catch ex As Exception
-                ' A failed conversion is only reported. The project is still opened with the file
-                ' name as it then stands.
+                ' A failed conversion is reported and the project is not opened.
                 MsgBox(String.Format("Error Evolving TPDx file: {0}", ex.Message))
+                txtImport.Text = ""
+                Return
             End Try
 
             OpenProject(TheProject, dlgTPDx.FileName)
@@ -967,13 +971,13 @@ Public Class frmHost
                                 TheProject.TSDs(i) = dlg.FileName
 
                                 Dim document As TPD.TPDDoc
-                                document = New TPD.TPDDocClass()
                                 ' If the project's TPD is the active document, it is edited in
                                 ' place and left open. Otherwise it is opened, saved, closed and
                                 ' released here.
                                 If activePath = TheProject.TPDFilePath Then
                                     document = activeDoc
                                 Else
+                                    document = New TPD.TPDDocClass()
                                     If Not document.Open(TheProject.TPDFilePath) Then
                                         MsgBox(RM.GetString("STR_TPDFileCouldNotBeOpenedTSD"), MsgBoxStyle.Critical)
                                         Return
@@ -1038,10 +1042,11 @@ Public Class frmHost
                                     EDSL.Controls.FileAccess.ClearCOMObject(tsd)
                                 Next
 
-                                Dim doc As New TPD.TPDDoc
+                                Dim doc As TPD.TPDDoc
                                 If activePath = TheProject.TPDFilePath Then
                                     doc = activeDoc
                                 Else
+                                    doc = New TPD.TPDDoc
                                     If Not doc.Open(TheProject.TPDFilePath) Then
                                         MsgBox(RM.GetString("STR_TPDFileCouldNotBeOpenedTBD"), MsgBoxStyle.Critical)
                                         Return
@@ -1150,7 +1155,7 @@ Public Class frmHost
         ' visible with its last message.
         WizardForm1.UnlockControls()
         btnAddTSD.Enabled = True
-        If CType(e.Result, Boolean) Then
+        If e.Error Is Nothing AndAlso CType(e.Result, Boolean) Then
             progImport.Visible = False
             lblImport.Visible = False
         Else
