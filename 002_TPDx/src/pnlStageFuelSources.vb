@@ -273,12 +273,14 @@ Partial Public Class pnlStageFuelSources
                 Dim fgNode As New FuelNode(False, fg.Name, imgs.Images("blr"), fg)
                 If fg.FuelSource Is Nothing Then
                     ' Under LCUKBR an unassigned fuel group takes the last fuel source in the
-                    ' list, whatever its type. A natural gas source is created only when the list
-                    ' is empty.
+                    ' list that is not grid electricity. A natural gas source is created only when
+                    ' there is no such source.
                     If LCUKBR Then
                         Dim f As FuelSource = Nothing
                         For Each fs As FuelSource In TheProject.Plantroom.FuelSources
-                            f = fs
+                            If fs.Type <> tpdxEnums.FuelType.GridSuppliedElectricity AndAlso fs.Type <> tpdxEnums.FuelType.GridDisplacedElectricity Then
+                                f = fs
+                            End If
                         Next
                         If f Is Nothing Then
                             f = New FuelSource
