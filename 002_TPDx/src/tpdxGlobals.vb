@@ -109,13 +109,13 @@ Module tpdxGlobals
         tbdDoc.openReadOnly(strTBD)
 
         _thread.ReportProgress(3, RM.GetString("LBL_ImportingZones"))
-        If Not ImportZones(Project, tsdDoc, tbdDoc) Then Return False
+        If Not ImportZones(Project, tsdDoc, tbdDoc) Then FileAccess.ClearCOMObject(tbdDoc) : FileAccess.ClearCOMObject(tsdDoc) : Return False
 
         _thread.ReportProgress(4, RM.GetString("LBL_ImportingSurfaces"))
-        If Not ImportSurfaces(Project, tsdDoc, tbdDoc) Then Return False
+        If Not ImportSurfaces(Project, tsdDoc, tbdDoc) Then FileAccess.ClearCOMObject(tbdDoc) : FileAccess.ClearCOMObject(tsdDoc) : Return False
 
         _thread.ReportProgress(5, RM.GetString("LBL_ImportingDesignDays"))
-        If Not ImportDesignDays(Project, tbdDoc) Then Return False
+        If Not ImportDesignDays(Project, tbdDoc) Then FileAccess.ClearCOMObject(tbdDoc) : FileAccess.ClearCOMObject(tsdDoc) : Return False
 
         FileAccess.ClearCOMObject(tbdDoc)
         FileAccess.ClearCOMObject(tsdDoc)
@@ -348,10 +348,11 @@ Module tpdxGlobals
 
             Dim reader As New XmlWrapperReader(doc, doccelement.SelectSingleNode("Project"), New List(Of XmlWrapperDelayLoadBase))
 
-            Project = New Model()
-            Project.Path = strFileName
-            Project.Serialise(reader)
+            Dim loaded As New Model()
+            loaded.Path = strFileName
+            loaded.Serialise(reader)
             reader.Finalise()
+            Project = loaded
 
             ' The shared project directory is updated only after the load has succeeded.
             Model.ProjectDirectory = System.IO.Path.GetDirectoryName(strFileName)
@@ -436,6 +437,7 @@ Module tpdxGlobals
             studioKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Language")
             If (studioKey IsNot Nothing) Then
                 lang = CInt(studioKey.GetValue("Language", 0))
+                studioKey.Close()
             End If
 
             ' Only the low 8 bits of the registry value are matched; a missing key or value gives
