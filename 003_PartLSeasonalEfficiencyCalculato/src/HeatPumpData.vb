@@ -49,25 +49,25 @@ Public Class HeatPumpData
         ' Blank rows split the identity, heating and cooling groups.
         oWrite.WriteLine("")
 
-        ' Single values are converted to text using the current culture's number format.
-        strLine = "Heating Demand (kWh), " & HeatingDemand
+        ' Single values are converted to text using the invariant culture's number format.
+        strLine = "Heating Demand (kWh), " & HeatingDemand.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(strLine)
 
-        strLine = "Heating Consumption (kWh), " & HeatingConsumption
+        strLine = "Heating Consumption (kWh), " & HeatingConsumption.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(strLine)
 
-        strLine = "Heat SSEEF, " & HeatSSEEF
+        strLine = "Heat SSEEF, " & HeatSSEEF.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(strLine)
 
         oWrite.WriteLine("")
 
-        strLine = "Cooling Demand (kWh), " & CoolingDemand
+        strLine = "Cooling Demand (kWh), " & CoolingDemand.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(strLine)
 
-        strLine = "Cooling Consumption (kWh), " & CoolingConsumption
+        strLine = "Cooling Consumption (kWh), " & CoolingConsumption.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(strLine)
 
-        strLine = "Cool SSEER, " & CoolSSEER
+        strLine = "Cool SSEER, " & CoolSSEER.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(strLine)
     End Sub
 End Class
