@@ -324,14 +324,14 @@ Partial Public Class frmTBDWizard
 
         Public ReadOnly Property TopLitSideLit() As LitType
             Get
-                Return CInt(Functions.LitTypeToString(zoneField.TopLitSideLit))
+                Return zoneField.TopLitSideLit
             End Get
         End Property
 
 
         Public ReadOnly Property LampType() As ZoneLampType
             Get
-                Return CInt(Functions.ZoneLampTypeToString(zoneField.LampType))
+                Return zoneField.LampType
             End Get
         End Property
 
