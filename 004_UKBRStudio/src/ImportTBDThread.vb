@@ -72,9 +72,9 @@ Class ImportTBDThread
                     ' failed import.
                     Dim zoneGUIDs As Dictionary(Of String, TPDx.Zone) = sm.Zones.ToDictionary(Function(x) x.GUID)
                     Dim tbdDoc As TBD.TBDDocument = Nothing
-                    ' If the file cannot be opened, DoWork returns here with no message,
-                    ' ThreadResult stays OK, and later source sets and setups are not processed.
-                    If FileAccess.TryOpenFileReadOnly(bldSouceSet.SourceTBD.FilePath, False) = False Then Exit Sub
+                    ' If the file cannot be opened, this throws so that the common failure path
+                    ' marks the import as failed.
+                    If FileAccess.TryOpenFileReadOnly(bldSouceSet.SourceTBD.FilePath, False) = False Then Throw New Exception("Cannot open source tbd: " & bldSouceSet.SourceTBD.FilePath)
                     Call Retry.RetryAction(Sub()
                                                tbdDoc = New TBD.TBDDocument
                                            End Sub, 5, 100)
@@ -275,6 +275,8 @@ Class ImportTBDThread
                     ' At least one zone must pass ZoneOKToImport and have facadeLength other than
                     ' -1. Otherwise the import fails.
                     If bVisibleZoneOK = False Then
+                        FileAccess.ClearCOMObject(tbdDoc)
+                        tbdDoc = Nothing
                         Dim msg As String = "No servicable zones in model." & vbCrLf &
                                                                 "Ensure that your zones have the latest version of the NCM internal conditions applied."
                         TheThread.ReportProgress(-2, msg)
