@@ -587,12 +587,14 @@ Partial Public Class frmTBDWizard
             End If
         Next
 
+        Dim wasActive As Boolean = frmMain.myProject.Building.TPDxSource Is m
         frmMain.myProject.Building.TPDxSetups.Remove(m)
         m = Nothing
-        ' The first remaining setup becomes the source even when a setup other than the deleted
-        ' one was active. It is assigned directly, not through SetTPDxModel. The count check above
-        ' guarantees that at least one setup remains.
-        frmMain.myProject.Building.TPDxSource = frmMain.myProject.Building.TPDxSetups.First
+        ' When the deleted setup was the active one, the first remaining setup becomes the source
+        ' through SetTPDxModel. The count check above guarantees that at least one setup remains.
+        If wasActive Then
+            frmMain.SetTPDxModel(frmMain.myProject.Building.TPDxSetups.First)
+        End If
         PopulateHVACSetups()
     End Sub
 
