@@ -83,6 +83,7 @@ Partial Public Class frmTBDWizard
         ' Assessor numbers are upper-cased on save, on load and on leaving the field, so every
         ' stored copy is upper case.
         rkey.SetValue("AssessorNumber", UCase(txtAssesorNumber.Text))
+        rkey.Close()
 
     End Sub
 
@@ -111,12 +112,14 @@ Partial Public Class frmTBDWizard
         frmMain.myProject.EPCData.GENERAL.C_ACCRED_SCHEME = txtAccreditationScheme.Text
         txtAssesorNumber.Text = UCase(rkey.GetValue("AssessorNumber", ""))
         frmMain.myProject.EPCData.GENERAL.C_REG_NUMBER = txtAssesorNumber.Text
+        rkey.Close()
     End Sub
 
 
     Private Sub btnLoadEmployerDetails_Click(sender As System.Object, e As System.EventArgs) Handles btnLoadEmployerDetails.Click
         Dim rkey As Microsoft.Win32.RegistryKey
         rkey = Application.UserAppDataRegistry.CreateSubKey("EmployerDetails")
+        Try
         txtEmployerName.Text = rkey.GetValue("EmployerName", "")
         frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_NAME = txtEmployerName.Text
         txtEmployerAddress.Text = rkey.GetValue("EmployerAddress", "")
@@ -137,6 +140,9 @@ Partial Public Class frmTBDWizard
         frmMain.myProject.EPCData.GENERAL.C_INS_EFF_DATE = dtpInsuranceStartDate.Value
         dtpInsuranceExpiryDate.Value = DateTime.Parse(rkey.GetValue("InsuranceExpiryDate", "01/01/2000 00:00:00"))
         frmMain.myProject.EPCData.GENERAL.C_INS_EXP_DATE = dtpInsuranceExpiryDate.Value
+        Finally
+            rkey.Close()
+        End Try
     End Sub
 
     Private Sub btnSaveEmployerDetails_Click(sender As System.Object, e As System.EventArgs) Handles btnSaveEmployerDetails.Click
@@ -151,6 +157,7 @@ Partial Public Class frmTBDWizard
         ' DateTime.Parse reads back on load.
         rkey.SetValue("InsuranceStartDate", dtpInsuranceStartDate.Value.ToString)
         rkey.SetValue("InsuranceExpiryDate", dtpInsuranceExpiryDate.Value.ToString)
+        rkey.Close()
     End Sub
 
 #End Region
