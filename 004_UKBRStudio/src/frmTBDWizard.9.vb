@@ -35,12 +35,16 @@ Partial Public Class frmTBDWizard
                 newSourceTBDFileDialog.RestoreDirectory = True
                 newSourceTBDFileDialog.InitialDirectory = GetSetting("TasManager", "CurrentProject", "Path", "")
                 newSourceTBDFileDialog.FileName = myProj.Building.SourceSets(SubsetIndex).SourceTBD.FileName
-                ' Cancelling the file dialog, or answering No, ends the import before any control
-                ' is locked or any result is cleared.
-                If newSourceTBDFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+                ' Cancelling the file dialog, or answering No, ends the import before any result is
+                ' cleared. In an update chain, controls locked by the first set are released.
+                If newSourceTBDFileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                    EndStoppedImportChain()
+                    Exit Sub
+                End If
                 mySource = newSourceTBDFileDialog.FileName
                 myProj.Building.SourceSets(SubsetIndex).SourceTBD.FilePath = mySource
             Else
+                EndStoppedImportChain()
                 Exit Sub
             End If
         End If
@@ -49,6 +53,7 @@ Partial Public Class frmTBDWizard
         ' cannot be opened. The import stops here in each of those cases.
         If Not CheckSourceT3DPathOK(mySource, checkedT3Dpath) Then 'again checking just to see if path is correct???
             MsgBox("T3D file invalid. Please re-export source T3D into source TBD.")
+            EndStoppedImportChain()
             Exit Sub
         End If
 
@@ -86,6 +91,22 @@ Partial Public Class frmTBDWizard
 
 
     End Sub
+
+    ' Ends an update chain that stops before a later set is imported, releasing the controls
+    ' locked by the first set.
+    Private Sub EndStoppedImportChain()
+        If SubsetIndex = 0 Then Return
+        tmpProj = Nothing
+        SubsetIndex = 0
+        ProgressBar1.Value = 0
+        lblProg.Text = ""
+        InitSourceTBDTree()
+        btnSourceTBD.Enabled = True
+        TheWizard.UnlockControls()
+        frmMain.UnlockControls()
+        frmMain.PopulateFileList()
+        frmMain.CheckUpdated()
+    End Sub
     ''' <summary>
     ''' Re-imports every source set in turn, starting at index 0. Requires at least one source set,
     ''' since SourceSets(0) is read directly.
@@ -110,9 +131,8 @@ Partial Public Class frmTBDWizard
         Dim strMessage As String
         Dim dlgT3D As OpenFileDialog
         Dim strT3DDir As String
+        Dim oSourceTBD As ITBD = Nothing
         Try
-
-            Dim oSourceTBD As ITBD
             Dim iSourceBuilding As TBD.Building
             bPathOK = False
 
@@ -190,6 +210,10 @@ Partial Public Class frmTBDWizard
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            If oSourceTBD IsNot Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(oSourceTBD)
+                oSourceTBD = Nothing
+            End If
         End Try
         Return bPathOK
     End Function
@@ -365,7 +389,11 @@ Partial Public Class frmTBDWizard
                     Try
                         ' If the file cannot be opened read-only, the whole handler returns.
                         ' Remaining selected sets are not processed and the tree is not refreshed.
-                        If EDSL.Controls.FileAccess.TryOpenFileReadOnly(tbdPath, False) = False Then Exit Sub
+                        If EDSL.Controls.FileAccess.TryOpenFileReadOnly(tbdPath, False) = False Then
+                            EDSL.Controls.FileAccess.ClearCOMObject(oNotionalTBD)
+                            oNotionalTBD = Nothing
+                            Exit Sub
+                        End If
                         oNotionalTBD.openReadOnly(tbdPath)
 
                         iNotionalTBDBuilding = oNotionalTBD.Building
@@ -488,7 +516,7 @@ Partial Public Class frmTBDWizard
         lviUValue.UseItemStyleForSubItems = False
         strMaxlimit = Format(weightedLimit, "0.##")
 
-        If strWeightedLimit > strMaxlimit Then
+        If CDbl(strWeightedLimit) > CDbl(strMaxlimit) Then
             ' Column 2 is the calculated weighted U-value (0 is the name, 1 the limit text).
             lviUValue.SubItems(2).ForeColor = Color.Red
         End If
@@ -509,7 +537,7 @@ Partial Public Class frmTBDWizard
         strMaxlimit = Format(weightedLimit, "0.##")
 
         ' A weightedLimit of 0 means no limit, so the value is never shown in red.
-        If strWeightedLimit > strMaxlimit And weightedLimit <> 0 Then
+        If CDbl(strWeightedLimit) > CDbl(strMaxlimit) And weightedLimit <> 0 Then
             lviUValue.SubItems(2).ForeColor = Color.Red
         End If
     End Sub
