@@ -419,6 +419,7 @@ Public Class generationObject
                 If ThreadField.CancellationPending Then result = False
             Case GenerationTask.TPDSimulate
                 PerformSystemsSimulation()
+                If tpdSimFailed Then result = False
             Case GenerationTask.GenDoc
                 Dim current As String = ""
                 Try
@@ -479,7 +480,8 @@ Public Class generationObject
     Private Sub ThreadField_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles ThreadField.RunWorkerCompleted
         ' Only the three task types below complete here. The others complete from WindowProc
         ' messages, so completing them here as well would advance the queue twice.
-        If e.Result = "failed" Then
+        If e.Error IsNot Nothing OrElse e.Cancelled OrElse e.Result = "failed" Then
+            OnError()
             NodeField.ParentForm.Errored()
             Exit Sub
         End If
@@ -562,9 +564,10 @@ Public Class generationObject
                     End If
             End Select
         Catch ex As Exception
-            ' The exception is only logged. The worker still ends without cancelling, so the
-            ' completed handler treats the step as finished.
+            ' The exception is logged and the worker ends as cancelled, so the completed handler
+            ' takes the error path.
             SendOutputMessage("Failed at step: " & current & ", Error: " & ex.Message, HelperObjects.OutputInfoType.Err, ResultThreadField)
+            e.Cancel = True
         End Try
     End Sub
     ''' <summary>
@@ -713,9 +716,9 @@ Public Class generationObject
             Next
 
         Catch ex As Exception
-            ' Logged and not rethrown, so a failure leaves the ResultSet partly rebuilt and the
-            ' caller carries on.
+            ' Logged and rethrown, so the caller does not carry on with a partly rebuilt ResultSet.
             SendOutputMessage("Failed on step:" & current & ", Error: " & ex.Message, HelperObjects.OutputInfoType.Err, ResultThreadField)
+            Throw
         End Try
     End Sub
 
@@ -799,6 +802,7 @@ Public Class generationObject
     Dim tpdxGenerationObject As TPDx.TPDCreationObject
     Dim curcount As Integer
     Dim maxcount As Integer
+    Dim tpdSimFailed As Boolean
 
     ''' <summary>
     ''' Runs on the thread that created the hidden form, separately from the worker thread that
@@ -1093,6 +1097,7 @@ Public Class generationObject
             End If
 
         Else
+            Terminate()
             Return False
         End If
         Return True
@@ -1100,10 +1105,12 @@ Public Class generationObject
 
     Private Sub PerformSystemsSimulation()
         Dim path As String = fileSetField.TPDFile.FilePath
+        tpdSimFailed = False
 
         If Not FileAccess.TryOpenFile(path) Then
             Terminate()
             SetState(HelperObjects.GenerationState.Errored)
+            tpdSimFailed = True
             Exit Sub
         End If
 
@@ -1113,6 +1120,7 @@ Public Class generationObject
         If TheThread.CancellationPending Then
             Terminate()
             SetState(HelperObjects.GenerationState.Cancelled)
+            tpdSimFailed = True
             Exit Sub
         End If
         ' Simulates hours 1 to 8760 of plant room 1 only. Progress, saving and completion are
