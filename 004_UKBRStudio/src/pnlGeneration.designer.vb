@@ -123,7 +123,7 @@ Partial Class pnlGeneration
         Me.tlpGeneration.Controls.Add(Me.btnCollapse, 1, 4)
         Me.tlpGeneration.Controls.Add(Me.btnExpand, 0, 4)
         Me.tlpGeneration.Controls.Add(Me.grpRun, 0, 0)
-        Me.tlpGeneration.Controls.Add(Me.grpGen, 2, 1)
+        Me.tlpGeneration.Controls.Add(Me.grpGen, 0, 2)
         Me.tlpGeneration.Controls.Add(Me.SplitContainer1, 0, 3)
         Me.tlpGeneration.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tlpGeneration.Location = New System.Drawing.Point(0, 0)
