@@ -231,13 +231,18 @@ Public Class pnlInfEdit
 
     Private Sub btnRefresh_Click(sender As Object, e As EventArgs) Handles btnRefresh.Click
         SetSelection(selSourceSet)
+        If selSourceSet Is Nothing Then Return
         txtAirPerm.Text = selSourceSet.AirPermeability
         eCIBSEBuildType = selSourceSet.CIBSEBuildingType
         eCIBSEBuildSizeType = selSourceSet.CIBSEBuildingSize
     End Sub
 
     Private Sub btnChanges_Click(sender As Object, e As EventArgs) Handles btnChanges.Click
-        ApplyChanges()
+        Try
+            ApplyChanges()
+        Catch ex As InvalidCastException
+            MessageBox.Show("Air permeability must be a number.")
+        End Try
     End Sub
 
     Public Sub ApplyChanges()
