@@ -718,6 +718,7 @@ Public Class pnlLightEdit
 
         End Try
 
+        Try
         For Each z In selZones
 
             'Common
@@ -907,6 +908,7 @@ Public Class pnlLightEdit
         ' Cleared before the parent refresh, so the panel no longer reports pending edits.
         bChanged = False
 
+        Finally
         'Refresh content of the variable linked to myparent - fudge to simplyfy changes
         myParent.tvaLighting.Refresh()
 
@@ -918,6 +920,7 @@ Public Class pnlLightEdit
             myParent.btnRedo.Enabled = frmMain.myProject.os.CanRedo
         Catch ex As Exception
 
+        End Try
         End Try
 
 
