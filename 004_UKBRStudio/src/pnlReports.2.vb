@@ -1563,13 +1563,13 @@ Partial Public Class pnlReports
                                             Case ResultComponentType.Pump
                                                 If group <> 3 Then
                                                     If bPumpCalc Then
-                                                        d_objEPCEnergyUse.Auxiliary += (r_d.HourlyValues(hour - 1) / 1000)
+                                                        d_objEPCEnergyUse.Auxiliary += (r_d.HourlyValues(hour - 1))
                                                     End If
                                                 End If
                                             Case ResultComponentType.Fan
                                                 If group <> 3 Then
                                                     If bFanCalc Then
-                                                        d_objEPCEnergyUse.Auxiliary += (r_d.HourlyValues(hour - 1) / 1000)
+                                                        d_objEPCEnergyUse.Auxiliary += (r_d.HourlyValues(hour - 1))
                                                     End If
                                                 End If
                                         End Select
@@ -1580,7 +1580,7 @@ Partial Public Class pnlReports
 
                             If group = 1 Then
                                 For Each result As ResultItem In fs.ResultSet.DisplacedElectricity
-                                    d_objEPCEnergyUse.DispElec += (result.HourlyValues(hour - 1) / 1000)
+                                    d_objEPCEnergyUse.DispElec += (result.HourlyValues(hour - 1))
                                 Next
                             End If
 
@@ -1887,11 +1887,11 @@ Partial Public Class pnlReports
 
                             Dim batch As New tbdBatch(p)
 
-                            Retry.RetryAction(AddressOf batch.CreateCOM, 5, 100)
-
                             If Not FileAccess.TryOpenFileReadOnly(sSet.SourceTBD.FilePath, False) Then
                                 Exit Sub
                             End If
+
+                            Retry.RetryAction(AddressOf batch.CreateCOM, 5, 100)
                             batch.TBD.openReadOnly(sSet.SourceTBD.FilePath)
 
                             For Each srcZone As UKBRData.Zone In sSet.Zones
@@ -2557,13 +2557,13 @@ Partial Public Class pnlReports
                                     Case DemandType.Auxiliary
                                         Select Case r_d.ComponentType
                                             Case ResultComponentType.Pump
-                                                If group <> 3 Then
+                                                If i <> 3 Then
                                                     If bPumpCalc Then
                                                         d_objDemand.Auxiliary += (r_d.AnnualValue / 1000)
                                                     End If
                                                 End If
                                             Case ResultComponentType.Fan
-                                                If group <> 3 Then
+                                                If i <> 3 Then
                                                     If bFanCalc Then
                                                         d_objDemand.Auxiliary += (r_d.AnnualValue / 1000)
                                                     End If
@@ -2798,13 +2798,13 @@ Partial Public Class pnlReports
                                             Case DemandType.Auxiliary
                                                 Select Case r_d.ComponentType
                                                     Case ResultComponentType.Pump
-                                                        If group <> 3 Then
+                                                        If i <> 3 Then
                                                             If bPumpCalc Then
                                                                 dAux += r_d.AnnualValue / 1000
                                                             End If
                                                         End If
                                                     Case ResultComponentType.Fan
-                                                        If group <> 3 Then
+                                                        If i <> 3 Then
                                                             If bFanCalc Then
                                                                 dAux += r_d.AnnualValue / 1000
                                                             End If
@@ -2845,13 +2845,13 @@ Partial Public Class pnlReports
                                     For Each result As ResultItem In fs.ResultSet.Auxiliary
                                         Select Case result.ComponentType
                                             Case ResultComponentType.Pump
-                                                If group <> 3 Then
+                                                If i <> 3 Then
                                                     If bPumpCalc Then
                                                         dAux += result.AnnualValue / 1000
                                                     End If
                                                 End If
                                             Case ResultComponentType.Fan
-                                                If group <> 3 Then
+                                                If i <> 3 Then
                                                     If bFanCalc Then
                                                         dAux += result.AnnualValue / 1000
                                                     End If
@@ -2918,13 +2918,13 @@ Partial Public Class pnlReports
                                                 Case DemandType.Auxiliary
                                                     Select Case r_d.ComponentType
                                                         Case ResultComponentType.Pump
-                                                            If group <> 3 Then
+                                                            If i <> 3 Then
                                                                 If bPumpCalc Then
                                                                     dMonthAux += r_d.MonthlyValues(iMonth - 1) / 1000
                                                                 End If
                                                             End If
                                                         Case ResultComponentType.Fan
-                                                            If group <> 3 Then
+                                                            If i <> 3 Then
                                                                 If bFanCalc Then
                                                                     dMonthAux += r_d.MonthlyValues(iMonth - 1) / 1000
                                                                 End If
@@ -2965,13 +2965,13 @@ Partial Public Class pnlReports
                                         For Each result As ResultItem In fs.ResultSet.Auxiliary
                                             Select Case result.ComponentType
                                                 Case ResultComponentType.Pump
-                                                    If group <> 3 Then
+                                                    If i <> 3 Then
                                                         If bPumpCalc Then
                                                             dMonthAux += result.MonthlyValues(iMonth - 1) / 1000
                                                         End If
                                                     End If
                                                 Case ResultComponentType.Fan
-                                                    If group <> 3 Then
+                                                    If i <> 3 Then
                                                         If bFanCalc Then
                                                             dMonthAux += result.MonthlyValues(iMonth - 1) / 1000
                                                         End If
