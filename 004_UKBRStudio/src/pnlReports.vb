@@ -189,17 +189,15 @@ Partial Public Class pnlReports
     ''' the second and third wait.
     ''' </summary>
     Public Sub IncrementSem()
-        rptThreads += 1
-        If rptThreads > 1 Then
+        If Interlocked.Increment(rptThreads) > 1 Then
             rptAccess.WaitOne()
         End If
     End Sub
 
     Public Sub DecrementSem()
-        rptThreads -= 1
         ' One release is made only while another export is still counted. With counts 3 then 2,
         ' the first finisher wakes exactly one waiter.
-        If rptThreads > 0 Then
+        If Interlocked.Decrement(rptThreads) > 0 Then
             rptAccess.Release(1)
         End If
     End Sub
@@ -249,6 +247,7 @@ Partial Public Class pnlReports
         ' count.
         If type = 0 Then Exit Sub    'No report, No Display
         IncrementSem()
+        Try
 
         'Set the report to be exported
         ReportView.ClearDataSources()
@@ -266,7 +265,9 @@ Partial Public Class pnlReports
             Case "xls"
                 ReportView.ExportReportAsXLS(path & ".xlsx")
         End Select
-        DecrementSem()
+        Finally
+            DecrementSem()
+        End Try
     End Sub
 
 #Region "Event Handlers"
