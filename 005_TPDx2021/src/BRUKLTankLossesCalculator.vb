@@ -5,9 +5,9 @@ Public Class BRUKLTankLossesCalculator
     ''' </summary>
     Const _uninsulatedStorageLoss As Double = 0.1425
     Public Shared Function CalculateTankLoss(ByVal insulationType As TankInsulation, ByVal thickness As Double) As Double
-        ' Checked before the insulation type is looked at, so an uninsulated vessel still needs a
-        ' thickness above zero.
-        If thickness <= 0 Then Throw New ArgumentException(String.Format("{0} must be bigger than zero.", NameOf(thickness)))
+        ' Not checked for an uninsulated vessel, whose loss does not depend on the
+        ' thickness.
+        If thickness <= 0 AndAlso insulationType <> TankInsulation.UninsulatedVessel Then Throw New ArgumentException(String.Format("{0} must be bigger than zero.", NameOf(thickness)))
 
         Dim LossValue As Double
         Select Case insulationType
