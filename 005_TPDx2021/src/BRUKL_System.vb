@@ -125,6 +125,7 @@ Public Class BRUKL_System
             Return DemandControlField.DCType
         End Get
         Set(value As BRUKLDemandControlType)
+            If DemandControlField Is Nothing Then DemandControlField = New BRUKLDemandControl
             DemandControlField.DCType = value
         End Set
     End Property
@@ -134,6 +135,7 @@ Public Class BRUKL_System
             Return DemandControlField.AirFlowRegulation
         End Get
         Set(value As BRUKLAirFlowRegulationType)
+            If DemandControlField Is Nothing Then DemandControlField = New BRUKLDemandControl
             DemandControlField.AirFlowRegulation = value
         End Set
     End Property
@@ -226,12 +228,13 @@ Public Class BRUKL_System
             .PumpConfigType.Type = Me.PumpConfigType.Type
             .ShellAssumed.Type = Me.ShellAssumed.Type
             .HVACMonitoring = Me.HVACMonitoring
-            ' These assign the same wrapper instances to the clone. Setting .Type on one
-            ' afterwards changes the other system too.
-            .HEPAFilter = Me.HEPAFilter
+            ' These also copy only the enum value, so the clone keeps its own wrapper
+            ' objects and setting .Type on one does not change the other system.
+            .HEPAFilter.Type = Me.HEPAFilter.Type
             .IntegralFanRatio = Me.IntegralFanRatio
-            .ZoneFanTypeSupplyExtract = Me.ZoneFanTypeSupplyExtract
-            .ZoneFanTypeTerminal = Me.ZoneFanTypeTerminal
+            .ZoneFanTypeSupplyExtract.Type = Me.ZoneFanTypeSupplyExtract.Type
+            .ZoneFanTypeTerminal.Type = Me.ZoneFanTypeTerminal.Type
+            .ZoneFanTypeAdditionalExtract.Type = Me.ZoneFanTypeAdditionalExtract.Type
         End With
         Return newSystem
     End Function
