@@ -273,6 +273,8 @@ Public Class RefGroup
         'create new group requires plant room input
         Dim g As RefGroup = New RefGroup(pl)
         BaseClone(g)
+        g.PipeLength = PipeLength
+        g.CoolingOnly = CoolingOnly
         Return g
 
     End Function
