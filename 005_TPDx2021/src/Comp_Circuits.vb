@@ -59,15 +59,15 @@ Public Class hcircBoilerCHP2Port
             HeatExchanger.LeftPort.PressureDrop = 25
             BoilerPump.PeakPressure = (Boiler.DesignPressureDrop + HeatExchanger.LeftPort.PressureDrop + HeatGroup.DesignPressureDrop) / 0.712
 
-            ' The CHP loop uses only fixed drops, so its pump peak is always (25 + 25 + 25) /
-            ' 0.712 ≈ 105.3 whatever the length.
+            ' The CHP loop uses only fixed drops, so its pump peak is always (25 + 25 + 25 + 25) /
+            ' 0.712 ≈ 140.4 whatever the length.
             CHP.DesignPressureDrop = 25
             HeatExchanger.RightPort.PressureDrop = 25
             Port.PressureDrop = 25
-            CHPPump.PeakPressure = (CHP.DesignPressureDrop + HeatExchanger.RightPort.PressureDrop + Port.PressureDrop) / 0.712
-            ' Port2 gets the same fixed drop as Port, but it is set after the CHP pump peak is
+            ' Port2 gets the same fixed drop as Port, and it is set before the CHP pump peak is
             ' worked out.
             Port2.PressureDrop = 25
+            CHPPump.PeakPressure = (CHP.DesignPressureDrop + HeatExchanger.RightPort.PressureDrop + Port.PressureDrop + Port2.PressureDrop) / 0.712
         End Set
     End Property
 
