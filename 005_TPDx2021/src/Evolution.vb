@@ -70,6 +70,8 @@ Public Module Evolution
             End Using
         Catch ex As Exception
             MsgBox($"Error Opening File: {ex.Message}")
+            IO.File.Delete(newFilePath)
+            Throw
         Finally
             ' The temp file is deleted only after Save has written the zip.
             IO.File.Delete(tempfile)
