@@ -38,6 +38,7 @@ Public Class FuelSourceDefaults
         Type = fs.Type
         _AlreadyExported = fs.AlreadyExported
         _CustomCO2FactorField = fs.CustomCO2FactorField
+        _co2Lookup.SetCustomCO2Factor(_CustomCO2FactorField)
     End Sub
     <Browsable(False)> Public ReadOnly Property GUID As String Implements IFuelSource.GUID
         Get
@@ -156,6 +157,7 @@ Public Class FuelSourceDefaults
         Dim res As New FuelSourceDefaults(Type)
         ' The clone keeps the source GUID so references to it still match.
         res.CloneGUID(GUID)
+        res.PowerFactorCorrection = PowerFactorCorrection
         ' Only these types copy their effective factors, and the others take theirs from the
         ' lookup for the type.
         If Type = FuelType.Custom Or Type = FuelType.DistrictHeating Or Type = FuelType.Imported Then
@@ -227,6 +229,7 @@ Public Class FuelSourceDefaults
         If node.Type = XmlWrapper.WRType.Read Then
             _co2Lookup.FuelType = _TypeField
             _peLookup.FuelType = _TypeField
+            SetupElectricField(CType(_TypeField, FuelType))
             _co2Lookup.SetCustomCO2Factor(_CustomCO2FactorField)
             _peLookup.SetCustomPrimaryEnergyFactor(_CustomPEFactor)
         End If
