@@ -315,11 +315,11 @@ Public Class FuelSource_v1
                 Return Nothing
             End If
         Else
-            ' Order matters here. Type resets Name, CO2Factor and IsElectric, so the two later
+            ' Order matters here. Type resets Name, CO2Factor and IsElectric, so the three later
             ' assignments restore the copied values. PowerFactorCorrection stays 1.0 and the
             ' corrected factor is copied instead: 0.519 with a correction of 1.1 becomes a stored
             ' 0.5709, which reads the same.
-            Return New FuelSource_v1 With {.GUID = [GUID], .Description = Description, .Name = Name, .Type = Type, .CO2Factor = CO2Factor, .IsElectric = IsElectric}
+            Return New FuelSource_v1 With {.GUID = [GUID], .Description = Description, .Type = Type, .Name = Name, .CO2Factor = CO2Factor, .IsElectric = IsElectric}
         End If
     End Function
 
@@ -328,7 +328,7 @@ Public Class FuelSource_v1
             If Not AlreadyExported Then
                 ' The library source is copied into the energy centre only once. ExportGUID
                 ' records the copy, while GUID keeps the library GUID that COMObject matches on.
-                Dim temp As TPD.FuelSource = ec.AddFuelSourceFromLib(TPDObject)
+                Dim temp As TPD.FuelSource = ec.AddFuelSourceFromLib(COMObject)
                 FileAccess.ClearCOMObject(TPDObject)
                 ExportGUID = temp.GUID
                 TPDObject = temp
