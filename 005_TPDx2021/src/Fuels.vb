@@ -409,6 +409,7 @@ Public Class hcHeatPumpCT
     newc._pump = Pump.Clone(newc, srcs, Nothing)
 
     newc.HeatPump = HeatPump.Clone(newc, srcs, Nothing)
+    newc.CoolingTower = CoolingTower.Clone(newc, srcs, Nothing)
     ' The component list is rebuilt so it holds the parts assigned after construction.
     newc.InitComponents()
     ' This is set after the group is assigned, because the length setter uses it.
