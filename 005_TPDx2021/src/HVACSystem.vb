@@ -145,7 +145,7 @@ Public Class HVACSystem
                                     ' Nothing to do...
                                 Case Else
                                     Do While en.Duty.GetDesignConditionCount > 0
-                                        en.Duty.RemoveDesignCondition(en.GetDesignCondition(1))
+                                        en.Duty.RemoveDesignCondition(en.Duty.GetDesignCondition(1))
                                     Loop
                                     en.Duty.AddDesignCondition(CType(ce.DesignCondition.TPDObject, TPD.DesignConditionLoad))
                             End Select
