@@ -541,13 +541,13 @@ Public Class HVACSystemMember
     End Function
 
     ''' <summary>
-    ''' Unlike the annual figure, this returns 0 whenever this member's own MonthlyHeating is
-    ''' missing, even if the parent has AHU heating to share. Month is 1 to 12, matching the arrays'
+    ''' Like the annual figure, this returns 0 only when both this member's MonthlyHeating and the
+    ''' parent's AHU heating are missing. Month is 1 to 12, matching the arrays'
     ''' indexing.
     ''' </summary>
     Public Function CaclculateMonthlyIntegralFanEnergy(ByVal month As Integer)
         Dim iFanEnergy = 0
-        If MonthlyHeating Is Nothing Then
+        If MonthlyHeating Is Nothing AndAlso Parent.MonthlyAHUHeating Is Nothing Then
             Return iFanEnergy
         End If
 
@@ -566,6 +566,8 @@ Public Class HVACSystemMember
         objToCopyTo._hasAdditionalExtract = HasAdditionalExtract
         ' The target is passed as the clone's owner, together with the group and design-condition
         ' dictionaries.
-        objToCopyTo.AdditionalExtract = AdditionalExtract.Clone(objToCopyTo, dcs, grps)
+        If AdditionalExtract IsNot Nothing Then
+            objToCopyTo.AdditionalExtract = AdditionalExtract.Clone(objToCopyTo, dcs, grps)
+        End If
     End Sub
 End Class
