@@ -405,17 +405,27 @@ Public Class npoHeatingVentilation
     Public Overrides Function Clone(ByVal model As Model, ByVal zones As Dictionary(Of String, Zone), ByVal grps As Dictionary(Of BaseGroup, BaseGroup), ByVal dcs As Dictionary(Of DesignCondition, DesignCondition)) As HVACSystem
         ' This constructor does not link shared fuel or electric groups. Both stay Nothing unless
         ' set through SetHeatFuel or SetHeatElec.
-        Dim ret As New npoHeatingVentilation(model)
+        Dim ret As npoHeatingVentilation
+        If Me.Type = tpdxEnums.SystemType.sysBaseline9 Then
+            ret = New npoSystem9(model)
+        ElseIf Me.Type = tpdxEnums.SystemType.sysBaseline10 Then
+            ret = New npoSystem10(model)
+        Else
+            ret = New npoHeatingVentilation(model)
+        End If
+        ret.SetHeatFuel(heatFuelField)
+        ret.SetHeatElec(heatElecField)
         ret.Description = Description
         ret.Multiplicity = Multiplicity
         ret.Name = Name
         ret.GUID = GUID
         ret.ExcludeFromExport = ExcludeFromExport
-        ret.Exchanger = Exchanger
-        ret.HeatingCoil = HeatingCoil
-        ret.Optimiser = Optimiser
-        ret.PreHeatCoil = PreHeatCoil
-        ret.SupplyFan = SupplyFan
+        ret.Exchanger = CType(Exchanger.Clone(ret, dcs, Nothing), compExchanger)
+        ret.HeatingCoil = CType(HeatingCoil.Clone(ret, dcs, Nothing), compHeatCoil)
+        ret.Optimiser = CType(Optimiser.Clone(ret, dcs, Nothing), compOptimiser)
+        ret.PreHeatCoil = CType(PreHeatCoil.Clone(ret, dcs, Nothing), compPreHeat)
+        ret.SupplyFan = CType(SupplyFan.Clone(ret, dcs, Nothing), compFan)
+        ret.InitComponents()
 
         Dim zns As New Collection(Of Zone)
         For Each zn As Zone In Me.Zones
@@ -432,6 +442,9 @@ Public Class npoHeatingVentilation
             Dim mine As npoHeatingVentilationMember = Me.FindMemberByGUID(mem.Zone.GUID)
 
             mem.Description = mine.Description
+            mem.Damper = CType(mine.Damper.Clone(mem, dcs, grps), compDamper)
+            mem.ZoneHeating = CType(mine.ZoneHeating.Clone(mem, dcs, Nothing), compZoneHeating)
+            mem.ZoneHeating.Group = mine.ZoneHeating.Group
             mem.InitComponents()
             mem.Zone.System = ret
         Next
