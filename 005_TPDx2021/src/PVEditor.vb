@@ -15,7 +15,9 @@ Public Class PVEditor
     Public Overloads Overrides Function EditValue(context As ITypeDescriptorContext, provider As IServiceProvider, value As Object) As Object
         Dim edSvc As IWindowsFormsEditorService = DirectCast(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
         If edSvc IsNot Nothing Then
-            edSvc.ShowDialog(New frmPVEditor(value.profiles))
+            Using dlg As New frmPVEditor(value.profiles)
+                edSvc.ShowDialog(dlg)
+            End Using
         End If
         Return value
     End Function
