@@ -584,6 +584,9 @@ Public Class PVPanel
         Next
 
         rVal.EfficiencyMethod = EfficiencyMethod
+        rVal.ModuleTypeField = ModuleTypeField
+        rVal.OverShadingField = OverShadingField
+        rVal.VentilationStrategyField = VentilationStrategyField
         rVal.OutputAtSTC = OutputAtSTC
         rVal.DeratingFactor = DeratingFactor
         Return rVal
