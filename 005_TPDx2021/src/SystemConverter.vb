@@ -273,6 +273,7 @@ Public Class SystemConverter
                    Case RM.GetString("LBL_Damper"), RM.GetString("LBL_TerminalFlowRate"), RM.GetString("LBL_FreshAirFlowRate")
                        'These remain in list for all filetypes
                        ' NB if the name changes between filetypes then a change to NameChangesByHVACType or NameChangesByFileType will be required.
+                       list.Add(pd)
                    Case "Part L: Extract Fan Type", "Part L: Fresh Air is Heated", "Part L: Extract Fan is Remote"
                        ' These three Part L fields appear only in Part L mode and do not depend
                        ' on system type.
