@@ -16,6 +16,7 @@ Imports System.Collections.ObjectModel
 
     Private _components As Collection(Of Component)
     Private _selectedComponent As Component
+    Private _hoverComponent As Component
 
     Private Xoffset As Integer
     Private Yoffset As Integer
@@ -292,6 +293,7 @@ Imports System.Collections.ObjectModel
     Public Sub Init()
         Try
             If _imgBase Is Nothing Then Return
+            Dim oldSystem As Image = _imgSystem
             _imgSystem = _imgBase.Clone()
             ' Drawing happens in image coordinates. The offsets are used only to map mouse
             ' positions onto the image.
@@ -303,16 +305,20 @@ Imports System.Collections.ObjectModel
             If Not _components Is Nothing Then
                 For Each c As Component In _components
                     Dim p As Point = c.Location
+                    Dim ci As Image = c.Image
                     If CBool(c.Redraw) Then
-                        g.DrawImage(c.BaseImage, p.X, p.Y, c.BaseImage.Width, c.BaseImage.Height)
+                        Dim bi As Image = c.BaseImage
+                        g.DrawImage(bi, p.X, p.Y, bi.Width, bi.Height)
+                        bi.Dispose()
                     End If
                     If c Is _selectedComponent Then
-                        g.DrawImage(c.Image, p.X, p.Y, c.Image.Width, c.Image.Height)
+                        g.DrawImage(ci, p.X, p.Y, ci.Width, ci.Height)
                     End If
                     ' The sizing marker starts at the bottom-right corner of the component's
                     ' image.
-                    p.X += c.Image.Width
-                    p.Y += c.Image.Height
+                    p.X += ci.Width
+                    p.Y += ci.Height
+                    ci.Dispose()
 
                     Select Case c.Type
                         Case ComponentType.FanCoil
@@ -343,12 +349,16 @@ Imports System.Collections.ObjectModel
                             p.Y -= 15
                     End Select
 
-                    g.DrawImage(c.SizeImage, p.X, p.Y, c.SizeImage.Width, c.SizeImage.Height)
+                    Dim si As Image = c.SizeImage
+                    g.DrawImage(si, p.X, p.Y, si.Width, si.Height)
+                    si.Dispose()
                 Next
             End If
 
+            g.Dispose()
             Image = _imgSystem
             Me.Refresh()
+            If oldSystem IsNot Nothing Then oldSystem.Dispose()
         Catch ex As Exception
         End Try
     End Sub
@@ -419,14 +429,20 @@ Imports System.Collections.ObjectModel
     End Function
 
     Private Sub DrawComponent(ByVal _component As Component)
-        ' Skips the clone and repaint while the hover image is already shown, so repeated move
-        ' events do not redraw.
-        If Not Image Is _imgTemp Then
+        ' Skips the clone and repaint while this component's hover image is already shown, so
+        ' repeated move events do not redraw.
+        If Not Image Is _imgTemp OrElse Not _component Is _hoverComponent Then
+            Dim oldTemp As Image = _imgTemp
             _imgTemp = _imgSystem.Clone()
             Dim g As Graphics = Graphics.FromImage(_imgTemp)
-            g.DrawImage(_component.Image, _component.Location.X, _component.Location.Y, _component.Image.Width, _component.Image.Height)
+            Dim ci As Image = _component.Image
+            g.DrawImage(ci, _component.Location.X, _component.Location.Y, ci.Width, ci.Height)
+            ci.Dispose()
+            g.Dispose()
+            _hoverComponent = _component
             Image = _imgTemp
             Me.Refresh()
+            If oldTemp IsNot Nothing Then oldTemp.Dispose()
         End If
     End Sub
 
