@@ -154,7 +154,8 @@ Imports EDSL.Controls
 
         Catch ex As Exception
             ' The exception is swallowed, so the completed handler still runs with e.Cancelled
-            ' False.
+            ' False. isCancelled makes it stop instead of going on to the TSD import.
+            isCancelled = True
             MsgBox(RM.GetString("LBL_FailedCreatingTPDFile"))
 
         End Try
@@ -257,10 +258,11 @@ Imports EDSL.Controls
             Dim row_hgt As Integer = 270
 
             ReportProgress(MSG_DC, 0)
-            ' Each cancel check releases the document and reports MSG_COMPLETE with -1. A step
-            ' that has started runs to its end before the next check.
+            ' Each cancel check releases the document, or only detaches it in the Systems client,
+            ' and reports MSG_COMPLETE with -1. A step that has started runs to its end before
+            ' the next check.
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -283,7 +285,7 @@ Imports EDSL.Controls
 
             ReportProgress(MSG_FUEL, 0)
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -311,7 +313,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -331,7 +333,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -354,7 +356,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -368,7 +370,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -380,7 +382,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -393,7 +395,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -406,7 +408,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -453,7 +455,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -475,7 +477,7 @@ Imports EDSL.Controls
                 ' group created under a different UI language will not match, so a second one is
                 ' added.
                 For idx = 1 To pRoom.GetComponentCount
-                    If pRoom.GetComponent(idx).GetType Is GetType(TPD.ElectricalGroup) Then
+                    If TypeOf pRoom.GetComponent(idx) Is TPD.ElectricalGroup Then
                         Dim theEG As TPD.ElectricalGroup = pRoom.GetComponent(idx)
                         If theEG.Name = RM.GetString("LBL_ElectricalGroupLighting") Then
                             If lightingEg Is Nothing Then lightingEg = theEG
@@ -581,7 +583,7 @@ Imports EDSL.Controls
 
 
                 For Each hvacSys In modelfield.Systems
-                    If Not hvacSys.ExcludeFromExport Then
+                    If hvacSys IsNot Nothing AndAlso Not hvacSys.ExcludeFromExport Then
 
                         Select Case hvacSys.Type
                             Case SystemType.sysCAVRooftop, SystemType.sysChilledCeilingChilledBeam, SystemType.sysDisplacementVent, SystemType.sysFancoil, SystemType.sysMechVent, SystemType.sysMixedMode, SystemType.sysVRF, SystemType.sysVRFMechVent, SystemType.sysFancoilHeatingOnly
@@ -696,6 +698,7 @@ Imports EDSL.Controls
                 ' For other systems (e.g. DHP's) the schedule should still reference the parent, but the member can reference the zone. 
 
                 For Each hvacSys In modelfield.Systems
+                    If hvacSys Is Nothing Then Continue For
                     Select Case hvacSys.Type
                         Case SystemType.sysCAVRooftop, SystemType.sysChilledCeilingChilledBeam, SystemType.sysFancoil, SystemType.sysMechVent, SystemType.sysMixedMode, SystemType.sysVRF, SystemType.sysVRFMechVent, SystemType.sysFancoilHeatingOnly, SystemType.sysChilledBeamGrp, sysBaseline1, sysBaseline2, sysBaseline3, sysBaseline4, sysBaseline9, sysBaseline10, sysBaseline11, sysBaseline12, sysBaseline13
                             For Each member In hvacSys.Members
@@ -756,7 +759,7 @@ Imports EDSL.Controls
             Next
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -769,7 +772,7 @@ Imports EDSL.Controls
 
 
             If _genThread.CancellationPending OrElse isCancelled Then
-                FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Exit Sub
@@ -798,6 +801,8 @@ Imports EDSL.Controls
 
         Catch ex As Exception
             MsgBox(FmtStr("FMT_FailedAtStepMsgErrorMsg", currentTask, ex.Message))
+            If LaunchClient <> LaunchClientType.Systems AndAlso tpdDoc IsNot Nothing Then FileAccess.ClearCOMObject(tpdDoc)
+            tpdDoc = Nothing
 
         End Try
 
