@@ -284,8 +284,8 @@ Public Class XmlWrapperReader
             TasAssert(val Is Nothing)
         Else
             a = node.Attributes.GetNamedItem("__TYPE__")
-            TasAssert(val Is Nothing OrElse val.GetType.FullName & ", " & Assembly.GetAssembly(val.GetType).GetName.Name = a.Value)
             TasAssert(a IsNot Nothing)
+            TasAssert(val Is Nothing OrElse val.GetType.FullName & ", " & Assembly.GetAssembly(val.GetType).GetName.Name = a.Value)
             If val Is Nothing Then
                 Dim typ = System.Type.GetType(a.Value)
                 TasAssert(typ IsNot Nothing)
@@ -377,6 +377,7 @@ Public Class XmlWrapperReader
                     Try
                         Serialise(name & "__Back", val)
                     Catch
+                        val = Nothing
                     End Try
                 End If
             Else
