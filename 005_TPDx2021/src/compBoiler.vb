@@ -280,10 +280,16 @@ Public Class compBoiler
             newprofile.Parent = newitem
             newitem.BoilerProfiles.Add(newprofile)
         Next
+        For Each profile In CustomBoilerProfiles
+            Dim newprofile As compBoilerProfile = DirectCast(profile.CloneProfile(Me, srcs), compBoilerProfile)
+            newprofile.Parent = newitem
+            newitem.CustomBoilerProfiles.Add(newprofile)
+        Next
 
         ' The clone keeps the source's GUID.
         newitem.GUID = Me.GUID
 
+        newitem.MinTemp = Me.MinTemp
         newitem.Setpoint = Me.Setpoint
         newitem.SupplyTempReset = Me.SupplyTempReset
         ' dcs must contain the source's design condition, or the Dictionary lookup throws
