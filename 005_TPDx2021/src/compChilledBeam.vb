@@ -295,6 +295,7 @@ Public Class compChilledBeam
         comp.InductionRatio = InductionRatio
         comp.BypassFactor = BypassFactor
         comp.Duty = Duty
+        comp.SizeFraction = SizeFraction
         If (DesignCondition IsNot Nothing) AndAlso (Not dcs Is Nothing) Then
             comp.DesignCondition = dcs(DesignCondition)
         End If
@@ -362,6 +363,8 @@ Public Class compChilledBeam
                 CType(box.HeatingDuty, ISizedVariable).Type = tpdSizedVariable.tpdSizedVariable_valued
                 box.HeatingDuty.Value = HeatingDutyField
             End If
+        Else
+            box.Flags = 0
         End If
         'store the guid against the object
         GUID = CObj(box).GUID
