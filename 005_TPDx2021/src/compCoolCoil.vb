@@ -271,6 +271,7 @@ Public Class compCoolCoil
         d.DeltaT = Me.DeltaT
         d.HasDehumDewpoint = Me.HasDehumDewpoint
         d.DehumDewpoint = Me.DehumDewpoint
+        d.SizeFraction = Me.SizeFraction
         d.SpecialOptions = Me.SpecialOptions
         ' The linked design condition and cooling group are remapped to their copies through the
         ' dictionaries. A key missing from a dictionary throws KeyNotFoundException, and a Nothing
