@@ -259,7 +259,7 @@ Public Class compDryCooler
             End If
         Else
             comp.MaxFlowRate.Type = CType(1, TPD.tpdSizedVariable)
-            comp.MaxFlowRate.Method = MaxFlowRateField
+            comp.MaxFlowRate.Value = MaxFlowRateField
         End If
 
         'export fuel source
