@@ -158,7 +158,7 @@ Public Class compExchanger
 
     Public Overrides Function Clone(ByVal sys As HVACBase, ByVal dcs As Dictionary(Of DesignCondition, DesignCondition), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As compBase
         ' Copies the private fields directly, because IsSetpoint has no setter.
-        Return New compExchanger(sys) With {.GroupType = Me.GroupType, .GUID = Me.GUID, .LatentEfficiency = Me.LatentEfficiency, .SensibleEfficiency = Me.SensibleEfficiency, .Setpoint = Me.Setpoint, .isSetpointField = Me.isSetpointField, .HeatingOnlyField = Me.HeatingOnlyField}
+        Return New compExchanger(sys) With {.GroupType = Me.GroupType, .GUID = Me.GUID, .LatentEfficiency = Me.LatentEfficiency, .SensibleEfficiency = Me.SensibleEfficiency, .Setpoint = Me.Setpoint, .isSetpointField = Me.isSetpointField, .HeatingOnlyField = Me.HeatingOnlyField, .EnthLatentExchangeField = Me.EnthLatentExchangeField}
     End Function
 
     Public Overrides Function Export(ByVal obj As Object, ByVal bAdd As Boolean) As Object
