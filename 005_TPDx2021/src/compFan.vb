@@ -484,6 +484,9 @@ Public Class compFan
         ' matter.
         ret.SFP = SFP
         ret.FanType = FanType
+        ret.SizeFraction = SizeFraction
+        ret.SizingDeltaT = SizingDeltaT
+        ret.SizeMethodField = SizeMethodField
         ret.showFlowField = showFlowField
         ret.allowSizedField = allowSizedField
         ret.isFreshAirField = isFreshAirField
