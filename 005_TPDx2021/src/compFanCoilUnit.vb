@@ -80,16 +80,29 @@ Public Class compFanCoilUnit
                 ' the ASHRAE flag and then by fan type. The ASHRAE case sizes design flow at a
                 ' fraction of 0.5 and minimum flow at 0.3.
                 If Not tpdxMisc.LCUKBR() AndAlso ParentObject.IsAshrae Then
-                    fcu.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateTypeSized
-                    fcu.DesignFlowRate.Type = TPD.tpdSizedVariable.tpdSizedVariableSized
-                    fcu.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
-                    fcu.DesignFlowRate.SizeFraction = 0.5
-                    fcu.DesignFlowRate.AddDesignCondition(Nothing)
-                    fcu.MinimumFlowType = TPD.tpdFlowRateType.tpdFlowRateTypeSized
-                    fcu.MinimumFlowRate.Type = TPD.tpdSizedVariable.tpdSizedVariableSized
-                    fcu.MinimumFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
-                    fcu.MinimumFlowRate.SizeFraction = 0.3
-                    fcu.MinimumFlowRate.AddDesignCondition(Nothing)
+                    If (isDXField) Then
+                        dxcu.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateTypeSized
+                        dxcu.DesignFlowRate.Type = TPD.tpdSizedVariable.tpdSizedVariableSized
+                        dxcu.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                        dxcu.DesignFlowRate.SizeFraction = 0.5
+                        dxcu.DesignFlowRate.AddDesignCondition(Nothing)
+                        dxcu.MinimumFlowType = TPD.tpdFlowRateType.tpdFlowRateTypeSized
+                        dxcu.MinimumFlowRate.Type = TPD.tpdSizedVariable.tpdSizedVariableSized
+                        dxcu.MinimumFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                        dxcu.MinimumFlowRate.SizeFraction = 0.3
+                        dxcu.MinimumFlowRate.AddDesignCondition(Nothing)
+                    Else
+                        fcu.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateTypeSized
+                        fcu.DesignFlowRate.Type = TPD.tpdSizedVariable.tpdSizedVariableSized
+                        fcu.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                        fcu.DesignFlowRate.SizeFraction = 0.5
+                        fcu.DesignFlowRate.AddDesignCondition(Nothing)
+                        fcu.MinimumFlowType = TPD.tpdFlowRateType.tpdFlowRateTypeSized
+                        fcu.MinimumFlowRate.Type = TPD.tpdSizedVariable.tpdSizedVariableSized
+                        fcu.MinimumFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                        fcu.MinimumFlowRate.SizeFraction = 0.3
+                        fcu.MinimumFlowRate.AddDesignCondition(Nothing)
+                    End If
                 ElseIf Not tpdxMisc.LCUKBR() AndAlso fanField.FanType = tpdxEnums.FanType.Sized Then
                     If (isDXField) Then
                         dxcu.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateTypeSized
