@@ -246,14 +246,17 @@ Public Class compHeatCoil
                             ByVal circs As Dictionary(Of BaseGroup, BaseGroup)) As compBase
         Dim c As compHeatCoil = New compHeatCoil(sys)
         c.GroupType = GroupType
-        ' The duty is copied through its display text and the Duty setter, so the LaunchClient
-        ' rules apply to the copy. In UKBR Studio the clone is always sized.
+        ' The duty field is copied, then set again through its display text and the Duty setter,
+        ' so the LaunchClient rules apply to the copy. In UKBR Studio the clone is always sized.
+        c.DutyField = DutyField
         c.Duty = Duty
         c.GUID = GUID
         c.Name = Name
         c.HasSetpoint = HasSetpoint()
         c.HasTargetTemp = HasTargetTemp()
+        c.TargetTemp = TargetTemp
         c.DeltaT = DeltaT
+        c.SizeFraction = SizeFraction
         ' The dictionary indexer throws if the source design condition is not a key, so the map
         ' must cover every condition in use. The same applies to circs for the groups below.
         If DesignCondition IsNot Nothing AndAlso dcs IsNot Nothing Then
@@ -265,6 +268,9 @@ Public Class compHeatCoil
         End If
         If RefrigerantGroup IsNot Nothing AndAlso circs IsNot Nothing Then
             c.RefrigerantGroup = CType(circs(RefrigerantGroup), RefGroup)
+        End If
+        If ElecGroup IsNot Nothing AndAlso circs IsNot Nothing Then
+            c.ElecGroup = CType(circs(ElecGroup), ElecGroup)
         End If
         Return c
     End Function
