@@ -152,6 +152,17 @@ Public Class compOptimiser
         End Get
         Set(value As String)
             Dim val As Double = 0
+            ' Choosing the Sized label from any other unit switches FlowType to Sized and
+            ' refreshes the grid, so this row then shows the label.
+            If value = RM.GetString("LBL_Sized") Then
+                If FlowType <> tpdxEnums.FanType.Sized Then
+                    FlowType = tpdxEnums.FanType.Sized
+                    If ActiveGrid IsNot Nothing Then
+                        ActiveGrid.Refresh()
+                    End If
+                End If
+                Exit Property
+            End If
             Select Case FlowType
                 ' While the units are Sized, typing a number switches the units to LitrePerSec and
                 ' exits without storing it. The user has to enter the value again in the new
@@ -194,17 +205,6 @@ Public Class compOptimiser
                     ' Inverse of the getter: 3 × 600 × 1000 / 3600 = 500.
                     val = Converter.GetValueByString(value, 212, -1, 0) * totalVolume * 1000 / 3600
             End Select
-
-            ' Choosing the Sized label from any other unit switches FlowType to Sized and
-            ' refreshes the grid, so this row then shows the label.
-            If value = RM.GetString("LBL_Sized") Then
-                If FlowType <> tpdxEnums.FanType.Sized Then
-                    FlowType = tpdxEnums.FanType.Sized
-                    If ActiveGrid IsNot Nothing Then
-                        ActiveGrid.Refresh()
-                    End If
-                End If
-            End If
             MinFreshAirField = val
         End Set
     End Property
@@ -414,7 +414,7 @@ Public Class compOptimiser
 
 #Region "Methods"
     Public Overrides Function Clone(ByVal sys As HVACBase, ByVal dcs As Dictionary(Of DesignCondition, DesignCondition), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As compBase
-        Return New compOptimiser(sys) With {.GroupType = GroupType, .GUID = GUID, .MinFreshAir = MinFreshAir, .MaxFreshAir = MaxFreshAir, .Setpoint = Setpoint, .Behaviour = Behaviour, .HighLimitShutoff = HighLimitShutoff}
+        Return New compOptimiser(sys) With {.GroupType = GroupType, .GUID = GUID, .MinFreshAir = MinFreshAir, .MaxFreshAir = MaxFreshAir, .Setpoint = Setpoint, .Capacity = Capacity, .FlowType = FlowType, .Behaviour = Behaviour, .HighLimitShutoff = HighLimitShutoff}
     End Function
     Public Overrides Function Export(obj As Object, bAdd As Boolean) As Object
         Dim op As TPD.Optimiser
@@ -426,9 +426,9 @@ Public Class compOptimiser
         End If
         op.MinFreshAirRate.Value = MinFreshAir
         op.DesignFlowRate.Value = MaxFreshAir
-        op.Setpoint.Value = 150
+        op.Setpoint.Value = SetpointField
 
-        op.Capacity = 1000
+        op.Capacity = CapacityField
 
         ' After export, the GUID and TPDObject refer to the simulation object, and later result
         ' reads go through TPDObject.
