@@ -149,11 +149,11 @@ Public Class compPlantExchanger
 
         comp.Efficiency = Efficiency
 
-        ' Bypass must be set before SetpointPosition and Setpoint, because their getters read
-        ' Bypass.
+        ' The raw fields are copied, because the getters of SetpointPosition and Setpoint mask
+        ' the stored values while Bypass is None.
         comp.Bypass = Bypass
-        comp.SetpointPosition = SetpointPosition
-        comp.Setpoint = Setpoint
+        comp.SetpointPositionField = SetpointPositionField
+        comp.SetpointField = SetpointField
 
         ' The cloned ports still point at this exchanger until they are re-parented here.
         comp.LeftPort.Parent = comp
@@ -171,6 +171,7 @@ Public Class compPlantExchanger
         End If
 
         HeatExchanger.Name = Name
+        HeatExchanger.BypassPosition = Bypass
         Select Case Bypass
             Case tpdxEnums.HeatExchangerBypassType.None
                 HeatExchanger.BypassPosition = TPD.tpdExchangerPosition.tpdEXCHANGERAUTO
@@ -179,7 +180,6 @@ Public Class compPlantExchanger
             Case tpdxEnums.HeatExchangerBypassType.Right
                 HeatExchanger.BypassPosition = TPD.tpdExchangerPosition.tpdEXCHANGERRIGHT
         End Select
-        HeatExchanger.BypassPosition = Bypass
         HeatExchanger.DesignPressureDrop1 = LeftPort.PressureDrop
         HeatExchanger.DesignPressureDrop2 = RightPort.PressureDrop
         HeatExchanger.Efficiency.Value = Efficiency
