@@ -275,8 +275,8 @@ Public Class compTank
         CType(t, TPD.ITank).DesignPressureDrop1 = TopPort.PressureDrop
         CType(t, TPD.ITank).DesignPressureDrop2 = BottomPort.PressureDrop
         CType(t, TPD.ITank).DesignPressureDrop3 = DesignPressureDropTank
-        CType(t, TPD.ITank).HeatExEff1 = BottomPort.Efficiency
-        CType(t, TPD.ITank).HeatExEff2 = TopPort.Efficiency
+        CType(t, TPD.ITank).HeatExEff1 = TopPort.Efficiency
+        CType(t, TPD.ITank).HeatExEff2 = BottomPort.Efficiency
         CType(t, TPD.ITank).Setpoint.Value = tankSetpoint
 
         ' In Value mode neither Flags nor DefinedHeatLoss is written, so an existing engine tank
