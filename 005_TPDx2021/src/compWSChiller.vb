@@ -248,8 +248,9 @@ Public Class compWSChiller
         chiller.CapacityRight = CapacityRight
         chiller.DesignDeltaTLeft = DesignDeltaTLeft
         chiller.DesignDeltaTRight = DesignDeltaTRight
-        ' Duty is copied through its display text and the LaunchClient-dependent setter, so under
-        ' UKBRStudio the clone is always sized.
+        ' Duty is copied as the raw field, then through its display text and the
+        ' LaunchClient-dependent setter, so under UKBRStudio the clone is always sized.
+        chiller.DutyField = DutyField
         chiller.Duty = Duty
         chiller.DesignPressureDropLeft = DesignPressureDropLeft
         chiller.DesignPressureDropRight = DesignPressureDropRight
@@ -268,6 +269,8 @@ Public Class compWSChiller
 
         ' dcs must contain the source's design condition; the indexer throws for a missing key.
         If DesignCondition IsNot Nothing AndAlso dcs IsNot Nothing Then chiller.DesignCondition = dcs(DesignCondition)
+
+        If FuelSource IsNot Nothing AndAlso srcs IsNot Nothing Then chiller.FuelSource = srcs(FuelSource)
 
         Return chiller
     End Function
