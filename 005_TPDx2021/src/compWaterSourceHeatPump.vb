@@ -458,7 +458,7 @@ Public Class compWaterSourceHeatPump
 
             ' In this branch the ratios and size fractions are not sent.
             CType(hp, TPD.IHeatPump).CoolingCapacity.Type = TPD.tpdSizedVariable.tpdSizedUserValue
-            CType(hp, TPD.IHeatPump).CoolingCapacity.Method = Me.CoolDutyField
+            CType(hp, TPD.IHeatPump).CoolingCapacity.Value = Me.CoolDutyField
             CType(hp, TPD.IHeatPump).CoolingPower.Value = Me.CoolPowerField
             CType(hp, TPD.IHeatPump).HeatingCapacity.Value = Me.HeatDutyField
             CType(hp, TPD.IHeatPump).HeatingPower.Value = Me.HeatPowerField
