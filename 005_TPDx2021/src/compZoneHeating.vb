@@ -157,7 +157,7 @@ Public Class compZoneHeating
         End Set
     End Property
     ''' <summary>
-    ''' Radiator, electric resistance and furnace all become an engine Radiator and differ only in
+    ''' Radiator, electric resistance, beam heating and furnace all become an engine Radiator and differ only in
     ''' which group setter attaches Group. The local GUID is overwritten with the engine object's
     ''' GUID.
     ''' </summary>
@@ -190,7 +190,7 @@ Public Class compZoneHeating
                 TPDObject = rd
                 c = CType(rd, TPD.ZoneComponent)
 
-            Case 0
+            Case 0, 2
                 'Radiator
                 Dim rd As TPD.Radiator
                 If bAdd = True Then
