@@ -556,7 +556,7 @@ Public Class dcircBoiler2TankSHW
                 Boiler.SupplyTempReset = ptsp.BoilerSupplyTempReset
             End If
 
-            If ptsp.SHWSet Then
+            If ptsp.SHWSet AndAlso SHWCircuit IsNot Nothing AndAlso SHWCircuit.SHWPanel IsNot Nothing Then
                 SHWCircuit.SHWPanel.Capacity = ptsp.SHWCapacity
                 SHWCircuit.SHWPanel.DesignFlowRatePerM2 = ptsp.SHWDesignFlowRatePerM2
                 SHWCircuit.SHWPanel.DesignPressureDrop = ptsp.SHWDesignPressureDrop
