@@ -185,6 +185,18 @@ Public Class dcircTank
                 DHWGroup.DistributionHeatLoss = ptsp.DHWGroupDistributionLoss
                 DHWGroup.UseDistributionHeatLossProfile = ptsp.DHWGroupUseDistributionHeatLossProfile
             End If
+            If ptsp.TankSet Then
+                Tank.HeatLossForInsulationSizing = ptsp.TankDesignHeatLoss
+                Tank.InsulationSizeType = ptsp.TankHeatLossMethod
+                Tank.Height = ptsp.TankHeight
+                Tank.InsulationConductivity = ptsp.TankInsulationConductivity
+                Tank.InsulationThickness = ptsp.TankInsulationThickness
+                Tank.Volume = ptsp.TankVolume
+            End If
+            If ptsp.SecondarySet Then
+                BRUKLGroupPumpPeakPower = ptsp.SecondaryPumpPower
+                SecondaryCirculationTimerSwitch = ptsp.SecondaryTimerSwitch
+            End If
 
         Catch ex As Exception
             DBGMSG("Something went wrong")
