@@ -302,7 +302,7 @@ Public Class frmBoilerEditor
                     ' 100.
                     totalGas = 1 / totalGas * 100
                     If i = 1 Then ProfilePointCollection.Add(New ProfilePoint(0, totalGas), , , )
-                    If i = 1 Then ProfilePointCollection.Add(New ProfilePoint(0, 0), , , )
+                    If i = 1 Then ProfilePointCollectionPh.Add(New ProfilePoint(0, 0), , , )
                     ProfilePointCollection.Add(New ProfilePoint(i, totalGas), , , )
                     ProfilePointCollectionPh.Add(New ProfilePoint(i, i * totalCO2), , , )
                 Next
@@ -907,6 +907,8 @@ Public Class frmBoilerEditor
                             End If
                             Boiler.FuelSource = FSrc
                         End If
+                        frm.SelectBoiler(frm.SelectedBoiler)
+                        frm.InitCombination()
                     End If
                 End If
             End Set
