@@ -229,14 +229,14 @@ Public Class frmCHPEditor
             Next
 
 
-            ' Runs even after a check above cancels the close. For example, 20→30 and 80→40 become
+            ' Runs only when no check above cancels the close. For example, 20→30 and 80→40 become
             ' 0→30, 20→30, 80→40, 100→40.
-            If ParentField.First().X > 0 Then
+            If Not e.Cancel AndAlso ParentField.First().X > 0 Then
                 Dim myEff = ParentField.First().Y
                 ParentField.Insert(0, New EfficiencyPoint(0, myEff))
             End If
 
-            If ParentField.Last.X < 100.0 Then
+            If Not e.Cancel AndAlso ParentField.Last.X < 100.0 Then
                 Dim myEff = ParentField.Last.Y
                 ParentField.Add(New EfficiencyPoint(100.0, myEff))
             End If
