@@ -785,11 +785,12 @@ Public Class frmChillerProfileEditor
         If Me.tvwBoilers.SelectedNode IsNot Nothing Then
             Dim Chlr As ChillerNode = Me.tvwBoilers.SelectedNode.Tag
             SelectChiller(Chlr.Chiller)
+        Else
+            Me.SelectedChiller = Nothing
         End If
 
 
-        ' SelectedChiller is not cleared when the selection empties, so once any chiller has been
-        ' selected the group stays enabled.
+        ' SelectedChiller is cleared when the selection empties, so the group is then disabled.
         Me.grpSelected.Enabled = True
 
         If Me.SelectedChiller Is Nothing Then
@@ -969,6 +970,8 @@ Public Class frmChillerProfileEditor
 
                         Me.Chiller.FuelSource = FS
                     End If
+                    Me.frm.SelectChiller(Me.frm.SelectedChiller)
+                    Me.frm.InitCombination()
                 End If
             End Set
         End Property
