@@ -286,11 +286,11 @@ Public Class frmHost
             If TheProject Is Nothing Then
                 Dim ext As String = ""
                 Dim extInt As Integer = 0
-                Do While IO.File.Exists(selectedTSD.Replace(".tsd", ext + ".tpdx2021"))
+                Do While IO.File.Exists(Strings.Replace(selectedTSD, ".tsd", ext + ".tpdx2021", 1, -1, CompareMethod.Text))
                     extInt += 1
                     ext = "(" & extInt.ToString & ")"
                 Loop
-                Dim TPDPath As String = selectedTSD.Replace(".tsd", ext + ".tpdx2021")
+                Dim TPDPath As String = Strings.Replace(selectedTSD, ".tsd", ext + ".tpdx2021", 1, -1, CompareMethod.Text)
                 NewProject(TheProject, TPDPath)
             ElseIf TheProject.TSDs.Contains(selectedTSD) Then
                 MsgBox(RM.GetString("STR_ProjectAlreadyContainsThisFile"), , RM.GetString("LBL_Error"))
@@ -742,7 +742,7 @@ Public Class frmHost
 
     Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImport.Click
         If dlgTPDx.ShowDialog = DialogResult.OK Then
-            txtImport.Text = dlgTPDx.FileName
+            txtImport.Text = ""
 
             Try
                 ' Older tpdx formats are converted first. If conversion throws, a message is shown
@@ -756,7 +756,6 @@ Public Class frmHost
             End Try
 
             OpenProject(TheProject, dlgTPDx.FileName)
-            txtImport.Text = dlgTPDx.FileName
             Dim newDlgOpen As New OpenFileDialog
             newDlgOpen.InitialDirectory = IO.Path.GetDirectoryName(TheProject.Path)
             newDlgOpen.CheckFileExists = True
@@ -774,6 +773,7 @@ Public Class frmHost
                     ' Cancel leaves the import incomplete, and the success label stays hidden.
                     If MsgBox(FmtStr("FMT_TSDFilePathCannotBeAccessedLocateFile", vbNewLine, curPath), MsgBoxStyle.OkCancel) <> MsgBoxResult.Ok Then Exit Sub
                     TestChangeProjectTSDPath(i)
+                    If TheProject.TSDs(i) = curPath Then Exit Sub
                 End If
 
             Next
@@ -803,13 +803,15 @@ Public Class frmHost
                             End If
                             ClearCOMObject(TSDInt)
                         Next
-                        Dim tpdDoc2 As TPD.TPDDoc = New TPD.TPDDocClass
+                        Dim tpdDoc2 As TPD.TPDDoc = Nothing
                         ' When the project's TPD is the active document it is reused, not
                         ' reopened. It is also not saved or closed here, because the host owns it.
                         If activePath = TheProject.TPDFilePath Then
                             tpdDoc2 = activeDoc
                         Else
+                            tpdDoc2 = New TPD.TPDDocClass
                             If Not tpdDoc2.Open(TheProject.TPDFilePath) Then
+                                ClearCOMObject(tpdDoc2)
                                 MsgBox(RM.GetString("STR_TPDFileCouldNotBeOpenedTBD"), MsgBoxStyle.Critical)
                                 Exit Sub
                             End If
@@ -827,6 +829,7 @@ Public Class frmHost
                     End If
                 End If
             Next
+            txtImport.Text = dlgTPDx.FileName
             lblImportDone.Visible = True
         End If
     End Sub
@@ -846,11 +849,14 @@ Public Class frmHost
                     If MsgBox(RM.GetString("LBL_FileNameDoesNotMatchPreviousFile"), MsgBoxStyle.OkCancel) <> MsgBoxResult.Ok Then Exit Sub
                 End If
                 TheProject.TSDs(i) = newDlgOpen.FileName
-                Dim tpdDoc2 As TPD.TPDDoc = New TPD.TPDDocClass
+                Dim tpdDoc2 As TPD.TPDDoc = Nothing
                 If activePath = TheProject.TPDFilePath Then
                     tpdDoc2 = activeDoc
                 Else
+                    tpdDoc2 = New TPD.TPDDocClass
                     If Not tpdDoc2.Open(TheProject.TPDFilePath) Then
+                        ClearCOMObject(tpdDoc2)
+                        TheProject.TSDs(i) = curPath
                         MsgBox(RM.GetString("STR_TPDFileCouldNotBeOpenedTSD"), MsgBoxStyle.Critical)
                         Exit Sub
                     End If
@@ -893,20 +899,26 @@ Public Class frmHost
         ' If the TSD cannot be opened, e.Result stays Nothing, which reads as False in
         ' RunWorkerCompleted.
         If tsdDoc.openReadOnly(tsdPath) Then
-            Dim bldPath As String = tsdDoc.SimulationData.buildingPath
-            tsdImportThread.ReportProgress(2, RM.GetString("LBL_StartingImport"))
-            If ImportTSD(TheProject, tsdDoc, tsdImportThread) Then
-                Dim strColl As New ObjectModel.Collection(Of String)
-                strColl.Add(tsdPath)
-                strColl.Add(bldPath)
-                ' -1 carries the TSD and TBD paths back to the UI thread. The TSD is added to the
-                ' project there, not on the worker.
-                tsdImportThread.ReportProgress(-1, strColl)
-                e.Result = True
-            Else
-                e.Result = False
-            End If
+            Try
+                Dim bldPath As String = tsdDoc.SimulationData.buildingPath
+                tsdImportThread.ReportProgress(2, RM.GetString("LBL_StartingImport"))
+                If ImportTSD(TheProject, tsdDoc, tsdImportThread) Then
+                    Dim strColl As New ObjectModel.Collection(Of String)
+                    strColl.Add(tsdPath)
+                    strColl.Add(bldPath)
+                    ' -1 carries the TSD and TBD paths back to the UI thread. The TSD is added to the
+                    ' project there, not on the worker.
+                    tsdImportThread.ReportProgress(-1, strColl)
+                    e.Result = True
+                Else
+                    e.Result = False
+                End If
+            Finally
+                ' On success ImportTSD has already released the document.
+                If Not CBool(e.Result) Then tsdDoc.close()
+            End Try
         End If
+        If Not CBool(e.Result) Then ClearCOMObject(tsdDoc)
 
     End Sub
 
@@ -931,7 +943,7 @@ Public Class frmHost
     Private Sub tsdImportThread_RunWorkerCompleted(sender As System.Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles tsdImportThread.RunWorkerCompleted
         WizardForm1.UnlockControls()
         btnAddTSD.Enabled = True
-        If e.Result Then
+        If e.Error Is Nothing AndAlso e.Result Then
             progImport.Visible = False
             lblImport.Visible = False
         Else
