@@ -203,6 +203,8 @@ Public Class hcHeatPump
         Dim circ As New hcHeatPump(pl)
 
         circ.Name = Name
+        circ.Locked = Locked
+        circ.BaselineSystemNumber = BaselineSystemNumber
         ' grps must contain this circuit's group, or the Dictionary indexer throws. The group is
         ' set before CircuitLength because the length setter writes to it.
         circ.RefrigerantGroup = grps(RefrigerantGroup)
