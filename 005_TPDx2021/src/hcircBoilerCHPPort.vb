@@ -332,13 +332,13 @@ Public Class hcircBoilerCHPPort
         plnt.AddPipe(blr, 1, bp, 1)
         plnt.AddPipe(bp, 1, hg, 1)
 
-        ' Heating priority joins the port on connection 1 between the exchanger and the CHP. DHW
+        ' Heating priority joins the port on Port.PortNumber between the exchanger and the CHP. DHW
         ' priority places it on Port.PortNumber between the pump and the exchanger. Any other
         ' value adds no CHP loop pipes.
         Select Case Priority
             Case tpdxEnums.PriorityType.Heating
-                plnt.AddPipe(pe, 2, prt, 1)
-                plnt.AddPipe(prt, 1, tpdChp, 1)
+                plnt.AddPipe(pe, 2, prt, Port.PortNumber)
+                plnt.AddPipe(prt, Port.PortNumber, tpdChp, 1)
                 plnt.AddPipe(tpdChp, 1, cp, 1)
                 plnt.AddPipe(cp, 1, pe, 2)
 
@@ -395,8 +395,9 @@ Public Class hcircBoilerCHPPort
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Overrides Function RetrieveResults(ByVal doc As TPD.TPDDoc) As System.Collections.ObjectModel.Collection(Of ResultContainer)
-        ' Results always come from the parent, so this needs Parent to be set.
-        Return Parent.RetrieveResults(doc)
+        ' Results come from the parent when one is set.
+        If Not Parent Is Nothing Then Return Parent.RetrieveResults(doc)
+        Return MyBase.RetrieveResults(doc)
     End Function
 
     ''' <summary>
