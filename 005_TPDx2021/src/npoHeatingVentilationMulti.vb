@@ -437,20 +437,23 @@ Public Class npoHeatingVentilationMulti
     End Sub
 
     Public Overrides Function Clone(model As Model, zones As Dictionary(Of String, Zone), grps As Dictionary(Of BaseGroup, BaseGroup), dcs As Dictionary(Of DesignCondition, DesignCondition)) As HVACSystem
-        Dim hs As New npoHeatingVentilationMulti(model)
+        Dim hs As npoHeatingVentilationMulti = CType(System.Activator.CreateInstance(Me.GetType(), model), npoHeatingVentilationMulti)
 
         hs.Description = Me.Description
         hs.Multiplicity = Me.Multiplicity
         hs.Name = Me.Name
         hs.GUID = Me.GUID
         hs.ExcludeFromExport = Me.ExcludeFromExport
+        hs.SetHeatFuel(Me.heatFuelField)
+        hs.SetHeatElec(Me.heatElecField)
         ' Component properties are assigned through the public setters. The Optimiser setter does
         ' not check HighLimitShutoff, but the next read through the getter does.
-        hs.Exchanger = Me.Exchanger
-        hs.HeatingCoil = Me.HeatingCoil
-        hs.Optimiser = Me.Optimiser
-        hs.PreHeatCoil = Me.PreHeatCoil
-        hs.SupplyFan = Me.SupplyFan
+        hs.Exchanger = CType(Me.Exchanger.Clone(hs, Nothing, Nothing), compExchanger)
+        hs.HeatingCoil = CType(Me.HeatingCoil.Clone(hs, Nothing, Nothing), compHeatCoil)
+        hs.Optimiser = CType(Me.Optimiser.Clone(hs, Nothing, Nothing), compOptimiser)
+        hs.PreHeatCoil = CType(Me.PreHeatCoil.Clone(hs, Nothing, Nothing), compPreHeat)
+        hs.SupplyFan = CType(Me.SupplyFan.Clone(hs, Nothing, Nothing), compFan)
+        hs.InitComponents()
 
         Dim zcol As New System.Collections.ObjectModel.Collection(Of Zone)
         For Each z As Zone In Me.Zones
