@@ -396,6 +396,8 @@ Public Class npoOneZoneCAV
 			'Heat Exch
 			znC.Exchanger = fromObj.Exchanger.Clone(znC, dcs, grps)
 			znC.PreHeatCoil = fromObj.PreHeatCoil.Clone(znC, dcs, grps)
+			'Optimiser
+			znC.Optimiser = fromObj.Optimiser.Clone(znC, dcs, grps)
 
 			' The component list is rebuilt after the components are replaced, so it holds the
 			' cloned objects.
