@@ -147,7 +147,7 @@ Public Class npoPTHP
                 ' zone.
                 If Me.Members.Count > 0 Then
                     Dim tzm As npoOneZoneCAVMember = Me.Members.First
-                    tpsm.Description = tpsm.Description
+                    tpsm.Description = tzm.Description
                     tpsm.ExtractFan = tzm.ExtractFan.Clone(tpsm, Nothing, Nothing)
                     tpsm.FreshAirFan = tzm.FreshAirFan.Clone(tpsm, Nothing, Nothing)
                     tpsm.HeatingCoil = tzm.HeatingCoil.Clone(tpsm, Nothing, Nothing)
