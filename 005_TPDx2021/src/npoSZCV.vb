@@ -317,7 +317,7 @@ Public Class npoSZCV
                 If Members.Count > 0 Then
                     Dim first = CType(Members.First, npoOneZoneCAVMember)
 
-                    mem.Description = mem.Description
+                    mem.Description = first.Description
                     mem.ExtractFan = CType(first.ExtractFan.Clone(mem, Nothing, Nothing), compFan)
                     mem.FreshAirFan = CType(first.FreshAirFan.Clone(mem, Nothing, Nothing), compFan)
                     mem.HeatingCoil = CType(first.HeatingCoil.Clone(mem, Nothing, Nothing), compHeatCoil)
