@@ -421,7 +421,7 @@ Public Class npoSZVAV
     End Sub
 
     Public Overrides Function Clone(model As Model, zoneMap As Dictionary(Of String, Zone), grps As Dictionary(Of BaseGroup, BaseGroup), dcs As Dictionary(Of DesignCondition, DesignCondition)) As HVACSystem
-        Dim cln As New npoSZVAV(model) With {.Description = Description, .Multiplicity = Multiplicity, .Name = Name, .GUID = GUID, .ExcludeFromExport = ExcludeFromExport}
+        Dim cln As New npoSZVAV(model, True) With {.Description = Description, .Multiplicity = Multiplicity, .Name = Name, .GUID = GUID, .ExcludeFromExport = ExcludeFromExport}
         cln.InitComponents()
         Dim zs As New System.Collections.ObjectModel.Collection(Of Zone)
         For Each z As Zone In Zones
