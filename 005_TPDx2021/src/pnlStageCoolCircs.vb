@@ -527,7 +527,7 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
         Dim nds As Collection(Of Node) = GetNodesFromRight(comps)
 
         For Each n As CircuitNode In nds
-            Dim grp As CoolGroup = DirectCast(DirectCast(n.Parent, CircuitNode).Tag, CoolGroup)
+            Dim grp As BaseGroup = DirectCast(DirectCast(n.Parent, CircuitNode).Tag, BaseGroup)
             If grp.Circuit.Locked Then
                 MsgBox(tpdxGlobals.RM.GetString("LBL_CannotModifyContentsOfASHRAECircuits"))
                 Return
@@ -536,8 +536,12 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
 
         For Each n As CircuitNode In nds
             Try
-                Dim cc As compCoolCoil = DirectCast(n.Tag, compCoolCoil)
-                cc.CoolGroup = Nothing
+                Dim cc As compBase = DirectCast(n.Tag, compBase)
+                If cc.ComponentType = tpdxEnums.ComponentType.ChilledBeam Then
+                    DirectCast(cc, compChilledBeam).CoolGroup = Nothing
+                Else
+                    DirectCast(cc, compCoolCoil).CoolGroup = Nothing
+                End If
                 n.Parent.Nodes.Remove(n)
 
                 ' Now find which system it came from and add to the Components View
@@ -903,8 +907,12 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
                 Else
                     Dim cc As compBase = DirectCast(cnode.Tag, compBase)
                     Try
-                        Dim ccc As compCoolCoil = DirectCast(cc, compCoolCoil)
-                        ccc.CoolGroup = Nothing
+                        If cc.ComponentType = tpdxEnums.ComponentType.ChilledBeam Then
+                            DirectCast(cc, compChilledBeam).CoolGroup = Nothing
+                        Else
+                            Dim ccc As compCoolCoil = DirectCast(cc, compCoolCoil)
+                            ccc.CoolGroup = Nothing
+                        End If
                     Catch ex As Exception
                     End Try
                 End If
@@ -1185,10 +1193,12 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
                 Dim f As New frmChillerProfileEditor(pgCircuit.SelectedGridItem.Value.Project,
                                                      pgCircuit.SelectedGridItem.Value.profiles)
                 f.ShowDialog()
+                f.Dispose()
             End If
             If pgCircuit.SelectedGridItem.Value?.GetType() Is GetType(compAbsChiller.AbsChillerProfilesObject) Then
                 Dim fe As New frmChillerEditor(pgCircuit.SelectedGridItem.Value.profiles)
                 fe.ShowDialog()
+                fe.Dispose()
             End If
         End If
     End Sub
