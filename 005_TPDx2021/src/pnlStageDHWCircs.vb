@@ -1296,9 +1296,13 @@ Public Class pnlStageDHWCircs
     Private Function GetGroups() As ObjectModel.Collection(Of BaseGroup)
         Dim grps As New ObjectModel.Collection(Of BaseGroup)
         For Each nd As TreeNodeAdv In tvwCircuits.SelectedNodes
-            If DirectCast(DirectCast(nd.Tag, CircuitNode).Tag, DHWGroup).Circuit.Type = CircuitType.D_OneBoiler _
-                      OrElse DirectCast(DirectCast(nd.Tag, CircuitNode).Tag, DHWGroup).Circuit.Type = CircuitType.D_BoilerTank _
-                      OrElse DirectCast(DirectCast(nd.Tag, CircuitNode).Tag, DHWGroup).Circuit.Type = CircuitType.D_BoilerExch Then
+            Dim gN As CircuitNode = nd.Tag
+            Do Until gN.IsGroup
+                gN = gN.Parent
+            Loop
+            If DirectCast(gN.Tag, DHWGroup).Circuit.Type = CircuitType.D_OneBoiler _
+                      OrElse DirectCast(gN.Tag, DHWGroup).Circuit.Type = CircuitType.D_BoilerTank _
+                      OrElse DirectCast(gN.Tag, DHWGroup).Circuit.Type = CircuitType.D_BoilerExch Then
                 ' Cannot change assignment of immersion heaters here
                 Return Nothing
             End If
@@ -1376,10 +1380,12 @@ Public Class pnlStageDHWCircs
         If pgCircuit.SelectedGridItem.Value IsNot Nothing AndAlso pgCircuit.SelectedGridItem.Value.GetType Is GetType(compBoiler.BoilerProfilesObject) Then
             Dim boilerEdit As New frmBoilerEditor(pgCircuit.SelectedGridItem.Value.Project, pgCircuit.SelectedGridItem.Value.profiles)
             boilerEdit.ShowDialog()
+            boilerEdit.Dispose()
         End If
         If pgCircuit.SelectedGridItem.Value IsNot Nothing AndAlso pgCircuit.SelectedGridItem.Value.GetType Is GetType(compCHP.CHPProfileObject) Then
             Dim chpEdit As New frmCHPEditor(pgCircuit.SelectedGridItem.Value.profiles)
             chpEdit.ShowDialog()
+            chpEdit.Dispose()
         End If
     End Sub
 
