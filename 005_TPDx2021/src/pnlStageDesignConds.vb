@@ -164,7 +164,7 @@ Public Class pnlStageDesignConds
             dcs.Add(circ, ndc)
         Next
 
-        If nof = 0 OrElse nof = 3 Then
+        If nof = 0 OrElse nof = 1 OrElse nof = 3 Then
             For Each bg As ElecGroup In TheProject.Plantroom.ElectricGroups
                 Dim nsg = New DesNode(True, bg.Name, imgs.Images("grp"), bg)
                 subs.Add(bg, nsg)
@@ -370,7 +370,9 @@ Public Class pnlStageDesignConds
                                             dcs(htcls.DesignCondition).Nodes.Add(htc)
                                         Catch ex As Exception
                                             htcls.DesignCondition = Nothing
-                                            subs(htcls.Group).Nodes.Add(htc)
+                                            If htcls.Group IsNot Nothing Then
+                                                subs(htcls.Group).Nodes.Add(htc)
+                                            End If
                                         End Try
                                     Else
                                         If htcls.Group IsNot Nothing Then
@@ -431,7 +433,9 @@ Public Class pnlStageDesignConds
                                             dcs(cbcls.DesignCondition).Nodes.Add(cbc)
                                         Catch ex As Exception
                                             cbcls.DesignCondition = Nothing
-                                            subs(cbcls.CoolGroup).Nodes.Add(cbc)
+                                            If cbcls.CoolGroup IsNot Nothing Then
+                                                subs(cbcls.CoolGroup).Nodes.Add(cbc)
+                                            End If
                                         End Try
                                     Else
                                         If cbcls.CoolGroup IsNot Nothing Then
@@ -498,7 +502,9 @@ Public Class pnlStageDesignConds
                                                 dcs(htcls.DesignCondition).Nodes.Add(htc)
                                             Catch ex As Exception
                                                 htcls.DesignCondition = Nothing
-                                                subs(htcls.Group).Nodes.Add(htc)
+                                                If htcls.Group IsNot Nothing Then
+                                                    subs(htcls.Group).Nodes.Add(htc)
+                                                End If
                                             End Try
                                         Else
                                             If htcls.Group IsNot Nothing Then
@@ -568,7 +574,9 @@ Public Class pnlStageDesignConds
                                                 dcs(cbcls.DesignCondition).Nodes.Add(cbc)
                                             Catch ex As Exception
                                                 cbcls.DesignCondition = Nothing
-                                                subs(cbcls.CoolGroup).Nodes.Add(cbc)
+                                                If cbcls.CoolGroup IsNot Nothing Then
+                                                    subs(cbcls.CoolGroup).Nodes.Add(cbc)
+                                                End If
                                             End Try
                                         Else
                                             If cbcls.CoolGroup IsNot Nothing Then
