@@ -48,9 +48,9 @@ Public Class pnlStageExport
                 ProjectFileName = TheProject.Path
                 Dim ProjectFileExtension As String
                 ProjectFileExtension = Path.GetExtension(ProjectFileName)
-                ' Replace swaps every occurrence of the extension text in the path. For example,
+                ' ChangeExtension swaps only the file's own extension, or adds one if missing. For example,
                 ' "C:\jobs\site.xml" becomes "C:\jobs\site.tpd".
-                tpdFilePath = ProjectFileName.Replace(ProjectFileExtension, ".tpd")
+                tpdFilePath = Path.ChangeExtension(ProjectFileName, ".tpd")
                 TheProject.TPDFilePath = tpdFilePath
             End If
 
