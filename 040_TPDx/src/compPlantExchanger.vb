@@ -133,8 +133,8 @@ Public Class compPlantExchanger
         End Get
     End Property
     ''' <summary>
-    ''' Unlike the CHP copy, this keeps the GUID and name. Setpoint is copied as its display string,
-    ''' so while Bypass is None the copy gets 0 instead of the stored setpoint.
+    ''' Unlike the CHP copy, this keeps the GUID and name. The stored setpoint and its position are
+    ''' copied as they are, also while Bypass is None.
     ''' </summary>
     Public Overrides Function Clone(sys As HVACBase, srcs As Dictionary(Of FuelSource, FuelSource), dcs As Dictionary(Of DesignCondition, DesignCondition), grps As Dictionary(Of BaseGroup, BaseGroup)) As compBase
 
@@ -147,8 +147,8 @@ Public Class compPlantExchanger
         cloned.RightPort = Me.RightPort.Clone
         cloned.Efficiency = Me.Efficiency
         cloned.Bypass = Me.Bypass
-        cloned.SetpointPosition = Me.SetpointPosition
-        cloned.Setpoint = Me.Setpoint
+        cloned.SetpointPositionField = Me.SetpointPositionField
+        cloned.SetpointField = Me.SetpointField
 
 
         ' Each port is set to belong to the copy, whatever its Clone left in Parent.
@@ -174,12 +174,12 @@ Public Class compPlantExchanger
         OUT_EXCH.Name = Name
 
 
+        OUT_EXCH.BypassPosition = Bypass
         Select Case Bypass
             Case tpdxEnums.HeatExchangerBypassType.None : OUT_EXCH.BypassPosition = TPD.tpdExchangerPosition.tpdEXCHANGER_POSITION_NONE
             Case tpdxEnums.HeatExchangerBypassType.Left : OUT_EXCH.BypassPosition = TPD.tpdExchangerPosition.tpdEXCHANGER_POSITION_LEFT
             Case tpdxEnums.HeatExchangerBypassType.Right : OUT_EXCH.BypassPosition = TPD.tpdExchangerPosition.tpdEXCHANGER_POSITION_RIGHT
         End Select
-        OUT_EXCH.BypassPosition = Bypass
         OUT_EXCH.DesignPressureDrop1 = LeftPort.PressureDrop
         OUT_EXCH.DesignPressureDrop2 = RightPort.PressureDrop
         OUT_EXCH.Efficiency.Value = Efficiency
