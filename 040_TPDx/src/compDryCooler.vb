@@ -234,7 +234,7 @@ Public Class compDryCooler
             End If
         Else
             dc.MaxFlowRate.Type = TPD.tpdSizedVariable.stFixed
-            dc.MaxFlowRate.Method = MaxFlowRateField
+            dc.MaxFlowRate.Value = MaxFlowRateField
         End If
 
         ' Same ordering rule: the fuel source must have been exported so its TPDObject is set.
