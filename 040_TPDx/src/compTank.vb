@@ -226,8 +226,8 @@ Public Class compTank
         ptank.DesignPressureDrop1 = TopPort.PressureDrop
         ptank.DesignPressureDrop2 = BottomPort.PressureDrop
         ptank.DesignPressureDrop3 = DesignPressureDropTank
-        ptank.HeatExEff1 = BottomPort.Efficiency
-        ptank.HeatExEff2 = TopPort.Efficiency
+        ptank.HeatExEff1 = TopPort.Efficiency
+        ptank.HeatExEff2 = BottomPort.Efficiency
         ' The setpoint is always exported as 60; no property of this component sets it.
         ptank.Setpoint.Value = 60
 
