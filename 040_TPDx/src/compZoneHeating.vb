@@ -172,7 +172,7 @@ Public Class compZoneHeating
 
     ''' <summary>
     ''' Every exported kind becomes an engine Radiator. The kinds differ only in which group is
-    ''' linked: electrical for index 1, heating for index 0, fuel for index 3. When bAdd is true,
+    ''' linked: electrical for index 1, heating for index 0 and 2, fuel for index 3. When bAdd is true,
     ''' obj must be an ISystemZone to add to; otherwise obj is the existing radiator to update.
     ''' </summary>
     Public Overrides Function Export(obj As Object, bAdd As Boolean) As Object
@@ -215,7 +215,7 @@ Public Class compZoneHeating
                 GUID = radiator.GUID
                 TPDObject = radiator
                 zc = radiator
-            Case 0
+            Case 0, 2
                 Dim radiator As TPD.Radiator
                 If bAdd Then
                     radiator = CType(obj, TPD.ISystemZone).AddRadiator()
