@@ -467,6 +467,9 @@ Public Class compFan
         ' fan's GUID.
         myComp.SFP = SFP
         myComp.FanType = FanType
+        myComp.SizeFraction = SizeFraction
+        myComp.SizingDeltaT = SizingDeltaT
+        myComp.TerminalFanSizeType = TerminalFanSizeType
         myComp.showFlowField = showFlowField
         myComp.allowSizedField = allowSizedField
         myComp.isFreshAirField = isFreshAirField
