@@ -272,6 +272,7 @@ Public Class compChilledBeam
         c.BypassFactor = Me.BypassFactor
         ' Copied as display text, so under UKBRStudio the clone always gets a sized duty.
         c.Duty = Me.Duty
+        c.SizeFraction = Me.SizeFraction
         ' The reference stays unset when no map is given. When a map is given, the current
         ' object must be a key or the lookup throws.
         If Not Me.DesignCondition Is Nothing And Not dcs Is Nothing Then
@@ -348,6 +349,8 @@ Public Class compChilledBeam
                 cb.HeatingDuty.Value = Me.HeatingDutyField
             End If
 
+        Else
+            cb.Flags = 0
         End If
 
         ' After each export this component carries the engine object's GUID.
