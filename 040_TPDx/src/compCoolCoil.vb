@@ -248,6 +248,7 @@ Public Class compCoolCoil : Inherits compBase
 
         newcomp.HasDehumDewpoint = HasDehumDewpoint
         newcomp.DehumDewpoint = DehumDewpoint
+        newcomp.SizeFraction = SizeFraction
 
         ' When a map is given, it must contain this object's condition or group, because the
         ' dictionary indexer throws on a missing key.
