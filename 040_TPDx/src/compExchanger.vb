@@ -150,6 +150,7 @@ Public Class compExchanger : Inherits compBase
         newcomp.Setpoint = Setpoint
         ' The private field is written directly because IsSetpoint has no setter.
         newcomp.isSetpointField = isSetpointField
+        newcomp.EnthLatentExchangeField = EnthLatentExchangeField
         Return newcomp
     End Function
 
