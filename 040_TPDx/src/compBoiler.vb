@@ -225,7 +225,13 @@ Public Class compBoiler
             bp.Parent = bnew
             bnew.BoilerProfiles.Add(bp)
         Next
+        For Each profile In CustomBoilerProfiles
+            Dim bp As compBoilerProfile = profile.Clone(sys, srcs, dcs, grps)
+            bp.Parent = bnew
+            bnew.CustomBoilerProfiles.Add(bp)
+        Next
         bnew.GUID = GUID
+        bnew.MinTemp = MinTemp
         bnew.Setpoint = Setpoint
         bnew.SupplyTempReset = SupplyTempReset
         ' Both operands are always evaluated. dcs must contain the design condition as a key, or
