@@ -261,14 +261,17 @@ Public Class compHeatCoil
                                    ByVal circs As Dictionary(Of BaseGroup, BaseGroup)) As compBase
         Dim btmp As New compHeatCoil
         btmp.GroupType = Me.GroupType
-        ' Duty is copied through its display string, so the copy is re-parsed and passes the
-        ' same launch-client rules as user input. Under UKBRStudio the clone is always sized.
+        ' The duty field is copied, then set again through its display string, so the copy passes
+        ' the same launch-client rules as user input. Under UKBRStudio the clone is always sized.
+        btmp.DutyField = DutyField
         btmp.Duty = Duty
         btmp.GUID = Me.GUID
         btmp.Name = Me.Name
         btmp.HasSetpoint = Me.HasSetpoint
         btmp.HasTargetTemp = Me.HasTargetTemp
+        btmp.TargetTemp = Me.TargetTemp
         btmp.DeltaT = Me.DeltaT
+        btmp.SizeFraction = Me.SizeFraction
         btmp.ParentObject = sys
         ' The lookup throws KeyNotFoundException if the map lacks the original item. Every
         ' referenced design condition and group must be keyed in dcs and circs.
@@ -280,6 +283,9 @@ Public Class compHeatCoil
         End If
         If (Me.RefrigerantGroup IsNot Nothing) And (circs IsNot Nothing) Then
             btmp.RefrigerantGroup = DirectCast(circs(RefrigerantGroup), RefGroup)
+        End If
+        If (Me.ElecGroup IsNot Nothing) And (circs IsNot Nothing) Then
+            btmp.ElecGroup = DirectCast(circs(ElecGroup), ElecGroup)
         End If
 
         Return btmp
@@ -565,6 +571,15 @@ Public Class compOptimiser
         End Get
         Set
             Dim d As Double = 0
+            ' Choosing the Sized label from any other mode switches the flow type to Sized and
+            ' leaves the stored flow unchanged.
+            If Value = rm.GetString("LBL_Sized") Then
+                If FlowType <> tpdxEnums.FanType.Sized Then
+                    FlowType = tpdxEnums.FanType.Sized
+                    If ActiveGrid IsNot Nothing Then ActiveGrid.Refresh()
+                End If
+                Exit Property
+            End If
             Select Case FlowType
                 Case tpdxEnums.FanType.Sized
                     ' In Sized mode a typed value only switches the units to l/s and leaves
@@ -607,12 +622,6 @@ Public Class compOptimiser
                     'convert to litre per sec, 1m3/s=1000l/s
                     d = Converter.GetValueByString(value, 212) * vol * 1000 / 3600
             End Select
-            ' Choosing the Sized label from any other mode switches the flow type to Sized
-            ' before the converted value is stored.
-            If Value = rm.GetString("LBL_Sized") AndAlso FlowType <> tpdxEnums.FanType.Sized Then
-                FlowType = tpdxEnums.FanType.Sized
-                If ActiveGrid IsNot Nothing Then ActiveGrid.Refresh()
-            End If
             MinFreshAirField = d
         End Set
     End Property
@@ -732,6 +741,8 @@ Public Class compOptimiser
         btmp.MinFreshAir = Me.MinFreshAir
         btmp.MaxFreshAir = Me.MaxFreshAir
         btmp.Setpoint = Me.Setpoint
+        btmp.Capacity = Me.Capacity
+        btmp.FlowType = Me.FlowType
         btmp.Behaviour = Me.Behaviour
         btmp.HighLimitShutoff = Me.HighLimitShutoff
         Return btmp
@@ -747,8 +758,8 @@ Public Class compOptimiser
         End If
         sys.MinFreshAirRate.Value = Me.MinFreshAir
         sys.DesignFlowRate.Value = Me.MaxFreshAir
-        sys.Setpoint.Value = 150
-        sys.Capacity = 1000
+        sys.Setpoint.Value = SetpointField
+        sys.Capacity = CapacityField
         Me.GUID = sys.guid
         TPDObject = sys
         Return sys
