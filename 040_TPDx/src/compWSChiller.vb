@@ -250,8 +250,9 @@ Public Class compWSChiller
         C.CapacityRight = CapacityRight
         C.DesignDeltaTLeft = DesignDeltaTLeft
         C.DesignDeltaTRight = DesignDeltaTRight
-        ' The duty is copied as display text through the setter. Under UKBRStudio the copy becomes
-        ' sized, and under clients outside the setter's list it keeps the default -1.
+        ' The duty field is copied, then set again as display text through the setter. Under
+        ' UKBRStudio the copy becomes sized.
+        C.DutyField = DutyField
         C.Duty = Duty
         C.DesignPressureDropLeft = DesignPressureDropLeft
         C.DesignPressureDropRight = DesignPressureDropRight
@@ -266,6 +267,7 @@ Public Class compWSChiller
         If Me.DesignCondition IsNot Nothing And dcs IsNot Nothing Then
             C.DesignCondition = dcs.Item(Me.DesignCondition)
         End If
+        If Not Me.FuelSource Is Nothing And Not srcs Is Nothing Then C.FuelSource = srcs(Me.FuelSource)
         Return C
     End Function
 #End Region
