@@ -394,7 +394,7 @@ Public Class compAirSourceHeatPump
             If Not DesignCondition Is Nothing Then x.CoolingCapacity.AddDesignCondition(DesignCondition.TPDObject)
         Else
             x.CoolingCapacity.Type = TPD.tpdSizedVariable.kValue
-            x.CoolingCapacity.Method = CoolDutyField
+            x.CoolingCapacity.Value = CoolDutyField
             x.CoolingPower.Value = CoolPowerField
 
 
