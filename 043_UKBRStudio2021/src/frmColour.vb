@@ -76,7 +76,7 @@ Public Class frmColour
             If radCopy.Checked Then
                 ' For example, "office.t3d" becomes "office[recoloured].t3d", and any earlier copy
                 ' is overwritten.
-                fpout = fp.Replace(".t3d", "[recoloured].t3d")
+                fpout = IO.Path.ChangeExtension(fp, Nothing) & "[recoloured]" & IO.Path.GetExtension(fp)
                 IO.File.Copy(fp, fpout, True)
             End If
             ' Return ends the whole loop, so later source sets are left unchanged.
@@ -119,6 +119,7 @@ Public Class frmColour
             EDSL.Controls.Retry.RetryAction(Sub()
                                                 t3dDoc = New T3DDocument
                                             End Sub, 5, 100)
+            Try
             t3dDoc.Open(fpout)
 
 
@@ -143,8 +144,10 @@ Public Class frmColour
             t3dDoc.Save(fpout)
             ' The COM object is released before the optional Process.Start, so the saved file is
             ' no longer held open.
+            Finally
             EDSL.Controls.FileAccess.ClearCOMObject(t3dDoc)
             t3dDoc = Nothing
+            End Try
 
             ' Open document
             If chkOpen.Checked Then
@@ -291,10 +294,12 @@ Public Class frmColour
         Public ReadOnly Property Col As System.Drawing.Image
             Get
                 Dim thisImage As New Bitmap(16, 16, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-                Graphics.FromImage(thisImage).FillRectangle(New SolidBrush(Color.Black), New Rectangle(1, 1, 14, 14))
-                Graphics.FromImage(thisImage).FillRectangle(New SolidBrush(colField), New Rectangle(2, 2, 12, 12))
-                Graphics.FromImage(thisImage).FillRectangle(New SolidBrush(Color.White), New Rectangle(4, 4, 3, 3))
-                Graphics.FromImage(thisImage).FillRectangle(New SolidBrush(colField), New Rectangle(5, 5, 2, 2))
+                Using g As Graphics = Graphics.FromImage(thisImage), bBlack As New SolidBrush(Color.Black), bCol As New SolidBrush(colField), bWhite As New SolidBrush(Color.White)
+                    g.FillRectangle(bBlack, New Rectangle(1, 1, 14, 14))
+                    g.FillRectangle(bCol, New Rectangle(2, 2, 12, 12))
+                    g.FillRectangle(bWhite, New Rectangle(4, 4, 3, 3))
+                    g.FillRectangle(bCol, New Rectangle(5, 5, 2, 2))
+                End Using
                 Return thisImage
             End Get
         End Property
