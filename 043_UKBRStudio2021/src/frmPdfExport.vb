@@ -121,6 +121,7 @@ Public Class frmPdfExport
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Try
+            thread.CancelAsync()
             thread.Dispose()
             thread = Nothing
         Catch ex As Exception
