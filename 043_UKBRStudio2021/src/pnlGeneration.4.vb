@@ -44,7 +44,15 @@ Partial Public Class pnlGeneration
             cancel = frm.ShowDialog = DialogResult.Cancel
         End If
         If cancel Then
-            'Do nothing else
+            'Restore the controls so generation can be started again
+            isRunning = False
+            grpGen.Enabled = True
+            grpRun.Enabled = True
+            cmbCores.Enabled = True
+            btnGenerate.Enabled = True
+            btnAbort.Enabled = False
+            frmMain.UnlockControls()
+            frmMain.UKBRWizard.UnlockControls()
         Else
             prepThread.WorkerReportsProgress = True
 
@@ -449,7 +457,9 @@ Partial Public Class pnlGeneration
         Else
             ' With an existing run chosen it becomes the project's current run before the stages
             ' and tree are rebuilt.
-            frmMain.myProject.CurrentRun = cmbExistingRun.SelectedItem.Tag
+            If cmbExistingRun.SelectedItem IsNot Nothing Then
+                frmMain.myProject.CurrentRun = cmbExistingRun.SelectedItem.Tag
+            End If
             txtNewRun.Enabled = False
             cmbExistingRun.Enabled = True
         End If
