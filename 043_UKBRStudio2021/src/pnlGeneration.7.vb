@@ -651,6 +651,9 @@ Partial Public Class pnlGeneration
                             If gd.Tag.state = CheckBoxState.Done Then gd.Tag.SetState(CheckBoxState.Invalid)
                         Case 3
                             tr.Tag.SetState(CheckBoxState.Perform)
+                            If gs.Tag.state = CheckBoxState.Done Then gs.Tag.SetState(CheckBoxState.Invalid)
+                            If ss.Tag.state = CheckBoxState.Done Then ss.Tag.SetState(CheckBoxState.Invalid)
+                            If gd.Tag.state = CheckBoxState.Done Then gd.Tag.SetState(CheckBoxState.Invalid)
                         Case 4
                             tr.Tag.SetState(CheckBoxState.Perform)
                             gs.Tag.SetState(CheckBoxState.Perform)
