@@ -420,6 +420,7 @@ Partial Public Class pnlGeneration
 
         Catch ex As Exception
             MsgBox("Unexpected error starting tasks: " & vbCrLf & vbCrLf & ex.TargetSite.Name & vbCrLf & vbCrLf & ex.StackTrace & vbCrLf & vbCrLf & ex.Message)
+            e.Cancel = True
         End Try
 
     End Sub
