@@ -105,9 +105,9 @@ Class ImportTBDThread
                     Dim tbdGroup As TBD.ZoneGroup = Nothing
                     Dim tbdZone As TBD.zone = Nothing, tbdSpec As TBD.SurfaceOutputSpec = Nothing, tbdSurface As TBD.zoneSurface = Nothing
                     Dim strTBDFile As String = ss.SourceTBD.FilePath
-                    ' Exit Sub leaves DoWork without reaching the Catch, so ThreadResult stays OK
-                    ' and no error is reported.
-                    If Not EDSL.Controls.FileAccess.TryOpenFileReadOnly(strTBDFile, frmMain.AutomatedTest) Then Exit Sub
+                    ' If the file cannot be opened, this throws so that the common failure path
+                    ' marks the import as failed.
+                    If Not EDSL.Controls.FileAccess.TryOpenFileReadOnly(strTBDFile, frmMain.AutomatedTest) Then Throw New Exception("Cannot open source tbd: " & strTBDFile)
                     srcTBD = Nothing
                     EDSL.Controls.Retry.RetryAction(Sub() srcTBD = New TBD.TBDDocumentClass, 5, 100)
                     srcTBD.openReadOnly(strTBDFile)
@@ -335,6 +335,8 @@ Class ImportTBDThread
                         End If
                     Next
                     If Not bServicableZoneExists Then
+                        EDSL.Controls.FileAccess.ClearCOMObject(srcTBD)
+                        srcTBD = Nothing
                         Dim msg2 = "No servicable zones in model." & vbNewLine & "Ensure that your zones have the latest version of the NCM internal conditions applied."
                         TheThread.ReportProgress(ThreadProgress.ImportTBDProgress.LoadSourceFileError, msg2)
                         Throw New Exception(msg2)
