@@ -128,9 +128,8 @@ Public Class frmEditRecommendation
                 Exit For
             End If
         Next
-        ' The text list is rebuilt and re-selected here anyway. Unlike the category handler, this
-        ' loop has no fallback, so a code missing from the list leaves cmbText without a
-        ' selection.
+        ' The text list is rebuilt and re-selected here anyway. As in the category handler, a
+        ' code missing from the list falls back to the user-defined entry.
         PopulateTextCombo()
         Dim _code As UKBRData2021.epcRecommendationCode = 0
         If (Not IsNothing(RecommendationToEdit)) Then _code = RecommendationToEdit.CODE
@@ -140,6 +139,7 @@ Public Class frmEditRecommendation
                 Exit For
             End If
         Next
+        If (cmbText.SelectedIndex = -1) Then cmbText.SelectedIndex = cmbText.Items.Count - 1
 
         ' Set directly from the record's code, so the box is filled even when no text item
         ' matched.
