@@ -455,6 +455,7 @@ Partial Public Class frmTBDWizard
       RegKey.SetValue("AssessorNumber", UCase(txtAssesorNumber.Text))
       RegKey.SetValue("Email", txtCertEmail.Text)
       RegKey.SetValue("ProtocolOrgWeb", txtAccreditationSchemeWeb.Text)
+      RegKey.Close()
     End If
   End Sub
 
@@ -493,12 +494,14 @@ Partial Public Class frmTBDWizard
 
     txtAccreditationSchemeWeb.Text = CStr(RegKey.GetValue("ProtocolOrgWeb", ""))
     frmMain.myProject.EPCData.GENERAL.C_PROTOCOL_ORG_WEB = txtAccreditationSchemeWeb.Text
+    RegKey.Close()
 
   End Sub
 
   Private Sub btnLoadEmployerDetails_Click(sender As Object, e As EventArgs) Handles btnLoadEmployerDetails.Click
     ' Load from registry
     Dim RegKey As Microsoft.Win32.RegistryKey = System.Windows.Forms.Application.UserAppDataRegistry.CreateSubKey("EmployerDetails")
+    Try
     txtEmployerName.Text = CStr(RegKey.GetValue("EmployerName", ""))
     frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_NAME = txtEmployerName.Text
     txtEmployerAddress.Text = CStr(RegKey.GetValue("EmployerAddress", ""))
@@ -522,6 +525,9 @@ Partial Public Class frmTBDWizard
     TempDateString = CStr(RegKey.GetValue("InsuranceExpiryDate", "01/01/2000 00:00:00"))
     dtpInsuranceExpiryDate.Value = Date.Parse(TempDateString)
     frmMain.myProject.EPCData.GENERAL.C_INS_EXP_DATE = dtpInsuranceExpiryDate.Value
+    Finally
+      RegKey.Close()
+    End Try
   End Sub
 
   Private Sub btnSaveEmployerDetails_Click(sender As Object, e As EventArgs) Handles btnSaveEmployerDetails.Click
@@ -533,6 +539,7 @@ Partial Public Class frmTBDWizard
     RegKey.SetValue("InsurancePILimit", txtInsurancePILimit.Text)
     RegKey.SetValue("InsuranceStartDate", dtpInsuranceStartDate.Value.ToString)
     RegKey.SetValue("InsuranceExpiryDate", dtpInsuranceExpiryDate.Value.ToString)
+    RegKey.Close()
   End Sub
 
   ''' <summary>
