@@ -423,16 +423,19 @@ Partial Public Class frmTBDWizard
                         mySource = .FileName
                         myProj.Building.SourceSets(SubsetIndex).SourceTBD.FilePath = mySource
                     Else
+                        EndStoppedImportChain()
                         Exit Sub
                     End If
                 End With
             Else
+                EndStoppedImportChain()
                 Exit Sub
             End If
         End If
 
         If Not CheckSourceT3DPathOK(mySource, checkedT3Dpath) Then
             MsgBox("T3D file invalid. Please re-export source T3D into source TBD.")
+            EndStoppedImportChain()
             Exit Sub
         End If
 
@@ -476,6 +479,23 @@ Partial Public Class frmTBDWizard
         System.Console.WriteLine("Finished updating source TBD")
     End Sub
 
+    ' Ends an update chain that stops before a later set is imported, releasing the controls
+    ' locked by the first set.
+    Private Sub EndStoppedImportChain()
+        If SubsetIndex = 0 Then Return
+        tmpProj = Nothing
+        SubsetIndex = 0
+        ProgressBar1.Value = 0
+        lblProg.Text = ""
+        InitSourceTBDTree()
+        btnSourceTBD.Enabled = True
+        btnUpdateTBD.Enabled = True
+        TheWizard.UnlockControls()
+        frmMain.UnlockControls()
+        frmMain.PopulateFileList()
+        frmMain.CheckUpdated()
+    End Sub
+
     Public Sub UpdateSourceTBDs(ByVal myProj As Project)
         tvwRpt.Nodes.Clear()
         tmpProj = myProj
@@ -508,8 +528,8 @@ Partial Public Class frmTBDWizard
     End Sub
 
     Public Function CheckSourceT3DPathOK(ByVal strPath As String, ByVal checkedT3Dpath As Boolean) As Boolean
+        Dim obj_tbd As TBD.TBDDocument = Nothing
         Try
-            Dim obj_tbd As TBD.TBDDocument
 
             ' Preset to False so that an exception (only its message is shown) or a cancelled
             ' choice returns False.
@@ -601,6 +621,10 @@ Partial Public Class frmTBDWizard
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            If obj_tbd IsNot Nothing Then
+                FileAccess.ClearCOMObject(obj_tbd)
+                obj_tbd = Nothing
+            End If
         End Try
     End Function
 
