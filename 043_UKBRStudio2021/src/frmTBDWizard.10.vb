@@ -365,7 +365,11 @@ Partial Public Class frmTBDWizard
                         Try
                             ' Exit Sub leaves the loop, so the remaining selected sets and the
                             ' tree refresh are skipped.
-                            If Not TryOpenFileReadOnly(strPCMSourceTBD, frmMain.AutomatedTest) Then Exit Sub
+                            If Not TryOpenFileReadOnly(strPCMSourceTBD, frmMain.AutomatedTest) Then
+                                ClearCOMObject(objTBD)
+                                objTBD = Nothing
+                                Exit Sub
+                            End If
                             objTBD.openReadOnly(strPCMSourceTBD)
                             ' The chosen file is accepted only when its building GUID matches the
                             ' set's GUID. Otherwise the notional settings are left unchanged.
