@@ -73,9 +73,9 @@ Partial Public Class pnlGeneration
         For i As Integer = 1 To maxCores
             cmbCores.Items.Add(i.ToString)
         Next
-        ' Preselects the highest core count; this needs at least one item, which here means at
+        ' Preselects the highest core count when there is at least one item, which here means at
         ' least one source set.
-        cmbCores.SelectedItem = cmbCores.Items.Item(cmbCores.Items.Count - 1)
+        If cmbCores.Items.Count > 0 Then cmbCores.SelectedItem = cmbCores.Items.Item(cmbCores.Items.Count - 1)
         radNew.Checked = True
         radOverwrite.Checked = False
         cmbExistingRun.Enabled = False
@@ -142,7 +142,7 @@ Partial Public Class pnlGeneration
             cmbExistingRun.Enabled = False
             radOverwrite.Enabled = False
         Else
-            cmbExistingRun.Enabled = True
+            cmbExistingRun.Enabled = radOverwrite.Checked
             radOverwrite.Enabled = True
         End If
         For Each r As UKBRData2021.Run In frmMain.myProject.Runs
