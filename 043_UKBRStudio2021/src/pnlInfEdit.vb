@@ -271,6 +271,7 @@ Public Class pnlInfEdit
     ''' </summary>
     Private Sub btnRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
         SetSelection(selSourceSet, selZoneCol)
+        If selSourceSet Is Nothing Then Return
 
         For Each z As UKBRData2021.Zone In selZoneCol
             txtAirPerm.Text = z.AirPermeability
@@ -281,7 +282,11 @@ Public Class pnlInfEdit
     End Sub
 
     Private Sub btnChanges_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChanges.Click
-        ApplyChanges()
+        Try
+            ApplyChanges()
+        Catch ex As InvalidCastException
+            MessageBox.Show("Air permeability must be a number.")
+        End Try
     End Sub
 
     ''' <summary>
