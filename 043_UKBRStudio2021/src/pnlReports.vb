@@ -19,8 +19,7 @@ Public Class pnlReports
     ''' until an earlier one finishes and releases the slot.
     ''' </summary>
     Public Sub IncrementSem()
-        rptThreads += 1
-        If rptThreads > 1 Then
+        If Interlocked.Increment(rptThreads) > 1 Then
             rptAccess.WaitOne()
         End If
     End Sub
@@ -30,8 +29,7 @@ Public Class pnlReports
     ''' semaphore stays at zero, so the next first caller again passes without waiting.
     ''' </summary>
     Public Sub DecrementSem()
-        rptThreads -= 1
-        If rptThreads > 0 Then
+        If Interlocked.Decrement(rptThreads) > 0 Then
             rptAccess.Release(1)
         End If
     End Sub
@@ -82,6 +80,7 @@ Public Class pnlReports
         End If
 
         IncrementSem()
+        Try
 
         ' Cleared only after the slot is taken, so exports queued behind this one do not clear its
         ' data mid-export.
@@ -105,7 +104,9 @@ Public Class pnlReports
 
         End Select
 
-        DecrementSem()
+        Finally
+            DecrementSem()
+        End Try
 
     End Sub
 
