@@ -38,6 +38,7 @@ Public Class generationObject
     Private sourceSetColField As Collection(Of UKBRData2021.SourceSet)
 
     Private tpdxGenerationObject As TPDCreationObject
+    Private tpdSimFailed As Boolean
 
 #End Region
 
@@ -442,6 +443,7 @@ Public Class generationObject
             Case GenerationTask.TPDSimulate
 
                 PerformSystemsSimulation()
+                If tpdSimFailed Then success = False
 
             Case GenerationTask.GenDoc
                 Dim strLastTask As String = ""
@@ -522,7 +524,8 @@ Public Class generationObject
     Private Sub ThreadField_RunWorkerCompleted(sender As Object,
                                                e As System.ComponentModel.RunWorkerCompletedEventArgs) _
         Handles ThreadField.RunWorkerCompleted
-        If e.Result = "failed" Then
+        If e.Error IsNot Nothing OrElse e.Cancelled OrElse e.Result = "failed" Then
+            OnError()
             NodeField.ParentForm.Errored()
             Exit Sub
         End If
@@ -624,6 +627,7 @@ Public Class generationObject
             End Select
         Catch ex As Exception
             SendOutputMessage("Failed at step: " & strLastTask & ", Error: " & ex.Message, OutputInfoType.Err, ResultThreadField)
+            e.Cancel = True
         End Try
     End Sub
 
@@ -821,6 +825,7 @@ Public Class generationObject
 
         Catch ex As Exception
             SendOutputMessage("Failed on step:" & strLastTask & ", Error: " & ex.Message, OutputInfoType.Err, ResultThreadField)
+            Throw
         End Try
 
     End Sub
@@ -1229,6 +1234,7 @@ Public Class generationObject
             End If
 
         Else
+            Terminate()
             Return False
         End If
 
@@ -1237,12 +1243,14 @@ Public Class generationObject
     End Function
     Private Sub PerformSystemsSimulation()
         Dim tpdPath As String = fileSetField.TPDFile.FilePath
+        tpdSimFailed = False
 
         ' Open the TPD Document
         If Not FileAccess.TryOpenFile(tpdPath) Then
             Terminate()
 
             SetState(GenerationState.Errored)
+            tpdSimFailed = True
 
             Exit Sub
         End If
@@ -1258,13 +1266,14 @@ Public Class generationObject
         If TheThread.CancellationPending = True Then
             Terminate()
             SetState(GenerationState.Cancelled)
+            tpdSimFailed = True
 
             Exit Sub
         End If
 
         ' Hours 1 to 8760 cover a full year (365 × 24). Progress and completion arrive in
-        ' WindowProc as message 1125; this method returns nothing, so DoWork still reports success
-        ' for TPDSimulate.
+        ' WindowProc as message 1125; a failed open or a cancel sets tpdSimFailed, so DoWork reports
+        ' the failure for TPDSimulate.
         tpddoc.EnergyCentre.GetPlantRoom(1).SimulateEx(1, 8760, 744, tpddoc.EnergyCentre.ExternalPollutant.Value, 10.0, 9, 0, gHW)
     End Sub
 
