@@ -41,7 +41,7 @@ namespace TasGenOpt.Tests
             var monitor = new GenOptOutputMonitor(dir);
             monitor.NewResult += rows.Enqueue;
             monitor.StartMonitoring();
-            var finished = new CountdownEvent(2); // the ends of standard output and of standard error
+            var finished = new CountdownEvent(1); // once both standard output and standard error have ended
             using (var runner = new GenOptRunner())
             {
                 runner.SimulationFinished += () => finished.Signal();
