@@ -72,7 +72,7 @@ namespace TM59Wizard.Panels
         private void tbdSetup_DoWork(object sender, DoWorkEventArgs e)
         {
             //Creates base file to work from.
-            string fn = Path.Combine(this.newFolderPath, Path.GetFileName(MainTBD.MainTBDFilePath).Replace(".tbd", "_base.tbd"));
+            string fn = Path.Combine(this.newFolderPath, Path.GetFileNameWithoutExtension(MainTBD.MainTBDFilePath) + "_base.tbd");
             MainTBD.copyMainTBD(fn);
 
             //Opens Base file.
