@@ -41,10 +41,11 @@ namespace TasGenOpt.Tests
             var monitor = new GenOptOutputMonitor(dir);
             monitor.NewResult += rows.Enqueue;
             monitor.StartMonitoring();
-            var finished = new CountdownEvent(1); // once both standard output and standard error have ended
+            var finished = new ManualResetEventSlim();
+            int finishes = 0; // raised once, when both standard output and standard error have ended
             using (var runner = new GenOptRunner())
             {
-                runner.SimulationFinished += () => finished.Signal();
+                runner.SimulationFinished += () => { Interlocked.Increment(ref finishes); finished.Set(); };
                 runner.RunGenOpt(Path.Combine(dir, settings.IniFileName), dir);
                 Assert.True(finished.Wait(TimeSpan.FromMinutes(5)));
             }
@@ -54,6 +55,7 @@ namespace TasGenOpt.Tests
                 Thread.Sleep(1000);
             }
             monitor.StopMonitoring();
+            Assert.Equal(1, finishes);
 
             Assert.True(rows.Count >= 3);
             Assert.Equal(rows.Count, rows.Select(r => r.SimulationNumber).Distinct().Count()); // each row once
