@@ -404,6 +404,8 @@ Public Class RefGroup
     Public Overrides Function Clone() As BaseGroup
         Dim grp As New RefGroup
         BaseClone(grp)
+        grp.PipeLength = PipeLength
+        grp.CoolingOnly = CoolingOnly
         Return grp
     End Function
 
