@@ -409,12 +409,11 @@ Public Class RefGroup
 		TypeField = 32
 	End Sub
 
-	''' <summary>
-	''' Only base fields are copied: PipeLength and CoolingOnly keep their defaults in the clone.
-	''' </summary>
 	Public Overrides Function Clone(ByVal pl As Plantroom) As BaseGroup
 		Dim gen As New RefGroup(pl)
 		BaseClone(gen)
+		gen.PipeLength = PipeLength
+		gen.CoolingOnly = CoolingOnly
 		Return gen
 	End Function
 
