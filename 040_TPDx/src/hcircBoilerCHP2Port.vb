@@ -58,13 +58,13 @@ Public Class hcircBoilerCHP2Port
 
             Port.PressureDrop = 25
 
-            ' The CHP pump sums the CHP, exchanger right port and Port drops. At the fixed values
-            ' this is 75 / 0.712, about 105.3.
-            CHPPump.PeakPressure = (CHP.DesignPressureDrop + HeatExchanger.RightPort.PressureDrop + Port.PressureDrop) / 0.712
-
             ' Port2 starts as Nothing, so this setter throws if CircuitLength is assigned before
             ' Port2.
             Port2.PressureDrop = 25
+
+            ' The CHP pump sums the CHP, exchanger right port, Port and Port2 drops. At the fixed
+            ' values this is 100 / 0.712, about 140.4.
+            CHPPump.PeakPressure = (CHP.DesignPressureDrop + HeatExchanger.RightPort.PressureDrop + Port.PressureDrop + Port2.PressureDrop) / 0.712
         End Set
     End Property
 
