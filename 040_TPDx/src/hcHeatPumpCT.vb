@@ -178,7 +178,8 @@ Public Class hcHeatPumpCT
             .Name = Name,
             .RefrigerantGroup = grps(RefrigerantGroup),
             .PumpField = Pump.Clone(Nothing, srcs, Nothing, Nothing),
-            .HeatPump = HeatPump.Clone(Nothing, srcs, Nothing, Nothing)}
+            .HeatPump = HeatPump.Clone(Nothing, srcs, Nothing, Nothing),
+            .CoolingTower = CoolingTower.Clone(Nothing, srcs, Nothing, Nothing)}
         ' The constructor filled Components with the parts it created. This rebuild makes the list
         ' hold the swapped-in ones.
         ct.InitComponents()
