@@ -366,7 +366,7 @@ Public Class CustomFuelSource
     Public Overrides Sub Export(ec As TPD.EnergyCentre)
 
         If AlreadyExported = False Then
-            Dim cfs As TPD.FuelSource = ec.AddFuelSourceFromLib(TPDObject)
+            Dim cfs As TPD.FuelSource = ec.AddFuelSourceFromLib(COMObject)
             EDSL.Controls.FileAccess.ClearCOMObject(TPDObject)
             ExportGUID = cfs.GUID
             TPDObject = cfs
