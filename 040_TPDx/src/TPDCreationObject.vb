@@ -137,8 +137,9 @@ Public Class TPDCreationObject
             If _createThread.CancellationPending Or isCancelled Then Return
 
         Catch ex As Exception
-            ' The failure is shown and swallowed. The completed handler then sees no error and
-            ' goes on to import, unless an abort was requested.
+            ' The failure is shown and swallowed. isCancelled makes the completed handler stop
+            ' instead of going on to import.
+            isCancelled = True
             MsgBox(rm.GetString("LBL_FailedCreatingTPDFile"))
         End Try
     End Sub
@@ -235,10 +236,10 @@ Public Class TPDCreationObject
             ReportProgress(MSG_DC, 0)
             'Design conditions
             If _genThread.CancellationPending Or isCancelled Then
-                ' Cancel pattern used between stages: release the document, drop the
-                ' reference, and post MSG_COMPLETE with -1 so the window can tell an abort
-                ' from success (0).
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                ' Cancel pattern used between stages: release the document (in the Systems client
+                ' only detach the host's one), drop the reference, and post MSG_COMPLETE with -1
+                ' so the window can tell an abort from success (0).
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -258,7 +259,7 @@ Public Class TPDCreationObject
 
             ReportProgress(MSG_FUEL, 0)
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -290,7 +291,7 @@ Public Class TPDCreationObject
 
 
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -313,7 +314,7 @@ Public Class TPDCreationObject
 
             'Renewables
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -338,7 +339,7 @@ Public Class TPDCreationObject
 
             'Heating Circuits
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -350,7 +351,7 @@ Public Class TPDCreationObject
             Next
 
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -363,7 +364,7 @@ Public Class TPDCreationObject
 
             'DHW Circuits
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -376,7 +377,7 @@ Public Class TPDCreationObject
 
             'Cooling Circuits
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -389,7 +390,7 @@ Public Class TPDCreationObject
 
             'Systems
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -434,7 +435,7 @@ Public Class TPDCreationObject
                 End If
             Next
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -550,7 +551,7 @@ Public Class TPDCreationObject
                 plantRoom.GenerateSystemSchedules()
 
                 For Each s As HVACSystem In modelfield.Systems
-                    If Not s.ExcludeFromExport Then
+                    If s IsNot Nothing AndAlso Not s.ExcludeFromExport Then
                         Select Case s.Type
                         'Systems that share Occupancy Schedule are:
                         '   sysCAVRooftop,  sysChilledBeamGrp,    sysChilledCeilingChilledBeam,    sysFancoil, sysMechVent, sysMixedMode
@@ -632,6 +633,7 @@ Public Class TPDCreationObject
                 Next
 
                 For Each s As HVACSystem In modelfield.Systems
+                    If s Is Nothing Then Continue For
                     Select Case s.Type
                     'CAV Roof Top
                     Case SystemType.sysCAVRooftop
@@ -780,7 +782,7 @@ Public Class TPDCreationObject
 
             'Surfaces
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -791,7 +793,7 @@ Public Class TPDCreationObject
             Next
 
             If _genThread.CancellationPending Or isCancelled Then
-                EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                If LaunchClient <> LaunchClientType.Systems Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
                 tpdDoc = Nothing
                 ReportProgress(MSG_COMPLETE, -1)
                 Return
@@ -821,6 +823,8 @@ Public Class TPDCreationObject
             ' stepID names the stage that was running, so the message tells the user where
             ' generation stopped.
             MsgBox(String.Format(rm.GetString("FMT_FailedAtStepMsgErrorMsg"), stepID, ex.Message))
+            If LaunchClient <> LaunchClientType.Systems AndAlso tpdDoc IsNot Nothing Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+            tpdDoc = Nothing
 
         End Try
         ' After a caught error, MSG_COMPLETE is posted here only when an abort was requested.
