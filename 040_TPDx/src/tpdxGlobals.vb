@@ -144,16 +144,22 @@ Module tpdxGlobals
         ' Zones must be imported before surfaces, because new surfaces look up their project zone
         ' with ZoneByGUID and need it to exist already.
         If Not ImportZones(tsdDoc, tbdDoc) Then
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
             Return False
         End If
 
         _thread.ReportProgress(4, rm.GetString("LBL_ImportingSurfaces"))
         If Not ImportSurfaces(tsdDoc, tbdDoc) Then
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
             Return False
         End If
 
         _thread.ReportProgress(5, rm.GetString("LBL_ImportingDesignDays"))
         If Not ImportDesignDays(tbdDoc) Then
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
             Return False
         End If
 
@@ -488,6 +494,7 @@ Module tpdxGlobals
             Dim regkey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Language")
             If regkey IsNot Nothing Then
                 langValue = CType(regkey.GetValue("Language", 0), Integer)
+                regkey.Close()
             End If
 
             ' Only the low byte of the stored language id is compared, so &H809 and &H409 both
