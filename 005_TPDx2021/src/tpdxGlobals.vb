@@ -118,16 +118,22 @@ Friend Module tpdxGlobals
 
         _thread.ReportProgress(3, RM.GetString("LBL_ImportingZones"))
         If ImportZones(Project, tsdDoc, tbdDoc) = False Then
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
             Return False
         End If
 
         _thread.ReportProgress(4, RM.GetString("LBL_ImportingSurfaces"))
         If ImportSurfaces(Project, tsdDoc, tbdDoc) = False Then
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
             Return False
         End If
 
         _thread.ReportProgress(5, RM.GetString("LBL_ImportingDesignDays"))
         If ImportDesignDays(Project, tbdDoc) = False Then
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
             Return False
         End If
 
@@ -481,6 +487,7 @@ Friend Module tpdxGlobals
             Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Language")
             If Not key Is Nothing Then
                 i = CInt(key.GetValue("Language", 0))
+                key.Close()
             End If
 
             ' Only the low byte is compared, so for example 0x0409 and 0x0809 fall into the same
