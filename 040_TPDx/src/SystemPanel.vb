@@ -269,6 +269,7 @@ Partial Public Class SystemPanel
     Private _imgTemp As Image
     Private _components As Collection(Of Component)
     Private _selectedComponent As Component
+    Private _hoverComponent As Component
 
     ''' <summary>
     ''' Centering offsets used to turn mouse coordinates into image coordinates. Example: a panel
@@ -326,6 +327,7 @@ Partial Public Class SystemPanel
                 Exit Sub
             End If
             ' Works on a clone so the overlays never build up on the background.
+            Dim oldSystem As Image = _imgSystem
             _imgSystem = DirectCast(_imgBase.Clone(), System.Drawing.Image)
 
             Dim g As Graphics
@@ -339,20 +341,24 @@ Partial Public Class SystemPanel
                 For Each _component As Component In _components
 
                     Dim _loc As Point = _component.Location
+                    Dim ci As Image = _component.Image
 
                     If CBool(_component.Redraw) Then
-                        g.DrawImage(_component.BaseImage, _loc.X, _loc.Y, _component.BaseImage.Width, _component.BaseImage.Height)
+                        Dim bi As Image = _component.BaseImage
+                        g.DrawImage(bi, _loc.X, _loc.Y, bi.Width, bi.Height)
+                        bi.Dispose()
                     End If
 
                     If _component Is _selectedComponent Then
-                        g.DrawImage(_component.Image, _loc.X, _loc.Y, _component.Image.Width, _component.Image.Height)
+                        g.DrawImage(ci, _loc.X, _loc.Y, ci.Width, ci.Height)
                     End If
 
                     ' The badge starts at the image's bottom-right corner and is then pulled back
                     ' by a per-type amount. Example: a Damper at (100,50) with a 40x30 image gets
                     ' its badge at (140,65).
-                    _loc.X = _loc.X + _component.Image.Width
-                    _loc.Y = _loc.Y + _component.Image.Height
+                    _loc.X = _loc.X + ci.Width
+                    _loc.Y = _loc.Y + ci.Height
+                    ci.Dispose()
 
                     Select Case _component.Type
                         Case ComponentType.FanCoil
@@ -378,13 +384,17 @@ Partial Public Class SystemPanel
                             _loc.Y = _loc.Y - 15
                     End Select
 
-                    g.DrawImage(_component.SizeImage, _loc.X, _loc.Y, _component.SizeImage.Width, _component.SizeImage.Height)
+                    Dim si As Image = _component.SizeImage
+                    g.DrawImage(si, _loc.X, _loc.Y, si.Width, si.Height)
+                    si.Dispose()
 
                 Next
             End If
 
+            g.Dispose()
             MyBase.Image = _imgSystem
             MyBase.Refresh()
+            If oldSystem IsNot Nothing Then oldSystem.Dispose()
 
         Catch _ex As Exception
             'Do Nothing
@@ -453,14 +463,20 @@ Partial Public Class SystemPanel
     End Function
 
     Private Sub DrawComponent(_component As Component)
-        ' The hover copy is built only when it isn't already displayed.
-        If Not Image Is _imgTemp Then
+        ' The hover copy is built only when this component's one isn't already displayed.
+        If Not Image Is _imgTemp OrElse Not _component Is _hoverComponent Then
+            Dim oldTemp As Image = _imgTemp
             _imgTemp = DirectCast(_imgSystem.Clone(), System.Drawing.Image)
             Dim g As Graphics
             g = Graphics.FromImage(_imgTemp)
-            g.DrawImage(_component.Image, _component.Location.X, _component.Location.Y, _component.Image.Width, _component.Image.Height)
+            Dim ci As Image = _component.Image
+            g.DrawImage(ci, _component.Location.X, _component.Location.Y, ci.Width, ci.Height)
+            ci.Dispose()
+            g.Dispose()
+            _hoverComponent = _component
             MyBase.Image = _imgTemp
             MyBase.Refresh()
+            If oldTemp IsNot Nothing Then oldTemp.Dispose()
         End If
     End Sub
 
