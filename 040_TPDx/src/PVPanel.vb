@@ -490,7 +490,9 @@ Public Class PVEditor
         If editorService IsNot Nothing Then
             ' value.profiles is resolved late-bound. The dialog edits that list directly, which is
             ' why the unchanged value is returned.
-            editorService.ShowDialog(New frmPVEditor(value.profiles))
+            Using frm As New frmPVEditor(value.profiles)
+                editorService.ShowDialog(frm)
+            End Using
         End If
         Return value
     End Function
