@@ -975,8 +975,9 @@ Public Class pnlStageRenewables
         ' The ?. lets rows with no value skip both checks.
         If pgCircuit.SelectedGridItem.Value?.GetType() Is GetType(PVPanel.PVProfileObject) Then
 
-            Dim frm = New frmPVEditor(pgCircuit.SelectedGridItem.Value.profiles)
-            frm.ShowDialog()
+            Using frm = New frmPVEditor(pgCircuit.SelectedGridItem.Value.profiles)
+                frm.ShowDialog()
+            End Using
 
         End If
 
