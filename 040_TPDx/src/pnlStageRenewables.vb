@@ -901,8 +901,9 @@ Partial Public Class pnlStageRenewables
         ' An exact type match, so a subclass of the profile type does not open the editor.
         ' .profiles is resolved late-bound on Object.
         If Me.pgCircuit.SelectedGridItem.Value.GetType Is GetType(PVPanel.PVProfileObject) Then
-            Dim frm As New frmPVEditor(Me.pgCircuit.SelectedGridItem.Value.profiles)
-            frm.ShowDialog()
+            Using frm As New frmPVEditor(Me.pgCircuit.SelectedGridItem.Value.profiles)
+                frm.ShowDialog()
+            End Using
         End If
 
         If Me.pgCircuit.SelectedGridItem.Value.GetType Is GetType(Turbine.TurbineProfileObject) Then
