@@ -746,13 +746,14 @@ Public Class frmHost
 
             Try
                 ' Older tpdx formats are converted first. If conversion throws, a message is shown
-                ' and the original file is opened.
+                ' and the project is not opened.
                 If Evolution.NeedsEvolving(dlgTPDx.FileName) Then
                     Dim newFile As String = Evolution.EvolveFile(dlgTPDx.FileName)
                     dlgTPDx.FileName = newFile
                 End If
             Catch ex As Exception
                 MsgBox($"Error Evolving TPDx2021 file: {ex.Message}")
+                Exit Sub
             End Try
 
             OpenProject(TheProject, dlgTPDx.FileName)
