@@ -310,11 +310,11 @@ Public Class frmHost
                 Dim suffix As String = ""
                 Dim instances As Integer = 0
                 'we need to increment the filename if it already exists
-                While System.IO.File.Exists(tsdPath.Replace(".tsd", suffix & ".tpdx"))
+                While System.IO.File.Exists(Strings.Replace(tsdPath, ".tsd", suffix & ".tpdx", 1, -1, CompareMethod.Text))
                     instances += 1
                     suffix = "(" & instances.ToString & ")"
                 End While
-                NewProject(tsdPath.Replace(".tsd", suffix & ".tpdx"))
+                NewProject(Strings.Replace(tsdPath, ".tsd", suffix & ".tpdx", 1, -1, CompareMethod.Text))
             Else
                 ' The duplicate check only applies once a project exists. The first file always
                 ' creates it.
@@ -1073,6 +1073,9 @@ CheckTSDVersions:
             e.Result = True
         Else
             e.Result = False
+            ' On success ImportTSD has released the document; here it is still open.
+            NewtsdDocument.close()
+            ClearCOMObject(NewtsdDocument)
         End If
     End Sub
 
@@ -1106,9 +1109,9 @@ CheckTSDVersions:
         WizardForm1.UnlockControls()
         btnAddTSD.Enabled = True
 
-        ' If DoWork threw, reading e.Result raises that error here. The controls are already
+        ' If DoWork threw, the failure message is shown. The controls are already
         ' unlocked above.
-        If e.Result Then
+        If e.Error Is Nothing AndAlso e.Result Then
             progImport.Visible = False
             lblImport.Visible = False
         Else
