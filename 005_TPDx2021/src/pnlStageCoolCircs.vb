@@ -891,8 +891,12 @@ OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tp
                     If circ.Parent Is Nothing Then
                         For Each n As Node In cnode.Nodes
                             Try
-                                Dim cc As compCoolCoil = DirectCast(n.Tag, compCoolCoil)
-                                cc.CoolGroup = Nothing
+                                If DirectCast(n.Tag, compBase).ComponentType = tpdxEnums.ComponentType.ChilledBeam Then
+                                    DirectCast(n.Tag, compChilledBeam).CoolGroup = Nothing
+                                Else
+                                    Dim cc As compCoolCoil = DirectCast(n.Tag, compCoolCoil)
+                                    cc.CoolGroup = Nothing
+                                End If
                             Catch ex As Exception
                             End Try
                         Next
