@@ -548,7 +548,7 @@ Public Class pnlStageCoolCircs
 
             ' Every dragged item must be inside a CoolGroup circuit. The first locked one cancels
             ' the whole drop, before anything has moved.
-            If DirectCast(DirectCast(nd.Parent, CircuitNode).Tag, CoolGroup).Circuit.Locked Then
+            If DirectCast(DirectCast(nd.Parent, CircuitNode).Tag, BaseGroup).Circuit.Locked Then
                 MsgBox(rm.GetString("LBL_CannotModifyContentsOfASHRAECircuits"))
                 Exit Sub
             End If
@@ -558,10 +558,14 @@ Public Class pnlStageCoolCircs
         For Each nd As CircuitNode In items
 
             Try
-                Dim ccoil As compCoolCoil = DirectCast(nd.Tag, compCoolCoil)
+                Dim ccoil As compBase = DirectCast(nd.Tag, compBase)
                 ' The coil's group is cleared before the node moves, so the project data matches
                 ' the tree even if a later step throws.
-                ccoil.CoolGroup = Nothing
+                If ccoil.ComponentType = tpdxEnums.ComponentType.ChilledBeam Then
+                    DirectCast(ccoil, compChilledBeam).CoolGroup = Nothing
+                Else
+                    DirectCast(ccoil, compCoolCoil).CoolGroup = Nothing
+                End If
 
                 nd.Parent.Nodes.Remove(nd)
 
@@ -864,7 +868,11 @@ Public Class pnlStageCoolCircs
                     If ccirc.Parent Is Nothing Then
                         For Each item As Node In n.Nodes
                             Try
-                                DirectCast(item.Tag, compCoolCoil).CoolGroup = Nothing
+                                If DirectCast(item.Tag, compBase).ComponentType = tpdxEnums.ComponentType.ChilledBeam Then
+                                    DirectCast(item.Tag, compChilledBeam).CoolGroup = Nothing
+                                Else
+                                    DirectCast(item.Tag, compCoolCoil).CoolGroup = Nothing
+                                End If
 
                             Catch ex As Exception
 
@@ -884,7 +892,11 @@ Public Class pnlStageCoolCircs
 
                     Dim ccoil As compBase = DirectCast(n.Tag, compBase)
                     Try
-                        DirectCast(ccoil, compCoolCoil).CoolGroup = Nothing
+                        If ccoil.ComponentType = tpdxEnums.ComponentType.ChilledBeam Then
+                            DirectCast(ccoil, compChilledBeam).CoolGroup = Nothing
+                        Else
+                            DirectCast(ccoil, compCoolCoil).CoolGroup = Nothing
+                        End If
                     Catch ex As Exception
                     End Try
 
@@ -1017,10 +1029,12 @@ Public Class pnlStageCoolCircs
         If pgCircuit.SelectedGridItem.Value?.GetType Is GetType(compChiller.ChillerProfilesObject) Then
             Dim pfdlg As New frmChillerProfileEditor(pgCircuit.SelectedGridItem.Value.profiles)
             pfdlg.ShowDialog()
+            pfdlg.Dispose()
 
         ElseIf pgCircuit.SelectedGridItem.Value?.GetType Is GetType(compAbsChiller.AbsChillerProfilesObject) Then
             Dim acdlg As New frmChillerEditor(DirectCast(pgCircuit.SelectedGridItem.Value.profiles, Generic.List(Of COPPoint)))
             acdlg.ShowDialog()
+            acdlg.Dispose()
 
         End If
 
