@@ -944,10 +944,12 @@ Public Class pnlStageDHWCircs
             If pgCircuit.SelectedGridItem.Value?.GetType() Is GetType(compBoiler.BoilerProfilesObject) Then
                 Dim f As New frmBoilerEditor(pgCircuit.SelectedGridItem.Value.profiles)
                 f.ShowDialog()
+                f.Dispose()
             End If
             If pgCircuit.SelectedGridItem.Value?.GetType() Is GetType(compCHP.CHPProfileObject) Then
                 Dim f As New frmCHPEditor(pgCircuit.SelectedGridItem.Value.profiles)
                 f.ShowDialog()
+                f.Dispose()
             End If
         End If
     End Sub
