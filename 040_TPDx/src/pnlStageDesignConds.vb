@@ -57,7 +57,7 @@ Partial Public Class pnlStageDesignConds
         Next
 
         ' Groups
-        If filter = 0 Or filter = 3 Then
+        If filter = 0 Or filter = 1 Or filter = 3 Then
             For Each grp As ElecGroup In TheProject.Plantroom.ElectricGroups
                 Dim n As New DesNode(True, grp.Name, imgs.Images("grp"), grp)
                 grpNodes.Add(grp, n)
@@ -248,7 +248,9 @@ Partial Public Class pnlStageDesignConds
                                             dcNodes(zh.DesignCondition).Nodes.Add(n)
                                         Catch ex As Exception
                                             zh.DesignCondition = Nothing
-                                            grpNodes(zh.Group).Nodes.Add(n)
+                                            If zh.Group IsNot Nothing Then
+                                                grpNodes(zh.Group).Nodes.Add(n)
+                                            End If
                                         End Try
                                     ElseIf zh.Group IsNot Nothing Then
                                         grpNodes(zh.Group).Nodes.Add(n)
@@ -273,7 +275,9 @@ Partial Public Class pnlStageDesignConds
                                             dcNodes(hc.DesignCondition).Nodes.Add(n)
                                         Catch ex As Exception
                                             hc.DesignCondition = Nothing
-                                            grpNodes(hc.HeatingGroup).Nodes.Add(n)
+                                            If hc.HeatingGroup IsNot Nothing Then
+                                                grpNodes(hc.HeatingGroup).Nodes.Add(n)
+                                            End If
                                         End Try
                                     ElseIf hc.HeatingGroup IsNot Nothing Then
                                         grpNodes(hc.HeatingGroup).Nodes.Add(n)
@@ -295,7 +299,9 @@ Partial Public Class pnlStageDesignConds
                                             dcNodes(cb.DesignCondition).Nodes.Add(n)
                                         Catch ex As Exception
                                             cb.DesignCondition = Nothing
-                                            grpNodes(cb.CoolGroup).Nodes.Add(n)
+                                            If cb.CoolGroup IsNot Nothing Then
+                                                grpNodes(cb.CoolGroup).Nodes.Add(n)
+                                            End If
                                         End Try
                                     ElseIf cb.CoolGroup IsNot Nothing Then
                                         grpNodes(cb.CoolGroup).Nodes.Add(n)
@@ -324,7 +330,9 @@ Partial Public Class pnlStageDesignConds
                                                 dcNodes(cc.DesignCondition).Nodes.Add(n)
                                             Catch ex As Exception
                                                 cc.DesignCondition = Nothing
-                                                grpNodes(cc.CoolGroup).Nodes.Add(n)
+                                                If cc.CoolGroup IsNot Nothing Then
+                                                    grpNodes(cc.CoolGroup).Nodes.Add(n)
+                                                End If
                                             End Try
                                         ElseIf cc.CoolGroup IsNot Nothing Then
                                             grpNodes(cc.CoolGroup).Nodes.Add(n)
@@ -347,7 +355,9 @@ Partial Public Class pnlStageDesignConds
                                                 dcNodes(zh.DesignCondition).Nodes.Add(n)
                                             Catch ex As Exception
                                                 zh.DesignCondition = Nothing
-                                                grpNodes(zh.Group).Nodes.Add(n)
+                                                If zh.Group IsNot Nothing Then
+                                                    grpNodes(zh.Group).Nodes.Add(n)
+                                                End If
                                             End Try
                                         ElseIf zh.Group IsNot Nothing Then
                                             grpNodes(zh.Group).Nodes.Add(n)
@@ -374,7 +384,9 @@ Partial Public Class pnlStageDesignConds
                                                 dcNodes(hc.DesignCondition).Nodes.Add(n)
                                             Catch ex As Exception
                                                 hc.DesignCondition = Nothing
-                                                grpNodes(hc.HeatingGroup).Nodes.Add(n)
+                                                If hc.HeatingGroup IsNot Nothing Then
+                                                    grpNodes(hc.HeatingGroup).Nodes.Add(n)
+                                                End If
                                             End Try
                                         ElseIf hc.HeatingGroup IsNot Nothing Then
                                             grpNodes(hc.HeatingGroup).Nodes.Add(n)
@@ -401,7 +413,9 @@ Partial Public Class pnlStageDesignConds
                                                 dcNodes(cb.DesignCondition).Nodes.Add(n)
                                             Catch ex As Exception
                                                 cb.DesignCondition = Nothing
-                                                grpNodes(cb.CoolGroup).Nodes.Add(n)
+                                                If cb.CoolGroup IsNot Nothing Then
+                                                    grpNodes(cb.CoolGroup).Nodes.Add(n)
+                                                End If
                                             End Try
                                         ElseIf cb.CoolGroup IsNot Nothing Then
                                             grpNodes(cb.CoolGroup).Nodes.Add(n)
