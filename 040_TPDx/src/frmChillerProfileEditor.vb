@@ -699,9 +699,11 @@ Public Class frmChillerProfileEditor
         If Not tvwBoilers.SelectedNode Is Nothing Then
             Dim n As ChillerNode = tvwBoilers.SelectedNode.Tag
             SelectChiller(n.Chiller)
+        Else
+            Me.SelectedChiller = Nothing
         End If
-        ' SelectedChiller is not cleared when the selection empties, so the point group stays
-        ' enabled for the last chosen chiller.
+        ' SelectedChiller is cleared when the selection empties, so the point group is then
+        ' disabled.
         If Me.SelectedChiller Is Nothing Then
             grpSelected.Enabled = False
         Else
@@ -909,6 +911,8 @@ Public Class frmChillerProfileEditor
 
                         Me.Chiller.FuelSource = f
                     End If
+                    frm.SelectChiller(frm.SelectedChiller)
+                    frm.InitCombination()
                 End If
             End Set
         End Property
