@@ -234,10 +234,10 @@ Public Overridable Property CHP() As compCHP
         ' connection 2 without pipes.
         Select Case Priority
             Case tpdxEnums.PriorityType.Heating 'Wire to heating first
-                ' With heating priority the port is met on connection 1, before the CHP. With DHW
+                ' With heating priority the port is met on Port.PortNumber, before the CHP. With DHW
                 ' priority it is met on Port.PortNumber, after the CHP pump.
-                plnt.AddPipe(hx, 2, prt, 1)
-                plnt.AddPipe(prt, 1, chpUnit, 1)
+                plnt.AddPipe(hx, 2, prt, Port.PortNumber)
+                plnt.AddPipe(prt, Port.PortNumber, chpUnit, 1)
                 plnt.AddPipe(chpUnit, 1, cp, 1)
                 plnt.AddPipe(cp, 1, hx, 2)
 
@@ -277,8 +277,9 @@ Public Overridable Property CHP() As compCHP
     End Function
 
     Public Overrides Function RetrieveResults(ByVal doc As TPD.TPDDoc) As System.Collections.ObjectModel.Collection(Of ResultContainer)
-        ' Results come only from the parent, so this needs Parent to be set.
-        Return Parent.RetrieveResults(doc)
+        ' Results come from the parent when one is set.
+        If Not Parent Is Nothing Then Return Parent.RetrieveResults(doc)
+        Return MyBase.RetrieveResults(doc)
     End Function
 
     ''' <summary>
