@@ -134,7 +134,7 @@ Public Class npoPTHP
         ' cooling groups are assigned by reference, so all members share them.
         If Members.Count > 0 Then
           Dim first As npoPTHPMember = Members.First()
-          mem.Description = mem.Description
+          mem.Description = first.Description
           mem.ExtractFan = first.ExtractFan.Clone(Me, Nothing, Nothing, Nothing)
           mem.FreshAirFan = first.FreshAirFan.Clone(Me, Nothing, Nothing, Nothing)
           mem.HeatingCoil = first.HeatingCoil.Clone(Me, Nothing, Nothing, Nothing)
