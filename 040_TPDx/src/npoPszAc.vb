@@ -172,7 +172,7 @@ Partial Public Class npoPSZAC
             If Members.Count > 0 Then
                 Dim prototypeMember As npoPSZACMember = CType(Members.First, npoPSZACMember)
 
-                newMember.Description = newMember.Description
+                newMember.Description = prototypeMember.Description
 
                 newMember.ExtractFan = CType(prototypeMember.ExtractFan.Clone(Me, Nothing, Nothing, Nothing), compFan)
                 newMember.FreshAirFan = CType(prototypeMember.FreshAirFan.Clone(Me, Nothing, Nothing, Nothing), compFan)
