@@ -75,6 +75,7 @@ namespace LEEDSpreadsheetTool.Tests
             Assert.Equal(50.0, c.GetUnconditionedArea());
             Assert.Equal("1 to 5", Value(c.entBLFE, "range unconditioned thermal blocks"));
             Assert.Equal("", Value(c.entBLFE, "range semi-heated thermal blocks"));
+            Assert.Equal("Yes", Value(c.entBLOPAS, "Assemblies between conditioned and unconditioned or semiheated"));
             wizard.Close();
         }
     }
