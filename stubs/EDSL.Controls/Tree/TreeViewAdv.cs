@@ -257,12 +257,13 @@ namespace EDSL.Controls.Tree
         #endregion
 
         #region selection
-        /// <summary>The first selected row; setting it selects that row only and shows it.</summary>
+        /// <summary>The first selected row; setting it selects that row only and shows it (no SelectionChanged when it already is the only selected row).</summary>
         public TreeNodeAdv SelectedNode
         {
             get { return selection.Count > 0 ? selection[0] : null; }
             set
             {
+                if (value != null && selection.Count == 1 && selection[0] == value) { CurrentNode = value; EnsureVisible(value); return; }
                 BeginUpdate();
                 ClearSelection();
                 if (value != null)
