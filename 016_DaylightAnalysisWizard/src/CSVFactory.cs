@@ -835,10 +835,10 @@ namespace DaylightAnalysisWizard
                             winToBeUsed = prWin;
                         }
 
-                       // A window is skipped only when both the existing and the proposed window
-                       // exist and both have no annual count. If only one side has no count, the
-                       // .Value reads below throw, and the catch logs an error for this window.
-                       if (exWin != null && (exWin.APSH.AnnualSunnyHoursCount == null && (prWin != null && (prWin.APSH.AnnualSunnyHoursCount == null))))
+                       // A window is skipped when neither the existing nor the proposed window has
+                       // an annual count. If both exist and only one has no count, the .Value reads
+                       // below throw, and the catch logs an error for this window.
+                       if ((exWin == null || exWin.APSH.AnnualSunnyHoursCount == null) && (prWin == null || prWin.APSH.AnnualSunnyHoursCount == null))
                         {
                             continue;
                         }
