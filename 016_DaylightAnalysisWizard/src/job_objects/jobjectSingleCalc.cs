@@ -45,6 +45,7 @@ namespace DaylightAnalysisWizard.job_objects
             {
                 progressField = 100;
                 statusField = "Finished.";
+                t3dDocumentField.DaylightEvent -= DaylightEventHandler;
                 isFinishedField = true;
                 endTimeField = DateTime.Now;
                 RaiseJobFinishedEvent();
@@ -54,6 +55,7 @@ namespace DaylightAnalysisWizard.job_objects
             {
                 // The status text combines the event's value and message.
                 statusField = "Error: " + e.value + " "  + e.message;
+                t3dDocumentField.DaylightEvent -= DaylightEventHandler;
                 isFinishedField = true;
                 isErrorField = true;
                 RaiseJobFinishedEvent();
