@@ -43,6 +43,7 @@ namespace DaylightAnalysisWizard.job_objects
             {
                 progressField = 100.0;
                 statusField = "Finished.";
+                t3dDocumentField.DaylightEvent -= DaylightEventHandler;
                 isFinishedField = true;
                 endTimeField = DateTime.Now;
                 RaiseJobFinishedEvent();
@@ -53,6 +54,7 @@ namespace DaylightAnalysisWizard.job_objects
                 // An error ends the job too: finished and error are both set, so listeners waiting
                 // for JobFinished are released.
                 statusField = "Error: " + e.value + " " + e.message;
+                t3dDocumentField.DaylightEvent -= DaylightEventHandler;
                 isFinishedField = true;
                 isErrorField = true;
                 RaiseJobFinishedEvent();
