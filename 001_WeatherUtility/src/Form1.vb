@@ -331,10 +331,12 @@ Public Class Form1
         Dim sp = Split(Sr.ReadLine(), ",", Compare:=vbTextCompare) 'Reads the location line
         ' The file name, not the city field, becomes the weather year name.
         Dim al_lat = Path.GetFileName(epwpath)
-        Dim lat = sp(6)
-        Dim lon = sp(7)
-        Dim tzone = sp(8)
-        Dim elev = sp(9)
+        ' EPW numbers are written with a point, whatever the user's culture.
+        Dim inv = Globalization.CultureInfo.InvariantCulture
+        Dim lat = Double.Parse(sp(6), inv)
+        Dim lon = Double.Parse(sp(7), inv)
+        Dim tzone = Double.Parse(sp(8), inv)
+        Dim elev = Double.Parse(sp(9), inv)
         ' Skips DESIGN CONDITIONS, TYPICAL/EXTREME PERIODS, GROUND TEMPERATURES and
         ' HOLIDAYS/DAYLIGHT SAVINGS.
         Sr.ReadLine()
@@ -370,17 +372,17 @@ Public Class Form1
                 ' 15 diffuse horizontal, 20 wind direction, 21 wind speed, 22 total sky cover.
                 sp = Split(Sr.ReadLine(), ",", Compare:=vbTextCompare)
                 SumYear = SumYear + CInt(sp(0))
-                GlobalHorizIrrad((Day - 1) * 24 + Hour - 1) = sp(13)
+                GlobalHorizIrrad((Day - 1) * 24 + Hour - 1) = Double.Parse(sp(13), inv)
                 SumGlobalHorzIrrad = SumGlobalHorzIrrad + GlobalHorizIrrad((Day - 1) * 24 + Hour - 1)
-                DiffuseHorizIrrad((Day - 1) * 24 + Hour - 1) = sp(15)
+                DiffuseHorizIrrad((Day - 1) * 24 + Hour - 1) = Double.Parse(sp(15), inv)
                 ' Sky cover is in tenths, so dividing by 10 gives a fraction; for example, 7
                 ' becomes 0.7.
-                CloudCover((Day - 1) * 24 + Hour - 1) = CDbl(sp(22)) / 10
-                temp((Day - 1) * 24 + Hour - 1) = sp(6)
+                CloudCover((Day - 1) * 24 + Hour - 1) = Double.Parse(sp(22), inv) / 10
+                temp((Day - 1) * 24 + Hour - 1) = Double.Parse(sp(6), inv)
                 Dbtemp = Dbtemp + temp((Day - 1) * 24 + Hour - 1)
-                yr((Day - 1) * 24 + Hour - 1) = sp(8)
-                so((Day - 1) * 24 + Hour - 1) = sp(21)
-                wd((Day - 1) * 24 + Hour - 1) = sp(20)
+                yr((Day - 1) * 24 + Hour - 1) = Double.Parse(sp(8), inv)
+                so((Day - 1) * 24 + Hour - 1) = Double.Parse(sp(21), inv)
+                wd((Day - 1) * 24 + Hour - 1) = Double.Parse(sp(20), inv)
             Next
 
 
