@@ -63,6 +63,22 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Sub ImportEpw_UnderADecimalCommaCulture_ReadsThePointDecimals()
+        Dim epw = WriteEpw()
+        Dim saved = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        Dim frm As New Form1
+        Try
+            Answering(Sub() Invoke(frm, "ImportFromEPW", epw))
+            Assert.Equal(4.5, CDbl(Cell(frm, 8759, "LBL_WindSpeed")))   ' the grid's text is in the user's culture
+            Assert.Equal(0.5, CDbl(Cell(frm, 0, "LBL_DryBulb")))
+            Assert.Equal(51.15, CDbl(frm.tbLatitude.Text), 6)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
+    End Sub
+
+    <Fact>
     Sub ImportFromGaldavia_ListsYearsDepthFirstAndLoadsTheChosenOne()
         Dim p = TempFile(".galdavia")
         Dim doc As New GALDAVIA.Document
