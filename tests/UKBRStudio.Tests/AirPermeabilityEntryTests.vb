@@ -32,5 +32,6 @@ Public Class AirPermeabilityEntryTests
         Drive(pnl, "btnChanges_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
         Assert.Contains(msgs, Function(m) m.Contains("Air permeability must be a number."))
         Assert.Equal(before, ss.AirPermeability)
+        pnl.Changed = False ' the typo is discarded, as a No to the wizard's leave-page question would, so the shared main form's next test is not asked
     End Sub
 End Class
