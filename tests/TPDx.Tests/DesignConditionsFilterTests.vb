@@ -1,5 +1,3 @@
-Imports TPDx
-
 ''' <summary>The design conditions page's component filter.</summary>
 Public Class DesignConditionsFilterTests
 

@@ -1,5 +1,3 @@
-Imports TPDx
-
 ''' <summary>A dry cooler circuit generated into the plant document.</summary>
 Public Class DryCoolerExportTests
 

@@ -1,5 +1,3 @@
-Imports TPDx2021
-
 ''' <summary>The CHP profile editor when its OK is refused.</summary>
 Public Class CHPEditorRefusedCloseTests
 

@@ -1,5 +1,3 @@
-Imports TPDx2021
-
 ''' <summary>The chiller profile editor as the cooling circuit page opens it.</summary>
 Public Class ChillerProfileEditorTests
 

@@ -1,5 +1,3 @@
-Imports TPDx2021
-
 ''' <summary>The design conditions page's component filter.</summary>
 Public Class DesignConditionsFilterTests
 

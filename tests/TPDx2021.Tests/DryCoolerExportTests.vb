@@ -1,5 +1,3 @@
-Imports TPDx2021
-
 Partial Public Class JobTests
 
     ''' <summary>The fan coil plant with a "Heat Pump, Dry Cooler(s)" circuit added on the heating page, then Generate:

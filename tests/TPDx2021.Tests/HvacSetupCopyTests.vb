@@ -1,5 +1,3 @@
-Imports TPDx2021
-
 ''' <summary>Copying an HVAC setup (Model.Clone) with baseline systems serving two zones.</summary>
 Public Class HvacSetupCopyTests
 
