@@ -97,6 +97,12 @@ Partial Public Class frmTBDWizard
     Private Sub EndStoppedImportChain()
         If SubsetIndex = 0 Then Return
         tmpProj = Nothing
+        ReleaseImportControls()
+    End Sub
+
+    ' Resets the import progress and gives the source TBD page, the wizard and the main window
+    ' back, at the end of an import or of an update chain.
+    Private Sub ReleaseImportControls()
         SubsetIndex = 0
         ProgressBar1.Value = 0
         lblProg.Text = ""
@@ -257,17 +263,7 @@ Partial Public Class frmTBDWizard
         End If
 
         ' Reset so a later single import relinks the first set if its path is invalid.
-        SubsetIndex = 0
-        ProgressBar1.Value = 0
-        lblProg.Text = ""
-
-        InitSourceTBDTree()
-        btnSourceTBD.Enabled = True
-        TheWizard.UnlockControls()
-
-        frmMain.UnlockControls()
-        frmMain.PopulateFileList()
-        frmMain.CheckUpdated()
+        ReleaseImportControls()
 
     End Sub
 

@@ -581,12 +581,8 @@ Partial Public Class pnlGeneration
 
 #Region "Completed Checks"
 
-    ''' <summary>
-    ''' This runs after both a cancelled preparation and a finished generation. The completion event
-    ''' is raised last, after the run list and tree are repopulated.
-    ''' </summary>
-    Private Sub Complete()
-
+    ''' <summary>Gives the generation controls, the main window and the wizard back after a run ends or is cancelled.</summary>
+    Private Sub UnlockGenerationControls()
         isRunning = False
         grpGen.Enabled = True
         grpRun.Enabled = True
@@ -595,6 +591,15 @@ Partial Public Class pnlGeneration
         btnAbort.Enabled = False
         frmMain.UnlockControls()
         frmMain.UKBRWizard.UnlockControls()
+    End Sub
+
+    ''' <summary>
+    ''' This runs after both a cancelled preparation and a finished generation. The completion event
+    ''' is raised last, after the run list and tree are repopulated.
+    ''' </summary>
+    Private Sub Complete()
+
+        UnlockGenerationControls()
         frmMain.PopulateFileList()
         PopulateRuns()
         PopulateTree()

@@ -484,6 +484,12 @@ Partial Public Class frmTBDWizard
     Private Sub EndStoppedImportChain()
         If SubsetIndex = 0 Then Return
         tmpProj = Nothing
+        ReleaseImportControls()
+    End Sub
+
+    ' Resets the import progress and gives the source TBD page, the wizard and the main window
+    ' back, at the end of an import or of an update chain.
+    Private Sub ReleaseImportControls()
         SubsetIndex = 0
         ProgressBar1.Value = 0
         lblProg.Text = ""
@@ -658,16 +664,7 @@ Partial Public Class frmTBDWizard
         End If
         ' SubsetIndex goes back to 0 here, so a later single import or update again starts at the
         ' first source set and locks the controls.
-        SubsetIndex = 0
-        ProgressBar1.Value = 0
-        lblProg.Text = ""
-        InitSourceTBDTree()
-        btnSourceTBD.Enabled = True
-        btnUpdateTBD.Enabled = True
-        TheWizard.UnlockControls()
-        frmMain.UnlockControls()
-        frmMain.PopulateFileList()
-        frmMain.CheckUpdated()
+        ReleaseImportControls()
     End Sub
 
 

@@ -45,14 +45,7 @@ Partial Public Class pnlGeneration
         End If
         If cancel Then
             'Restore the controls so generation can be started again
-            isRunning = False
-            grpGen.Enabled = True
-            grpRun.Enabled = True
-            cmbCores.Enabled = True
-            btnGenerate.Enabled = True
-            btnAbort.Enabled = False
-            frmMain.UnlockControls()
-            frmMain.UKBRWizard.UnlockControls()
+            UnlockGenerationControls()
         Else
             prepThread.WorkerReportsProgress = True
 
