@@ -225,10 +225,10 @@ Partial Public Class pnlStageFuelSources
                         Case 1
                             sorted = model.Nodes.OrderBy(Function(x) CType(x, FuelNode).Type, New NaturalStringComparer())
                         Case 2
-                            ' Factors are compared by their ToString text, not as Double values.
-                            sorted = model.Nodes.OrderBy(Function(x) CType(x, FuelNode).CO2Factor, New NaturalStringComparer())
+                            ' Factors are compared as Double values; rows with no factor sort first.
+                            sorted = model.Nodes.OrderBy(Function(x) FactorSortKey(CType(x, FuelNode).CO2Factor))
                         Case 3
-                            sorted = model.Nodes.OrderBy(Function(x) CType(x, FuelNode).PEFactor, New NaturalStringComparer())
+                            sorted = model.Nodes.OrderBy(Function(x) FactorSortKey(CType(x, FuelNode).PEFactor))
                     End Select
                 Case SortOrder.Descending
                     Select Case e.Column.Index
@@ -237,9 +237,9 @@ Partial Public Class pnlStageFuelSources
                         Case 1
                             sorted = model.Nodes.OrderByDescending(Function(x) CType(x, FuelNode).Type, New NaturalStringComparer())
                         Case 2
-                            sorted = model.Nodes.OrderByDescending(Function(x) CType(x, FuelNode).CO2Factor, New NaturalStringComparer())
+                            sorted = model.Nodes.OrderByDescending(Function(x) FactorSortKey(CType(x, FuelNode).CO2Factor))
                         Case 3
-                            sorted = model.Nodes.OrderByDescending(Function(x) CType(x, FuelNode).PEFactor, New NaturalStringComparer())
+                            sorted = model.Nodes.OrderByDescending(Function(x) FactorSortKey(CType(x, FuelNode).PEFactor))
                     End Select
             End Select
 
@@ -265,6 +265,14 @@ Partial Public Class pnlStageFuelSources
 
         End Try
     End Sub
+
+    Private Shared Function FactorSortKey(ByVal text As String) As Double?
+        Dim result As Double
+        If Double.TryParse(text, result) Then
+            Return result
+        End If
+        Return Nothing
+    End Function
 
     Private Sub RemoveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveToolStripMenuItem.Click
         RemoveSystems()
