@@ -304,9 +304,9 @@ Public Class pnlStageRenewables
 
                             Case RenewNodeType.Surface
                                 Dim srf = CType(ourNode.Tag, Surface)
-                                ' Only PVEligible is tested, for SHW targets as well; surfaces
-                                ' that fail stay where they are.
-                                If srf.PVEligible Then
+                                ' PV targets test PVEligible and SHW targets SolarEligible;
+                                ' surfaces that fail stay where they are.
+                                If If(rble.Type = RenewNodeType.SHW, srf.SolarEligible, srf.PVEligible) Then
                                     ' When this is the zone's last surface, the zone node is
                                     ' removed from the root so no empty zone is left behind.
                                     If ourNode.Parent.Nodes.Count = 1 Then
@@ -326,7 +326,7 @@ Public Class pnlStageRenewables
                                 While idx < ourNode.Nodes.Count
                                     Dim srfNode = CType(ourNode.Nodes(idx), RenewableNode)
                                     Dim srf = CType(srfNode.Tag, Surface)
-                                    If srf.PVEligible Then
+                                    If If(rble.Type = RenewNodeType.SHW, srf.SolarEligible, srf.PVEligible) Then
                                         ourNode.Nodes.Remove(srfNode)
                                         If ourNode.Nodes.Count = 0 Then
                                             ourNode.Parent.Nodes.Remove(ourNode)
