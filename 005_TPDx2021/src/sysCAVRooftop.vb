@@ -365,7 +365,7 @@ Public Class sysCAVRooftop : Inherits HVACSystem
       Next
 
       ' This only sets the template. The member loop below sets MinFreshAirType and
-      ' DesignFlowType on every member's copy regardless of fan type.
+      ' DesignFlowType on each member's copy according to that member's own flow types.
       If m.Optimiser.FlowType = FanType.Sized Then
          Opt.MinFreshAirType = 3
       End If
@@ -437,10 +437,14 @@ Public Class sysCAVRooftop : Inherits HVACSystem
          ' group component.
          Dim szo As TPD.SystemZone = mGrp.Zone.Export(grp.GetComponent(Members.IndexOf(mGrp) * CompPerMember + 10), False, mGrp.Optimiser, mGrp.FreshAirFan)
 
-         opto.MinFreshAirType = 3
-         dfo.DesignFlowType = 2
-         efo.DesignFlowType = 2
-         opto.DesignFlowType = 2
+         If mGrp.Optimiser.FlowType = FanType.Sized Then
+            opto.MinFreshAirType = 3
+         End If
+         If mGrp.FreshAirFan.FanType = FanType.Sized Then
+            dfo.DesignFlowType = 2
+            efo.DesignFlowType = 2
+            opto.DesignFlowType = 2
+         End If
       Next
       sys.Description = Me.Description
       ' Here Multiplicity applies to the whole system. Members.Count is separate and set on the
