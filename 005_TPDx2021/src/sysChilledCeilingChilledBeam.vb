@@ -214,6 +214,7 @@ Public Class sysChilledCeilingChilledBeam
                 ph.SetPosition(130, 100)
                 sys.AddDuct(j1, 1, ph, 1)
                 dly = sys.AddDuct(ph, 1, ex, 1)
+                sys.AddDuct(ex, 1, faf, 1)
             Else
                 ' no pre heat coil, just use ex
                 sys.AddDuct(j1, 1, ex, 1)
