@@ -361,8 +361,8 @@ Public Class sysFancoilGrp
             tfc.MinimumFlowType = 5
             'szone flowrate
             If mem.TerminalFan.FanType = tpdxEnums.FanType.Sized Then
-                szone.FlowRate.SizeValue1 = mem.TerminalFan.SizingDeltaT
-                szone.FlowRate.SizeValue2 = mem.TerminalFan.SizingDeltaT
+                tzone.FlowRate.SizeValue1 = mem.TerminalFan.SizingDeltaT
+                tzone.FlowRate.SizeValue2 = mem.TerminalFan.SizingDeltaT
             End If
             tfc.ZonePosition = 0
         Next
