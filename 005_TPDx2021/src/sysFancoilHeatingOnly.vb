@@ -378,13 +378,14 @@ Public Class sysFancoilHeatingOnly
             Dim tpdFreshAir As TPD.Fan = mem2.FreshAirFan.Export(group3.GetComponent(Members.IndexOf(mem2) * comp1Count + 7), False)
             Dim tpdExtract As TPD.Fan = mem2.ExtractFan.Export(group3.GetComponent(Members.IndexOf(mem2) * comp1Count + 8), False)
             Dim tpdTerminal As TPD.Fan = mem2.TerminalFan.Export(group3.GetComponent(Members.IndexOf(mem2) * comp1Count + 9), False)
-            mem2.Zone.Export(group3.GetComponent(Members.IndexOf(mem2) * comp1Count + 10), False, mem2.FreshAirFan, mem2.TerminalFan)
+            Dim tpdZone As TPD.SystemZone = mem2.Zone.Export(group3.GetComponent(Members.IndexOf(mem2) * comp1Count + 10), False, mem2.FreshAirFan, mem2.TerminalFan)
             If mem2.TerminalFan.FanType = tpdxEnums.FanType.Sized Then
                 tpdTerminal.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateAuto
-                systemZone1.FlowRate.SizeValue1 = mem2.TerminalFan.SizingDeltaT
-                systemZone1.FlowRate.SizeValue2 = mem2.TerminalFan.SizingDeltaT
+                tpdZone.FlowRate.SizeValue1 = mem2.TerminalFan.SizingDeltaT
+                tpdZone.FlowRate.SizeValue2 = mem2.TerminalFan.SizingDeltaT
+            Else
+                tpdTerminal.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateSpecified
             End If
-            tpdTerminal.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateSpecified
             tpdTerminal.MinimumFlowType = TPD.tpdFlowRateType.tpdFlowRateAutoPercent
             tpdFreshAir.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateMatch
             tpdExtract.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateMatch
