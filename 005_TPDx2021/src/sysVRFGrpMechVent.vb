@@ -418,8 +418,8 @@ Public Class sysVRFGrpMechVent
                 newzonetpd.MinimumFlowType = CType(5, TPD.tpdFlowRateType)
                 'zone component location ( for discharge and extract temperatures
                 If m1.Fan.FanType = FanType.Sized Then
-                    syszone.FlowRate.SizeValue1 = m1.Fan.SizingDeltaT
-                    syszone.FlowRate.SizeValue2 = m1.Fan.SizingDeltaT
+                    systemzone.FlowRate.SizeValue1 = m1.Fan.SizingDeltaT
+                    systemzone.FlowRate.SizeValue2 = m1.Fan.SizingDeltaT
                 End If
                 newzonetpd.ZonePosition = CType(0, TPD.tpdZoneComponentPosition)
             End If
