@@ -96,6 +96,7 @@ Public Class sysVRFMechVent
                     zci.Exchanger = firstMember.Exchanger.Clone(zci, Nothing, Nothing)
                     zci.TerminalFlowRate = firstMember.TerminalFlowRate
                     zci.PreHeatCoil = firstMember.PreHeatCoil.Clone(zci, Nothing, Nothing)
+                    zci.Fan = firstMember.Fan.Clone(zci, Nothing, Nothing)
                     ' These group references are copied after the clones. The new member's
                     ' components then feed the same electrical, heating and cooling groups as the
                     ' first member.
@@ -104,6 +105,9 @@ Public Class sysVRFMechVent
                     End If
                     If firstMember.FreshAirFan.ElecGroup IsNot Nothing Then
                         zci.FreshAirFan.ElecGroup = firstMember.FreshAirFan.ElecGroup
+                    End If
+                    If firstMember.Fan.ElecGroup IsNot Nothing Then
+                        zci.Fan.ElecGroup = firstMember.Fan.ElecGroup
                     End If
                     If firstMember.HeatingCoil.HeatingGroup IsNot Nothing Then
                         zci.HeatingCoil.HeatingGroup = firstMember.HeatingCoil.HeatingGroup
