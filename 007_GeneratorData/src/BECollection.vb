@@ -147,11 +147,11 @@ Public Class BECollection
   ''' <returns>The BuildingElement based on the supplied GUID</returns>
   Public Function FindByID(ByVal GUID As String) As BuildingElement Implements _BECollection.FindByID
     Dim be As BuildingElement = Nothing
-    ' Returns the first element whose GUID matches, or Nothing. An exception during the scan, such
-    ' as reading GUID from a Nothing entry, is discarded and Nothing is returned.
+    ' Returns the first element whose GUID matches, or Nothing. Nothing entries are skipped. Any
+    ' other exception during the scan is discarded and Nothing is returned.
     Try
       For Each element As BuildingElement In Me.InnerList
-        If element.GUID = GUID Then
+        If element IsNot Nothing AndAlso element.GUID = GUID Then
           be = element
           Exit For
         End If
