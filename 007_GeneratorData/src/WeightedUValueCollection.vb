@@ -148,10 +148,10 @@ Public Class WeightedUValueCollection
   Public Function FindByType(ByVal elementType As WeightedUValueObjType) As WeightedUValueObj Implements _WeightedUValueCollection.FindByType
     Dim uValueObj As WeightedUValueObj = Nothing
     ' When more than one object has the requested Type, only the first is returned. Nothing is
-    ' returned if none match or if the scan throws, for example on a Nothing entry.
+    ' returned if none match or if the scan throws. Nothing entries are skipped.
     Try
       For Each element As WeightedUValueObj In Me.InnerList
-        If element.Type = elementType Then
+        If element IsNot Nothing AndAlso element.Type = elementType Then
           uValueObj = element
           Exit For
         End If
