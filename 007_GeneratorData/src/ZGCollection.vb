@@ -150,11 +150,11 @@ Public Class ZGCollection
   ''' <returns>The ZoneGroup which matches the supplied Name</returns>
     Public Function FindByName(ByVal Name As String) As ZoneGroup Implements _ZGCollection.FindByName
         Dim zg As ZoneGroup = Nothing
-        ' When several groups share a name, only the first is returned. Any exception in the loop,
-        ' for example from a Nothing entry, is dropped and Nothing comes back.
+        ' When several groups share a name, only the first is returned. Nothing entries are
+        ' skipped. Any other exception in the loop is dropped and Nothing comes back.
         Try
             For Each group As ZoneGroup In Me.InnerList
-                If group.Name = Name Then
+                If group IsNot Nothing AndAlso group.Name = Name Then
                     zg = group
                     Exit For
                 End If
