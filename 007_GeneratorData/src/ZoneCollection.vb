@@ -148,11 +148,11 @@ Public Class ZoneCollection
   ''' <returns>The Zone based on the supplied GUID</returns>
   Public Function FindByID(ByVal GUID As String) As Zone Implements _ZoneCollection.FindByID
     Dim zn As Zone = Nothing
-    ' Returns the first Zone with a matching GUID. If the scan throws, for instance on a Nothing
-    ' entry, the exception is discarded and Nothing is returned.
+    ' Returns the first Zone with a matching GUID. Nothing entries are skipped. If the scan
+    ' throws, the exception is discarded and Nothing is returned.
     Try
       For Each element As Zone In Me.InnerList
-        If element.GUID = GUID Then
+        If element IsNot Nothing AndAlso element.GUID = GUID Then
           zn = element
           Exit For
         End If
