@@ -260,19 +260,22 @@ Public Class frmMain
         completedSucessfully = True
     End Sub
     Private Sub bwTransfer_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        ' Success needs all three flags. completedSucessfully stays False on cancel or failure.
-        If Not criticalFailure And Not isCancelled And completedSucessfully Then
+        ' Success needs completedSucessfully without a critical failure. completedSucessfully stays False on cancel or failure.
+        If Not criticalFailure And completedSucessfully Then
             lblStatus.Text = "Finished"
             pbarMain.Value = 100
             btnCancel.Text = "Close"
             finishedWorking = True
         ElseIf isCancelled Then
             lblStatus.Text = "Cancelled. No changes made to TBD"
+            Call closeAll()
             pbarMain.Value = 0
             btnCancel.Text = "Close"
             finishedWorking = True
         ElseIf Not completedSucessfully And Not criticalFailure Then
             lblStatus.Text = "Unknown error: No changes saved"
+            If e.Error IsNot Nothing Then lblStatus.Text = "Error: " & e.Error.Message & ". No changes saved"
+            Call closeAll()
             pbarMain.Value = 0
             finishedWorking = True
             btnCancel.Text = "Close"
