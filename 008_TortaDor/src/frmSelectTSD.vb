@@ -42,7 +42,9 @@ Public Class frmSelectTSD
             lbxTSDs.Items.Add(curTSDdata.TBDPath)
         Next
 
-        lbxTSDs.SelectedIndex = 0
+        If lbxTSDs.Items.Count > 0 Then
+            lbxTSDs.SelectedIndex = 0
+        End If
 
     End Sub
 
