@@ -19,9 +19,9 @@ Public Class DomainQuery
             'http://stackoverflow.com/questions/3640171/check-if-application-is-part-of-a-domain-with-vb-net
             Dim d As Domain = Domain.GetComputerDomain()
             If d IsNot Nothing Then
-                result.pass = False
-            Else
                 result.pass = True
+            Else
+                result.pass = False
             End If
             ' GetComputerDomain throws when the machine is not in a domain or the domain cannot be
             ' reached. The catch then uses that message.
