@@ -50,6 +50,7 @@ Module OtherMethods
             ' An Abort result means the user cannot start without solving the problem, so the
             ' application exits.
             Dim userCannotContinue As Boolean = (PF.DialogResult = DialogResult.Abort)
+            PF.Dispose()
             ' Clearing this lets the next call create a fresh form.
             PF = Nothing
 
