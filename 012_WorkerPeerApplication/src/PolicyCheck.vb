@@ -64,7 +64,7 @@ Public Class PolicyCheck
                     My.Resources.str_Require &
                     allowedValue.ToString &
                     My.Resources.str_ButIsCurrently &
-                    res.ToString
+                    Convert.ToString(res)
             End If
 
         End If
