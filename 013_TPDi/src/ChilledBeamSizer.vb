@@ -149,7 +149,8 @@ Public Class ChilledBeamSizer
             QCooling = 0
             ' Lengths are tried shortest first, so the kept length is the shortest on the grid
             ' that meets the per-beam load.
-            For i = minBeamLength To maxBeamLength Step beamLengthIncrement
+            For k As Integer = 0 To CInt(Math.Floor((maxBeamLength - minBeamLength) / beamLengthIncrement + 0.001))
+                i = minBeamLength + k * beamLengthIncrement
                 ' Example dT: set point 24 with water 14 to 16 gives 24 - 15 = 9. Codes 3 to 14
                 ' return 0 when air per metre is outside their band, so those lengths simply fail
                 ' the test.
@@ -264,6 +265,15 @@ Public Class ChilledBeamSizer
             HeatingBeamSupplyAirVolume = tpdZoneSupplyAirVolume / HeatingNoBeams
             QHeating = QHeatingLookup(heatingQEquation, HeatingBeamLength, HeatingDeltaT, HeatingBeamSupplyAirVolume, HeatingMassFlowRatePerBeam)
             dPHeating = dPHeatingLookup(heatingdPEquation, HeatingBeamLength, HeatingMassFlowRatePerBeam)
+
+            If (QCooling < coolingLoadPerBeam) Then
+                strStatus = rm.GetString("STR_NoAvailableBeamLengthCooling")
+                bValid = False
+            End If
+            If (QHeating < HeatingLoadPerBeam) Then
+                strStatus = rm.GetString("STR_NoAvailableBeamLengthHeating")
+                bValid = False
+            End If
 
         End If
 
