@@ -23,9 +23,10 @@ Public Class TPDiApp
             ' sees them. Any failure is shown to the user and not rethrown.
             tpdiModel.InitialiseModel()
             GetDBPath()
-            Dim MainForm As New frmMain()
-            MainForm.InitialiseForm()
-            MainForm.ShowDialog()
+            Using MainForm As New frmMain()
+                MainForm.InitialiseForm()
+                MainForm.ShowDialog()
+            End Using
         Catch ex As Exception
             MsgBox(rm.GetString("STR_ErrorOccurredDuringComponentImport") + vbNewLine +
                    ex.Message)
@@ -38,26 +39,28 @@ Public Class TPDiApp
         Try
             'Need to ensure that GFunction DB path is set
             If GetGFuncDBPath() = "" Then
-                Dim openFileDialog As New OpenFileDialog()
-                openFileDialog.InitialDirectory = dbDirectory
-                openFileDialog.Filter = "*.tpdi|*.tpdi"
-                openFileDialog.Multiselect = False
-                openFileDialog.CheckFileExists = True
-                openFileDialog.DefaultExt = "*.tpdi"
+                Using openFileDialog As New OpenFileDialog()
+                    openFileDialog.InitialDirectory = dbDirectory
+                    openFileDialog.Filter = "*.tpdi|*.tpdi"
+                    openFileDialog.Multiselect = False
+                    openFileDialog.CheckFileExists = True
+                    openFileDialog.DefaultExt = "*.tpdi"
 
-                If openFileDialog.ShowDialog() = DialogResult.OK Then
-                    SetGFuncDBPath(openFileDialog.FileName)
-                Else
-                    ' Cancelling the dialog leaves without opening the borehole form.
-                    Exit Sub
-                End If
+                    If openFileDialog.ShowDialog() = DialogResult.OK Then
+                        SetGFuncDBPath(openFileDialog.FileName)
+                    Else
+                        ' Cancelling the dialog leaves without opening the borehole form.
+                        Exit Sub
+                    End If
+                End Using
             End If
 
-            Dim BoreholeForm As New frmBorehole()
-            BoreholeForm.tpdBorehole = _pBorehole
+            Using BoreholeForm As New frmBorehole()
+                BoreholeForm.tpdBorehole = _pBorehole
 
-            BoreholeForm.InitialiseForm()
-            BoreholeForm.ShowDialog()
+                BoreholeForm.InitialiseForm()
+                BoreholeForm.ShowDialog()
+            End Using
         Catch ex As Exception
             MsgBox(rm.GetString("STR_ErrorOccurredDuringComponentImport") + vbNewLine +
                    ex.Message)
