@@ -33,19 +33,20 @@ Public Class frmBorehole
         mdlBoreholeTypeField.Nodes.Clear()
 
         Dim connB As String = "Uri=file:" & gfuncDB
-        Dim conn As New SQLite.SQLiteConnection(connB)
-        conn.Open()
+        Using conn As New SQLite.SQLiteConnection(connB)
+            conn.Open()
 
-        Dim sqlB As String = "SELECT b.BoreholeID, b.NumberBoreholes, b.Arrangement, b.DistanceOverDepth FROM Borehole b ORDER BY b.NumberBoreholes"
+            Dim sqlB As String = "SELECT b.BoreholeID, b.NumberBoreholes, b.Arrangement, b.DistanceOverDepth FROM Borehole b ORDER BY b.NumberBoreholes"
 
-        Dim cmdB As New SQLite.SQLiteCommand(sqlB, conn)
-        Dim rtB As SQLite.SQLiteDataReader = cmdB.ExecuteReader()
-        Do While rtB.Read()
-            Dim node As New BoreholeTypeNode(rtB.GetInt16(0), rtB.GetInt16(1), rtB.GetString(2), rtB.GetFloat(3))
-            mdlBoreholeTypeField.Nodes.Add(node)
-        Loop
-        tvaBoreholeTypes.Model = mdlBoreholeTypeField
-        conn.Close()
+            Dim cmdB As New SQLite.SQLiteCommand(sqlB, conn)
+            Dim rtB As SQLite.SQLiteDataReader = cmdB.ExecuteReader()
+            Do While rtB.Read()
+                Dim node As New BoreholeTypeNode(rtB.GetInt16(0), rtB.GetInt16(1), rtB.GetString(2), rtB.GetFloat(3))
+                mdlBoreholeTypeField.Nodes.Add(node)
+            Loop
+            tvaBoreholeTypes.Model = mdlBoreholeTypeField
+            conn.Close()
+        End Using
         tvaBoreholeTypes.ResumeLayout()
     End Sub
 
@@ -54,37 +55,38 @@ Public Class frmBorehole
             tpdBorehole.GfunctionReferenceRatio = 0.0005
 
             Dim connB As String = "Uri=file:" & gfuncDB
-            Dim conn As New SQLite.SQLiteConnection(connB)
-            conn.Open()
-            Dim selectedBoreholeType As BoreholeTypeNode = CType(tvaBoreholeTypes.SelectedNode.Tag, BoreholeTypeNode)
-            ' Re-reading the selected ID returns -1 before the count or curve are touched if the
-            ' row is gone. Only the reference ratio has been set by then.
-            Dim confirmCmd As New SQLite.SQLiteCommand("SELECT b.BoreholeID, b.NumberBoreholes, b.Arrangement, b.DistanceOverDepth FROM Borehole b WHERE b.BoreholeID = @BID", conn)
-            confirmCmd.Parameters.AddWithValue("@BID", selectedBoreholeType.BoreholeTypeID)
-            Dim confirmRt = confirmCmd.ExecuteReader()
-            If confirmRt.Read = False Then
-                MsgBox(rm.GetString("LBL_UnableToFindRecordForBoreholeType"))
+            Using conn As New SQLite.SQLiteConnection(connB)
+                conn.Open()
+                Dim selectedBoreholeType As BoreholeTypeNode = CType(tvaBoreholeTypes.SelectedNode.Tag, BoreholeTypeNode)
+                ' Re-reading the selected ID returns -1 before the count or curve are touched if the
+                ' row is gone. Only the reference ratio has been set by then.
+                Dim confirmCmd As New SQLite.SQLiteCommand("SELECT b.BoreholeID, b.NumberBoreholes, b.Arrangement, b.DistanceOverDepth FROM Borehole b WHERE b.BoreholeID = @BID", conn)
+                confirmCmd.Parameters.AddWithValue("@BID", selectedBoreholeType.BoreholeTypeID)
+                Dim confirmRt = confirmCmd.ExecuteReader()
+                If confirmRt.Read = False Then
+                    MsgBox(rm.GetString("LBL_UnableToFindRecordForBoreholeType"))
+                    conn.Close()
+                    Return -1
+                End If
+
+                tpdBorehole.NumBoreholes = selectedBoreholeType.NumBoreholes
+
+                ' The old curve is cleared before any point is read, so a failure while reading leaves
+                ' it empty or partial.
+                tpdBorehole.Gfunction.Clear()
+                ' Points arrive in ascending LogTime order.
+                Dim pointCMD As New SQLite.SQLiteCommand("SELECT g.LogTime, g.GValue FROM Borehole b JOIN GFunction g ON b.BoreholeID = g.Borehole_BoreholeID WHERE b.BoreholeID = @BID ORDER BY g.LogTime", conn)
+                pointCMD.Parameters.AddWithValue("@BID", selectedBoreholeType.BoreholeTypeID)
+
+
+                Dim pointRT = pointCMD.ExecuteReader()
+
+                Do While pointRT.Read()
+                    tpdBorehole.Gfunction.AddPoint(pointRT.GetFloat(0), pointRT.GetFloat(1))
+                Loop
+
                 conn.Close()
-                Return -1
-            End If
-
-            tpdBorehole.NumBoreholes = selectedBoreholeType.NumBoreholes
-
-            ' The old curve is cleared before any point is read, so a failure while reading leaves
-            ' it empty or partial.
-            tpdBorehole.Gfunction.Clear()
-            ' Points arrive in ascending LogTime order.
-            Dim pointCMD As New SQLite.SQLiteCommand("SELECT g.LogTime, g.GValue FROM Borehole b JOIN GFunction g ON b.BoreholeID = g.Borehole_BoreholeID WHERE b.BoreholeID = @BID ORDER BY g.LogTime", conn)
-            pointCMD.Parameters.AddWithValue("@BID", selectedBoreholeType.BoreholeTypeID)
-
-
-            Dim pointRT = pointCMD.ExecuteReader()
-
-            Do While pointRT.Read()
-                tpdBorehole.Gfunction.AddPoint(pointRT.GetFloat(0), pointRT.GetFloat(1))
-            Loop
-
-            conn.Close()
+            End Using
             Return 0
         Catch ex As Exception
             MsgBox(rm.GetString("STR_ErrorOccurredDuringComponentImport") & vbCrLf & ex.Message)
@@ -99,7 +101,9 @@ Public Class frmBorehole
             Return
         End If
 
-        DoImport()
+        If DoImport() <> 0 Then
+            Return
+        End If
         Me.DialogResult = DialogResult.OK
         Me.Close()
 
