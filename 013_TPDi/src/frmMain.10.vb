@@ -46,7 +46,7 @@ Partial Public Class frmMain
         cmdIUFan.Parameters.AddWithValue("@IUName", _inunit)
         Dim readerIUFan As SQLiteDataReader
         readerIUFan = cmdIUFan.ExecuteReader()
-        If readerIUFan.Read Then
+        If readerIUFan.Read AndAlso Not readerIUFan.IsDBNull(1) Then
 
             'resize correction modifiers
             For Each correctionmodifier As TPD.ProfileDataModifierTable In listmodifiers
@@ -67,6 +67,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No fan data found for DX coil '" & _inunit & "'")
             bNoFanData = True
         End If
+        readerIUFan.Close()
+        cmdIUFan.Dispose()
 
         If bNoFanData = True Then
             'remove all fan modifiers
@@ -127,6 +129,8 @@ Partial Public Class frmMain
 
             End If
         End While
+        readerPartLoad.Close()
+        cmdPartLoad.Dispose()
         'report no partload data for coil
         If dFanDuty = 0 Then
             ' A missing fan power counts as a warning but does not stop the method. Every data
@@ -159,6 +163,8 @@ Partial Public Class frmMain
                 item.SetDataValue(iFlowRateIndex, 1, 1, dPower)
             Next
         End While
+        readerFans.Close()
+        cmdFans.Dispose()
 
         Return iCorrectOK
 
@@ -192,6 +198,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No cooling capacity found for DX coil '" & _inunit & "'")
             iCorrectOK += 1
         End If
+        readerCooling.Close()
+        cmdCooling.Dispose()
         For Each dxcoil As TPD.DXCoil In _listdxcoil
             ' If no row was read, the 1000 W default set above is applied.
             dxcoil.CoolingDuty.Value = dCoolingCapacity
@@ -249,6 +257,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No heating capacity found for DX coil '" & _inunit & "'")
             iCorrectOK += 1
         End If
+        readerHeating.Close()
+        cmdHeating.Dispose()
         For Each dxcoil As TPD.DXCoil In _listdxcoil
             dxcoil.HeatingDuty.Value = dHeatingCapacity
         Next
@@ -354,7 +364,7 @@ Partial Public Class frmMain
         cmd1.Parameters.AddWithValue("@BoilerName", _boilerunit)
         Dim reader1 As SQLiteDataReader
         reader1 = cmd1.ExecuteReader()
-        If reader1.Read Then
+        If reader1.Read AndAlso Not reader1.IsDBNull(0) Then
             ' Largest capacity scaled by 1000. For example, 12.5 becomes 12500 W.
             _boiler.Duty.Value = reader1.GetValue(0) * 1000
         Else
@@ -362,6 +372,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No capacity found for Boiler '" & _boilerunit & "'")
             iCorrectOK += 1
         End If
+        reader1.Close()
+        cmd1.Dispose()
 
         'new duty modifiers
         Dim correctionmodifier As TPD.ProfileDataModifierTable = _boiler.Duty.AddModifierTable()
@@ -415,7 +427,7 @@ Partial Public Class frmMain
         cmd1.Parameters.AddWithValue("@BoilerName", _boilerunit)
         Dim reader1 As SQLiteDataReader
         reader1 = cmd1.ExecuteReader()
-        If reader1.Read Then
+        If reader1.Read AndAlso Not reader1.IsDBNull(0) Then
             ' COP is stored as a percentage. For example, a COP of 3.2 gives 320.
             _boiler.Efficiency.Value = reader1.GetValue(0) * 100
         Else
@@ -423,6 +435,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No COP found for Boiler '" & _boilerunit & "'")
             iCorrectOK += 1
         End If
+        reader1.Close()
+        cmd1.Dispose()
 
         'new efficiency modifiers
         Dim correctionmodifier As TPD.ProfileDataModifierTable = _boiler.Efficiency.AddModifierTable()
