@@ -26,13 +26,14 @@ Partial Public Class frmMain
 
         Dim drCapacity As SQLiteDataReader = comCapacity.ExecuteReader()
 
-        If (drCapacity.Read()) Then
+        If (drCapacity.Read() AndAlso Not drCapacity.IsDBNull(0)) Then
             ' The stored capacity is scaled by 1000, so a stored 12.5 becomes a duty of 12500.
             _boiler.Duty.Value = drCapacity.GetValue(0) * 1000
         Else
             strDebugMessages.Add("No capacity found for Boiler '" & _boilerunit & "'")
             iFail += 1
         End If
+        CloseReader(drCapacity, comCapacity)
 
         ' Each table is added before it is filled, so on failure it is the last modifier, and
         ' removing index GetModifierCount() drops just that table and keeps earlier ones.
@@ -77,13 +78,14 @@ Partial Public Class frmMain
 
         Dim drEfficiency As SQLiteDataReader = comEfficieny.ExecuteReader()
 
-        If (drEfficiency.Read()) Then
+        If (drEfficiency.Read() AndAlso Not drEfficiency.IsDBNull(0)) Then
             ' The stored COP is scaled by 100, so 0.92 becomes 92.
             _boiler.GetBoilerEfficiency(1).Value = drEfficiency.GetValue(0) * 100
         Else
             strDebugMessages.Add("No COP found for Boiler '" & _boilerunit & "'")
             iFail += 1
         End If
+        CloseReader(drEfficiency, comEfficieny)
 
         Dim tabCorrectV As TPD.ProfileDataModifierTable = _boiler.GetBoilerEfficiency(1).AddModifierTable
         tabCorrectV.Name = rm.GetString("LBL_EfficiencyCorrectionPartLoad")
@@ -134,7 +136,9 @@ Partial Public Class frmMain
 
         If drCapa.Read() Then
             tabMod.SetSize(drCapa.GetValue(0), drCapa.GetValue(1), 0)
+            CloseReader(drCapa, comCapa)
         Else
+            CloseReader(drCapa, comCapa)
             Return False
         End If
 
@@ -145,8 +149,8 @@ Partial Public Class frmMain
 
         tabMod.Multiplier = TPD.tpdProfileDataModifierMultiplier.tpdModMulColumn
         If iMode = 1 Then
-            tabMod.SetVariable(1, TPD.tpdProfileDataVariableType.tpdVariableTypeADBCaseTemperature)
-            tabMod.SetVariable(2, TPD.tpdProfileDataVariableType.tpdVariableTypeAWBCaseTemperature)
+            tabMod.SetVariable(1, TPD.tpdProfileDataVariableType.tpdVariableTypeAWBCaseTemperature)
+            tabMod.SetVariable(2, TPD.tpdProfileDataVariableType.tpdVariableTypeADBCaseTemperature)
         Else
             tabMod.SetVariable(1, TPD.tpdProfileDataVariableType.tpdVariableTypeUnassigned)
             tabMod.SetVariable(2, TPD.tpdProfileDataVariableType.tpdVariableTypeAEDBCaseTemperature)
@@ -181,6 +185,7 @@ Partial Public Class frmMain
             End If
 
         End While
+        CloseReader(drAWB, comAWB)
 
         Dim comDB As SQLiteCommand = New SQLiteCommand("SELECT ct.WB FROM OutdoorUnit ou JOIN OU_CT ct ON ct.OutdoorUnit_OutdoorUnitID = ou.OutdoorUnitID WHERE ou.Name = @OUName AND ct.Variable_VariableID = @Variable AND ct.Mode_ModeID = @Mode GROUP BY ct.WB ORDER BY ct.DB, ct.WB", cnDB)
         comDB.Parameters.AddWithValue("@OUName", strUnitName)
@@ -209,6 +214,7 @@ Partial Public Class frmMain
             End If
 
         End While
+        CloseReader(drDB, comDB)
 
         Dim comData As SQLiteCommand = New SQLiteCommand("SELECT ou.Name AS 'Unit', ct.DB, ct.WB, ct.RC, ct.RPI FROM OutdoorUnit ou JOIN OU_CT ct ON ct.OutdoorUnit_OutdoorUnitID = ou.OutdoorUnitID WHERE ou.Name = @OUName AND ct.Variable_VariableID = @Variable AND ct.Mode_ModeID = @Mode ORDER BY ct.DB, ct.WB", cnDB)
         comData.Parameters.AddWithValue("@OUName", strUnitName)
@@ -240,6 +246,7 @@ Partial Public Class frmMain
             End Select
 
         End While
+        CloseReader(drData, comData)
 
         Return True
 
@@ -259,11 +266,13 @@ Partial Public Class frmMain
 
         Dim dIndex As Double
 
-        If drCapa.Read() Then
+        If drCapa.Read() AndAlso Not drCapa.IsDBNull(1) Then
             ' One extra slot is reserved for the origin point.
             tabMod.SetSize(drCapa.GetValue(0) + 1, 0, 0)
             dIndex = drCapa.GetValue(1)
+            CloseReader(drCapa, comCapa)
         Else
+            CloseReader(drCapa, comCapa)
             Return False
         End If
 
@@ -309,6 +318,7 @@ Partial Public Class frmMain
             End If
 
         End While
+        CloseReader(drData, comData)
 
         ' Dividing by 1 leaves RC and RPI as stored.
         Dim dValue As Double = 1
@@ -338,6 +348,7 @@ Partial Public Class frmMain
             tabMod.SetDataValue(dicTot(drData2.GetValue(1)), 1, 1, dTemp)
 
         End While
+        CloseReader(drData2, comData2)
 
         Return True
 
@@ -357,12 +368,14 @@ Partial Public Class frmMain
 
         If drCapa.Read() Then
             tabMod.SetSize(drCapa.GetValue(0), 0, 0)
+            CloseReader(drCapa, comCapa)
         Else
+            CloseReader(drCapa, comCapa)
             Return False
         End If
 
-        ' A single distinct RC value is rejected here.
-        If tabMod.GetAxisSize(1) = 1 Then
+        ' No RC rows for this unit and mode means there is nothing to build.
+        If tabMod.GetAxisSize(1) = 0 Then
             Return False
         End If
 
@@ -396,6 +409,7 @@ Partial Public Class frmMain
             End If
 
         End While
+        CloseReader(drData2, comData2)
 
         Dim comData As SQLiteCommand = New SQLiteCommand("SELECT ou.Name AS 'Unit', ci.RC, ci.RPI FROM OutdoorUnit ou JOIN OU_CTI ci ON ci.OutdoorUnit_OutdoorUnitID = ou.OutdoorUnitID WHERE ou.Name = @OUName AND ci.Variable_VariableID = 2 AND ci.Mode_ModeID = @Mode ORDER BY ci.RC", cnDB)
         comData.Parameters.AddWithValue("@OUName", strUnitName)
@@ -420,6 +434,7 @@ Partial Public Class frmMain
             tabMod.SetDataValue(dicRC(drData.GetValue(1)), 1, 1, dValue)
 
         End While
+        CloseReader(drData, comData)
 
         Return True
 
@@ -437,7 +452,9 @@ Partial Public Class frmMain
 
         If drCapa.Read() Then
             tabMod.SetSize(drCapa.GetValue(0), 0, 0)
+            CloseReader(drCapa, comCapa)
         Else
+            CloseReader(drCapa, comCapa)
             Return False
         End If
 
@@ -470,6 +487,7 @@ Partial Public Class frmMain
             End If
 
         End While
+        CloseReader(drDODBT, comDODBT)
 
         Dim comData As SQLiteCommand = New SQLiteCommand("SELECT ou.Name AS 'Unit', cf.ODB, cf.CF FROM OutdoorUnit ou JOIN OU_CFD cf ON cf.OutdoorUnit_OutdoorUnitID = ou.OutdoorUnitID WHERE ou.Name = @OUName AND cf.Variable_VariableID = 1 AND cf.Mode_ModeID = 1 ORDER BY cf.ODB", cnDB)
         comData.Parameters.AddWithValue("@OUName", strUnitName)
@@ -480,9 +498,15 @@ Partial Public Class frmMain
             tabMod.SetDataValue(dicODT(drData.GetValue(1)), 1, 1, drData.GetValue(2))
 
         End While
+        CloseReader(drData, comData)
 
         Return True
 
     End Function
+
+    Private Sub CloseReader(dr As SQLiteDataReader, com As SQLiteCommand)
+        dr.Close()
+        com.Dispose()
+    End Sub
 
 End Class
