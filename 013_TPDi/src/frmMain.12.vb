@@ -27,7 +27,7 @@ Partial Public Class frmMain
         If daPLHO.Read = True Then
             Dim iEvapCount As Integer = daPLHO.GetValue(1)
             ' IndexValue is the divisor used below when TotalIndex values are scaled to capacity.
-            dIndex = daPLHO.GetValue(2)
+            If Not daPLHO.IsDBNull(2) Then dIndex = daPLHO.GetValue(2)
             If iEvapCount > 0 Then
                 bEvap = True
                 ' The table is sized from these distinct counts. The axis queries below use the
@@ -37,8 +37,12 @@ Partial Public Class frmMain
                 tabMod.SetSize(daPLHO.GetValue(0), 0, 0)
             End If
         Else
+            daPLHO.Close()
+            cmdPLOU.Dispose()
             Return False
         End If
+        daPLHO.Close()
+        cmdPLOU.Dispose()
 
         ' With no TotalIndex rows the table stays one-dimensional, so axis 2 is only required when
         ' bEvap is set.
@@ -73,6 +77,8 @@ Partial Public Class frmMain
                 aPE.Add(dPE, iPECount)
             End If
         End While
+        daPLAx.Close()
+        cmdPLAx.Dispose()
 
         Dim aTI = New Dictionary(Of Double, Integer)()
         If bEvap = True Then
@@ -97,6 +103,8 @@ Partial Public Class frmMain
                     aTI.Add(dTI, iTICount)
                 End If
             End While
+            daTIAx.Close()
+            cmdTIAx.Dispose()
         End If
 
         Dim cmdOUDat As New SQLiteCommand("SELECT ou.Name AS 'Unit', cr.PEL, cr.TotalIndex, cr.CF" +
@@ -117,6 +125,8 @@ Partial Public Class frmMain
                 tabMod.SetDataValue(aPE(daOUDat.GetValue(1)), 1, 1, daOUDat.GetValue(3))
             End If
         End While
+        daOUDat.Close()
+        cmdOUDat.Dispose()
 
         Return True
     End Function
@@ -137,8 +147,12 @@ Partial Public Class frmMain
         If daWPOU.Read = True Then
             tabMod.SetSize(daWPOU.GetValue(0), 0, 0)
         Else
+            daWPOU.Close()
+            cmdWPLOU.Dispose()
             Return False
         End If
+        daWPOU.Close()
+        cmdWPLOU.Dispose()
 
         ' The count row always exists, so a unit with no water pipe rows is caught here by the
         ' zero axis size.
@@ -168,6 +182,8 @@ Partial Public Class frmMain
                 aPE.Add(dPE, iPECount)
             End If
         End While
+        daWPAx.Close()
+        cmdWPLAx.Dispose()
 
         Dim cmdWPOUDat As New SQLiteCommand("SELECT ou.Name AS 'Unit', cw.PEL, cw.CF" +
                                           " FROM OutdoorUnit ou JOIN OU_CWPL cw ON cw.OutdoorUnit_OutdoorUnitID = ou.OutdoorUnitID" +
@@ -180,6 +196,8 @@ Partial Public Class frmMain
         While daWPOUDat.Read
             tabMod.SetDataValue(aPE(daWPOUDat.GetValue(1)), 1, 1, daWPOUDat.GetValue(2))
         End While
+        daWPOUDat.Close()
+        cmdWPOUDat.Dispose()
 
         Return True
     End Function
@@ -207,10 +225,14 @@ Partial Public Class frmMain
         cmdDefPP.Parameters.AddWithValue("@OUName", strUnitName)
         Dim daDefPP As SQLiteDataReader = cmdDefPP.ExecuteReader
         If daDefPP.Read = True Then
-            tabMod.SetSize(daDefPP.GetValue(0), daDefPP.GetValue(1), 0)
+            tabMod.SetSize(daDefPP.GetValue(1), daDefPP.GetValue(0), 0)
         Else
+            daDefPP.Close()
+            cmdDefPP.Dispose()
             Return False
         End If
+        daDefPP.Close()
+        cmdDefPP.Dispose()
 
         If tabMod.GetAxisSize(1) = 0 OrElse tabMod.GetAxisSize(2) = 0 Then
             Return False
@@ -239,6 +261,8 @@ Partial Public Class frmMain
                 aCPL.Add(dCPL, iCPLAxisCount)
             End If
         End While
+        daCPLAx.Close()
+        cmdCPLAx.Dispose()
 
         Dim iHPLAxisCount As Integer = 0
         Dim cmdHPLAx As New SQLiteCommand("SELECT pp.HPL" +
@@ -259,6 +283,8 @@ Partial Public Class frmMain
                 aHPL.Add(dHPL, iHPLAxisCount)
             End If
         End While
+        daHPLAx.Close()
+        cmdHPLAx.Dispose()
 
         Dim cmdDatOU As New SQLiteCommand("SELECT ou.Name AS 'Unit', pp.CPL, pp.HPL, pp.PP" +
                                           " FROM OutdoorUnit ou JOIN OU_PP pp ON pp.OutdoorUnit_OutdoorUnitID = ou.OutdoorUnitID" +
@@ -269,8 +295,10 @@ Partial Public Class frmMain
         cmdDatOU.Parameters.AddWithValue("@Mode", iMode)
         Dim daDatOU As SQLiteDataReader = cmdDatOU.ExecuteReader
         While daDatOU.Read
-            tabMod.SetDataValue(aHPL(daDatOU.GetValue(1)), aCPL(daDatOU.GetValue(2)), 1, daDatOU.GetValue(3))
+            tabMod.SetDataValue(aCPL(daDatOU.GetValue(1)), aHPL(daDatOU.GetValue(2)), 1, daDatOU.GetValue(3))
         End While
+        daDatOU.Close()
+        cmdDatOU.Dispose()
 
         Return True
     End Function
@@ -315,6 +343,8 @@ Partial Public Class frmMain
                 bHeatCasette = True
             End If
         End While
+        daStartStop.Close()
+        cmdHTStartStop.Dispose()
 
         Dim iOWBCount As Integer = aOWB.Count
         Dim iIDBCount As Integer = aIDB.Count
@@ -384,6 +414,8 @@ Partial Public Class frmMain
                 tabMod.SetDataValue(iOWBLoc, iIDBLoc, 1, dCoolingCoil)
             Next
         End While
+        daCTData.Close()
+        cmdCTData.Dispose()
 
         Return True
 
