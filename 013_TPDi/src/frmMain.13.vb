@@ -51,6 +51,8 @@ Partial Public Class frmMain
             If sqlDR.GetValue(3) = 2 Then IsDEH = True
 
         End While
+        sqlDR.Close()
+        sqlCmd.Dispose()
 
         Dim ODBCount As Integer = ODBList.Count
         Dim IDBCount As Integer = IDBList.Count
@@ -166,6 +168,8 @@ Partial Public Class frmMain
             End If
 
         End While
+        sqlDR.Close()
+        sqlCmd.Dispose()
 
         'fill gaps
         If Is3D Then
@@ -176,7 +180,7 @@ Partial Public Class frmMain
                     For k = IWBCount To 1 Step -1
                         ' Any negative value counts as missing, so a negative CA read from the
                         ' table would be replaced too.
-                        If ctdict(i, j, k) < 0 Then
+                        If ctdict(i, j, k) < 0 AndAlso j < IDBCount Then
                             'set to value at next higher IDB
                             ctdict(i, j, k) = ctdict(i, j + 1, k)
                         End If
@@ -344,6 +348,8 @@ Partial Public Class frmMain
             If Not IWBList.Contains(dblIW) Then IWBList.Add(dblIW)
 
         End While
+        sqlDR.Close()
+        sqlCmd.Dispose()
 
         Dim ODBCount As Integer = ODBList.Count
         Dim IDBCount As Integer = IDBList.Count
@@ -415,6 +421,8 @@ Partial Public Class frmMain
             ctdict(ODBList.LastIndexOf(sqlDR.GetValue(2)), IDBList.LastIndexOf(sqlDR.GetValue(3)), IWBList.LastIndexOf(sqlDR.GetValue(4))) = sqlDR.GetValue(5) * 1000
             ctdictODBckdif(ODBList.LastIndexOf(sqlDR.GetValue(2)), IDBList.LastIndexOf(sqlDR.GetValue(3)), IWBList.LastIndexOf(sqlDR.GetValue(4))) = sqlDR.GetValue(6) * 1000
         End While
+        sqlDR.Close()
+        sqlCmd.Dispose()
 
         ' CA and SHC of a point are always set together, so both arrays have gaps at the same
         ' places and fill from the same IDB.
@@ -422,8 +430,8 @@ Partial Public Class frmMain
             For j = IDBCount To 1 Step -1
                 For k = IWBCount To 1 Step -1
                     'set to value at next higher IDB
-                    If ctdict(i, j, k) < 0 Then ctdict(i, j, k) = ctdict(i, j + 1, k)
-                    If ctdictODBckdif(i, j, k) < 0 Then ctdictODBckdif(i, j, k) = ctdictODBckdif(i, j + 1, k)
+                    If ctdict(i, j, k) < 0 AndAlso j < IDBCount Then ctdict(i, j, k) = ctdict(i, j + 1, k)
+                    If ctdictODBckdif(i, j, k) < 0 AndAlso j < IDBCount Then ctdictODBckdif(i, j, k) = ctdictODBckdif(i, j + 1, k)
                 Next
             Next
         Next
@@ -522,6 +530,8 @@ Partial Public Class frmMain
             If Not WBStringList.Item(thisIDB).Contains(thisIWB) Then WBStringList(thisIDB).Add(thisIWB)
 
         End While
+        sqlDR.Close()
+        sqlCmd.Dispose()
 
         'search IDB groups for 3rd dimension
         Is3D = False
@@ -576,6 +586,8 @@ Partial Public Class frmMain
             ctdict(ODBList.LastIndexOf(sqlDR.GetValue(2)), IDBList.LastIndexOf(sqlDR.GetValue(3)), IWBList.LastIndexOf(sqlDR.GetValue(4))) = sqlDR.GetValue(5) * 1000
             ctdictODBckdif(ODBList.LastIndexOf(sqlDR.GetValue(2)), IDBList.LastIndexOf(sqlDR.GetValue(3)), IWBList.LastIndexOf(sqlDR.GetValue(4))) = sqlDR.GetValue(6) * 1000
         End While
+        sqlDR.Close()
+        sqlCmd.Dispose()
 
         Dim byp(ODBCount, IDBCount, IWBCount) As Double
 
