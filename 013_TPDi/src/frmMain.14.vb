@@ -36,8 +36,12 @@ Partial Public Class frmMain
             ' the next check turns into False.
             tabMod.SetSize(CInt(myReader.GetValue(0)), 0, 0)
         Else
+            myReader.Close()
+            cmdQuery.Dispose()
             Return False
         End If
+        myReader.Close()
+        cmdQuery.Dispose()
 
         'If there are no values present then there is no table
         If tabMod.GetAxisSize(1) = 0 Then Return False
@@ -89,6 +93,8 @@ Partial Public Class frmMain
                 dicFLT.Add(dbl, iCount)
             End If
         Loop
+        myReader.Close()
+        cmdQuery.Dispose()
 
         'Get the capacity and power input values for the outdoor unit
         If iWater = 1 Then
@@ -118,6 +124,8 @@ Partial Public Class frmMain
                 tabMod.SetDataValue(dicFLT(CDbl(myReader.GetValue(1))), 1, 1, CDbl(myReader.GetValue(3)))
             End If
         Loop
+        myReader.Close()
+        cmdQuery.Dispose()
 
         Return True
 
@@ -140,8 +148,12 @@ Partial Public Class frmMain
         If myReader.Read() Then
             tabMod.SetSize(CInt(myReader.GetValue(0)), 0, 0)
         Else
+            myReader.Close()
+            cmdQuery.Dispose()
             Return False
         End If
+        myReader.Close()
+        cmdQuery.Dispose()
 
         'If there are no values for water volume then there is no table
         If tabMod.GetAxisSize(1) = 0 Then Return False
@@ -171,6 +183,8 @@ Partial Public Class frmMain
                 dicVols.Add(dbl, iCount)
             End If
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         'Query the capacity, power input and pressure drop values for the unit 
         cmdQuery = New SQLiteCommand("SELECT ou.Name AS 'Unit', cw.WaterVolume, cw.RC, cw.RPI, cw.PressureDrop FROM OutdoorUnit ou JOIN OU_CWV cw ON cw.OutdoorUnit_OutdoorUnitID = ou.OutdoorUnitID WHERE ou.Name = @OUName AND cw.Variable_VariableID = @Variable AND cw.Mode_ModeID = @Mode", cnDB)
@@ -192,6 +206,8 @@ Partial Public Class frmMain
                     tabMod.SetDataValue(dicVols(CDbl(myReader2.GetValue(1))), 1, 1, CDbl(myReader2.GetValue(4)))
             End Select
         Loop
+        myReader2.Close()
+        cmdQuery.Dispose()
 
         Return True
 
@@ -212,8 +228,15 @@ Partial Public Class frmMain
         ' MAX returns a single row, so this loop runs once and keeps the largest capacity across
         ' all of the boiler's rows.
         Do While myReader.Read()
+            If myReader.IsDBNull(0) Then
+                myReader.Close()
+                cmdQuery.Dispose()
+                Return False
+            End If
             dblCapacity = CDbl(myReader.GetValue(0))
         Loop
+        myReader.Close()
+        cmdQuery.Dispose()
 
         'Get the number of outdoor dry-bulb and water temperature values for the boiler
         cmdQuery = New SQLiteCommand("SELECT COUNT(DISTINCT wt.ODB), COUNT(DISTINCT wt.WaterTemp) FROM HeatPumpBoiler b JOIN HPB_Capacity wt ON b.HeatPumpBoilerID = wt.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
@@ -226,8 +249,12 @@ Partial Public Class frmMain
             ' cells with a matching row are written below.
             tabMod.SetSize(CInt(myReader1.GetValue(0)), CInt(myReader1.GetValue(1)), 0)
         Else
+            myReader1.Close()
+            cmdQuery.Dispose()
             Return False
         End If
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         'If there are no values present then there is no table
         If tabMod.GetAxisSize(1) = 0 OrElse tabMod.GetAxisSize(2) = 0 Then Return False
@@ -255,6 +282,8 @@ Partial Public Class frmMain
                 dicDB.Add(dblDB, iCountDB)
             End If
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         'Get the water temperature for the boiler
         cmdQuery = New SQLiteCommand("SELECT wt.WaterTemp FROM HeatPumpBoiler b JOIN HPB_Capacity wt ON b.HeatPumpBoilerID = wt.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY wt.WaterTemp", cnDB)
@@ -272,6 +301,8 @@ Partial Public Class frmMain
                 dicWT.Add(dblWT, iCountWT)
             End If
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         'Get the heating capacity for the boiler
         cmdQuery = New SQLiteCommand("SELECT b.Name, wt.ODB, wt.WaterTemp, wt.Capacity FROM HeatPumpBoiler b JOIN HPB_Capacity wt ON b.HeatPumpBoilerID = wt.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
@@ -285,6 +316,8 @@ Partial Public Class frmMain
             ' query. For example, with a maximum of 20, a row of 15 is stored as 0.75.
             tabMod.SetDataValue(dicDB(CDbl(myReader1.GetValue(1))), dicWT(CDbl(myReader1.GetValue(2))), 1, dbl / dblCapacity)
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         Return True
 
@@ -305,8 +338,12 @@ Partial Public Class frmMain
         If myReader.Read() Then
             tabMod.SetSize(CInt(myReader.GetValue(0)), CInt(myReader.GetValue(1)), 0)
         Else
+            myReader.Close()
+            cmdQuery.Dispose()
             Return False
         End If
+        myReader.Close()
+        cmdQuery.Dispose()
 
         'If there are no values present then there is no table
         If tabMod.GetAxisSize(1) = 0 OrElse tabMod.GetAxisSize(2) = 0 Then Return False
@@ -332,6 +369,8 @@ Partial Public Class frmMain
                 dicODB.Add(dbl, iCountODB)
             End If
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         'Get the relative humidity for the boiler 
         cmdQuery = New SQLiteCommand("SELECT rh.RH FROM HeatPumpBoiler b JOIN HPB_CRH rh ON b.HeatPumpBoilerID = rh.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY rh.RH", cnDB)
@@ -349,6 +388,8 @@ Partial Public Class frmMain
                 dicRH.Add(dbl, iCountRH)
             End If
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         'Get the heating capacity for the unit
         cmdQuery = New SQLiteCommand("SELECT b.Name, rh.ODB, rh.RH, rh.RC FROM HeatPumpBoiler b JOIN HPB_CRH rh ON b.HeatPumpBoilerID = rh.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
@@ -362,6 +403,8 @@ Partial Public Class frmMain
             ' without dividing by a maximum.
             tabMod.SetDataValue(dicODB(CDbl(myReader1.GetValue(1))), dicRH(CDbl(myReader1.GetValue(2))), 1, dbl)
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         Return True
 
@@ -382,8 +425,12 @@ Partial Public Class frmMain
         If myReader.Read() Then
             tabMod.SetSize(CInt(myReader.GetValue(0)), 0, 0)
         Else
+            myReader.Close()
+            cmdQuery.Dispose()
             Return False
         End If
+        myReader.Close()
+        cmdQuery.Dispose()
 
         'If there are no values present then there is no table
         If tabMod.GetAxisSize(1) = 0 Then Return False
@@ -409,6 +456,8 @@ Partial Public Class frmMain
                 dicWFR.Add(dblWFR, iCount)
             End If
         Loop
+        myReader1.Close()
+        cmdQuery.Dispose()
 
         'Get the values of the selected variable for the boiler
         Dim strQuery As String = ""
@@ -438,6 +487,8 @@ Partial Public Class frmMain
                     tabMod.SetDataValue(dicWFR(CDbl(myReader.GetValue(1))), 1, 1, dbl)
             End Select
         Loop
+        myReader.Close()
+        cmdQuery.Dispose()
 
         Return True
 
