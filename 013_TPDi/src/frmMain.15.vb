@@ -35,117 +35,138 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function CorrectBoilerByTempAndPartLoad(cnDB As SQLiteConnection, tabMod As ProfileDataModifierTable, strUnitName As String) As Boolean
         Dim MaxCOP As Double
+        Dim lstDisposables As List(Of IDisposable) = New List(Of IDisposable)
+        Try
 
-        ' The maximum is taken over every efficiency row of the named boiler. It divides every
-        ' cell written in the data loop below, so it has to be read first.
-        Dim cmdSelectMaxCOP As SQLiteCommand = New SQLiteCommand("SELECT MAX(eff.COP) FROM HPB_Efficiency eff JOIN HeatPumpBoiler b ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
-        cmdSelectMaxCOP.Parameters.AddWithValue("@BoilerName", strUnitName)
-        Dim drReader As SQLiteDataReader = cmdSelectMaxCOP.ExecuteReader
+            ' The maximum is taken over every efficiency row of the named boiler. It divides every
+            ' cell written in the data loop below, so it has to be read first.
+            Dim cmdSelectMaxCOP As SQLiteCommand = New SQLiteCommand("SELECT MAX(eff.COP) FROM HPB_Efficiency eff JOIN HeatPumpBoiler b ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
+            lstDisposables.Add(cmdSelectMaxCOP)
+            cmdSelectMaxCOP.Parameters.AddWithValue("@BoilerName", strUnitName)
+            Dim drReader As SQLiteDataReader = cmdSelectMaxCOP.ExecuteReader
+            lstDisposables.Add(drReader)
 
-        Do While drReader.Read
-            MaxCOP = CDbl(drReader.GetValue(0))
-        Loop
+            Do While drReader.Read
+                If Not drReader.IsDBNull(0) Then
+                    MaxCOP = CDbl(drReader.GetValue(0))
+                End If
+            Loop
 
-        ' The distinct counts size the table. Each grouped query below returns that same number of
-        ' values, so an axis index never passes its size.
-        Dim cmdSelectSizes As SQLiteCommand = New SQLiteCommand("SELECT COUNT(DISTINCT eff.ODB), COUNT(DISTINCT eff.WaterTemp), COUNT(DISTINCT eff.PartLoad) FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
-        cmdSelectSizes.Parameters.AddWithValue("@BoilerName", strUnitName)
-        Dim drReaderSizes As SQLiteDataReader = cmdSelectSizes.ExecuteReader
-        Dim iODBCount As Integer
-        Dim iWaterTempCount As Integer
-        Dim iPartLoadCount As Integer
+            ' The distinct counts size the table. Each grouped query below returns that same number of
+            ' values, so an axis index never passes its size.
+            Dim cmdSelectSizes As SQLiteCommand = New SQLiteCommand("SELECT COUNT(DISTINCT eff.ODB), COUNT(DISTINCT eff.WaterTemp), COUNT(DISTINCT eff.PartLoad) FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
+            lstDisposables.Add(cmdSelectSizes)
+            cmdSelectSizes.Parameters.AddWithValue("@BoilerName", strUnitName)
+            Dim drReaderSizes As SQLiteDataReader = cmdSelectSizes.ExecuteReader
+            lstDisposables.Add(drReaderSizes)
+            Dim iODBCount As Integer
+            Dim iWaterTempCount As Integer
+            Dim iPartLoadCount As Integer
 
-        ' An aggregate query without GROUP BY returns one row even when no boiler has this name,
-        ' so an unknown name gives zero counts and is caught by the size check below.
-        If drReaderSizes.Read Then
-            iODBCount = CType(drReaderSizes.GetValue(0), Integer)
-            iWaterTempCount = CType(drReaderSizes.GetValue(1), Integer)
-            iPartLoadCount = CType(drReaderSizes.GetValue(2), Integer)
+            ' An aggregate query without GROUP BY returns one row even when no boiler has this name,
+            ' so an unknown name gives zero counts and is caught by the size check below.
+            If drReaderSizes.Read Then
+                iODBCount = CType(drReaderSizes.GetValue(0), Integer)
+                iWaterTempCount = CType(drReaderSizes.GetValue(1), Integer)
+                iPartLoadCount = CType(drReaderSizes.GetValue(2), Integer)
 
-            CType(tabMod, IProfileDataModifierTable).SetSize(iODBCount, iWaterTempCount, iPartLoadCount)
+                CType(tabMod, IProfileDataModifierTable).SetSize(iODBCount, iWaterTempCount, iPartLoadCount)
 
-        Else
-            Return False
-        End If
-
-        ' The sizes are read back from the table. If any axis is empty, this returns False before
-        ' the variables or any values are set.
-        If CType(tabMod, IProfileDataModifierTable).GetAxisSize(1) = 0 OrElse CType(tabMod, IProfileDataModifierTable).GetAxisSize(2) = 0 OrElse CType(tabMod, IProfileDataModifierTable).GetAxisSize(3) = 0 Then
-            Return False
-        End If
-
-        tabMod.Multiplier = tpdProfileDataModifierMultiplier.tpdProfileDataModifierMultiplierNone
-        ' Axis 1 carries ODB, 2 WaterTemp and 3 PartLoad. SetAxisValue and SetDataValue below use
-        ' this same order.
-        CType(tabMod, IProfileDataModifierTable).SetVariable(1, tpdProfileDataVariableType.tpdProfileDataVariableTypeODB)
-        CType(tabMod, IProfileDataModifierTable).SetVariable(2, tpdProfileDataVariableType.tpdProfileDataVariableTypeWaterTemp)
-        CType(tabMod, IProfileDataModifierTable).SetVariable(3, tpdProfileDataVariableType.tpdProfileDataVariableTypePartLoad)
-
-        Dim cmdSelectODBs As SQLiteCommand = New SQLiteCommand("SELECT eff.ODB FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY eff.ODB", cnDB)
-        cmdSelectODBs.Parameters.AddWithValue("@BoilerName", strUnitName)
-        Dim drReaderODBs As SQLiteDataReader = cmdSelectODBs.ExecuteReader
-
-        Dim dictODBs As Dictionary(Of Double, Integer) = New Dictionary(Of Double, Integer)
-        Dim index As Integer = 0
-
-        ' Axis positions are 1-based and follow the order the rows come back in. The dictionary
-        ' maps each value to its position so the data rows can find their cell.
-        Do While drReaderODBs.Read
-            Dim dodb = CType(drReaderODBs.GetValue(0), Double)
-            If Not dictODBs.ContainsKey(dodb) Then
-                index += 1
-                CType(tabMod, IProfileDataModifierTable).SetAxisValue(1, index, dodb)
-                dictODBs.Add(dodb, index)
+            Else
+                Return False
             End If
-        Loop
 
-        Dim cmdSelectWT As SQLiteCommand = New SQLiteCommand("SELECT eff.WaterTemp FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY eff.WaterTemp", cnDB)
-        cmdSelectWT.Parameters.AddWithValue("@BoilerName", strUnitName)
-        Dim drReaderWTs As SQLiteDataReader = cmdSelectWT.ExecuteReader
-
-        Dim dictWT As Dictionary(Of Double, Integer) = New Dictionary(Of Double, Integer)
-        index = 0
-
-        Do While drReaderWTs.Read
-
-            Dim wt = CType(drReaderWTs.GetValue(0), Double)
-            If Not dictWT.ContainsKey(wt) Then
-                index += 1
-                CType(tabMod, IProfileDataModifierTable).SetAxisValue(2, index, wt)
-                dictWT.Add(wt, index)
+            ' The sizes are read back from the table. If any axis is empty, this returns False before
+            ' the variables or any values are set.
+            If CType(tabMod, IProfileDataModifierTable).GetAxisSize(1) = 0 OrElse CType(tabMod, IProfileDataModifierTable).GetAxisSize(2) = 0 OrElse CType(tabMod, IProfileDataModifierTable).GetAxisSize(3) = 0 Then
+                Return False
             End If
-        Loop
 
-        Dim cmdSelectPL As SQLiteCommand = New SQLiteCommand("SELECT eff.PartLoad FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY eff.PartLoad", cnDB)
-        cmdSelectPL.Parameters.AddWithValue("@BoilerName", strUnitName)
-        Dim drReaderPLs As SQLiteDataReader = cmdSelectPL.ExecuteReader
+            tabMod.Multiplier = tpdProfileDataModifierMultiplier.tpdProfileDataModifierMultiplierNone
+            ' Axis 1 carries ODB, 2 WaterTemp and 3 PartLoad. SetAxisValue and SetDataValue below use
+            ' this same order.
+            CType(tabMod, IProfileDataModifierTable).SetVariable(1, tpdProfileDataVariableType.tpdProfileDataVariableTypeODB)
+            CType(tabMod, IProfileDataModifierTable).SetVariable(2, tpdProfileDataVariableType.tpdProfileDataVariableTypeWaterTemp)
+            CType(tabMod, IProfileDataModifierTable).SetVariable(3, tpdProfileDataVariableType.tpdProfileDataVariableTypePartLoad)
 
-        Dim dictPL As Dictionary(Of Double, Integer) = New Dictionary(Of Double, Integer)
-        index = 0
+            Dim cmdSelectODBs As SQLiteCommand = New SQLiteCommand("SELECT eff.ODB FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY eff.ODB", cnDB)
+            lstDisposables.Add(cmdSelectODBs)
+            cmdSelectODBs.Parameters.AddWithValue("@BoilerName", strUnitName)
+            Dim drReaderODBs As SQLiteDataReader = cmdSelectODBs.ExecuteReader
+            lstDisposables.Add(drReaderODBs)
 
-        Do While drReaderPLs.Read
-            Dim pl = CType(drReaderPLs.GetValue(0), Double)
-            If Not dictPL.ContainsKey(pl) Then
-                index += 1
-                CType(tabMod, IProfileDataModifierTable).SetAxisValue(3, index, pl)
-                dictPL.Add(pl, index)
-            End If
-        Loop
+            Dim dictODBs As Dictionary(Of Double, Integer) = New Dictionary(Of Double, Integer)
+            Dim index As Integer = 0
 
-        ' Lookups use the exact Double read from the same column that filled each axis, so every
-        ' row's values are already keys in the three dictionaries.
-        Dim cmdSelectData As SQLiteCommand = New SQLiteCommand("SELECT b.Name, eff.ODB, eff.WaterTemp, eff.PartLoad, eff.COP FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
-        cmdSelectData.Parameters.AddWithValue("@BoilerName", strUnitName)
-        Dim drReaderData As SQLiteDataReader = cmdSelectData.ExecuteReader
+            ' Axis positions are 1-based and follow the order the rows come back in. The dictionary
+            ' maps each value to its position so the data rows can find their cell.
+            Do While drReaderODBs.Read
+                Dim dodb = CType(drReaderODBs.GetValue(0), Double)
+                If Not dictODBs.ContainsKey(dodb) Then
+                    index += 1
+                    CType(tabMod, IProfileDataModifierTable).SetAxisValue(1, index, dodb)
+                    dictODBs.Add(dodb, index)
+                End If
+            Loop
 
-        Do While drReaderData.Read
-            Dim dcop = CType(drReaderData.GetValue(4), Double)
-            ' Each cell holds COP divided by the highest COP of this boiler, so the best point is
-            ' 1.0. For example, a COP of 3.2 with a maximum of 4.0 is stored as 0.8.
-            CType(tabMod, IProfileDataModifierTable).SetDataValue(dictODBs(CType(drReaderData.GetValue(1), Double)), dictWT(CType(drReaderData.GetValue(2), Double)), dictPL(CType(drReaderData.GetValue(3), Double)), (dcop / MaxCOP))
-        Loop
+            Dim cmdSelectWT As SQLiteCommand = New SQLiteCommand("SELECT eff.WaterTemp FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY eff.WaterTemp", cnDB)
+            lstDisposables.Add(cmdSelectWT)
+            cmdSelectWT.Parameters.AddWithValue("@BoilerName", strUnitName)
+            Dim drReaderWTs As SQLiteDataReader = cmdSelectWT.ExecuteReader
+            lstDisposables.Add(drReaderWTs)
 
-        Return True
+            Dim dictWT As Dictionary(Of Double, Integer) = New Dictionary(Of Double, Integer)
+            index = 0
+
+            Do While drReaderWTs.Read
+
+                Dim wt = CType(drReaderWTs.GetValue(0), Double)
+                If Not dictWT.ContainsKey(wt) Then
+                    index += 1
+                    CType(tabMod, IProfileDataModifierTable).SetAxisValue(2, index, wt)
+                    dictWT.Add(wt, index)
+                End If
+            Loop
+
+            Dim cmdSelectPL As SQLiteCommand = New SQLiteCommand("SELECT eff.PartLoad FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName GROUP BY eff.PartLoad", cnDB)
+            lstDisposables.Add(cmdSelectPL)
+            cmdSelectPL.Parameters.AddWithValue("@BoilerName", strUnitName)
+            Dim drReaderPLs As SQLiteDataReader = cmdSelectPL.ExecuteReader
+            lstDisposables.Add(drReaderPLs)
+
+            Dim dictPL As Dictionary(Of Double, Integer) = New Dictionary(Of Double, Integer)
+            index = 0
+
+            Do While drReaderPLs.Read
+                Dim pl = CType(drReaderPLs.GetValue(0), Double)
+                If Not dictPL.ContainsKey(pl) Then
+                    index += 1
+                    CType(tabMod, IProfileDataModifierTable).SetAxisValue(3, index, pl)
+                    dictPL.Add(pl, index)
+                End If
+            Loop
+
+            ' Lookups use the exact Double read from the same column that filled each axis, so every
+            ' row's values are already keys in the three dictionaries.
+            Dim cmdSelectData As SQLiteCommand = New SQLiteCommand("SELECT b.Name, eff.ODB, eff.WaterTemp, eff.PartLoad, eff.COP FROM HeatPumpBoiler b JOIN HPB_Efficiency eff ON b.HeatPumpBoilerID = eff.HeatPumpBoiler_HeatPumpBoilerID WHERE b.Name = @BoilerName", cnDB)
+            lstDisposables.Add(cmdSelectData)
+            cmdSelectData.Parameters.AddWithValue("@BoilerName", strUnitName)
+            Dim drReaderData As SQLiteDataReader = cmdSelectData.ExecuteReader
+            lstDisposables.Add(drReaderData)
+
+            Do While drReaderData.Read
+                Dim dcop = CType(drReaderData.GetValue(4), Double)
+                ' Each cell holds COP divided by the highest COP of this boiler, so the best point is
+                ' 1.0. For example, a COP of 3.2 with a maximum of 4.0 is stored as 0.8.
+                CType(tabMod, IProfileDataModifierTable).SetDataValue(dictODBs(CType(drReaderData.GetValue(1), Double)), dictWT(CType(drReaderData.GetValue(2), Double)), dictPL(CType(drReaderData.GetValue(3), Double)), (dcop / MaxCOP))
+            Loop
+
+            Return True
+        Finally
+            For i As Integer = lstDisposables.Count - 1 To 0 Step -1
+                lstDisposables(i).Dispose()
+            Next
+        End Try
     End Function
 
 End Class
@@ -442,13 +463,12 @@ Friend Class ChilledBeamCompNode
             CType(CompField, ChilledBeamComp).AppliedUnit = strAppliedUnit
         End Set
     End Property
-    Private ChilledBeamCompField As ChilledBeamComp
     Public Property ChilledBeamComp As ChilledBeamComp
         Get
             Return CType(CompField, ChilledBeamComp)
         End Get
         Set(value As ChilledBeamComp)
-            ChilledBeamCompField = value
+            CompField = value
         End Set
     End Property
 End Class
