@@ -158,6 +158,11 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub bgwImport_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwImport.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Critical)
+            DlgProgress.Close()
+            Exit Sub
+        End If
 
         Dim lstMessages As New List(Of String)
         ' Only counts above zero produce a line. For example, iASHP = 3 and iMB = 1 give two lines
