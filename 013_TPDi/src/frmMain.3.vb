@@ -19,13 +19,14 @@ Partial Public Class frmMain
     ''' is caught; per-component results are tallied in infoImport.
     ''' </summary>
     Private Function DoImport() As Integer
+        Dim writer As StreamWriter = Nothing          'Must be global to this worker so that it can be shared
+        Dim SQLiteMasterConnect As SQLiteConnection = Nothing
         Try
 
             Dim ComponentWarnings As String = ""          'For logging
-            Dim writer As StreamWriter = Nothing          'Must be global to this worker so that it can be shared
 
             Dim strSQLiteConn As String = "Uri=file:" & dbPath
-            Dim SQLiteMasterConnect As SQLiteConnection = New SQLiteConnection(strSQLiteConn)
+            SQLiteMasterConnect = New SQLiteConnection(strSQLiteConn)
             SQLiteMasterConnect.Open()
 
             bgwImport.ReportProgress(0, rm.GetString("LBL_PreparingToImport"))
@@ -181,6 +182,8 @@ Partial Public Class frmMain
                                             ' ImportAirSourceHeatPump.
                                             Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                                             Dim IUExists = rdrIUCheck.Read()
+                                            rdrIUCheck.Close()
+                                            cmdIUCheck.Dispose()
                                             If Not IUExists Then
                                                 ' A missing record shows a message and the import
                                                 ' goes on. No progress step is added, so the bar can
@@ -226,6 +229,8 @@ Partial Public Class frmMain
 
                                             Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                                             Dim IUExists = rdrIUCheck.Read()
+                                            rdrIUCheck.Close()
+                                            cmdIUCheck.Dispose()
                                             If Not IUExists Then
                                                 MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundForUnit"), hpComp.AppliedUnit))
                                             Else
@@ -321,6 +326,8 @@ Partial Public Class frmMain
 
                                 Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                                 Dim IUExists = rdrIUCheck.Read()
+                                rdrIUCheck.Close()
+                                cmdIUCheck.Dispose()
                                 If Not IUExists Then
                                     MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundForUnit"), boComp.AppliedUnit))
                                 Else
@@ -355,6 +362,8 @@ Partial Public Class frmMain
 
                                 Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                                 Dim IUExists = rdrIUCheck.Read()
+                                rdrIUCheck.Close()
+                                cmdIUCheck.Dispose()
                                 If Not IUExists Then
                                     MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundForUnit"), boComp.AppliedUnit))
                                 Else
@@ -402,6 +411,8 @@ Partial Public Class frmMain
 
                                 Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                                 Dim IUExists = rdrIUCheck.Read()
+                                rdrIUCheck.Close()
+                                cmdIUCheck.Dispose()
                                 If Not IUExists Then
                                     MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundForUnit"), eComp.AppliedUnit))
                                 Else
@@ -457,6 +468,8 @@ Partial Public Class frmMain
 
                                 Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                                 Dim IUExists = rdrIUCheck.Read()
+                                rdrIUCheck.Close()
+                                cmdIUCheck.Dispose()
                                 If Not IUExists Then
                                     MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundForUnit"), eComp.AppliedUnit))
                                 Else
@@ -505,6 +518,8 @@ Partial Public Class frmMain
 
                     Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                     Dim IUExists = rdrIUCheck.Read()
+                    rdrIUCheck.Close()
+                    cmdIUCheck.Dispose()
                     If Not IUExists Then
                         MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundForUnit"), indoorUnit))
                     Else
@@ -518,6 +533,8 @@ Partial Public Class frmMain
 
                         Dim rdrPairCheck = cmdPairCheck.ExecuteReader()
                         Dim linkExists = rdrPairCheck.Read()
+                        rdrPairCheck.Close()
+                        cmdPairCheck.Dispose()
 
                         If Not linkExists Then
                             MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundLinkingUnits"), indoorUnit, outdoorUnit))
@@ -565,6 +582,8 @@ Partial Public Class frmMain
 
                     Dim rdrIUCheck = cmdIUCheck.ExecuteReader()
                     Dim IUExists = rdrIUCheck.Read()
+                    rdrIUCheck.Close()
+                    cmdIUCheck.Dispose()
                     If Not IUExists Then
                         MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundForUnit"), indoorUnit))
                     Else
@@ -575,6 +594,8 @@ Partial Public Class frmMain
 
                         Dim rdrPairCheck = cmdPairCheck.ExecuteReader()
                         Dim linkExists = rdrPairCheck.Read()
+                        rdrPairCheck.Close()
+                        cmdPairCheck.Dispose()
 
                         If Not linkExists Then
                             MsgBox(String.Format(rm.GetString("FMT_NoRecordsFoundLinkingUnits"), indoorUnit, outdoorUnit))
@@ -632,6 +653,9 @@ Partial Public Class frmMain
             MsgBox(rm.GetString("STR_ErrorOccurredDuringComponentImport") & vbNewLine & ex.Message)
             ' Any exception ends the whole import; counts already added to infoImport are kept.
             Return -1
+        Finally
+            If writer IsNot Nothing Then writer.Close()
+            If SQLiteMasterConnect IsNot Nothing Then SQLiteMasterConnect.Close()
         End Try
     End Function
 
