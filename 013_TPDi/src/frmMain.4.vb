@@ -42,8 +42,12 @@ Partial Public Class frmMain
             If LCase(rdrOU.GetString(4)) = "true" Then
                 isHVRF = True
             End If
+            rdrOU.Close()
+            cmdOU.Dispose()
         Else
             strDebugMessages.Add("Outdoor unit '" & _outunit & "' not found in database - aborted")
+            rdrOU.Close()
+            cmdOU.Dispose()
             Return -1
         End If
 
@@ -135,8 +139,12 @@ Partial Public Class frmMain
             _wshp.StandbyPower = rdrOU.GetValue(3) * 1000
             intMaxIndoorUnits = rdrOU.GetValue(4)
             If LCase(rdrOU.GetString(5)) = "true" Then isHeatRecovery = True
+            rdrOU.Close()
+            cmdOU.Dispose()
         Else
             strDebugMessages.Add("Outdoor unit '" & _outunit & "' not found in database - aborted")
+            rdrOU.Close()
+            cmdOU.Dispose()
             Return -1
         End If
 
@@ -211,8 +219,12 @@ Partial Public Class frmMain
                 thedxunit.ProductName = _inunit
                 thedxunit.ControlMethod = TPD.tpdFancoilControlMethod.tpdFancoilControlMethodChilledSecondary
             Next
+            rdrIU.Close()
+            cmdIU.Dispose()
         Else
             strDebugMessages.Add("Indoor unit '" & _inunit & "' not found in database - aborted")
+            rdrIU.Close()
+            cmdIU.Dispose()
             Return -1
         End If
 
@@ -262,8 +274,12 @@ Partial Public Class frmMain
                 thedxunit.ProductName = _inunit
                 thedxunit.ControlMethod = TPD.tpdCoolingControlMethod.tpdCoolingControlMethodOnOff
             Next
+            rdrIU.Close()
+            cmdIU.Dispose()
         Else
             strDebugMessages.Add("Indoor unit '" & _inunit & "' not found in database - aborted")
+            rdrIU.Close()
+            cmdIU.Dispose()
             Return -1
         End If
 
@@ -288,7 +304,7 @@ Partial Public Class frmMain
             If iCoil.GetOutPutPortCount > 0 And iCoil.GetOutputDuctCount(1) > 0 Then
                 iFan = TryCast(iCoil.GetOutputDuct(1, 1).GetDownstreamComponent, TPD.Fan)
             End If
-            If iFan Is Nothing AndAlso iCoil.GetOutPutPortCount > 0 And iCoil.GetOutputDuctCount(1) > 0 Then
+            If iFan Is Nothing AndAlso iCoil.GetInputPortCount > 0 AndAlso iCoil.GetInputDuctCount(1) > 0 Then
                 iFan = TryCast(iCoil.GetInputDuct(1, 1).GetUpstreamComponent, TPD.Fan)
             End If
             If Not iFan Is Nothing Then
@@ -337,8 +353,12 @@ Partial Public Class frmMain
             If rdrB.GetValue(1) IsNot DBNull.Value Then _boiler.DesignPressureDrop = rdrB.GetValue(1)
         Else
             strDebugMessages.Add("Boiler '" & _boilerunit & "' not found in database - aborted")
+            rdrB.Close()
+            cmdB.Dispose()
             Return -1
         End If
+        rdrB.Close()
+        cmdB.Dispose()
 
         Dim intBCapCorr As Integer = CorrectSingleBoilerCapacity(_boiler, _boilerunit, _cnDB)
         If intBCapCorr > 0 Then
@@ -382,8 +402,12 @@ Partial Public Class frmMain
             If rdrB.GetValue(1) IsNot DBNull.Value Then _boiler.DesignPressureDrop = rdrB.GetValue(1)
         Else
             strDebugMessages.Add("Boiler '" & _boilerunit & "' not found in database - aborted")
+            rdrB.Close()
+            cmdB.Dispose()
             Return -1
         End If
+        rdrB.Close()
+        cmdB.Dispose()
 
         Dim intBCapCorr As Integer = CorrectMultiBoilerCapacity(_boiler, _boilerunit, _cnDB)
         If intBCapCorr > 0 Then
@@ -429,8 +453,12 @@ Partial Public Class frmMain
             _supplyFan.ManufacturerLogo = GetManufacturerIconIndex(_exchanger.ManufacturerName)
             _extractFan.ManufacturerName = rdrRV.GetValue(0)
             _extractFan.ManufacturerLogo = GetManufacturerIconIndex(_exchanger.ManufacturerName)
+            rdrRV.Close()
+            cmdRV.Dispose()
         Else
             strDebugMessages.Add("Recovery Ventilator '" & _rvunit & "' not found in database - aborted")
+            rdrRV.Close()
+            cmdRV.Dispose()
             Return -1
         End If
 
