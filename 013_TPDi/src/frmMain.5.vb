@@ -36,7 +36,7 @@ Partial Public Class frmMain
         "WHERE rv.Name = @RVName", _cnDB)
         cmd.Parameters.AddWithValue("@RVName", _rvunit)
         Dim reader As SQLiteDataReader = cmd.ExecuteReader()
-        If reader.Read() Then
+        If reader.Read() AndAlso Not reader.IsDBNull(0) Then
             _exchanger.SensibleEfficiency.Value = reader.GetValue(0) / 100 ' convert from percent to decimal
             ' Latent efficiency is the mean of the maximum heating and maximum cooling enthalpy
             ' efficiencies, as a fraction. For example, 70 and 60 give 0.65.
@@ -88,7 +88,7 @@ Partial Public Class frmMain
         "WHERE rv.Name = @RVName", cnDB)
         cmd.Parameters.AddWithValue("@RVName", strUnitName)
         Dim reader As SQLiteDataReader = cmd.ExecuteReader()
-        While reader.Read()
+        While reader.Read() AndAlso Not reader.IsDBNull(0)
             maxSE = reader.GetValue(0)
         End While
 
@@ -175,7 +175,7 @@ Partial Public Class frmMain
         "WHERE rv.Name = @RVName", cnDB)
         cmd.Parameters.AddWithValue("@RVName", strUnitName)
         Dim reader As SQLiteDataReader = cmd.ExecuteReader()
-        While reader.Read()
+        While reader.Read() AndAlso Not reader.IsDBNull(0)
             maxEE = (reader.GetValue(0) + reader.GetValue(1)) / 2
         End While
 
@@ -281,7 +281,7 @@ Partial Public Class frmMain
         qgetFanInfo.Parameters.AddWithValue("@RVName", _rvunit)
         Dim rdrFanInfo As SQLiteDataReader = qgetFanInfo.ExecuteReader()
         Dim noFanInfo As Boolean = False
-        If rdrFanInfo.Read() Then
+        If rdrFanInfo.Read() AndAlso Not rdrFanInfo.IsDBNull(1) Then
             For Each mod_table As TPD.ProfileDataModifierTable In lstModEffs
                 ' Each table gets one point more than there are distinct flow rates, because point
                 ' 1 is a zero-flow anchor. For example, 3 flow rates give 4 points: 0%, then each
