@@ -43,6 +43,8 @@ Partial Public Class frmMain
             _cbComp.ChilledBeamData.coolingdPEquation = cbReader.GetValue(18)
             _cbComp.ChilledBeamData.heatingdPEquation = cbReader.GetValue(19)
             _cbComp.ChilledBeamData.RadiantProportion = cbReader.GetValue(20)
+            cbReader.Close()
+            cbCommand.Dispose()
 
             ' This runs only after every column is copied in, and the checks and description below
             ' read QCooling, QHeating and the pressure drops.
@@ -80,6 +82,8 @@ Partial Public Class frmMain
             ' When the beam is not found, -1 is returned before any duty, group or schedule line
             ' is set, so callers can tell it from a count of zero or more.
             strDebugMessages.Add("Chilled Beam '" & _cbComp.AppliedUnit & "' not found in database - aborted")
+            cbReader.Close()
+            cbCommand.Dispose()
             Return -1
         End If
         Dim cbCoolingVariableCount As Integer
