@@ -36,6 +36,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No cooling capacity found for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_HPspec.Close()
+        s_GetHPSpecs.Dispose()
 
         '1. CORRECT FOR TEMPERATURE
         'Create new modifier table for temperature modifiers for Capacity
@@ -76,6 +78,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_CTIcount.Close()
+        s_CTICount.Dispose()
 
         If bCTIList Then
             'Correct capacity using total connectable index
@@ -160,6 +164,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No cooling power found for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_HPspec.Close()
+        s_GetHPSpecs.Dispose()
 
         '1. CORRECT FOR TEMPERATURE
         'Create new modifier table for temperature modifiers for Power
@@ -196,6 +202,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_CTIcount.Close()
+        s_CTICount.Dispose()
 
         If bCTIList Then
             'Correct Power using total connectable index
@@ -253,6 +261,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No heating capacity found for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_HPspec.Close()
+        s_GetHPSpecs.Dispose()
 
         '1. CORRECT FOR TEMPERATURE
         'Create new modifier table for temperature modifiers for Capacity
@@ -287,6 +297,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_CTIcount.Close()
+        s_CTICount.Dispose()
 
         If bCTIList Then
             'Correct capacity using total connectable index
@@ -381,6 +393,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No heating power found for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_HPspec.Close()
+        s_GetHPSpecs.Dispose()
 
         '1. CORRECT FOR TEMPERATURE
         'Create new modifier table for temperature modifiers for Power
@@ -417,6 +431,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             iNErr += 1
         End If
+        r_CTIcount.Close()
+        s_CTICount.Dispose()
 
         If bCTIList Then
             'Correct Power using total connectable index
