@@ -91,6 +91,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No cooling capacity found for WSHP '" & _outunit & "'")
             intMisses += 1
         End If
+        nomrdr.Close()
+        nomcmd.Dispose()
 
         '--air temp correction
         Dim mtCoolCapTemp As TPD.ProfileDataModifierTable = _wshp.CoolingCapacity.AddModifierTable() 'create the modifier table to hold the corrected cooling capacity
@@ -133,6 +135,9 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             intMisses += 1
         End If
+
+        totindxrdr.Close()
+        totindxcmd.Dispose()
 
         If btotalindexcorr Then
             '--total index correction
@@ -208,6 +213,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No cooling power found for WSHP '" & _outunit & "'")
             intMisses += 1
         End If
+        nomrdr.Close()
+        nomcmd.Dispose()
 
         '--air temp correction
         Dim mtCoolPowTemp As TPD.ProfileDataModifierTable = _wshp.CoolingPower.AddModifierTable() 'create the modifier table to hold the corrected cooling power input
@@ -243,6 +250,9 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             intMisses += 1
         End If
+
+        totindxrdr.Close()
+        totindxcmd.Dispose()
 
         If btotalindexcorr Then
             '--total index correction
@@ -316,6 +326,8 @@ Partial Public Class frmMain
             strDebugMessages.Add("No heating capacity found for WSHP '" & _outunit & "'")
             intMisses += 1
         End If
+        nomrdr.Close()
+        nomcmd.Dispose()
 
         '--air temp correction
         Dim mtHeatCapTemp As TPD.ProfileDataModifierTable = _wshp.HeatingCapacity.AddModifierTable() 'create the modifier table to hold the corrected heating capacity
@@ -357,6 +369,9 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             intMisses += 1
         End If
+
+        totindxrdr.Close()
+        totindxcmd.Dispose()
 
         If btotalindexcorr Then
             mtTotIndx = _wshp.HeatingCapacity.AddModifierTable() 'create the modifier table to hold the corrected heating capacity
