@@ -30,6 +30,9 @@ Partial Public Class frmMain
             iErrorCount += 1
         End If
 
+        rd3.Close()
+        cmd3.Dispose()
+
         'air temperature correction
         Dim mtH_AT As TPD.ProfileDataModifierTable
         mtH_AT = _wshp.HeatingPower.AddModifierTable
@@ -68,6 +71,9 @@ Partial Public Class frmMain
             strDebugMessages.Add("Somehow failed to count Total Index for ASHP '" & _outunit & "'")
             iErrorCount += 1
         End If
+
+        rd4.Close()
+        cmd4.Dispose()
 
         'total index correction
         If bSingleIndex Then
@@ -151,6 +157,9 @@ Partial Public Class frmMain
             iErrorCount += 1
         End If
 
+        rd3.Close()
+        cmd3.Dispose()
+
         'set the nominal cooling capacity of the list of DX coils
         For Each ccu As TPD.DXCoilUnit In _listdxunit
             ccu.CoolingDuty.Value = iNomCoolingCapacity
@@ -209,6 +218,9 @@ Partial Public Class frmMain
             strDebugMessages.Add("No heating capacity found for DX coil '" & _inunit & "'")
             iErrorCount += 1
         End If
+
+        rd3.Close()
+        cmd3.Dispose()
 
         'set the nominal heating capacity of the list of DX coils
         For Each ccu As TPD.DXCoilUnit In _listdxunit
@@ -357,12 +369,15 @@ Partial Public Class frmMain
 
         End If
 
+        rd3.Close()
+        cmd3.Dispose()
+
         If bFanPowerOnly Then
 
             For Each ccu As TPD.DXCoilUnit In _listdxunit
 
                 'remove the part load modifier
-                ccu.PartLoad.RemoveModifier(0)
+                ccu.PartLoad.RemoveModifier(ccu.PartLoad.GetModifierCount())
 
             Next
 
@@ -427,6 +442,9 @@ Partial Public Class frmMain
 
             End While
 
+            rdFR.Close()
+            cmdFR.Dispose()
+
             'fill in the profile data modifier table
             If dPowerInput = 0 Then
 
@@ -471,6 +489,9 @@ Partial Public Class frmMain
                 Next
 
             End While
+
+            rdF.Close()
+            cmdF.Dispose()
 
         End If
 
