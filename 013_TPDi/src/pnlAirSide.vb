@@ -100,6 +100,9 @@ Public Class pnlAirSide
             cmbFilterByManufacturer.Items.Add(rdr0.GetString(0))
         Loop
 
+        rdr0.Close()
+        dbc.Close()
+
         cmbFilterByManufacturer.SelectedIndex = 0
     End Sub
 
@@ -301,7 +304,7 @@ Public Class pnlAirSide
         If Not cmbFilterByManufacturer.SelectedIndex <= 0 Then
             cmd2.Parameters.AddWithValue("@MN", cmbFilterByManufacturer.Text)
         End If
-        If Not String.IsNullOrEmpty(txtFilterByModel.Text.Length) Then
+        If Not String.IsNullOrEmpty(txtFilterByModel.Text) Then
             cmd2.Parameters.AddWithValue("@IUN", "%" & txtFilterByModel.Text.ToLower & "%")
         End If
         Dim rdr2 As SQLiteDataReader = cmd2.ExecuteReader()
@@ -348,6 +351,9 @@ Public Class pnlAirSide
                                         End If
                                         Dim g As Graphics = Graphics.FromImage(b)
                                         g.DrawImage(img, 0, 0, b.Width + 1, b.Height + 1)
+                                        g.Dispose()
+                                        img.Dispose()
+                                        ms.Dispose()
                                         dictManuImg.Add(imgFirstChoiceID, b)
                                     End If
                                 Else
@@ -385,6 +391,9 @@ Public Class pnlAirSide
                                         End If
                                         Dim g As Graphics = Graphics.FromImage(b)
                                         g.DrawImage(img, 0, 0, b.Width + 1, b.Height + 1)
+                                        g.Dispose()
+                                        img.Dispose()
+                                        ms.Dispose()
                                         dictUnitImg.Add(imgSecondChoiceID, b)
                                     End If
                                 Else
@@ -568,6 +577,9 @@ Public Class pnlAirSide
             ' unit. DragOver and GetLimits match against these names.
             c.CompatibilityList.Add(rdr.GetValue(1))
         Loop
+
+        rdr.Close()
+        dbc.Close()
 
         Return True
     End Function
