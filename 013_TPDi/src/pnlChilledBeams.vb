@@ -140,6 +140,8 @@ Public Class pnlChilledBeams
         While (reader0.Read())
             cmbFilterByManufacturer.Items.Add(reader0.GetString(0))
         End While
+        reader0.Close()
+        conn.Close()
 
         ' Index 0 is the all-manufacturers entry. Setting it fires
         ' cmbFilterByManufacturer_SelectedIndexChanged.
@@ -384,7 +386,11 @@ Public Class pnlChilledBeams
                                             img = New System.Drawing.Bitmap(targetWidth, CInt(targetWidth * (mcbmp.Height / mcbmp.Width)))
                                         End If
 
-                                        System.Drawing.Graphics.FromImage(img).DrawImage(mcbmp, 0, 0, img.Width + 1, img.Height + 1)
+                                        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(img)
+                                            g.DrawImage(mcbmp, 0, 0, img.Width + 1, img.Height + 1)
+                                        End Using
+                                        mcbmp.Dispose()
+                                        mcStream.Dispose()
                                         dictManuImg.Add(manuImageIndex, img)
                                     End If
                                 Else
@@ -425,7 +431,11 @@ Public Class pnlChilledBeams
                                             img = New System.Drawing.Bitmap(targetWidth, CInt(targetWidth * (unitbmp.Height / unitbmp.Width)))
                                         End If
 
-                                        System.Drawing.Graphics.FromImage(img).DrawImage(unitbmp, 0, 0, img.Width + 1, img.Height + 1)
+                                        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(img)
+                                            g.DrawImage(unitbmp, 0, 0, img.Width + 1, img.Height + 1)
+                                        End Using
+                                        unitbmp.Dispose()
+                                        unitStream.Dispose()
                                         dictUnitImg.Add(unitImageIndex, img)
                                     End If
                                 Else
@@ -468,6 +478,7 @@ Public Class pnlChilledBeams
 
             tvaDatabase.Model = mdlChilledBeamField
             conn.Close()
+            GetLimits()
 
             ' Each column's SortOrder holds the direction its next click will apply, so the
             ' direction last applied is the opposite one. This reapplies that direction after a
@@ -607,7 +618,12 @@ Public Class pnlChilledBeams
 
     Private Sub tvaChilledBeams_DragOver(sender As Object, e As DragEventArgs) Handles tvaChilledBeams.DragOver
 
-        Dim dragBeamNode As ChilledBeamNode = DirectCast(e.Data.GetData(GetType(Global.System.Collections.ObjectModel.ReadOnlyCollection(Of TreeNodeAdv))), System.Collections.ObjectModel.ReadOnlyCollection(Of TreeNodeAdv))(0).Tag
+        Dim dragNodes As System.Collections.ObjectModel.ReadOnlyCollection(Of TreeNodeAdv) = TryCast(e.Data.GetData(GetType(Global.System.Collections.ObjectModel.ReadOnlyCollection(Of TreeNodeAdv))), System.Collections.ObjectModel.ReadOnlyCollection(Of TreeNodeAdv))
+        If dragNodes Is Nothing OrElse tvaChilledBeams.DropPosition.Node Is Nothing Then
+            e.Effect = DragDropEffects.None
+            Return
+        End If
+        Dim dragBeamNode As ChilledBeamNode = dragNodes(0).Tag
 
         Dim dropNodes As List(Of TreeNodeAdv)
 
@@ -950,6 +966,7 @@ Public Class pnlChilledBeams
         ' SortOrder shows the direction the next click will use, not the current order. None or
         ' Ascending sorts ascending and then flips to Descending. When SortDatabaseColumn returns
         ' False, as for the image column 2, the column keeps its SortOrder.
+        Dim prevOrder As SortOrder = e.Column.SortOrder
         Select Case e.Column.SortOrder
 
             Case SortOrder.None, SortOrder.Ascending
@@ -962,6 +979,12 @@ Public Class pnlChilledBeams
                 End If
 
         End Select
+
+        If e.Column.SortOrder <> prevOrder Then
+            For Each col As TreeColumn In tvaDatabase.Columns
+                If col IsNot e.Column Then col.SortOrder = SortOrder.None
+            Next
+        End If
     End Sub
 
     Private Sub chkFilterBySize_CheckedChanged(sender As Object, e As EventArgs)
