@@ -23,6 +23,8 @@ Public Class pnlDatabasePath
 
         Me.Cursor = Cursors.Default
 
+        Return True
+
     End Function
 
     ''' <summary>
@@ -44,6 +46,8 @@ Public Class pnlDatabasePath
         Dim cmd As System.Data.SQLite.SQLiteCommand = New System.Data.SQLite.SQLiteCommand("SELECT v.VersionNo FROM Version v", cnn)
 
         Dim rdr As SQLite.SQLiteDataReader
+
+        Try
 
         ' Execute Reader
         Try
@@ -83,15 +87,21 @@ Public Class pnlDatabasePath
 
         End If
 
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
+            cmd.Dispose()
+            cnn.Close()
+        End Try
+
     End Function
 
     Private Sub btnBrowse_Click(sender As Object, e As EventArgs) Handles btnBrowse.Click
 
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software").OpenSubKey("EDSL").OpenSubKey("TasManager").OpenSubKey("Directories")
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software")?.OpenSubKey("EDSL")?.OpenSubKey("TasManager")?.OpenSubKey("Directories")
 
         dlgBrowse.FileName = tpdiGlobals.GetDBPath("PlantDB")
-        ' If the registry value is absent, this falls back to "".
-        dlgBrowse.InitialDirectory = CStr(key.GetValue("Databases", ""))
+        ' If the registry key or value is absent, this falls back to "".
+        dlgBrowse.InitialDirectory = CStr(key?.GetValue("Databases", ""))
 
         If dlgBrowse.ShowDialog = Windows.Forms.DialogResult.OK Then
 
