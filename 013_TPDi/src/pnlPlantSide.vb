@@ -178,6 +178,9 @@ Public Class pnlPlantSide
             cmbFilterByManufacturer.Items.Add(sqlReader.GetString(0))
         End While
 
+        sqlReader.Close()
+        databaseConnection.Close()
+
         ' Index 0 is the "all" entry. Selecting it raises SelectedIndexChanged.
         cmbFilterByManufacturer.SelectedIndex = 0
     End Sub
@@ -768,7 +771,11 @@ Public Class pnlPlantSide
                                     End If
 
                                     ' transfer image to bmp
-                                    Drawing.Graphics.FromImage(bitmapObject).DrawImage(imageObject, 0, 0, bitmapObject.Width + 1, bitmapObject.Height + 1)
+                                    Using g As Drawing.Graphics = Drawing.Graphics.FromImage(bitmapObject)
+                                        g.DrawImage(imageObject, 0, 0, bitmapObject.Width + 1, bitmapObject.Height + 1)
+                                    End Using
+                                    imageObject.Dispose()
+                                    stream.Dispose()
 
                                     dictManuImg.Add(imageID, bitmapObject)
                                 End If
@@ -822,7 +829,11 @@ Public Class pnlPlantSide
                                     End If
 
                                     ' transfer image to bmp
-                                    Drawing.Graphics.FromImage(bitmapObject).DrawImage(imageObject, 0, 0, bitmapObject.Width + 1, bitmapObject.Height + 1)
+                                    Using g As Drawing.Graphics = Drawing.Graphics.FromImage(bitmapObject)
+                                        g.DrawImage(imageObject, 0, 0, bitmapObject.Width + 1, bitmapObject.Height + 1)
+                                    End Using
+                                    imageObject.Dispose()
+                                    stream.Dispose()
 
                                     dictUnitImg.Add(imageID, bitmapObject)
 
@@ -924,6 +935,11 @@ Public Class pnlPlantSide
         Dim targetNodeList As List(Of TreeNodeAdv)
 
         ' get list of target nodes (selected nodes it they are selected, target node if target node is not selected)
+        If tvaPlantComponents.DropPosition.Node Is Nothing Then
+            e.Effect = DragDropEffects.None
+            Return
+        End If
+
         If tvaPlantComponents.DropPosition.Node.IsSelected Then
             ' Dropping onto a selected row targets the whole selection. Dropping onto an
             ' unselected row targets only that row.
