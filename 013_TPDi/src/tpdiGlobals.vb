@@ -48,28 +48,23 @@ Module tpdiGlobals
     Public Function GetDBPath(Optional strDB As String = "PlantDB") As String
 
         'This is how they do it in C++
-        Dim keyPath As RegistryKey = Registry.CurrentUser.OpenSubKey(
-             "Software").OpenSubKey(
-             "EDSL").OpenSubKey(
-             "TasManager").OpenSubKey(
-             "Directories")
+        Using keyPath As RegistryKey = Registry.CurrentUser.OpenSubKey(
+             "Software\EDSL\TasManager\Directories")
 
-        ' Also caches the result in dbPath, whichever value name was asked for.
-        dbPath = CType(keyPath.GetValue(strDB, ""), String)
+            ' Also caches the result in dbPath, whichever value name was asked for.
+            dbPath = CType(keyPath.GetValue(strDB, ""), String)
+        End Using
         Return dbPath
     End Function
 
     Public Sub SetDBPath(ByVal strPath As String)
-        ' Only the last key is opened writable, which is all SetValue needs.
-        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(
-             "Software").OpenSubKey(
-             "EDSL").OpenSubKey(
-             "TasManager").OpenSubKey(
-             "Directories", True)
+        Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(
+             "Software\EDSL\TasManager\Directories", True)
 
-        dbPath = strPath
-        ' Always writes the PlantDB value, even though GetDBPath can read other names.
-        key.SetValue("PlantDB", strPath)
+            dbPath = strPath
+            ' Always writes the PlantDB value, even though GetDBPath can read other names.
+            key.SetValue("PlantDB", strPath)
+        End Using
     End Sub
 
     Private gfuncDBPathField As String
@@ -86,24 +81,20 @@ Module tpdiGlobals
     ''' Same registry chain and failure modes as GetDBPath, for the GFuncDB value.
     ''' </summary>
     Public Function GetGFuncDBPath() As String
-        Dim keyPath As RegistryKey = Registry.CurrentUser.OpenSubKey(
-             "Software").OpenSubKey(
-             "EDSL").OpenSubKey(
-             "TasManager").OpenSubKey(
-             "Directories")
-        gfuncDB = CType(keyPath.GetValue("GFuncDB", ""), String)
+        Using keyPath As RegistryKey = Registry.CurrentUser.OpenSubKey(
+             "Software\EDSL\TasManager\Directories")
+            gfuncDB = CType(keyPath.GetValue("GFuncDB", ""), String)
+        End Using
         Return gfuncDB
     End Function
 
     Public Sub SetGFuncDBPath(ByVal strPath As String)
-        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(
-             "Software").OpenSubKey(
-             "EDSL").OpenSubKey(
-             "TasManager").OpenSubKey(
-             "Directories", True)
+        Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(
+             "Software\EDSL\TasManager\Directories", True)
 
-        gfuncDB = strPath
-        key.SetValue("GFuncDB", strPath)
+            gfuncDB = strPath
+            key.SetValue("GFuncDB", strPath)
+        End Using
     End Sub
 
     ''' <summary>
@@ -123,6 +114,7 @@ Module tpdiGlobals
             regKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Language")
             If Not IsNothing(regKey) Then
                 Language = (CType(regKey.GetValue("Language", 0), Integer))
+                regKey.Close()
             End If
 
             ' The low byte is the Windows primary language ID. For example, 0x0809 gives 9 and so
