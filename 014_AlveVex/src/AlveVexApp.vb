@@ -37,12 +37,15 @@ Public Class AlveVexApp
     End Sub
     Public Sub RunAshraeFansTool()
 
-        theAirSideForm = New FormAirSide
+        Dim airSideForm As New FormAirSide
+        theAirSideForm = airSideForm
 
         Call modMain.ImportAirsideStuff(tpdActiveDoc)
 
 
-        theAirSideForm.ShowDialog()
+        airSideForm.ShowDialog()
+        ' The form's FormClosed handler has already cleared theAirSideForm.
+        airSideForm.Dispose()
 
 
         theAirSideForm = Nothing
@@ -56,12 +59,14 @@ Public Class AlveVexApp
 
     Public Sub RunNPOPlantEfficiencyTool()
 
-        thePlantForm = New formPlant
+        Dim plantForm As New formPlant
+        thePlantForm = plantForm
 
 
         Call modMain.ImportPlantStuff(tpdActiveDoc)
 
-        thePlantForm.ShowDialog()
+        plantForm.ShowDialog()
+        plantForm.Dispose()
 
 
         thePlantForm = Nothing
