@@ -26,7 +26,7 @@ Module modLua
 		' HPmodifier is joined into the Lua source as text, so its string form must be a valid Lua
 		' number. A flow of 2.0 with a modifier of 25 gives 50 horsepower, which fails "> 50" and
 		' gets 0.93.
-		FanLuaString &= vbCrLf & vbTab & "local horsepower = fan.DesignFlowRate.Value * " & HPmodifier
+		FanLuaString &= vbCrLf & vbTab & "local horsepower = fan.DesignFlowRate.Value * " & HPmodifier.ToString(System.Globalization.CultureInfo.InvariantCulture)
 		Select Case effMethod
 			' NPO2007 and NPO2010A share this table. It is identical to the NPO2013 to NPO2022
 			' table further down.
@@ -1200,7 +1200,7 @@ Module modLua
 							ExchangerLuaString &= vbCrLf & vbTab & vbTab & vbTab & "return 0.5"
 							ExchangerLuaString &= vbCrLf & vbTab & vbTab & "end"
 							ExchangerLuaString &= vbCrLf & vbTab & "elseif FAR/DAF >= 0.3 then"
-							ExchangerLuaString &= vbCrLf & vbTab & vbTab & "if DAF >= 55000 then"
+							ExchangerLuaString &= vbCrLf & vbTab & vbTab & "if DAF >= 5500 then"
 							ExchangerLuaString &= vbCrLf & vbTab & vbTab & vbTab & "return 0.5"
 							ExchangerLuaString &= vbCrLf & vbTab & vbTab & "end"
 							ExchangerLuaString &= vbCrLf & vbTab & "elseif FAR/DAF >= 0.2 then"
