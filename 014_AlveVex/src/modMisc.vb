@@ -26,8 +26,9 @@ Module modMisc
 
             ' CreateSubKey makes the key if it is absent, so a missing "Language" value reads as 0
             ' and falls through to en-GB.
-            Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Language")
-            If key IsNot Nothing Then LOCALEint = key.GetValue("Language", 0)
+            Using key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Language")
+                If key IsNot Nothing Then LOCALEint = key.GetValue("Language", 0)
+            End Using
 
             ' Only the low byte of the stored value is compared, so 0x0409 and 0x0809 both give 9
             ' and map to en-GB.
