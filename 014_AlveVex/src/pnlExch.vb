@@ -125,7 +125,7 @@ Public Class pnlExch
     End Sub
 
     ''' <summary>
-    ''' thisExchList must not be Nothing here, because For Each is run on it unchecked.
+    ''' When thisExchList is Nothing, no exchangers are updated and only the rows are refreshed.
     ''' </summary>
     Private Sub comboClimate_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboClimate.SelectedIndexChanged
 
@@ -134,9 +134,11 @@ Public Class pnlExch
         Dim newClimateZone As Integer = StringToEnumClimateZone(comboClimate.Text)
 
         ' apply new climate zone to all exchangers in list
-        For Each thisExch As clsExchangerInfo In thisExchList
-            thisExch.SetClimateZoneCalm(newClimateZone)
-        Next
+        If (Not thisExchList Is Nothing) Then
+            For Each thisExch As clsExchangerInfo In thisExchList
+                thisExch.SetClimateZoneCalm(newClimateZone)
+            Next
+        End If
 
         RefreshAllRows()
 
