@@ -32,7 +32,7 @@ Public Class BRUKL_CHECK2_ZONE
     ''' </summary>
     Public Property bRemove As Boolean
         Get
-            Return CBool(bRemoveField)
+            Return Not String.IsNullOrEmpty(bRemoveField) AndAlso CBool(bRemoveField)
         End Get
         Set(value As Boolean)
             bRemoveField = CStr(value)
