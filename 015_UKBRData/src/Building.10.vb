@@ -248,8 +248,9 @@ Partial Public Class Building
             fs.TPDxTemplate = actualTpdx
         Catch ex As Exception
             ' Errors are reported, not rethrown; fs.TPDxTemplate stays unset and the caller
-            ' gets whatever actualTpdx held at that point, possibly Nothing.
+            ' gets Nothing.
             MsgBox("Error at step: " & sCurr & ", Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            actualTpdx = Nothing
         End Try
 
         ' Cancellation is only checked after all steps; fs.TPDxTemplate has already been set
