@@ -798,15 +798,14 @@ Partial Public Class Building
 
         Catch ex As Exception
             ' The message names the last step_name reached. fs.TPDxTemplate is replaced only when
-            ' every step before it finished, but result is still returned in whatever state it
-            ' reached.
+            ' every step before it finished, and the partly built result is not returned.
             MsgBox("Error at step: " & step_name & ", " & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            result = Nothing
         End Try
 
-        ' This check also runs after fs.TPDxTemplate has been replaced. A cancel seen here returns
-        ' Nothing even though fs already holds the new model.
+        ' A cancel seen here returns Nothing only when fs does not already hold the new model.
         If bgw IsNot Nothing Then
-            If bgw.CancellationPending Then Return Nothing
+            If bgw.CancellationPending AndAlso fs.TPDxTemplate IsNot result Then Return Nothing
         End If
         Return result
     End Function
