@@ -238,9 +238,9 @@ Partial Public Class Building
             fs.TPDxTemplate = NewTPD
 
         Catch ex As Exception
-            ' After an error the model built so far is still returned unless a cancel is
-            ' pending.
+            ' After an error no model is returned.
             MsgBox("Error at step: " & sName & ", Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            Return Nothing
         End Try
 
         ' A cancel raised during coil sizing is caught here.
