@@ -99,6 +99,19 @@ Partial Public Class Building
                             Dim zoneSCR As Double = memberZone.ActualSCR
                             Dim centralAnnualFanEnergy As Double = 0.0
                             Dim centralFanAnnualFanEnergy As Double = 0.0
+
+                            'Create a new system data object and populate it with system data
+                            rd = New SystemData
+                            rd.Name = hvacSystem.Name
+                            rd.Type = "CAV Rooftop"
+                            rd.Area = memberZone.Area
+
+                            'Create new fan data object and populate it with data
+                            fd = New FanData
+                            fd.ZoneName = memberZone.Name
+                            fd.CentralFanSFP = member.FreshAirFan.SFP + member.ExtractFan.SFP
+                            fd.TerminalFanSFP = "-"
+                            fd.EquivalentTerminalFanSFP = "-"
                             Dim centralFan As TPD.Fan = Nothing
                             Dim terminalFan As TPD.Fan = Nothing
 
@@ -121,11 +134,16 @@ Partial Public Class Building
                                 Dim terminalResultsArray As Array = terminalFan.GetResultsData(TPD.tpdResultsPeriod.tpdResultsAnnual, TPD.tpdCombinerType.tpdCombinerNone, 9, 1, 8760)
                                 Dim terminalResults As New TPDx.ResultContainer(Me, TPDx.ResultCategoryType.Fans, Nothing, terminalResultsArray)
                                 centralAnnualFanEnergy = fanResults.GetAnnualValue + terminalResults.GetAnnualValue
+                                rd.DSMAnnualFanEnergy = Math.Round(centralAnnualFanEnergy / 1000, 3)
                                 If member.NumOperableHours <> 0 Then
                                     centralFanAnnualFanEnergy = centralAnnualFanEnergy / member.NumOperableHours
-                                    SFP_NCMEquation9(memberZone.FARmax, zoneSCR, centralFanAnnualFanEnergy)
+                                    fd.EquivalentCentralFanSFP = Math.Round(SFP_NCMEquation9(memberZone.FARmax, zoneSCR, centralFanAnnualFanEnergy), 3)
                                 End If
                             End If
+
+                            rd.FanDataCol.Add(fd)
+                            'Add the fan details to the system
+                            dsmEquivalentSFP.SystemDataCol.Add(rd)
                         Next
 
                     Case TPDx.tpdxEnums.SystemType.sysCAVTerminal
@@ -266,6 +284,18 @@ Partial Public Class Building
                         Dim centralFan As TPD.Fan = Nothing
                         Dim terminalFan As TPD.Fan = Nothing
 
+                        'Create a new system data object and populate it with system data
+                        rd = New SystemData
+                        rd.Name = cavr.Name
+                        rd.Type = "CAV Reheat"
+
+                        'Create new fan data object and set the zone name property to unknown as not reported for central
+                        fd = New FanData
+                        fd.ZoneName = "-"
+                        fd.CentralFanSFP = cavr.FreshAirFan.SFP + cavr.ExtractFan.SFP
+                        fd.TerminalFanSFP = "-"
+                        fd.EquivalentTerminalFanSFP = "-"
+
                         For Each member As TPDx.sysCAVReheatMember In hvacSystem.Members
                             ' Each member's zone GUID must resolve to a zone of this building,
                             ' since memberZone is used unchecked.
@@ -292,11 +322,16 @@ Partial Public Class Building
                             Dim terminalResultsArray As Array = terminalFan.GetResultsData(TPD.tpdResultsPeriod.tpdResultsAnnual, TPD.tpdCombinerType.tpdCombinerNone, 9, 1, 8760)
                             Dim terminalResults As New TPDx.ResultContainer(Me, TPDx.ResultCategoryType.Fans, Nothing, terminalResultsArray)
                             centralAnnualFanEnergy = fanResults.GetAnnualValue + terminalResults.GetAnnualValue
+                            rd.DSMAnnualFanEnergy = Math.Round(centralAnnualFanEnergy / 1000, 3)
                             If cavr.NumOperableHours <> 0 Then
                                 terminalAnnualFanEnergy = centralAnnualFanEnergy / cavr.NumOperableHours
-                                SFP_NCMEquation9(dsmAnnualFanEnergy, actualSCR, terminalAnnualFanEnergy)
+                                fd.EquivalentCentralFanSFP = Math.Round(SFP_NCMEquation9(dsmAnnualFanEnergy, actualSCR, terminalAnnualFanEnergy), 3)
                             End If
                         End If
+
+                        rd.FanDataCol.Add(fd)
+                        'Add the fan details to the system
+                        dsmEquivalentSFP.SystemDataCol.Add(rd)
 
                     Case TPDx.tpdxEnums.SystemType.sysFancoil
                         For Each member As TPDx.sysFancoilMember In hvacSystem.Members
