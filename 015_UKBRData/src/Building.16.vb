@@ -24,12 +24,13 @@ Partial Public Class Building
             ' must be set before each step that can throw.
             Dim lCert As Integer = 2024
             Dim bSuccess As Boolean = True
+            Dim tTBD As TBD.TBDDocument = Nothing
             Dim msg As String = ""
             Try
                 msg = "Opening TBD File"
                 If Not bgw Is Nothing Then bgw.ReportProgress(1, msg)
 
-                If bgw.CancellationPending Then
+                If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                     Return False
                 End If
 
@@ -58,7 +59,7 @@ Partial Public Class Building
                     If tSourceSet Is Nothing = False Then
                         With tSourceSet
 
-                            If bgw.CancellationPending Then
+                            If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                 Return False
                             End If
 
@@ -79,7 +80,7 @@ Partial Public Class Building
                                 End If
                             End If
 
-                            If bgw.CancellationPending Then
+                            If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                 Return False
                             End If
 
@@ -109,7 +110,7 @@ Partial Public Class Building
                                 bfs.TBDFile.FilePath = NotionalTBDFile
                                 Project.CurrentRun.NotionalFileSet.BuildingSet.Add(bfs)
 
-                                If bgw.CancellationPending Then
+                                If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                     Return False
                                 End If
 
@@ -118,7 +119,6 @@ Partial Public Class Building
                                 Else
                                     lCert = 2027
 
-                                    Dim tTBD As TBD.TBDDocument = Nothing
                                     ' Creating the COM document goes through Retry instead of a
                                     ' single New.
                                     Retry.RetryAction(Sub() tTBD = New TBD.TBDDocument(), 5, 100)
@@ -131,7 +131,7 @@ Partial Public Class Building
                                         MsgBox("Unable to open notional tbd file.", vbOKOnly, "Error")
                                         Return False
                                     Else
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -146,7 +146,7 @@ Partial Public Class Building
                                         If bgw IsNot Nothing Then bgw.ReportProgress(2, msg)
                                         Project.Building.CheckAirscoops(tbdBuilding)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -162,7 +162,7 @@ Partial Public Class Building
                                         lCert = 2029
                                         NotionalBE(tbdBuilding, tSourceSet, bgw)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -180,7 +180,7 @@ Partial Public Class Building
                                         ' the file in the next step.
                                         Project.Building.CalcDF(tbdBuilding, BuildFileType.Notional, tSourceSet)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -189,7 +189,7 @@ Partial Public Class Building
                                         If bgw IsNot Nothing Then bgw.ReportProgress(7, msg)
                                         Project.Building.SetDFTBDValues(tbdBuilding, BuildFileType.Notional, tSourceSet, bgw)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -209,7 +209,7 @@ Partial Public Class Building
                                         lCert = 2037
                                         Project.Building.ICBySystemTypeOnly(tbdBuilding, tSourceSet)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -219,7 +219,7 @@ Partial Public Class Building
                                         lCert = 2038
                                         Project.Building.ICByNotionalDaylightStrategy(tbdBuilding, tSourceSet)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -235,7 +235,7 @@ Partial Public Class Building
                                         lCert = 2039
                                         Project.Building.ICAdjustLightingGain(tbdBuilding, BuildFileType.Notional, tSourceSet, bgw)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -245,7 +245,7 @@ Partial Public Class Building
                                         lCert = 2040
                                         Project.Building.Project.Building.AdjustICNotional(tbdBuilding, tSourceSet)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -261,7 +261,7 @@ Partial Public Class Building
                                         lCert = 2041
                                         Project.Building.CalcBuildingAlpha(tbdBuilding, BuildFileType.Notional, tSourceSet)
 
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -276,7 +276,7 @@ Partial Public Class Building
 
                                         lCert = 2042
                                         Project.Building.CreateNCMHeatingDesignDay(tbdBuilding)
-                                        If bgw.CancellationPending Then
+                                        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                                             Return False
                                         End If
 
@@ -296,8 +296,13 @@ Partial Public Class Building
             Catch ex As Exception
                 ' Progress value -10 signals an error and carries the stage code instead of a
                 ' message. Values of -1 carry a Collection of text and a number.
-                bgw.ReportProgress(-10, lCert)
+                If bgw IsNot Nothing Then bgw.ReportProgress(-10, lCert)
                 bSuccess = False
+            Finally
+                If tTBD IsNot Nothing Then
+                    FileAccess.ClearCOMObject(tTBD)
+                    tTBD = Nothing
+                End If
             End Try
             ' Completion is reported even after an exception. msg still holds the text of the last
             ' stage started.
@@ -310,7 +315,7 @@ Partial Public Class Building
             End If
 
             ' A cancel seen at this point makes the result False even if every step succeeded.
-            If bgw.CancellationPending Then
+            If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
                 Return False
             Else
                 Return bSuccess
