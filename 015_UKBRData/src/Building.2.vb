@@ -537,7 +537,8 @@ Partial Public Class Building
 
                 If tbdZoneSurface.type = TBD.SurfaceType.tbdSTYPInternal Then
                     'gets here because tbd assumes direction is from major to minor so to be sure need to check the source zone against our zone when type -internal.
-                    If tbdZoneSurface.inclination < dblExpRoofTol Then
+                    Dim linkedTbdZone As TBD.zone = tbdZoneSurface.linkSurface.zone
+                    If linkedTbdZone.facadeLength = -1 AndAlso tbdZoneSurface.inclination < dblExpRoofTol Then
                         expRoofArea += tbdZoneSurface.area
                     End If
 
