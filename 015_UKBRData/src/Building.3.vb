@@ -220,6 +220,7 @@ Partial Public Class Building
 
         Dim bReturnValue = True
         Dim strerror As String = ""
+        Dim tbdDoc As TBD.TBDDocument = Nothing
 
         Try
 
@@ -233,8 +234,6 @@ Partial Public Class Building
             If EDSL.Controls.FileAccess.TryOpenFile(sourceFile) = False Then
                 Return False
             End If
-
-            Dim tbdDoc As TBD.TBDDocument = Nothing
 
             Retry.RetryAction(Sub() tbdDoc = New TBD.TBDDocument, 5, 100)
 
@@ -280,8 +279,11 @@ Partial Public Class Building
                         tbdDoc.save()
                         ' Looking the set up again records the saved file's new write time.
                         ' Otherwise the save itself would make the file look changed since import.
+                        Dim prevSS As SourceSet = SourceSets.FirstOrDefault(Function(s) s IsNot Nothing AndAlso s.SourceTBD.FilePath.ToLower = sourceFile.ToLower)
+                        Dim prevVolume = If(prevSS Is Nothing, 0, prevSS.TotalVolume)
                         Dim ss As SourceSet = FindSourceSet(sourceFile, tbdDoc)
                         ss.SourceTBD.LastModified = File.GetLastWriteTime(ss.SourceTBD.FilePath)
+                        ss.TotalVolume = prevVolume
                     Else
                         ' If the user declines to save, the import counts as failed, even though
                         ' the data was read.
@@ -325,6 +327,10 @@ Partial Public Class Building
 
         Catch ex As Exception
             bReturnValue = False
+            If tbdDoc IsNot Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+                tbdDoc = Nothing
+            End If
             MsgBox("Failed at step: " & strerror & ", " & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
         End Try
 
@@ -351,6 +357,7 @@ Partial Public Class Building
 
         Dim bExit As Boolean = False
 
+        Try
         tbdDoc.openReadOnly(strNewPCMpath)
 
         ' Now check that there is the same number of zones, matching IC's, and matching Zone GUIDs
@@ -461,9 +468,11 @@ Partial Public Class Building
             bReturnValue = False
         End If
 
-        ' The COM document is released on every path that returns normally.
-        EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
-        tbdDoc = Nothing
+        Finally
+            ' The COM document is released on every path, including when a check throws.
+            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+            tbdDoc = Nothing
+        End Try
 
         Return bReturnValue
 
@@ -742,9 +751,11 @@ Partial Public Class Building
                             If MyActivityData.isCorridororCirculation = True Then
                                 myZone.DaylightControl = DaylightControlType.None
                                 myZone.NotionalParasiticPower = 0
+                                myZone.MinimumPercentage = 100
                             Else
                                 myZone.DaylightControl = DaylightControlType.Manual
                                 myZone.NotionalParasiticPower = 0
+                                myZone.MinimumPercentage = 100
                             End If
 
                         End If
