@@ -116,7 +116,7 @@ Partial Public Class Building
                     End Select
                     ' A type value of zero is not reported.
                     If BEType <> 0 Then
-                        thread.ReportProgress(-3, currentBuildingElement.Name & " element type detected.")
+                        If thread IsNot Nothing Then thread.ReportProgress(-3, currentBuildingElement.Name & " element type detected.")
                     End If
                     currentBuildingElement.BEType = BEType
 
@@ -170,24 +170,24 @@ Partial Public Class Building
                     'log a message on why it's not OK
                     If tbdZone.output <> True Then
                         If tbdZone.facadeLength = -1 Then
-                            thread.ReportProgress(-3, "External zone " & tbdZone.name & " is not output.")
+                            If thread IsNot Nothing Then thread.ReportProgress(-3, "External zone " & tbdZone.name & " is not output.")
                         Else
-                            thread.ReportProgress(-3, tbdZone.name & " is not output.")
+                            If thread IsNot Nothing Then thread.ReportProgress(-3, tbdZone.name & " is not output.")
                         End If
                     Else
                         ' This picks the log text. Non-external, non-PCM zones without an IC get
                         ' "no internal condition". Every other rejected output zone gets the
                         ' not-used message.
                         If tbdZone.GetIC(0) Is Nothing And tbdZone.facadeLength <> -1 And tbdZone.fixedConvectionCoefficient <> -4.0 Then
-                            thread.ReportProgress(-3, tbdZone.name & " has no internal condition.")
+                            If thread IsNot Nothing Then thread.ReportProgress(-3, tbdZone.name & " has no internal condition.")
                         Else
-                            thread.ReportProgress(-3, tbdZone.name & " has an internal condition which is not used for PartL2/EPC.")
+                            If thread IsNot Nothing Then thread.ReportProgress(-3, tbdZone.name & " has an internal condition which is not used for PartL2/EPC.")
                         End If
                     End If
                     ' A PCM zone aborts the whole load with False. Other rejected zones are only
                     ' skipped.
                     If tbdZone.fixedConvectionCoefficient = -4 Then
-                        thread.ReportProgress(-2, "Found PCM zone in source TBD """ & tbdZone.name & """.")
+                        If thread IsNot Nothing Then thread.ReportProgress(-2, "Found PCM zone in source TBD """ & tbdZone.name & """.")
                         LoadSourceData = False
                         Exit Function
                     End If
@@ -209,7 +209,7 @@ Partial Public Class Building
             Loop
 
         Catch ex As Exception
-            thread.ReportProgress(-2, "Failed on zone " & x.ToString)
+            If thread IsNot Nothing Then thread.ReportProgress(-2, "Failed on zone " & x.ToString)
             Return False
         End Try
 
@@ -299,7 +299,11 @@ Partial Public Class Building
                         End If
                     Next
                     If bHasOutputZoneGroup = False Then
-                        thread.ReportProgress(-2, tbdZone.name & " is output but is not a member of an output group. Cannot proceed.")
+                        If thread IsNot Nothing Then
+                            thread.ReportProgress(-2, tbdZone.name & " is output but is not a member of an output group. Cannot proceed.")
+                        Else
+                            Project.LastError.strMessage = tbdZone.name & " is output but is not a member of an output group. Cannot proceed."
+                        End If
                         LoadSourceData = False
                         Exit Function
                     End If
@@ -504,7 +508,7 @@ Partial Public Class Building
             Loop
 
             'add the daytypes if the IC does not hold them all
-            If Not j = daytypes.Count Then
+            If Not tempt = daytypes.Count Then
                 thread.ReportProgress(-3, myIC.name & " is missing some daytypes; resolving.")
                 ' This records that the model was changed during the import.
                 bSavePostImport = True
