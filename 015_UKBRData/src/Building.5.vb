@@ -20,6 +20,8 @@ Partial Public Class Building
         ' Holds the step code for the error report in the Catch block; it is updated as each stage
         ' starts.
         Dim part As String = 0
+        Dim g As COMObject(Of ITBD) = Nothing
+        If bgw Is Nothing Then bgw = New BackgroundWorker With {.WorkerReportsProgress = True}
 
         Try
             sMessage = "Opening TBD File"
@@ -105,7 +107,7 @@ Partial Public Class Building
 
                     part = 2004
 
-                    Dim g As New COMObject(Of ITBD)
+                    g = New COMObject(Of ITBD)
                     Retry.RetryAction(AddressOf g.Create, 5, 100)
                     g.Obj.open(actual_Tbd)
 
@@ -255,6 +257,11 @@ Partial Public Class Building
             ' threw.
             bgw.ReportProgress(-10, part)
             Return False
+        Finally
+            If Not g Is Nothing AndAlso Not g.Obj Is Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(g.Obj)
+                g.Obj = Nothing
+            End If
         End Try
 
 
@@ -297,6 +304,8 @@ Partial Public Class Building
         Dim part As Integer = 2043
         Dim b As Boolean = True
         Dim sMessage As String = ""
+        Dim g As COMObject(Of ITBD) = Nothing
+        If bgw Is Nothing Then bgw = New BackgroundWorker With {.WorkerReportsProgress = True}
 
         Try
 
@@ -358,7 +367,7 @@ Partial Public Class Building
 
                     part = 2044
 
-                    Dim g As New COMObject(Of ITBD)
+                    g = New COMObject(Of ITBD)
                     Retry.RetryAction(AddressOf g.Create, 5, 100)
                     ' An open result of 0 is treated as failure. The COM object is released before
                     ' the message so the file is not held open.
@@ -507,6 +516,11 @@ Partial Public Class Building
             bgw.ReportProgress(-10, part)
             b = False
 
+        Finally
+            If Not g Is Nothing AndAlso Not g.Obj Is Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(g.Obj)
+                g.Obj = Nothing
+            End If
         End Try
 
 
