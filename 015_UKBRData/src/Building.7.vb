@@ -100,7 +100,7 @@ Partial Public Class Building
                     ' The door is vertical, so its plan footprint is a line and the diagonal of
                     ' its x/y bounding box is its width. For example, x from 0 to 3 and y from 0
                     ' to 4 gives 5.
-                    If foundXYpair(x1, y1, x2, y2, doorXYCol, TempTotalDoorWidth) = False Then
+                    If l > 0 AndAlso foundXYpair(x1, y1, x2, y2, doorXYCol, TempTotalDoorWidth) = False Then
                         Dim YorNCol As Collection
                         Dim TempLength As Single
                         YorNCol = New Collection
