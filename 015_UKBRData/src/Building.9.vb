@@ -26,7 +26,11 @@ Partial Public Class Building
         Dim tbdIG As TBD.InternalGain = tbdIC.GetInternalGain
         Dim tbdVentilationProfile As TBD.profile = tbdIG.GetProfile(UKBRProfileType.UKBRProfile_Ventilation)
         ' Example: a people density of 0.1 with a fresh air rate of 10 gives a rate of 1.
-        Dim ventRate As Single = Me.Project.ActivityLookupv4_1d(tbdIG.activityID).PeopleDensity * tbdIG.freshAirRate
+        Dim activityData As HelperClasses.ActivityData = Me.Project.ActivityLookupv4_1d(tbdIG.activityID)
+        If activityData Is Nothing Then
+            Return True
+        End If
+        Dim ventRate As Single = activityData.PeopleDensity * tbdIG.freshAirRate
         Dim OverheatLowerLimit As Single
         Dim OverheatUpperLimit As Single
         Dim tbdTermostat As TBD.profile
@@ -69,10 +73,10 @@ Partial Public Class Building
 
         ' The function string always uses "." as its decimal point, so the current culture's
         ' separator is swapped out.
-        Dim strOverHeatLowerLimit As String = CStr(OverheatLowerLimit).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-        Dim strOverHeatUpperLimit As String = CStr(OverheatUpperLimit).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+        Dim strOverHeatLowerLimit As String = CStr(OverheatLowerLimit).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+        Dim strOverHeatUpperLimit As String = CStr(OverheatUpperLimit).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
-        Dim strventRate As String = CStr(ventRate).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+        Dim strventRate As String = CStr(ventRate).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
         Dim strOverHeatFlag As String
         ' The trailing flag is 5 only for an overheating run and 0 otherwise.
         If bOverHeat = True Then
