@@ -377,6 +377,11 @@ Partial Public Class Building
 
         Catch ex As Exception
 
+            If Me.tbdDoc_forUval IsNot Nothing Then
+                FileAccess.ClearCOMObject(Me.tbdDoc_forUval)
+                Me.tbdDoc_forUval = Nothing
+            End If
+
             If bgw Is Nothing Then
                 MsgBox("Error Occured: " & ex.Message & vbNewLine & vbNewLine & ex.StackTrace, MsgBoxStyle.OkOnly, "Error")
             Else
