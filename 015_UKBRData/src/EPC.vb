@@ -154,7 +154,7 @@ Public Class EPC
             fs.EPCIMPFile.FilePath = Replace(fs.TPDFile.FilePath, ".tpd", "_epc" & ".inp", , , CompareMethod.Text)
 
             ' Encoding.Default is the system ANSI code page, not UTF-8.
-            Dim oWrite As New StreamWriter(fs.EPCIMPFile.FilePath, False, System.Text.Encoding.Default)
+            Using oWrite As New StreamWriter(fs.EPCIMPFile.FilePath, False, System.Text.Encoding.Default)
 
             Dim oHVACSummaryResults As BRUKL_HVAC_SYSTEM_DATA
 
@@ -201,6 +201,7 @@ Public Class EPC
             AIR_CON_QUESTIONNAIRE.WriteComponent(oWrite)
 
             oWrite.Close()
+            End Using
 
         Catch ex As Exception
             ' Any failure is only shown in a message box and not rethrown, so callers carry on
@@ -339,9 +340,9 @@ Public Class EPC
         Shell(Chr(34) & oEPCShell & Chr(34) & oEPCParams, AppWinStyle.Hide, True, 60000)
 
         Try
-            ' Either certificate counts as success, because the earlier deletions removed stale
-            ' copies.
-            If (File.Exists(fs.ResultSet.EPCPDF.FilePath) Or File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath)) Then
+            ' The English certificate, or the Welsh one on a Welsh run, counts as success, because
+            ' the earlier deletions removed stale copies of these.
+            If (File.Exists(fs.ResultSet.EPCPDF.FilePath) Or (EPC.EPC_LANGUAGE = epcLanguage.WELSH AndAlso File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath))) Then
 
                 ' Automated test runs skip opening a viewer.
                 If Not (myProj.AutomatedTest) Then
@@ -372,10 +373,9 @@ Public Class EPC
                 End If
 
             Else
-                ' If the error file is missing, Process.Start throws, the log is not opened, and
-                ' the empty catch hides the exception.
-                Process.Start(fs.ResultSet.EPCERR.FilePath)
-                Process.Start(fs.ResultSet.EPCLOG.FilePath)
+                ' Each of the error and log files is opened only if it exists.
+                If File.Exists(fs.ResultSet.EPCERR.FilePath) Then Process.Start(fs.ResultSet.EPCERR.FilePath)
+                If File.Exists(fs.ResultSet.EPCLOG.FilePath) Then Process.Start(fs.ResultSet.EPCLOG.FilePath)
             End If
         Catch ex As Exception
             ' Do nothing
