@@ -537,7 +537,7 @@ Public Class EPC_GENERAL : Implements TPDx.IXmlSerialise
         oWriteline = "C-REL-PART-DISC = " & Functions.C_REL_PART_DISCToString(C_REL_PART_DISC)
         oWrite.Writeline(oWriteline)
 
-        oWriteline = "C-QUALIFICATIONS = " & Functions.C_QUALIFICATIONSToString(epcQualifications.NOS5)
+        oWriteline = "C-QUALIFICATIONS = " & Functions.C_QUALIFICATIONSToString(C_QUALIFICATIONS)
         oWrite.Writeline(oWriteline)
 
         oWriteline = "C-INSURER = " & Chr(34) & (C_INSURER) & Chr(34)
