@@ -20,8 +20,7 @@ Public Class EquivalentSFP
             ' "Equivalent SFP.csv", and Replace changes every match, including any inside a folder
             ' name.
             fs.ResultSet.EquivalentSFPFile.FilePath = Replace(fs.ParentRun.ActualFileSet.TPDFile.FilePath, fs.ParentRun.ActualFileSet.TPDFile.FileName, "Equivalent SFP.csv")
-            Dim oWrite As StreamWriter
-            oWrite = New StreamWriter(fs.ResultSet.EquivalentSFPFile.FilePath)
+            Using oWrite As StreamWriter = New StreamWriter(fs.ResultSet.EquivalentSFPFile.FilePath)
             Dim oneline As String
 
             'initial text
@@ -40,6 +39,7 @@ Public Class EquivalentSFP
             Next
 
             oWrite.Close()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Error")
         End Try
