@@ -92,9 +92,9 @@ Public Class FileDetails : Implements IXmlSerialise
             FullPath = FullPath.Substring(0, FullPath.Length - 1)
         End If
 
-        'If the base path appears somewhere in the full path, then we know that we
+        'If the full path is the base path or lies inside it, then we know that we
         'only need to make some minor amendments (replacing folder path with "." or ".." as appropriate)
-        If FullPath.IndexOf(BasePath) > -1 Then
+        If FullPath = BasePath OrElse FullPath.StartsWith(BasePath & IO.Path.DirectorySeparatorChar, StringComparison.Ordinal) Then
             ' For example, c:\proj\runs\a.tsd with base c:\proj gives .\runs\a.tsd.
             Return FullPath.Replace(BasePath, ".")
         Else
