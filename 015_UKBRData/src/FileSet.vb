@@ -242,7 +242,7 @@ Public Class FileSet : Implements IXmlSerialise
                                 ' Solar gain is reset on the first day of each TSD file and only
                                 ' for the actual file set. It then accumulates over days and
                                 ' hours.
-                                If j = 1 AndAlso Me Is thisRun.ActualFileSet Then zb.ActualSolarGain = 0
+                                If j = 1 AndAlso Me Is thisRun.ActualFileSet AndAlso zb IsNot Nothing Then zb.ActualSolarGain = 0
                                 Dim ll As Array = zd.GetDailyZoneResult(j, 8) 'Lights are category 8
                                 Dim ee As Array = zd.GetDailyZoneResult(j, 15) 'Plant are category 15
                                 Dim gains As Array = Nothing
@@ -305,6 +305,8 @@ Public Class FileSet : Implements IXmlSerialise
         Catch ex As Exception
             ' Errors are shown to the user and not rethrown. The result set keeps whatever state
             ' it had reached.
+            FileAccess.ClearCOMObject(tsdDoc)
+            tsdDoc = Nothing
             MsgBox("failed at step: " + step_ + ", Error: " + ex.Message, , "Error")
         End Try
     End Sub
