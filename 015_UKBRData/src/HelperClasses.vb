@@ -454,12 +454,20 @@ Public Module HelperClasses
                 Return False
             End If
 
+            If notGeneratorFuelTypeCol.Count <> notPlantDesc.notGeneratorFuelTypeCol.Count Then
+                Return False
+            End If
             For Each item In notGeneratorFuelTypeCol
+                Dim bFound As Boolean = False
                 For Each item2 In notPlantDesc.notGeneratorFuelTypeCol
                     If item.isEqual(item2) Then
+                        bFound = True
                         Exit For
                     End If
                 Next
+                If Not bFound Then
+                    Return False
+                End If
             Next
 
             Return True
