@@ -95,8 +95,8 @@ Partial Public Class Project
             notionalAlpha += ss.NotionalAreaExt * ss.NotionalAlpha
         Next
 
-        Dim bldWPerK As Double = notionalWPerK / totalExtArea
-        Dim bldWpPerM2K As Double = notionalWPerM2K / totalExtArea
+        Dim bldWPerK As Double = If(totalExtArea = 0, 0.0, notionalWPerK / totalExtArea)
+        Dim bldWpPerM2K As Double = If(totalExtArea = 0, 0.0, notionalWPerM2K / totalExtArea)
         Dim bldAlpha As Double
         ' Alpha falls back to 0 when there is no external area.
         If totalExtArea = 0 Then
