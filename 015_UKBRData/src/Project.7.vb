@@ -76,9 +76,8 @@ Partial Public Class Project
 
 			For Each regsys As TPDx.HVACSystem In tpdxFileSet.TPDxTemplate.Systems
 				If regsys.ExcludeFromExport = False Then
-					' The first non-excluded regs system supplies type, heat source and fuels for
-					' the whole record.
-					If IsNothing(brsys) Then brsys = regsys
+					' The first non-excluded regs system that serves this actual system's zones
+					' supplies type, heat source and fuels for the whole record.
 					Select Case regsys.Type
 						Case TPDx.tpdxEnums.SystemType.UNDERFLOOR_HEATING, TPDx.tpdxEnums.SystemType.DECENTRALISED_MECH_VENTILATION, tpdxEnums.SystemType.UNFlOODEDPIPESAIR, TpdxEnums.SystemType.CENTRALHEATING,
 							 TpdxEnums.SystemType.sysNatVent,
@@ -140,6 +139,7 @@ Partial Public Class Project
 												End If
 
 										End Select
+										If IsNothing(brsys) Then brsys = regsys
 										AnnualSummaryColl.Add(annSum)
 									End If
 								End If
@@ -229,6 +229,7 @@ TPDx.tpdxEnums.SystemType.VRF_PEOPLECOOLING_Both
 										Case epcAnalysis.REFERENCE
 
 										End Select
+										If IsNothing(brsys) Then brsys = regsys
 										AnnualSummaryColl.Add(annSum)
 									End If
 								Next
