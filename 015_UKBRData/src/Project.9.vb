@@ -94,10 +94,10 @@ Partial Public Class Project
             ' seasonal one.
             Dim heatsystemEfficiency As Single = 1
             Dim coolsystemEfficiency As Single = 1
-            If dActualHeatEfficiency <> 0 OrElse dActualHeatEfficiency2 <> 0 Then
+            If (dActualHeatEfficiency <> 0 OrElse dActualHeatEfficiency2 <> 0) AndAlso (uksum.AnnualHeatingConsumption + uksum2.AnnualHeatingConsumption) <> 0 Then
                 heatsystemEfficiency = CSng((dActualHeatEfficiency * uksum.AnnualHeatingConsumption + dActualHeatEfficiency2 * uksum2.AnnualHeatingConsumption) / (uksum.AnnualHeatingConsumption + uksum2.AnnualHeatingConsumption))
             End If
-            If dActualCoolEfficiency <> 0 OrElse dActualCoolEfficiency2 <> 0 Then
+            If (dActualCoolEfficiency <> 0 OrElse dActualCoolEfficiency2 <> 0) AndAlso (uksum.AnnualCoolingConsumption + uksum2.AnnualCoolingConsumption) <> 0 Then
                 coolsystemEfficiency = CSng((dActualCoolEfficiency * uksum.AnnualCoolingConsumption + dActualCoolEfficiency2 * uksum2.AnnualCoolingConsumption) / (uksum.AnnualCoolingConsumption + uksum2.AnnualCoolingConsumption))
             End If
             ' These ratios must be taken from the consumptions before they are summed here, or the
@@ -765,7 +765,7 @@ Partial Public Class Project
                 Dim l2c As Integer = o2v.Count
                 Functions.TasAssert(l1c = l2c)
                 For i As Integer = 0 To l1c - 1
-                    If Not seen.Contains(o1v) Then
+                    If Not seen.Contains(o1v(i)) Then
                         RecurseCompare(o1v(i), o2v(i), level + 2, seen)
                     End If
                 Next
