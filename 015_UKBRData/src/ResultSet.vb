@@ -748,9 +748,11 @@ Public Class ResultSet
                             Next
                         Case ResultTimeStepType.Monthly
                             Dim tmpValues = result.MonthlyValues
-                            For i = 0 To 11
-                                resultValues(i) += tmpValues(i)
-                            Next
+                            If Not ((result.ComponentType = ResultComponentType.Pump AndAlso Not pumpincl) OrElse (result.ComponentType = ResultComponentType.Fan AndAlso Not fanincl)) Then
+                                For i = 0 To 11
+                                    resultValues(i) += tmpValues(i)
+                                Next
+                            End If
                         Case ResultTimeStepType.Annual
                             'Some components are included if the user chooses (to avoid double counting)
                             Select Case result.ComponentType
@@ -768,7 +770,7 @@ Public Class ResultSet
                 Select Case timestep
                     Case ResultTimeStepType.Monthly
                         For i = 0 To 11
-                            resultValues(i) += Me.SBEMMonthlyAuxPumpMon(i) + Me.SBEMMonthlyAuxPumpNoMon(i)
+                            If Me.SBEMAuxPumpField.Count <> 0 Then resultValues(i) += Me.SBEMMonthlyAuxPumpMon(i) + Me.SBEMMonthlyAuxPumpNoMon(i)
                         Next
                     Case ResultTimeStepType.Annual
                         resultValues(0) += Me.SBEMAuxPumpMon + Me.SBEMAuxPumpNoMon
@@ -781,7 +783,7 @@ Public Class ResultSet
                 Select Case timestep
                     Case ResultTimeStepType.Monthly
                         For i = 0 To 11
-                            resultValues(i) += Me.SBEMMonthlyAuxFanMon(i) + Me.SBEMMonthlyAuxFanNoMon(i)
+                            If Me.SBEMAuxFanField.Count <> 0 Then resultValues(i) += Me.SBEMMonthlyAuxFanMon(i) + Me.SBEMMonthlyAuxFanNoMon(i)
                         Next
                     Case ResultTimeStepType.Annual
                         resultValues(0) += Me.SBEMAuxFanMon + Me.SBEMAuxFanNoMon
@@ -792,7 +794,7 @@ Public Class ResultSet
                 Select Case timestep
                     Case ResultTimeStepType.Monthly
                         For i = 0 To 11
-                            resultValues(i) += Me.SBEMMonthlyAuxRef(i)
+                            If Me.SBEMAuxRefField.Count <> 0 Then resultValues(i) += Me.SBEMMonthlyAuxRef(i)
                         Next
                     Case ResultTimeStepType.Annual
                         resultValues(0) += Me.SBEMAuxRef
@@ -1321,7 +1323,7 @@ Public Class ResultSet
 
                 End Try
                 If Not str = "" Then
-                    array(currentrow, 6) = str & " Heating Consumption"
+                    array(currentrow, 6) = str.Replace(",", "_") & " Heating Consumption"
                 Else
                     array(currentrow, 6) = "Heating Consumption"
                 End If
@@ -1343,7 +1345,7 @@ Public Class ResultSet
                 ' abandons the whole dump.
                 Dim comp As TPDx.compBase = DirectCast(item.GetObject, compBase)
                 If Not comp Is Nothing Then
-                    array(currentrow, 6) = comp.Name & " Cooling Consumption"
+                    array(currentrow, 6) = comp.Name.Replace(",", "_") & " Cooling Consumption"
                 Else
                     array(currentrow, 6) = "Cooling Consumption"
                 End If
@@ -1360,7 +1362,7 @@ Public Class ResultSet
             For Each item In DHWField
                 Dim comp As TPDx.compBase = DirectCast(item.GetObject, compBase)
                 If Not comp Is Nothing Then
-                    array(currentrow, 6) = comp.Name & " DHW Consumption"
+                    array(currentrow, 6) = comp.Name.Replace(",", "_") & " DHW Consumption"
                 Else
                     array(currentrow, 6) = "DHW Consumption"
                 End If
