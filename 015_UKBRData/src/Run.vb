@@ -36,6 +36,7 @@ Public Class Run : Implements IXmlSerialise
     Public Sub New(toCopy As Run, strNewRunDir As String)
         'Copy the values from the Run to copy
         Me.ParentField = toCopy.Parent
+        Me.ActualHVACManagementFactorField = toCopy.ActualHVACManagementFactorField
         Me.ActualPowerManagementFactor = toCopy.ActualPowerManagementFactor
         Me.ActualLightingManagementFactor = toCopy.ActualLightingManagementFactor
         ' Must come before the FileSet copies, which build their file paths from this run's
@@ -142,10 +143,11 @@ Public Class Run : Implements IXmlSerialise
     End Property
 
     Public Function GetRunDirectoryName() As String
-        Dim dex As Integer = RunDirectoryField.IndexOf("\Runs\")
-        ' Keeps the last (Length - dex - 8) characters. This drops everything up to "\Runs\" and
-        ' the two characters that follow it.
-        Dim dirName As String = Right$(RunDirectoryField, RunDirectoryField.Length - dex - 8)
+        Dim sep As Char = IO.Path.DirectorySeparatorChar
+        Dim dex As Integer = RunDirectoryField.IndexOf(sep & "Runs" & sep, StringComparison.OrdinalIgnoreCase)
+        ' Keeps the last (Length - dex - 6) characters. This drops everything up to and
+        ' including "\Runs\" (older saves hold it lower case).
+        Dim dirName As String = Right$(RunDirectoryField, RunDirectoryField.Length - dex - 6)
         Return dirName
     End Function
 
@@ -192,7 +194,11 @@ Public Class Run : Implements IXmlSerialise
             Me.NotionalFileSetField.ParentRun = Me
             Me.ReferenceFileSetField.ParentRun = Me
         Else
-            ' In this branch the shared model is only checked, not reassigned.
+            ' In this branch the shared model and back-references are restored, then checked.
+            Me.TPDxSourceField = Project.CurrentSavingProject.Building.TPDxSource
+            Me.ActualFileSetField.ParentRun = Me
+            Me.NotionalFileSetField.ParentRun = Me
+            Me.ReferenceFileSetField.ParentRun = Me
             Functions.TasAssert(Me.TPDxSourceField Is Project.CurrentSavingProject.Building.TPDxSource)
         End If
 
