@@ -20,14 +20,17 @@ Public Class SourceSet
     Private _BuildingType As BuildingUseType = BuildingUseType.PlacesOfAssemblyOfficeShop    'building type
     ''' <summary>
     ''' Reading this has a side effect. If the building still holds its own value (anything but
-    ''' -9999), it is copied here once and the building's field is set back to -9999. With several
-    ''' source sets, only the first set read takes that value and the others keep their defaults.
+    ''' -9999), it is copied once into this set and every set in the building's list, and the
+    ''' building's field is set back to -9999. Sets added afterwards keep their defaults.
     ''' Building must be set before the first read.
     ''' </summary>
     Public Property AirPermeability As Double           'air permeability of the whole building - taken from the TPD file
         Get
             'if building has air permability then copy into the sourceset as they are no longer duplicated
             If Building.DEPRECATED_AirPerm <> -9999 Then
+                For Each s As SourceSet In Building.SourceSets
+                    s._AirPermeability = Building.DEPRECATED_AirPerm
+                Next
                 _AirPermeability = Building.DEPRECATED_AirPerm
                 Building.DEPRECATED_AirPerm = -9999
             End If
