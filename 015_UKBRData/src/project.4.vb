@@ -339,9 +339,8 @@ Partial Public Class Project
                         For q As Integer = 0 To 11
                             ' The divisor counts every member, including those whose lookup
                             ' returned Nothing, so such members pull the average down. A system
-                            ' with no members gives 0 / 0, which is NaN, and the Integer
-                            ' conversion on the next line then throws an OverflowException.
-                            temp_zone_min(q) /= newsys.Members.Count
+                            ' with no members skips the division and adds nothing.
+                            If newsys.Members.Count > 0 Then temp_zone_min(q) /= newsys.Members.Count
                             ' Conversion to Integer rounds to the nearest whole number with halves
                             ' to even, so averages of 2.5 and 3.5 become 2 and 4.
                             Dim sysMinFLow As Integer = temp_zone_min(q)
@@ -389,7 +388,7 @@ Partial Public Class Project
                         Next
 
                         For q As Integer = 0 To 11
-                            temp_zone_min(q) /= newsys.Members.Count
+                            If newsys.Members.Count > 0 Then temp_zone_min(q) /= newsys.Members.Count
 
                             Dim sysMinFLow As Integer = temp_zone_min(q)
                             Dim systemAuxFanKWhPerM2 As Double = sysMinFLow * system_zoneFPS * newsys.Multiplicity
@@ -583,7 +582,7 @@ Partial Public Class Project
                         Next
 
                         For q As Integer = 0 To 11
-                            temp_zone_min(q) /= newsys.Members.Count
+                            If newsys.Members.Count > 0 Then temp_zone_min(q) /= newsys.Members.Count
 
                             Dim sysMinFLow As Integer = temp_zone_min(q)
                             Dim systemAuxFanKWhPerM2 As Double = sysMinFLow * system_zoneFPS * newsys.Multiplicity
@@ -657,7 +656,7 @@ Partial Public Class Project
                         Next
 
                         For q As Integer = 0 To 11
-                            temp_zone_min(q) /= newsys.Members.Count
+                            If newsys.Members.Count > 0 Then temp_zone_min(q) /= newsys.Members.Count
 
                             Dim sysMinFLow As Integer = temp_zone_min(q)
                             Dim systemAuxFanKWhPerM2 As Double = sysMinFLow * system_zoneFPS * newsys.Multiplicity
@@ -766,7 +765,7 @@ Partial Public Class Project
                         Next
 
                         For q As Integer = 0 To 11
-                            temp_zone_min(q) /= newsys.Members.Count
+                            If newsys.Members.Count > 0 Then temp_zone_min(q) /= newsys.Members.Count
 
                             Dim sysMinFLow As Integer = temp_zone_min(q)
                             Dim systemAuxFanKWhPerM2 As Double = sysMinFLow * system_zoneFPS * newsys.Multiplicity
@@ -1261,7 +1260,7 @@ gotsys:
                         ' A multiplicity of 1 applies when the zone has no system; it scales the
                         ' lighting wattage below.
                         Dim ztmpum As Double = 1
-                        If zTmp.System IsNot Nothing Then ztmpum = zTmp.System.Multiplicity
+                        If zTmp IsNot Nothing AndAlso zTmp.System IsNot Nothing Then ztmpum = zTmp.System.Multiplicity
 
                         ' Display-lighting efficacy is copied only when both the zone and its
                         ' activity have display lighting above zero.
