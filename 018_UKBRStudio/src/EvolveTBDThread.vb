@@ -29,8 +29,9 @@ Friend Class EvolveTBDThread
     End Sub
 
 	Private Sub evolveTBDthread_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs) Handles TheThread.DoWork
+        Dim TBDDoc1 As TBD.TBDDocument = Nothing
+        Dim icDoc As TIC.Document = Nothing
 		Try
-            Dim TBDDoc1 As TBD.TBDDocument
             TheThread.ReportProgress(1, "Backing up old TBD file")
             If Not EDSL.Controls.FileAccess.TryOpenFile(sourceField) Then
                 Throw New Exception("Cannot open TBD file")
@@ -66,7 +67,6 @@ Friend Class EvolveTBDThread
             If Not EDSL.Controls.FileAccess.TryOpenFileReadOnly(NewTICFile, frmMain.AutomatedTest) Then
                 Throw New Exception("Cannot open IC database")
             End If
-            Dim icDoc As TIC.Document
             icDoc = Nothing
             EDSL.Controls.Retry.RetryAction(Sub() icDoc = New TIC.Document(), 5, 100)
             icDoc.openReadOnly(NewTICFile)
@@ -136,6 +136,16 @@ Friend Class EvolveTBDThread
             ' EvolveComplete fires.
             ThreadResult = DialogResult.Abort
             ThreadMessage = ex.Message
+            Try
+                If icDoc IsNot Nothing Then icDoc.close()
+            Catch
+            End Try
+            icDoc = Nothing
+            Try
+                If TBDDoc1 IsNot Nothing Then TBDDoc1.close()
+            Catch
+            End Try
+            TBDDoc1 = Nothing
         End Try
 
 
