@@ -15,7 +15,7 @@ Public Class EncryptionKey
     Private Shared rng As New System.Security.Cryptography.RNGCryptoServiceProvider()
 
     ''' <summary>
-    ''' Returns the stored key, or writes a new random 8-character key when none exists. Writing
+    ''' Returns the stored key, or writes a new random 32-character key when none exists. Writing
     ''' goes through setKey, so KeyChanged can fire from inside the first getKey call.
     ''' </summary>
     Shared Private Function readKeyRegistry() As String
@@ -36,7 +36,7 @@ Public Class EncryptionKey
 
         'The key didn't exist.
         'Generate a new key and save it.
-        key = RandomString(8)
+        key = RandomString(32)
         setKey(key)
 
         readKeyRegistry = key
@@ -75,9 +75,9 @@ Public Class EncryptionKey
             My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\CYDAFEN\TasWorkerPeer")
         End If
 
-        ' cachedKey is not updated here. getKey keeps returning the old value until ForceUpdate is
-        ' called.
+        ' cachedKey is updated here, so getKey returns the new value right away.
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\CYDAFEN\TasWorkerPeer", "EncryptionKey", key)
+        cachedKey = key
         'Let the program know the key changed.
         RaiseEvent KeyChanged()
     End Sub
