@@ -26,7 +26,7 @@ Module modExport
                         System.IO.File.Open(sFileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None).Close()
                         Exit Do
                     Catch ex As Exception
-                        MsgBox("Target Excel file is currently in use. Please close file and press OK.", vbOKOnly + vbExclamation, "BCA Section J2 Glazing Tool")
+                        If MsgBox("Target Excel file is currently in use or cannot be opened. Please close file and press OK, or press Cancel to stop the export.", vbOKCancel + vbExclamation, "BCA Section J2 Glazing Tool") = vbCancel Then Exit Sub
                     End Try
 
                 Loop
