@@ -43,23 +43,25 @@ Module modMisc
         End Sub
         Public Sub New(ByVal enumerable As IEnumerable(Of T))
             originalList = enumerable.ToList()
+            ResetItems(originalList)
         End Sub
         Public Sub New(ByVal list As List(Of T))
             originalList = list
+            ResetItems(originalList)
         End Sub
 
         Protected Overrides Sub ApplySortCore(ByVal prop As PropertyDescriptor, ByVal direction As ListSortDirection)
             sortProperty = prop
-            Dim orderByMethodName As String = If(sortDirection = ListSortDirection.Ascending, "OrderBy", "OrderByDescending")
+            Dim orderByMethodName As String = If(direction = ListSortDirection.Ascending, "OrderBy", "OrderByDescending")
             Dim cacheKey As String = GetType(T).GUID.ToString() + prop.Name + orderByMethodName
             If (Not cachedOrderByExpressions.ContainsKey(cacheKey)) Then
                 CreateOrderByMethod(prop, orderByMethodName, cacheKey)
             End If
             ResetItems(cachedOrderByExpressions(cacheKey)(originalList).ToList())
             ResetBindings()
-            ' The stored direction flips after every sort, so repeated sorts on a column alternate
-            ' between ascending and descending.
-            sortDirection = If(sortDirection = ListSortDirection.Ascending, ListSortDirection.Descending, ListSortDirection.Ascending)
+            ' The stored direction is the one requested, so the reported direction matches the
+            ' order of the data.
+            sortDirection = direction
         End Sub
 
         Private Sub CreateOrderByMethod(ByVal prop As PropertyDescriptor, ByVal orderByMethodName As String, ByVal cacheKey As String)
@@ -103,6 +105,7 @@ Module modMisc
             ' Every list change replaces originalList with the current items, so a later sort or
             ' sort removal works from the latest order and edits.
             originalList = Me.Items.ToList()
+            MyBase.OnListChanged(e)
         End Sub
     End Class
 
