@@ -36,6 +36,8 @@ Module modStorey
 
         isInitialised = True
 
+        Return True
+
     End Function
 
     ''' <summary>
@@ -99,6 +101,7 @@ AGAIN:
                     GoTo AGAIN
                 End If
             Next
+            storeyModelField.Nodes.Add(New StoreyNode(targetStorey.Name, True) With {.Image = myMainForm.ImageList1.Images(0), .Tag = targetStorey})
             GoTo AGAIN
         Else
             'need to add a storey with a level closest to the lowest zone.. 
@@ -219,7 +222,7 @@ AGAIN:
                     Dim myNode As StoreyNode = CType(item.Tag, StoreyNode)
                     If myNode.Nodes.Count > 0 Then
                         MsgBox("Cannot delete storeys which have assigned zones.", vbOKOnly, "BCA Section J2 Glazing Tool")
-                        Exit Sub
+                        Exit For
                     Else
                         Dim myStorey As clsJ2Storey = CType(myNode.Tag, clsJ2Storey)
                         myJ2Building.Storeys.Remove(myStorey)
