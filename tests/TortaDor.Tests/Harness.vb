@@ -79,8 +79,8 @@ Friend Module Harness
     ''' <summary>Runs the program's frmMain on tpdFile: the open dialog gets the file, the results-set dialog
     ''' (if it comes) gets the entry chooseTbd selected and Continue, every other window is a message, added to
     ''' messages and closed; a main window left disabled is a message too. Returns when the worker has finished
-    ''' (or the form closed itself).</summary>
-    Friend Function RunJob(tpdFile As String, Optional chooseTbd As String = Nothing) As List(Of String)
+    ''' (or the form closed itself); atEnd then sees the form before it is closed.</summary>
+    Friend Function RunJob(tpdFile As String, Optional chooseTbd As String = Nothing, Optional atEnd As Action(Of frmMain) = Nothing) As List(Of String)
         Dim messages As New List(Of String)
         ' the host keeps its current project folder here; the open dialog starts in it
         SaveSetting("TasManager", "CurrentProject", "Path", Path.GetDirectoryName(tpdFile))
@@ -119,6 +119,7 @@ Friend Module Harness
                 Threading.Thread.Sleep(10)
             Next
             If Not form.IsDisposed AndAlso Not form.Enabled Then messages.Add("Main window disabled")
+            If atEnd IsNot Nothing AndAlso Not form.IsDisposed Then atEnd(CType(form, frmMain))
         Finally
             timer.Stop()
             If Not form.IsDisposed Then

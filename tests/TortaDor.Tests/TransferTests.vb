@@ -73,6 +73,23 @@ Public Class TransferTests
     End Sub
 
     <Fact>
+    Public Sub ZoneWithoutZoneLoad_ReportsTheErrorAndReleasesTheDocuments()
+        Dim tbdFile As String = Nothing
+        Dim tpdFile = MakeInput(NewDir(), tbdFile, Sub(pr, doc) pr.GetSystem(1).AddComponent(New TPD.SystemZone With {.Name = "Store"}))
+        Dim status As String = Nothing
+        Dim tpdLeftOpen As Boolean = True
+
+        RunJob(tpdFile, atEnd:=Sub(f)
+                                   status = Ctl(Of Label)(f, "lblStatus").Text
+                                   tpdLeftOpen = f.tpdDocument IsNot Nothing
+                               End Sub)
+
+        Assert.StartsWith("Error: ", status)
+        Assert.False(tpdLeftOpen)
+        Assert.Equal(0.0F, ReadZone(tbdFile, "Office").maxHeatingLoad)
+    End Sub
+
+    <Fact>
     Public Sub SeveralResultSets_TheChosenTbdReceivesTheLoads()
         Dim dir = NewDir()
         Dim tbdFile As String = Nothing
