@@ -169,5 +169,26 @@ Public Class LampAndNcmTests
         Assert.False(b.GetNotinNCM(16))
         Assert.Equal(0.0F, b.GetPeopleDensity(5))
     End Sub
+End Class
+
+Public Class CollectionTests
+
+    <Fact>
+    Public Sub FindersLookPastANothingEntry()
+        Dim b As New Building
+        Dim be As New BuildingElement With {.GUID = "be-1"}
+        Dim z As New Zone With {.GUID = "zone-1"}
+        Dim zg As New ZoneGroup With {.Name = "G1"}
+        Dim wu As New WeightedUValueObj With {.Type = WeightedUValueObjType.Roof}
+        b.BECollection.Add(Nothing) : b.BECollection.Add(be)
+        b.ZoneCollection.Add(Nothing) : b.ZoneCollection.Add(z)
+        b.ZGCollection.Add(Nothing) : b.ZGCollection.Add(zg)
+        b.WeightedUValueCollection.Add(Nothing) : b.WeightedUValueCollection.Add(wu)
+
+        Assert.Same(be, b.BECollection.FindByID("be-1"))
+        Assert.Same(z, b.ZoneCollection.FindByID("zone-1"))
+        Assert.Same(zg, b.ZGCollection.FindByName("G1"))
+        Assert.Same(wu, b.WeightedUValueCollection.FindByType(WeightedUValueObjType.Roof))
+    End Sub
 
 End Class
