@@ -220,7 +220,8 @@ Public Class ChilledBeamSizer
 
                 QHeating = 0
                 ' Heating uses the same length range and step as cooling.
-                For j = minBeamLength To maxBeamLength Step beamLengthIncrement
+                For k As Integer = 0 To CInt(Math.Floor((maxBeamLength - minBeamLength) / beamLengthIncrement + 0.001))
+                    j = minBeamLength + k * beamLengthIncrement
                     QHeating = QHeatingLookup(heatingQEquation, j, HeatingDeltaT, HeatingBeamSupplyAirVolume, HeatingMassFlowRatePerBeam)
                     If QHeating >= HeatingLoadPerBeam Then
                         HeatingBeamLength = j
