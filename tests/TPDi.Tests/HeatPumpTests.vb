@@ -27,9 +27,11 @@ Public Class HeatPumpTests
 
     ''' <summary>Runs the wizard from the plug-in's start, dragging the outdoor units onto the heat pumps (and,
     ''' with indoor, the indoor units onto the coils); returns the messages shown and the saved document re-read.</summary>
-    Private Function RunWizard(indoor As Boolean, ByRef back As TPD.TPDDoc) As List(Of String)
+    Private Function RunWizard(indoor As Boolean, ByRef back As TPD.TPDDoc, Optional moreSql As String = Nothing) As List(Of String)
         Dim dir = NewFolder()
-        WriteInstallerKeys(MakeDatabase(Path.Combine(dir, "plant.tpdi"), "tpdi.sql"), "")
+        Dim db = MakeDatabase(Path.Combine(dir, "plant.tpdi"), "tpdi.sql")
+        If moreSql IsNot Nothing Then Execute(db, moreSql)
+        WriteInstallerKeys(db, "")
         Dim doc = MakeRefrigerantPlant(dir)
 
         Dim messages As New List(Of String)
@@ -123,6 +125,30 @@ Public Class HeatPumpTests
         Dim byWater = wshp.HeatingCapacity.GetModifierTable(1)
         Assert.Equal(10.0, byWater.GetAxisValue(1, 1))
         Assert.Equal(0.9, byWater.GetDataValue(1, 1, 1), 6)
+    End Sub
+
+    ''' <summary>An HVRF air-source unit whose pump power rows hold two heating and three cooling part loads.</summary>
+    <Fact>
+    Public Sub Wizard_ImportsTheAirSourceHeatPumpsPumpPowerAndHeatingTables()
+        Dim back As TPD.TPDDoc = Nothing
+        Dim messages = RunWizard(False, back, "UPDATE OutdoorUnit SET HVRF = 'true' WHERE Name = 'AO-14';
+            INSERT INTO OU_PP VALUES (1, 1, 50, 0, 0.5), (1, 1, 50, 50, 0.6), (1, 1, 50, 100, 0.7),
+              (1, 1, 100, 0, 0.8), (1, 1, 100, 50, 0.9), (1, 1, 100, 100, 1.0);")
+        Assert.True(messages.Any(Function(m) m.StartsWith("Data import complete")), String.Join(" | ", messages))
+
+        Dim ashp = Unit(Of TPD.AirSourceHeatPump)(back, "ASHP")
+        ' Axis 1 cooling part load (0, 50, 100), axis 2 heating part load (50, 100).
+        Dim pump = ashp.AncillaryLoad.GetModifierTable(1)
+        Assert.Equal({3, 2}, {pump.GetSize(1), pump.GetSize(2)})
+        Assert.Equal({0.0, 50.0, 100.0, 50.0, 100.0}, {pump.GetAxisValue(1, 1), pump.GetAxisValue(1, 2), pump.GetAxisValue(1, 3), pump.GetAxisValue(2, 1), pump.GetAxisValue(2, 2)})
+        Assert.Equal(0.8, pump.GetDataValue(1, 2, 1), 6)
+        Assert.Equal(0.7, pump.GetDataValue(3, 1, 1), 6)
+        ' Heating capacity by outdoor wet bulb (axis 1: -6, 6 degC) and dry bulb (axis 2: -5, 7 degC).
+        Dim byTemp = ashp.HeatingCapacity.GetModifierTable(1)
+        Assert.Equal(TPD.tpdProfileDataVariableType.tpdVariableTypeAWBCaseTemperature, byTemp.GetVariable(1))
+        Assert.Equal(-6.0, byTemp.GetAxisValue(1, 1))
+        Assert.Equal(TPD.tpdProfileDataVariableType.tpdVariableTypeADBCaseTemperature, byTemp.GetVariable(2))
+        Assert.Equal(-5.0, byTemp.GetAxisValue(2, 1))
     End Sub
 
     <Fact>
