@@ -196,4 +196,21 @@ Public Class HeatPumpTests
         ' Bypass at 200 l/s (242.88 W/K): 2.7 and 1.08 kW at 25 degC give 0.241, 2.6 and 1.0 kW at 35 degC 0.249.
         Assert.Equal(0.2450, coil.BypassFactor.Value, 4)
     End Sub
+
+    ''' <summary>The indoor unit's cooling rows also hold a second indoor wet bulb at 25 degC outdoor only, so
+    ''' the 3-D table has no point at 35 degC outdoor, 27 degC indoor dry bulb (the highest), 22 degC wet bulb.</summary>
+    <Fact>
+    Public Sub Wizard_ImportsAnIndoorUnitWhose3DCoolingTableHasAGapAtTheHighestIndoorDryBulb()
+        Dim back As TPD.TPDDoc = Nothing
+        Dim messages = RunWizard(True, back, "INSERT INTO IU_CT VALUES (9, 2, 1, 25, NULL, 27, 22, 3.08, 2.2);
+            INSERT INTO OU_IU_Pair_CapacityLookUp VALUES (1, 9);")
+        Assert.True(messages.Any(Function(m) m.StartsWith("Data import complete")), String.Join(" | ", messages))
+
+        Dim sys = back.EnergyCentre.GetPlantRoom(1).GetSystem(1)
+        Dim unit = CType(CType(sys.GetComponent(4), TPD.SystemZone).GetZoneComponent(2), TPD.DXCoilUnit)
+        Dim cooling = unit.CoolingDuty.GetModifierTable(1)
+        Assert.Equal({2, 1, 2}, {cooling.GetSize(1), cooling.GetSize(2), cooling.GetSize(3)})
+        ' 3.08 kW over the nominal 2.8 kW at 25 degC outdoor, 22 degC wet bulb.
+        Assert.Equal(1.1, cooling.GetDataValue(1, 1, 2), 6)
+    End Sub
 End Class
