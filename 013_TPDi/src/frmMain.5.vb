@@ -307,7 +307,7 @@ Partial Public Class frmMain
         ' above are not restored, and pressure and flow stay untouched.
         If noFanInfo Then
             For Each _Fan As TPD.Fan In lstFans
-                _Fan.PartLoad.RemoveModifier(0)
+                _Fan.PartLoad.RemoveModifier(_Fan.PartLoad.GetModifierCount())
             Next
             Return -1
         End If
