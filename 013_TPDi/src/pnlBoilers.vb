@@ -259,7 +259,7 @@ Public Class pnlBoilers
             If cmbFilterByManufacturer.SelectedIndex > 0 Then
                 SQLCmmd.Parameters.AddWithValue("@MN", cmbFilterByManufacturer.Text)
             End If
-            If Not String.IsNullOrEmpty(txtFilterByModel.Text.Length) Then
+            If Not String.IsNullOrEmpty(txtFilterByModel.Text) Then
                 ' Both sides are lower-cased and wrapped in %, so the model filter is a
                 ' case-insensitive substring match.
                 SQLCmmd.Parameters.AddWithValue("@BN", "%" & txtFilterByModel.Text.ToLower & "%")

@@ -335,7 +335,7 @@ Public Class pnlChilledBeams
                 cmd1.Parameters.AddWithValue("@MN", cmbFilterByManufacturer.Text)
             End If
 
-            If (Not String.IsNullOrEmpty(txtFilterByModel.Text.Length)) Then
+            If (Not String.IsNullOrEmpty(txtFilterByModel.Text)) Then
                 cmd1.Parameters.AddWithValue("@BN", "%" & txtFilterByModel.Text.ToLower() & "%")
             End If
 

@@ -298,7 +298,7 @@ Public Class pnlExchangers
             If cmbFilterByManufacturer.SelectedIndex > 0 Then
                 cmd.Parameters.AddWithValue("@MN", cmbFilterByManufacturer.Text)
             End If
-            If Not String.IsNullOrEmpty(txtFilterByModel.Text.Length) Then
+            If Not String.IsNullOrEmpty(txtFilterByModel.Text) Then
                 ' LOWER on both sides makes the match case-insensitive, and the wrapping % matches
                 ' the text anywhere in the name. A % or _ typed by the user acts as a wildcard.
                 cmd.Parameters.AddWithValue("@BN", "%" & txtFilterByModel.Text.ToLower & "%")

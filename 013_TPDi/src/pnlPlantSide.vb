@@ -699,7 +699,7 @@ Public Class pnlPlantSide
             If cmbFilterByManufacturer.SelectedIndex > 0 Then
                 sqlCommand1.Parameters.AddWithValue("@MN", cmbFilterByManufacturer.Text)
             End If
-            If Not String.IsNullOrEmpty(txtFilterByModel.Text.Length) Then
+            If Not String.IsNullOrEmpty(txtFilterByModel.Text) Then
                 ' Both sides are lowered and the text is wrapped in %, so the match is a
                 ' case-insensitive substring. For example, "abc" becomes "%abc%". Any % or _ typed
                 ' by the user acts as a LIKE wildcard.
