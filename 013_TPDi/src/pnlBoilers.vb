@@ -102,6 +102,8 @@ Public Class pnlBoilers
         While (reader.Read())
             cmbFilterByManufacturer.Items.Add(reader.GetString(0))
         End While
+        reader.Close()
+        SQLConn.Close()
         ' Items.Clear left the index at -1, so this raises SelectedIndexChanged. That rebuilds the
         ' catalog combo and the database list.
         cmbFilterByManufacturer.SelectedIndex = 0

@@ -106,6 +106,8 @@ Public Class pnlExchangers
         While reader.Read
             cmbFilterByManufacturer.Items.Add(reader.GetString(0))
         End While
+        reader.Close()
+        sConnection.Close()
         ' The list has just been cleared, so this raises SelectedIndexChanged, and the handler
         ' refills the catalog combo and reloads the list.
         cmbFilterByManufacturer.SelectedIndex = 0
