@@ -300,6 +300,9 @@ Public Class pnlBoilers
                                         End If
                                         Dim g = Graphics.FromImage(img)
                                         g.DrawImage(btm, 0, 0, img.Width + 1, img.Height + 1)
+                                        g.Dispose()
+                                        btm.Dispose()
+                                        stream.Dispose()
                                         dictManuImg.Add(iManuLogo, img)
                                     End If
                                 Else
@@ -335,6 +338,9 @@ Public Class pnlBoilers
                                         End If
                                         Dim g = Graphics.FromImage(img)
                                         g.DrawImage(btm, 0, 0, img.Width + 1, img.Height + 1)
+                                        g.Dispose()
+                                        btm.Dispose()
+                                        stream.Dispose()
                                         dictUnitImg.Add(iUnitImage, img)
                                     End If
                                 Else

@@ -338,6 +338,9 @@ Public Class pnlExchangers
                                         End If
                                         Dim grImg As Graphics = Graphics.FromImage(img)
                                         grImg.DrawImage(im, 0, 0, img.Width + 1, img.Height + 1)
+                                        grImg.Dispose()
+                                        im.Dispose()
+                                        ms.Dispose()
 
                                         dictManuImg.Add(iManuImage, img)
                                     End If
@@ -375,6 +378,9 @@ Public Class pnlExchangers
                                         End If
                                         Dim grImg As Graphics = Graphics.FromImage(img)
                                         grImg.DrawImage(im, 0, 0, img.Width + 1, img.Height + 1)
+                                        grImg.Dispose()
+                                        im.Dispose()
+                                        ms.Dispose()
 
                                         dictUnitImg.Add(iUnitImage, img)
                                     End If
