@@ -435,6 +435,10 @@ Public Class pnlBoilers
         Dim bui As BoilerUnitNode = DirectCast(DirectCast(e.Data.GetData(GetType(ReadOnlyCollection(Of TreeNodeAdv))), ReadOnlyCollection(Of TreeNodeAdv))(0).Tag, BoilerUnitNode)
         'Get nodes
         Dim nodes As List(Of TreeNodeAdv)
+        If tvaBoilers.DropPosition.Node Is Nothing Then
+            e.Effect = DragDropEffects.None
+            Return
+        End If
         ' Dropping on a selected node targets the whole selection, while dropping elsewhere
         ' targets only that node. Flattening means a dropped-on group covers all the boilers under
         ' it.

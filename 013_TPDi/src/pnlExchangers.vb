@@ -484,6 +484,10 @@ Public Class pnlExchangers
     Private Sub tvaExchangers_DragOver(sender As Object, e As DragEventArgs) Handles tvaExchangers.DragOver
         Dim v As ExchangerUnitNode = CType(CType(e.Data.GetData(GetType(ReadOnlyCollection(Of TreeNodeAdv))), ReadOnlyCollection(Of TreeNodeAdv))(0).Tag, ExchangerUnitNode)
         Dim items As List(Of TreeNodeAdv)
+        If tvaExchangers.DropPosition.Node Is Nothing Then
+            e.Effect = DragDropEffects.None
+            Return
+        End If
         ' Dropping onto a selected node applies to the whole selection. Dropping anywhere else
         ' applies only to the node under the cursor.
         If tvaExchangers.DropPosition.Node.IsSelected Then
