@@ -855,6 +855,7 @@ Public Class pnlAirSide
     End Function
 
     Private Sub tvaDBIndoorUnits_ColumnClicked(sender As Object, e As TreeColumnEventArgs) Handles tvaDBIndoorUnits.ColumnClicked
+        Dim prevOrder As Windows.Forms.SortOrder = e.Column.SortOrder
         Select Case e.Column.SortOrder
             Case Windows.Forms.SortOrder.None, Windows.Forms.SortOrder.Ascending
                 ' After sorting, the column's flag is set to the opposite order, so the next click
@@ -868,6 +869,12 @@ Public Class pnlAirSide
                     e.Column.SortOrder = Windows.Forms.SortOrder.Ascending
                 End If
         End Select
+
+        If e.Column.SortOrder <> prevOrder Then
+            For Each col As TreeColumn In tvaDBIndoorUnits.Columns
+                If col IsNot e.Column Then col.SortOrder = Windows.Forms.SortOrder.None
+            Next
+        End If
     End Sub
 
 #End Region

@@ -628,6 +628,7 @@ Public Class pnlBoilers
     End Function
 
     Private Sub tvaDatabase_ColumnClicked(sender As Object, e As TreeColumnEventArgs) Handles tvaDatabase.ColumnClicked
+        Dim prevOrder As SortOrder = e.Column.SortOrder
         Select Case e.Column.SortOrder
             Case SortOrder.None, SortOrder.Ascending
                 ' After a successful sort, the column is flipped so the next click sorts the other
@@ -640,6 +641,12 @@ Public Class pnlBoilers
                     e.Column.SortOrder = SortOrder.Ascending
                 End If
         End Select
+
+        If e.Column.SortOrder <> prevOrder Then
+            For Each col As TreeColumn In tvaDatabase.Columns
+                If col IsNot e.Column Then col.SortOrder = SortOrder.None
+            Next
+        End If
     End Sub
 
     Private Sub chkFilterBySize_CheckedChanged(sender As Object, e As EventArgs) Handles chkFilterBySize.CheckedChanged

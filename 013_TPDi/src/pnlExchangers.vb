@@ -680,12 +680,19 @@ Public Class pnlExchangers
     ''' descending. InitDBList relies on this meaning.
     ''' </summary>
     Private Sub tvaDatabase_ColumnClicked(sender As Object, e As TreeColumnEventArgs) Handles tvaDatabase.ColumnClicked
+        Dim prevOrder As SortOrder = e.Column.SortOrder
         Select Case e.Column.SortOrder
             Case SortOrder.None, SortOrder.Ascending
                 If SortDatabaseColumn(e.Column.Index, SortOrder.Ascending) Then e.Column.SortOrder = SortOrder.Descending
             Case SortOrder.Descending
                 If SortDatabaseColumn(e.Column.Index, SortOrder.Descending) Then e.Column.SortOrder = SortOrder.Ascending
         End Select
+
+        If e.Column.SortOrder <> prevOrder Then
+            For Each col As TreeColumn In tvaDatabase.Columns
+                If col IsNot e.Column Then col.SortOrder = SortOrder.None
+            Next
+        End If
     End Sub
 
     Private Sub chkFilterBySize_CheckedChanged(sender As Object, e As EventArgs) Handles chkFilterBySize.CheckedChanged

@@ -1204,6 +1204,7 @@ Public Class pnlPlantSide
     ''' <param name="sender">Treeview</param>
     ''' <param name="e">TreeColumn</param>
     Private Sub tvaDBOutdoorUnits_ColumnClicked(sender As Object, e As TreeColumnEventArgs) Handles tvaDBOutdoorUnits.ColumnClicked
+        Dim prevOrder As SortOrder = e.Column.SortOrder
         Select Case e.Column.SortOrder
             'activate ascending
             Case SortOrder.None, SortOrder.Ascending
@@ -1219,6 +1220,12 @@ Public Class pnlPlantSide
                     e.Column.SortOrder = SortOrder.Ascending
                 End If
         End Select
+
+        If e.Column.SortOrder <> prevOrder Then
+            For Each col As TreeColumn In tvaDBOutdoorUnits.Columns
+                If col IsNot e.Column Then col.SortOrder = SortOrder.None
+            Next
+        End If
     End Sub
 
 #End Region
