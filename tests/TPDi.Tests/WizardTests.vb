@@ -93,4 +93,47 @@ Public Class WizardTests
         Assert.Contains("CB-600", rows(1))
         Assert.EndsWith(", CHW, LTHW", rows(1))
     End Sub
+
+    ''' <summary>An exchanger that already names a recovery ventilator with no parameter rows in the database: the import
+    ''' goes on without its efficiencies, and the empty flow-rate and part-load tables are taken off again.</summary>
+    <Fact>
+    Public Sub Wizard_ImportsAVentilatorWithoutParameterRows()
+        Dim dir = NewFolder()
+        Dim db = MakeDatabase(Path.Combine(dir, "plant.tpdi"), "tpdi.sql")
+        Execute(db, "DELETE FROM RV_Parameters")
+        WriteInstallerKeys(db, "")
+        Dim doc = MakePlant(Path.Combine(dir, "plant.tpd"), MakeBuilding(Path.Combine(dir, "building.tbd")))
+        Dim sys = doc.EnergyCentre.GetPlantRoom(1).GetSystem(1)
+        CType(sys.GetComponent(1), TPD.Exchanger).ProductName = "RV-500"
+
+        Dim messages As New List(Of String)
+        Dim app As New TPDiApp()
+        app.SetPointer(doc)
+        Dim finished = False
+        Drive(AddressOf app.LaunchImportWizard,
+              Function(msgs)
+                  Dim frm = OpenForm(Of frmMain)()
+                  If frm Is Nothing OrElse Not frm.wzdImport.Created Then Return False
+                  If finished Then
+                      frm.Close()
+                      Return True
+                  End If
+                  If frm.wzdImport.Pages(frm.wzdImport.PageIndex) Is frm.wzdFinish Then
+                      frm.wzdImport.PerformFinish()
+                      finished = True
+                  Else
+                      frm.wzdImport.PerformNext()
+                  End If
+                  Return False
+              End Function, messages)
+
+        Dim summary = messages.FirstOrDefault(Function(m) m.StartsWith("Data import complete"))
+        Assert.True(summary IsNot Nothing, String.Join(" | ", messages))
+        Assert.Contains("1 recovery ventilators imported", summary)
+        Dim exchanger = CType(sys.GetComponent(1), TPD.Exchanger)
+        Assert.Equal(0, exchanger.SensibleEfficiency.GetModifierCount())
+        Assert.Equal(0, exchanger.LatentEfficiency.GetModifierCount())
+        Assert.Equal(0, CType(sys.GetComponent(2), TPD.Fan).PartLoad.GetModifierCount())
+        Assert.Equal(0, CType(sys.GetComponent(3), TPD.Fan).PartLoad.GetModifierCount())
+    End Sub
 End Class
