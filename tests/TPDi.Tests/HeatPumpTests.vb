@@ -6,14 +6,16 @@ Imports TPDi
 Public Class HeatPumpTests
 
     ''' <summary>The test plant plus two refrigerant groups: DX coil unit "DXU" (in the zone) piped to air-source
-    ''' heat pump "ASHP", DX coil "DXC" (with its fan) piped to water-source heat pump "WSHP".</summary>
-    Private Function MakeRefrigerantPlant(dir As String) As TPD.TPDDoc
+    ''' heat pump "ASHP", DX coil "DXC" (with its fan) piped to water-source heat pump "WSHP". With fanUpstream the
+    ''' fan feeds the coil, which has no duct out.</summary>
+    Private Function MakeRefrigerantPlant(dir As String, Optional fanUpstream As Boolean = False) As TPD.TPDDoc
         Dim doc = MakePlant(Path.Combine(dir, "plant.tpd"), MakeBuilding(Path.Combine(dir, "building.tbd")))
         Dim room = doc.EnergyCentre.GetPlantRoom(1)
         Dim sys = room.GetSystem(1)
         Dim unit = CType(sys.GetComponent(4), TPD.SystemZone).AddZoneComponent(New TPD.DXCoilUnit With {.Name = "DXU"})
         Dim coil = sys.AddComponent(New TPD.DXCoil With {.Name = "DXC"})
-        sys.AddDuct(coil, 1, sys.AddComponent(New TPD.Fan With {.Name = "DX fan"}), 1)
+        Dim fan = sys.AddComponent(New TPD.Fan With {.Name = "DX fan"})
+        If fanUpstream Then sys.AddDuct(fan, 1, coil, 1) Else sys.AddDuct(coil, 1, fan, 1)
 
         Dim airGroup = room.AddComponent(New TPD.RefrigerantGroup With {.Name = "RG air"})
         airGroup.AddComponent(unit)
@@ -27,12 +29,12 @@ Public Class HeatPumpTests
 
     ''' <summary>Runs the wizard from the plug-in's start, dragging the outdoor units onto the heat pumps (and,
     ''' with indoor, the indoor units onto the coils); returns the messages shown and the saved document re-read.</summary>
-    Private Function RunWizard(indoor As Boolean, ByRef back As TPD.TPDDoc, Optional moreSql As String = Nothing) As List(Of String)
+    Private Function RunWizard(indoor As Boolean, ByRef back As TPD.TPDDoc, Optional moreSql As String = Nothing, Optional fanUpstream As Boolean = False) As List(Of String)
         Dim dir = NewFolder()
         Dim db = MakeDatabase(Path.Combine(dir, "plant.tpdi"), "tpdi.sql")
         If moreSql IsNot Nothing Then Execute(db, moreSql)
         WriteInstallerKeys(db, "")
-        Dim doc = MakeRefrigerantPlant(dir)
+        Dim doc = MakeRefrigerantPlant(dir, fanUpstream)
 
         Dim messages As New List(Of String)
         Dim app As New TPDiApp()
@@ -212,5 +214,16 @@ Public Class HeatPumpTests
         Assert.Equal({2, 1, 2}, {cooling.GetSize(1), cooling.GetSize(2), cooling.GetSize(3)})
         ' 3.08 kW over the nominal 2.8 kW at 25 degC outdoor, 22 degC wet bulb.
         Assert.Equal(1.1, cooling.GetDataValue(1, 1, 2), 6)
+    End Sub
+
+    <Fact>
+    Public Sub Wizard_FindsTheFanUpstreamOfADXCoil()
+        Dim back As TPD.TPDDoc = Nothing
+        RunWizard(True, back, fanUpstream:=True)
+        Dim sys = back.EnergyCentre.GetPlantRoom(1).GetSystem(1)
+        Dim fan = Enumerable.Range(1, sys.GetComponentCount()).Select(Function(i) sys.GetComponent(i)).OfType(Of TPD.Fan)().Single(Function(f) f.Name = "DX fan")
+        ' As when the fan is downstream of the coil: 200 l/s, 80 W / 200 l/s x 1000 = 400 Pa.
+        Assert.Equal(200.0, fan.DesignFlowRate.Value, 6)
+        Assert.Equal(400.0, fan.Pressure, 6)
     End Sub
 End Class
