@@ -73,7 +73,7 @@ Partial Public Class frmMain
         If bNoFanData = True Then
             'remove all fan modifiers
             For Each dxcoilfan As TPD.Fan In _listfan
-                dxcoilfan.PartLoad.RemoveModifier(0)
+                dxcoilfan.PartLoad.RemoveModifier(dxcoilfan.PartLoad.GetModifierCount())
             Next
             ' -1 signals that nothing was applied, which keeps it apart from a count of warnings.
             Return -1
