@@ -1060,9 +1060,8 @@ Partial Public Class pnlStageFuelSources
                         Case 1
                             enumerable = m.Nodes.OrderBy(Function(x) CType(x, FuelNode).Type, New NaturalStringComparer)
                         Case 2
-                            ' The factor is sorted on its string form, using the same comparer as
-                            ' the text columns.
-                            enumerable = m.Nodes.OrderBy(Function(x) CType(x, FuelNode).CO2Factor, New NaturalStringComparer)
+                            ' The factor is sorted on its value.
+                            enumerable = m.Nodes.OrderBy(Function(x) CDbl(CType(x, FuelNode).CO2Factor))
                     End Select
                 Case SortOrder.Descending
                     Select Case e.Column.Index
@@ -1071,7 +1070,7 @@ Partial Public Class pnlStageFuelSources
                         Case 1
                             enumerable = m.Nodes.OrderByDescending(Function(x) CType(x, FuelNode).Type, New NaturalStringComparer)
                         Case 2
-                            enumerable = m.Nodes.OrderByDescending(Function(x) CType(x, FuelNode).CO2Factor, New NaturalStringComparer)
+                            enumerable = m.Nodes.OrderByDescending(Function(x) CDbl(CType(x, FuelNode).CO2Factor))
                     End Select
             End Select
 
