@@ -370,8 +370,8 @@ Partial Public Class pnlStageRenewables
         Select Case src.Type
             Case RenewNodeType.Surface
                 Dim p As Surface = DirectCast(src.Tag, Surface)
-                ' Eligibility is tested with PVEligible for both PV and SHW targets.
-                If p.PVEligible Then
+                ' PV targets test PVEligible and SHW targets SolarEligible.
+                If If(dn.Type = RenewNodeType.SHW, p.SolarEligible, p.PVEligible) Then
                     'ok to reparent
                     'Remove parent if empty after unlink
                     If src.Parent.Nodes.Count = 1 Then
@@ -393,7 +393,7 @@ Partial Public Class pnlStageRenewables
                 Do While idx < src.Nodes.Count
                     Dim srcSurfNode As RenewableNode = DirectCast(src.Nodes(idx), RenewableNode)
                     Dim srcSurf As Surface = DirectCast(srcSurfNode.Tag, Surface)
-                    If srcSurf.PVEligible Then
+                    If If(dn.Type = RenewNodeType.SHW, srcSurf.SolarEligible, srcSurf.PVEligible) Then
 
                         src.Nodes.Remove(srcSurfNode)
                         ' The zone node is dropped as soon as its last surface moves. The loop
