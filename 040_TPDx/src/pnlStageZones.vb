@@ -840,9 +840,8 @@ Partial Public Class pnlStageZones
         Dim nodeCollection As New Collections.ObjectModel.Collection(Of ZoneNode)
         Dim typeSystemNode As Type = GetType(SystemNode)
         Dim typeZoneNode As Type = GetType(ZoneNode)
-        ' Only the Systems tree selection is read, even when called from tvwZones_DragDrop or
-        ' ButtonRemove. Dropping on the Zones tree therefore moves back whatever is selected in
-        ' the Systems tree.
+        ' Only the Systems tree selection is read, whether called from tvwSystems_ItemDrag or
+        ' ButtonRemove.
         For Each node As TreeNodeAdv In tvwSystems.SelectedNodes
             Dim nodeTagType As Type
 
@@ -960,7 +959,14 @@ Partial Public Class pnlStageZones
     End Sub
 
     Private Sub tvwZones_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tvwZones.DragDrop
-        Dim data As Collections.ObjectModel.Collection(Of ZoneNode) = GetSelectedZones()
+        Dim dragged As Collections.ObjectModel.Collection(Of ZoneNode) = DirectCast(e.Data.GetData(GetType(Collections.ObjectModel.Collection(Of ZoneNode))), Collections.ObjectModel.Collection(Of ZoneNode))
+        Dim data As New Collections.ObjectModel.Collection(Of ZoneNode)
+        ' Only dragged zones that sit under a system node are moved back to their groups.
+        For Each node As ZoneNode In dragged
+            If TypeOf node.Parent Is SystemNode Then
+                data.Add(node)
+            End If
+        Next
         RemoveZoneNodes(data)
     End Sub
 
