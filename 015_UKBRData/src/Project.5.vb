@@ -147,10 +147,9 @@ Partial Public Class Project
 
             Next
 
-            ' Double division by a zero area gives NaN or Infinity here rather than an
-            ' exception.
-            Dim buildingWPerK As Double = sumWPerK / areaExt
-            Dim buildingWPerM2K As Double = sumWPerM2K / areaExt
+            ' A building with no external area reports 0, as alpha does below.
+            Dim buildingWPerK As Double = If(areaExt = 0, 0.0, sumWPerK / areaExt)
+            Dim buildingWPerM2K As Double = If(areaExt = 0, 0.0, sumWPerM2K / areaExt)
             Dim buildingAlpha As Double
             ' Only alpha is guarded, so a building with no external area reports an alpha of
             ' 0.
