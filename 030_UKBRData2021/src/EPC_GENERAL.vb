@@ -211,7 +211,7 @@ Public Class EPC_GENERAL
         strLine = "C-REL-PART-DISC = " & Functions.C_REL_PART_DISCToString(C_REL_PART_DISC)
         oWrite.WriteLine(strLine)
 
-        strLine = "C-QUALIFICATIONS = " & Functions.C_QUALIFICATIONSToString(epcQualifications.NOS5)
+        strLine = "C-QUALIFICATIONS = " & Functions.C_QUALIFICATIONSToString(C_QUALIFICATIONS)
         oWrite.WriteLine(strLine)
 
 
