@@ -226,7 +226,7 @@ Public Class EquivalentSFP
             ' lands in the same folder as the TPD file. An existing file of that name is
             ' overwritten.
             fs.ResultSet.EquivalentSFPFile.FilePath = Replace(fs.ParentRun.ActualFileSet.TPDFile.FilePath, fs.ParentRun.ActualFileSet.TPDFile.FileName, "Equivalent SFP.csv")
-            Dim oWrite As IO.StreamWriter = New IO.StreamWriter(fs.ResultSet.EquivalentSFPFile.FilePath)
+            Using oWrite As IO.StreamWriter = New IO.StreamWriter(fs.ResultSet.EquivalentSFPFile.FilePath)
 
             Dim strS As String
             strS = "This file contains the DSM calculated equivalent SFP values. "
@@ -244,7 +244,7 @@ Public Class EquivalentSFP
                 sysData.WriteData(oWrite)
             Next
 
-            oWrite.Close()
+            End Using
 
         Catch ex As Exception    ' Got error
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Error")
