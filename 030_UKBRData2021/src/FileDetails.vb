@@ -40,7 +40,7 @@ Public Class FileDetails
     Public Shared Function GetRelativePath(FullPath As String, BasePath As String) As String
         If BasePath.EndsWith(Path.DirectorySeparatorChar) Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
         If FullPath.EndsWith(Path.DirectorySeparatorChar) Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
-        If FullPath.IndexOf(BasePath) > -1 Then
+        If FullPath = BasePath OrElse FullPath.StartsWith(BasePath & Path.DirectorySeparatorChar, StringComparison.Ordinal) Then
             Return FullPath.Replace(BasePath, ".")
         Else
             Dim strStub As String = ""
