@@ -253,7 +253,7 @@ Public Class FileSet
                                     currentZone = bSet.SourceSet.ZoneByGUID(simDZ.zoneGUID)
                                     ' Day 1 resets the gain before the year is accumulated, and
                                     ' only for the actual set.
-                                    If dayOfYear = 1 AndAlso Me Is thisRun.ActualFileSet Then currentZone.ActualSolarGain = 0
+                                    If dayOfYear = 1 AndAlso Me Is thisRun.ActualFileSet AndAlso Not currentZone Is Nothing Then currentZone.ActualSolarGain = 0
 
 
                                     ' The lighting total accumulates result 8. The equipment total
@@ -332,6 +332,8 @@ Public Class FileSet
             Me.ResultSet.Equipment.Add(equipData)
 
         Catch ex As Exception
+            EDSL.Controls.FileAccess.ClearCOMObject(bi)
+            bi = Nothing
             MsgBox("failed at step: " & storedStep & ", Error: " & ex.Message, vbOKOnly, "Error")
         End Try
     End Sub
