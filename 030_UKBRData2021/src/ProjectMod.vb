@@ -576,13 +576,13 @@ Partial Public Class Project
             Dim combCMpER As Single = 1
             Dim combCoolMpER As Single = 1
 
-            If sysHeatRatio <> 0 OrElse prevHeatRatio <> 0 Then
+            If (sysHeatRatio <> 0 OrElse prevHeatRatio <> 0) AndAlso (annsum.AnnualHeatingConsumption + tocombinesum.AnnualHeatingConsumption) <> 0 Then
                 ' The ratios must be taken before the consumptions are summed below, because the
                 ' weights are the consumptions as they stood before this merge.
                 combCMpER = (sysHeatRatio * annsum.AnnualHeatingConsumption + prevHeatRatio * tocombinesum.AnnualHeatingConsumption) / (annsum.AnnualHeatingConsumption + tocombinesum.AnnualHeatingConsumption)
             End If
 
-            If sysCoolRatio <> 0 OrElse prevCoolRatio <> 0 Then
+            If (sysCoolRatio <> 0 OrElse prevCoolRatio <> 0) AndAlso (annsum.AnnualCoolingConsumption + tocombinesum.AnnualCoolingConsumption) <> 0 Then
                 combCoolMpER = (sysCoolRatio * annsum.AnnualCoolingConsumption + prevCoolRatio * tocombinesum.AnnualCoolingConsumption) / (annsum.AnnualCoolingConsumption + tocombinesum.AnnualCoolingConsumption)
             End If
 
