@@ -83,10 +83,9 @@ Partial Public Class Project
             End If
 
         Next
-        ' These are Double divisions, so a zero sumareaExt gives NaN or infinity instead of an
-        ' exception. Only AlphaValue is checked for zero.
-        wallArea = sumareaExtWPerK / sumareaExt
-        Dim AreaExtWPerM2K As Double = sumareaExtWperM2K / sumareaExt
+        ' A building with no external area gets 0 for all three.
+        wallArea = If(sumareaExt = 0, 0.0, sumareaExtWPerK / sumareaExt)
+        Dim AreaExtWPerM2K As Double = If(sumareaExt = 0, 0.0, sumareaExtWperM2K / sumareaExt)
         Dim AlphaValue As Double
         If sumareaExt = 0 Then
             AlphaValue = 0
@@ -472,8 +471,8 @@ Partial Public Class Project
 
         Next
 
-        wallArea = sumareaExtWPerK / sumareaExt
-        Dim AreaExtWPerM2K As Double = sumareaExtWperM2K / sumareaExt
+        wallArea = If(sumareaExt = 0, 0.0, sumareaExtWPerK / sumareaExt)
+        Dim AreaExtWPerM2K As Double = If(sumareaExt = 0, 0.0, sumareaExtWperM2K / sumareaExt)
         Dim AlphaValue As Double
         If sumareaExt = 0 Then
             AlphaValue = 0
