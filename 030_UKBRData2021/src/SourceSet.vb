@@ -15,9 +15,12 @@ Imports System.Runtime.InteropServices
     Private AirPermeabilityField As Double = 5
     Public Property AirPermeability() As Double
         Get
-            ' -9999 marks "no legacy value". The first read moves an old file's value into this
-            ' set and resets the marker. MarkDirty makes sure the moved value gets saved.
+            ' -9999 marks "no legacy value". The first read moves an old file's value into every
+            ' set of the building and resets the marker. MarkDirty makes sure the moved value gets saved.
             If Me.Building.DEPRECATED_AirPerm <> -9999 Then 'Workaround fix to allow backwards project compatibility with initial release file format
+                For Each s As SourceSet In Me.Building.SourceSets
+                    s.AirPermeabilityField = Me.Building.DEPRECATED_AirPerm
+                Next
                 AirPermeabilityField = Me.Building.DEPRECATED_AirPerm
                 Me.Building.DEPRECATED_AirPerm = -9999 : Me.Building.Project.MarkDirty()
             End If
