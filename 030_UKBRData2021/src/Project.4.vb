@@ -245,10 +245,9 @@ Partial Public Class Project
                         ' Average dB
                         For i = 0 To 11
                             ' Every member counts in the divisor, including members whose activity
-                            ' has no hours entry, so those members pull the average down. With no
-                            ' members this is 0/0, which is NaN, and CInt then throws an
-                            ' OverflowException.
-                            dArray(i) /= s2.Members.Count
+                            ' has no hours entry, so those members pull the average down. A system
+                            ' with no members skips the division and adds nothing.
+                            If s2.Members.Count > 0 Then dArray(i) /= s2.Members.Count
                             ' CInt rounds the averaged hours to the nearest whole number, with
                             ' halves going to the even number. Members with 100 and 101 hours
                             ' average 100.5 and give 100, not 101.
@@ -306,7 +305,7 @@ Partial Public Class Project
 
                         ' Average dB
                         For i = 0 To 11
-                            dArray(i) /= s2.Members.Count
+                            If s2.Members.Count > 0 Then dArray(i) /= s2.Members.Count
                             dB = CInt(dArray(i))
 
                             Dim volume As Double = dB * sysfps * s2.Multiplicity
@@ -465,7 +464,7 @@ Partial Public Class Project
 
                         ' Average dB
                         For i = 0 To 11
-                            dArray(i) /= s2.Members.Count
+                            If s2.Members.Count > 0 Then dArray(i) /= s2.Members.Count
                             dB = CInt(dArray(i))
 
                             Dim volume As Double = dB * sysfps * s2.Multiplicity
@@ -534,7 +533,7 @@ Partial Public Class Project
 
                         ' Average dB
                         For i = 0 To 11
-                            dArray(i) /= s2.Members.Count
+                            If s2.Members.Count > 0 Then dArray(i) /= s2.Members.Count
                             dB = CInt(dArray(i))
 
                             Dim volume As Double = dB * sysfps * s2.Multiplicity
@@ -644,7 +643,7 @@ Partial Public Class Project
 
                         ' Average dB
                         For i = 0 To 11
-                            dArray(i) /= s2.Members.Count
+                            If s2.Members.Count > 0 Then dArray(i) /= s2.Members.Count
                             dB = CInt(dArray(i))
 
                             Dim volume As Double = dB * sysfps * s2.Multiplicity
@@ -792,7 +791,7 @@ Partial Public Class Project
 
                         Dim z2_sysmult As Double = 1
                         ' Zones without a system count once.
-                        If z2.System IsNot Nothing Then
+                        If z2 IsNot Nothing AndAlso z2.System IsNot Nothing Then
                             z2_sysmult = z2.System.Multiplicity
                         End If
 
