@@ -134,8 +134,9 @@ Public Class Run
     ''' <returns>A string of the leafname of the Run Directory</returns>
     ''' <remarks>Run Directories should all be directly contained within the ".\runs" folder.</remarks>
     Public Function GetRunDirectoryName() As String
-        Dim runIndex As Integer = RunDirectoryField.IndexOf("\Runs\")
-        Return Right(RunDirectoryField, RunDirectoryField.Length - runIndex - 8)
+        Dim sep As Char = IO.Path.DirectorySeparatorChar
+        Dim runIndex As Integer = RunDirectoryField.IndexOf(sep & "Runs" & sep, StringComparison.OrdinalIgnoreCase)
+        Return Right(RunDirectoryField, RunDirectoryField.Length - runIndex - 6)
     End Function
 
     Private DescriptionField As String
