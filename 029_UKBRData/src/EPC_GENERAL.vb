@@ -690,7 +690,7 @@ Public Class EPC_GENERAL
         sLine = "C-REL-PART-DISC" & " = " & C_REL_PART_DISCToString(C_REL_PART_DISC)
         oWrite.WriteLine(sLine)
 
-        sLine = "C-QUALIFICATIONS" & " = " & C_QUALIFICATIONSToString(epcQualifications.NOS5)
+        sLine = "C-QUALIFICATIONS" & " = " & C_QUALIFICATIONSToString(C_QUALIFICATIONS)
         oWrite.WriteLine(sLine)
 
         sLine = "C-INSURER" & " = " & Chr(34) & C_INSURER & Chr(34)

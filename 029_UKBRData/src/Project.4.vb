@@ -421,7 +421,7 @@ Partial Public Class Project
                             ' therefore counts as zero hours. Example: three members with 200, 300
                             ' and no lookup give (200 + 300) / 3 = 166.67, which CInt turns into
                             ' 167.
-                            dWorkHours(i) /= hvacSystem.Members.Count
+                            If hvacSystem.Members.Count > 0 Then dWorkHours(i) /= hvacSystem.Members.Count
                             ' CInt rounds halves to even, so 166.5 becomes 166 and 167.5 becomes
                             ' 168.
                             Dim hours As Integer = CInt(dWorkHours(i))
@@ -472,7 +472,7 @@ Partial Public Class Project
 
                             ' Same averaging as sysCAVTerminal: the summed hours are divided by
                             ' the full member count.
-                            dWorkHours(i) /= hvacSystem.Members.Count
+                            If hvacSystem.Members.Count > 0 Then dWorkHours(i) /= hvacSystem.Members.Count
                             Dim hours As Integer = CInt(dWorkHours(i))
                             Dim fanEnergy As Double = hours * dFPS * hvacSystem.Multiplicity
                             Dim fanPower As Double = hours * dTotArea * dPumpPowerDensity * hvacSystem.Multiplicity
@@ -697,7 +697,7 @@ Partial Public Class Project
                         For i = 0 To 11
 
                             ' Same averaging as sysCAVTerminal.
-                            dWorkHours(i) /= hvacSystem.Members.Count
+                            If hvacSystem.Members.Count > 0 Then dWorkHours(i) /= hvacSystem.Members.Count
                             Dim hours As Integer = CInt(dWorkHours(i))
                             Dim fanEnergy As Double = hours * dFPS * hvacSystem.Multiplicity
                             Dim fanPower As Double = hours * dTotArea * dPumpPowerDensity * hvacSystem.Multiplicity
@@ -773,7 +773,7 @@ Partial Public Class Project
                         For i = 0 To 11
 
                             ' Same averaging as sysCAVTerminal.
-                            dWorkHours(i) /= hvacSystem.Members.Count
+                            If hvacSystem.Members.Count > 0 Then dWorkHours(i) /= hvacSystem.Members.Count
                             Dim hours As Integer = CInt(dWorkHours(i))
                             Dim fanEnergy As Double = hours * dFPS * hvacSystem.Multiplicity
                             Dim fanPower As Double = hours * dTotArea * dPumpPowerDensity * hvacSystem.Multiplicity
@@ -885,7 +885,7 @@ Partial Public Class Project
                         ' Divide hours by candidate terminals to get average number of hours in zone
                         For i = 0 To 11
                             ' Same averaging as sysCAVTerminal.
-                            dWorkHours(i) /= hvacSystem.Members.Count
+                            If hvacSystem.Members.Count > 0 Then dWorkHours(i) /= hvacSystem.Members.Count
                             Dim hours As Integer = CInt(dWorkHours(i))
                             Dim fanEnergy As Double = hours * dFPS * hvacSystem.Multiplicity
                             Dim fanPower As Double = hours * dTotArea * dPumpPowerDensity * hvacSystem.Multiplicity
@@ -1725,7 +1725,7 @@ Partial Public Class Project
 
                     ' Zones with no system are counted once in the lighting wattage.
                     Dim Multiplicity As Double = 1
-                    If tpdxZone.System IsNot Nothing Then Multiplicity = tpdxZone.System.Multiplicity
+                    If tpdxZone IsNot Nothing AndAlso tpdxZone.System IsNot Nothing Then Multiplicity = tpdxZone.System.Multiplicity
 
                     ' Display lighting is recorded only when the zone has a display efficacy and
                     ' its activity allows display lighting. Otherwise the -6666 sentinel and 0 are

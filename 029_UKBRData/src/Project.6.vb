@@ -182,10 +182,9 @@ Partial Public Class Project
             End If
         Next
 
-        ' Unlike AverageAlpha, these two have no zero check. With AreaExt = 0, Double division
-        ' gives NaN or infinity rather than an exception.
-        Dim AverageWkm2k As Double = HeatWLoss / AreaExt
-        Dim AverageWPerm2k As Double = BldWPerk / AreaExt
+        ' A building with no external area gets 0 for all three.
+        Dim AverageWkm2k As Double = If(AreaExt = 0, 0.0, HeatWLoss / AreaExt)
+        Dim AverageWPerm2k As Double = If(AreaExt = 0, 0.0, BldWPerk / AreaExt)
         Dim AverageAlpha As Double
         If AreaExt = 0 Then
             AverageAlpha = 0

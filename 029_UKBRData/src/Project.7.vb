@@ -132,8 +132,8 @@ Partial Public Class Project
             End If
         Next
 
-        Dim thermaluaAreaExt As Double = thermalUaExt / floorAreaExt
-        Dim wm2kAreaExt1 As Double = wm2kAreaExt / floorAreaExt
+        Dim thermaluaAreaExt As Double = If(floorAreaExt = 0, 0.0, thermalUaExt / floorAreaExt)
+        Dim wm2kAreaExt1 As Double = If(floorAreaExt = 0, 0.0, wm2kAreaExt / floorAreaExt)
         Dim alpha As Double = 0
         If floorAreaExt = 0 Then
             alpha = 0

@@ -121,9 +121,8 @@ Partial Public Class Project
             Dim FirstSection As HVACSystem = Nothing
             For Each currSection As HVACSystem In myFileSet.TPDxTemplate.Systems
                 If Not currSection.ExcludeFromExport Then
-                    ' This is the first non-excluded section, whether or not it serves this
-                    ' system's zones. It supplies TYPE, HEAT_SOURCE and the fuels.
-                    If FirstSection Is Nothing Then FirstSection = currSection
+                    ' The first non-excluded section that serves this system's zones supplies
+                    ' TYPE, HEAT_SOURCE and the fuels.
                     Select Case currSection.Type
                         Case CType(3, tpdxEnums.SystemType), CType(4, tpdxEnums.SystemType), CType(5, tpdxEnums.SystemType), CType(6, tpdxEnums.SystemType), CType(8, tpdxEnums.SystemType), CType(11, tpdxEnums.SystemType), CType(14, tpdxEnums.SystemType), CType(15, tpdxEnums.SystemType), CType(17, tpdxEnums.SystemType)
                             For Each currmember As HVACSystemMember In currSection.Members
@@ -180,6 +179,7 @@ Partial Public Class Project
                                                     currAnnSum.SBEMPumps = fanpower * compzone.Area * hoursforzone.GetAnnualHours * currSection.Multiplicity
                                                 End If
                                         End Select
+                                        If FirstSection Is Nothing Then FirstSection = currSection
                                         AnnAreaCol.Add(currAnnSum)
                                     End If
                                 End If
@@ -259,6 +259,7 @@ Partial Public Class Project
                                             ' GetAnnualSummary returned them.
                                             Case epcAnalysis.REFERENCE
                                         End Select
+                                        If FirstSection Is Nothing Then FirstSection = currSection
                                         AnnAreaCol.Add(currAnnSum)
                                     End If
                                 Next
@@ -430,14 +431,14 @@ Partial Public Class Project
                 hSysEff2 = sum2.SeasonalCoolingSystemEfficiency / sum2.CoolingGeneratorEfficiency
             End If
             Dim hGen As Single = 1, hSys As Single = 1
-            If hGenEff1 <> 0 OrElse hGenEff2 <> 0 Then
+            If (hGenEff1 <> 0 OrElse hGenEff2 <> 0) AndAlso (sum1.AnnualHeatingConsumption + sum2.AnnualHeatingConsumption) <> 0 Then
                 ' This is the consumption-weighted mean of the seasonal-to-generator ratios.
                 ' Ratios 0.9 and 0.8 with consumptions 100 and 300 give (90 + 240) / 400 = 0.825.
                 ' If both ratios are zero it stays 1, so generator efficiency equals seasonal
                 ' efficiency.
                 hGen = (hGenEff1 * sum1.AnnualHeatingConsumption + hGenEff2 * sum2.AnnualHeatingConsumption) / (sum1.AnnualHeatingConsumption + sum2.AnnualHeatingConsumption)
             End If
-            If hSysEff1 <> 0 OrElse hSysEff2 <> 0 Then
+            If (hSysEff1 <> 0 OrElse hSysEff2 <> 0) AndAlso (sum1.AnnualCoolingConsumption + sum2.AnnualCoolingConsumption) <> 0 Then
                 hSys = (hSysEff1 * sum1.AnnualCoolingConsumption + hSysEff2 * sum2.AnnualCoolingConsumption) / (sum1.AnnualCoolingConsumption + sum2.AnnualCoolingConsumption)
             End If
 
