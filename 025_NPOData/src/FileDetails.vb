@@ -55,7 +55,7 @@ Public Class FileDetails
         If FullPath.EndsWith(Path.DirectorySeparatorChar) Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
 
         ' For example, base "c:\proj" and full path "c:\proj\a\m.tbd" give ".\a\m.tbd".
-        If FullPath.IndexOf(BasePath) > -1 Then
+        If FullPath = BasePath OrElse FullPath.StartsWith(BasePath & Path.DirectorySeparatorChar, StringComparison.Ordinal) Then
             'a simple string substitution should work if we're dealing with files in the project directory or below
             Return FullPath.Replace(BasePath, ".")
         Else
