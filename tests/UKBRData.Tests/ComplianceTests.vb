@@ -33,6 +33,19 @@ Public Class ComplianceTests
         p.CloseProject()
     End Sub
 
+    ''' <summary>A CAV terminal system that serves no zone adds no SBEM fan or pump energy, and the update
+    ''' goes on.</summary>
+    <Fact>
+    Public Sub UpdateActualBRUKLData_PassesOverASystemWithNoZones()
+        Dim dir As String = Nothing
+        Dim p = ActualWithModel(dir)
+        Dim fs = p.CurrentRun.ActualFileSet
+        fs.TPDxTemplate.Systems.Add(New TPDx.sysCAVTerminal)
+        NoMessages(Answering(Sub() p.UpdateActualBRUKLData(fs)))
+        Assert.Equal(200.0, CDbl(p.BRUKLData.Building_DataActual.AREA), 3)
+        p.CloseProject()
+    End Sub
+
     ''' <summary>004's finalise step: CreateBRUKL writes the BRUKL input next to the TPD and the ini naming it, and
     ''' runs brukl.exe (its plain stand-in here), whose document it then finds.</summary>
     <Fact>

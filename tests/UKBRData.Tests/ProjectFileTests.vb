@@ -79,6 +79,18 @@ Public Class ProjectPathTests
         Assert.Equal(Path.Combine(moved, "runs", "run1"), opened.CurrentRun.RunDirectory)
         opened.CloseProject()
     End Sub
+
+    ''' <summary>A source TBD kept in a sibling folder whose name begins with the project folder's name
+    ''' ("x" and "x_tbd") is found again at its own path.</summary>
+    <Fact>
+    Public Sub SourceTbdInASiblingFolder_KeepsItsPath()
+        Dim dir = TempDir()
+        Dim p = NewProject(dir)
+        Dim src = NewSourceTbd(Directory.CreateDirectory(dir & "_tbd").FullName)
+        Assert.True(p.Building.LoadSourceSet(src, False, Worker()))
+        Assert.Equal(src, p.Building.SourceSets(0).SourceTBD.FilePath)
+        p.CloseProject()
+    End Sub
     <Fact>
     Public Sub HeatingHoursTableHoldsARowForEveryKnownActivity()
         Dim p As New Project

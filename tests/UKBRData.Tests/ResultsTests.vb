@@ -66,6 +66,19 @@ Public Class ResultsTests
         Assert.Equal(0.5F, equipment.HourlyValues(8759))
         p.CloseProject()
     End Sub
+
+    ''' <summary>A zone of the results that the building set's source set no longer holds still adds its
+    ''' lighting; only its solar gain is not kept.</summary>
+    <Fact>
+    Public Sub RetrieveTSDData_TakesAZoneMissingFromTheSourceSet()
+        Dim dir As String = Nothing
+        Dim p = SimulatedActual(dir)
+        Dim fs = p.CurrentRun.ActualFileSet
+        p.Building.SourceSets(0).Zones.Clear()
+        NoMessages(Answering(Sub() fs.RetrieveTSDData(Worker())))
+        Assert.Equal(3.0F, fs.ResultSet.Demand.Single(Function(d) d.type = DemandType.Lighting).HourlyValues(0))
+        p.CloseProject()
+    End Sub
 End Class
 
 Public Class TPDxModelTests
