@@ -64,7 +64,8 @@ Class EvolveTBDThread
     End Sub
 
     Private Sub evolveTBDthread_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles TheThread.DoWork
-
+        Dim newTBD As TBD.TBDDocument = Nothing
+        Dim newTIC As TIC.Document = Nothing
         Try
             TheThread.ReportProgress(1, "Backing up old TBD file")
 
@@ -79,7 +80,6 @@ Class EvolveTBDThread
             End Try
 
             TheThread.ReportProgress(2, "Opening TBD file")
-            Dim newTBD As TBD.TBDDocument = Nothing
             EDSL.Controls.Retry.RetryAction(Sub() newTBD = New TBD.TBDDocument, 5, 100)
             newTBD.open(sourceField)
 
@@ -100,7 +100,6 @@ Class EvolveTBDThread
             TheThread.ReportProgress(4, "Opening New TIC database")
             Dim TICPath As String = Application.UserAppDataRegistry.GetValue("NCMTICDatabase2021", "")
             If (Not EDSL.Controls.FileAccess.TryOpenFileReadOnly(TICPath, frmMain.AutomatedTest)) Then Throw New Exception("Cannot open IC database")
-            Dim newTIC As TIC.Document = Nothing
             EDSL.Controls.Retry.RetryAction(Sub() newTIC = New TIC.Document, 5, 100)
             newTIC.openReadOnly(TICPath)
 
@@ -203,6 +202,14 @@ Class EvolveTBDThread
         Catch ex As Exception
             ThreadResult = DialogResult.Abort
             ThreadMessage = ex.Message
+            Try
+                If newTIC IsNot Nothing Then newTIC.close()
+            Catch
+            End Try
+            Try
+                If newTBD IsNot Nothing Then newTBD.close()
+            Catch
+            End Try
         End Try
     End Sub
 
