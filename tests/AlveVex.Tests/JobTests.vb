@@ -160,4 +160,26 @@ Public Class JobTests
         Assert.Equal(4.5, CType(again.EnergyCentre.GetPlantRoom(1).GetComponent(2), TPD.WaterSourceChiller).Efficiency.Value)
         Assert.Equal("9.5.7", again.EnergyCentre.DataStore.GetString("LastRunLuaVersion"))
     End Sub
+
+    <Fact>
+    Public Sub UpdateAllLua_WritesFanHorsepowerFactorWithAPointUnderACommaCulture()
+        Dim pr As TPD.PlantRoom = Nothing
+        Dim doc = NewDoc(pr)
+        Dim sys = AddVavSystem(pr, "AHU-1")
+        Dim store = doc.EnergyCentre.DataStore
+        store.SetInt("AshraeSystemType" & sys.GUID, 5)
+        store.SetInt("AshraeFanHPOption" & sys.GUID, 1)
+        store.SetInt("AshraeFanEfficiencyMethod" & sys.GUID, 5)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim app As New AlveVexApp
+            app.SetPointer(doc)
+            app.UpdateAllLua()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        ' a comma here would read in Lua as a second value, leaving the factor its integer part
+        Assert.Matches("local horsepower = fan\.DesignFlowRate\.Value \* [0-9]+\.[0-9]+\r?\n", Lua(CType(sys.GetComponent(3), TPD.Fan).OverallEfficiency).Single())
+    End Sub
 End Class
