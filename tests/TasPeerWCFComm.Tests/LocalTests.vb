@@ -27,13 +27,14 @@ Public Class LocalTests
     End Sub
 
     <Fact>
-    Public Sub EncryptionKey_IsMadeOnceAndKeptUntilForcedToRefresh()
+    Public Sub EncryptionKey_IsMadeOnceAndASetKeyIsReadBackAtOnce()
+        My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\CYDAFEN\TasWorkerPeer").DeleteValue("EncryptionKey", False)   ' a first run
         TasPeerWCFComm.EncryptionKey.ForceUpdate()
         Dim first = TasPeerWCFComm.EncryptionKey.getKey()
-        Assert.Equal(8, first.Length)
+        Assert.Equal(32, first.Length)
         Assert.Equal(first, TasPeerWCFComm.EncryptionKey.getKey())
         TasPeerWCFComm.EncryptionKey.setKey("abcdefgh")
-        Assert.Equal(first, TasPeerWCFComm.EncryptionKey.getKey())
+        Assert.Equal("abcdefgh", TasPeerWCFComm.EncryptionKey.getKey())
         TasPeerWCFComm.EncryptionKey.ForceUpdate()
         Assert.Equal("abcdefgh", TasPeerWCFComm.EncryptionKey.getKey())
     End Sub
