@@ -78,6 +78,17 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub GlazingGrid_SortsAscendingOnANewColumnAfterAnEarlierSort()
+        Using form = Open(MakeTbd(NewDir()))
+            Dim grid = form.DataGridView1
+            grid.Sort(form.colHeight, ComponentModel.ListSortDirection.Ascending)
+            grid.Sort(form.colArea, ComponentModel.ListSortDirection.Ascending)
+            Assert.Equal({"2", "2", "4", "5", "9"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("colArea").FormattedValue)))
+            Assert.Equal(SortOrder.Ascending, grid.SortOrder)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Results_ShowTargetsAndTotalsPerStoreyAndSector()
         Using form = Open(MakeTbd(NewDir()))
             Settings(form, "5", "A", "Class 3")
