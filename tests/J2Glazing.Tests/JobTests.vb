@@ -60,6 +60,21 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub RemoveStoreys_TheEmptyStoreyLeavesTheTreeWhenAStoreyWithZonesIsSelectedAfterIt()
+        Using form = Open(MakeTbd(NewDir()))
+            Click(form, "btnAddStorey")
+            form.tvaStoreys.ClearSelection()
+            form.tvaStoreys.AllNodes.Last().IsSelected = True
+            form.tvaStoreys.AllNodes.First().IsSelected = True
+            Dim messages As New List(Of String)
+            Click(form, "btnRemoveStorey", Nothing, messages)
+            Assert.Single(messages)     ' storeys with zones are not deleted
+            Assert.Equal({"Ground Floor: Ground Office, Ground Store", "First Floor: First Office"}, Storeys(form))
+            Assert.Equal(2, myJ2Building.Storeys.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EditGlazing_ShadingAndValuesChangeTheEnergyAndResults()
         Using form = Open(MakeTbd(NewDir()))
             Settings(form, "5", "A", "Class 3")
