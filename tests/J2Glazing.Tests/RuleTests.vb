@@ -99,6 +99,13 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub CoolingShading_Zone1NorthEastAtPOverH1IsBelowItsValueAt0Point8()
+        myJ2Building = New clsJ2Building With {.ClimateZone = 1}
+        Dim be As New clsJ2GlassBE With {.Sector = OrientationSector.NorthEast, .ShadingG = 1.5, .ShadingPoverH = 1.0}
+        Assert.Equal(0.78, CDbl(be.CoolingShadingMultipler()), 3)
+    End Sub
+
+    <Fact>
     Public Sub Energy_NegativeTotalIsZero()
         myJ2Building = New clsJ2Building With {.ClimateZone = 8}
         Dim be As New clsJ2GlassBE With {.Sector = OrientationSector.South, .Area = 10, .GValueCurrent = 0.8, .UValueCurrent = 1, .ShadingG = 2}
