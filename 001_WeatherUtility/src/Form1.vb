@@ -797,8 +797,8 @@ Public Class Form1
         'START - Check whether the target Excel file is open ---------------------------------------------
 
         If Dir(eos.Path) <> "" Then
-            ' The loop ends only when the file can be opened with no sharing. While another
-            ' program holds the file, the user keeps getting the message until it is released.
+            ' The loop ends when the file can be opened with no sharing, or when the user
+            ' cancels the message, which ends the export.
             Dim locked As Boolean = True
             While locked
                 Try
@@ -809,7 +809,7 @@ Public Class Form1
                 Catch ex As Exception
                     'If the file IS locked, either OPEN or CLOSE will cause an exception
 
-                    MsgBox(FmtStr("STR_TargetExcelFileInUse"), MsgBoxStyle.Exclamation, FmtStr("LBL_TasWeatherUtility"))
+                    If MsgBox(FmtStr("STR_TargetExcelFileInUse"), MsgBoxStyle.Exclamation + MsgBoxStyle.OkCancel, FmtStr("LBL_TasWeatherUtility")) = MsgBoxResult.Cancel Then Exit Sub
                     'After the user takes some action, go back up and try again
                 End Try
             End While
