@@ -125,7 +125,7 @@ Module modMain
             Dim isLocked As Boolean = True
             ' Opening with FileShare.None fails while any other process holds the file, so this
             ' repeats until the file can be opened exclusively, prompting the user after each
-            ' failed attempt.
+            ' failed attempt; Cancel on the prompt ends the run.
             While isLocked
                 Try
                     System.IO.File.Open(myTargetFilepath,
@@ -133,7 +133,7 @@ Module modMain
                                         IO.FileAccess.Read,
                                         IO.FileShare.None).Close()
                 Catch ex As Exception
-                    MsgBox("Target Excel file is currently in use. Please close file and press OK.", MsgBoxStyle.Exclamation, "SAP Geometry Tool")
+                    If MsgBox("Target Excel file is currently in use. Please close file and press OK.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkCancel, "SAP Geometry Tool") = MsgBoxResult.Cancel Then Exit Sub
                     Continue While
                 End Try
                 isLocked = False
