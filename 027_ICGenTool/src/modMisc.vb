@@ -38,6 +38,7 @@ Module modMisc
             Dim langKey As RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Language")
             If langKey IsNot Nothing Then
                 langValue = CInt(langKey.GetValue("Language", 0))
+                langKey.Close()
             End If
 
             ' Only the low byte of the stored value is compared, and any unlisted value falls back
