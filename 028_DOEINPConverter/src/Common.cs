@@ -718,6 +718,7 @@ namespace DOE_INP_Converter
                 if (regInstallLanguage != null)
                 {
                     iLanguageNumber = Convert.ToInt32(regInstallLanguage.GetValue("Language", 0));
+                    regInstallLanguage.Close();
                 }
                 // Only the low byte, the primary language id, is compared, so every sublanguage
                 // maps to the same culture.
