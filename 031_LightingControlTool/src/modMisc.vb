@@ -24,6 +24,7 @@ Module modMisc
             ourkey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Language")
             ' A missing value reads as 0, which falls through to en-GB.
             If Not (ourkey Is Nothing) Then UILang = CType(ourkey.GetValue("Language", 0), Integer)
+            If Not (ourkey Is Nothing) Then ourkey.Close()
             ' Only the low byte is tested, so 1031 (&H407) gives 7 and selects de-DE.
             Select Case (UILang And 255)
                 Case 4
