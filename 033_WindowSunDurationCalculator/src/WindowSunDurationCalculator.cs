@@ -145,6 +145,7 @@ namespace WindowSunDurationCalculator
         // registry.
         User = Registry.CurrentUser.CreateSubKey(@"Software\CYDAFEN\TasManager\Language");
         if (User != null) Language = Convert.ToInt32(User.GetValue("Language", 0));
+        if (User != null) User.Close();
         // Only the low byte is compared. For example, 0x0407 and 0x0807 both give de-DE, and a
         // missing value (0) gives en-GB.
         switch (Language & 0xFF)
