@@ -14,6 +14,7 @@ Module npostudioGlobals
             Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Language")
             If key IsNot Nothing Then
                 ourlang = CInt(key.GetValue("Language", 0))
+                key.Close()
             End If
 
             ' Only the low byte is compared. For example, 2057 (&H809) And 255 = 9 gives en-GB.
