@@ -409,6 +409,7 @@ Partial Public Class Form1
             Dim subkey As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Language")
             If Not subkey Is Nothing Then
                 langCode = subkey.GetValue("Language", 0)
+                subkey.Close()
             End If
             ' Only the low byte of the stored value selects the language. For example, &H409 masks
             ' to 9 and maps to en-GB. Unknown codes, and the 0 used when the value is absent, also
