@@ -84,6 +84,7 @@ namespace TM59Wizard.Other
                     // The cast assumes a DWORD value; a value stored as any other type makes the
                     // cast throw InvalidCastException.
                     Language = (int)Lingo.GetValue("Language", 0);
+                    Lingo.Close();
                 }
 
                 // Only the low byte of the stored value is used. For example, 0x0809 and 0x0409
