@@ -523,6 +523,7 @@ Module DesignDayGlobals
             ' which maps to en-GB.
             If userRootKey IsNot Nothing Then
                 langid = userRootKey.GetValue("Language", 0)
+                userRootKey.Close()
             End If
 
             ' The low byte of a Windows language ID is its primary language, so every sub-language
