@@ -668,6 +668,7 @@ Module modMisc
             Dim rSubkey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Language")
             If rSubkey IsNot Nothing Then
                 LangNo = CInt(rSubkey.GetValue("Language", 0))
+                rSubkey.Close()
             End If
             ' Only the low byte is compared, so a stored 1031 (&H407) selects German.
             Select Case LangNo And 255
