@@ -384,7 +384,7 @@ GotIt:
             ' to be moved out first.
             If aStoreyNode.Nodes.Count > 0 Then
                 MsgBox("Cannot delete storeys which have assigned zones.")
-                Exit Sub
+                Exit For
             End If
 
             Dim aStorey As clsSurveyStorey = aStoreyNode.Tag
