@@ -798,7 +798,7 @@ Partial Public Class Building
                     ' lighting and ventilation data. The warning uses -2 here and -1 for new
                     ' zones.
                     If tbdIC.name <> "Unoccupied and Unconditioned" Then
-                        thread.ReportProgress(-2, tbdIC.name & " is not an NCM Internal Condition")
+                        If thread IsNot Nothing Then thread.ReportProgress(-2, tbdIC.name & " is not an NCM Internal Condition")
                     End If
 
                 End If
@@ -952,7 +952,7 @@ Partial Public Class Building
                 Else
 
                     If tbdIC.name <> "Unoccupied and Unconditioned" Then
-                        thread.ReportProgress(-1, tbdIC.name & " is not an NCM Internal Condition")
+                        If thread IsNot Nothing Then thread.ReportProgress(-1, tbdIC.name & " is not an NCM Internal Condition")
                     End If
 
                 End If

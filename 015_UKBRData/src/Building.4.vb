@@ -509,7 +509,7 @@ Partial Public Class Building
 
             'add the daytypes if the IC does not hold them all
             If Not tempt = daytypes.Count Then
-                thread.ReportProgress(-3, myIC.name & " is missing some daytypes; resolving.")
+                If thread IsNot Nothing Then thread.ReportProgress(-3, myIC.name & " is missing some daytypes; resolving.")
                 ' This records that the model was changed during the import.
                 bSavePostImport = True
                 For Each tbdDayType As TBD.dayType In daytypes
