@@ -739,7 +739,7 @@ Partial Public Class Building
             Catch ex As Exception
                 ' Failures are reported as progress -10 with the last step reached. Both element
                 ' reassignment passes report 2031.
-                bgw.ReportProgress(-10, errorStep)
+                If bgw IsNot Nothing Then bgw.ReportProgress(-10, errorStep)
             End Try
 
             ' This runs after success and after a caught failure. tcdFile is non-Nothing only

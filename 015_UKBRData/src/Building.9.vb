@@ -538,7 +538,7 @@ Partial Public Class Building
                 i = i + 1
             End While
         Catch ex As Exception
-            bgw.ReportProgress(-10, ErrorProgress)
+            If bgw IsNot Nothing Then bgw.ReportProgress(-10, ErrorProgress)
         End Try
     End Sub
 
