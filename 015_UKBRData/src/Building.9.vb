@@ -216,13 +216,13 @@ Partial Public Class Building
 
                         tbdLightingProfile.type = TBD.ProfileTypes.ticFunctionProfile
                         tbdLightingProfile.factor = 1
-                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                         ' Values formatted with "0" carry no decimal separator, so they need no
                         ' swap.
                         Dim strlampoutput3 As String = Format(UKBRLampOutput, "0")
-                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         tbdLightingProfile.function = "nlcle,0," & strsptarget & "," & strbsptarget & "," & strlampoutput3 & "," & strlampstandby3
                     Else
                         tbdLightingProfile.factor = UKBrlampoutfunc4 * sngAPDValue + UkBspStandby
@@ -234,14 +234,14 @@ Partial Public Class Building
 
                         tbdLightingProfile.type = TBD.ProfileTypes.ticFunctionProfile
                         tbdLightingProfile.factor = 1
-                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
-                        Dim strSPz1 As String = Format(UKBRSPz1, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strSPz1 As String = Format(UKBRSPz1, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                         Dim strlampoutput3 As String = Format(UKBRLampOutput, "0")
                         Dim strUkBspFun2 As String = Format(UkBspFun2, "0")
-                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         tbdLightingProfile.function = "mlcle,0," & strsptarget & "," & strbsptarget & "," & strSPz1 & "," & strlampoutput3 & "," & strUkBspFun2 & "," & strlampstandby3
                     Else
                         tbdLightingProfile.type = TBD.ProfileTypes.ticFunctionProfile
@@ -251,8 +251,8 @@ Partial Public Class Building
                         UKBRLampOutputfumc3 = UKBRLampOutputfumc3 * sngAPDValue * Profilefunction + UkBspStandby
                         Dim strSPz3 As String = Format(UKBrlampoutfunc5, "0")
                         Dim strSPz4 As String = Format(UKBRlampoutfunc6, "0")
-                        Dim strSPz5 As String = Format(UKBrlampoutfunc4, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strSPz6 As String = Format(UKBRLampOutputfumc3, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strSPz5 As String = Format(UKBrlampoutfunc4, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strSPz6 As String = Format(UKBRLampOutputfumc3, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         Dim strUkBspFun2 As String = Format(UkBspFun2, "0")
                         tbdLightingProfile.function = "mlclg,0," & strSPz4 & "," & strSPz3 & "," & strSPz5 & "," & strSPz6 & "," & strUkBspFun2
                     End If
@@ -262,16 +262,16 @@ Partial Public Class Building
                     If myZone.bEfficacyLightingFunc = True Then
                         tbdLightingProfile.type = TBD.ProfileTypes.ticFunctionProfile
                         tbdLightingProfile.factor = 1
-                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
-                        Dim strSPz1 As String = Format(UKBRSPz1, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strSPz1 As String = Format(UKBRSPz1, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                         Dim strlampoutput3 As String = Format(UKBRLampOutput, "0")
                         Dim strukBRLamp1 As String = Format(ukBRLamp1, "0")
-                        Dim strparasitic As String = Format(UKBRTargetlampOutput, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strparasitic As String = Format(UKBRTargetlampOutput, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         Dim strADOn = Format(UKBrADONcount, "0")
-                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         tbdLightingProfile.function = "plcle,0," & strsptarget & "," & strbsptarget & "," & strSPz1 & "," & strlampoutput3 & "," & strukBRLamp1 & "," & strparasitic & "," & strADOn & "," & strlampstandby3
                     Else
                         tbdLightingProfile.type = TBD.ProfileTypes.ticFunctionProfile
@@ -283,9 +283,9 @@ Partial Public Class Building
                         UKBRLampOutputfumc3 = UKBRLampOutputfumc3 * sngAPDValue * Profilefunction + UKBRTargetlampOutput + UkBspStandby
                         Dim strukBRLamp1 As String = Format(UKBrlampoutfunc5, "0")
                         Dim strukBRLamp2 As String = Format(UKBRlampoutfunc6, "0")
-                        Dim strtarget As String = Format(UKBrlampoutfunc4, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim streffic As String = Format(UKBRLampOutputfumc3, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strADOF As String = Format(UKBRADOF, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strtarget As String = Format(UKBrlampoutfunc4, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim streffic As String = Format(UKBRLampOutputfumc3, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strADOF As String = Format(UKBRADOF, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         tbdLightingProfile.function = "plclg,0," & strukBRLamp1 & "," & strukBRLamp1 & "," & strtarget & "," & streffic & "," & strADOF
                     End If
 
@@ -296,14 +296,14 @@ Partial Public Class Building
                         'SPz2>,<lampstandby>
                         tbdLightingProfile.type = TBD.ProfileTypes.ticFunctionProfile
                         tbdLightingProfile.factor = 1
-                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strSPz1 As String = Format(UKBRSPz1, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strsptarget As String = Format(sngAPDValue, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strbsptarget As String = Format(UkBRLuxLevels, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strSPz1 As String = Format(UKBRSPz1, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         Dim strlampoutput As String = Format(UKBRLampOutput, "0")
                         Dim strukBRLamp2 As String = Format(ukBRLamp1, "0")
-                        Dim strparasitic As String = Format(UKBRTargetlampOutput, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strADOn As String = Format(UKBrADONcount, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strparasitic As String = Format(UKBRTargetlampOutput, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strADOn As String = Format(UKBrADONcount, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         tbdLightingProfile.function = "plcle,0," & strsptarget & "," & strbsptarget & "," & strSPz1 & "," & strlampoutput & "," & strukBRLamp2 & "," & strparasitic & "," & strADOn & "," & strlampstandby3
                     Else
                         tbdLightingProfile.type = TBD.ProfileTypes.ticFunctionProfile
@@ -313,9 +313,9 @@ Partial Public Class Building
                         'Funtion5 'plclg,0,<ukbrlamp2>,<ukbrlamp1>,<blampoutput>, _
                         Dim strukBRLamp1 As String = Format(UKBrlampoutfunc5, "0")
                         Dim strukBRLamp2 As String = Format(UKBRlampoutfunc6, "0")
-                        Dim strtarget As String = Format(UKBrlampoutfunc4, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim streffic As String = Format(UKBRLampOutputfumc3, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        Dim strADOF As String = Format(UKBRADOF, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        Dim strtarget As String = Format(UKBrlampoutfunc4, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim streffic As String = Format(UKBRLampOutputfumc3, "0.000").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        Dim strADOF As String = Format(UKBRADOF, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         tbdLightingProfile.function = "plclg,0," & strukBRLamp2 & "," & strukBRLamp1 & "," & strtarget & "," & streffic & "," & strADOF
                     End If
 
@@ -386,33 +386,33 @@ Partial Public Class Building
 
                     End If
 
-                    Dim UKBSP1 As String = Format(UKBRSPz1, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    Dim UKBRADN2 As String = Format(UkBRLamp3, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    Dim UKBSP1 As String = Format(UKBRSPz1, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    Dim UKBRADN2 As String = Format(UkBRLamp3, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     Dim UkBspBase2 As String = Format(ukBspBase, "0")
 
                     Dim strlampoutput3 As String = Format(UKBRLampOutput, "0")
                     Dim strukUpperThresh As String = Format(UKBSP2, "0")
-                    Dim strparasitic3 As String = Format(UKBRTargetlampOutput, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    Dim strparasitic3 As String = Format(UKBRTargetlampOutput, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     ' The 0 before the standby value is fixed for the notional building.
                     tbdLightingProfile.function = "plcle,0," & UKBSP1 & "," & UKBRADN2 & "," & UkBspBase2 & "," & strlampoutput3 & "," & strukUpperThresh & "," & strparasitic3 & ",0," & strlampstandby3
                 ElseIf (UKBRLampVal.isCorridororCirculation = True) Then
 
-                    Dim UKBSP1 As String = Format(UKBRSPz1, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    Dim UKBRADN2 As String = Format(UkBRLamp3, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    Dim UKBSP1 As String = Format(UKBRSPz1, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    Dim UKBRADN2 As String = Format(UkBRLamp3, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     Dim strlampoutput3 As String = Format(UKBRLampOutput, "0")
-                    Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     tbdLightingProfile.function = "nlcle,0," & UKBSP1 & "," & UKBRADN2 & "," & strlampoutput3 & "," & strlampstandby3
                 Else
-                    Dim UKBSP1 As String = Format(UKBRSPz1, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    Dim UKBRADN2 As String = Format(UkBRLamp3, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    Dim UKBSP1 As String = Format(UKBRSPz1, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    Dim UKBRADN2 As String = Format(UkBRLamp3, "0.0").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     Dim ukBspBase2 As String = "100"
                     Dim strlampoutput3 As String = Format(UKBRLampOutput, "0")
                     Dim strukLowerthresh As String = Format(30, "0")
-                    Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    Dim strlampstandby3 As String = Format(UkBspStandby, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     tbdLightingProfile.function = "mlcle,0," & UKBSP1 & "," & UKBRADN2 & "," & ukBspBase2 & "," & strlampoutput3 & "," & strukLowerthresh & "," & strlampstandby3
                 End If
@@ -482,8 +482,8 @@ Partial Public Class Building
 
                 Dim strUpperThresh As String = Format(UKBRLampOutput, "0")
                 Dim strLowerThresh As String = Format(UKBRLowerThresh, "0")
-                Dim strTargetLamp As String = Format(UKBRTargetLamp, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                Dim strRefLamp As String = Format(UKBRRefLamp, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                Dim strTargetLamp As String = Format(UKBRTargetLamp, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                Dim strRefLamp As String = Format(UKBRRefLamp, "0.00").Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                 TIClamp.function = "mlclg,0," & strLowerThresh & "," & strUpperThresh & "," & strTargetLamp & "," & strRefLamp & ",30"
             End If
