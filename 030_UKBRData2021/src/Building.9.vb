@@ -138,11 +138,11 @@ Partial Public Class Building
         Dim min As String
 
         ' fnString holds the heating setpoint plus 1, heatString the setpoint plus 2, and
-        ' coolString the zone constant. The current culture's currency decimal separator is
+        ' coolString the zone constant. The current culture's decimal separator is
         ' swapped for a dot, because commas also separate the function arguments.
-        fnString = CStr(heatSetpoint).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-        heatString = CStr(coolSetpoint).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-        coolString = CStr(zoneConstant).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+        fnString = CStr(heatSetpoint).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+        heatString = CStr(coolSetpoint).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+        coolString = CStr(zoneConstant).Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
         If bOverHeat Then min = CStr(5) Else min = CStr(0)
         ' Example: a static heating setpoint of 21 and a zone constant of 1 give
         ' "tmmvn,0,22,23,1,0,-50", or "tmmvn,0,22,23,1,5,-50" when bOverHeat is True.
