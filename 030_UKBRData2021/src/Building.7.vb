@@ -188,7 +188,7 @@ Partial Public Class Building
                         ' that the new one covers, and it subtracts their widths from
                         ' TempTotalDoorWidth. That is why the total is passed ByRef and updated
                         ' before the new width is added.
-                        Dim alreadyPaired As Boolean = foundXYpair(doorXmin, doorYmin, doorXmax, doorYmax, allDoorXYCollumn, TempTotalDoorWidth)
+                        Dim alreadyPaired As Boolean = (ptIndex = 0) OrElse foundXYpair(doorXmin, doorYmin, doorXmax, doorYmax, allDoorXYCollumn, TempTotalDoorWidth)
 
                         If alreadyPaired = False Then
 
