@@ -134,7 +134,7 @@ Partial Public Class Building
                     End If
 
                     ' check whether we already have this door surface in the collection
-                    If foundXYpair(xMin, yMin, xMax, yMax, doorXYCol, TempTotalDoorWidth) = False Then
+                    If k > 0 AndAlso foundXYpair(xMin, yMin, xMax, yMax, doorXYCol, TempTotalDoorWidth) = False Then
 
                         ' this is a new door surface: add its minimum and maximum points to the collection
 
