@@ -253,10 +253,10 @@ Partial Public Class Building
             actualTpdx = Nothing
         End Try
 
-        ' Cancellation is only checked after all steps; fs.TPDxTemplate has already been set
-        ' even when Nothing is returned.
+        ' Cancellation is only checked after all steps; a cancel returns Nothing only when fs
+        ' does not already hold the new model.
         If Not bgw Is Nothing Then
-            If bgw.CancellationPending Then
+            If bgw.CancellationPending AndAlso fs.TPDxTemplate IsNot actualTpdx Then
                 Return Nothing
             End If
         End If

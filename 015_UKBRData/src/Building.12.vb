@@ -243,8 +243,8 @@ Partial Public Class Building
             Return Nothing
         End Try
 
-        ' A cancel raised during coil sizing is caught here.
-        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
+        ' A cancel seen here returns Nothing only when fs does not already hold the new model.
+        If bgw IsNot Nothing AndAlso bgw.CancellationPending AndAlso fs.TPDxTemplate IsNot NewTPD Then
             Return Nothing
         End If
         Return NewTPD
