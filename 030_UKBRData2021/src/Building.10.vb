@@ -246,11 +246,11 @@ Partial Public Class Building
 
         Catch ex As Exception
             MsgBox("Error at step: " & [Step] & vbNewLine & vbNewLine & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            Return Nothing
         End Try
 
-        ' If a step threw, the model returned here may be only partly built. fs.TPDxTemplate is
-        ' assigned only when every step finished without error.
-        If bgw IsNot Nothing AndAlso bgw.CancellationPending Then
+        ' fs.TPDxTemplate is assigned only when every step finished without error.
+        If bgw IsNot Nothing AndAlso bgw.CancellationPending AndAlso fs.TPDxTemplate IsNot new_tpdx Then
             Return Nothing
         Else
             Return new_tpdx

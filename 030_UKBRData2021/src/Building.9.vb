@@ -360,15 +360,15 @@ Partial Public Class Building
             fs.TPDxTemplate = result
 
         Catch ex As Exception
-            ' On an error the step name is shown, and whatever result was built so far is still
-            ' returned, possibly Nothing.
+            ' On an error the step name is shown, and Nothing is returned.
             MsgBox("Error at step: " & atStep & ", Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            Return Nothing
         End Try
 
-        ' Cancellation is checked only after all steps finish. Nothing is returned even though
-        ' fs.TPDxTemplate may already have been set.
+        ' Cancellation is checked only after all steps finish. Nothing is returned only when
+        ' fs.TPDxTemplate does not already hold the new model.
         If Not bgw Is Nothing Then
-            If bgw.CancellationPending = True Then
+            If bgw.CancellationPending = True AndAlso fs.TPDxTemplate IsNot result Then
                 Return Nothing
             End If
         End If

@@ -823,11 +823,12 @@ Partial Public Class Building
         Catch ex As Exception
 
             MsgBox("Error at step: " & msg & ", Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            Return Nothing
         End Try
-        ' This is checked again after the Catch, so a cancellation during a failed or completed
-        ' build still returns Nothing.
+        ' This is checked again after the Catch; a cancel returns Nothing only when fs does not
+        ' already hold the new model.
         If Not (bgw Is Nothing) Then
-            If bgw.CancellationPending = True Then
+            If bgw.CancellationPending = True AndAlso fs.TPDxTemplate IsNot m Then
                 Return Nothing
             End If
         End If
