@@ -182,6 +182,8 @@ Partial Public Class Building
             Dim progressMsg As String = ""
             ' Only the Lighting comparer of this country-specific object is used below.
             Dim notionalData As INotionalBuilding = NotionalFactory.CreateNotionalBuilding(Project.Country)
+            Dim tbdNotionalDoc As Object = Nothing
+            If bgw Is Nothing Then bgw = New Global.System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
             Try
 
                 progressMsg = "Opening TBD File"
@@ -338,8 +340,6 @@ Partial Public Class Building
                                 ' Open document
 
                                 ErrorLoc = 2027
-
-                                Dim tbdNotionalDoc As Object = Nothing
 
                                 Retry.RetryAction(Sub()
 
@@ -615,6 +615,11 @@ Partial Public Class Building
                 bgw.ReportProgress(-10, ErrorLoc)
                 sucess = False
 
+            Finally
+                If tbdNotionalDoc IsNot Nothing Then
+                    ClearCOMObject(tbdNotionalDoc)
+                    tbdNotionalDoc = Nothing
+                End If
             End Try
 
             ' This report also runs after a caught exception, so the handler sees "Completed" even

@@ -422,10 +422,11 @@ Partial Public Class Building
         Dim errorCode As String = CStr(0)
         ' errorCode is moved forward before each stage, so the catch reports the stage that failed
         ' through ReportProgress with -10. The exception itself is kept in LastException.
+        Dim tbdDoc As TBD.TBDDocument = Nothing
+        If bgw Is Nothing Then bgw = New BackgroundWorker With {.WorkerReportsProgress = True}
         Try
             Dim mySourceSet As SourceSet
             Dim actualTBDPath As String
-            Dim tbdDoc As TBD.TBDDocument
 
             strProgress = "Opening TBD File"
             If bgw IsNot Nothing Then
@@ -619,6 +620,11 @@ Partial Public Class Building
             lastExceptionField = ex
             bgw.ReportProgress(-10, errorCode)
             Return False
+        Finally
+            If tbdDoc IsNot Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
+                tbdDoc = Nothing
+            End If
         End Try
         If bgw IsNot Nothing Then
             bgw.ReportProgress(15, strProgress)

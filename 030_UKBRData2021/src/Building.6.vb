@@ -17,9 +17,9 @@ Partial Public Class Building
         ' got.
         Dim callLine As Integer = 2043
         Dim myStep As String = ""
+        Dim referenceTBD As TBD.TBDDocument = Nothing
         Try
 
-            Dim referenceTBD As TBD.TBDDocument
 
             myStep = "Opening TBD File"
             If bgw IsNot Nothing Then bgw.ReportProgress(1, myStep)
@@ -255,6 +255,11 @@ Partial Public Class Building
             ' A progress value of -10 carries the last callLine reached instead of a step name.
             If bgw IsNot Nothing Then bgw.ReportProgress(-10, callLine)
             theResult = False
+        Finally
+            If referenceTBD IsNot Nothing Then
+                FileAccess.ClearCOMObject(referenceTBD)
+                referenceTBD = Nothing
+            End If
         End Try
 
         ' Completion is reported whether or not an error was caught.
