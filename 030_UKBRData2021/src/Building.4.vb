@@ -283,6 +283,7 @@ Partial Public Class Building
     ''' an output zone is outside every output group. Otherwise it returns True.
     ''' </summary>
     Public Function LoadSourceData(tbdDoc As TBDDocument, tbdBuilding As TBD.Building, sourceFile As String, bUpdateSS As Boolean, Optional thread As BackgroundWorker = Nothing) As Boolean
+        If thread Is Nothing Then thread = New BackgroundWorker With {.WorkerReportsProgress = True}
         Dim myZone As Zone = Nothing
         Dim myGroup As ZoneGroup = Nothing
         Dim myBE As BuildingElement = Nothing
