@@ -443,8 +443,8 @@ Partial Public Class Building
         bSavePostImport = False
         Dim returnValue As Boolean = True
         Dim lastOP As String = ""
+        Dim tbdDoc As TBD.TBDDocument = Nothing
         Try
-            Dim tbdDoc As TBD.TBDDocument
             ' lastOP names the current step for the error message in the Catch block.
             lastOP = "Opening """ & sourceFile & """"
             If Not thread Is Nothing Then thread.ReportProgress(1, lastOP)
@@ -489,8 +489,11 @@ Partial Public Class Building
                         tbdDoc.save()
                         ' After saving, the source set's last-modified time is refreshed so the
                         ' saved file is not later seen as changed.
+                        Dim prevSS As SourceSet = SourceSets.FirstOrDefault(Function(s) s IsNot Nothing AndAlso s.SourceTBD.FilePath.ToLower = sourceFile.ToLower)
+                        Dim prevVolume = If(prevSS Is Nothing, 0, prevSS.TotalVolume)
                         Dim foundSet As SourceSet = FindSourceSet(sourceFile, tbdDoc)
                         foundSet.SourceTBD.LastModified = IO.File.GetLastWriteTime(foundSet.SourceTBD.FilePath)
+                        foundSet.TotalVolume = prevVolume
 
                     Else
                         returnValue = False
@@ -527,6 +530,10 @@ Partial Public Class Building
 
         Catch ex As Exception
             returnValue = False
+            If tbdDoc IsNot Nothing Then
+                FileAccess.ClearCOMObject(tbdDoc)
+                tbdDoc = Nothing
+            End If
             MsgBox("Failed at step: " & lastOP & ", Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
         End Try
         Return returnValue
@@ -545,8 +552,9 @@ Partial Public Class Building
         Dim pcmMSg As Boolean = False
         tbdCPCM = Nothing
         Retry.RetryAction(Sub() tbdCPCM = New TBD.TBDDocument(), 5, 100)
-        tbdCPCM.openReadOnly(strNewPCMpath)
         Dim bPCM As Boolean = False
+        Try
+        tbdCPCM.openReadOnly(strNewPCMpath)
         If tbdCPCM.Building.GUID = mySS.GUID Then
 
             Dim zCount As Long = 0
@@ -602,9 +610,10 @@ Partial Public Class Building
             bPCM = False
         End If
 
-
-        FileAccess.ClearCOMObject(tbdCPCM)
-        tbdCPCM = Nothing
+        Finally
+            FileAccess.ClearCOMObject(tbdCPCM)
+            tbdCPCM = Nothing
+        End Try
         Return bPCM
     End Function
 
