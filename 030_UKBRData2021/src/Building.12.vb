@@ -87,6 +87,15 @@ Partial Public Class Building
                         Dim SFPEquivalentCAVRooftop As Double = 0
                         Dim fanFreshAir As TPD.Fan = Nothing
                         Dim fanExtract As TPD.Fan = Nothing
+                        systemRow = New SystemData
+                        systemRow.Name = BuildingSystem.Name
+                        systemRow.Type = "CAV Rooftop"
+                        systemRow.Area = memberZone.Area
+                        fanRow = New FanData
+                        fanRow.ZoneName = memberZone.Name
+                        fanRow.CentralFanSFP = member.FreshAirFan.SFP + member.ExtractFan.SFP
+                        fanRow.TerminalFanSFP = "-"
+                        fanRow.EquivalentTerminalFanSFP = "-"
                         If dicFans.ContainsKey(member.FreshAirFan.GUID) Then
                             fanFreshAir = dicFans(member.FreshAirFan.GUID)
                         End If
@@ -105,14 +114,16 @@ Partial Public Class Building
 
                             ' The supply and extract annual values are summed and divided by the
                             ' member's hours. For example, 30,000 + 20,000 over 2,500 hours gives
-                            ' 20. No row is added to the dataset for this system type.
+                            ' 20.
                             sfpSysCAVRooftop = resFanSupplyElectricity_system.GetAnnualValue + resfanExtractElectricity_system.GetAnnualValue
+                            systemRow.DSMAnnualFanEnergy = Math.Round(sfpSysCAVRooftop / 1000, 3)
                             If member.NumOperableHours <> 0 Then
                                 SFPEquivalentCAVRooftop = sfpSysCAVRooftop / member.NumOperableHours
-                                ' The result of the equation is not stored here.
-                                SFP_NCMEquation9(memberZone.FARmax, zoneSCR, SFPEquivalentCAVRooftop)
+                                fanRow.EquivalentCentralFanSFP = Math.Round(SFP_NCMEquation9(memberZone.FARmax, zoneSCR, SFPEquivalentCAVRooftop), 3)
                             End If
                         End If
+                        systemRow.FanDataCol.Add(fanRow)
+                        equivalentSFPDataSet.SystemDataCol.Add(systemRow)
                     Next
                 Case tpdxEnums.SystemType.sysCAVTerminal
                     Dim sysCAVTerminal As TPDx2021.sysCAVTerminal = BuildingSystem
@@ -227,6 +238,14 @@ Partial Public Class Building
                     Dim SFPEquivalentCAVReheat As Double = 0
                     Dim fanFreshAir As TPD.Fan = Nothing
                     Dim fanExtract As TPD.Fan = Nothing
+                    systemRow = New SystemData
+                    systemRow.Name = sysCAVReheat.Name
+                    systemRow.Type = "CAV Reheat"
+                    fanRow = New FanData
+                    fanRow.ZoneName = "-"
+                    fanRow.CentralFanSFP = sysCAVReheat.FreshAirFan.SFP + sysCAVReheat.ExtractFan.SFP
+                    fanRow.TerminalFanSFP = "-"
+                    fanRow.EquivalentTerminalFanSFP = "-"
 
                     For Each member As TPDx2021.sysCAVReheatMember In BuildingSystem.Members
                         Dim memberZone As Zone = GetZoneByGUID(member.Zone.GUID)
@@ -250,13 +269,14 @@ Partial Public Class Building
 
 
                         sfpSysCAVReheat = resFanSupplyElectricity_system.GetAnnualValue + resfanExtractElectricity_system.GetAnnualValue
+                        systemRow.DSMAnnualFanEnergy = Math.Round(sfpSysCAVReheat / 1000, 3)
                         If sysCAVReheat.NumOperableHours <> 0 Then
                             SFPEquivalentCAVReheat = sfpSysCAVReheat / sysCAVReheat.NumOperableHours
-                            ' The result of the equation is not stored, and no row is added to the
-                            ' dataset for this system type.
-                            SFP_NCMEquation9(totalFARmax, zoneSCR, SFPEquivalentCAVReheat)
+                            fanRow.EquivalentCentralFanSFP = Math.Round(SFP_NCMEquation9(totalFARmax, zoneSCR, SFPEquivalentCAVReheat), 3)
                         End If
                     End If
+                    systemRow.FanDataCol.Add(fanRow)
+                    equivalentSFPDataSet.SystemDataCol.Add(systemRow)
 
                 Case tpdxEnums.SystemType.sysFancoil
                     For Each member As TPDx2021.sysFancoilMember In BuildingSystem.Members
