@@ -65,12 +65,11 @@ Public Class EPC
 
         Try
 
-            Dim fs2 As System.IO.StreamWriter
             fs.EPCIMPFile.FilePath = Replace(fs.TPDFile.FilePath, ".tpd", "_epc.inp")
 
             ' False overwrites any previous input file. Encoding.Default writes in the machine's
             ' ANSI code page.
-            fs2 = New System.IO.StreamWriter(fs.EPCIMPFile.FilePath, False, System.Text.Encoding.Default)
+            Using fs2 As New System.IO.StreamWriter(fs.EPCIMPFile.FilePath, False, System.Text.Encoding.Default)
 
             ' Blocks are written in a fixed order: general, EPC, project, recommendations, then
             ' each building's data followed by its own HVAC systems, then the questionnaire.
@@ -112,6 +111,7 @@ Public Class EPC
             Me.AIR_CON_QUESTIONNAIRE.WriteComponent(fs2)
 
             fs2.Close()
+            End Using
 
         Catch e As Exception
             ' A failure is only shown to the user, and the method still returns normally.
@@ -237,9 +237,9 @@ Public Class EPC
         Shell(Chr(34) & bString & Chr(34) & cSTring, AppWinStyle.Hide, True, 60000)
 
         Try
-            ' Success is judged only by the presence of the English or Welsh certificate.
-            ' Otherwise the error file and log are opened.
-            If System.IO.File.Exists(fs.ResultSet.EPCPDF.FilePath) Or System.IO.File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath) Then
+            ' Success is judged only by the presence of the English certificate, or the Welsh one
+            ' on a Welsh run. Otherwise the error file and log are opened.
+            If System.IO.File.Exists(fs.ResultSet.EPCPDF.FilePath) Or (Me.bw.EPC_LANGUAGE = epcLanguage.WELSH AndAlso System.IO.File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath)) Then
                 ' Automated tests skip opening a viewer.
                 If Not Project.AutomatedTest Then
                     If Me.bw.EPC_LANGUAGE <> epcLanguage.WELSH Then
@@ -254,10 +254,9 @@ Public Class EPC
                     System.IO.File.Delete(fs.ResultSet.EPCSRECPDF.FilePath)
                 End If
             Else
-                ' If the error file is missing, the exception is swallowed and the log is not
-                ' opened either.
-                System.Diagnostics.Process.Start(fs.ResultSet.EPCERR.FilePath)
-                System.Diagnostics.Process.Start(fs.ResultSet.EPCLOG.FilePath)
+                ' Each of the error and log files is opened only if it exists.
+                If System.IO.File.Exists(fs.ResultSet.EPCERR.FilePath) Then System.Diagnostics.Process.Start(fs.ResultSet.EPCERR.FilePath)
+                If System.IO.File.Exists(fs.ResultSet.EPCLOG.FilePath) Then System.Diagnostics.Process.Start(fs.ResultSet.EPCLOG.FilePath)
             End If
         Catch ex As Exception
 
