@@ -36,6 +36,20 @@ Public Class ImportRuleTests
         p.CloseProject()
     End Sub
 
+    ''' <summary>Saving the mended source TBD keeps the source set's total volume (its one zone's 300 m3).</summary>
+    <Fact>
+    Public Sub MissingDayTypes_AskToSave_SavingKeepsTheTotalVolume()
+        Dim dir = TempDir()
+        Dim p = NewProject(dir)
+        Dim tbd = NewSourceTbd(dir, withDayTypes:=False)
+        Dim ok As Boolean
+        Dim msgs = Answering(Sub() ok = p.Building.LoadSourceSet(tbd, False, Worker()), "Yes")
+        Assert.Contains(msgs, Function(m) m.StartsWith("Save Required"))
+        Assert.True(ok)
+        Assert.Equal(300.0, Assert.Single(p.Building.SourceSets).TotalVolume, 3)
+        p.CloseProject()
+    End Sub
+
     ''' <summary>A zone whose activity is not in the NCM table is not imported, so the model has no zone.</summary>
     <Fact>
     Public Sub UnknownActivity_SourceRefused()
