@@ -57,4 +57,21 @@ Public Class GenerationTests
         Assert.Equal("NCM Design Day", doc.Building.GetHeatingDesignDay(0).name)
         p.CloseProject()
     End Sub
+
+    ''' <summary>The generation tasks called without a worker, which their optional parameter allows, still
+    ''' write the actual, notional and reference TBDs.</summary>
+    <Fact>
+    Public Sub Generate_WithoutAWorker_WritesTheTbds()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        Dim ss = p.Building.SourceSets(0)
+        Dim oks As New List(Of Boolean)
+        Dim msgs = Answering(Sub() oks.AddRange({p.Building.GenerateActual(ss), p.Building.GenerateNotional(ss), p.Building.GenerateReference(ss)}))
+        NoMessages(msgs)
+        Assert.Equal({True, True, True}, oks)
+        For Each fs In {p.CurrentRun.ActualFileSet, p.CurrentRun.NotionalFileSet, p.CurrentRun.ReferenceFileSet}
+            Assert.True(File.Exists(Assert.Single(fs.BuildingSet).TBDFile.FilePath))
+        Next
+        p.CloseProject()
+    End Sub
 End Class
