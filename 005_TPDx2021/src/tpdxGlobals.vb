@@ -116,30 +116,26 @@ Friend Module tpdxGlobals
         ' is opened.
         tbdDoc.openReadOnly(strBuildingPath)
 
-        _thread.ReportProgress(3, RM.GetString("LBL_ImportingZones"))
-        If ImportZones(Project, tsdDoc, tbdDoc) = False Then
+        Try
+            _thread.ReportProgress(3, RM.GetString("LBL_ImportingZones"))
+            If ImportZones(Project, tsdDoc, tbdDoc) = False Then
+                Return False
+            End If
+
+            _thread.ReportProgress(4, RM.GetString("LBL_ImportingSurfaces"))
+            If ImportSurfaces(Project, tsdDoc, tbdDoc) = False Then
+                Return False
+            End If
+
+            _thread.ReportProgress(5, RM.GetString("LBL_ImportingDesignDays"))
+            If ImportDesignDays(Project, tbdDoc) = False Then
+                Return False
+            End If
+        Finally
+            'The following COM objects will cause locking if not explicitly cleaned up
             EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
             EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
-            Return False
-        End If
-
-        _thread.ReportProgress(4, RM.GetString("LBL_ImportingSurfaces"))
-        If ImportSurfaces(Project, tsdDoc, tbdDoc) = False Then
-            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
-            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
-            Return False
-        End If
-
-        _thread.ReportProgress(5, RM.GetString("LBL_ImportingDesignDays"))
-        If ImportDesignDays(Project, tbdDoc) = False Then
-            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
-            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
-            Return False
-        End If
-
-        'The following COM objects will cause locking if not explicitly cleaned up
-        EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
-        EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
+        End Try
 
         _thread.ReportProgress(6, RM.GetString("LBL_SavingDotDotDot"))
         ' Saves to Project.Path. If that path is empty, the import still returns True but nothing
