@@ -140,31 +140,27 @@ Module tpdxGlobals
 
         tbdDoc.openReadOnly(strTBDPath)
 
-        _thread.ReportProgress(3, rm.GetString("LBL_ImportingZones"))
-        ' Zones must be imported before surfaces, because new surfaces look up their project zone
-        ' with ZoneByGUID and need it to exist already.
-        If Not ImportZones(tsdDoc, tbdDoc) Then
+        Try
+            _thread.ReportProgress(3, rm.GetString("LBL_ImportingZones"))
+            ' Zones must be imported before surfaces, because new surfaces look up their project zone
+            ' with ZoneByGUID and need it to exist already.
+            If Not ImportZones(tsdDoc, tbdDoc) Then
+                Return False
+            End If
+
+            _thread.ReportProgress(4, rm.GetString("LBL_ImportingSurfaces"))
+            If Not ImportSurfaces(tsdDoc, tbdDoc) Then
+                Return False
+            End If
+
+            _thread.ReportProgress(5, rm.GetString("LBL_ImportingDesignDays"))
+            If Not ImportDesignDays(tbdDoc) Then
+                Return False
+            End If
+        Finally
             EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
             EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
-            Return False
-        End If
-
-        _thread.ReportProgress(4, rm.GetString("LBL_ImportingSurfaces"))
-        If Not ImportSurfaces(tsdDoc, tbdDoc) Then
-            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
-            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
-            Return False
-        End If
-
-        _thread.ReportProgress(5, rm.GetString("LBL_ImportingDesignDays"))
-        If Not ImportDesignDays(tbdDoc) Then
-            EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
-            EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
-            Return False
-        End If
-
-        EDSL.Controls.FileAccess.ClearCOMObject(tbdDoc)
-        EDSL.Controls.FileAccess.ClearCOMObject(tsdDoc)
+        End Try
 
         ' The project is saved only after all three import steps succeed.
         _thread.ReportProgress(6, rm.GetString("LBL_SavingDotDotDot"))
