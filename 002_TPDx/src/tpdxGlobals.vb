@@ -108,17 +108,19 @@ Module tpdxGlobals
         If Not FileAccess.TryOpenFileReadOnly(strTBD, False) Then Return False
         tbdDoc.openReadOnly(strTBD)
 
-        _thread.ReportProgress(3, RM.GetString("LBL_ImportingZones"))
-        If Not ImportZones(Project, tsdDoc, tbdDoc) Then FileAccess.ClearCOMObject(tbdDoc) : FileAccess.ClearCOMObject(tsdDoc) : Return False
+        Try
+            _thread.ReportProgress(3, RM.GetString("LBL_ImportingZones"))
+            If Not ImportZones(Project, tsdDoc, tbdDoc) Then Return False
 
-        _thread.ReportProgress(4, RM.GetString("LBL_ImportingSurfaces"))
-        If Not ImportSurfaces(Project, tsdDoc, tbdDoc) Then FileAccess.ClearCOMObject(tbdDoc) : FileAccess.ClearCOMObject(tsdDoc) : Return False
+            _thread.ReportProgress(4, RM.GetString("LBL_ImportingSurfaces"))
+            If Not ImportSurfaces(Project, tsdDoc, tbdDoc) Then Return False
 
-        _thread.ReportProgress(5, RM.GetString("LBL_ImportingDesignDays"))
-        If Not ImportDesignDays(Project, tbdDoc) Then FileAccess.ClearCOMObject(tbdDoc) : FileAccess.ClearCOMObject(tsdDoc) : Return False
-
-        FileAccess.ClearCOMObject(tbdDoc)
-        FileAccess.ClearCOMObject(tsdDoc)
+            _thread.ReportProgress(5, RM.GetString("LBL_ImportingDesignDays"))
+            If Not ImportDesignDays(Project, tbdDoc) Then Return False
+        Finally
+            FileAccess.ClearCOMObject(tbdDoc)
+            FileAccess.ClearCOMObject(tsdDoc)
+        End Try
 
         _thread.ReportProgress(6, RM.GetString("LBL_SavingDotDotDot"))
         SaveProject(Project, Project.Path)
