@@ -538,8 +538,8 @@ Public Class npoHeatingVentilation
 
             ' Set the duty for the fan
             If m.SupplyFan.FanType = tpdxEnums.FanType.Sized Then
-                DZ.FlowRate.SizeValue1 = m.SupplyFan.SizingDeltaT
-                DZ.FlowRate.SizeValue2 = m.SupplyFan.SizingDeltaT
+                TPDZone.FlowRate.SizeValue1 = m.SupplyFan.SizingDeltaT
+                TPDZone.FlowRate.SizeValue2 = m.SupplyFan.SizingDeltaT
             End If
 
         Next

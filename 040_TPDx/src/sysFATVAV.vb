@@ -634,11 +634,10 @@ Public Class sysFATVAV
 
             ' Apply the terminal fan match to the optimiser 
             If tpdxGlobals.LaunchClient <> tpdxEnums.LaunchClientType.UKBRStudio Then
-                ' Uses the member's own fan type. The zone sizing values are rewritten on every
-                ' pass, so the last sized member's delta Ts remain.
+                ' Uses the member's own fan type and sizes the member's own zone.
                 If oSfam.FreshAirFan.FanType = tpdxEnums.FanType.Sized Then
-                    oPlantSysZone.FlowRate.SizeValue1 = oSfam.HeatingCoil.DeltaT
-                    oPlantSysZone.FlowRate.SizeValue2 = oSfam.CoolingCoil.DeltaT
+                    oSysZone.FlowRate.SizeValue1 = oSfam.HeatingCoil.DeltaT
+                    oSysZone.FlowRate.SizeValue2 = oSfam.CoolingCoil.DeltaT
                 End If
 
             End If
@@ -1077,8 +1076,8 @@ Public Class sysFATVAV
 
             ' Apply the terminal fan match to the optimiser 
             If oSfam.FreshAirFan.FanType = tpdxEnums.FanType.Sized Then
-                oPlantSysZone.FlowRate.SizeValue1 = oSfam.HeatingCoil.DeltaT
-                oPlantSysZone.FlowRate.SizeValue2 = oSfam.CoolingCoil.DeltaT
+                oSysZone.FlowRate.SizeValue1 = oSfam.HeatingCoil.DeltaT
+                oSysZone.FlowRate.SizeValue2 = oSfam.CoolingCoil.DeltaT
             End If
 
         Next oSfam

@@ -851,9 +851,9 @@ Public Class sysFancoil
         ' used.
         If mem.TerminalFan.FanType = tpdxEnums.FanType.Sized Then
           ' If sized then use Delta T and Design Conditions method of sizing for the main Fan
-          z1.FlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFromDeltaT
-          z1.FlowRate.SizeValue1 = mem.TerminalFan.SizingDeltaT
-          z1.FlowRate.SizeValue2 = mem.TerminalFan.SizingDeltaT
+          mZone.FlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFromDeltaT
+          mZone.FlowRate.SizeValue1 = mem.TerminalFan.SizingDeltaT
+          mZone.FlowRate.SizeValue2 = mem.TerminalFan.SizingDeltaT
           ' add any sizing conditions from the sub-group heating and cooling coils
           If mem.HeatingCoil.DesignCondition IsNot Nothing Then fCoilUnit.DesignFlowRate.AddDesignCondition(mem.HeatingCoil.DesignCondition.TPDObject)
           If mem.CoolingCoil.DesignCondition IsNot Nothing Then fCoilUnit.DesignFlowRate.AddDesignCondition(mem.CoolingCoil.DesignCondition.TPDObject)

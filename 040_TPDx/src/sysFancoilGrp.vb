@@ -465,11 +465,11 @@ Public Class sysFancoilGrp
             pfan.OverallEfficiency.Value = mbr.TerminalFan.Efficiency
             pfan.Pressure = mbr.TerminalFan.Pressure
 
-            mbr.Zone.Export(grp.GetComponent(2 + Members.IndexOf(mbr) * 7 + 2), False)
+            Dim mZone As TPD.SystemZone = mbr.Zone.Export(grp.GetComponent(2 + Members.IndexOf(mbr) * 7 + 2), False)
 
             If mbr.FreshAirFan.FanType = tpdxEnums.FanType.Sized Then 'name clash between HVACSysMember and sysFancoilGrp
-                fcoil.FlowRate.SizeValue1 = mbr.TermHeatingCoil.DeltaT
-                fcoil.FlowRate.SizeValue2 = mbr.TermCoolingCoil.DeltaT
+                mZone.FlowRate.SizeValue1 = mbr.TermHeatingCoil.DeltaT
+                mZone.FlowRate.SizeValue2 = mbr.TermCoolingCoil.DeltaT
             End If
             sys.Multiplicity = mbr.Multiplicity
         Next

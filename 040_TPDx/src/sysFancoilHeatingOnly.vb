@@ -526,11 +526,11 @@ Public Class sysFancoilHeatingOnly
             Dim f4 As TPD.Fan = mem2.FreshAirFan.Export(grp.GetComponent(Members.IndexOf(mem2) * i + 7), False)
             Dim f5 As TPD.Fan = mem2.ExtractFan.Export(grp.GetComponent(Members.IndexOf(mem2) * i + 8), False)
             Dim f6 As TPD.Fan = mem2.TerminalFan.Export(grp.GetComponent(Members.IndexOf(mem2) * i + 9), False)
-            mem2.Zone.Export(grp.GetComponent(Members.IndexOf(mem2) * i + 10), False)
+            Dim z2 As TPD.SystemZone = mem2.Zone.Export(grp.GetComponent(Members.IndexOf(mem2) * i + 10), False)
             If mem2.TerminalFan.FanType = tpdxEnums.FanType.Sized Then
                 f6.DesignFlowType = TPD.tpdFlowRateType.flSizeTempDiff
-                z.FlowRate.SizeValue1 = mem2.TerminalFan.SizingDeltaT
-                z.FlowRate.SizeValue2 = mem2.TerminalFan.SizingDeltaT
+                z2.FlowRate.SizeValue1 = mem2.TerminalFan.SizingDeltaT
+                z2.FlowRate.SizeValue2 = mem2.TerminalFan.SizingDeltaT
             End If
             If mem2.FreshAirFan.FanType = tpdxEnums.FanType.Sized Then
                 f4.DesignFlowType = TPD.tpdFlowRateType.flSizeOAC

@@ -404,8 +404,8 @@ Public Class sysVRFGrpMechVent
 
                 If member.Fan.FanType = tpdxEnums.FanType.Sized Then
 
-                    grpDampers.FlowRate.SizeValue1 = member.Fan.SizingDeltaT
-                    grpDampers.FlowRate.SizeValue2 = member.Fan.SizingDeltaT
+                    szn.FlowRate.SizeValue1 = member.Fan.SizingDeltaT
+                    szn.FlowRate.SizeValue2 = member.Fan.SizingDeltaT
                 End If
                 coil1.ZonePosition = TPD.tpdZoneComponentPosition.tpdZoneComponentNone
             End If
