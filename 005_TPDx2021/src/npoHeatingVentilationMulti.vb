@@ -424,8 +424,8 @@ Public Class npoHeatingVentilationMulti
                 nDamper.Capacity = mem.Zone.GetZoneLoad(CType(sys.GetPlantRoom, TPD.IPlantRoom).GetEnergyCentre).FloorArea
                 sys.Multiplicity = mem.Multiplicity
                 If mem.SupplyFan.FanType = tpdxEnums.FanType.Sized Then
-                    systemzone.FlowRate.SizeValue1 = mem.SupplyFan.SizingDeltaT
-                    systemzone.FlowRate.SizeValue2 = mem.SupplyFan.SizingDeltaT
+                    nZone.FlowRate.SizeValue1 = mem.SupplyFan.SizingDeltaT
+                    nZone.FlowRate.SizeValue2 = mem.SupplyFan.SizingDeltaT
                 End If
             Next
         End With

@@ -476,8 +476,8 @@ Public Class sysMechVentRecirc
             Else
                 rad.Duty.AddDesignCondition(plant.GetEnergyCentre.GetNullDesignCondition())
                 If FreshAirFan.FanType = tpdxEnums.FanType.Sized Then
-                    zne.FlowRate.SizeValue1 = HeatingCoil.DeltaT
-                    zne.FlowRate.SizeValue2 = FreshAirFan.SizingDeltaT
+                    zn.FlowRate.SizeValue1 = HeatingCoil.DeltaT
+                    zn.FlowRate.SizeValue2 = FreshAirFan.SizingDeltaT
                 End If
             End If
 
