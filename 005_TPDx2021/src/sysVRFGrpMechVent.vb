@@ -167,14 +167,15 @@ Public Class sysVRFGrpMechVent
                 Dim m As New sysVRFGrpMechVentMember(Me)
                 m.Zone = _zone
 
-                ' The new member copies the first member's coils and damper. The member fan is not
-                ' copied and keeps its default.
+                ' The new member copies the first member's coils, damper and fan.
                 If Members.Count > 0 Then
                     Dim the1 = CType(Members.First, sysVRFGrpMechVentMember)
                     m.Description = the1.Description
                     m.HeatingCoil = CType(the1.HeatingCoil.Clone(m, Nothing, Nothing), compHeatCoil)
                     m.CoolingCoil = CType(the1.CoolingCoil.Clone(m, Nothing, Nothing), compCoolCoil)
                     m.Damper = CType(the1.Damper.Clone(m, Nothing, Nothing), compDamper)
+                    m.Fan = CType(the1.Fan.Clone(m, Nothing, Nothing), compFan)
+                    If the1.Fan.ElecGroup IsNot Nothing Then m.Fan.ElecGroup = the1.Fan.ElecGroup
 
                     m.Zone.System = Me
 
