@@ -165,13 +165,15 @@ Public Class sysVRFGrpMechVent
 
             'do a first copy if you can
             If Members.Count > 0 Then
-                ' A new member copies the first member's description, coils and damper. When
+                ' A new member copies the first member's description, coils, damper and fan. When
                 ' there are no members yet, it keeps its own defaults.
                 Dim first As sysVRFGrpMechVentMember = Members.First
                 m.Description = first.Description
                 m.HeatingCoil = first.HeatingCoil.Clone(Me, Nothing, Nothing, Nothing)
                 m.CoolingCoil = first.CoolingCoil.Clone(Me, Nothing, Nothing, Nothing)
                 m.Damper = first.Damper.Clone(Me, Nothing, Nothing, Nothing)
+                m.Fan = first.Fan.Clone(Me, Nothing, Nothing, Nothing)
+                If first.Fan.ElecGroup IsNot Nothing Then m.Fan.ElecGroup = first.Fan.ElecGroup
                 m.Zone.System = Me 'must be done after cloning fumes
 
                 'asign heating and cooling group

@@ -98,6 +98,7 @@ Public Class sysVRFMechVent
                     newmember.Exchanger = ourMember.Exchanger.Clone(Me, Nothing, Nothing, Nothing)
                     newmember.TerminalFlowRate = ourMember.TerminalFlowRate
                     newmember.PreHeatCoil = ourMember.PreHeatCoil.Clone(Me, Nothing, Nothing, Nothing)
+                    newmember.Fan = ourMember.Fan.Clone(Me, Nothing, Nothing, Nothing)
 
                     ' The clones above are made with no group maps, so each group is reassigned
                     ' here. This makes the new member share the first member's group objects
@@ -105,6 +106,7 @@ Public Class sysVRFMechVent
                     ' as it is.
                     If ourMember.ExtractFan.ElecGroup IsNot Nothing Then newmember.ExtractFan.ElecGroup = ourMember.ExtractFan.ElecGroup
                     If ourMember.FreshAirFan.ElecGroup IsNot Nothing Then newmember.FreshAirFan.ElecGroup = ourMember.FreshAirFan.ElecGroup
+                    If ourMember.Fan.ElecGroup IsNot Nothing Then newmember.Fan.ElecGroup = ourMember.Fan.ElecGroup
 
                     If ourMember.HeatingCoil.HeatingGroup IsNot Nothing Then newmember.HeatingCoil.HeatingGroup = ourMember.HeatingCoil.HeatingGroup
                     If ourMember.CoolingCoil.CoolGroup IsNot Nothing Then newmember.CoolingCoil.CoolGroup = ourMember.CoolingCoil.CoolGroup
