@@ -168,9 +168,7 @@ Public Class compOptimiser
                 ' exits without storing it. The user has to enter the value again in the new
                 ' units.
                 Case tpdxEnums.FanType.Sized
-                    If value = RM.GetString("LBL_Sized") Then
-                        Exit Property
-                    ElseIf FlowType <> tpdxEnums.FanType.LitrePerSec Then
+                    If FlowType <> tpdxEnums.FanType.LitrePerSec Then
                         FlowType = tpdxEnums.FanType.LitrePerSec
                         If ActiveGrid IsNot Nothing Then
                             ActiveGrid.Refresh()
