@@ -173,7 +173,13 @@ Public Class ctlPCMBE
         If Not IsNumeric(tbnumLayers.Text) Then
             NumericCheck = False
             MsgBox("Please check input box only contains numeric values.", vbExclamation, UtilityName)
-        Else : tbnumLayers.Text = CInt(tbnumLayers.Text)
+        Else
+            Try
+                tbnumLayers.Text = CInt(tbnumLayers.Text)
+            Catch ex As OverflowException
+                NumericCheck = False
+                MsgBox("Please enter a value of 1 or 2 for the number of phase change material layers to add at each position.", vbExclamation, UtilityName)
+            End Try
         End If
 
         Return NumericCheck
