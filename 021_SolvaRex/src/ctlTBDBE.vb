@@ -110,7 +110,9 @@ Public Class ctlTBDBE
 
         Dim item As ListViewItem
         Dim PCMCollection_SI As New Collection(Of tdePCM)
-        PCMCollection_SI = myTDEDoc.PCMCollection
+        For Each pcmCopy As tdePCM In myTDEDoc.PCMCollection
+            PCMCollection_SI.Add(pcmCopy)
+        Next pcmCopy
 
         For Each item In ListView1.Items
 
