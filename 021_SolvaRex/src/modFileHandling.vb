@@ -46,6 +46,7 @@ Module modFileHandling
         theExplorerForm.TreeView.Nodes("RootPCMbe").Nodes.Clear()
         'reset the itsacopy boolean
         itsacopy = False
+        FileNameCopy = ""
 
         'ask to create source tbd file
         If MsgBox("Create PCM source tbd file copy?" & vbNewLine & vbNewLine & "(This is required for PartL/EPC analysis.)", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, UtilityName) = MsgBoxResult.Yes Then
@@ -71,6 +72,10 @@ Module modFileHandling
                     'existing file
                     If Not CheckFileOpenable(FileNameCopy) Then
                         ShutDown()
+                        Exit Sub
+                    End If
+                    If String.Equals(System.IO.Path.GetFullPath(FileNameCopy), System.IO.Path.GetFullPath(TBDPath), StringComparison.OrdinalIgnoreCase) Then
+                        FileNameCopy = ""
                         Exit Sub
                     End If
                     ' File.Copy without overwrite throws if the target exists, so the old copy is
@@ -224,6 +229,8 @@ Module modFileHandling
         theExplorerForm.TreeView.Nodes("RootTBDbe").Nodes.Clear()
         theExplorerForm.TreeView.Nodes("RootPCMbe").Nodes.Clear()
 
+        itsacopy = False
+        FileNameCopy = ""
         ''ask to create source tbd file
         If MsgBox("Create PCM source tbd file copy?" & vbNewLine & vbNewLine & "(This is required for PartL/EPC analysis.)", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, UtilityName) = MsgBoxResult.Yes Then
             Dim saveDialog As New SaveFileDialog
@@ -254,6 +261,7 @@ Module modFileHandling
         If FileNameCopy <> "" Then
             'file copy was successfully created
             TBDPath = FileNameCopy
+            itsacopy = True
         End If
 
         theExplorerForm.ShowProgress("Opening TBD file...")
@@ -263,6 +271,9 @@ Module modFileHandling
             CloseFiles()
             Exit Sub
         End If
+        myTBDDoc = New TBD.TBDDocument
+        myTBDDoc.Open(TBDPath)
+        myBuilding = myTBDDoc.Building
         TBDThread.RunWorkerAsync()
         While TBDThread.IsBusy
             Application.DoEvents()
