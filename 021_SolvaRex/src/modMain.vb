@@ -493,6 +493,7 @@ Module modMain
 
                         selectbe = True
 
+                        If Not myTDEDoc Is Nothing Then
                         For Each pcmBE As tdePCM In myTDEDoc.PCMCollection
                             If pcmBE.guid = myPcmbe.Tag Then
                                 If Not pcmBE.splitLayer1 = 0 Then
@@ -505,6 +506,7 @@ Module modMain
 
                             End If
                         Next
+                        End If
                     End If
                     If selectbe Then
                         Exit For
@@ -567,6 +569,7 @@ Module modMain
 
 
                 For Each pcmBE As tdePCM In myTDEDoc.PCMCollection
+                    thisBuildingEl = Nothing
                     For Each bE In myBECollection
                         If pcmBE.guid = bE.GUID Then
 
@@ -1166,8 +1169,8 @@ Module modMain
             ' Waits one second before checking whether the model file can be opened exclusively.
             Pause(1000)
             ' Opening the file is offered only when openModifiedTBD is True and the file is free.
-            ' ShutDown is called only on this path.
-            If checkFileOpenable(TBDPath) AndAlso openModifiedTBD Then
+            ' ShutDown is called on either path.
+            If openModifiedTBD AndAlso checkFileOpenable(TBDPath) Then
                 If MsgBox("The tbd file has been updated and saved: " & vbCrLf & TBDPath & vbCrLf & vbCrLf & "Open tbd file?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, UtilityName) = MsgBoxResult.Yes Then
                     tbdProcess.Start()
                     Call ShutDown()
@@ -1176,6 +1179,8 @@ Module modMain
 
                 End If
 
+            Else
+                Call ShutDown()
             End If
 
         Catch ex As Exception
