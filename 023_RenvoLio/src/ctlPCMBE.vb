@@ -26,12 +26,12 @@ Public Class ctlPCMBE
                         ' The image list is read through theExplorerForm.CtlPCMBE1, not Me, so
                         ' drawing depends on that instance being set.
                         e.Graphics.DrawImage(theExplorerForm.CtlPCMBE1.ProductImageList.Images(e.Index), e.Bounds.Left, e.Bounds.Top)
-                        e.Graphics.FillRectangle(New SolidBrush(Color.LightBlue), ItemNamesRect)
+                        e.Graphics.FillRectangle(Brushes.LightBlue, ItemNamesRect)
                         e.Graphics.DrawString(PCMBNames(e.Index).ToString(), PCMComboBox.Font, SystemBrushes.ControlText, ItemNamesRect)
                         e.DrawFocusRectangle()
                     Else
                         e.Graphics.DrawImage(theExplorerForm.CtlPCMBE1.ProductImageList.Images(e.Index), e.Bounds.Left, e.Bounds.Top)
-                        e.Graphics.FillRectangle(New SolidBrush(Color.White), ItemNamesRect)
+                        e.Graphics.FillRectangle(Brushes.White, ItemNamesRect)
                         e.Graphics.DrawString(PCMBNames(e.Index).ToString(), PCMComboBox.Font, SystemBrushes.ControlText, ItemNamesRect)
                         e.DrawFocusRectangle()
                     End If
@@ -83,7 +83,7 @@ Public Class ctlPCMBE
                 rbSubMat.Enabled = True
                 rbSubCon.Enabled = True
                 ' If the count handler runs for this product, 1 × 0.01 is raised to its 0.08
-                ' minimum.
+                ' minimum; otherwise confirming raises it.
                 tbPCMwidth.Text = 0.01
                 tbnumLayers.Text = 1
                 pbProductImage.Image = My.Resources.Scherff_152
@@ -276,7 +276,7 @@ Public Class ctlPCMBE
                             Case 1 'Scherff Acoustic Plaster PCM
                                 ' Variable products scale the width currently in the box rather
                                 ' than a fixed per-layer value.
-                                Dim protTotal As Single = CSng(tbPCMwidth.Text) 'variable
+                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'variable
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                                 ' The result is held within 0.08–0.2 m; 1 × 0.05 becomes 0.08.
                                 If tbPCMwidth.Text < 0.08 Then
@@ -418,6 +418,8 @@ Public Class ctlPCMBE
 
 
         If validationOK Then
+            ' Scherff plaster is held at its 0.08 minimum also when the count handler has not run.
+            If PCMComboBox.SelectedItem = 1 AndAlso CDbl(tbPCMwidth.Text) < 0.08 Then tbPCMwidth.Text = SymArith(0.08, 4)
             'Give currentPCMelement properties to myBuildingElementGUID
             myBuildingElementGUID = currentPCMelement
 
