@@ -37,7 +37,7 @@ Module modMain
     Public checkConName As Boolean = True
     Public GetDSCCurve(8, 50) As Double
     Public itsacopy As Boolean = False
-    Private openModifiedTBD As Boolean
+    Private openModifiedTBD As Boolean = True
 
     'Add TBD building elements to treeview
     Private Sub AddtbdBEToTreeview()
@@ -522,6 +522,7 @@ Module modMain
                 theExplorerForm.CtlTBDBE1.ListView1.View = View.Details
                 Dim alertCol As String = ""
                 For Each atdePCM As tdePCM In myTDEDoc.PCMCollection
+                    TDEbuildingElement = Nothing
 
                     For Each aBE As Object In myBECollection
                         If atdePCM.guid = aBE.GUID Then
@@ -931,7 +932,7 @@ Module modMain
                                 End If
 
                                 If PCM.twoInsertionPoints Then
-                                    If SplitLayer2 < CInt(theExplorerForm.CtlPCMBE1.ListView2.Items.Count - 1) Then
+                                    If SplitLayer2 <= CInt(theExplorerForm.CtlPCMBE1.ListView2.Items.Count - 1) Then
                                         If SplitLayer2 Then
                                             theExplorerForm.CtlPCMBE1.ListView2.Items.Item(SplitLayer2).Checked = True
                                             theExplorerForm.CtlPCMBE1.tbnumLayers.Text = atdePCM.numPCMlayers2
@@ -1109,7 +1110,7 @@ Module modMain
             If checkFileOpenable(modFileHandling.TBDPath) Then
                 Dim response As MsgBoxResult
 
-                ' The open prompt, and with it ShutDown, runs only when openModifiedTBD is set.
+                ' The open prompt runs only when openModifiedTBD is set; ShutDown runs on every path.
                 If openModifiedTBD Then
                     response = MsgBox("The tbd file has been updated and saved: " & vbNewLine & modFileHandling.TBDPath & _
                                   vbNewLine & vbNewLine & "Open tbd file?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, UtilityName)
@@ -1121,6 +1122,8 @@ Module modMain
                     End If
                 End If
 
+            Else
+                ShutDown()
             End If
 
         Catch ex As Exception
