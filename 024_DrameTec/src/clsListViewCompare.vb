@@ -48,7 +48,7 @@ Public Class clsListViewCompare
             ' text.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
 
-                Return Val(string_x).CompareTo(Val(string_y))
+                Return CDbl(string_x).CompareTo(CDbl(string_y))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
 
                 Return Date.Parse(string_x).CompareTo(Date.Parse(string_y))
@@ -59,7 +59,7 @@ Public Class clsListViewCompare
             ' Descending order swaps the arguments rather than negating the result.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
 
-                Return Val(string_y).CompareTo(Val(string_x))
+                Return CDbl(string_y).CompareTo(CDbl(string_x))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
 
                 Return Date.Parse(string_y).CompareTo(Date.Parse(string_x))
