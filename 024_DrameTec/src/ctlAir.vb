@@ -56,12 +56,13 @@ Public Class ctlAir
     End Sub
 
     Public Sub ValidateNorthAngle()
-        ' Val reads only the leading number, so non-numeric text becomes 0. Mod keeps the sign and
-        ' any fraction: 400 becomes 40, 370.5 becomes 10.5, and -30 stays -30.
-        txtNorthAngle.Text = Val(txtNorthAngle.Text) Mod 360
+        ' Val reads only the leading number, so non-numeric text becomes 0. Mod keeps any fraction,
+        ' and adding 360 before the second Mod lifts a negative angle: 400 becomes 40, 370.5
+        ' becomes 10.5, and -30 becomes 330.
+        txtNorthAngle.Text = (Val(txtNorthAngle.Text) Mod 360 + 360) Mod 360
         With PictureBoxNorthAngle
             ' Ranges share their end points and the first matching case wins, so 22.5 shows the 0
-            ' degree image. Negative angles and angles from 337.5 up to 360 fall to Case Else.
+            ' degree image. Angles from 337.5 up to 360 fall to Case Else.
             Select Case Val(txtNorthAngle.Text)
                 Case 0 To 22.5
                     .Image = My.Resources._0_deg
