@@ -175,7 +175,7 @@ Public Class ctlSun
 
         'If the number of bends is 0, txtBenDangle gets disabled. this caused the focus to be lost until user clicks the mouse 
         'so now transfer focus if user selects more dangles
-        If sndr.Tag > 0 Then
+        If sndr.Checked AndAlso sndr.Tag > 0 Then
             ' CheckBendSelection has just enabled the box. Focus must come after that, or a
             ' disabled box would not take it.
             txtBenDangle.Focus()
