@@ -229,6 +229,9 @@ Module modBuildAir
         ' 0.1089.
         CurBaseSurf = CurrentBaseWidth ^ 2
 
+        ' Nothing is added to the target zone unless the aperture fits.
+        If GetApertureHeight(AirscoopData, TargetZoneGuid) = -1 Then Exit Sub
+
         'Add each quadrant to the file
         With BaseSurface.Zone
             For i = 0 To 3
@@ -241,16 +244,16 @@ Module modBuildAir
                     .area = CurBaseSurf / 4
                     .buildingElement = OpenBE
                     .orientation = 0
-                    ' 2.414213562373095 is 1 + √2. For example, 0.66 × 2.4142 = 1.593.
-                    .planHydraulicDiameter = CurrentBaseWidth * 2.414213562373095
+                    ' 2.414213562373095 is 1 + √2. For example, 0.66 / 2.4142 = 0.273.
+                    .planHydraulicDiameter = CurrentBaseWidth / 2.414213562373095
                     .type = 3           'make link later
                     .reversed = 0
                 End With
 
                 'Create associated quadrant zone
                 NewZone(i) = CreateZone(NewBaseSurf(i), AirscoopData, i, TargetZoneGuid)
-                ' The aperture height does not depend on the quadrant, so a failure shows up at i
-                ' = 0 and the linking loop is never reached.
+                ' The aperture height does not depend on the quadrant and is checked before the
+                ' loop, so a failure is not expected here.
                 If NewZone(i) Is Nothing Then Exit Sub
             Next i
 
@@ -380,8 +383,8 @@ Module modBuildAir
                         ' Crosswalls sit 135 and 225 degrees off the quadrant direction. For
                         ' quadrant 0 with NorthAngle 0, that is 135 and 225.
                         .orientation = ((90 * QuadIndex) + 135 + (90 * curDir) + (360 - AirscoopData.NorthAngle)) Mod 360
-                        ' 0.7071067811865476 is 1/√2. Example: Height 2 gives an area of 1.414.
-                        .area = 0.7071067811865476 * AirscoopData.Height
+                        ' 0.7071067811865476 is 1/√2. Example: width 0.66 and Height 2 give an area of 0.933.
+                        .area = 0.7071067811865476 * CurrentBaseWidth * AirscoopData.Height
                         .planHydraulicDiameter = 0
                         .altitude = BaseAlt + (AirscoopData.Height / 2)
                         .altitudeRange = AirscoopData.Height
