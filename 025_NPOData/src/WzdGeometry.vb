@@ -483,7 +483,7 @@ Public Class WzdGeometry
 
         End If
 
-        Return True
+        Return t3DSuccess
 
     End Function
 
@@ -727,6 +727,8 @@ Public Class WzdGeometry
             RoofTot = 0
             WinTot = 0
             surfTot = 0
+            windowCapExceeded = False
+            skylightCapExceeded = False
 
             Dim WWR As Double
             Dim SkyRAdv As Double
@@ -1212,10 +1214,11 @@ Public Class WzdGeometry
                     (tbdSurface.linkSurface.zone)
                 Dim npoLinkZone As npoData.Zone =
                     Building.ZoneByGUID(tbdLinkZone.GUID)
-                ' If the linked zone is not in the npo model, the user is told, but the
-                ' comparisons below still run with npoLinkZone set to Nothing.
+                ' If the linked zone is not in the npo model, the user is told and the
+                ' surface stays unassigned.
                 If npoLinkZone Is Nothing Then
                     MsgBox(rm.GetString("STR_3DZonesNotInTBDError"), MsgBoxStyle.Critical)
+                    Return surfType
                 End If
 
                 ' The result depends only on the pair of space types, in either order. For
