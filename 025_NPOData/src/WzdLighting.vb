@@ -143,6 +143,7 @@ Public Class WzdLighting
                 '1. Determine unique combinations of building lighting selection and Internal Condition lighting values
                 Dim thisTBD As New TBD.TBDDocument
                 thisTBD.open(_file.FilePath)
+                Try
                 Dim thisBuilding = thisTBD.Building
                 Dim i As Integer = 0
 
@@ -192,7 +193,10 @@ Public Class WzdLighting
 
                 ' Nothing is written to the file if an exception occurs before this save.
                 thisTBD.save()
+                Finally
+                thisTBD.close()
                 FileAccess.ClearCOMObject(thisTBD)
+                End Try
                 thisTBD = Nothing
 
             Case LightingMethod.SpaceBySpaceMethod
@@ -201,6 +205,7 @@ Public Class WzdLighting
                 '1. Determine unique combinations of building lighting selection and Internal Condition lighting values
                 Dim thisTBD As New TBD.TBDDocument
                 thisTBD.open(_file.FilePath)
+                Try
                 Dim thisBuilding = thisTBD.Building
                 Dim i As Integer = 0
 
@@ -250,7 +255,10 @@ Public Class WzdLighting
                 Next
 
                 thisTBD.save()
+                Finally
+                thisTBD.close()
                 FileAccess.ClearCOMObject(thisTBD)
+                End Try
                 thisTBD = Nothing
                 ICs = Nothing
         End Select
