@@ -103,6 +103,7 @@ Public Class ZoneIC
                 If value = 0 Then
                     PersonsPerAreaField = 0
                     AreaPerPersonField = 0
+                    If DHWPerPersonField <> 0 Then DHWPerAreaField = 0
                 Else
                     If noConvert Then
                         PersonsPerAreaField = value
@@ -152,6 +153,7 @@ Public Class ZoneIC
                 If value = 0 Then
                     PersonsPerAreaField = 0
                     AreaPerPersonField = 0
+                    If DHWPerPersonField <> 0 Then DHWPerAreaField = 0
                 Else
                     If noConvert Then
                         AreaPerPersonField = value
