@@ -146,9 +146,10 @@ Partial Public Class frmMain
 
                     For n As Integer = 0 To arrVals.GetLength(0) - 1
                         strVal = arrVals(n).Trim
-                        While dgvZones.Columns.Item(iStartColAbs + n + iOffset).Visible = False
+                        While (iStartColAbs + n + iOffset) < dgvZones.ColumnCount AndAlso dgvZones.Columns.Item(iStartColAbs + n + iOffset).Visible = False
                             iOffset = iOffset + 1
                         End While
+                        If (iStartColAbs + n + iOffset) >= dgvZones.ColumnCount Then Exit For
                         toCell = dgvZones(iStartColAbs + n + iOffset, k)
                         If toCell.ReadOnly Then
                             MsgBox(FmtStr("STR_DataCannotBePastedHere"), MsgBoxStyle.OkOnly, FmtStr("LBL_InternalConditionGenerationTool"))
@@ -286,6 +287,7 @@ Partial Public Class frmMain
             End If
 
             frm.Close()
+            frm.Dispose()
 
             frm = Nothing
         End If
