@@ -99,7 +99,7 @@ Partial Public Class frmMain
 
                 For Each dgvc As DataGridViewColumn In dgvZones.Columns
                     If (dgvc.Visible = True) Then
-                        fileWriter.Write(dgvr.Cells(dgvc.Index).Value)
+                        fileWriter.Write(CsvField(dgvr.Cells(dgvc.Index).Value, strListSep))
                         fileWriter.Write(strListSep)
                     End If
                 Next
@@ -115,6 +115,15 @@ Partial Public Class frmMain
         End Try
 
     End Sub
+
+    Private Function CsvField(ByVal value As Object, ByVal sep As String) As String
+        ' Fields holding the separator, a quote or a line break are wrapped in quotes.
+        Dim s As String = Convert.ToString(value)
+        If s.Contains(sep) OrElse s.Contains("""") OrElse s.Contains(vbCr) OrElse s.Contains(vbLf) Then
+            Return """" & s.Replace("""", """""") & """"
+        End If
+        Return s
+    End Function
 
     Private Sub checkRadPropEmit_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles checkRadPropEmit.CheckedChanged
         ' The four emitter columns are always shown or hidden together. This also controls whether
