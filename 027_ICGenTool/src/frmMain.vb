@@ -54,6 +54,7 @@ Partial Public Class frmMain
         myRegKey = Registry.CurrentUser.OpenSubKey("Software\CYDAFEN\TasManager\Units")
         If myRegKey IsNot Nothing Then
             nPollutantType = CInt(myRegKey.GetValue("PollutantType", 1))
+            myRegKey.Close()
         End If
 
         ' This must be decided before the header text below, which picks the pollutant labels from
@@ -215,10 +216,8 @@ Partial Public Class frmMain
 
         SectionJChanges(isSectionJ)
 
-        'We've completed all tasks so we need to set the form to the front
-        'and reenable entry just like the doWork_RunWorkerCompleted routine
-        'does in frmImport, but since that form is closed at this point we
-        'do it all here.
+        'We've completed all tasks so we need to set the form to the front.
+        'Entry is re-enabled by Importer_DoWork_Part2, on Shown, once the grid is filled.
         Me.BringToFront()
 
     End Sub
