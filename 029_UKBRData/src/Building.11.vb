@@ -585,10 +585,10 @@ Partial Public Class Building
                     'df fan speed at both - whichever is highest
                     'Pick up the worst case fan power
                     'for FATVAV there is also a minimum flow condition when only FA is required, so size wattage at both FARMax and FARDemand and take the worse case
-                    Dim dblGroupWatts As Double = NCMEquation9(dblGroupFARActual, dblGroupAirFlowSCR, hvSysTerm.FreshAirFan.SFP + hvSysTerm.ExtractFan.SFP)
+                    Dim dblGroupWatts As Double = NCMEquation9(dblGroupFARMax, dblGroupAirFlowSCR, hvSysTerm.FreshAirFan.SFP + hvSysTerm.ExtractFan.SFP)
 
                     If bUKSys.DemandControlType.Type <> TPDx.DemandControlType.None AndAlso bUKSys.AirFlowRegulationType.Type = TPDx.AirFlowRegulationType.MeteredTermReheat Then
-                        dblGroupWatts = NCMEquation9(dblGroupFARMax, dblGroupAirFlowSCR, hvSysTerm.FreshAirFan.SFP + hvSysTerm.ExtractFan.SFP)
+                        dblGroupWatts = NCMEquation9(dblGroupFARActual, dblGroupAirFlowSCR, hvSysTerm.FreshAirFan.SFP + hvSysTerm.ExtractFan.SFP)
                     End If
 
                     'enddo
