@@ -75,6 +75,17 @@ Partial Public Class Building
                         Dim ZoneSFPequivalent As Double = 0
                         Dim ventFan, extFan As TPD.Fan
 
+                        objSysData = New SystemData
+                        objSysData.Name = sys.Name
+                        objSysData.Type = "CAV Rooftop"
+                        objSysData.Area = zn.Area
+                        objSysData.SBEMAnnualFanEnergy = Math.Round(zn.ActualFPS * mem.NumOperableHours / 1000, 3)
+                        FanData = New FanData
+                        FanData.ZoneName = zn.Name
+                        FanData.CentralFanSFP = mem.FreshAirFan.SFP + mem.ExtractFan.SFP
+                        FanData.TerminalFanSFP = "-"
+                        FanData.EquivalentTerminalFanSFP = "-"
+
                         ventFan = Nothing
                         extFan = Nothing
 
@@ -92,16 +103,19 @@ Partial Public Class Building
                             ' an SFP. It only becomes a per-hour figure once divided by
                             ' NumOperableHours.
                             ZoneSFPactual = resCont0.GetAnnualValue + resCont1.GetAnnualValue
+                            objSysData.DSMAnnualFanEnergy = Math.Round(ZoneSFPactual / 1000, 3)
 
                             ' Zero operable hours skip the division, leaving ZoneSFPequivalent at
                             ' 0.
                             If mem.NumOperableHours <> 0 Then
                                 ZoneSFPequivalent = ZoneSFPactual / mem.NumOperableHours
-                                SFP_NCMEquation9(zn.FARmax, ZoneSCRactual, ZoneSFPequivalent)
+                                FanData.EquivalentCentralFanSFP = Math.Round(SFP_NCMEquation9(zn.FARmax, ZoneSCRactual, ZoneSFPequivalent), 3)
                             End If
 
                         End If
 
+                        objSysData.FanDataCol.Add(FanData)
+                        equivalentSFP.SystemDataCol.Add(objSysData)
                     Next
                 Case SystemType._CAVT
                     'CAV Terminal units
@@ -203,13 +217,29 @@ Partial Public Class Building
                     Dim AnnualAverageSFP As Double = 0
                     Dim ventFan As TPD.Fan = Nothing
                     Dim extFan As TPD.Fan = Nothing
+                    Dim ZoneSFPactual As Double = 0
+                    Dim Area As Double = 0
+
+                    objSysData = New SystemData
+                    objSysData.Name = reheat.Name
+                    objSysData.Type = "CAV Reheat"
 
                     For Each mem As sysCAVReheatMember In sys.Members
                         Dim zn As Zone = GetZoneByGUID(mem.Zone.GUID)
                         Dim FanEnergyCoefficient As Double = NCMEquation13(fuel.DemandControlType.Coefficient, zn.FARlower, zn.FARmax)
                         SumAreaFAR += FanEnergyCoefficient
                         ZoneSCRactual = zn.ActualGroupSCR
+                        ZoneSFPactual = zn.ActualFPS
+                        Area += zn.Area
                     Next
+
+                    objSysData.Area &= Area
+                    objSysData.SBEMAnnualFanEnergy = Math.Round(ZoneSFPactual * (reheat.NumOperableHours) / 1000, 3)
+                    FanData = New FanData
+                    FanData.ZoneName = "-"
+                    FanData.CentralFanSFP = reheat.FreshAirFan.SFP + reheat.ExtractFan.SFP
+                    FanData.TerminalFanSFP = "-"
+                    FanData.EquivalentTerminalFanSFP = "-"
 
                     If fanList.ContainsKey(reheat.FreshAirFan.GUID) Then ventFan = fanList(reheat.FreshAirFan.GUID)
                     If fanList.ContainsKey(reheat.ExtractFan.GUID) Then extFan = fanList(reheat.ExtractFan.GUID)
@@ -223,13 +253,16 @@ Partial Public Class Building
                         Dim results1 As Array = extFan.GetResultsData(0, 0, 9, 1, 8760)
                         Dim resCont1 As New ResultContainer(Me, ResultCategoryType.FanPowerZone, Nothing, results1)
                         ZoneFanPowerannual = resCont0.GetAnnualValue + resCont1.GetAnnualValue
+                        objSysData.DSMAnnualFanEnergy = Math.Round(ZoneFanPowerannual / 1000, 3)
 
                         If reheat.NumOperableHours <> 0 Then
                             AnnualAverageSFP = ZoneFanPowerannual / reheat.NumOperableHours
-                            SFP_NCMEquation9(SumAreaFAR, ZoneSCRactual, AnnualAverageSFP)
+                            FanData.EquivalentCentralFanSFP = Math.Round(SFP_NCMEquation9(SumAreaFAR, ZoneSCRactual, AnnualAverageSFP), 3)
                         End If
 
                     End If
+                    objSysData.FanDataCol.Add(FanData)
+                    equivalentSFP.SystemDataCol.Add(objSysData)
                 Case SystemType._FC
                     'Fancoils
                     For Each mem As sysFancoilMember In sys.Members
