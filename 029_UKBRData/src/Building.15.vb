@@ -67,7 +67,7 @@ Partial Public Class Building
 
         Sub GenerateDictionaries(model As Model, Optional bgw As System.ComponentModel.BackgroundWorker = Nothing)
             Try
-                _thread = bgw
+                _thread = If(bgw, New System.ComponentModel.BackgroundWorker)
                 Clear()
                 ' With SkipFlowSizing set, no result file is read. Each zone gets 1000, and each
                 ' system gets 1000 per zone, so a system with 3 zones gets 3000.
@@ -143,6 +143,10 @@ Partial Public Class Building
                     tsddoc = Nothing
                 Next
             Catch ex As Exception
+                If tsddoc IsNot Nothing Then
+                    FileAccess.ClearCOMObject(tsddoc)
+                    tsddoc = Nothing
+                End If
                 ' Errors are shown to the user and not rethrown, so callers may receive partly
                 ' filled dictionaries.
                 MsgBox("Unexpected error starting tasks: " & vbNewLine & vbNewLine & ex.TargetSite.Name & vbNewLine & vbNewLine & ex.StackTrace _
