@@ -65,7 +65,7 @@ Partial Public Class Building
 					Dim linkedSurfaceZone As TBD.zone
 					linkedSurfaceZone = linkedSurface.zone
 
-					If tbdZone.facadeLength = (-1) Then
+					If Not linkedSurfaceZone Is Nothing AndAlso linkedSurfaceZone.facadeLength = (-1) Then
 						If CurrSurface.inclination < 70 Then
 							dExposedRoofArea = dExposedRoofArea + CurrSurface.area
 						End If
@@ -499,9 +499,9 @@ Partial Public Class Building
 
 		Dim bResult As Boolean = True
 		Dim [step] As String = ""
+		Dim tbddoc As TBD.TBDdocument = Nothing
 
 		Try
-			Dim tbddoc As TBD.TBDdocument
 			[step] = "Opening """ & sourceFile & """"
 			If Not thread Is Nothing Then thread.ReportProgress(1, [step])
 
@@ -551,7 +551,8 @@ Partial Public Class Building
 						tbddoc.save()
 						' Refreshing the set after saving keeps its stored LastModified equal to
 						' the file just written.
-						Dim ss As SourceSet = FindSourceSet(sourceFile, tbddoc)
+						Dim ss As SourceSet = SourceSets.FirstOrDefault(Function(s) s IsNot Nothing AndAlso s.SourceTBD.FilePath.ToLower() = sourceFile.ToLower())
+						If ss Is Nothing Then ss = FindSourceSet(sourceFile, tbddoc)
 						ss.SourceTBD.LastModified = File.GetLastWriteTime(ss.SourceTBD.FilePath)
 					Else
 						bResult = False
@@ -584,6 +585,10 @@ Partial Public Class Building
 
 		Catch ex As Exception
 			bResult = False
+			If Not tbddoc Is Nothing Then
+				Retry.RetryAction(Sub() EDSL.Controls.FileAccess.ClearCOMObject(tbddoc), 5, 100)
+				tbddoc = Nothing
+			End If
 			MsgBox("Failed at step: " & [step] & ", Error: " & ex.Message, vbOKOnly, "Error")
 		End Try
 
@@ -602,6 +607,7 @@ Partial Public Class Building
 
 		Dim tbddoc As TBD.TBDDocument
 		tbddoc = New TBD.TBDDocument
+		Try
 		Retry.RetryAction(Sub() tbddoc.openReadOnly(strNewPCMpath), 5, 100)
 
 		Dim strDescr As String = "PCM Source TBD File"
@@ -660,8 +666,10 @@ Partial Public Class Building
 			MsgBox("PCM TBD file has a different building GUID to Source TBD file.", MsgBoxStyle.Exclamation, strDescr)
 			bResult = False
 		End If
+		Finally
 		EDSL.Controls.FileAccess.ClearCOMObject(tbddoc)
 		tbddoc = Nothing
+		End Try
 
 		Return bResult
 	End Function
