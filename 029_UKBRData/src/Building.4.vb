@@ -30,7 +30,6 @@ Partial Public Class Building
 
             myZone.bRemove = False
 
-            mySourceSet.TotalVolume = mySourceSet.TotalVolume + tbdZone.volume
             myZone.CurrentLights.UserDaylightFactor = tbdZone.daylightFactor
             ' A daylight factor of zero or below is stored as 0 and treated as not user-supplied.
             If myZone.CurrentLights.UserDaylightFactor > 0 Then
@@ -278,7 +277,7 @@ Partial Public Class Building
                                 beType = BuildingElementType.Windows
                         End Select
                     End If
-                    If beType <> 0 Then thread.ReportProgress(-3, myBE.Name & " element type detected.")
+                    If beType <> 0 AndAlso thread IsNot Nothing Then thread.ReportProgress(-3, myBE.Name & " element type detected.")
                     myBE.BEType = beType
                     myBE.bRemove = False
                     myBE.Area = CalcBESurfaceArea(tbdBE)
@@ -481,7 +480,7 @@ Partial Public Class Building
                         End If
                     Next
                     If bFound = False Then
-                        thread.ReportProgress(-2, tbdZone.name & " is output but is not a member of an output group. Cannot proceed.")
+                        If thread IsNot Nothing Then thread.ReportProgress(-2, tbdZone.name & " is output but is not a member of an output group. Cannot proceed.")
                         Return False
 
                     Else
@@ -652,8 +651,8 @@ Partial Public Class Building
 
     ''' <summary>
     ''' Returns the last internal condition in the zone, or Nothing if it has none. An IC is given
-    ''' every calendar day type only when its own day type count differs from dayTypeCol.Count. An
-    ''' IC with the same count but different day types is left unchanged.
+    ''' every calendar day type when the number of its day types found in dayTypeCol differs from
+    ''' dayTypeCol.Count.
     ''' </summary>
     Public Function GetNCMIC(ByVal myBuilding As TBD.Building, ByVal myZone As TBD.zone, ByVal dayTypeCol As List(Of TBD.dayType),
                              ByVal thread As System.ComponentModel.BackgroundWorker) As TBD.InternalCondition
@@ -678,8 +677,8 @@ Partial Public Class Building
                 j = j + 1
             End While
 
-            If j <> dayTypeCol.Count Then
-                thread.ReportProgress(-3, myIC.name & " is missing some daytypes; resolving.")
+            If icDaytypeCount <> dayTypeCol.Count Then
+                If thread IsNot Nothing Then thread.ReportProgress(-3, myIC.name & " is missing some daytypes; resolving.")
                 ' bSavePostImport is only ever set True here.
                 bSavePostImport = True
 
