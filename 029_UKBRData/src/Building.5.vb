@@ -521,11 +521,16 @@ Partial Public Class Building
         ' The TCD file is shared through TCDThreads and TCDAccess. The count is raised before
         ' waiting, so the first caller goes straight on and each later caller blocks in WaitOne
         ' until an earlier one finishes and calls Release.
-        Project.Building.TCDThreads += 1
-        If Project.Building.TCDThreads > 1 Then
+        Dim bWait As Boolean
+        SyncLock Project.Building
+            Project.Building.TCDThreads += 1
+            bWait = Project.Building.TCDThreads > 1
+        End SyncLock
+        If bWait Then
             Project.Building.TCDAccess.WaitOne()
         End If
 
+        Try
         myTCDDoc = Nothing
         EDSL.Controls.Retry.RetryAction(Sub() myTCDDoc = New TCD.Document(), 5, 100)
 
@@ -537,10 +542,12 @@ Partial Public Class Building
             myTCDDoc = Nothing
             ' Every way out of this method after the count is raised must lower it and release one
             ' waiter, as the three exits here do. Otherwise later callers stay blocked.
+            SyncLock Project.Building
             Project.Building.TCDThreads -= 1
             If Project.Building.TCDThreads > 0 Then
                 Project.Building.TCDAccess.Release(1)
             End If
+            End SyncLock
             Exit Sub
         End If
 
@@ -548,10 +555,12 @@ Partial Public Class Building
             myTCDDoc.close()
             EDSL.Controls.FileAccess.ClearCOMObject(myTCDDoc)
             myTCDDoc = Nothing
+            SyncLock Project.Building
             Project.Building.TCDThreads -= 1
             If Project.Building.TCDThreads > 0 Then
                 Project.Building.TCDAccess.Release(1)
             End If
+            End SyncLock
             MsgBox("Unable to open selected tcd file.", MsgBoxStyle.OkOnly, "Error")
             Exit Sub
         End If
@@ -694,10 +703,29 @@ Partial Public Class Building
         myTCDDoc.close()
         EDSL.Controls.FileAccess.ClearCOMObject(myTCDDoc)
         myTCDDoc = Nothing
+        Catch
+            Try
+                If myTCDDoc IsNot Nothing Then
+                    myTCDDoc.close()
+                    EDSL.Controls.FileAccess.ClearCOMObject(myTCDDoc)
+                    myTCDDoc = Nothing
+                End If
+            Finally
+                SyncLock Project.Building
+                    Project.Building.TCDThreads -= 1
+                    If Project.Building.TCDThreads > 0 Then
+                        Project.Building.TCDAccess.Release(1)
+                    End If
+                End SyncLock
+            End Try
+            Throw
+        End Try
+        SyncLock Project.Building
         Project.Building.TCDThreads -= 1
         If Project.Building.TCDThreads > 0 Then
             Project.Building.TCDAccess.Release(1)
         End If
+        End SyncLock
     End Sub
 
 
