@@ -53,7 +53,9 @@ Partial Public Class Building
                     If Not tpdxZone.System Is Nothing Then
 
                         tSystemType = tpdxZone.System.Type
-                        Dim tHVACType As TPDx.hvacType = CType(tpdxZone.System.RegsObject, TPDx.BRUKL_System).HVACType.Type
+                        If Not tpdxZone.System.RegsObject Is Nothing Then
+                            Dim tHVACType As TPDx.hvacType = CType(tpdxZone.System.RegsObject, TPDx.BRUKL_System).HVACType.Type
+                        End If
 
                     End If
 
@@ -221,6 +223,10 @@ Partial Public Class Building
                     iZoneMultiplicity = 1
 
                 End If
+
+            Else
+
+                iZoneMultiplicity = 1
 
             End If
 
