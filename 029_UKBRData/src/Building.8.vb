@@ -555,10 +555,10 @@ Partial Public Class Building
                 iTotalLighting = iTotalLighting + idisplaylighting
                 isensibleHeat = isensibleHeat + idisplaylighting
                 ilight = Format(itarget, "0")
-                ' Format follows the current culture, so the culture's currency decimal
+                ' Format follows the current culture, so the culture's number decimal
                 ' separator is replaced to keep "." in the function text.
-                iday = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                iequip = Format(isensibleHeat, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                iday = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                iequip = Format(isensibleHeat, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                 'For use with photocells
                 iprofile1.function = "mlclg,0," + ilight + "," + ilight + "," + iday + "," + iequip + "," + "30"
             End If
