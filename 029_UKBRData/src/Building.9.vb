@@ -12,7 +12,7 @@ Partial Public Class Building
     ''' <summary>
     ''' Builds the notional TPDx model from the actual design's template model. Returns Nothing
     ''' whenever cancellation is pending at a checkpoint. On an exception it shows a message and
-    ''' returns whatever model exists at that point, which may be Nothing or partly built.
+    ''' returns Nothing.
     ''' </summary>
     Public Function PrepareNotionalTPDx(ByVal fs As FileSet,
                                         Optional ByVal bgw As System.ComponentModel.BackgroundWorker = Nothing,
@@ -780,8 +780,9 @@ Partial Public Class Building
 
         Catch ex As Exception
             ' step_ names the phase that failed. The error is not rethrown, and the function goes
-            ' on to return curTPDx.
+            ' on to return Nothing.
             MsgBox("Error at step: " & step_ & ", Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            curTPDx = Nothing
         End Try
 
         ' A cancellation requested after sizing still returns Nothing, even though fs.TPDxTemplate
