@@ -102,14 +102,18 @@ Imports EDSL.Controls
             ' file, so Serialise never saves it.
             regKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Contoso Modelling\UK Building Regulations Studio 2013\1.0.0.0")
 
-            Return CStr(regKey.GetValue("ConstructionsDB2013", ""))
+            Using regKey
+                Return CStr(regKey.GetValue("ConstructionsDB2013", ""))
+            End Using
         End Get
         Set(ByVal value As String)
 
             Dim regKey As Microsoft.Win32.RegistryKey
             regKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Contoso Modelling\UK Building Regulations Studio 2013\1.0.0.0")
 
-            regKey.SetValue("ConstructionsDB2013", value)
+            Using regKey
+                regKey.SetValue("ConstructionsDB2013", value)
+            End Using
 
         End Set
     End Property
