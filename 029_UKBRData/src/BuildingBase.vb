@@ -179,13 +179,13 @@ Partial Public Class Building
       Dim bSuccess As Boolean = True
       Dim strProgress As String = ""
       Dim strStage As String = 0
-      Dim tbdApp As TBD.TBDDocument
+      Dim tbdApp As TBD.TBDDocument = Nothing
 
         Try
             'get the source set or building run to process
             strProgress = "Opening TBD File"
             If Not bgw Is Nothing Then bgw.ReportProgress(1, strProgress)
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                 Return False
             End If
             ' The strStage values are codes for the step under way. The catch block sends the last
@@ -289,7 +289,7 @@ Partial Public Class Building
                         myRun.ActualFileSet.BuildingSet.Add(myBuilding)
 
                         'Open the tbd file
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         Else
 
@@ -303,13 +303,15 @@ Partial Public Class Building
                             ' Creation of the COM document is retried and does not fail on the
                             ' first attempt.
                             Retry.RetryAction(Sub() tbdApp = New TBD.TBDDocument, 5, 100)
-                            tbdApp.open(strTBDFileString)
+                            If tbdApp.open(strTBDFileString) = 0 Then
+                                Return False
+                            End If
                         End If
 
                         '
                         ' Check for cancellation before you start this mess.
                         '
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
                         tbdBuilding = tbdApp.Building
@@ -343,7 +345,7 @@ Partial Public Class Building
                             ProgressMsg.Add(Functions.ProgressStage.SETTING_IC)
                             bgw.ReportProgress(ReportType.NextLine, ProgressMsg)
                         End If
-                        If bgw.CancellationPending = True Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending = True Then
                             Return False
                         End If
 
@@ -352,7 +354,7 @@ Partial Public Class Building
                         ' type.
                         ICRemoveUnused(tbdBuilding, bgw) 'remove unused ic defaults
 
-                        If bgw.CancellationPending = True Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending = True Then
                             Return False
                         End If
 
@@ -363,13 +365,13 @@ Partial Public Class Building
                                 AdjustRooflightUValues(tbdBuilding, singleDef, bgw)
                         End Select
 
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
 
                         strStage = 2009
                         Me.ICBySystemType(tbdBuilding, singleDef, bgw)
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
 
@@ -381,7 +383,7 @@ Partial Public Class Building
                         If Not bgw Is Nothing Then bgw.ReportProgress(3, strProgress)
                         ICByDaylightStrategy(tbdBuilding, singleDef, bgw)
 
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
 
@@ -401,7 +403,7 @@ Partial Public Class Building
                         ' alpha is calculated only after all internal condition changes, so these
                         ' steps keep this order.
                         SetDFTBDValues(tbdBuilding, BuildFileType.Design, singleDef, bgw)
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
 
@@ -412,7 +414,7 @@ Partial Public Class Building
                         If Not bgw Is Nothing Then bgw.ReportProgress(6, strProgress)
                         strStage = 2018
                         ICAdjustLightingGain(tbdBuilding, BuildFileType.Design, singleDef, bgw)
-                        If bgw.CancellationPending = True Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending = True Then
                             Return False
                         End If
 
@@ -430,7 +432,7 @@ Partial Public Class Building
                         strStage = 2021
                         ' bNV reaches only this step.
                         AdjustICDesign(tbdBuilding, singleDef, bNV)
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
 
@@ -447,7 +449,7 @@ Partial Public Class Building
                         End If
                         strStage = 2022
                         CalcBuildingAlpha(tbdBuilding, BuildFileType.Design, singleDef)
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
 
@@ -455,7 +457,7 @@ Partial Public Class Building
                         If Not bgw Is Nothing Then bgw.ReportProgress(12, strProgress)
                         If singleDef.HasExternalZones = True Then
                         End If
-                        If bgw.CancellationPending = True Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending = True Then
                             Return False
                         End If
 
@@ -472,7 +474,7 @@ Partial Public Class Building
                         End If
                         strStage = 2023
                         CreateNCMHeatingDesignDay(tbdBuilding)
-                        If bgw.CancellationPending Then
+                        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
                             Return False
                         End If
                         '
@@ -494,8 +496,13 @@ Partial Public Class Building
 
         Catch ex As Exception
             ' The progress value here carries the stage code, not a percentage.
-            bgw.ReportProgress(-10, strStage)
+            If Not bgw Is Nothing Then bgw.ReportProgress(-10, strStage)
             Return False
+        Finally
+            If Not tbdApp Is Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(tbdApp)
+                tbdApp = Nothing
+            End If
         End Try
         '
         '
@@ -508,7 +515,7 @@ Partial Public Class Building
         End If
         ' Cancellation is checked again after the completion report, so a cancel that arrives at
         ' the end still returns False.
-        If bgw.CancellationPending Then
+        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
             Return False
         Else
             Return bSuccess
@@ -544,13 +551,13 @@ Partial Public Class Building
         Dim strStage As Integer = 2043
         Dim strProgress As String = ""
         Dim bSuccess As Boolean = True
-        Dim tbdApp As TBD.TBDDocument
+        Dim tbdApp As TBD.TBDDocument = Nothing
 
         Try
         Dim tbdBuilding As TBD.Building
         strProgress = "Opening TBD File"
         If Not bgw Is Nothing Then bgw.ReportProgress(1, strProgress)
-        If bgw.CancellationPending Then
+        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
           Return False
         End If
       If data.GetType Is GetType(SourceSet) Then
@@ -609,7 +616,7 @@ Partial Public Class Building
           If Not EDSL.Controls.FileAccess.TryOpenFile(strTBDFileString) Then
             Return False
           End If
-          If bgw.CancellationPending Then
+          If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
             Return False
           Else
             strStage = 2044
@@ -628,7 +635,7 @@ Partial Public Class Building
             '
             tbdBuilding = tbdApp.Building
             tbdBuilding.ClearDesignDays()
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
             '
@@ -640,7 +647,7 @@ Partial Public Class Building
             ' Air scoops are dealt with before the reference building elements are set.
             CheckAirscoops(tbdBuilding)
 
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
 
@@ -657,7 +664,7 @@ Partial Public Class Building
             End If
             strStage = 2046
             ReferenceBE(tbdBuilding, mySourceSet)
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
             '
@@ -665,7 +672,7 @@ Partial Public Class Building
             '
             strStage = 2054
             Project.Building.ICRemoveUnused(tbdBuilding, bgw) 'remove unused ic defaults
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
             '
@@ -681,7 +688,7 @@ Partial Public Class Building
             End If
             strStage = 2047
             ICBySystemTypeOnly(tbdBuilding, mySourceSet)
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
             '
@@ -699,7 +706,7 @@ Partial Public Class Building
             ' Daylight factors are calculated for the reference here before they are written. The
             ' actual file only writes them.
             CalcDF(tbdBuilding, BuildFileType.Reference, mySourceSet)   'For Reference
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
 
@@ -723,7 +730,7 @@ Partial Public Class Building
             End If
             strStage = 2050
             ICAdjustLightingGain(tbdBuilding, BuildFileType.Reference, mySourceSet, bgw)
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
             '
@@ -734,7 +741,7 @@ Partial Public Class Building
             If Not bgw Is Nothing Then bgw.ReportProgress(10, strProgress)
             AdjustICReference(tbdBuilding, mySourceSet)
 
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
             '
@@ -752,7 +759,7 @@ Partial Public Class Building
             End If
             strStage = 2052
             CalcBuildingAlpha(tbdBuilding, BuildFileType.Reference, mySourceSet)
-            If bgw.CancellationPending Then
+            If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
               Return False
             End If
 
@@ -769,7 +776,7 @@ Partial Public Class Building
       End If
       strStage = 2053
       CreateNCMHeatingDesignDay(tbdBuilding)
-      If bgw.CancellationPending Then
+      If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
         Return False
       End If
 
@@ -790,8 +797,13 @@ Partial Public Class Building
 
   Catch ex As Exception
       ' Progress value -10 carries the stage code of the step that failed.
-      bgw.ReportProgress(-10, strStage)
+      If Not bgw Is Nothing Then bgw.ReportProgress(-10, strStage)
     bSuccess = False
+    Finally
+      If Not tbdApp Is Nothing Then
+        EDSL.Controls.FileAccess.ClearCOMObject(tbdApp)
+        tbdApp = Nothing
+      End If
     End Try
 
 
@@ -803,7 +815,7 @@ Partial Public Class Building
             ProgressMsg.Add(Functions.ProgressStage.COMPLETED)
             bgw.ReportProgress(ReportType.NextLine, ProgressMsg)
         End If
-        If bgw.CancellationPending Then
+        If Not bgw Is Nothing AndAlso bgw.CancellationPending Then
             Return False
         Else
             Return bSuccess
