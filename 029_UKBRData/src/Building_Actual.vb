@@ -433,9 +433,13 @@ Partial Public Class Building
         tbdIg = tbdIC.GetInternalGain
 
         tbdprofile = tbdIg.GetProfile(8)
-        ' The gain is people density times fresh air rate, so 0.1 and 10 give 1. There is no
-        ' Nothing check, so a missing activity raises an error here.
-        vGain = Project.ActivityLookupv5_2(tbdIg.activityID).PeopleDensity * tbdIg.freshAirRate
+        ' The gain is people density times fresh air rate, so 0.1 and 10 give 1. When the
+        ' activity is not found, the function returns without writing a function string.
+        Dim myAct As HelperClasses.ActivityData = Project.ActivityLookupv5_2(tbdIg.activityID)
+        If myAct Is Nothing Then
+            Return True
+        End If
+        vGain = myAct.PeopleDensity * tbdIg.freshAirRate
 
 
         tbdprofile.type = TBD.ProfileTypes.Ptyp_Yearly
@@ -775,7 +779,7 @@ Partial Public Class Building
             For Each sys In retTPDx.Systems
                 ' CType fails when RegsObject is not a BRUKL_System. When it is Nothing, reading
                 ' HVACMonitoring raises an error. Either way the Catch shows the step name and
-                ' returns the partly prepared model without assigning it to the fileset.
+                ' returns Nothing without assigning the model to the fileset.
                 If CType(sys.RegsObject, TPDx.BRUKL_System).HVACMonitoring = True Then
                     For Each spsystem In sys.Members
                         For Each comp In spsystem.Components
@@ -800,6 +804,7 @@ Partial Public Class Building
 
         Catch ex As Exception
             MsgBox("Error at step: " & currentTask & ", Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            retTPDx = Nothing
         End Try
 
         ' A pending cancellation discards the result even when every step finished, and also after
