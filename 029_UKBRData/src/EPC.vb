@@ -158,10 +158,10 @@ Public Class EPC
         End Set
     End Property
     Public Sub WriteFile(ByVal fs As FileSet, ByVal regType As BuildingRegulationType, ByVal fPowerFactorCorrection As Single)
+        Dim oWrite As StreamWriter = Nothing
         Try
             ' The match is case-insensitive, so C:\Jobs\Model.TPD gives C:\Jobs\Model_epc.inp.
             fs.EPCIMPFile.FilePath = Replace(fs.TPDFile.FilePath, ".tpd", "_epc.inp", ,, CompareMethod.Text)
-            Dim oWrite As StreamWriter
             ' False overwrites any previous input file; Encoding.Default is the system ANSI code
             ' page, not UTF-8.
             oWrite = New StreamWriter(fs.EPCIMPFile.FilePath, False, System.Text.Encoding.Default)
@@ -210,6 +210,10 @@ Public Class EPC
             oWrite.Close()
         Catch ex As Exception
             MsgBox(ex.Message, , "Error")
+        Finally
+            If oWrite IsNot Nothing Then
+                oWrite.Close()
+            End If
         End Try
     End Sub
 
@@ -334,10 +338,12 @@ Public Class EPC
 
 
         ' Display results if they exist and this is not being run from an automated macro
+        Dim bProduced As Boolean = False
         Try
-            ' Either certificate counts as success; with neither, the error file and log are
-            ' opened in their default viewers.
-            If File.Exists(fs.ResultSet.EPCPDF.FilePath) Or File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath) Then
+            ' The certificate, or the Welsh one when Welsh output is chosen, counts as success;
+            ' with neither, the error file and log are opened in their default viewers.
+            bProduced = File.Exists(fs.ResultSet.EPCPDF.FilePath) Or (bo.EPC_LANGUAGE = epcLanguage.WELSH And File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath))
+            If bProduced Then
                 ' Automated tests skip opening the certificate viewer.
                 If Not Project.AutomatedTest Then
                     If bo.EPC_LANGUAGE <> epcLanguage.WELSH Then
@@ -364,6 +370,8 @@ Public Class EPC
                 Process.Start(fs.ResultSet.EPCLOG.FilePath)
             End If
         Catch ex As Exception
+            ' Only a failed run is reported; a viewer failing on a produced certificate is not.
+            If Not bProduced Then MsgBox(ex.Message, , "Error")
         End Try
 
     End Sub
@@ -472,9 +480,8 @@ Public Class EPC_AIR_CON_QUESTIONNAIRE
         oWrite.WriteLine(line)
         line = "AIR-CON-KW = " & Functions.AIR_CON_KWToString(AIR_CON_KW)
         oWrite.WriteLine(line)
-        ' The number is formatted with the current culture, so a machine that uses a decimal comma
-        ' writes 2.5 as "2,5".
-        line = "AIR-CON-KW-EXACT = " & AIR_CON_KW_EXACT
+        ' The number is formatted with the invariant culture, so 2.5 is always written as "2.5".
+        line = "AIR-CON-KW-EXACT = " & AIR_CON_KW_EXACT.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(line)
         line = " .."
         oWrite.WriteLine(line)
