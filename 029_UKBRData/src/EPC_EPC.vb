@@ -288,7 +288,7 @@ Public Class EPC_EPC
 		oWrite.WriteLine(sWriteLine)
 		sWriteLine = "CONTEXT-TYPE = " & Functions.CONTEXT_TYPEToString(CONTEXT_TYPE)
 		oWrite.WriteLine(sWriteLine)
-		sWriteLine = "NOS-LEVEL = " & Functions.NOS_LEVELToString(epcNOSLevel.Level5)
+		sWriteLine = "NOS-LEVEL = " & Functions.NOS_LEVELToString(NOS_LEVEL)
 		oWrite.WriteLine(sWriteLine)
 		sWriteLine = "TRANSACTION-TYPE = " & Functions.TRANSACTION_TYPEToString(TRANSACTION_TYPE)
 		oWrite.WriteLine(sWriteLine)
