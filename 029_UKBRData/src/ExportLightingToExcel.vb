@@ -43,14 +43,21 @@ Public Class ExportLightingToExcel
         ' The 16 columns must match SetColumnHeaders and the loop above.
         AddStyle21TableToSpreadsheet(1, 1, RowCount - 1, 16)
 
-        doc.SaveAs(ExportFileName)
+        Try
+            doc.SaveAs(ExportFileName)
+        Finally
+            doc.Dispose()
+            doc = New SLDocument()
+        End Try
 
         Return ExportFileName
     End Function
 
     Private Function GenerateTempExcelFile() As String
         ' The returned name has the .xlsx extension so the file opens as a spreadsheet.
-        Return System.IO.Path.GetTempFileName.Replace(".tmp", ".xlsx")
+        Dim TempFileName As String = System.IO.Path.GetTempFileName
+        System.IO.File.Delete(TempFileName)
+        Return TempFileName.Replace(".tmp", ".xlsx")
     End Function
 
     Private Sub AddStyle21TableToSpreadsheet(StartRowIndex As Integer, StartColumnIndex As Integer, EndRowIndex As Integer, EndColumnIndex As Integer)
