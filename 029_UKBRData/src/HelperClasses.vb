@@ -775,7 +775,7 @@ Public Module HelperClasses
                 Return False
             ElseIf DirectElectric <> notPlantDesc.DirectElectric Then
                 Return False
-            ElseIf DirectElectric = False And GUID.Equals(notPlantDesc.GUID) = False Then
+            ElseIf DirectElectric = False And String.Equals(GUID, notPlantDesc.GUID) = False Then
                 Return False
             ElseIf NoLitSideLit <> notPlantDesc.NoLitSideLit Then
                 Return False
