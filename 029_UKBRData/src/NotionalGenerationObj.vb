@@ -735,7 +735,7 @@ Partial Public Class Building
                         If ZoneLightType = LitType.Side_Lit Then
 
                             'get the total external door width
-                            totalDoorWidth = Me.Project.Building.GetTotalDoorWidth(tbdZone, tbdBuildingElementNPD, tbdBuildingElementNVD)
+                            totalDoorWidth = Me.Project.Building.GetTotalDoorWidth(tbdZone, If(buildingCountryType = CountryType.Scotland, tbdBuildingElementNPDS, tbdBuildingElementNPD), tbdBuildingElementNVD)
 
                             'determine the highest and lowest points of the zone
                             cGraph = Me.Project.Building.GetMinMaxZoneAltitude(tbdZone)
@@ -1030,12 +1030,16 @@ Partial Public Class Building
                 e = 2033
 
                 'Copy the notional constructions from the construction database
-                Me.Project.Building.TCDThreads += 1
+                Dim mustWaitForTCD As Boolean
+                SyncLock Me.Project.Building
+                    Me.Project.Building.TCDThreads += 1
+                    mustWaitForTCD = Me.Project.Building.TCDThreads > 1
+                End SyncLock
                 ' TCDThreads counts the workers using the construction file. The first one
                 ' goes straight in; any later one waits on TCDAccess. Every exit path must
                 ' decrement the count once and release only while another worker is still
                 ' counted, or a waiting worker stays blocked.
-                If Me.Project.Building.TCDThreads > 1 Then Me.Project.Building.TCDAccess.WaitOne()
+                If mustWaitForTCD Then Me.Project.Building.TCDAccess.WaitOne()
 
                 tbdConstructionFile = Nothing
 
@@ -1051,8 +1055,10 @@ Partial Public Class Building
                     tbdConstructionFile.close()
                     FileAccess.ClearCOMObject(tbdConstructionFile)
                     tbdConstructionFile = Nothing
-                    Me.Project.Building.TCDThreads -= 1
-                    If Me.Project.Building.TCDThreads > 0 Then Me.Project.Building.TCDAccess.Release(1)
+                    SyncLock Me.Project.Building
+                        Me.Project.Building.TCDThreads -= 1
+                        If Me.Project.Building.TCDThreads > 0 Then Me.Project.Building.TCDAccess.Release(1)
+                    End SyncLock
 
                     ' The method returns here without copying constructions or reporting
                     ' progress.
@@ -1066,8 +1072,10 @@ Partial Public Class Building
                     tbdConstructionFile.close()
                     FileAccess.ClearCOMObject(tbdConstructionFile)
                     tbdConstructionFile = Nothing
-                    Me.Project.Building.TCDThreads -= 1
-                    If Me.Project.Building.TCDThreads > 0 Then Me.Project.Building.TCDAccess.Release(1)
+                    SyncLock Me.Project.Building
+                        Me.Project.Building.TCDThreads -= 1
+                        If Me.Project.Building.TCDThreads > 0 Then Me.Project.Building.TCDAccess.Release(1)
+                    End SyncLock
 
                     ' The Catch below receives this throw and reports the current stage code.
                     ' Cleanup has already been done here, so the final block finds the
@@ -1394,8 +1402,10 @@ Partial Public Class Building
                 tbdConstructionFile.close()
                 FileAccess.ClearCOMObject(tbdConstructionFile)
                 tbdConstructionFile = Nothing
-                Me.Project.Building.TCDThreads -= 1
-                If Me.Project.Building.TCDThreads > 0 Then Me.Project.Building.TCDAccess.Release(1)
+                SyncLock Me.Project.Building
+                    Me.Project.Building.TCDThreads -= 1
+                    If Me.Project.Building.TCDThreads > 0 Then Me.Project.Building.TCDAccess.Release(1)
+                End SyncLock
             End If
 
         End Sub
