@@ -164,7 +164,7 @@ Partial Public Class Project
         Dim Q50vol As Double = 0
 
         For Each sset In Me.Building.SourceSets
-            AreaExt += sset.ActualAreaExt
+            AreaExt += sset.NotionalAreaExt
             HeatWLoss += sset.NotionalAreaExt * sset.NotionalWPerK
             BldWPerk += sset.NotionalAreaExt * sset.NotionalWPerM2K
             BldAlpha += sset.NotionalAreaExt * sset.NotionalAlpha
@@ -650,8 +650,8 @@ Partial Public Class Project
             KgCO2PerM2 -= (PVTotal * TPDx.FuelSource.DisplacedElectricityCO2Factor)
         End If
 
-        ' The regulation type is written onto LocalBRUKL. The switch below reads the project's
-        ' BRUKLData, which is the same object unless an active run supplied its own.
+        ' The regulation type is written onto LocalBRUKL. The switch below reads the same
+        ' LocalBRUKL object.
         If Not (LocalBRUKL Is Nothing) Then
             LocalBRUKL.Compliance.TYPE = CountryToBuildingRegsType(Me.Building.Country)
         End If
@@ -660,9 +660,9 @@ Partial Public Class Project
 
         ' The factor stays 1.0 when the building is not modular, or when the regulation type or
         ' period matches no case.
-        If BRUKLData.Compliance.MODULAR_PORTABLE Then
-            Dim date_selected As enumModularADL3_T3 = BRUKLData.Compliance.MODULAR_ADL2_T3
-            Select Case BRUKLData.Compliance.TYPE
+        If LocalBRUKL.Compliance.MODULAR_PORTABLE Then
+            Dim date_selected As enumModularADL3_T3 = LocalBRUKL.Compliance.MODULAR_ADL2_T3
+            Select Case LocalBRUKL.Compliance.TYPE
                 Case BuildingRegulationType.EnglandBuildingRegulationsPartL
                     Select Case date_selected
                         Case enumModularADL3_T3.postSeptember2015,
@@ -712,7 +712,7 @@ Partial Public Class Project
 
                 ' This reads the same MODULAR_ADL2_T3 value held in date_selected.
                 Case BuildingRegulationType.ScottishBuildingRegulations
-                    Select Case BRUKLData.Compliance.MODULAR_ADL2_T3
+                    Select Case LocalBRUKL.Compliance.MODULAR_ADL2_T3
                         Case enumModularADL3_T3.postSeptember2015
                             ModularCorrectionFactorv2 = 1.0
                         Case enumModularADL3_T3.october2010ToApril2014,
