@@ -55,7 +55,7 @@ Partial Public Class Project
             Return Me.BuildingField
         End Get
         Set(ByVal value As Building)
-            Country = Me.Building.Country
+            If value IsNot Nothing Then Country = value.Country
             Me.BuildingField = value
         End Set
     End Property
@@ -255,7 +255,7 @@ Partial Public Class Project
             Try
                 ' The backup keeps the pre-upgrade file beside the original with the old version
                 ' appended, e.g. version 6 of "a.ext" is copied to "a.ext.6".
-                IO.File.Copy(Me.ProjectFile.FilePath, Me.ProjectFile.FilePath & "." & iVersion, True)
+                IO.File.Copy(strFilePath, strFilePath & "." & iVersion, True)
             Catch ex As Exception
                 MsgBox("Error saving a backup for file evolution.")
                 Return Nothing
