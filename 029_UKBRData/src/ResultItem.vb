@@ -35,7 +35,7 @@ Public Class ResultItem
     ''' objects are not copied.
     ''' </summary>
     Public Sub New(toCopy As ResultItem, fsrc As Dictionary(Of TPDx.FuelSource, TPDx.FuelSource))
-        HourlyValues = toCopy.HourlyValues
+        HourlyValuesField = New List(Of Single)(toCopy.HourlyValuesField)
         If toCopy.FuelSource IsNot Nothing Then FuelSource = fsrc(toCopy.FuelSource)
         SourceComponentType = toCopy.SourceComponentType
         HVACMonitoringField = toCopy.HVACMonitoring
