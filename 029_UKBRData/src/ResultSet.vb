@@ -95,6 +95,8 @@ Public Class ResultSet
         ' Floor area feeds the ancillary term in ConsumptionByFuelSource and TotalC02.
         FloorArea = toCopy.FloorArea
         ShellAndCoreFloorArea = toCopy.ShellAndCoreFloorArea
+        AncillaryFanLoad = toCopy.AncillaryFanLoad
+        AncillaryPumpLoad = toCopy.AncillaryPumpLoad
         ' Only the file name is kept. Each report path is rebuilt under the new parent's run
         ' directory.
         BRUKLPDF = New FileDetails(parent.RunDirectory + "\" + toCopy.BRUKLPDF.FileName)
@@ -790,7 +792,7 @@ Public Class ResultSet
                 Select Case timestep
                     Case ResultTimeStepType.Monthly
                         For i As Integer = 0 To 11
-                            vals(i) += SBEMMonthlyAuxPumpMon(i) + SBEMMonthlyAuxPumpNoMon(i)
+                            If SBEMAuxPumpField.Count > 0 Then vals(i) += SBEMMonthlyAuxPumpMon(i) + SBEMMonthlyAuxPumpNoMon(i)
                         Next
                     Case ResultTimeStepType.Annual
                         vals(0) += SBEMAuxPumpMon + SBEMAuxPumpNoMon
@@ -801,7 +803,7 @@ Public Class ResultSet
                 Select Case timestep
                     Case ResultTimeStepType.Monthly
                         For i As Integer = 0 To 11
-                            vals(i) += SBEMMonthlyAuxFanMon(i) + SBEMMonthlyAuxFanNoMon(i)
+                            If SBEMAuxFanField.Count > 0 Then vals(i) += SBEMMonthlyAuxFanMon(i) + SBEMMonthlyAuxFanNoMon(i)
                         Next
                     Case ResultTimeStepType.Annual
                         vals(0) += SBEMAuxFanMon + SBEMAuxFanNoMon
@@ -814,7 +816,7 @@ Public Class ResultSet
                 Select Case timestep
                     Case ResultTimeStepType.Monthly
                         For i As Integer = 0 To 11
-                            vals(i) += SBEMMonthlyAuxRef(i)
+                            If SBEMAuxRefField.Count > 0 Then vals(i) += SBEMMonthlyAuxRef(i)
                         Next
                     Case ResultTimeStepType.Annual
                         vals(0) += SBEMAuxRef
@@ -1319,6 +1321,7 @@ Public Class ResultSet
         node.Serialise(Of FileDetails)("EPCSRECPDF", EPCSRECPDFField)
         node.Serialise(Of FileDetails)("EPCEPCWPDF", EPCEPCWPDFField)
         node.Serialise(Of FileDetails)("EPCERR", EPCERRField)
+        node.Serialise(Of FileDetails)("EPCLOG", EPCLOGField)
         node.Serialise("AnnualNotionalPV", AnnualNotionalPVField)
     End Sub
 
