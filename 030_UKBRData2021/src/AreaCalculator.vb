@@ -31,6 +31,7 @@ Public Class AreaCalculator
         If model Is Nothing Then Throw New ArgumentNullException("model")
         If areaOfFoundations < 0 Then Throw New ArgumentException(String.Format("{0} cannot be less than zero.", NameOf(areaOfFoundations)))
         If numOfStoreys < 0 Then Throw New ArgumentException(String.Format("{0} cannot be less than zero.", NameOf(numOfStoreys)))
+        If numOfStoreys = 0 AndAlso calculationMethod = FoundationAreaMethod.Calculate Then Throw New ArgumentException(String.Format("{0} cannot be zero when the conditioned-area method is used.", NameOf(numOfStoreys)))
 
         _NumberOfStoreys = numOfStoreys
         specifiedFoundationArea = areaOfFoundations
