@@ -233,6 +233,9 @@ Public Class AuxiliaryResultItemCollectionActAndNot : Inherits AuxiliaryResultIt
           SecondaryCircPumpField.Add(s)
         Next
       End If
+      FloorArea = aroric.FloorArea
+      AncillaryFanLoadKWHPerM2 = aroric.AncillaryFanLoadKWHPerM2
+      AncillaryPumpLoadKWHPerM2 = aroric.AncillaryPumpLoadKWHPerM2
     End If
     MyBase.Copy(itemToCopy, fsrc)
   End Sub
