@@ -257,12 +257,12 @@ Public Class BRUKL
     End Sub
 
     Public Sub WriteFile(fs As FileSet, regType As BuildingRegulationType, fPowerFactorCorrection As Single)
+        Dim strFile As StreamWriter = Nothing
         Try
             ' The input file sits beside the project file, for example "C:\jobs\office.tpd"
             ' becomes "C:\jobs\office_brukl.inp". Replace acts on every ".tpd" in the path, not
             ' just the extension.
             fs.BRUKLIMPFile.FilePath = Replace(fs.TPDFile.FilePath, ".tpd", "_brukl.inp")
-            Dim strFile As StreamWriter
 
             strFile = New StreamWriter(fs.BRUKLIMPFile.FilePath, False, System.Text.Encoding.Default)
 
@@ -336,6 +336,10 @@ Public Class BRUKL
             ' whether the file was written.
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Error")
 
+        Finally
+            If strFile IsNot Nothing Then
+                strFile.Close()
+            End If
         End Try
     End Sub
 
@@ -475,6 +479,7 @@ Public Class BRUKL
         node.Serialise("Check2_11Col", Check2_11Col)
         node.Serialise("Check2_CHPCol", Check2_CHPCol)
         node.Serialise("Check2_DHWCol", Check2_DHWCol)
+        node.Serialise("Check2_DHNCol", Check2_DHNCol)
         node.Serialise("Check2_ZoneCol", Check2_ZoneCol)
         node.Serialise("Check3Col", Check3Col)
         node.Serialise("Check4", Check4)
