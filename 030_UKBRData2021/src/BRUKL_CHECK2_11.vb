@@ -107,7 +107,11 @@ Public Class BRUKL_CHECK2_11
         oWrite.WriteLine(strWrite)
 
 
-        strWrite = "HVACGUIDE-HEAT-REC = " & HVACGUIDE_HEAT_REC
+        If HEAT_REC_SEFF > 0 Then
+            strWrite = "HVACGUIDE-HEAT-REC = " & HVACGUIDE_HEAT_REC
+        Else
+            strWrite = "HVACGUIDE-HEAT-REC = " & "-1111"
+        End If
         oWrite.WriteLine(strWrite)
 
         strWrite = " .."
