@@ -170,7 +170,6 @@ Partial Public Class Building
         Dim myZone As Zone = Nothing
         Try
             myZone = New Zone
-            mySourceSet.TotalVolume += tbdZone.volume
 
             myZone.GUID = tbdZone.GUID
             myZone.Name = tbdZone.name
@@ -587,8 +586,7 @@ Partial Public Class Building
                             Continue Do
                         End If
                         'Finds the source zone and adds to group
-                        myZone = zones(tbdZone.GUID)
-                        If myZone IsNot Nothing Then
+                        If zones.TryGetValue(tbdZone.GUID, myZone) AndAlso myZone IsNot Nothing Then
                             myGroup.Zones.Add(myZone)
                         End If
                         j += 1
