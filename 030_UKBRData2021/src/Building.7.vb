@@ -196,13 +196,13 @@ Partial Public Class Building
 
                             'create a new collumn
                             Dim newSubDoorXYColl As Collection
-                            Dim minXY As Point
-                            Dim maxXY As Point
+                            Dim minXY As PointF
+                            Dim maxXY As PointF
                             Dim newDoorWidth As Single
 
                             newSubDoorXYColl = New Collection
-                            minXY = New Point
-                            maxXY = New Point
+                            minXY = New PointF
+                            maxXY = New PointF
                             minXY.X = doorXmin
                             minXY.Y = doorYmin
                             newSubDoorXYColl.Add(minXY)
@@ -268,7 +268,7 @@ Partial Public Class Building
 
             'Now loop through that collumn and check each element
 
-            Dim xyCoord As Point
+            Dim xyCoord As PointF
             Dim doorXmin As Single
             Dim doorXmax As Single
             Dim doorYmin As Single
@@ -815,14 +815,17 @@ Partial Public Class Building
                 t3DAsNotional = Nothing
                 Retry.RetryAction(Sub() t3DAsNotional = New TAS3D.T3DDocument(), 5, 100)
                 ' Only creating the document is retried. Open is attempted once.
-                t3DAsNotional.Open(t3dPath)
+                Try
+                    t3DAsNotional.Open(t3dPath)
 
-                Success = t3DAsNotional.Export(1, 365, mySourceSet.ShadowStepSize, -1, -1, 0, reexportedFilePath, handle)
+                    Success = t3DAsNotional.Export(1, 365, mySourceSet.ShadowStepSize, -1, -1, 0, reexportedFilePath, handle)
 
-                ' The COM object is released straight after the export, so the T3D file is not
-                ' held open afterwards.
-                EDSL.Controls.FileAccess.ClearCOMObject(t3DAsNotional)
-                t3DAsNotional = Nothing
+                Finally
+                    ' The COM object is released straight after the export, so the T3D file is not
+                    ' held open afterwards.
+                    EDSL.Controls.FileAccess.ClearCOMObject(t3DAsNotional)
+                    t3DAsNotional = Nothing
+                End Try
             End If
 
             'Now SourceSet should repoint to this new file in the imports folder
