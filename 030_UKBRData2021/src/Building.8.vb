@@ -25,7 +25,8 @@ Partial Public Class Building
         Dim z As Integer = 0
         tbdZone = tbdBuilding.GetZone(z)
         While tbdZone IsNot Nothing
-            ' tbdSystemMult is only reassigned when a TPDx zone is found for this GUID.
+            ' tbdSystemMult is 1 unless a TPDx zone with a system is found for this GUID.
+            tbdSystemMult = 1
             Dim tpdxZone = TPDxSource.ZoneByGUID(tbdZone.GUID)
 
             If tpdxZone IsNot Nothing Then
