@@ -32,14 +32,14 @@ Partial Public Class Building
     ''' </summary>
     Public Property TCDPath As String
         Get
-            Dim myRegKey As Microsoft.Win32.RegistryKey
-            myRegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Northwind Modelling\UK Building Regulations Studio 2021\1.0.0.0")
-            Return myRegKey.GetValue("ConstructionsDB2021", "")
+            Using myRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Northwind Modelling\UK Building Regulations Studio 2021\1.0.0.0")
+                Return myRegKey.GetValue("ConstructionsDB2021", "")
+            End Using
         End Get
         Set(ByVal value As String)
-            Dim myRegKey As Microsoft.Win32.RegistryKey
-            myRegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Northwind Modelling\UK Building Regulations Studio 2021\1.0.0.0")
-            myRegKey.SetValue("ConstructionsDB2021", value)
+            Using myRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Northwind Modelling\UK Building Regulations Studio 2021\1.0.0.0")
+                myRegKey.SetValue("ConstructionsDB2021", value)
+            End Using
         End Set
     End Property
     Public Property TotalVolume As Double
