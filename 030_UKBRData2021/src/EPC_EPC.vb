@@ -133,7 +133,7 @@ Public Class EPC_EPC
         oWrite.WriteLine(s)
 
 
-        s = "NOS-LEVEL = " & NOS_LEVELToString(epcNOSLevel.Level5)
+        s = "NOS-LEVEL = " & NOS_LEVELToString(NOS_LEVEL)
         oWrite.WriteLine(s)
 
         s = "TRANSACTION-TYPE = " & TRANSACTION_TYPEToString(TRANSACTION_TYPE)
