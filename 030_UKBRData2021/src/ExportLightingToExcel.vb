@@ -37,17 +37,17 @@ Public Class ExportLightingToExcel
 			doc.WriteNumericIfNumeric(rowIndex, 11, currentZone.CurrentLights.NCMTargetIlluminance.ToString)
 			doc.WriteNumericIfNumeric(rowIndex, 12, currentZone.CurrentLights.NCMMinIlluminance.ToString())
 			doc.WriteNumericIfNumeric(rowIndex, 13, currentZone.CurrentLights.NCMMaxIlluminance.ToString())
-			doc.WriteNumericIfNumeric(rowIndex, 13, currentZone.CurrentLights.ParaPwrStr)
-			doc.WriteNumericIfNumeric(rowIndex, 14, currentZone.CurrentLights.SensorTimerFullStr)
-			doc.WriteNumericIfNumeric(rowIndex, 15, currentZone.CurrentLights.AreaCutStr)
-			doc.WriteNumericIfNumeric(rowIndex, 16, currentZone.CurrentLights.DispEffStr)
-			doc.WriteNumericIfNumeric(rowIndex, 17, currentZone.CurrentLights.DispATSFullStr)
+			doc.WriteNumericIfNumeric(rowIndex, 14, currentZone.CurrentLights.ParaPwrStr)
+			doc.WriteNumericIfNumeric(rowIndex, 15, currentZone.CurrentLights.SensorTimerFullStr)
+			doc.WriteNumericIfNumeric(rowIndex, 16, currentZone.CurrentLights.AreaCutStr)
+			doc.WriteNumericIfNumeric(rowIndex, 17, currentZone.CurrentLights.DispEffStr)
+			doc.WriteNumericIfNumeric(rowIndex, 18, currentZone.CurrentLights.DispATSFullStr)
 			rowIndex += 1
 		Next
 
 		' Covers the headers plus every zone row. With 3 zones rowIndex ends at 5, so rows 1 to 4
 		' are included. An empty list gives the header row only.
-		AddStyle21TableToSpreadsheet(1, 1, rowIndex - 1, 17)
+		AddStyle21TableToSpreadsheet(1, 1, rowIndex - 1, 18)
 
 		doc.SaveAs(fpath)
 		Return fpath
@@ -84,11 +84,11 @@ Public Class ExportLightingToExcel
 		doc.SetCellValue(1, 11, "NCM Activity Room Illuminance (Lux)")
 		doc.SetCellValue(1, 12, "NCM Activity Min Illuminance (Lux)")
 		doc.SetCellValue(1, 13, "NCM Activity Max Illuminance (Lux)")
-		doc.SetCellValue(1, 13, "Parasitic Power (W/m2)")
-		doc.SetCellValue(1, 14, "Photocell on Timer Clock")
-		doc.SetCellValue(1, 15, "Area Cut Off (m)")
-		doc.SetCellValue(1, 16, "Display Lighting Efficacy")
-		doc.SetCellValue(1, 17, "Automatic time Switching Control on Display Lighting")
+		doc.SetCellValue(1, 14, "Parasitic Power (W/m2)")
+		doc.SetCellValue(1, 15, "Photocell on Timer Clock")
+		doc.SetCellValue(1, 16, "Area Cut Off (m)")
+		doc.SetCellValue(1, 17, "Display Lighting Efficacy")
+		doc.SetCellValue(1, 18, "Automatic time Switching Control on Display Lighting")
 
 	End Sub
 
