@@ -22,12 +22,13 @@ Public Class ImportLightingFromExcel
 	Public Function ImportLightingDataFromExcel(filepath As String, ByRef zonesList As List(Of Zone)) As IEnumerable(Of ImportLightingFromExcelFeedback)
 		' Feedback from an earlier call is dropped. The returned list is this same field.
 		feedbackField.Clear()
+		infoReaders.Clear()
 		If Not IO.File.Exists(filepath) Then
 			feedbackField.Add(New ImportLightingFromExcelFeedback($"Excel document does not exist: {filepath}", FeedbackType.Critical))
 			Return feedbackField
 		End If
 
-		Dim doc As New SLDocument(filepath)
+		Using doc As New SLDocument(filepath)
 		Dim ZoneNameCell = doc.LocateCell("Zone Name")
 		' Without a Zone Name column no row can be matched, so the import stops with a single
 		' Critical entry.
@@ -77,6 +78,7 @@ Public Class ImportLightingFromExcel
 			Next
 
 		Next
+		End Using
 
 		Return feedbackField
 	End Function
