@@ -505,7 +505,8 @@ Public Class NotionalGeometryEngland
                 ElseIf theSurf.type = TBD.SurfaceType.tbdExposed And
                     (be IsNot _notionPedestrianDoor) And
                     (be IsNot _notionVehicleAccessDoor) And
-                    (be IsNot _notionFloor) Then
+                    (be IsNot _notionFloor) And
+                    (be IsNot _notionTopLitFloor) Then
                     SetWallOrRoofConstruction(theProject, isMetalClad, theSurf)
                     numSurfaces += 1
                 Else
