@@ -66,11 +66,11 @@ Partial Public Class Project
 
         Next
 
-        ' The sums are weighted by notional exterior area, and sumareaExt adds up the actual
+        ' The sums are weighted by notional exterior area, and sumareaExt adds up the notional
         ' exterior area as the divisor. If no source set has a non-zero notional area,
         ' NotionalExVolByAreaExt keeps the last source set's permeability.
         For Each ss As SourceSet In Building.SourceSets
-            sumareaExt += ss.ActualAreaExt
+            sumareaExt += ss.NotionalAreaExt
             sumareaExtWPerK += ss.NotionalAreaExt * ss.NotionalWPerK
             sumareaExtWperM2K += ss.NotionalAreaExt * ss.NotionalWPerM2K
             sumareaExtAlpha += ss.NotionalAreaExt * ss.NotionalAlpha
@@ -333,13 +333,13 @@ Partial Public Class Project
         End If
         ' Both factors are 1.0 unless the building is modular or portable.
         Dim TERMultiplyingFactor, TPERMultiplyingFactor As Double
-        If Me.BRUKLData.Compliance.MODULAR_PORTABLE Then
-            TERMultiplyingFactor = ModularADL3_T3HelperMethods.GetTERMultiplyingFactor(Me.BRUKLData.Compliance.MODULAR_ADL2_T3, Me.BRUKLData.Compliance.TYPE, brukl_T2.Compliance.MODULAR_YEARS)
+        If brukl_T2.Compliance.MODULAR_PORTABLE Then
+            TERMultiplyingFactor = ModularADL3_T3HelperMethods.GetTERMultiplyingFactor(brukl_T2.Compliance.MODULAR_ADL2_T3, brukl_T2.Compliance.TYPE, brukl_T2.Compliance.MODULAR_YEARS)
         Else
             TERMultiplyingFactor = 1.0
         End If
-        If Me.BRUKLData.Compliance.MODULAR_PORTABLE Then
-            TPERMultiplyingFactor = ModularADL3_T3HelperMethods.GetTPERMultiplyingFactor(Me.BRUKLData.Compliance.MODULAR_ADL2_T3, Me.BRUKLData.Compliance.TYPE, brukl_T2.Compliance.MODULAR_YEARS)
+        If brukl_T2.Compliance.MODULAR_PORTABLE Then
+            TPERMultiplyingFactor = ModularADL3_T3HelperMethods.GetTPERMultiplyingFactor(brukl_T2.Compliance.MODULAR_ADL2_T3, brukl_T2.Compliance.TYPE, brukl_T2.Compliance.MODULAR_YEARS)
         Else
             TPERMultiplyingFactor = 1.0
         End If
