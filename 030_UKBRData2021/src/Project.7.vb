@@ -179,7 +179,7 @@ Partial Public Class Project
 
     Public Property Building As Building
         Set(value As Building)
-            Country = Building.Country
+            Country = value.Country
             BuildingField = value
         End Set
         Get
@@ -276,7 +276,7 @@ Partial Public Class Project
             Try
                 ' Files older than version 12 are copied to "<path>.<version>" and overwritten if
                 ' that copy already exists.
-                File.Copy(ProjectFile.FilePath, ProjectFile.FilePath & "." & CStr(currVersion), True)
+                File.Copy(strFilePath, strFilePath & "." & CStr(currVersion), True)
             Catch ex As Exception
                 MsgBox("Error saving a backup for file evolution.")
                 Return Nothing
@@ -287,9 +287,10 @@ Partial Public Class Project
             Dim reader As New XmlWrapperReader(doc, node.SelectSingleNode("Project"), New List(Of XmlWrapperDelayLoadBase))
             ' A fresh Project is filled, so values from the previously open project do not carry
             ' into the loaded one.
-            myProject = New Project
-            myProject.Serialise(reader)
+            Dim loadedProject As New Project
+            loadedProject.Serialise(reader)
             reader.Finalise()
+            myProject = loadedProject
         Catch ex As Exception
             Console.WriteLine(String.Format("Error Serialising from File: {0} {1}", ex.Message, If(ex.InnerException Is Nothing, "", ex.InnerException.Message)))
             MsgBox(String.Format("Error Serialising from File: {0}", ex.Message))
