@@ -130,8 +130,8 @@ Partial Public Class Project
 
                             For Each member In tempsys.Members
                                 ' Cavity-transfer systems are looked up by the template system's
-                                ' GUID, and the whole system is summarised for each matching
-                                ' member.
+                                ' GUID, and each matching member takes its area share of the
+                                ' whole-system summary.
                                 If zonecoll.Contains(member.Zone.GUID) AndAlso tpdsysdict.ContainsKey(tempsys.GUID) Then
 
                                     If sysTest Is Nothing Then
@@ -147,6 +147,21 @@ Partial Public Class Project
                                     acts(zne.ActivityID - FirstActivityID) += Math.Round(zne.Area * tempsys.Multiplicity)
 
                                     Dim sysannsumm = GetAnnualSummary(tempsys, tpdsys, tpddoc, False, resDict)
+
+                                    Dim share = zne.Area * tempsys.Multiplicity / sysannsumm.AreaServed
+                                    sysannsumm.AreaServed = zne.Area * tempsys.Multiplicity
+
+                                    With sysannsumm
+                                        .AnnualAuxiliaryConsumption *= share
+                                        .AnnualFanConsumption *= share
+                                        .AnnualPumpConsumption *= share
+                                        .AnnualCoolingConsumption *= share
+                                        .AnnualHeatingConsumption *= share
+                                        .AnnualCoolingDemand *= share
+                                        .AnnualHeatingDemand *= share
+                                        .SBEMFans *= share
+                                        .SBEMPumps *= share
+                                    End With
 
                                     systemannsummary.Add(sysannsumm)
 
