@@ -29,7 +29,7 @@ Public Class ResultItem
     ''' not copied, so call SetObject on the copy if it needs them.
     ''' </summary>
     Public Sub New(toCopy As ResultItem, fsrc As Dictionary(Of IFuelSource, IFuelSource))
-        HourlyValues = toCopy.HourlyValues
+        HourlyValuesField = New List(Of Single)(toCopy.HourlyValuesField)
         If toCopy.FuelSource IsNot Nothing Then FuelSource = fsrc.Item(toCopy.FuelSource)
         ComponentType = toCopy.ComponentType
         HVACMonitoring = toCopy.HVACMonitoring
