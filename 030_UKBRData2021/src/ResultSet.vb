@@ -397,6 +397,7 @@ Public Class ResultSet
             wr.Close()
         Catch ex As Exception
             Console.WriteLine("dump failed: " & ex.Message)
+            Throw
         End Try
     End Sub
 
@@ -551,6 +552,7 @@ Public Class ResultSet
         node.Serialise(Of FileDetails)("EPCSRECPDF", EPCSRECPDF)
         node.Serialise(Of FileDetails)("EPCEPCWPDF", EPCEPCWPDF)
         node.Serialise(Of FileDetails)("EPCERR", EPCERR)
+        node.Serialise(Of FileDetails)("EPCLOG", EPCLOG)
     End Sub
 
 End Class
