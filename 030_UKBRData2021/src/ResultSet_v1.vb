@@ -1357,6 +1357,7 @@ Public Class ResultSet_v1
         node.Serialise(Of FileDetails)("EPCSRECPDF", EPCSRECPDFField)
         node.Serialise(Of FileDetails)("EPCEPCWPDF", EPCEPCWPDFField)
         node.Serialise(Of FileDetails)("EPCERR", EPCERRField)
+        node.Serialise(Of FileDetails)("EPCLOG", EPCLOGField)
         node.Serialise("AnnualNotionalPV", AnnualNotionalPVField)
 
     End Sub
