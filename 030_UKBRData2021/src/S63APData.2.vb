@@ -20,7 +20,7 @@ Partial Public Class S63APData
             fs.EPCIMPFile.FilePath = Replace(fs.TPDFile.FilePath, ".tpd", "_s63.inp", , , CompareMethod.Text)
 
             ' The file is overwritten, not appended, using the system's default ANSI code page.
-            Dim oWrite As New System.IO.StreamWriter(fs.EPCIMPFile.FilePath, False, System.Text.Encoding.Default)
+            Using oWrite As New System.IO.StreamWriter(fs.EPCIMPFile.FilePath, False, System.Text.Encoding.Default)
 
             Me.S63GeneralData.WriteComponent(oWrite, bw.TYPE)
 
@@ -48,6 +48,7 @@ Partial Public Class S63APData
             s63b.WriteOutData(oWrite)
 
             oWrite.Close()
+            End Using
 
         Catch ex As Exception
 
