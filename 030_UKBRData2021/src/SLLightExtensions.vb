@@ -3,14 +3,14 @@ Imports SpreadsheetLight
 Module SLLightExtensions
 
     ''' <summary>
-    ''' Text that Single.TryParse accepts under the current culture becomes a numeric cell; anything
+    ''' Text that Double.TryParse accepts under the current culture becomes a numeric cell; anything
     ''' else, including empty or null, is written as text.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()>
     Public Sub WriteNumericIfNumeric(doc As SLDocument, row As Integer, column As Integer, value As String)
-        Dim f As Single
-        If Single.TryParse(value, f) Then
-            doc.SetCellValueNumeric(row, column, value)
+        Dim f As Double
+        If Double.TryParse(value, f) Then
+            doc.SetCellValue(row, column, f)
         Else
             doc.SetCellValue(row, column, value)
         End If
