@@ -6,7 +6,7 @@ Public Class TBDBuildingElementHelpers
         ' Returns False when the zone, its first internal condition or its activity is missing.
         ' Activity ID 0 is treated as having no activity.
         Dim requiresMetalCladding As Boolean = False
-        If tbdSurface?.zone?.GetIC(0) IsNot Nothing Then
+        If tbdSurface?.zone?.GetIC(0)?.GetInternalGain IsNot Nothing Then
             If tbdSurface.zone.GetIC(0).GetInternalGain.activityID <> 0 Then
                 requiresMetalCladding = Project.ActivityLookupv2021(tbdSurface.zone.GetIC(0).GetInternalGain.activityID).isMetalClad
             End If
@@ -16,7 +16,7 @@ Public Class TBDBuildingElementHelpers
 
     Public Shared Function DoesActivityRequireMetalCladdingZONE(theProject As Project, tbdZone As TBD.zone) As Boolean
         Dim requiresMetalCladding As Boolean = False
-        ' Unlike the surface version, this also checks that GetInternalGain is not Nothing.
+        ' Like the surface version, this also checks that GetInternalGain is not Nothing.
         If tbdZone?.GetIC(0)?.GetInternalGain IsNot Nothing Then
             If tbdZone.GetIC(0).GetInternalGain.activityID <> 0 Then
                 requiresMetalCladding = Project.ActivityLookupv2021(tbdZone.GetIC(0).GetInternalGain.activityID).isMetalClad
@@ -39,7 +39,7 @@ Public Class TBDBuildingElementHelpers
     Public Shared Function isActivityTopLit(theProject As Project, tbdSurface As TBD.zoneSurface) As Boolean
         Dim cc As Boolean = False
         ' Only Roof_Lit counts as top lit. Any other lit type, and activity ID 0, give False.
-        If tbdSurface?.zone?.GetIC(0) IsNot Nothing Then
+        If tbdSurface?.zone?.GetIC(0)?.GetInternalGain IsNot Nothing Then
             If tbdSurface.zone.GetIC(0).GetInternalGain.activityID <> 0 Then
                 If Project.ActivityLookupv2021(tbdSurface.zone.GetIC(0).GetInternalGain.activityID).TopLitSideLit = LitType.Roof_Lit Then
                     cc = True
