@@ -134,6 +134,10 @@ Public Class TCDWrapper : Implements IDisposable
                 Throw New System.Exception("The TCD file could not be opened, is it already open?")
             End If
         Catch ex As Exception
+            If Not _tcd Is Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(_tcd)
+                _tcd = Nothing
+            End If
             Throw ex
         End Try
     End Sub
