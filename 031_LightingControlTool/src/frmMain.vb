@@ -143,8 +143,13 @@ Friend Class frmMain
 					For Each column As DataGridViewColumn In dgvMain.Columns
 						If (column.Index <> 18) Then
 							If column.Visible Then
-								' Values are written as their text, with no quoting.
-								output.Write(row.Cells(column.Index).Value)
+								' Values are written as their text. A value holding the separator or a quote
+								' is enclosed in quotes, with its quotes doubled.
+								Dim fieldText As String = Convert.ToString(row.Cells(column.Index).Value)
+								If fieldText.Contains(SysSeparator) OrElse fieldText.Contains("""") Then
+									fieldText = """" & fieldText.Replace("""", """""") & """"
+								End If
+								output.Write(fieldText)
 								output.Write(SysSeparator)
 							End If
 						End If
@@ -1031,11 +1036,11 @@ L21:
 
 							Dim ivalue As String = cellvalue(i).Trim()
 
-							While (Not dgvMain.Columns(columnindex + i + delta).Visible)
+							While (columnindex + i + delta) < dgvMain.ColumnCount AndAlso (Not dgvMain.Columns(columnindex + i + delta).Visible)
 								delta += 1
 							End While
 
-							If (columnindex + i) >= dgvMain.ColumnCount Then
+							If (columnindex + i + delta) >= dgvMain.ColumnCount Then
 								Exit For
 							End If
 
@@ -1104,9 +1109,12 @@ L21:
 					For i As Integer = 0 To cellvalue.GetLength(0) - 1
 
 						Dim ivalue As String = cellvalue(i).Trim()
-						While (Not dgvMain.Columns(minColumn + i + delta).Visible)
+						While (minColumn + i + delta) < dgvMain.ColumnCount AndAlso (Not dgvMain.Columns(minColumn + i + delta).Visible)
 							delta += 1
 						End While
+						If (minColumn + i + delta) >= dgvMain.ColumnCount Then
+							Exit For
+						End If
 						Dim cell As DataGridViewCell = dgvMain(minColumn + i + delta, row0)
 						If (cell.ReadOnly) Then
 							MsgBox(FmtStr("STR_DataCannotBePastedHere"), MsgBoxStyle.OkOnly, FmtStr("LBL_LightingControlTool"))
