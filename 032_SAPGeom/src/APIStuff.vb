@@ -73,12 +73,12 @@ Public Class SAPGeomApp
         ' myTargetFilepath keeps whatever an earlier call left in it.
         If HideUI Then
             myTargetFilepath = myFilepath
-            ' Replace is case-sensitive and changes every match, not just the ending.
+            ' Both calls change every match, not just the ending; the second ignores case.
             ' "C:\jobs\house.TBD" becomes "C:\jobs\house.xlsx", and "C:\a.tbd\b.tbd" becomes
-            ' "C:\a.xlsx\b.xlsx". A mixed-case ".Tbd" matches neither call, so the path stays as
-            ' given.
+            ' "C:\a.xlsx\b.xlsx". A mixed-case ".Tbd" is matched by the second call and becomes
+            ' ".xlsx" too.
             myTargetFilepath = myTargetFilepath.Replace(".tbd", ".xlsx")
-            myTargetFilepath = myTargetFilepath.Replace(".TBD", ".xlsx")
+            myTargetFilepath = System.Text.RegularExpressions.Regex.Replace(myTargetFilepath, "\.tbd", ".xlsx", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         End If
 
         ' ErrorState is tested straight after preparation, so a failed preparation ends the run
