@@ -280,6 +280,7 @@ Public Class clsSGDwelling
     Public Sub ReOrderBridges()
         'Sorts bridges on type and then length
         'Standardises the order in which bridges are presented in the SGData.
+        If BridgesField Is Nothing Then Return
         Dim SortedBridges = From bridge In BridgesField Order By bridge.BridgeType, bridge.Length
         BridgesField = SortedBridges.ToArray()
     End Sub
