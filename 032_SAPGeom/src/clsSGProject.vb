@@ -307,6 +307,7 @@ Public Class clsSGSurface
         WindowsField = Nothing
         NumWindowsField = 0
         HolesField = Nothing
+        NumHolesField = 0
         IgnoreField = True
     End Sub
     ''' <summary>
