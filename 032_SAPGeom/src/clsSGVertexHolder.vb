@@ -270,7 +270,7 @@ Partial Public Class clsSGVertexHolder
             End If
         Else
             'work out the square root of the radicand now
-            radicand = Math.Sqrt(radicand)
+            radicand = Math.Sqrt(Math.Max(radicand, 0))
             AreaVertexTriangle = radicand
         End If
     End Function
@@ -326,6 +326,8 @@ Partial Public Class clsSGVertexHolder
         dy = myVert(1, j) - myVert(1, Index)
         dz = myVert(2, j) - myVert(2, Index)
         len = Hypot(dx, dy, dz)
+        ' A zero-length edge has no direction, so the vertex is left where it is.
+        If len = 0 Then Exit Sub
         dx *= (Distance / len)
         dy *= (Distance / len)
         dz *= (Distance / len)
