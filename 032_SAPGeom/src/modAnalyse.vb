@@ -530,7 +530,7 @@ Partial Module modAnalyse
                         Dim clSurf As clsSGSurface = myMainDwel.Surface(cl)
                         If clSurf.SurfType <> sapSurfType.ColdLink Then cl += 1 : Continue While
                         '
-                        If clSurf.ZoneSurfaceGUID1 = mySurf.ZoneSurfaceGUID2 AndAlso mySurf.ZoneSurfaceGUID2 = clSurf.ZoneSurfaceGUID1 Then
+                        If clSurf.ZoneSurfaceGUID1 = mySurf.ZoneSurfaceGUID2 AndAlso mySurf.ZoneSurfaceGUID1 = clSurf.ZoneSurfaceGUID2 Then
                             Select Case clSurf.DetailedType
                                 Case sapDetailedType.PartyCeiling
                                     clSurf.SurfType = sapSurfType.ColdLinkNoHeatLoss
