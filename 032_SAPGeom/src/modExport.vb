@@ -87,6 +87,7 @@ Module modExport
     FirstDwel = True
     nDwel = mySGData.NumDwellings
     i = 0
+    Try
     While i < nDwel
       tempDwel = mySGData.Dwelling(i)
       If tempDwel.ColdArea Then
@@ -111,7 +112,9 @@ Module modExport
       End If
     End While
     myDoc.SaveAs(filepath)
+    Finally
     myDoc.Dispose()
+    End Try
     myDoc = Nothing
   End Sub
 
@@ -639,8 +642,8 @@ Module modExport
           If nextHL.HLType = sapHeatLossType.Window OrElse nextHL.HLType = sapHeatLossType.RoofWindow Then
             ' Window U-values are written as a formula adding 0.04 to the resistance, for example
             ' U 2.0 gives 1 / (0.5 + 0.04) = 1.852. The number is put into the formula text
-            ' through CStr, which follows the current culture.
-            myDoc.SetCellValue(rw, 7, "=1/((1/" & CStr(Rnd3(nextHL.UValue)) & ")+0.04)")
+            ' using the invariant culture.
+            myDoc.SetCellValue(rw, 7, "=1/((1/" & Rnd3(nextHL.UValue).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")+0.04)")
           Else
             myDoc.SetCellValue(rw, 7, Rnd3(nextHL.UValue))
           End If
@@ -787,7 +790,7 @@ Module modExport
     myDoc.SetCellStyle(rw, 6, rw, 8, StyleBoldBorder)
     BridgeStart = rw + 1
     ' BridgeEnd keeps this value when no bridge row is written.
-    BridgeEnd = HLEnd
+    BridgeEnd = BridgeStart
 
     Dim NumBridges, b As Long
     Dim tempbridge As clsSGBridge
