@@ -57,7 +57,7 @@ Module modImport
                 'Sure, but could use a linear sort function as the lucky number of storeys is  likely to be low. Actually, what will suffice here is to sort them as they come in.
                 If Storey.VerticalIndex = -1 Then
                     sucessFlag = True
-                    If Storey.Level < fWorkingLevel Then
+                    If lWorkingStorey Is Nothing OrElse Storey.Level < fWorkingLevel OrElse (Single.IsNaN(fWorkingLevel) AndAlso Not Single.IsNaN(Storey.Level)) Then
                         fWorkingLevel = Storey.Level
                         lWorkingStorey = Storey
                     End If
@@ -602,8 +602,14 @@ FoundZone:
                             element.UValue = -1
                             element.KappaValue = -1
                         Else
-                            ' The SAPType set by GuessSAPType above picks which U-values are read:
-                            ' 31 reads 3 and 6, 33 reads 2 and 5, and any other reads 1 and 4.
+                            ' For a type 1 construction, the SAPType set by GuessSAPType above picks
+                            ' which U-values are read: 31 reads 3 and 6, 33 reads 2 and 5, and any
+                            ' other reads 1 and 4. Other types read the glazed values.
+                            If workingCKEY.type <> 1 Then
+                                'glazed
+                                element.UValue = CSng(workingCKEY.GetUValue(7))
+                                element.UValueInternal = CSng(workingCKEY.GetGlazingValues(6))
+                            Else
                             Select Case element.SAPType
                                 Case 31
                                     'Specific-spec existing wall type
@@ -617,6 +623,7 @@ FoundZone:
                                     element.UValue = CSng(workingCKEY.GetUValue(1))
                                     element.UValueInternal = CSng(workingCKEY.GetUValue(4))
                             End Select
+                            End If
 
                             Dim fTotalK As Single = 0
                             Dim iMaterial As Integer = 1
