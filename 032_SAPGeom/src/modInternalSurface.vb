@@ -135,7 +135,7 @@ Partial Module modInternalSurface
          ' fprstep climbs from 10/N after the first dwelling to 10 after the last. For example, 4
          ' dwellings give 2.5, 5, 7.5 and 10. The loop body only runs when N is at least 1, so
          ' there is no division by zero.
-         UpdateProg(15 + 75 * (prstep + fprstep) / 33)
+         UpdateProg(15 + 75 * (prstep + fprstep) / 36)
 
       Next DNum
 
