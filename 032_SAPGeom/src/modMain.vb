@@ -245,7 +245,9 @@ Module modMain
         ' Releases the COM object once it has been closed, so the Tas3D copy is not held open.
         Runtime.InteropServices.Marshal.ReleaseComObject(Tas3dDoc)
 
-        ' Then re-import this into the object
+        ' Then re-import this into the object. As in ShutDown, the document is closed only in hidden
+        ' mode; with the form shown it is the host's own open document.
+        If HideUI Then myTBDDoc.close()
         myTBDDoc = Nothing
         myTBDDoc = New TBD.TBDDocument
         ' Opened read-only, so the copy itself is never written to.
