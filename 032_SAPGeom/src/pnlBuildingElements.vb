@@ -1,6 +1,7 @@
 Public Class pnlBuildingElements
 
     Public Sub HideUnused()
+        dgvBE.CurrentCell = Nothing
         For Each row As DataGridViewRow In dgvBE.Rows
             Dim ek As clsElementKey = row.DataBoundItem
             If ek.IsUsed = False Then
