@@ -105,10 +105,12 @@ Public Class pnlCreateDwellings
                         Next
 
                         If bRemove Then
-                            If zone.Dwelling IsNot Nothing Then
+                            If zone.Dwelling IsNot Nothing AndAlso zone.Dwelling IsNot dwelItem.Tag Then
                                 zone.Dwelling.RemoveZone(zone)
                             End If
-                            dwelItem.Nodes.Add(z)
+                            If Not dwelItem.Nodes.Any(Function(n) n.Tag Is zone) Then
+                                dwelItem.Nodes.Add(z)
+                            End If
                             ' The stored dwelling already lists this zone's GUID, so only the
                             ' zone's back-reference is set here and AddZone is not called.
                             zone.Dwelling = dwelItem.Tag
@@ -602,19 +604,17 @@ L0:
                     ' A zone whose only group is a dwelling group drags as a set. Every zone in
                     ' the same dwelling whose single group is that same group is added too.
                     If zone.ZoneGroups.Count = 1 AndAlso onlyGroup.isDwelling Then
-                        ' first grandparent
-                        Dim dwelNode As Node = zNode.Parent.Parent
+                        ' parent dwelling
+                        Dim dwelNode As Node = zNode.Parent
                         ' Need to add all other zones from this dwel that have an identical
                         ' zone group ancestor
-                        For Each dwelChild As Node In dwelNode.Nodes
-                            For Each grandChild As Node In dwelChild.Nodes
-                                ' Check if grandchild shares dwelling with zone
-                                Dim grandData As clsTBDZone = grandChild.Tag
-                                If grandData.ZoneGroups.Count = 1 AndAlso grandData.ZoneGroups.First Is onlyGroup AndAlso
-                                    Not data.Contains(grandChild) Then
-                                    data.Add(grandChild)
-                                End If
-                            Next
+                        For Each grandChild As Node In dwelNode.Nodes
+                            ' Check if grandchild shares dwelling with zone
+                            Dim grandData As clsTBDZone = grandChild.Tag
+                            If grandData.ZoneGroups.Count = 1 AndAlso grandData.ZoneGroups.First Is onlyGroup AndAlso
+                                Not data.Contains(grandChild) Then
+                                data.Add(grandChild)
+                            End If
                         Next
                     End If
                 Case nodeType Is dwelType
@@ -697,11 +697,13 @@ L0:
     End Sub
 
     Private Sub tvaUZones_DragDrop(sender As Object, e As DragEventArgs) Handles tvaUZones.DragDrop
-        ' The payload is not read. The zones are rebuilt from the current selection in the
-        ' dwellings tree, which is what its ItemDrag packaged.
-        Dim data = GetSelectedZones()
+        ' The zones are read from the payload. Only zones dragged out of the dwellings tree are
+        ' returned; a drop from this tree itself changes nothing.
+        Dim data As System.Collections.ObjectModel.Collection(Of ZoneNode) = e.Data.GetData(GetType(System.Collections.ObjectModel.Collection(Of ZoneNode)))
 
-        RemoveZoneNodes(data)
+        If data.Count > 0 AndAlso TypeOf data(0).Parent Is DwellingNode Then
+            RemoveZoneNodes(data)
+        End If
     End Sub
 
     Private Function FindZoneGroupNode(zg As clsTBDZG) As ZoneNode
