@@ -212,6 +212,7 @@ Public Class frmBatchSimulate
         ' With nothing checked, totalSim is 0 and the first call ends the batch at once. Cancel
         ' sets completedSim past totalSim, so each terminating run lands here too.
         If instance.completedSim >= instance.totalSim Then
+            If instance._runningSims.Count > 0 Then Exit Sub
             instance.bReq = True
 
             System.GC.Collect()
@@ -773,7 +774,7 @@ Public Class frmBatchSimulate
                         sim.Progress = _parentWindow.imgProgBlu.Images(_curimage)
                     End If
 
-                Case state = rm.GetString("LBL_Saving")
+                Case state = rm.GetString("LBL_Saving"), state = rm.GetString("LBL_SavingDotDotDot")
                     _currentState = state
                     sim.Status = state
 
