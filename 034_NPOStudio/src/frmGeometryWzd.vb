@@ -276,7 +276,7 @@ Public Class frmGeometryWzd
 
                 beNode.BuildingElements.Add(be)
 
-                If Microsoft.VisualBasic.Right(be.Name, 5) = rm.GetString("LBL_Pane") Then
+                If Microsoft.VisualBasic.Right(be.Name, NumPaneChars) = rm.GetString("LBL_Pane") Then
                     ' This strips the pane suffix to get the shared base name. For example, a
                     ' 20-character name with a 5-character pane label keeps its first 15
                     ' characters.
@@ -472,18 +472,23 @@ Public Class frmGeometryWzd
         Dim t3d As FileDetails = Nothing
         Dim tbdFile As FileDetails = Nothing
         For Each file As FileDetails In My.Forms.frmMain.myProject.ProposedFiles
-            ' If several files share an extension, the last one in ProposedFiles wins. EndsWith is
-            ' case-sensitive here, so ".TBD" does not match.
-            If file.FileName.EndsWith(".t3d") Then
+            ' If several files share an extension, the last one in ProposedFiles wins. EndsWith
+            ' ignores case here, as the project tree does.
+            If file.FileName.EndsWith(".t3d", StringComparison.OrdinalIgnoreCase) Then
                 t3d = file
             End If
 
-            If file.FileName.EndsWith(".tbd") Then
+            If file.FileName.EndsWith(".tbd", StringComparison.OrdinalIgnoreCase) Then
                 tbdFile = file
             End If
         Next
 
-        ' This relies on a .tbd entry having been found in ProposedFiles above.
+        ' Without a .tbd entry in ProposedFiles, generation cannot run.
+        If tbdFile Is Nothing Then
+            MsgBox(FmtStr("FMT_FileMovedOrDeleted", My.Forms.frmMain.myProject.WzdGeometry.SourceTBD.FileName), MsgBoxStyle.OkOnly, rm.GetString("LBL_Tas901Studio"))
+            Exit Sub
+        End If
+
         If Dir(tbdFile.FilePath, 0) = "" Then
             MsgBox(FmtStr("FMT_FileMovedOrDeleted", tbdFile.FileName), MsgBoxStyle.OkOnly, rm.GetString("LBL_Tas901Studio"))
             Exit Sub
