@@ -138,6 +138,8 @@ Partial Public Class frmLightingWzd
         End Select
 
 
+        bNextButtonIsFinsihButton = page Is wzdLighting.Pages(wzdLighting.Pages.Count - 1)
+
         If bNextButtonIsFinsihButton Then
             TheWizard.WizardButtons = EDSL.Controls.Wizard.WizardForm.TWizardsButtons.BackFinish
         Else
