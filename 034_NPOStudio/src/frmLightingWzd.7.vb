@@ -281,7 +281,11 @@ Partial Public Class frmLightingWzd
     Private Sub bgw_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgw.RunWorkerCompleted
         lstOutput.Items(lstOutput.Items.Count - 1).ImageKey = "tick"
         Cursor.Current = Cursors.Default
-        MsgBox(rm.GetString("STR_LightingAdjustmentsComplete"), MsgBoxStyle.Information, rm.GetString("LBL_LightingWizard"))
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Critical, rm.GetString("LBL_LightingWizard"))
+        Else
+            MsgBox(rm.GetString("STR_LightingAdjustmentsComplete"), MsgBoxStyle.Information, rm.GetString("LBL_LightingWizard"))
+        End If
         lstOutput.Items.Clear()
         My.Forms.frmMain.Enabled = True
         Me.Enabled = True ' Mono drops Close on a disabled form
@@ -304,6 +308,12 @@ Partial Public Class frmLightingWzd
 
     Private Sub bgwImport_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgwImport.RunWorkerCompleted
         Me.Cursor = Cursors.Default
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Critical, rm.GetString("LBL_LightingWizard"))
+            Me.Enabled = True ' Mono drops Close on a disabled form
+            Close()
+            Return
+        End If
         If e.Result = -1 Then
             Close()
             Return
