@@ -14,12 +14,18 @@ Partial Public Class frmMain
         spltMain.Panel2Collapsed = True
         Try
             ' Associates the .npo extension with the npo.project file type in HKEY_CLASSES_ROOT.
-            My.Computer.Registry.ClassesRoot.CreateSubKey(".npo").SetValue("", "npo.project", RegistryValueKind.String)
+            Using k As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(".npo")
+                k.SetValue("", "npo.project", RegistryValueKind.String)
+            End Using
             ' The open command passes the file path as one quoted argument, which the startup code
             ' reads as the first command-line argument.
-            My.Computer.Registry.ClassesRoot.CreateSubKey("npo.project\shell\open\command").SetValue("", Application.ExecutablePath & " ""%l"" ", RegistryValueKind.String)
+            Using k As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey("npo.project\shell\open\command")
+                k.SetValue("", Application.ExecutablePath & " ""%l"" ", RegistryValueKind.String)
+            End Using
             ' ",1" picks icon index 1 from the executable.
-            My.Computer.Registry.ClassesRoot.CreateSubKey("npo.project\DefaultIcon").SetValue("", Application.ExecutablePath & ",1")
+            Using k As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey("npo.project\DefaultIcon")
+                k.SetValue("", Application.ExecutablePath & ",1")
+            End Using
         Catch ex As Exception
 
         End Try
@@ -74,7 +80,6 @@ Partial Public Class frmMain
         If myProject.isObjectSpaceValid Then
             myProject.SaveProject(True)
         End If
-        myProject.SaveProject(True)
         PopulateFileList()
 
     End Sub
@@ -152,8 +157,8 @@ Partial Public Class frmMain
             Dim tempSim As FileDetails = Nothing
             For Each file As FileDetails In list
                 ' A list holds at most one file per extension, except .tsd files, which may
-                ' repeat. EndsWith is case-sensitive here, so ".TBD" does not match ".tbd".
-                If file.FileName.EndsWith(ext) AndAlso Not file.FileName.EndsWith(".tsd") Then
+                ' repeat. EndsWith ignores case here, so ".TBD" matches ".tbd".
+                If file.FileName.EndsWith(ext, StringComparison.OrdinalIgnoreCase) AndAlso Not file.FileName.EndsWith(".tsd", StringComparison.OrdinalIgnoreCase) Then
                     'switched to checking the file name because it's easier (revit seems to pass relative paths)
                     tempSim = file
                     ' Only the first matching file is offered for replacement.
