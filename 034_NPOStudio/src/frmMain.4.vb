@@ -33,66 +33,66 @@ Partial Public Class frmMain
     Dim sysBl270File As FileDetails = Nothing
 
     ' Each loop keeps the last file whose name ends with an extension, so a second .tbd in one
-    ' list replaces the first. EndsWith here is case-sensitive, so ".TBD" is not recognised.
+    ' list replaces the first. EndsWith here ignores case, so ".TBD" is recognised.
     For Each fl As FileDetails In myProject.ProposedFiles
-      If fl.FileName.EndsWith(".t3d") Then
+      If fl.FileName.EndsWith(".t3d", StringComparison.OrdinalIgnoreCase) Then
         prpFile = fl
       End If
-      If fl.FileName.EndsWith(".tbd") Then
+      If fl.FileName.EndsWith(".tbd", StringComparison.OrdinalIgnoreCase) Then
         bldFile = fl
       End If
-      If fl.FileName.EndsWith(".tsd") Then
+      If fl.FileName.EndsWith(".tsd", StringComparison.OrdinalIgnoreCase) Then
         resFile = fl
       End If
-      If fl.FileName.EndsWith(".tpd") Then
+      If fl.FileName.EndsWith(".tpd", StringComparison.OrdinalIgnoreCase) Then
         sysFile = fl
       End If
     Next
 
     For Each fl As FileDetails In myProject.Baseline0Files
-      If fl.FileName.EndsWith(".tbd") Then
+      If fl.FileName.EndsWith(".tbd", StringComparison.OrdinalIgnoreCase) Then
         bldBl0File = fl
       End If
-      If fl.FileName.EndsWith(".tsd") Then
+      If fl.FileName.EndsWith(".tsd", StringComparison.OrdinalIgnoreCase) Then
         resBl0File = fl
       End If
-      If fl.FileName.EndsWith(".tpd") Then
+      If fl.FileName.EndsWith(".tpd", StringComparison.OrdinalIgnoreCase) Then
         sysBl0File = fl
       End If
     Next
 
     For Each fl As FileDetails In myProject.Baseline90Files
-      If fl.FileName.EndsWith(".tbd") Then
+      If fl.FileName.EndsWith(".tbd", StringComparison.OrdinalIgnoreCase) Then
         bldBl90File = fl
       End If
-      If fl.FileName.EndsWith(".tsd") Then
+      If fl.FileName.EndsWith(".tsd", StringComparison.OrdinalIgnoreCase) Then
         resBl90File = fl
       End If
-      If fl.FileName.EndsWith(".tpd") Then
+      If fl.FileName.EndsWith(".tpd", StringComparison.OrdinalIgnoreCase) Then
         sysBl90File = fl
       End If
     Next
 
     For Each fl As FileDetails In myProject.Baseline180Files
-      If fl.FileName.EndsWith(".tbd") Then
+      If fl.FileName.EndsWith(".tbd", StringComparison.OrdinalIgnoreCase) Then
         bldBl180File = fl
       End If
-      If fl.FileName.EndsWith(".tsd") Then
+      If fl.FileName.EndsWith(".tsd", StringComparison.OrdinalIgnoreCase) Then
         resBl180File = fl
       End If
-      If fl.FileName.EndsWith(".tpd") Then
+      If fl.FileName.EndsWith(".tpd", StringComparison.OrdinalIgnoreCase) Then
         sysBl180File = fl
       End If
     Next
 
     For Each fl As FileDetails In myProject.Baseline270Files
-      If fl.FileName.EndsWith(".tbd") Then
+      If fl.FileName.EndsWith(".tbd", StringComparison.OrdinalIgnoreCase) Then
         bldBl270File = fl
       End If
-      If fl.FileName.EndsWith(".tsd") Then
+      If fl.FileName.EndsWith(".tsd", StringComparison.OrdinalIgnoreCase) Then
         resBl270File = fl
       End If
-      If fl.FileName.EndsWith(".tpd") Then
+      If fl.FileName.EndsWith(".tpd", StringComparison.OrdinalIgnoreCase) Then
         sysBl270File = fl
       End If
     Next
