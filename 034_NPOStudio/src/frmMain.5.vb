@@ -250,38 +250,37 @@ Partial Public Class frmMain
         Dim fBaseline270TSDRecord As FileDetails = Nothing
         Dim fBaseline270TPDRecord As FileDetails = Nothing
 
-        ' The extension match here is case-sensitive, while the tree matches case-insensitively. A
-        ' file such as "X.T3D" shows an icon in the tree but is not found here. If a list holds
+        ' The extension match here ignores case and culture, as the tree does. If a list holds
         ' several files with the same extension, the last one wins.
         For Each fFile As FileDetails In myProject.ProposedFiles
-            If fFile.FileName.EndsWith(".t3d") Then fProposedT3DRecord = fFile
-            If fFile.FileName.EndsWith(".tbd") Then fProposedTBDRecord = fFile
-            If fFile.FileName.EndsWith(".tsd") Then fProposedTSDRecord = fFile
-            If fFile.FileName.EndsWith(".tpd") Then fProposedTPDRecord = fFile
+            If fFile.FileName.EndsWith(".t3d", True, Globalization.CultureInfo.InvariantCulture) Then fProposedT3DRecord = fFile
+            If fFile.FileName.EndsWith(".tbd", True, Globalization.CultureInfo.InvariantCulture) Then fProposedTBDRecord = fFile
+            If fFile.FileName.EndsWith(".tsd", True, Globalization.CultureInfo.InvariantCulture) Then fProposedTSDRecord = fFile
+            If fFile.FileName.EndsWith(".tpd", True, Globalization.CultureInfo.InvariantCulture) Then fProposedTPDRecord = fFile
         Next
 
         For Each fFile As FileDetails In myProject.Baseline0Files
-            If fFile.FileName.EndsWith(".tbd") Then fBaseline0TBDRecord = fFile
-            If fFile.FileName.EndsWith(".tsd") Then fBaseline0TSDRecord = fFile
-            If fFile.FileName.EndsWith(".tpd") Then fBaseline0TPDRecord = fFile
+            If fFile.FileName.EndsWith(".tbd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline0TBDRecord = fFile
+            If fFile.FileName.EndsWith(".tsd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline0TSDRecord = fFile
+            If fFile.FileName.EndsWith(".tpd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline0TPDRecord = fFile
         Next
 
         For Each fFile As FileDetails In myProject.Baseline90Files
-            If fFile.FileName.EndsWith(".tbd") Then fBaseline90TBDRecord = fFile
-            If fFile.FileName.EndsWith(".tsd") Then fBaseline90TSDRecord = fFile
-            If fFile.FileName.EndsWith(".tpd") Then fBaseline90TPDRecord = fFile
+            If fFile.FileName.EndsWith(".tbd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline90TBDRecord = fFile
+            If fFile.FileName.EndsWith(".tsd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline90TSDRecord = fFile
+            If fFile.FileName.EndsWith(".tpd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline90TPDRecord = fFile
         Next
 
         For Each fFile As FileDetails In myProject.Baseline180Files
-            If fFile.FileName.EndsWith(".tbd") Then fBaseline180TBDRecord = fFile
-            If fFile.FileName.EndsWith(".tsd") Then fBaseline180TSDRecord = fFile
-            If fFile.FileName.EndsWith(".tpd") Then fBaseline180TPDRecord = fFile
+            If fFile.FileName.EndsWith(".tbd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline180TBDRecord = fFile
+            If fFile.FileName.EndsWith(".tsd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline180TSDRecord = fFile
+            If fFile.FileName.EndsWith(".tpd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline180TPDRecord = fFile
         Next
 
         For Each fFile As FileDetails In myProject.Baseline270Files
-            If fFile.FileName.EndsWith(".tbd") Then fBaseline270TBDRecord = fFile
-            If fFile.FileName.EndsWith(".tsd") Then fBaseline270TSDRecord = fFile
-            If fFile.FileName.EndsWith(".tpd") Then fBaseline270TPDRecord = fFile
+            If fFile.FileName.EndsWith(".tbd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline270TBDRecord = fFile
+            If fFile.FileName.EndsWith(".tsd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline270TSDRecord = fFile
+            If fFile.FileName.EndsWith(".tpd", True, Globalization.CultureInfo.InvariantCulture) Then fBaseline270TPDRecord = fFile
         Next
 
         'Get a count of baseline simulation and system files, as they are used in subsequent validations
