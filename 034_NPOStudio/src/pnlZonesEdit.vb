@@ -2,6 +2,7 @@ Imports System.Globalization
 Public Class pnlZonesEdit
     Public myParent As Object
     Private bInit As Boolean = False
+    Private bFirstZone As Boolean = False
     Private selZones As Collections.ObjectModel.Collection(Of NPOData.Zone)
     Dim rm As Resources.ResourceManager = My.Resources.ResourceManager
 
@@ -81,10 +82,12 @@ Public Class pnlZonesEdit
     End Sub
 
     Public Sub InitializeForm()
+        bFirstZone = True
         For Each selZone As NPOData.Zone In selZones
             CheckSetCombo(cmbSpaceType, selZone.SpaceType)
             CheckSetCombo(cmbZoneCategory, selZone.ZoneCategory)
             CheckSetCombo(cmbBuildingAreaType, selZone.BuildingAreaType)
+            bFirstZone = False
         Next
     End Sub
 
@@ -140,9 +143,9 @@ Public Class pnlZonesEdit
         For Each selZone As NPOData.Zone In selZones
             ' A selected String means the values differ, so each zone keeps its own value for that
             ' field.
-            If Not cmbSpaceType.SelectedItem.GetType Is GetType(String) Then selZone.SpaceType = CType(cmbSpaceType.SelectedItem.EnumValue, NPOData.SpaceType)
-            If Not cmbZoneCategory.SelectedItem.GetType Is GetType(String) Then selZone.ZoneCategory = CType(cmbZoneCategory.SelectedItem.EnumValue, NPOData.ZoneCategory)
-            If Not cmbBuildingAreaType.SelectedItem.GetType Is GetType(String) Then selZone.BuildingAreaType = CType(cmbBuildingAreaType.SelectedItem.EnumValue, NPOData.BuildingAreaType)
+            If cmbSpaceType.SelectedItem IsNot Nothing AndAlso Not cmbSpaceType.SelectedItem.GetType Is GetType(String) Then selZone.SpaceType = CType(cmbSpaceType.SelectedItem.EnumValue, NPOData.SpaceType)
+            If cmbZoneCategory.SelectedItem IsNot Nothing AndAlso Not cmbZoneCategory.SelectedItem.GetType Is GetType(String) Then selZone.ZoneCategory = CType(cmbZoneCategory.SelectedItem.EnumValue, NPOData.ZoneCategory)
+            If cmbBuildingAreaType.SelectedItem IsNot Nothing AndAlso Not cmbBuildingAreaType.SelectedItem.GetType Is GetType(String) Then selZone.BuildingAreaType = CType(cmbBuildingAreaType.SelectedItem.EnumValue, NPOData.BuildingAreaType)
         Next
         frmGeometryWzd.tvaZones.Refresh()
         Try
@@ -165,12 +168,12 @@ Public Class pnlZonesEdit
     ''' it, and once that string is selected further zones change nothing.
     ''' </summary>
     Private Sub CheckSetCombo(ByVal cmb As ComboBox, ByVal enumVal As Integer)
-        ' A value of -1 clears the selection, and no item has EnumValue -1, so the search below
-        ' leaves the box empty.
-        If enumVal = -1 Then
+        ' For the first zone, a value of -1 clears the selection, and no item has EnumValue -1, so
+        ' the search below leaves the box empty.
+        If enumVal = -1 AndAlso bFirstZone Then
             cmb.SelectedIndex = -1
         End If
-        If cmb.SelectedIndex = -1 Then
+        If cmb.SelectedIndex = -1 AndAlso bFirstZone Then
             ' Items are matched by EnumValue, not by position: zone category lists 1 before 0.
             For i As Integer = 0 To cmb.Items.Count - 1
                 If (CType(cmb.Items(i), ComboItem).EnumValue = enumVal) Then
@@ -180,8 +183,10 @@ Public Class pnlZonesEdit
             Next
             Exit Sub
         Else
-            If Not cmb.SelectedItem.GetType Is GetType(String) Then
-                If cmb.SelectedItem.EnumValue <> enumVal Then
+            If cmb.SelectedItem Is Nothing OrElse Not cmb.SelectedItem.GetType Is GetType(String) Then
+                Dim curVal As Integer = -1
+                If cmb.SelectedItem IsNot Nothing Then curVal = cmb.SelectedItem.EnumValue
+                If curVal <> enumVal Then
                     ' This runs while bInit is True, so the SelectedIndexChanged handlers do not
                     ' remove the string just added.
                     Dim s As String = rm.GetString("LBL_Multi")
