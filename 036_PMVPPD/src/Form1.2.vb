@@ -900,8 +900,8 @@ Partial Public Class Form1
         aSLDoc.SetCellValue(1, 14, RM.GetString("AvgPPD"))
         aSLDoc.SetCellValue(1, 15, FmtStr("FloorArea", si.GetUnitString))
 
-        ' Hour indices on this sheet are shown as "day, hour", with day = Truncate(h / 24 + 1) and
-        ' hour = h Mod 24. For example, 25 gives "2, 1" and 48 gives "3, 0".
+        ' Hour indices on this sheet are shown as "day, hour", with day = Truncate((h - 1) / 24 + 1)
+        ' and hour = (h - 1) Mod 24 + 1. For example, 25 gives "2, 1" and 48 gives "2, 24".
         k = 2
         For Each zname In zoneNameList
             Dim zGuid As String = zoneNametoZoneGuidDict(zname)
@@ -920,37 +920,37 @@ Partial Public Class Form1
                 aSLDoc.SetCellValue(k, 2, zone.HighPMVValue)
 
                 'Column 3
-                aSLDoc.SetCellValue(k, 3, Math.Truncate(zone.HighPMVHour / 24 + 1) & ", " & zone.HighPMVHour Mod 24)
+                aSLDoc.SetCellValue(k, 3, Math.Truncate((zone.HighPMVHour - 1) / 24 + 1) & ", " & ((zone.HighPMVHour - 1) Mod 24 + 1))
 
                 'Column 4
                 aSLDoc.SetCellValue(k, 4, zone.LowPMVValue)
 
                 'Column 5
-                aSLDoc.SetCellValue(k, 5, Math.Truncate(zone.LowPMVHour / 24 + 1) & ", " & zone.LowPMVHour Mod 24)
+                aSLDoc.SetCellValue(k, 5, Math.Truncate((zone.LowPMVHour - 1) / 24 + 1) & ", " & ((zone.LowPMVHour - 1) Mod 24 + 1))
 
                 'Column 6
                 aSLDoc.SetCellValue(k, 6, zone.BestPMVValue)
 
                 'Column 7
-                aSLDoc.SetCellValue(k, 7, Math.Truncate(zone.BestPMVHour / 24 + 1) & ", " & zone.BestPMVHour Mod 24)
+                aSLDoc.SetCellValue(k, 7, Math.Truncate((zone.BestPMVHour - 1) / 24 + 1) & ", " & ((zone.BestPMVHour - 1) Mod 24 + 1))
 
                 'Column 8
                 aSLDoc.SetCellValue(k, 8, zone.WorstPMVValue)
 
                 'Column 9
-                aSLDoc.SetCellValue(k, 9, Math.Truncate(zone.WorstPMVHour / 24 + 1) & ", " & zone.WorstPMVHour Mod 24)
+                aSLDoc.SetCellValue(k, 9, Math.Truncate((zone.WorstPMVHour - 1) / 24 + 1) & ", " & ((zone.WorstPMVHour - 1) Mod 24 + 1))
 
                 'Column 10
                 aSLDoc.SetCellValue(k, 10, zone.HighPPDValue)
 
                 'Column 11
-                aSLDoc.SetCellValue(k, 11, Math.Truncate(zone.HighPPDHour / 24 + 1) & ", " & zone.HighPPDHour Mod 24)
+                aSLDoc.SetCellValue(k, 11, Math.Truncate((zone.HighPPDHour - 1) / 24 + 1) & ", " & ((zone.HighPPDHour - 1) Mod 24 + 1))
 
                 'Column 12
                 aSLDoc.SetCellValue(k, 12, zone.LowPPDValue)
 
                 'Column 13
-                aSLDoc.SetCellValue(k, 13, Math.Truncate(zone.LowPPDHour / 24 + 1) & ", " & zone.LowPPDHour Mod 24)
+                aSLDoc.SetCellValue(k, 13, Math.Truncate((zone.LowPPDHour - 1) / 24 + 1) & ", " & ((zone.LowPPDHour - 1) Mod 24 + 1))
 
                 'Column 14
                 aSLDoc.SetCellValue(k, 14, Math.Round(zone.AveragePPD, 2))
