@@ -185,6 +185,7 @@ Partial Public Class Form1
         Catch ex As Exception ' had to add this check in case there are two rooms with same name
             MessageBox.Show(ex.Message, RM.GetString("Error1"),
                 MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Call resetInterface()
             Exit Sub
         End Try
 
@@ -233,6 +234,7 @@ Partial Public Class Form1
 
         ' When no project path is stored, a single space is used as the initial directory.
         currentPath = CStr(myKey.GetValue("Path", " "))
+        myKey.Close()
 
         With OpenFileDialogTSD
             .FileName = Nothing
@@ -269,6 +271,7 @@ Partial Public Class Form1
         myKey = Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\CurrentProject")
 
         currentPath = CStr(myKey.GetValue("Path", " "))
+        myKey.Close()
 
         With SaveFileDialogXLSX
             .FileName = "PPD and PMV"
