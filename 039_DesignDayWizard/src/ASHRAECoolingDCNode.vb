@@ -136,7 +136,7 @@ Public Class ASHRAECoolingDCNode
             If (_m_DesignCondition IsNot Nothing) Then
                 Return _m_DesignCondition.DesignConditionType
             Else
-                Return "-"
+                Return Nothing
             End If
         End Get
     End Property
