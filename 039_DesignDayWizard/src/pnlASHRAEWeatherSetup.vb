@@ -281,7 +281,10 @@ Public Class pnlASHRAEWeatherSetup
         If OpenFileDialogDB.ShowDialog() <> DialogResult.Cancel Then
 
             Try
-                db = New ASHRAEWeatherDatabaseWrapper(OpenFileDialogDB.FileName)
+                Dim newDb As New ASHRAEWeatherDatabaseWrapper(OpenFileDialogDB.FileName)
+                ' The replaced wrapper's connection is closed, so its database file is not held open.
+                db?.Dispose()
+                db = newDb
                 txtDatabaseFilepath.Text = OpenFileDialogDB.FileName
                 ' The path is saved to the registry only after the wrapper was built without an
                 ' exception.

@@ -6,6 +6,7 @@ Namespace Data.ASHRAE
     ''' A class used to interface with the weater values from the provided ASHRAE database.
     ''' </summary>
     Public Class ASHRAEWeatherDatabaseWrapper
+        Implements IDisposable
 
         ''' <summary>
         ''' Opened once in the constructor and shared by every command this instance creates.
@@ -111,7 +112,7 @@ Namespace Data.ASHRAE
             ' 2.    range points outside at south, so latA < -90 and so latB <= 90, represented by
             '               (-90 <= lat <= latB) or (latA_normalised <= lat <= 90 oI).
             ' 4.    range points outside at north, so latA >= -90 and so latB > 90. represented by
-            '               (-90 <= lat <= latB_normalised) or (latA <= lat <= 90 oI.)
+            '               (latB_normalised <= lat <= 90 oI) or (latA <= lat <= 90 oI.)
             ' 3.    range points are outside both at north (N) and south (S), latA < -90 and latB > 90.
             '               represented by (90 N <= lat <= latB_normalised) or (latA_normalised <= lat <= 90 N).
 
@@ -131,10 +132,10 @@ Namespace Data.ASHRAE
                 searcher.Parameters.AddWithValue("@latANorm", latA + 180)
             ElseIf latA >= -90 And latB > 90 Then
                 'range points outside near to 90 oI
-                LatCritS = "(lat >= -90 and lat <= @latBNorm) OR (lat >= @latA AND lat <= 90)"
-                ' Example: latitude 85 with range 10 gives latB 95, so @latBNorm is -85. The match
-                ' is then -90..-85 or 75..90.
-                searcher.Parameters.AddWithValue("@latBNorm", latB - 180)
+                LatCritS = "(lat >= @latBNorm and lat <= 90) OR (lat >= @latA AND lat <= 90)"
+                ' Example: latitude 85 with range 10 gives latB 95, so @latBNorm is 85. The match
+                ' is then 85..90 or 75..90.
+                searcher.Parameters.AddWithValue("@latBNorm", 180 - latB)
                 searcher.Parameters.AddWithValue("@latA", latA)
             Else
                 'range contains the 90oI line, i.e contains the poles.
@@ -163,6 +164,7 @@ Namespace Data.ASHRAE
             'create a dictionary to store the key value pairs that will contain the WMO in the ASHRAE database as the key and the created ASHRAE_WeatherLocation object as the values.
             Dim locOut As New Dictionary(Of Integer, ASHRAEWeatherLocation)
 
+            Try
             While reader.Read()
                 ' WMO is read as an integer and widened to Double to fit the constructor, which
                 ' converts it back with CInt. The constructor throws ArgumentException for a
@@ -176,6 +178,10 @@ Namespace Data.ASHRAE
                 ' a duplicate key.
                 If Not locOut.ContainsKey(nearestLocation.WMONumber) Then locOut.Add(reader.GetInt32(0), nearestLocation)
             End While
+            Finally
+                reader.Close()
+                searcher.Dispose()
+            End Try
 
             ' An empty dictionary, not Nothing, means no station lies within range.
             Return locOut
@@ -213,6 +219,7 @@ Namespace Data.ASHRAE
                         ' If the station has no row, monthValue stays 0 and GetSQLMonthString
                         ' later throws ArgumentException.
                         Dim secondReader As SQLiteDataReader = months.ExecuteReader()
+                        Try
                         While secondReader.Read()
                             ' A non-numeric Hottest_Month makes this type count as unavailable for
                             ' the station instead of raising an error.
@@ -220,6 +227,10 @@ Namespace Data.ASHRAE
                                 Return Nothing
                             End If
                         End While
+                        Finally
+                            secondReader.Close()
+                            months.Dispose()
+                        End Try
 
                     ' Annual heating columns carry no month suffix. January is set only so that
                     ' GetSQLMonthString accepts the month.
@@ -240,6 +251,7 @@ Namespace Data.ASHRAE
             searcher.Parameters.AddWithValue("@wmo", weatherLocation.WMONumber)
             reader = searcher.ExecuteReader()
 
+            Try
             ' If several rows share one WMO, the last row parsed wins. With no row, output stays
             ' Nothing.
             While reader.Read()
@@ -347,6 +359,10 @@ Namespace Data.ASHRAE
                 End Select
 
             End While
+            Finally
+                reader.Close()
+                searcher.Dispose()
+            End Try
 
 
             Return output
@@ -568,14 +584,24 @@ Namespace Data.ASHRAE
 
 
             Try
-                ' Version=3 selects the SQLite 3 format. The connection then stays open for the
-                ' lifetime of this instance.
+                ' Version=3 selects the SQLite 3 format. The connection then stays open until
+                ' this instance is disposed.
                 connection = New SQLiteConnection(String.Format("Data Source={0};Version=3;", filepath))
                 connection.Open()
             Catch ex As Exception
                 Throw ex
             End Try
 
+        End Sub
+
+        ''' <summary>
+        ''' Closes the shared connection opened in the constructor.
+        ''' </summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If connection IsNot Nothing Then
+                connection.Dispose()
+                connection = Nothing
+            End If
         End Sub
 
 
