@@ -48,6 +48,7 @@ Public Class DesignDayWizardApp
         theMainForm = New frmMain
         theGALDAVIA = New GALDAVIA.Document
         theMainForm.ShowDialog()
+        theMainForm.Dispose()
     End Sub
 
 
