@@ -94,9 +94,10 @@ Public Class GenerateCoolingSizingReport
                 If aDesignCondition.name = DesignDayWizard.Data.ASHRAE.ASHRAEEnums.ToFullString(designCondition) Then
                     Exit While
                 End If
+                aDesignCondition = Nothing
                 i += 1
             End While
-            ' aDesignCondition is Nothing here only when GetCoolingDesignData(0) returned Nothing.
+            ' aDesignCondition is Nothing here when no entry is named after designCondition.
             If aDesignCondition Is Nothing Then
                 Throw New Exception(Misc.rm.GetString("BaseReport_CannotFindDesignCondition"))
             End If
