@@ -160,8 +160,9 @@ Public Class GenerateHeatSizingReport
                     Dim totalZoneHeatLoss As Double = zoneData.GetHourlyZoneResult(24, 9) * -1.0F
 
                     '//Determine infiltration and ventilation heat loss
-                    Dim infLoss As Double = (zoneKVP.Value.Infiltration / (zoneKVP.Value.Infiltration + zoneKVP.Value.Ventilation)) * totalZoneHeatLoss
-                    Dim ventLoss As Double = (zoneKVP.Value.Ventilation / (zoneKVP.Value.Infiltration + zoneKVP.Value.Ventilation)) * totalZoneHeatLoss
+                    Dim airFlowTotal As Double = zoneKVP.Value.Infiltration + zoneKVP.Value.Ventilation
+                    Dim infLoss As Double = If(airFlowTotal = 0, 0.0, (zoneKVP.Value.Infiltration / airFlowTotal) * totalZoneHeatLoss)
+                    Dim ventLoss As Double = If(airFlowTotal = 0, 0.0, (zoneKVP.Value.Ventilation / airFlowTotal) * totalZoneHeatLoss)
 
                     ' Adds the zone's own result 10, sign-flipped, to the ghost-surface losses
                     ' gathered above.
