@@ -172,6 +172,7 @@ Public Class pnlASHRAEWeatherSetup
                 ' A missing registry value yields a single space as the path. Any exception from
                 ' here on clears the path and disables station selection without a message.
                 Dim databaseFilepath As String = registryKey.GetValue("ASHRAEFundermentalsDatabase", " ")
+                registryKey.Close()
                 db = New ASHRAEWeatherDatabaseWrapper(databaseFilepath)
 
                 txtDatabaseFilepath.Text = databaseFilepath
@@ -298,6 +299,7 @@ Public Class pnlASHRAEWeatherSetup
                 ntxtLong.Enabled = False
                 cbxWeatherStations.Enabled = False
 
+                registryKey.Close()
                 Return
             End Try
 
@@ -309,6 +311,8 @@ Public Class pnlASHRAEWeatherSetup
             End Try
 
         End If
+
+        registryKey.Close()
 
     End Sub
 
@@ -328,6 +332,10 @@ Public Class pnlASHRAEWeatherSetup
 
         If MapBox1.Map.Layers.Contains(MapBox1.Map.Layers("LABELS")) Then
             MapBox1.Map.Layers.Remove(MapBox1.Map.Layers("LABELS"))
+        End If
+
+        If MapBox1.Map.Layers.Contains(MapBox1.Map.Layers("CurrentLoc")) Then
+            MapBox1.Map.Layers.Remove(MapBox1.Map.Layers("CurrentLoc"))
         End If
 
 
@@ -504,6 +512,9 @@ Public Class pnlASHRAEWeatherSetup
             coolingTreeModel.Nodes.Clear()
         End If
 
+        coolingColDefaultOrder = Nothing
+        heatingColDefaultOrder = Nothing
+
         Dim weatherLocation As ASHRAEWeatherLocation = Nothing
 
         Try
@@ -657,13 +668,13 @@ Public Class pnlASHRAEWeatherSetup
 
         Select Case e.Column.SortOrder
             Case Windows.Forms.SortOrder.Ascending
-                sortedNodes = currentNodes.OrderBy(task, comparer)
+                sortedNodes = currentNodes.OrderByDescending(task, comparer)
 
             Case Windows.Forms.SortOrder.Descending ' notes will be sorted in default
                 sortedNodes = coolingColDefaultOrder.OrderBy(Function(x) x.Index)
 
             Case Windows.Forms.SortOrder.None
-                sortedNodes = currentNodes.OrderByDescending(task, comparer)
+                sortedNodes = currentNodes.OrderBy(task, comparer)
         End Select
 
     End Sub
@@ -675,13 +686,13 @@ Public Class pnlASHRAEWeatherSetup
 
         Select Case e.Column.SortOrder
             Case Windows.Forms.SortOrder.Ascending
-                sortedNodes = currentNodes.OrderBy(task, comparer)
+                sortedNodes = currentNodes.OrderByDescending(task, comparer)
 
             Case Windows.Forms.SortOrder.Descending ' notes will be sorted in default
                 sortedNodes = heatingColDefaultOrder.OrderBy(Function(x) x.Index)
 
             Case Windows.Forms.SortOrder.None
-                sortedNodes = currentNodes.OrderByDescending(task, comparer)
+                sortedNodes = currentNodes.OrderBy(task, comparer)
         End Select
 
     End Sub
