@@ -194,6 +194,8 @@ Public Class pnlCDDZoneSetup
         zonesModel.Nodes.Clear()
         reportModel.Nodes.Clear()
         ICDict.Clear()
+        cbxICs.Items.Clear()
+        cbxDaytypes.Items.Clear()
 
         'Setting up UI Elements
         lblZoneFilter.Text = RM.GetString("pnlCDDZoneSetup_lblZoneFilter")
@@ -746,19 +748,14 @@ Public Class pnlCDDZoneSetup
         filteredReportModel.Nodes.Clear()
         filteredZonesModel.Nodes.Clear()
         For Each tbd As TBDItem In model
-            ' Treats / and \ alike and keeps the last segment. For example, "A/B\C" splits into A,
-            ' B and C, giving "C". Zones are listed only when their TBD's name equals that
-            ' segment.
-            Dim monitorTBDName() As String = tbd.name.Replace("/", "\").Split("\"c)
-            Dim showTBD As String = monitorTBDName.Last
-
             Dim tbdNode As New TreeItem(tbd.name, imgs.Images("TBDDoc"), tbd)
             Dim tbdNode2 As New TreeItem(tbd.name, imgs.Images("TBDDoc"), tbd)
 
             For Each zne As ZoneItemCDD In foundZoneNodes
                 Dim zoneNode As New TreeItem(zne.name, imgs.Images("Zone"), zne)
 
-                If zne.tbd.name = showTBD Then
+                ' Zones are listed only under the TBD they belong to.
+                If zne.tbd Is tbd Then
                     If zne.Export Then
                         tbdNode2.Nodes.Add(zoneNode)
                     Else
@@ -873,7 +870,7 @@ Public Class pnlCDDZoneSetup
             Return False
         End If
         If Not tvwSizedZones_CheckIcAssinged() Then
-            MessageBox.Show(RM.GetString("pnlCDDZoneSetup_NoICError"), RM.GetString("Error`"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(RM.GetString("pnlCDDZoneSetup_NoICError"), RM.GetString("Error1"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
 
