@@ -73,6 +73,7 @@ Public Class pnlHDDZoneSetup
         lblRadiantProportion.Text = RM.GetString("pnlHDDZoneSetup_lblRadiantProportion")
         ' This item order defines the emitter indices used in EmitterTypeStringFinder,
         ' EmitterTypeIndexFinder and the radProp cases.
+        CmbEmitterType.Items.Clear()
         CmbEmitterType.Items.Add(RM.GetString("pnlHDDZoneSetup_EmitterTypeRad0"))
         CmbEmitterType.Items.Add(RM.GetString("pnlHDDZoneSetup_EmitterTypeRad0p1"))
         CmbEmitterType.Items.Add(RM.GetString("pnlHDDZoneSetup_EmitterTypeRad0p2"))
@@ -607,18 +608,13 @@ System.Text.RegularExpressions.Regex.Escape(filterString), System.Text.RegularEx
         filteredZonesModel.Nodes.Clear()
         'For all the TBD's within the model
         For Each tb As TBDItem In model
-            'Turn every '/' of the TBD name into '\'
-            'and isolate the last part of the TBD string. 
-            Dim modelName = tb.name.Replace("/", "\").Split((New Char() {"\"c})).Last
             Dim importedNode As New TreeItem(tb.name, imgs.Images("TBDDoc"), tb)
             Dim filteredNode1 As New TreeItem(tb.name, imgs.Images("TBDDoc"), tb)
 
             For Each z As ZoneItem In foundZoneNodes
                 Dim zoneName As New TreeItem(z.name, imgs.Images("Zone"), z)
-                ' Only the last path segment of the building name is compared, so "Proj/Block A"
-                ' becomes "Block A". A zone is listed only when its tbd.name equals that segment
-                ' exactly.
-                If z.tbd.name = modelName Then
+                ' A zone is listed only under the building item it belongs to.
+                If z.tbd Is tb Then
                     If z.Export = True Then
                         filteredNode1.Nodes.Add(zoneName)
                     Else
