@@ -532,7 +532,7 @@ Public Class pnlReports
     ''' </remarks>
     Private Sub btnCancelExport_Click(sender As Object, e As System.EventArgs) Handles btnCancelExport.Click
 
-        If cancelToken IsNot Nothing AndAlso MessageBox.Show(RM.GetString("pnlReports_CancelReportGeneration"), RM.GetString("Warning"), MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
+        If cancelToken IsNot Nothing AndAlso MessageBox.Show(RM.GetString("pnlReports_CancelReportGeneration"), RM.GetString("Warning"), MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes AndAlso cancelToken IsNot Nothing Then
             cancelToken.Cancel()
             ' Progress is no longer meaningful once cancellation is requested, so the bar switches
             ' to a marquee until the loop stops.
@@ -562,7 +562,7 @@ Public Class pnlReports
         ' and then 100.
         Dim progressCount As Integer = 1
 
-        'cancelToken will be set to nothing before being discarded in the finally clause.
+        'cancelToken will be disposed and set to nothing once the exports have stopped.
         'Set it up for use!
         cancelToken = New Threading.CancellationTokenSource
         ' Reset for this run, so a flag from an earlier cancelled export does not carry over.
@@ -593,11 +593,11 @@ Public Class pnlReports
 
                                                                  GeneratePDFExcelInBackgroundThread(report, exportOption, reportsFilepath)
 
-                                                                 'Report progress
-                                                                 progress.Report(Math.Round(progressCount / reportList.Count * 100, 0))
+                                                                 'increment progressCount by 1 (thread safe), keeping the value this report counts as.
+                                                                 Dim finishedCount As Integer = Threading.Interlocked.Increment(progressCount) - 1
 
-                                                                 'increment progressCount by 1 (thread safe).
-                                                                 Threading.Interlocked.Increment(progressCount)
+                                                                 'Report progress
+                                                                 progress.Report(Math.Round(finishedCount / reportList.Count * 100, 0))
 
                                                              End Sub)
 
@@ -607,12 +607,6 @@ Public Class pnlReports
                        Catch ex As Exception
                            'If an error occurs, then enqueue the error object.
                            exQueue.Enqueue(ex)
-                       Finally
-                           'Always dispose the token source once it has been cancelled.
-                           cancelToken.Dispose()
-                           ' With the field cleared, a later Cancel click does nothing, since
-                           ' btnCancelExport_Click checks for Nothing first.
-                           cancelToken = Nothing
                        End Try
 
                    End Sub
@@ -625,6 +619,14 @@ Public Class pnlReports
 
         'Await the results.
         Await t
+
+        'Always dispose the token source once the exports have stopped. This runs on the UI
+        'thread, possibly while btnCancelExport_Click's dialog is open, so that handler checks
+        'the field again after the dialog.
+        cancelToken.Dispose()
+        ' With the field cleared, a later Cancel click does nothing, since
+        ' btnCancelExport_Click checks for Nothing first.
+        cancelToken = Nothing
 
         'Check if there were any errors generated while the Task was running (which the queue would have collected). If so, then throw a new aggregate exception
         If exQueue.Count > 0 Then
