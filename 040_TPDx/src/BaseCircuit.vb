@@ -58,12 +58,12 @@ Public Class BaseCircuit
             Return ParentField
         End Get
         Set(ByVal value As BaseCircuit)
-            ' Setting a parent also resets that parent's CircuitLength to 100, replacing any
-            ' length it had. Assigning Nothing throws inside the Try and is ignored, so only
+            ' Setting a parent gives that parent a CircuitLength of 100 only when it has none,
+            ' keeping any length it had. Assigning Nothing throws inside the Try and is ignored, so only
             ' ParentField is cleared.
             ParentField = value
             Try
-                ParentField.CircuitLength = 100
+                If ParentField.CircuitLength = 0 Then ParentField.CircuitLength = 100
             Catch ex As Exception
             End Try
         End Set
