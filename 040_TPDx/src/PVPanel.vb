@@ -330,6 +330,7 @@ Public Class PVPanel
         R.SolarConversionEfficiency = SolarConversionEfficiency
         R.ACInverterSize = ACInverterSize
         R.Multiplicity = Multiplicity
+        R.DesignCondition = DesignCondition
 
         R.PanelCalcType = PanelCalcType
         R.Orientation = Orientation

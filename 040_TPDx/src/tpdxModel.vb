@@ -246,6 +246,11 @@ Public Class Model : Implements IXmlSerialise
         For Each t As Renewable In Plantroom.Renewables
             Dim NewItem As Renewable
             NewItem = t.Clone(fuels)
+            ' A panel's design condition is pointed at its copy, as components' are.
+            If TypeOf NewItem Is PVPanel Then
+                Dim dc As DesignCondition = DirectCast(NewItem, PVPanel).DesignCondition
+                DirectCast(NewItem, PVPanel).DesignCondition = If(dc IsNot Nothing AndAlso conditions.ContainsKey(dc), conditions(dc), Nothing)
+            End If
             renew.Add(t, NewItem)
             Clone.Plantroom.Renewables.Add(NewItem)
         Next
