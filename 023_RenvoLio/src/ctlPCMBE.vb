@@ -598,7 +598,13 @@ Public Class ctlPCMBE
             ' CInt rounds half to even, so "2.5" becomes "2" and "0.5" becomes "0". Writing the
             ' Text also raises tbnumLayers_TextChanged, which recomputes the width from the
             ' rounded count.
-            tbnumLayers.Text = CInt(tbnumLayers.Text)
+            Try
+                tbnumLayers.Text = CInt(tbnumLayers.Text)
+            Catch ex As OverflowException
+                NumericValues = False
+                MsgBox("Please enter a value of 1 or 2 for the number of phase change material layers to add at each position.", MsgBoxStyle.Exclamation, UtilityName)
+                Exit Function
+            End Try
             If Not IsNumeric(tbPCMwidth.Text) Then
                 NumericValues = False
                 MsgBox("Please check input boxes only contains numeric values.", MsgBoxStyle.Exclamation, UtilityName)
