@@ -292,13 +292,13 @@ Public Class ctlPCMBE
                                 Dim protTotal As Single = 0.025 'board
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 4 'RALLETEC Elastocoat C - PCM
-                                Dim protTotal As Single = CSng(tbPCMwidth.Text) 'variable - coating
+                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'variable - coating
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 5 'SG Weber weber.mur clima 23
-                                Dim protTotal As Single = CSng(tbPCMwidth.Text) 'plaster
+                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'plaster
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 6 'SG Weber weber.mur clima 26
-                                Dim protTotal As Single = CSng(tbPCMwidth.Text) 'plaster
+                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'plaster
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 7 'EBB PCM Clay Board 23
                                 ' 0.01 m per layer: 2 layers give 0.02 m.
