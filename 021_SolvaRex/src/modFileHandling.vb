@@ -251,6 +251,10 @@ Module modFileHandling
                     System.IO.File.Copy(TBDPath, FileNameCopy)
                 Else
                     'existing file
+                    If String.Equals(System.IO.Path.GetFullPath(FileNameCopy), System.IO.Path.GetFullPath(TBDPath), StringComparison.OrdinalIgnoreCase) Then
+                        FileNameCopy = ""
+                        Exit Sub
+                    End If
                     Kill(FileNameCopy)
                     System.IO.File.Copy(TBDPath, FileNameCopy)
                 End If
