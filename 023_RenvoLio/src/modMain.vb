@@ -466,6 +466,7 @@ Module modMain
                         aTBDBEItem.Selected = True
                         Matchbe = True
 
+                        If Not myTDEDoc Is Nothing Then
                         For Each atdePCM As tdePCM In myTDEDoc.PCMCollection
                             If atdePCM.guid = aTBDBEItem.Tag Then
                                 ' A nonzero splitLayer1 counts as set up; 0 means no insertion
@@ -478,6 +479,7 @@ Module modMain
                                 End If
                             End If
                         Next
+                        End If
                     End If
                     If Matchbe Then Exit For
                 Next
