@@ -46,6 +46,36 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub CreateBPRM_AreaTypeUnderTheCapAfterOneOverIt_KeepsItsWindow()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        ' a second zone, a store, whose 5 m2 window in a 25 m2 wall is under the 40 % cap
+        Dim src As New TBD.TBDDocument
+        src.open(tbd)
+        Dim b = src.Building
+        Dim z = b.AddZone() : z.name = "Store" : z.number = 2 : z.floorArea = 100
+        Dim r = z.AddRoom()
+        Dim w = Surf(z, r, b.GetBuildingElement(0), 90, 0, 25, {0, 10, 0, 10, 10, 0, 10, 10, 5, 0, 10, 5})
+        Surf(z, r, b.GetBuildingElement(1), 90, 0, 5, {2, 10, 1, 4, 10, 1, 4, 10, 3.5, 2, 10, 3.5}, w.GetRoomSurface(0))
+        src.save() : src.close()
+        Dim p = NewProject(Path.Combine(dir, "job.npo"))
+        p.WzdGeometry.SourceTBD = New FileDetails(tbd)
+        p.WzdGeometry.WzdGeometryRegYear = regYear.reg2013
+        Assert.True(p.WzdGeometry.LoadTBDData(Worker()))
+        p.WzdGeometry.Building.BEByName("Window-pane").ComponentType = ComponentType.VerticalGlazing_MetalFraming_AllOther
+        p.WzdGeometry.Building.Zones.Single(Function(x) x.Name = "Store").BuildingAreaType = BuildingAreaType.GroceryStore
+        p.WzdGeometry.Building.TCDPath = MakeTcd(dir, "Table 5.5-4-Climate Zone 4", "Wall, Above-Grade.Steel Framed",
+            "Roof.Insulation Entirely above Deck", "Slab-On-Grade Floors.Unheated", "Vertical Glazing.Metal framing (all other)")
+        Dim messages As New List(Of String)
+        Assert.True(Run(Function() p.WzdGeometry.CreateBPRM(Worker(), False), messages))
+        Dim doc = Baseline(p, 0)
+        ' the office (25 of 50) is cut to 80 %; the store's window keeps its area
+        Assert.Equal(20, doc.Building.GetZone(0).GetSurface(1).area, 3)
+        Assert.Equal(5, doc.Building.GetZone(1).GetSurface(1).area, 3)
+        doc.close()
+    End Sub
+
+    <Fact>
     Public Sub CreateBPRM_LibraryWithoutAConstruction_WarnsOnceAfterTheLastRotation()
         Dim dir = NewDir()
         Dim p = JobTests.ImportedProject(dir)
