@@ -113,6 +113,16 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub ScherffPlaster_OneLayer_IsStoredAtItsMinimumWidth()
+        Dim doc = MakeTbd(path)
+        RunPlugin(doc, path, Sub(f)
+                                 DropOnTree(f, Element(doc, "Wall").GUID)
+                                 SetUp(f, "Wall", 1, "Insert", {2})
+                             End Sub)
+        Assert.Equal(0.08, ReadTde(path).PCMCollection.Single().spaceHeight1, 6)
+    End Sub
+
+    <Fact>
     Public Sub LayerCount_OutsideOneToTwo_IsRefused()
         Dim doc = MakeTbd(path)
         Dim log = RunPlugin(doc, path, Sub(f)
