@@ -100,6 +100,23 @@ Public Class JobTests
     End Function
 
     <Fact>
+    Public Sub Calculate_PeakInTheLastHourOfADay_IsShownAsHour24()
+        Dim dir = NewDir()
+        Dim tsd = MakeTsd(dir)
+        ' Office 2 is warmest in hour 24, the last hour of day 1
+        Dim doc As New TSD.TSDDocumentClass
+        doc.open(tsd)
+        Dim warm = Hours(22)
+        warm(23) = 26
+        doc.SimulationData.GetBuildingData.GetZoneData(1).SetHourlyZoneResult(1, warm)
+        doc.save() : doc.close()
+        Calculate(tsd, False, False, "Office 2")
+        Using book As New XLWorkbook(Path.Combine(dir, "result.xlsx"))
+            Assert.Equal("1, 24", book.Worksheet("Peaks").Cell(2, 3).GetString())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Open_RestoresTheLastCalculationsZonesAndInputs()
         Dim dir = NewDir()
         Dim tsd = MakeTsd(dir)
