@@ -139,10 +139,10 @@ Public Class Form1
                         ' Hidden columns are skipped by widening the shift, so the next value goes
                         ' to the next visible column. The shift builds up along one line and
                         ' restarts at zero on the next line.
-                        While Not DataGridView1.Columns(iCurrentCol + i + iColShift).Visible
+                        While (iCurrentCol + i + iColShift) < DataGridView1.ColumnCount AndAlso Not DataGridView1.Columns(iCurrentCol + i + iColShift).Visible
                             iColShift += 1
                         End While
-                        If (iCurrentCol + i) >= DataGridView1.ColumnCount Then Exit For
+                        If (iCurrentCol + i + iColShift) >= DataGridView1.ColumnCount Then Exit For
                         dgvCell = DataGridView1.Item(iCurrentCol + i + iColShift, iCurrentRow)
                         ' A read-only cell stops the whole paste, but cells already written
                         ' earlier in this paste keep their new values. The Hour and Day,Hour
@@ -183,9 +183,10 @@ Public Class Form1
                     Dim iColShift As Integer = 0
                     For j = 0 To value.GetLength(0) - 1
                         Dim sCurrentValue As String = value(j).Trim()
-                        While Not DataGridView1.Columns(leftColumn + j + iColShift).Visible
+                        While (leftColumn + j + iColShift) < DataGridView1.ColumnCount AndAlso Not DataGridView1.Columns(leftColumn + j + iColShift).Visible
                             iColShift += 1
                         End While
+                        If (leftColumn + j + iColShift) >= DataGridView1.ColumnCount Then Exit For
                         dgvCell = DataGridView1.Item(leftColumn + j + iColShift, iCurrentRow)
                         If dgvCell.ReadOnly Then
                             MsgBox(FmtStr("STR_DataCannotBePastedHere"), , FmtStr("LBL_TasWeatherUtility"))
