@@ -70,6 +70,43 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub Build_AnAirscoopTooShortForItsFreeArea_LeavesTheZonesSurfacesAsTheyWere()
+        Dim path As String = TempPath(".tbd")
+        Dim doc = MakeTbd(path)
+        doc.Building.GetGeneralDetails().TerrainType = 3
+        Dim pas = MakeSetup(path, {Office, "A1"})
+        Dim data As New TasScoopLib.TasScoopData()
+        data.Open(pas)
+        data.Document.AirscoopCollection(0).Model = 3
+        data.Document.AirscoopCollection(0).Porting = 1
+        data.Save()
+        data.Close()
+        RunPlugin(doc, path, Sub(f)
+                                 f.ToolStripButtonBuild.PerformClick()
+                                 Application.OpenForms.OfType(Of errForm)().Single().buttonOK.PerformClick()
+                             End Sub)
+        ' no base surface is left on the office roof for the scoop that was not added
+        Assert.Null(Zones(doc.Building)(0).GetSurface(7))
+    End Sub
+
+    ''' <summary>A quadrant of the square base is a right triangle with the base width as hypotenuse; its
+    ''' crosswalls run from the centre to a corner, half a diagonal long.</summary>
+    <Fact>
+    Public Sub Build_AirscoopQuadrants_TakeTheirSizesFromTheBaseWidth()
+        Dim path As String = TempPath(".tbd")
+        Dim doc = MakeTbd(path)
+        MakeSetup(path, {Office, "A1"})
+        RunPlugin(doc, path, Sub(f)
+                                 f.ToolStripButtonBuild.PerformClick()
+                                 Application.OpenForms.OfType(Of errForm)().Single().buttonOK.PerformClick()
+                             End Sub)
+        Dim zs = Zones(doc.Building)
+        ' model 0 is 0.435 m wide and A1 1 m high: hydraulic diameter 4 × (w²/4) / (w + w√2), crosswall w/√2 × 1
+        Assert.Equal(0.435 / (1 + Math.Sqrt(2)), zs(0).GetSurface(7).planHydraulicDiameter, 4)
+        Assert.Equal(0.435 / Math.Sqrt(2), zs(2).GetSurface(3).area, 4)
+    End Sub
+
+    <Fact>
     Public Sub Build_SunscoopTransmittance_FollowsSizeLengthReflectanceBendsCleanlinessAndDome()
         Dim path As String = TempPath(".tbd")
         Dim doc = MakeTbd(path)
