@@ -59,4 +59,23 @@ Public Class RuleTests
             End Sub)
         Assert.Equal(Color.LightGray, grey)
     End Sub
+
+    <Fact>
+    Public Sub Paste_OneRowRunningPastTheLastColumn_FillsWhatFits()
+        Dim doc = Open(MakeTbd("pastepast"))
+        Dim pasted As Object = Nothing
+        RunPlugin(doc, "",
+            Sub(f)
+                If TypeOf f Is frmImport Then AnswerImport(CType(f, frmImport), -1, False, False)
+                Dim m = TryCast(f, frmMain)
+                If m IsNot Nothing AndAlso m.Enabled AndAlso m.dgvZones.DataSource IsNot Nothing AndAlso pasted Is Nothing Then
+                    m.dgvZones.CurrentCell = m.dgvZones(m.Ignore.Index, 0)
+                    Clipboard.SetText("True" & vbTab & "True")
+                    m.PasteToolStripMenuItem.PerformClick()
+                    pasted = m.dgvZones(m.Ignore.Index, 0).Value
+                    m.Close()
+                End If
+            End Sub)
+        Assert.Equal(True, pasted)
+    End Sub
 End Class
