@@ -137,6 +137,22 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Sub PasteOfOneRowPastTheLastColumn_FillsWhatFits()
+        Dim frm As New Form1
+        frm.Show()
+        Try
+            Dim grid = frm.DataGridView1
+            grid.ClearSelection()
+            grid.Item(grid.Columns(FmtStr("LBL_Wetbulb")).Index, 5).Selected = True
+            Clipboard.SetText("7" & vbTab & "8")
+            Invoke(frm, "PasteClipboard")
+            Assert.Equal("7", Cell(frm, 5, "LBL_Wetbulb").ToString())
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Sub ExcelExport_WetBulbColumnFollowsDryBulbOnlyWhenFilled()
         Dim frm = MainForm()
         FillSampleYear(frm)
