@@ -787,7 +787,7 @@ Module modMain
         theExplorerForm.ShowProgress("Creating Airscoops/Sunscoops...")
         creationComplete = False
         creationFailed = False
-        CreationThread = New BackgroundWorker
+        CreationThread = New BackgroundWorker With {.WorkerSupportsCancellation = True}
         CreationThread.RunWorkerAsync()
         ' Pumps messages until the worker reports success. A failure cancels the worker and shuts
         ' the utility down.
