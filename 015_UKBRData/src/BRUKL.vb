@@ -172,12 +172,12 @@ Public Class BRUKL
     End Sub
 
     Public Sub WriteFile(fs As FileSet, regType As BuildingRegulationType)
+        Dim strFile As StreamWriter = Nothing
         Try
             ' The input file sits beside the project file, for example "C:\jobs\office.tpd"
             ' becomes "C:\jobs\office_brukl.inp". Replace acts on every ".tpd" in the path, not
             ' just the extension.
             fs.BRUKLIMPFile.FilePath = Replace(fs.TPDFile.FilePath, ".tpd", "_brukl.inp")
-            Dim strFile As StreamWriter
 
             strFile = New StreamWriter(fs.BRUKLIMPFile.FilePath, False, System.Text.Encoding.Default)
 
@@ -245,6 +245,10 @@ Public Class BRUKL
             ' whether the file was written.
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Error")
 
+        Finally
+            If strFile IsNot Nothing Then
+                strFile.Close()
+            End If
         End Try
     End Sub
 
