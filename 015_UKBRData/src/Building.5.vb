@@ -109,7 +109,9 @@ Partial Public Class Building
 
                     g = New COMObject(Of ITBD)
                     Retry.RetryAction(AddressOf g.Create, 5, 100)
-                    g.Obj.open(actual_Tbd)
+                    If g.Obj.open(actual_Tbd) = 0 Then
+                        Return False
+                    End If
 
                     If bgw.CancellationPending = True Then
                         Return False
