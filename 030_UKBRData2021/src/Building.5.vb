@@ -495,7 +495,7 @@ Partial Public Class Building
                     errorCode = CStr(2004)
                     tbdDoc = Nothing
                     EDSL.Controls.Retry.RetryAction(Sub() tbdDoc = New TBD.TBDDocument(), 5, 100)
-                    tbdDoc.open(actualTBDPath)
+                    If tbdDoc.open(actualTBDPath) = 0 Then Return False
                     If bgw.CancellationPending Then Return False
                     tbdBuilding = tbdDoc.Building
                     ' Design days are cleared here so that the NCM heating design day created near
