@@ -190,6 +190,7 @@ Partial Public Class Building
         tbdZone = tbdBuilding.GetZone(bn)
         Do While Not tbdZone Is Nothing
 
+            n = 1
             Dim tpdxZone As TPDx.Zone = TPDxSource.ZoneByGUID(tbdZone.GUID)
             If Not tpdxZone Is Nothing Then
                 If Not tpdxZone.System Is Nothing Then
