@@ -80,9 +80,12 @@ Partial Public Class Building
         tbdGain = tbdIC.GetInternalGain
         tbdvent = tbdGain.GetProfile(TBD.GainTypes.vent)
         Dim zoneConstant As Single
-        ' Requires the gain's activity ID to resolve to an activity. Example: a people density of
-        ' 0.1 and a fresh air rate of 10 give a zone constant of 1.
-        zoneConstant = CSng(Project.ActivityLookupv2021(tbdGain.activityID).PeopleDensity) * tbdGain.freshAirRate
+        ' With no activity found, the ventilation profile is left unchanged, as in the lighting
+        ' function. Example: a people density of 0.1 and a fresh air rate of 10 give a zone
+        ' constant of 1.
+        Dim myActivity As HelperClasses.ActivityData = Project.ActivityLookupv2021(tbdGain.activityID)
+        If myActivity Is Nothing Then Return True
+        zoneConstant = CSng(myActivity.PeopleDensity) * tbdGain.freshAirRate
         Dim occProfile As TBD.Profile
         Dim heatSetpoint As Single
         Dim coolSetpoint As Single
