@@ -393,9 +393,11 @@ Public Class BRUKL_CHECK2_11
 
         oWrite.WriteLine(NextLine)
 
-        ' HEAT-REC guide code is always written as stored, even when HEAT-REC-SEFF above was
-        ' written as -6666.
-        NextLine = "HVACGUIDE-HEAT-REC = " & HVACGUIDE_HEAT_REC
+        If HEAT_REC_SEFF > 0 Then
+            NextLine = "HVACGUIDE-HEAT-REC = " & HVACGUIDE_HEAT_REC
+        Else
+            NextLine = "HVACGUIDE-HEAT-REC = -1111"
+        End If
 
         oWrite.WriteLine(NextLine)
 
