@@ -19,4 +19,20 @@ Public Class ProjectFileTests
             File.Delete(path)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub DistrictHeatingChecksAreKeptWhenTheProjectIsSaved()
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".tplp2021")
+        Try
+            Dim p As New Project()
+            Assert.True(p.SetFullProjectPath(path))
+            p.BRUKLData.Check2_DHNCol.Add(New BRUKL_CHECK2_DHN With {.strName = "Town network", .DH_CO2F = 0.2})
+            p.NewProject(path)
+
+            Dim opened = p.OpenProject(path)
+            Assert.Equal("Town network", Assert.Single(opened.BRUKLData.Check2_DHNCol).strName)
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
 End Class
