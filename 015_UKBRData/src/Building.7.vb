@@ -506,11 +506,14 @@ doneEarly:
             T3DDoc = Nothing
             ' Creating the COM document is retried, up to 5 attempts with 100 passed as the wait.
             Retry.RetryAction(Sub() T3DDoc = New TAS3D.T3DDocument, 5, 100)
-            T3DDoc.Open(mySourceSet.SourceT3D.FilePath)
-            TempResult = T3DDoc.Export(1, 365, mySourceSet.ShadowStepSize, -1, -1, 0, NewFile, handle)
-            ' The document is opened here, so it is released here after Export.
-            FileAccess.ClearCOMObject(T3DDoc)
-            T3DDoc = Nothing
+            Try
+                T3DDoc.Open(mySourceSet.SourceT3D.FilePath)
+                TempResult = T3DDoc.Export(1, 365, mySourceSet.ShadowStepSize, -1, -1, 0, NewFile, handle)
+            Finally
+                ' The document is opened here, so it is released here after Export.
+                FileAccess.ClearCOMObject(T3DDoc)
+                T3DDoc = Nothing
+            End Try
         End If
         mySourceSet.NotionalTBD.FilePath = NewFile
         Return TempResult
