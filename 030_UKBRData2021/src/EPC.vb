@@ -236,10 +236,12 @@ Public Class EPC
         ' the generator has finished.
         Shell(Chr(34) & bString & Chr(34) & cSTring, AppWinStyle.Hide, True, 60000)
 
+        Dim bProduced As Boolean = False
         Try
             ' Success is judged only by the presence of the English certificate, or the Welsh one
             ' on a Welsh run. Otherwise the error file and log are opened.
-            If System.IO.File.Exists(fs.ResultSet.EPCPDF.FilePath) Or (Me.bw.EPC_LANGUAGE = epcLanguage.WELSH AndAlso System.IO.File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath)) Then
+            bProduced = System.IO.File.Exists(fs.ResultSet.EPCPDF.FilePath) Or (Me.bw.EPC_LANGUAGE = epcLanguage.WELSH AndAlso System.IO.File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath))
+            If bProduced Then
                 ' Automated tests skip opening a viewer.
                 If Not Project.AutomatedTest Then
                     If Me.bw.EPC_LANGUAGE <> epcLanguage.WELSH Then
@@ -259,7 +261,8 @@ Public Class EPC
                 If System.IO.File.Exists(fs.ResultSet.EPCLOG.FilePath) Then System.Diagnostics.Process.Start(fs.ResultSet.EPCLOG.FilePath)
             End If
         Catch ex As Exception
-
+            ' Only a failed run is reported; a viewer failing on a produced certificate is not.
+            If Not bProduced Then MsgBox(ex.Message, vbOKOnly, "Error")
         End Try
     End Sub
 
@@ -270,7 +273,7 @@ Public Class EPC
         Dim aString As String
         Dim bString As String = strProjectPath & "EPCgen.ini"
 
-        Dim fs2 As New System.IO.StreamWriter(bString, False, System.Text.Encoding.Default)
+        Using fs2 As New System.IO.StreamWriter(bString, False, System.Text.Encoding.Default)
 
         aString = strEPCPath & "\"
         fs2.WriteLine(aString)
@@ -281,6 +284,7 @@ Public Class EPC
         fs2.WriteLine(aString)
 
         fs2.Close()
+        End Using
 
     End Sub
 
