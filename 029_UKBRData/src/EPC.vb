@@ -381,15 +381,14 @@ Public Class EPC
     ''' </summary>
     Sub generateEPC_INI(ByVal strEPCPath As String, ByVal strProjectPath As String, ByVal fs As FileSet)
         Dim iniPath = strProjectPath & "EPCgen.ini"
-        Dim seWrite As StreamWriter
-        seWrite = New StreamWriter(iniPath, False, System.Text.Encoding.Default)
-        Dim line = strEPCPath & "\"
-        seWrite.WriteLine(line)
-        line = fs.EPCIMPFile.FilePath
-        seWrite.WriteLine(line)
-        line = strProjectPath
-        seWrite.WriteLine(line)
-        seWrite.Close()
+        Using seWrite As New StreamWriter(iniPath, False, System.Text.Encoding.Default)
+            Dim line = strEPCPath & "\"
+            seWrite.WriteLine(line)
+            line = fs.EPCIMPFile.FilePath
+            seWrite.WriteLine(line)
+            line = strProjectPath
+            seWrite.WriteLine(line)
+        End Using
     End Sub
 
     ''' <summary>
