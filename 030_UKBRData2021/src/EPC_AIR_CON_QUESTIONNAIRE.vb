@@ -29,9 +29,8 @@ Public Class EPC_AIR_CON_QUESTIONNAIRE
         aString = "AIR-CON-KW = " & Functions.AIR_CON_KWToString((Me.AIR_CON_KW))
         oWrite.WriteLine(aString)
 
-        ' CStr uses the current culture, so the decimal separator follows the machine's regional
-        ' settings.
-        aString = "AIR-CON-KW-EXACT = " & CStr(Me.AIR_CON_KW_EXACT)
+        ' The invariant culture keeps the decimal point whatever the machine's regional settings.
+        aString = "AIR-CON-KW-EXACT = " & Me.AIR_CON_KW_EXACT.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(aString)
 
         aString = " .."
