@@ -339,10 +339,12 @@ Public Class EPC
         ' way. Success is judged only by which output files exist.
         Shell(Chr(34) & oEPCShell & Chr(34) & oEPCParams, AppWinStyle.Hide, True, 60000)
 
+        Dim bProduced As Boolean = False
         Try
             ' The English certificate, or the Welsh one on a Welsh run, counts as success, because
             ' the earlier deletions removed stale copies of these.
-            If (File.Exists(fs.ResultSet.EPCPDF.FilePath) Or (EPC.EPC_LANGUAGE = epcLanguage.WELSH AndAlso File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath))) Then
+            bProduced = File.Exists(fs.ResultSet.EPCPDF.FilePath) Or (EPC.EPC_LANGUAGE = epcLanguage.WELSH AndAlso File.Exists(fs.ResultSet.EPCEPCWPDF.FilePath))
+            If bProduced Then
 
                 ' Automated test runs skip opening a viewer.
                 If Not (myProj.AutomatedTest) Then
@@ -378,7 +380,8 @@ Public Class EPC
                 If File.Exists(fs.ResultSet.EPCLOG.FilePath) Then Process.Start(fs.ResultSet.EPCLOG.FilePath)
             End If
         Catch ex As Exception
-            ' Do nothing
+            ' Only a failed run is reported; a viewer failing on a produced certificate is not.
+            If Not bProduced Then MsgBox(ex.Message, , "Error")
         End Try
     End Sub
 
@@ -394,7 +397,7 @@ Public Class EPC
 
         strFilename = strProjectPath & "EPCgen.ini"
 
-        Dim oWrite As New StreamWriter(strFilename, False, System.Text.Encoding.Default)
+        Using oWrite As New StreamWriter(strFilename, False, System.Text.Encoding.Default)
 
         strLine = strEPCPath & "\"
         oWrite.WriteLine(strLine)
@@ -406,6 +409,7 @@ Public Class EPC
         oWrite.WriteLine(strLine)
 
         oWrite.Close()
+        End Using
 
     End Sub
 
@@ -500,9 +504,9 @@ Public Class EPC_AIR_CON_QUESTIONNAIRE
         strLine = "AIR-CON-KW = " & Functions.AIR_CON_KWToString(AIR_CON_KW)
         oWrite.WriteLine(strLine)
 
-        ' Uses the default Double-to-String conversion, which follows the current culture and is
-        ' not fixed to two decimals; 12.5 is written as "12.5".
-        strLine = "AIR-CON-KW-EXACT = " & AIR_CON_KW_EXACT
+        ' Written with the invariant culture and not fixed to two decimals; 12.5 is written as
+        ' "12.5" on any machine.
+        strLine = "AIR-CON-KW-EXACT = " & AIR_CON_KW_EXACT.ToString(System.Globalization.CultureInfo.InvariantCulture)
         oWrite.WriteLine(strLine)
 
         strLine = " .."
@@ -740,9 +744,7 @@ Public Class EPC_EPC
         strLine = "CONTEXT-TYPE = " & Functions.CONTEXT_TYPEToString(CONTEXT_TYPE)
         oWrite.WriteLine(strLine)
 
-        ' Always writes Level5, whatever NOS_LEVEL holds. NOS_LEVEL is still saved to XML but has
-        ' no effect on this line.
-        strLine = "NOS-LEVEL = " & Functions.NOS_LEVELToString(epcNOSLevel.Level5)
+        strLine = "NOS-LEVEL = " & Functions.NOS_LEVELToString(NOS_LEVEL)
         oWrite.WriteLine(strLine)
 
         strLine = "TRANSACTION-TYPE = " & Functions.TRANSACTION_TYPEToString(TRANSACTION_TYPE)
