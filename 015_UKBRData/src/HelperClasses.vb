@@ -440,10 +440,9 @@ Public Module HelperClasses
                 Return False
             End If
             ' GUID is compared only for non-direct-electric plant, so two direct-electric
-            ' descriptions match whatever their GUIDs. In that case this instance's GUID must not
-            ' be Nothing.
+            ' descriptions match whatever their GUIDs.
             If Not DirectElectric Then
-                If Not GUID.Equals(notPlantDesc.GUID) Then
+                If Not String.Equals(GUID, notPlantDesc.GUID) Then
                     Return False
                 End If
             End If

@@ -105,8 +105,8 @@ Public Class NotionalPlantDescription
         If Me.SpaceCooling <> notPlantDesc.SpaceCooling Then Return False
         If Me.DirectElectric <> notPlantDesc.DirectElectric Then Return False
         ' DirectElectric already matches here, so GUID matters only for plants that are not
-        ' direct electric. Me.GUID must not be Nothing on that path.
-        If Not Me.DirectElectric Then If Not Me.GUID.Equals(notPlantDesc.GUID) Then Return False
+        ' direct electric.
+        If Not Me.DirectElectric Then If Not String.Equals(Me.GUID, notPlantDesc.GUID) Then Return False
         If Me.NoLitSideLit <> notPlantDesc.NoLitSideLit Then Return False
         If Me.HighHWDemand <> notPlantDesc.HighHWDemand Then Return False
         If Me.HasStorageAndSecondaryCirculation <> notPlantDesc.HasStorageAndSecondaryCirculation Then Return False
