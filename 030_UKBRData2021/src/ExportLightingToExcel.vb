@@ -5,7 +5,7 @@ Imports SpreadsheetLight
 ''' </summary>
 Public Class ExportLightingToExcel
 	''' <summary>
-	''' The same document is shared by every call on this instance.
+	''' Disposed after each save and replaced by a fresh document for the next call.
 	''' </summary>
 	Private doc As New SLDocument()
 	''' <summary>
@@ -49,12 +49,20 @@ Public Class ExportLightingToExcel
 		' are included. An empty list gives the header row only.
 		AddStyle21TableToSpreadsheet(1, 1, rowIndex - 1, 18)
 
-		doc.SaveAs(fpath)
+		Try
+			doc.SaveAs(fpath)
+		Finally
+			doc.Dispose()
+			doc = New SLDocument()
+		End Try
 		Return fpath
 	End Function
 	Private Function GenerateTempExcelFile() As String
-		' The temp name is reused with an .xlsx extension, e.g. "tmp1A2B.tmp" -> "tmp1A2B.xlsx".
-		Return IO.Path.GetTempFileName.Replace(".tmp", ".xlsx")
+		' The temp name is reused with an .xlsx extension, e.g. "tmp1A2B.tmp" -> "tmp1A2B.xlsx";
+		' the empty .tmp file that GetTempFileName creates is deleted.
+		Dim TempFileName As String = IO.Path.GetTempFileName
+		IO.File.Delete(TempFileName)
+		Return TempFileName.Replace(".tmp", ".xlsx")
 	End Function
 
 	Private Sub AddStyle21TableToSpreadsheet(StartRowIndex As Integer, StartColumnIndex As Integer, EndRowIndex As Integer, EndColumnIndex As Integer)
