@@ -540,8 +540,12 @@ Partial Public Class Building
 
                 errorStep = 2033
                 'we are going to tpd a construction file so load one for notional materials
-                Project.Building.TCDThreads += 1
-                If Project.Building.TCDThreads > 1 Then Project.Building.TCDAccess.WaitOne()
+                Dim bWait As Boolean
+                SyncLock Project.Building
+                    Project.Building.TCDThreads += 1
+                    bWait = Project.Building.TCDThreads > 1
+                End SyncLock
+                If bWait Then Project.Building.TCDAccess.WaitOne()
                 tcdFile = Nothing
 
                 Retry.RetryAction(Sub() tcdFile = New TCD.Document, 5, 100)
@@ -550,8 +554,10 @@ Partial Public Class Building
                     tcdFile.close()
                     FileAccess.ClearCOMObject(tcdFile)
                     tcdFile = Nothing
-                    Project.Building.TCDThreads -= 1
-                    If Project.Building.TCDThreads > 0 Then Project.Building.TCDAccess.Release(1)
+                    SyncLock Project.Building
+                        Project.Building.TCDThreads -= 1
+                        If Project.Building.TCDThreads > 0 Then Project.Building.TCDAccess.Release(1)
+                    End SyncLock
                     Exit Sub
                 End If
                 ' This path releases the same way and then throws, so the Catch reports step 2033.
@@ -561,8 +567,10 @@ Partial Public Class Building
                     tcdFile.close()
                     FileAccess.ClearCOMObject(tcdFile)
                     tcdFile = Nothing
-                    Project.Building.TCDThreads -= 1
-                    If Project.Building.TCDThreads > 0 Then Project.Building.TCDAccess.Release(1)
+                    SyncLock Project.Building
+                        Project.Building.TCDThreads -= 1
+                        If Project.Building.TCDThreads > 0 Then Project.Building.TCDAccess.Release(1)
+                    End SyncLock
                     Throw New Exception
                 End If
 
@@ -748,8 +756,10 @@ Partial Public Class Building
                 tcdFile.close()
                 FileAccess.ClearCOMObject(tcdFile)
                 tcdFile = Nothing
-                Project.Building.TCDThreads -= 1
-                If Project.Building.TCDThreads > 0 Then Project.Building.TCDAccess.Release(1)
+                SyncLock Project.Building
+                    Project.Building.TCDThreads -= 1
+                    If Project.Building.TCDThreads > 0 Then Project.Building.TCDAccess.Release(1)
+                End SyncLock
             End If
 
         End Sub

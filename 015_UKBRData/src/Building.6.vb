@@ -423,8 +423,12 @@ Partial Public Class Building
 
         ' Every exit below must decrement TCDThreads and release TCDAccess while others are
         ' still counted. If an exit misses this, waiting callers stay blocked.
-        Me.Project.Building.TCDThreads += 1
-        If Me.Project.Building.TCDThreads > 1 Then
+        Dim bWait As Boolean
+        SyncLock Me.Project.Building
+            Me.Project.Building.TCDThreads += 1
+            bWait = Me.Project.Building.TCDThreads > 1
+        End SyncLock
+        If bWait Then
             Me.Project.Building.TCDAccess.WaitOne()
         End If
 
@@ -440,10 +444,12 @@ Partial Public Class Building
             iTCD.close()
             FileAccess.ClearCOMObject(iTCD)
             iTCD = Nothing
-            Me.Project.Building.TCDThreads -= 1
-            If Me.Project.Building.TCDThreads > 0 Then
-                Me.Project.Building.TCDAccess.Release(1)
-            End If
+            SyncLock Me.Project.Building
+                Me.Project.Building.TCDThreads -= 1
+                If Me.Project.Building.TCDThreads > 0 Then
+                    Me.Project.Building.TCDAccess.Release(1)
+                End If
+            End SyncLock
             Exit Sub
         Else
             ' Unlike the check above, failure to open the database here is reported to the
@@ -452,10 +458,12 @@ Partial Public Class Building
                 iTCD.close()
                 FileAccess.ClearCOMObject(iTCD)
                 iTCD = Nothing
-                Me.Project.Building.TCDThreads -= 1
-                If Me.Project.Building.TCDThreads > 0 Then
-                    Me.Project.Building.TCDAccess.Release(1)
-                End If
+                SyncLock Me.Project.Building
+                    Me.Project.Building.TCDThreads -= 1
+                    If Me.Project.Building.TCDThreads > 0 Then
+                        Me.Project.Building.TCDAccess.Release(1)
+                    End If
+                End SyncLock
                 MsgBox("Unable to open selected tcd file.", , "Error")
                 Exit Sub
             End If
@@ -621,10 +629,12 @@ Partial Public Class Building
             iTCD.close()
             FileAccess.ClearCOMObject(iTCD)
             iTCD = Nothing
-            Me.Project.Building.TCDThreads -= 1
-            If Me.Project.Building.TCDThreads > 0 Then
-                Me.Project.Building.TCDAccess.Release(1)
-            End If
+            SyncLock Me.Project.Building
+                Me.Project.Building.TCDThreads -= 1
+                If Me.Project.Building.TCDThreads > 0 Then
+                    Me.Project.Building.TCDAccess.Release(1)
+                End If
+            End SyncLock
         End If
 
     End Sub
