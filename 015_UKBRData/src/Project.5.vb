@@ -138,9 +138,8 @@ Partial Public Class Project
 
             For Each src As SourceSet In Building.SourceSets
 
-                ' The divisor is the sum of ActualAreaExt, while the three weighted sums use
-                ' NotionalAreaExt.
-                areaExt += src.ActualAreaExt
+                ' The divisor and the three weighted sums all use NotionalAreaExt.
+                areaExt += src.NotionalAreaExt
                 sumWPerK += (src.NotionalAreaExt * src.NotionalWPerK)
                 sumWPerM2K += (src.NotionalAreaExt * src.NotionalWPerM2K)
                 sumAlpha += (src.NotionalAreaExt * src.NotionalAlpha)
