@@ -23,6 +23,20 @@ Public Class LightingExcelTests
     End Sub
 
     <Fact>
+    Public Sub ExportKeepsTheNcmMaxIlluminanceInItsColumn()
+        Dim z As New Zone() With {.Name = "Office 1"}
+        z.CurrentLights.NCMMaxIlluminance = 750
+        Dim path = New ExportLightingToExcel().ExportLightingDataToExcel(New List(Of Zone) From {z})
+        Try
+            Using doc As New SpreadsheetLight.SLDocument(path)
+                Assert.Equal("750", doc.GetCellValueAsString(2, 13))
+            End Using
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SheetWithoutZoneNameColumnIsRefused()
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xlsx")
         Dim doc As New SpreadsheetLight.SLDocument()
