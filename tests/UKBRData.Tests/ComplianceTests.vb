@@ -86,4 +86,15 @@ Public Class ComplianceTests
         Assert.True(File.Exists(fs.ResultSet.EPCPDF.FilePath))
         p.CloseProject()
     End Sub
+
+    <Fact>
+    Public Sub EpcBlockWritesTheStoredNosLevel()
+        Dim e As New EPC_EPC() With {.NOS_LEVEL = epcNOSLevel.Level4}
+        Using ms As New MemoryStream()
+            Using w As New StreamWriter(ms)
+                e.WriteComponent(w)
+            End Using
+            Assert.Contains("NOS-LEVEL = Level 4", Text.Encoding.UTF8.GetString(ms.ToArray()))
+        End Using
+    End Sub
 End Class
