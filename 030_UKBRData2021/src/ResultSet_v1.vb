@@ -1307,9 +1307,8 @@ Public Class ResultSet_v1
             sw.Close()
 
         Catch ex As Exception
-            ' Any failure is only written to the console, and the caller gets no exception or
-            ' return value to show that the dump did not complete.
             Console.WriteLine("dump failed: " & ex.Message)
+            Throw
         End Try
 
     End Sub
