@@ -98,9 +98,9 @@ Public Class NotionalHVACDHWEngland
         ' Volume is set first because the height and the insulation-sizing loss below are both
         ' derived from it.
         myDHWCircuit.Tank.Volume = _secondaryCirculation.TankVolume(dhwServedArea, CountryType.England)
-        ' Height grows with the cube root of volume. A Volume of 1000 gives 3 × (1 / (6π))^(1/3) ≈
-        ' 1.13, and eight times the volume doubles the height.
-        myDHWCircuit.Tank.Height = 3 * ((myDHWCircuit.Tank.Volume * 0.001) / (6 * System.Math.PI)) ^ (1 / 3)
+        ' Height is three times the radius, so the volume is 3π r³. A Volume of 1000 gives
+        ' 3 × (1 / (3π))^(1/3) ≈ 1.42, and eight times the volume doubles the height.
+        myDHWCircuit.Tank.Height = 3 * ((myDHWCircuit.Tank.Volume * 0.001) / (3 * System.Math.PI)) ^ (1 / 3)
         myDHWCircuit.Tank.InsulationThickness = _secondaryCirculation.TankInsulationThickness
         myDHWCircuit.Tank.InsulationSizeType = TankInsulationSizeType.SetThickness
         ' This loss is linear in volume, so doubling the tank doubles it.

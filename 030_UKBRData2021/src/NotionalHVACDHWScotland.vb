@@ -118,7 +118,7 @@ Public Class NotionalHVACDHWScotland
         myDCirc.Tank.Volume = _secondaryCirculation.TankVolume(dhwServedArea, CountryType.Scotland)
 
         ' --assume ratio height to radius 3:1
-        myDCirc.Tank.Height = 3 * (((myDCirc.Tank.Volume * 0.001) / 18.84955592153876) ^ (1 / 3))
+        myDCirc.Tank.Height = 3 * (((myDCirc.Tank.Volume * 0.001) / 9.42477796076938) ^ (1 / 3))
         myDCirc.Tank.InsulationThickness = _secondaryCirculation.TankInsulationThickness
         myDCirc.Tank.InsulationSizeType = tpdxEnums.TankInsulationSizeType.PositiveValueForMinimumHeatLoss
 
