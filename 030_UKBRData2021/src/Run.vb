@@ -114,11 +114,11 @@ Public Class Run
     Private RunDirectoryField As String
     Public Property RunDirectory As String
         Get
-            ' A rooted stored value is rewritten in place to a project-relative one, starting at
-            ' its "\Runs\" segment. Example: "C:\P\Runs\R1" becomes ".\Runs\R1".
+            ' A rooted stored value that contains a "\Runs\" segment is rewritten in place to a
+            ' project-relative one, starting at that segment. Example: "C:\P\Runs\R1" becomes ".\Runs\R1".
             If System.IO.Path.IsPathRooted(RunDirectoryField) Then
                 Dim ind = RunDirectoryField.IndexOf("\Runs\")
-                RunDirectoryField = "." & Right(RunDirectoryField, RunDirectoryField.Length - ind)
+                If ind >= 0 Then RunDirectoryField = "." & Right(RunDirectoryField, RunDirectoryField.Length - ind)
             End If
             Return System.IO.Path.GetFullPath(System.IO.Path.Combine(FileDetails.ProjectDirectory, RunDirectoryField))
         End Get
