@@ -125,14 +125,14 @@ Public Class Run : Implements IXmlSerialise
 
     Public Property RunDirectory As String
         Get
-            ' Older saves held an absolute path. It is cut back to start at "\Runs\", and the
-            ' field is rewritten, so the next save stores the relative form.
+            ' Older saves held an absolute path. One that contains "\Runs\" is cut back to start there,
+            ' and the field is rewritten, so the next save stores the relative form.
             If System.IO.Path.IsPathRooted(Me.RunDirectoryField) Then
                 'Previous file was saved with absolute path
                 Dim dex As Integer = RunDirectoryField.IndexOf("\Runs\")
                 ' For example, c:\old\proj\Runs\Run1 becomes .\Runs\Run1, which is then combined
                 ' with the current ProjectDirectory.
-                RunDirectoryField = "." & Right$(RunDirectoryField, RunDirectoryField.Length - dex) 'Assume path is in Runs folder within it's own folder
+                If dex >= 0 Then RunDirectoryField = "." & Right$(RunDirectoryField, RunDirectoryField.Length - dex) 'Assume path is in Runs folder within it's own folder
             End If
             Return System.IO.Path.GetFullPath(System.IO.Path.Combine(FileDetails.ProjectDirectory, Me.RunDirectoryField))
         End Get
