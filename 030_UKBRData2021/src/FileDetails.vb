@@ -41,7 +41,7 @@ Public Class FileDetails
         If BasePath.EndsWith(Path.DirectorySeparatorChar) Then BasePath = BasePath.Substring(0, BasePath.Length - 1)
         If FullPath.EndsWith(Path.DirectorySeparatorChar) Then FullPath = FullPath.Substring(0, FullPath.Length - 1)
         If FullPath = BasePath OrElse FullPath.StartsWith(BasePath & Path.DirectorySeparatorChar, StringComparison.Ordinal) Then
-            Return FullPath.Replace(BasePath, ".")
+            Return "." & FullPath.Substring(BasePath.Length)
         Else
             Dim strStub As String = ""
             Dim strTest As String = BasePath
