@@ -96,7 +96,7 @@ Public Class FileDetails : Implements IXmlSerialise
         'only need to make some minor amendments (replacing folder path with "." or ".." as appropriate)
         If FullPath = BasePath OrElse FullPath.StartsWith(BasePath & IO.Path.DirectorySeparatorChar, StringComparison.Ordinal) Then
             ' For example, c:\proj\runs\a.tsd with base c:\proj gives .\runs\a.tsd.
-            Return FullPath.Replace(BasePath, ".")
+            Return "." & FullPath.Substring(BasePath.Length)
         Else
             'Assume that there is some common path between the two, but that we are ascending
             Dim RelativePath As String = ""
