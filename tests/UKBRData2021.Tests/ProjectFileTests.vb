@@ -35,4 +35,17 @@ Public Class ProjectFileTests
             File.Delete(path)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub RunFolderOnAnotherRootKeepsItsPath()
+        Dim saved = FileDetails.ProjectDirectory
+        Dim root = IO.Path.GetPathRoot(IO.Path.GetTempPath())
+        Try
+            FileDetails.ProjectDirectory = IO.Path.Combine(root, "Job")
+            Dim r As New Run() With {.RunDirectory = IO.Path.Combine(root, "Elsewhere", "Run 1")}
+            Assert.Equal(IO.Path.Combine(root, "Elsewhere", "Run 1"), r.RunDirectory)
+        Finally
+            FileDetails.ProjectDirectory = saved
+        End Try
+    End Sub
 End Class
