@@ -79,4 +79,14 @@ Public Class NotionalBuildingTests
         Next
         Assert.Null(Project.HWS_DemandLookupv2021(1011))
     End Sub
+    <Fact>
+    Public Sub NotionalStorageTankIsThreeTimesAsTallAsItsRadius()
+        For Each c In {CountryType.England, CountryType.Scotland, CountryType.Wales}
+            Dim plant = New Model().Plantroom
+            Dim group As New DHWGroup(plant)
+            Dim circuit = NotionalFactory.CreateNotionalBuilding(c).HVACDHW.GenerateNotionalDHWStorageCircuit(plant, Nothing, New NotionalPlantDescription(), group, 1000)
+            Dim h = circuit.Tank.Height
+            Assert.Equal(circuit.Tank.Volume * 0.001, Math.PI * (h / 3) ^ 2 * h, 6)
+        Next
+    End Sub
 End Class
