@@ -715,7 +715,7 @@ Module modExport
           If nextHL.HLType = sapHeatLossType.ColdLinkFloor OrElse nextHL.HLType = sapHeatLossType.ColdLinkWall OrElse nextHL.HLType = sapHeatLossType.ColdLinkCeiling Then
             ' Cold-link U adds the resistance in column 12 (L) to 1 / U. That resistance starts at
             ' 0, shown in red, so the U is unchanged until it is filled in.
-            myDoc.SetCellValue(rw, 7, "=1/((1/" & CStr(Rnd3(nextHL.UValue)) & ")+L" & CStr(rw) & ")")
+            myDoc.SetCellValue(rw, 7, "=1/((1/" & Rnd3(nextHL.UValue).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")+L" & CStr(rw) & ")")
             myDoc.SetCellValue(rw, 12, 0)
             myDoc.SetCellStyle(rw, 12, redstyle)
             ThermalResistancePresent = True
@@ -876,9 +876,9 @@ Module modExport
         myDoc.SetCellValue(rw, 11, tempwin.FrameConstructionName)
         myDoc.SetCellValue(rw, 12, Rnd3(tempwin.FractionPane))
         ' Pane and frame U-values get the same 0.04 resistance formula as window elements.
-        myDoc.SetCellValue(rw, 13, "=1/((1/" & CStr(Rnd3(tempwin.PaneUValue)) & ")+0.04)")
+        myDoc.SetCellValue(rw, 13, "=1/((1/" & Rnd3(tempwin.PaneUValue).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")+0.04)")
         myDoc.SetCellValue(rw, 14, Rnd3(tempwin.GValue))
-        myDoc.SetCellValue(rw, 15, "=1/((1/" & CStr(Rnd3(tempwin.FrameUValue)) & ")+0.04)")
+        myDoc.SetCellValue(rw, 15, "=1/((1/" & Rnd3(tempwin.FrameUValue).ToString(System.Globalization.CultureInfo.InvariantCulture) & ")+0.04)")
         ' A construction name of "N/A" turns its name and values red.
         If tempwin.PaneConstructionName = "N/A" Then
           myDoc.SetCellStyle(rw, 10, redstyle)
