@@ -358,7 +358,7 @@ Public Class CustomFuelSource
 
     End Function
     ''' <summary>
-    ''' The library object is released only after AddFuelSourceFromLib has used it. From then
+    ''' The library object is left alive, as other instances and the global list may share it. From then
     ''' on, TPDObject and the getters refer to the exported copy. GUID keeps the library GUID,
     ''' while ExportGUID holds the exported one. AlreadyExported is not set here, and the base
     ''' Export is not called.
@@ -367,7 +367,6 @@ Public Class CustomFuelSource
 
         If AlreadyExported = False Then
             Dim cfs As TPD.FuelSource = ec.AddFuelSourceFromLib(COMObject)
-            EDSL.Controls.FileAccess.ClearCOMObject(TPDObject)
             ExportGUID = cfs.GUID
             TPDObject = cfs
         End If
