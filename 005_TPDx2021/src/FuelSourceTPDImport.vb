@@ -126,9 +126,8 @@ Public Class FuelSourceTPDImport
         Next
 
         Dim newFuelSource As TPD.FuelSource = ec.AddFuelSourceFromLib(Me.TPDObject)
-        ' The library COM object is released before the reference is replaced by the copy added to
-        ' the energy centre.
-        FileAccess.ClearCOMObject(Me.TPDObject)
+        ' The library COM object is left alive, as clones and the global list may share it; the
+        ' reference is replaced by the copy added to the energy centre.
         Me.TPDObject = newFuelSource
         Me._AlreadyExported = True
     End Sub

@@ -329,7 +329,6 @@ Public Class FuelSource_v1
                 ' The library source is copied into the energy centre only once. ExportGUID
                 ' records the copy, while GUID keeps the library GUID that COMObject matches on.
                 Dim temp As TPD.FuelSource = ec.AddFuelSourceFromLib(COMObject)
-                FileAccess.ClearCOMObject(TPDObject)
                 ExportGUID = temp.GUID
                 TPDObject = temp
             End If
