@@ -241,6 +241,10 @@ Public Class Model
 
         For Each re As Renewable In Plantroom.Renewables
             Dim newr As Renewable = re.Clone(result.Plantroom, srcs)
+            ' A panel's design condition is pointed at its copy, as components' are.
+            If TypeOf re Is PVPanel AndAlso DirectCast(re, PVPanel).DesignCondition IsNot Nothing AndAlso condMap.ContainsKey(DirectCast(re, PVPanel).DesignCondition) Then
+                DirectCast(newr, PVPanel).DesignCondition = condMap(DirectCast(re, PVPanel).DesignCondition)
+            End If
             renewablesMap.Add(re, newr)
             result.Plantroom.Renewables.Add(newr)
         Next
