@@ -37,6 +37,16 @@ Public Class LibraryTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Clone_PointsAPanelSizedFromACondition_AtTheCopiedCondition()
+        Dim m = MakeModel(NewFolder())
+        m.Plantroom.Renewables.Add(New PVPanel() With {.DesignCondition = m.Plantroom.DesignConditions(0)})
+
+        Dim copy = m.Clone()
+
+        Assert.Same(copy.Plantroom.DesignConditions(0), DirectCast(copy.Plantroom.Renewables(0), PVPanel).DesignCondition)
+    End Sub
+
     ''' <summary>The studio's client: the creation object makes its own document at the model's path (no window, no
     ''' results files: straight to generation), then ReleaseAll drops the document objects.</summary>
     <Fact>
