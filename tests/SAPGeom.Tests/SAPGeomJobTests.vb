@@ -112,6 +112,18 @@ Public Class SAPGeomJobTests
     End Sub
 
     <Fact>
+    Public Sub RunHidden_StoreyWhoseZoneIsGoneFromTheModel_StillWritesTheWorkbook()
+        Dim dir = NewDir()
+        Dim path = MakeBox(dir)
+        Dim setup = IO.Path.Combine(dir, "box_sapgeomtool.txt")
+        ' the loft's only zone has since been deleted from the model, so the loft is left with none
+        IO.File.WriteAllText(setup, IO.File.ReadAllText(setup).Replace("END_STOREY_DATA", "STOREY = Loft" & Environment.NewLine & "ZONEGUID = {00000000-0000-0000-0000-000000000099}" & Environment.NewLine & "END_STOREY_DATA"), Text.Encoding.Default)
+
+        Assert.True(RunHiddenOn(path))
+        Assert.True(IO.File.Exists(IO.Path.Combine(dir, "box.xlsx")))
+    End Sub
+
+    <Fact>
     Public Sub PlanAssessorOption_WritesDwellingXml()
         Dim dir = NewDir()
         Assert.True(RunHiddenOn(MakeBox(dir, "PLAN_ASSESSOR_XML = TRUE")))
