@@ -110,7 +110,7 @@ Namespace Data.ASHRAE
             'take into account poles, consider the 4 possibilities:
             ' 1.    range contained completely within -90 and 90 latA >= -90 and latB <= 90.
             ' 2.    range points outside at south, so latA < -90 and so latB <= 90, represented by
-            '               (-90 <= lat <= latB) or (latA_normalised <= lat <= 90 oI).
+            '               (-90 <= lat <= latB) or (-90 oI <= lat <= latA_normalised).
             ' 4.    range points outside at north, so latA >= -90 and so latB > 90. represented by
             '               (latB_normalised <= lat <= 90 oI) or (latA <= lat <= 90 oI.)
             ' 3.    range points are outside both at north (N) and south (S), latA < -90 and latB > 90.
@@ -125,11 +125,11 @@ Namespace Data.ASHRAE
                 searcher.Parameters.AddWithValue("@latB", latB)
             ElseIf latA < -90 And latB <= 90 Then
                 'range points outside near to -90 oI
-                LatCritS = "(lat >= -90 AND lat <= @latB) OR (lat >= @latANorm AND lat <= 90)"
+                LatCritS = "(lat >= -90 AND lat <= @latB) OR (lat >= -90 AND lat <= @latANorm)"
                 searcher.Parameters.AddWithValue("@latB", latB)
                 ' Example: latitude -85 with range 10 gives latA -95 and latB -75, so @latANorm is
-                ' 85. The match is then -90..-75 or 85..90.
-                searcher.Parameters.AddWithValue("@latANorm", latA + 180)
+                ' -85. The match is then -90..-75 or -90..-85.
+                searcher.Parameters.AddWithValue("@latANorm", -180 - latA)
             ElseIf latA >= -90 And latB > 90 Then
                 'range points outside near to 90 oI
                 LatCritS = "(lat >= @latBNorm and lat <= 90) OR (lat >= @latA AND lat <= 90)"
