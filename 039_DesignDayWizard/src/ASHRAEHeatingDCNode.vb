@@ -76,7 +76,7 @@ Public Class ASHRAEHeatingDCNode
             If (_m_DesignCondition IsNot Nothing) Then
                 Return _m_DesignCondition.DesignConditionType
             Else
-                Return "-"
+                Return Nothing
             End If
         End Get
     End Property
