@@ -128,6 +128,7 @@ Public Class ASHRAECoolingDCNode
     End Sub
 
     Public Function GenerateWeatherData() As WeatherDayForGraphs
+        If _m_DesignCondition Is Nothing Then Return Nothing
         Return _m_DesignCondition.CreateDesignConditionWeatherData
     End Function
 
