@@ -80,6 +80,13 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub StationSearch_PastAPole_KeepsToThatPole()
+        Dim db As New ASHRAEWeatherDatabaseWrapper(MakeAshraeDb(NewDir(), {1, "North", 85.5, 0.0, 0.0}, {2, "South", -85.5, 0.0, 0.0}))
+        Assert.Equal({1}, db.GetNearestDataLocations(85, 0, 10).Keys)
+        Assert.Equal({2}, db.GetNearestDataLocations(-85, 0, 10).Keys)
+    End Sub
+
+    <Fact>
     Public Sub StorePeakValue_KeepsTheFiveHighestDays_ByDryBulbOrByRadiation()
         Dim panel As New pnlCustomWeatherSetup()
         Dim db = {20.0, 25, 18, 30, 22, 27, 24, 19}
