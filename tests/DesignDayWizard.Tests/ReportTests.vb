@@ -57,4 +57,18 @@ Public Class ReportTests
         Assert.Equal((400 + 400) * w, bld.infLoss, 3)
         Assert.Equal(140 * w, bld.airMovementLoss, 3)
     End Sub
+
+    <Fact>
+    Public Sub CoolingSizingReport_WithoutItsDesignDayInTheTsd_FailsInsteadOfUsingAnother()
+        Dim dir = NewDir()
+        Dim tbdDoc As New TBD.TBDDocument : tbdDoc.create(Path.Combine(dir, "b.tbd"))
+        Dim tsdFile = Path.Combine(dir, "r.tsd")
+        Dim tsd As New TSD.TSDDocument : tsd.create(tsdFile)
+        tsd.SimulationData.AddCoolingDesignData(ASHRAEEnums.DesignConditionType.AnnualCoolingDB1.ToFullString())
+        tsd.save() : tsd.close()
+        Dim report As New GenerateCoolingSizingReport(tbdDoc.Building, tsdFile, ASHRAEEnums.DesignConditionType.AnnualCoolingDB0p4,
+                                                      New WeatherDayForGraphs(), New List(Of pnlCDDZoneSetup.TBDItem) From {New pnlCDDZoneSetup.TBDItem()}, "")
+        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() report.GenerateReportData(Nothing))
+        Assert.Equal(Misc.RM.GetString("BaseReport_CannotFindDesignCondition"), ex.Message)
+    End Sub
 End Class
