@@ -683,15 +683,15 @@ Partial Public Class Building
                         iDayInitial = 50.0F
                     End If
                     ' dlg1 - idisplaylighting *1.0
-                    ilight = Format(idisplaylighting * idaylightfactor, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    ilight = Format(idisplaylighting * idaylightfactor, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     'idlamp2 is already 0.82
-                    idf = Format(iilluminanceT3, "0.0").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    idf = Format(iilluminanceT3, "0.0").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     itarget2 = Format(iDayInitial, "0")
                     iIlum2 = Format(itarget, "0")
                     itarget2s = Format(iIlluminanceT3R, "0")
-                    icompday = Format(iparisite, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    iequip = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    iintercepts = Format(iintercept, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    icompday = Format(iparisite, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    iequip = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    iintercepts = Format(iintercept, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     ' There are 12 fields. For example:
                     ' "plcle,0,0.82,60.0,50,400,200,0.50,0,6.82,0.80,1".
                     iprofile1.function = "plcle,0," + ilight + "," + idf + "," + itarget2 + "," + iIlum2 + "," + itarget2s + "," + icompday + ",0," + iequip + "," + iintercepts + "," + locationnumber
@@ -701,27 +701,27 @@ Partial Public Class Building
                         idisplaylighting = 1.0F
                         iparasiticpower = 0.0F
 
-                        ilight = Format(idisplaylighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        idf = Format(iilluminanceT3, "0.0").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        ilight = Format(idisplaylighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        idf = Format(iilluminanceT3, "0.0").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         itarget2 = "100"
                         iIlum2 = Format(itarget, "0")
                         itarget2s = Format(0, "0")
-                        iequip = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        icompday = Format(iparasiticpower, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        iintercepts = Format(iintercept, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        iequip = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        icompday = Format(iparasiticpower, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        iintercepts = Format(iintercept, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         iprofile1.function = "mlcle,0," + ilight + "," + idf + "," + itarget2 + "," + iIlum2 + "," + itarget2s + "," + iequip + "," + icompday + "," + iintercepts + "," + locationnumber
                     Else
                         ' all other spaces
-                        ilight = Format(idisplaylighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        idf = Format(iilluminanceT3, "0.0").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        ilight = Format(idisplaylighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        idf = Format(iilluminanceT3, "0.0").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                         itarget2 = "100"
                         iIlum2 = Format(itarget, "0")
                         ' For other spaces the parasitic field keeps the 0.3 set above, so it
                         ' is written as "0.30".
                         itarget2s = Format(30, "0")
-                        iequip = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        icompday = Format(iparasiticpower, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                        iintercepts = Format(iintercept, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                        iequip = Format(iTotalLighting, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        icompday = Format(iparasiticpower, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                        iintercepts = Format(iintercept, "0.00").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                         iprofile1.function = "mlcle,0," + ilight + "," + idf + "," + itarget2 + "," + iIlum2 + "," + itarget2s + "," + iequip + "," + icompday + "," + iintercepts + "," + locationnumber
                     End If

@@ -231,14 +231,14 @@ Partial Public Class Building
                     ' efficacy based
                     tbdprofile.type = TBD.ProfileTypes.Ptyp_TaskLighting
                     tbdprofile.factor = 1
-                    ' Values are formatted in the current culture, and the currency decimal
+                    ' Values are formatted in the current culture, and the number decimal
                     ' separator is then swapped for "." because commas delimit the fields. For
                     ' example, "0,855" becomes "0.855".
-                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     sDsetp = Format(iDaylightSetpoint, "0")
-                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     ' The fields are positional: a leading 0, then the control times the constant
                     ' illuminance factor, efficacy, illuminance setpoint, display fraction,
@@ -253,7 +253,7 @@ Partial Public Class Building
                     ' This branch changes only the factor. The existing profile type and values
                     ' are kept and scaled. For example, a gain of 10 with control 0.9 and display
                     ' 0.2 gives 9.2.
-                    sGainOn = Format(iGain, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iGain, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     tbdprofile.factor = iGain
 
                 End If
@@ -264,15 +264,15 @@ Partial Public Class Building
                     ' efficacy based
                     tbdprofile.type = TBD.ProfileTypes.Ptyp_TaskLighting
                     tbdprofile.factor = 1
-                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sMinLum = Format(iMinimumPercentageLightLevel, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sMinLum = Format(iMinimumPercentageLightLevel, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     sDsetp = Format(iDaylightSetpoint, "0")
                     sAreaCut = Format(iDaylightCutoff, "0")
-                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sParas = Format(iParasitics2, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sParas = Format(iParasitics2, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     tbdprofile.function = "mlcle,0," & sGainOn & "," & sGainOn2 & "," _
                                               & sMinLum & "," & sDsetp & "," & sAreaCut & "," & sDisp & "," & sParas & "," _
@@ -285,8 +285,8 @@ Partial Public Class Building
 
                     'set gain values UKBR15
                     'Gain switch
-                    sGainOn = Format(iFullOnDaylightLevel * iControl * OccCorrectionFactor + iDisplayLightFraction, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sGainOn2 = Format((iFullOnOccupancyLoad * iControl * OccCorrectionFactor + iDisplayLightFraction), "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iFullOnDaylightLevel * iControl * OccCorrectionFactor + iDisplayLightFraction, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sGainOn2 = Format((iFullOnOccupancyLoad * iControl * OccCorrectionFactor + iDisplayLightFraction), "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
 
                     sDsetp = Format(iLightingLoadFractionDaylightCheck, "0")
@@ -305,19 +305,19 @@ Partial Public Class Building
                     tbdprofile.factor = 1
 
                     ' gain was the efficacy times the control factor, now just the efficacy
-                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sMinLum = Format(iMinimumPercentageLightLevel, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sMinLum = Format(iMinimumPercentageLightLevel, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     sDsetp = Format(iDaylightSetpoint, "0")
                     sDdelt = Format(iDaylightLevelDeltaT, "0")
 
                     ' changed from whole zone iParasticsPower2 to iParasitics2 = parasitics
 
-                    sParas = Format(iParasitics2, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sParas = Format(iParasitics2, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     sPhObc = Format(iPhotocellOnLighting, "0")
-                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     ' On/off control passes the setpoint in both illuminance positions, whereas
                     ' the dimming branch passes the setpoint and then the delta.
@@ -333,14 +333,14 @@ Partial Public Class Building
 
                     'set gain values 
                     'Gain switch
-                    sGainOn = Format(iFullOnDaylightLevel * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sGainOn2 = Format((iFullOnOccupancyLoad * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction), "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iFullOnDaylightLevel * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sGainOn2 = Format((iFullOnOccupancyLoad * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction), "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     sDsetp = Format(iLightingLoadFractionDaylightCheck, "0")
                     sDdelt = Format(iDaylightControlOccupancyLoad, "0")
                     ' In this branch sCeff carries the photocell-off parasitics, not the constant
                     ' illuminance factor.
-                    sCeff = Format(iPhotocellOffLighting, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sCeff = Format(iPhotocellOffLighting, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
                     tbdprofile.function = "plclg,0," & sDsetp & "," & sDsetp & "," & sGainOn & _
                                         "," & sGainOn2 & "," & sCeff
                 End If
@@ -352,18 +352,18 @@ Partial Public Class Building
                     tbdprofile.factor = 1
 
                     ' gain was the efficacy times the control factor, now just the efficacy
-                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sMinLum = Format(iMinimumPercentageLightLevel, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iControl * iConstantIlluminanceControlFactor, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sGainOn2 = Format(iEffic, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sMinLum = Format(iMinimumPercentageLightLevel, "0.0").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     sDsetp = Format(iDaylightSetpoint, "0")
                     sDdelt = Format(iDaylightLevelDeltaT, "0")
 
                     ' changed from whole zone parasitics to just the user input parasitics
-                    sParas = Format(iParasitics2, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sPhObc = Format(iPhotocellOnLighting, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sParas = Format(iParasitics2, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sPhObc = Format(iPhotocellOnLighting, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sDisp = Format(iDisplayLightFraction, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sMaint = Format(iMaintenanceFactor, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
 
                     tbdprofile.function = "plcle,0," & sGainOn & "," & sGainOn2 & "," _
@@ -376,12 +376,12 @@ Partial Public Class Building
                     tbdprofile.type = TBD.ProfileTypes.Ptyp_TaskLighting
                     tbdprofile.factor = 1
 
-                    sGainOn = Format(iFullOnDaylightLevel * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
-                    sGainOn2 = Format((iFullOnOccupancyLoad * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction), "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sGainOn = Format(iFullOnDaylightLevel * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction, "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
+                    sGainOn2 = Format((iFullOnOccupancyLoad * iControl * OccCorrectionFactor + iParasitics2 + iDisplayLightFraction), "0.000").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     sDsetp = Format(iLightingLoadFractionDaylightCheck, "0")
                     sDdelt = Format(iDaylightControlOccupancyLoad, "0")
-                    sCeff = Format(iPhotocellOffLighting, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+                    sCeff = Format(iPhotocellOffLighting, "0.00").Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
                     ' Here the first illuminance field is the occupancy-load delta, where on/off
                     ' control passes the setpoint.
@@ -488,12 +488,12 @@ Partial Public Class Building
         End Select
 
         ' average low temperature for heating always on
-        tBH = CStr(vHeat).Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+        tBH = CStr(vHeat).Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
         ' average high temperature
-        tBC = CStr(vCool).Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+        tBC = CStr(vCool).Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
 
         ' added gain value to the function
-        Gain = CStr(vGain).Replace(CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".")
+        Gain = CStr(vGain).Replace(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
         ' turn off setback value
         Dim toffBack As String
         If bOverHeat Then
