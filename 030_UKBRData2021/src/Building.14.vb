@@ -732,7 +732,7 @@ Partial Public Class Building
             Try
 
 
-                _thread = bgw
+                _thread = If(bgw, New Global.System.ComponentModel.BackgroundWorker)
 
                 'clear dictionaries before generating them
                 Clear()
@@ -880,6 +880,10 @@ Partial Public Class Building
                 Next
 
             Catch ex As System.Exception
+                If tsddoc IsNot Nothing Then
+                    ClearCOMObject(tsddoc)
+                    tsddoc = Nothing
+                End If
                 MsgBox("Unexpected error starting tasks: " & vbCrLf & vbCrLf & ex.TargetSite.Name & vbCrLf & vbCrLf & ex.StackTrace & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, "Error")
             End Try
         End Sub
