@@ -65,7 +65,7 @@ Partial Public Class Building
         ''' </summary>
         Public Sub GenerateDictionaries(model As Model, Optional bgw As System.ComponentModel.BackgroundWorker = Nothing)
             Try
-                Me._thread = bgw
+                Me._thread = If(bgw, New System.ComponentModel.BackgroundWorker)
                 Me.Clear()
 
                 ' When the SkipFlowSizing user setting is true, no result file is opened and every
@@ -136,6 +136,10 @@ Partial Public Class Building
                 End If
 
             Catch ex As Exception
+                If Me.tsddoc IsNot Nothing Then
+                    EDSL.Controls.FileAccess.ClearCOMObject(Me.tsddoc)
+                    Me.tsddoc = Nothing
+                End If
                 ' Errors are shown and never rethrown, so callers get whatever the dictionaries
                 ' held when the error occurred.
                 MsgBox("Unexpected error starting tasks: " & vbNewLine & vbNewLine & ex.TargetSite.Name & vbNewLine & vbNewLine & ex.StackTrace & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.OkOnly, "Error")
