@@ -187,7 +187,7 @@ Partial Public Class Building
                     End If
                 ElseIf tbdZoneSurf.type = TBD.SurfaceType.tbdLink Then
                     Dim linkedZone As TBD.zone = tbdZoneSurf.linkSurface.zone
-                    If tbdZone.facadeLength = -1 Then
+                    If linkedZone.facadeLength = -1 Then
                         If tbdZoneSurf.inclination < 70 Then
                             exposedRoofArea += tbdZoneSurf.area
                         End If
