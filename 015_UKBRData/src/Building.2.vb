@@ -545,7 +545,7 @@ Partial Public Class Building
                 ElseIf tbdZoneSurface.type = TBD.SurfaceType.tbdSTYPunlinked Then
                     Dim sourceTbdZone As TBD.zone = tbdZoneSurface.linkSurface.zone
                     'we have to handle when the facadeLength = -1 differently
-                    If tbdZone.facadeLength = -1 Then
+                    If sourceTbdZone.facadeLength = -1 Then
                         If tbdZoneSurface.inclination < dblExpRoofTol Then
                             expRoofArea += tbdZoneSurface.area
                         End If
