@@ -61,9 +61,9 @@ Partial Public Class Building
     ''' </summary>
     ''' <param name="tbdIC">TBD internal condition whose ventilation needs to be set</param>
     Public Function SetOverheatingVentFunction(ByVal tbdIC As TBD.InternalCondition) As Boolean
-        ' Both flags are passed as False, so the function minimum is 0 and the schedule is the
-        ' binary occupancy profile.
-        Return SetVentilationFunction(tbdIC, False, False)
+        ' The overheating flag is passed as True, so the function minimum is 5, and the schedule
+        ' is the binary occupancy profile.
+        Return SetVentilationFunction(tbdIC, True, False)
     End Function
 
     ''' <summary>
