@@ -105,10 +105,10 @@ Partial Public Class Building
     End Function
 
     ''' <summary>
-    ''' Calls with flag 0 and the 0/1 occupancy switch.
+    ''' Calls with the overheating flag and the 0/1 occupancy switch.
     ''' </summary>
     Public Function SetOverheatingVentFunction(tbdIC As TBD.InternalCondition) As Boolean
-        SetOverheatingVentFunction = SetVentilationFunction(tbdIC, False, False)
+        SetOverheatingVentFunction = SetVentilationFunction(tbdIC, True, False)
     End Function
 
     Private Function SetLightingFunction(ByVal myZone As Zone, ByVal tbdIC As TBD.InternalCondition) As Boolean

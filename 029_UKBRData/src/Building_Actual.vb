@@ -403,7 +403,7 @@ Partial Public Class Building
         ' the set point profile in this case has a time average
         ' heating temperature (to disable heating) and a time average 
         ' cooling temperature (to enable cooling) 
-        Return SetVentilationFunction(tbdIC, False, False)
+        Return SetVentilationFunction(tbdIC, True, False)
     End Function
 
     Private Function SetVentilationFunction(tbdIC As TBD.InternalCondition, bOverHeat As Boolean, bOccProfileExact As Boolean) As Boolean
@@ -497,8 +497,8 @@ Partial Public Class Building
         ' turn off setback value
         Dim toffBack As String
         If bOverHeat Then
-            ' The setback value is 5 only when bOverHeat is set. SetOverheatingVentFunction passes
-            ' False, so it uses 0.
+            ' The setback value is 5 only when bOverHeat is set, as SetOverheatingVentFunction
+            ' passes it.
             toffBack = 5
         Else
             toffBack = 0
