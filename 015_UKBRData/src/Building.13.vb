@@ -358,10 +358,10 @@ Partial Public Class Building
                         SysMaxFARFlowRate += currentZone.FARmax
                     Next
                     Dim ActualFlowPerSecond As Double
-                    ActualFlowPerSecond = NCMEquation9(SysActualDemandControlledFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
+                    ActualFlowPerSecond = NCMEquation9(SysMaxFARFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
                     If brukl_sys.DemandControlType.Type <> DemandControlType.None Then
                         If brukl_sys.AirFlowRegulationType.Type = AirFlowRegulationType.Optimiser Then
-                            ActualFlowPerSecond = NCMEquation9(SysMaxFARFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
+                            ActualFlowPerSecond = NCMEquation9(SysActualDemandControlledFlowRate, SysActualSCR, objSyscav.FreshAirFan.SFP + objSyscav.ExtractFan.SFP)
                         End If
                     End If
 
