@@ -434,6 +434,7 @@ Partial Public Class Building
 
         Dim iTCD As TCD.Document
         iTCD = Nothing
+        Try
         ' The database object is created through RetryAction rather than directly.
         Retry.RetryAction(Sub()
                               iTCD = New TCD.Document
@@ -636,6 +637,25 @@ Partial Public Class Building
                 End If
             End SyncLock
         End If
+        Catch
+            ' A step that throws still closes the database and lowers the count, so waiting
+            ' callers are released.
+            Try
+                If iTCD IsNot Nothing Then
+                    iTCD.close()
+                    FileAccess.ClearCOMObject(iTCD)
+                    iTCD = Nothing
+                End If
+            Finally
+                SyncLock Me.Project.Building
+                    Me.Project.Building.TCDThreads -= 1
+                    If Me.Project.Building.TCDThreads > 0 Then
+                        Me.Project.Building.TCDAccess.Release(1)
+                    End If
+                End SyncLock
+            End Try
+            Throw
+        End Try
 
     End Sub
 
