@@ -159,6 +159,8 @@ Partial Public Class Building
     Public Function LoadSourceData(tbdDoc As TBD.TBDDocument, tbdBuilding As TBD.Building, sourceFile As String, bUpdateSS As Boolean,
                                    Optional thread As System.ComponentModel.BackgroundWorker = Nothing) As Boolean
         LoadSourceData = False
+        ' Without a worker the zone warnings and the Catch below report to a stand-in one.
+        If thread Is Nothing Then thread = New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
 
         Dim i As Integer
         Dim tbdBE As TBD.buildingElement
