@@ -103,6 +103,19 @@ Public Class TPDxModelTests
         p.CloseProject()
     End Sub
 
+    ''' <summary>Without a worker (the optional argument left out) the peak-gain dictionaries are still read
+    ''' and the model is sized and kept, with no error box.</summary>
+    <Fact>
+    Public Sub PrepareActualTPDx_RunsWithoutAWorker()
+        Dim dir As String = Nothing
+        Dim p = SimulatedActual(dir)
+        Dim fs = p.CurrentRun.ActualFileSet
+        Dim model As TPDx.Model = Nothing
+        NoMessages(Answering(Sub() model = p.Building.PrepareActualTPDx(fs)))
+        Assert.Same(model, fs.TPDxTemplate)
+        p.CloseProject()
+    End Sub
+
     ''' <summary>004's TPD generation task, notional building (after the actual one): the natural ventilation
     ''' system of the actual building becomes a notional natural ventilation system serving the same zone.</summary>
     <Fact>
