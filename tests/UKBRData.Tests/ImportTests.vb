@@ -19,6 +19,31 @@ Public Class ImportTests
         Assert.Equal(BuildingElementType.ExternalWalls, be.BEType)
         p.CloseProject()
     End Sub
+
+    ''' <summary>A rooflight surface linked to a roof of an external zone (facade length -1) adds its area to the
+    ''' zone's exposed roof area.</summary>
+    <Fact>
+    Public Sub CalcSolarVars_CountsARooflightLinkedIntoAnExternalZone()
+        Dim dir = TempDir()
+        Dim p = NewProject(dir)
+        Dim doc As New TBD.TBDDocument
+        doc.create(Path.Combine(dir, "s.tbd"))
+        Dim be = doc.Building.AddBuildingElement()
+        be.ghost = True
+        Dim outside = doc.Building.AddZone()
+        outside.facadeLength = -1
+        Dim roof = outside.AddSurface()
+        Dim z = doc.Building.AddZone()
+        Dim light = z.AddSurface()
+        light.type = TBD.SurfaceType.tbdSTYPunlinked
+        light.area = 4
+        light.linkSurface = roof
+        light.buildingElement = be
+        Dim myZone As New Zone
+        p.Building.CalcSolarVars(myZone, z)
+        Assert.Equal(4.0, myZone.ExposedRoofArea)
+        p.CloseProject()
+    End Sub
 End Class
 
 Public Class ImportRuleTests
