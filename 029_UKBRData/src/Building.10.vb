@@ -8,8 +8,8 @@ Partial Public Class Building
     Implements IXmlSerialise
 
     ''' <summary>
-    ''' Returns Nothing if cancelled. On an exception the error is shown and whatever was built so
-    ''' far is returned. fs.TPDxTemplate is set only when every step completes.
+    ''' Returns Nothing if cancelled. On an exception the error is shown and Nothing is returned.
+    ''' fs.TPDxTemplate is set only when every step completes.
     ''' </summary>
     Public Function PrepareReferenceTPDx(ByVal fs As FileSet, Optional ByVal bgw As System.ComponentModel.BackgroundWorker = Nothing) As Model
         ' Updated before each stage so the error message names the stage that failed.
@@ -261,6 +261,7 @@ Partial Public Class Building
 
         Catch ex As Exception
             MsgBox("Error at step: " & stepDesc & NewLine & NewLine & "Error: " & ex.Message, MsgBoxStyle.OkOnly, "Error")
+            tpdxRef = Nothing
         End Try
 
         ' Also catches a cancellation requested during coil sizing or before an error, so a
