@@ -347,11 +347,10 @@ Public Class FuelSource
     Public Overridable Sub Export(ec As TPD.EnergyCentre)
         If CustomFuelSourceField Then
             If Not AlreadyExported Then
-                ' The library copy is added before the old reference is released, since it is
-                ' the argument here. GUID keeps the library identity so the lookup still
-                ' matches, and the energy centre copy's GUID goes to ExportGUID.
+                ' The library object is left alive, as clones and the global list share it.
+                ' GUID keeps the library identity so the lookup still matches, and the energy
+                ' centre copy's GUID goes to ExportGUID.
                 Dim libSource = ec.AddFuelSourceFromLib(COMObject)
-                FileAccess.ClearCOMObject(TPDObject) 'Release COM object in TPDX
                 ExportGUID = CType(libSource, TPD.IFuelSource).GUID
                 TPDObject = libSource
             End If
