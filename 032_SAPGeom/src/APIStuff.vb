@@ -73,11 +73,9 @@ Public Class SAPGeomApp
         ' myTargetFilepath keeps whatever an earlier call left in it.
         If HideUI Then
             myTargetFilepath = myFilepath
-            ' Both calls change every match, not just the ending; the second ignores case.
+            ' Every match changes, not just the ending, and case is ignored.
             ' "C:\jobs\house.TBD" becomes "C:\jobs\house.xlsx", and "C:\a.tbd\b.tbd" becomes
-            ' "C:\a.xlsx\b.xlsx". A mixed-case ".Tbd" is matched by the second call and becomes
-            ' ".xlsx" too.
-            myTargetFilepath = myTargetFilepath.Replace(".tbd", ".xlsx")
+            ' "C:\a.xlsx\b.xlsx". A mixed-case ".Tbd" becomes ".xlsx" too.
             myTargetFilepath = System.Text.RegularExpressions.Regex.Replace(myTargetFilepath, "\.tbd", ".xlsx", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         End If
 
