@@ -349,6 +349,7 @@ Public Class TurbineEditor
             ' and nothing changes.
             frm = New frmTurbineEditor(CType(value.profiles, List(Of TurbinePoint)))
             edSvc.ShowDialog(frm)
+            frm.Dispose()
         End If
 
         ' The same wrapper is returned, since edits already live in the turbine's list.
