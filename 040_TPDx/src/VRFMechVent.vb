@@ -40,8 +40,8 @@ Public Class sysVRFMechVentMember
 
     ''' <summary>
     ''' Builds and names the default components. The coil names, and whether a terminal fan is
-    ''' created, depend on LaunchClient. Under UKBRStudio the last step reads Parent.Zones, so
-    ''' ParentField must be set before this runs.
+    ''' created, depend on LaunchClient. Under UKBRStudio the last step reads Parent.Zones when
+    ''' ParentField has been set, and is skipped otherwise.
     ''' </summary>
     Private Sub Init(bNotional As Boolean)
 
@@ -92,7 +92,7 @@ Public Class sysVRFMechVentMember
         If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
             ' BRUKL defaults are applied only when the parent system holds exactly one zone. With
             ' any other count the Part L settings are left as they are.
-            If Parent.Zones.Count = 1 Then
+            If Parent IsNot Nothing AndAlso Parent.Zones.Count = 1 Then
                 InitBRUKL()
             End If
         End If
