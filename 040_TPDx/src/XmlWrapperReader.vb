@@ -106,7 +106,7 @@
             Do Until valueNode Is Nothing
                 ' Items are appended, so val must already exist when the wrapper is present, and
                 ' any earlier items are kept.
-                val.Add(valueNode.FirstChild.Value)
+                val.Add(If(valueNode.FirstChild Is Nothing, "", valueNode.FirstChild.Value))
                 valueNode = valueNode.NextSibling
             Loop
         End If
