@@ -239,7 +239,7 @@
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Overrides Sub SerialiseIndex(Of T As {New, IXmlSerialise})(ByVal name As String, ByVal list As System.Collections.ObjectModel.Collection(Of T), ByRef val As System.Collections.ObjectModel.Collection(Of T))
-        TasAssert(val.Count = 0)
+        TasAssert(val IsNot Nothing)
         Dim x As System.Xml.XmlElement = Add(_node, name + "s")
         For Each n As T In val
             Dim startNode As System.Xml.XmlNode = Add(x, name)
