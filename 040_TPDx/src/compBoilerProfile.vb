@@ -254,9 +254,10 @@ Public Class BoilerEditor
             ' Collection(Of compBoilerProfile), or it fails at run time.
             Dim prfls As Collection(Of compBoilerProfile) = value.profiles
 
-            Dim frm As New frmBoilerEditor(prfls)
-            ' The form edits the profiles collection in place, so the same object is returned.
-            edSvc.ShowDialog(frm)
+            Using frm As New frmBoilerEditor(prfls)
+                ' The form edits the profiles collection in place, so the same object is returned.
+                edSvc.ShowDialog(frm)
+            End Using
 
         End If
         Return value
