@@ -285,14 +285,16 @@ Public Class compCHP
 
         cloned.Capacity = Me.Capacity
         cloned.DesignDeltaT = Me.DesignDeltaT
-        ' Duty is copied as its display string. It therefore passes through the same launch-client
-        ' rules as a grid edit on the copy.
-        cloned.Duty = Me.Duty
+        ' Duty is copied as its stored value. It therefore keeps a fixed duty or the sized marker
+        ' exactly, whatever the launch client.
+        cloned.DutyField = Me.DutyField
         cloned.DesignPressureDrop = Me.DesignPressureDrop
         cloned.Setpoint = Me.Setpoint
         cloned.HeatPowerRatio = Me.HeatPowerRatio
         cloned.SizeFraction = Me.SizeFraction
         cloned.SizeMethod = Me.SizeMethod
+        cloned.ProportionDHW = Me.ProportionDHW
+        cloned.ProportionHeating = Me.ProportionHeating
 
         ' The new instance already holds the default points from Init. Clearing first keeps them
         ' out of the copied curve.
