@@ -208,6 +208,9 @@ Public Class compChiller
             ' The map must contain this design condition, or the dictionary lookup throws.
             cc.DesignCondition = dcs(DesignCondition)
         End If
+        If FuelSource IsNot Nothing And srcs IsNot Nothing Then
+            cc.FuelSource = srcs(FuelSource)
+        End If
         Return cc
     End Function
 
@@ -339,8 +342,10 @@ Public Class compChiller
     End Sub
     Public Overrides Sub Serialise(node As XmlWrapper)
         ' Before writing, each profile is pointed back at this chiller.
+        ' ChillerProfiles creates the default profile when none was read yet, so the list written
+        ' below is never Nothing.
         If node.Type = XmlWrapper.WRType.Write Then
-            For Each cp As compChillerProfile In ChillerProfilesField
+            For Each cp As compChillerProfile In ChillerProfiles
                 cp.Parent = Me
             Next
         End If
