@@ -258,6 +258,9 @@ Public Class compCoolCoil : Inherits compBase
         If CoolGroup IsNot Nothing And (Not grps Is Nothing) Then
             newcomp.CoolGroup = CType(grps(Me.CoolGroup), CoolGroup)
         End If
+        If RefrigerantGroup IsNot Nothing And (Not grps Is Nothing) Then
+            newcomp.RefrigerantGroup = CType(grps(Me.RefrigerantGroup), RefGroup)
+        End If
 
         Return newcomp
     End Function
