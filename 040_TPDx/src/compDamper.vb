@@ -50,6 +50,7 @@ Public Class compDamper : Inherits compBase
     Public Overrides Function Clone(ByVal sys As HVACBase, ByVal srcs As Dictionary(Of FuelSource, FuelSource), ByVal dcs As Dictionary(Of DesignCondition, DesignCondition), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As compBase
         Dim newcomp As New compDamper()
         newcomp.GroupType = GroupType
+        newcomp.Name = Name
         newcomp.Capacity = Capacity
         Return newcomp
     End Function
