@@ -86,16 +86,29 @@ Public Class compFanCoilUnit
             If Not LaunchClient = LaunchClientType.UKBRStudio And ParentObject.IsAshrae Then
                 ' ASHRAE systems size the design flow at a fraction of 0.5 and the minimum flow at
                 ' 0.3.
-                aFanCoilUnit.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
-                aFanCoilUnit.DesignFlowRate.Type = TPD.tpdSizedVariable.tpdSized
-                aFanCoilUnit.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
-                aFanCoilUnit.DesignFlowRate.SizeFraction = 0.5
-                aFanCoilUnit.DesignFlowRate.AddDesignCondition(Nothing)
-                aFanCoilUnit.MinimumFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
-                aFanCoilUnit.MinimumFlowRate.Type = TPD.tpdSizedVariable.tpdSized
-                aFanCoilUnit.MinimumFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
-                aFanCoilUnit.MinimumFlowRate.SizeFraction = 0.3
-                aFanCoilUnit.MinimumFlowRate.AddDesignCondition(Nothing)
+                If isDXField Then
+                    aDXFanCoilUnit.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
+                    aDXFanCoilUnit.DesignFlowRate.Type = TPD.tpdSizedVariable.tpdSized
+                    aDXFanCoilUnit.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                    aDXFanCoilUnit.DesignFlowRate.SizeFraction = 0.5
+                    aDXFanCoilUnit.DesignFlowRate.AddDesignCondition(Nothing)
+                    aDXFanCoilUnit.MinimumFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
+                    aDXFanCoilUnit.MinimumFlowRate.Type = TPD.tpdSizedVariable.tpdSized
+                    aDXFanCoilUnit.MinimumFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                    aDXFanCoilUnit.MinimumFlowRate.SizeFraction = 0.3
+                    aDXFanCoilUnit.MinimumFlowRate.AddDesignCondition(Nothing)
+                Else
+                    aFanCoilUnit.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
+                    aFanCoilUnit.DesignFlowRate.Type = TPD.tpdSizedVariable.tpdSized
+                    aFanCoilUnit.DesignFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                    aFanCoilUnit.DesignFlowRate.SizeFraction = 0.5
+                    aFanCoilUnit.DesignFlowRate.AddDesignCondition(Nothing)
+                    aFanCoilUnit.MinimumFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
+                    aFanCoilUnit.MinimumFlowRate.Type = TPD.tpdSizedVariable.tpdSized
+                    aFanCoilUnit.MinimumFlowRate.Method = TPD.tpdSizeFlowMethod.tpdSizeFlowFraction
+                    aFanCoilUnit.MinimumFlowRate.SizeFraction = 0.3
+                    aFanCoilUnit.MinimumFlowRate.AddDesignCondition(Nothing)
+                End If
             ElseIf Not LaunchClient = LaunchClientType.UKBRStudio And fanField.FanType = FanType.Sized Then
                 If isDXField Then
                     aDXFanCoilUnit.DesignFlowType = TPD.tpdFlowRateType.tpdFlowRateSized
@@ -284,7 +297,7 @@ Public Class compFanCoilUnit
                     End If
                 Else
                     aDXFanCoilUnit.CoolingDuty.Type = TPD.tpdSizedVariable.tpdFixed
-                    aDXFanCoilUnit.CoolingDuty.Value = coolField.Duty
+                    aDXFanCoilUnit.CoolingDuty.Value = coolField.DutyValue
                 End If
                 aDXFanCoilUnit.BypassFactor.Value = coolField.BypassFactor
                 coolField.GUID = aDXFanCoilUnit.GUID
