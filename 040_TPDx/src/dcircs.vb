@@ -227,8 +227,10 @@ Public Class shwcircPort
             Exit Sub
         End If
 
-        SHWPanel.Circuit = Nothing
-        If TheProject.Plantroom.Renewables.Contains(SHWPanel) Then TheProject.Plantroom.Renewables.Remove(SHWPanel)
+        If SHWPanel IsNot Nothing Then
+            SHWPanel.Circuit = Nothing
+            If TheProject.Plantroom.Renewables.Contains(SHWPanel) Then TheProject.Plantroom.Renewables.Remove(SHWPanel)
+        End If
 
         SHWPanel = Nothing
     End Sub
