@@ -682,7 +682,7 @@ Public Class frmBoilerEditor
             If pt.Y > mC Then mC = pt.Y
         Next
         For Each pt As ProfilePoint In colCO2
-            pt.Y /= mC
+            If mC > 0 Then pt.Y /= mC
         Next
 
         rdEff.Value = colEff
