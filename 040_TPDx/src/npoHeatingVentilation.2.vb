@@ -154,11 +154,11 @@ Get
             ZoneHeatingField = New compZoneHeating(Me)
         End If
 
-        ' The type is rewritten on every read, so any other value given to Type is lost the next
-        ' time this property is read.
-        If Parent.Type = tpdxEnums.SystemType.sysBaseline9 Then
+        ' Once there is a parent, the type is rewritten on every read, so any other value given to
+        ' Type is lost the next time this property is read.
+        If Parent IsNot Nothing AndAlso Parent.Type = tpdxEnums.SystemType.sysBaseline9 Then
             ZoneHeatingField.Type = rm.GetString("LBL_Furnace")
-        Else
+        ElseIf Parent IsNot Nothing Then
             ZoneHeatingField.Type = rm.GetString("LBL_DirectElectric")
         End If
         
