@@ -194,7 +194,9 @@ Public Class npoPSZACMember
 		'since we aim to serialise every element
 		If PreHeatCoilField Is Nothing Then
 			PreHeatCoilField = New compPreHeat
-			InitComponents()
+			If node.Type <> XmlWrapper.WRType.Read Then
+				InitComponents()
+			End If
 		End If
 
 		MyBase.Serialise(node)
