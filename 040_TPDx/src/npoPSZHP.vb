@@ -466,6 +466,7 @@ Public Class npoPSZHP
 
 	Public Overrides Function Clone(zones As Dictionary(Of String, Zone), grps As Dictionary(Of BaseGroup, BaseGroup), dcs As Dictionary(Of DesignCondition, DesignCondition)) As HVACSystem
 		Dim retVal As New npoPSZHP
+		retVal.SetCirc(circField)
 		retVal.Description = Me.Description
 		retVal.Multiplicity = Me.Multiplicity
 		retVal.Name = Me.Name
