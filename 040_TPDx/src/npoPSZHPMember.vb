@@ -216,7 +216,7 @@ Public Class npoPSZHPMember
         ' so the list holds the same instance that gets written below.
         If PreHeatCoilField Is Nothing Then
             PreHeatCoilField = New compPreHeat
-            Call InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then Call InitComponents()
         End If
 
         MyBase.Serialise(node)
