@@ -391,6 +391,8 @@ Public Class npoPTAC
         Next
         ' Assigning the zones runs the setter, which creates one member per zone. The loop below
         ' then fills each new member from the member of this system with the same zone GUID.
+        newsys.coolCircField = coolCircField
+        newsys.heatCircField = heatCircField
         newsys.Zones = newcol
         For Each mem As npoPTACMember In newsys.Members
             Dim findmem As npoPTACMember = CType(FindMemberByGUID(mem.Zone.GUID), npoPTACMember)
