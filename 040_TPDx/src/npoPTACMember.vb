@@ -190,7 +190,7 @@ Public Class npoPTACMember
         ' written and the list holds it.
         If Me.PreHeatCoilField Is Nothing Then
             PreHeatCoilField = New compPreHeat
-            InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then InitComponents()
         End If
         MyBase.Serialise(node)
         node.Serialise(Of compExchanger)("Exchanger", ExchangerField)
