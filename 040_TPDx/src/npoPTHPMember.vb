@@ -178,7 +178,7 @@ Public Class npoPTHPMember
     ' list holds this instance rather than being left without one.
     If _PreHeatCoil Is Nothing Then
       _PreHeatCoil = New compPreHeat
-      InitComponents()
+      If node.Type <> XmlWrapper.WRType.Read Then InitComponents()
     End If
     MyBase.Serialise(node)
     node.Serialise(Of compExchanger)("Exchanger", _Exchanger)
