@@ -868,7 +868,7 @@ Partial Public Class pnlStageFuelSources
         Try
             ' A component selection resolves to its parent source. Any failure, including an empty
             ' selection, clears the selected source.
-            Dim circNode As CircuitNode = tvwCircuits.SelectedNodes(0).Tag
+            Dim circNode As FuelNode = tvwCircuits.SelectedNodes(0).Tag
             If Not circNode.IsCircuit Then
                 circNode = circNode.Parent
             End If
