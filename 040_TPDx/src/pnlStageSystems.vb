@@ -139,8 +139,10 @@ Public Class pnlStageSystems
 
         tvwSystems.Model = sysModel
 
-        ' Assumes at least one system with an assigned type, so Root has a first child to select.
-        tvwSystems.SelectedNode = tvwSystems.Root.Children(0)
+        ' Selects the first row when there is at least one system with an assigned type.
+        If tvwSystems.Root.Children.Count > 0 Then
+            tvwSystems.SelectedNode = tvwSystems.Root.Children(0)
+        End If
     End Sub
 #End Region
 
