@@ -200,11 +200,13 @@ Public Class sysCAVRooftopMember
     End Sub
 
     Public Overrides Sub Serialise(node As XmlWrapper)
-        ' PreHeatCoilField can still be Nothing here. Creating it and rebuilding Components before
-        ' the base call keeps the component list in step with the seven components written below.
+        ' PreHeatCoilField can still be Nothing here. Creating it, and on write rebuilding Components
+        ' before the base call, keeps the component list in step with the seven components written below.
         If PreHeatCoilField Is Nothing Then
             PreHeatCoilField = New compPreHeat
-            InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then
+                InitComponents()
+            End If
         End If
 
         MyBase.Serialise(node)
