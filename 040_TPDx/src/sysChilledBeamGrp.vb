@@ -376,6 +376,7 @@ Public Class sysChilledBeamGrp
             c3.AddDayType(DayType)
             cA.AddDayType(DayType)
             CX.AddDayType(DayType)
+            CH.AddDayType(DayType)
         Next
 
 
