@@ -48,7 +48,7 @@ Partial Public Class sysChilledCeilingChilledBeamMember
 
         ' UK defaults are applied only for that client and only when the parent system serves
         ' exactly one zone.
-        If tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio AndAlso Parent.Zones.Count = 1 Then
+        If tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio AndAlso Parent IsNot Nothing AndAlso Parent.Zones.Count = 1 Then
             InitBRUKL()
         End If
 
