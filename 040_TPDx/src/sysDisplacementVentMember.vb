@@ -67,7 +67,7 @@ Public Class sysDisplacementVentMember
         ' BRUKL compliance defaults apply only under UKBRStudio and only when the parent has
         ' exactly one zone.
         If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
-            If Parent.Zones.Count = 1 Then
+            If Parent IsNot Nothing AndAlso Parent.Zones.Count = 1 Then
                 InitBRUKL()
             End If
         End If
