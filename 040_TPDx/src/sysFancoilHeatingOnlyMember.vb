@@ -70,7 +70,7 @@ Public Class sysFancoilHeatingOnlyMember
     InitComponents()
 
 
-    If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio AndAlso Parent.Zones.Count = 1 Then
+    If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio AndAlso Parent IsNot Nothing AndAlso Parent.Zones.Count = 1 Then
       InitBRUKL()
     End If
 
