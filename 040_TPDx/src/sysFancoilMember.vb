@@ -64,7 +64,7 @@ Public Class sysFancoilMember
         InitComponents()
 
         'LaunchClient must be set before calling Init
-        If tpdxGlobals.LaunchClient = LaunchClientType.UKBRStudio AndAlso Me.Parent.Zones.Count = 1 Then
+        If tpdxGlobals.LaunchClient = LaunchClientType.UKBRStudio AndAlso Me.Parent IsNot Nothing AndAlso Me.Parent.Zones.Count = 1 Then
             ' The UK preset is only applied when the parent system has exactly one zone, which is
             ' then this member.
             InitBRUKL()
