@@ -406,7 +406,7 @@ Public Class sysMechVentRecirc : Inherits HVACSystem
         tpdHeatSupplyCtrl1.Max = 1
         tpdHeatSupplyCtrl1.Min = 0
         tpdHeatSupplyCtrl1.SensorArc1 = tpdHeatSupplyCtrl0Sensor1
-        tpdHeatSupplyCtrl1.SensorType = TPD.tpdSensorType.tpdSensorGain
+        tpdHeatSupplyCtrl1.SensorType = TPD.tpdSensorType.tpdSensorTemp
         ' The supply setpoint sits DeltaT above the highest zone lower limit. For example, lower
         ' limits of 18 and 21 with a DeltaT of 5 give 26. With no zones the limit stays at -50, so
         ' the setpoint becomes -50 plus DeltaT.
