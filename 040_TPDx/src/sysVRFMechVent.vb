@@ -118,6 +118,7 @@ Public Class sysVRFMechVent
 
                     newmember.HeatingCoil.ParentObject = Me
                     newmember.CoolingCoil.ParentObject = Me
+                    newmember.Fan.ParentObject = Me
                     newmember.Zone.System = Me
                 End If
                 Members.Add(newmember)
