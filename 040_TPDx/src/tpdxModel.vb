@@ -272,6 +272,19 @@ Public Class Model : Implements IXmlSerialise
             bases.Add(t, NewItem)
             Clone.Plantroom.CoolGroups.Add(NewItem)
         Next
+        For Each t As RefGroup In Plantroom.RefrigerantGroups
+            Dim NewItem As RefGroup
+            NewItem = t.Clone
+            bases.Add(t, NewItem)
+            Clone.Plantroom.RefrigerantGroups.Add(NewItem)
+        Next
+        For Each t As FuelGroup In Plantroom.FuelGroups
+            Dim NewItem As FuelGroup
+            NewItem = t.Clone
+            If t.FuelSource IsNot Nothing AndAlso fuels.ContainsKey(t.FuelSource) Then NewItem.FuelSource = fuels(t.FuelSource)
+            bases.Add(t, NewItem)
+            Clone.Plantroom.FuelGroups.Add(NewItem)
+        Next
         For Each t As Zone In Zones
             Dim NewZone As Zone
             ' Zones need the group maps filled above; systems and surfaces below need this
