@@ -127,8 +127,16 @@ Public Class CBDMModel
                 bwWork()
             End Sub
         AddHandler bwWorker.RunWorkerCompleted,
-            Sub()
-                bwFinished()
+            Sub(sender As Object, e As RunWorkerCompletedEventArgs)
+                If e.Error IsNot Nothing Then
+                    progress_status = "Failed."
+                    RaiseEvent progressStatusUpdated("Failed")
+                    MessageBox.Show("Interpolation failed: " & e.Error.Message,
+                                    "Tas P2P Wizard.", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    My.Forms.frmMain.wzdDaylight.UnlockControls()
+                Else
+                    bwFinished()
+                End If
             End Sub
         AddHandler bwWorker.ProgressChanged, AddressOf bwProgressUpdate
         bwWorker.RunWorkerAsync()
@@ -179,7 +187,7 @@ Public Class CBDMModel
         theApp.cbdmData.endTime = Now
         Dim TimeItTook As TimeSpan = endTime.Subtract(startTime)
         MessageBox.Show("Finished. (" & String.Format("{0:00}:{1:00}:{2:00}", _
-                                        TimeItTook.TotalHours, _
+                                        Math.Floor(TimeItTook.TotalHours), _
                                         TimeItTook.Minutes, _
                                         TimeItTook.Seconds) & ")", _
                         "Tas P2P Wizard.", MessageBoxButtons.OK, MessageBoxIcon.Information)
