@@ -235,7 +235,7 @@ Partial Public MustInherit Class CBDMZone
                     ' An hour without results leaves its column empty. After Load that hour holds
                     ' an empty array, not Nothing.
                     If SamplePointResults.Item(New DayHour(day, hour)) IsNot Nothing Then
-                        For Each lux As Single In SamplePointResults(New DayHour(day, hour))
+                        For Each lux As Double In SamplePointResults(New DayHour(day, hour))
                             ' The column is the hour and the rows are sample points.
                             sldoc.SetCellValue(colCnt, hour, lux)
                             colCnt += 1
