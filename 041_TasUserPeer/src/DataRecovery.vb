@@ -119,11 +119,12 @@ Public Module DataRecovery
     Public Sub GetResults()
         Dim idx As Integer = 0
         theApp.cbdmData.WzdData = theApp.WzdData
-        Dim t3dmaster As T3DDocument
+        Dim t3dmaster As T3DDocument = Nothing
         Try
             t3dmaster = New T3DDocument
             t3dmaster.Open(_sourceT3DPath)
         Catch ex As Exception
+            If t3dmaster IsNot Nothing Then EDSL.Controls.FileAccess.ClearCOMObject(t3dmaster)
             Exit Sub
         End Try
         Dim zonesCol As New Collection
@@ -139,6 +140,9 @@ Public Module DataRecovery
             zonesCol.Add(cbdmZone)
             i += 1
         End While
+        t3dmaster.Close()
+        EDSL.Controls.FileAccess.ClearCOMObject(t3dmaster)
+        t3dmaster = Nothing
 
         ' One set of result holders is reused for every file. recoverReturnWork clears each zone's
         ' readings before refilling them.
@@ -257,7 +261,7 @@ Public Module DataRecovery
     ''' </summary>
     Private Function getiDayandiHourFromString(ByVal text As String, ByRef iDay As Integer, ByRef iHour As Integer) As Integer
         Dim filePath As String = IO.Path.GetFileName(text)
-        If text.Contains("Diffuse") Then
+        If filePath.Contains("Diffuse") Then
             iDay = Integer.Parse(1)
             iHour = 12
         Else
@@ -355,6 +359,7 @@ Public Class cbdmT3Dfile
             ' A False return from Open marks the file invalid, while an exception is rethrown and
             ' stops validation of every remaining file.
             If Not t3d.Open(fpath) Then
+                EDSL.Controls.FileAccess.ClearCOMObject(t3d)
                 t3d = Nothing
             End If
         Catch ex As Exception
@@ -426,7 +431,7 @@ Public Class CalcObj
         Try
             IO.File.Copy(masterT3Dpath, IO.Path.Combine(workDir, strName & ".t3d"), overwrite:=True)
         Catch ex As IO.IOException
-            Throw New NotImplementedException
+            Throw
         End Try
 
         For Each zoneGuid As Guid In zoneGuids
