@@ -19,6 +19,7 @@ Namespace LocalCBDM
 
         Private _finishedCount As Integer = 0
         Private _startedGathering As Boolean = False
+        Private _traceListener As TraceListener = Nothing
 
         Private _startCalcTime As Date
         Private _endCalcTime As Date
@@ -39,9 +40,10 @@ Namespace LocalCBDM
             Dim LogPath As String = IO.Path.Combine(IO.Path.GetDirectoryName(_args.SourceT3D.filePath), "cbdmlog.txt")
 
             ' Tracing is on only when cbdmlog.txt already exists next to the source file. Each
-            ' instance adds another listener.
+            ' instance adds its own listener, which is removed on dispose.
             If IO.File.Exists(LogPath) Then
-                Trace.Listeners.Add(New TextWriterTraceListener(LogPath))
+                _traceListener = New TextWriterTraceListener(LogPath)
+                Trace.Listeners.Add(_traceListener)
             End If
 
         End Sub
@@ -183,8 +185,8 @@ Namespace LocalCBDM
         ''' This function starts a different job. If it doesnt find job then it means all jobs are either finished or reserved.
         ''' </summary>
         Private Sub SimulatonJobFinished()
-            _finishedCount += 1
-            RaiseEvent ProgressUpdated(SimulationStage.Simulating, _finishedCount / _SimulationJobs.Count * 100)
+            Dim finished As Integer = Threading.Interlocked.Increment(_finishedCount)
+            RaiseEvent ProgressUpdated(SimulationStage.Simulating, finished / _SimulationJobs.Count * 100)
 
             Trace.WriteLine($"{_finishedCount} simulation job(s) finished. Looking for another job to start...")
 
@@ -223,9 +225,15 @@ Namespace LocalCBDM
             End SyncLock
 
             '' if there were no unfinished jobs we can gather the data.
-            If _startedGathering = False Then
+            Dim startGathering As Boolean = False
+            SyncLock _SimulationJobs
+                If _startedGathering = False Then
+                    _startedGathering = True
+                    startGathering = True
+                End If
+            End SyncLock
+            If startGathering Then
                 Trace.WriteLine($"All jobs finished. Starting gathering results")
-                _startedGathering = True
                 ' Runs on whichever thread raised the last finish event.
                 allJobsFinished()
             End If
@@ -321,7 +329,7 @@ Namespace LocalCBDM
 
             ' This is used only in the progress denominator below; LEED makes two jobs per day, so
             ' it is set to 2.
-            Dim simulationHourRange As Integer = _args.SimulateHourUpperLimit - _args.StartHour.Hours
+            Dim simulationHourRange As Integer = _args.SimulateHourUpperLimit - _args.StartHour.Hours + 1
 
 
             If _args.CBDMCalculationType = CBDMCalcType.Leed Then
@@ -377,7 +385,7 @@ Namespace LocalCBDM
                     RaiseEvent SimJobAdded(jobobj)
                     copyingProgressCounter += 1
 
-                    copyingProgress = CDbl((copyingProgressCounter - 1) * (_args.SimulateHourUpperLimit - _args.StartHour.Hours)) / (_args.SampleDays.Count * simulationHourRange + 1) * 100
+                    copyingProgress = CDbl(copyingProgressCounter) / (_args.SampleDays.Count * simulationHourRange + 1) * 100
                     RaiseEvent ProgressUpdated(SimulationStage.CopyingFiles, copyingProgress)
                 Next
             Next
@@ -524,6 +532,11 @@ Namespace LocalCBDM
 
 
         Private Sub CleanupResources()
+            If _traceListener IsNot Nothing Then
+                Trace.Listeners.Remove(_traceListener)
+                _traceListener.Close()
+                _traceListener = Nothing
+            End If
         End Sub
 
 #Region "GatherResults"
