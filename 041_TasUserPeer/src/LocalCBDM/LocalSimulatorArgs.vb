@@ -9,8 +9,8 @@ Public Class LocalSimulatorArgs
     Public ReadOnly Property SimulateHourUpperLimit() As Integer
         Get
             ' Rounds EndHour up to the next whole hour and returns its hour part, e.g. 16:20 gives
-            ' 17. An EndHour past 23:00 rounds to a full day, whose hour part is 0.
-            Return TimeSpan.FromMinutes(60 * System.Math.Ceiling(EndHour.TotalMinutes / 60)).Hours
+            ' 17. An EndHour past 23:00 rounds to a full day, which gives 24.
+            Return CInt(TimeSpan.FromMinutes(60 * System.Math.Ceiling(EndHour.TotalMinutes / 60)).TotalHours)
         End Get
     End Property
     ''' <summary>
