@@ -61,7 +61,13 @@ Namespace LocalCBDM
             ' The calculation runs off the caller's thread, and completion and progress come back
             ' through the interceptor's events, so this method returns without waiting.
             Task.Run(Sub()
-                         _tempTas3DDoc.SimulateQuasiSync(settings, tas3dHandle, IncludedZones)
+                         Try
+                             _tempTas3DDoc.SimulateQuasiSync(settings, tas3dHandle, IncludedZones)
+                         Catch ex As Exception
+                             _error = ex
+                             _isFinished = True
+                             RaiseEvent ErrorOccured(ex.Message)
+                         End Try
                      End Sub)
 
         End Sub
