@@ -116,29 +116,33 @@ Public Class TempT3DFile
         End While
         _doc.SetProcessIdle("")
 
-        ' This runs unawaited, so an exception here is not seen by the caller and
-        ' DaylightCalculationFinished is then never raised.
+        ' This runs unawaited, so an exception here is not seen by the caller; it is reported
+        ' as a progress message and DaylightCalculationFinished is still raised.
         Task.Run(
           Sub()
-              ' Day 1, which includes every diffuse copy, waits 11 one-second sleeps before
-              ' starting.
-              If _day = 1 Then
-                  For i As Integer = 0 To 10
-                      Thread.Sleep(1000)
-                  Next
-              End If
+              Try
+                  ' Day 1, which includes every diffuse copy, waits 11 one-second sleeps before
+                  ' starting.
+                  If _day = 1 Then
+                      For i As Integer = 0 To 10
+                          Thread.Sleep(1000)
+                      Next
+                  End If
 
-              RaiseEvent NonLightworksProgressMessage("Starting Calculation")
+                  RaiseEvent NonLightworksProgressMessage("Starting Calculation")
 
-              _doc.DaylightCalculation(InterceptorHWND)
-              RaiseEvent NonLightworksProgressMessage("Saving Calculation")
-              T3DDoc.DaylightSaveCalculation(1)
-              _doc.Save("")
-              ' With _doc cleared, a later T3DDoc or getZoneResults call reopens the saved file.
-              ClearCOMObject(_doc)
-              _doc = Nothing
-              Thread.Sleep(100)
-              RaiseEvent NonLightworksProgressMessage("Finished.")
+                  _doc.DaylightCalculation(InterceptorHWND)
+                  RaiseEvent NonLightworksProgressMessage("Saving Calculation")
+                  T3DDoc.DaylightSaveCalculation(1)
+                  _doc.Save("")
+                  ' With _doc cleared, a later T3DDoc or getZoneResults call reopens the saved file.
+                  ClearCOMObject(_doc)
+                  _doc = Nothing
+                  Thread.Sleep(100)
+                  RaiseEvent NonLightworksProgressMessage("Finished.")
+              Catch ex As Exception
+                  RaiseEvent NonLightworksProgressMessage("Calculation failed: " & ex.Message)
+              End Try
               RaiseEvent DaylightCalculationFinished()
           End Sub
           )
@@ -242,7 +246,8 @@ Public Class TempT3DFile
             If save Then
                 _doc.Save(_doc.filePath)
             End If
-            ' This only drops the reference; the COM object is not released here.
+            ' The COM object is released and the reference dropped.
+            ClearCOMObject(_doc)
             _doc = Nothing
         End If
     End Sub
