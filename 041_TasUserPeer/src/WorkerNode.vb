@@ -17,6 +17,7 @@ Public Class workerNode
     Public workerIDField As Guid = Nothing
 
     Private myIconField As Image = Nothing
+    Private Shared ReadOnly progressImageField As Image = New Bitmap(1, 1) 'dummy image
 
     Private iconStateField As iconState
     Public Sub New(workersNumber As Integer, nodeicons As ImageList, workerID As Guid)
@@ -76,8 +77,8 @@ Public Class workerNode
     End Property
     Public ReadOnly Property Progress As Image
         Get
-            ' Returns a new 1 by 1 bitmap on every read.
-            Return New Bitmap(1, 1) 'dummy image
+            ' Returns the same shared 1 by 1 bitmap on every read.
+            Return progressImageField
         End Get
     End Property
     Public ReadOnly Property myIcon() As Object
