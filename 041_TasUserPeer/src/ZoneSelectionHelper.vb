@@ -29,6 +29,10 @@ Public Class ZoneSelectionHelper
         _userControl.DoDragDrop(Me.tvSelectZones.SelectedNodes, DragDropEffects.Move)
     End Sub
 
+    Private Sub tvSelectZones_DragOver(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles tvSelectZones.DragOver
+        e.Effect = e.AllowedEffect And DragDropEffects.Move
+    End Sub
+
     Private Sub tvSelectZones_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvSelectZones.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right And Me.tvSelectZones.SelectedNodes.Count > 0 Then
             Me.RightClickMenu.Show(Me.tvSelectZones, e.Location)
@@ -36,14 +40,15 @@ Public Class ZoneSelectionHelper
     End Sub
 
     ''' <summary>
-    ''' One handler serves both menu items and drag-leave on the tree. When the sender is the tree,
+    ''' One handler serves both menu items and drop on the tree. When the sender is the tree,
     ''' the drop position decides the direction.
     ''' </summary>
-    Private Sub ExcludeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExcludeToolStripMenuItem.Click, tvSelectZones.DragLeave, IncludeToolStripMenuItem.Click
+    Private Sub ExcludeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExcludeToolStripMenuItem.Click, tvSelectZones.DragDrop, IncludeToolStripMenuItem.Click
         Dim bDoExclude As Boolean = False
 
         If sender Is tvSelectZones Then 'dragging nodes onto something
             'drop position node refers to the include or excluded node (accounts for Null)
+            If tvSelectZones.DropPosition.Node Is Nothing Then Exit Sub
             Dim dragDropTarget = TryCast(tvSelectZones.DropPosition.Node.Tag, IncludeExcludeNode)
             If dragDropTarget Is Nothing Then dragDropTarget = TryCast(tvSelectZones.DropPosition.Node.Parent.Tag, IncludeExcludeNode)
 
@@ -218,7 +223,8 @@ Public Class ZoneSelectionHelper
     Public Sub ImportZoneList(ByVal list As String())
         ExcludeAllZones()
         For Each t As String In list
-            Dim arrt As String() = t.Split(",")
+            Dim cut As Integer = t.LastIndexOf(",")
+            Dim arrt As String() = If(cut < 0, New String() {t}, New String() {t.Substring(0, cut), t.Substring(cut + 1)})
             ' An empty line or a line without a comma throws here, after all zones have already
             ' been excluded.
             If arrt.Length < 2 Then Throw New InvalidFormatException
