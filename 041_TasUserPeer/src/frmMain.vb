@@ -88,6 +88,7 @@ Public Class frmMain
         wizardSet = My.Computer.Registry.CurrentUser.OpenSubKey("Software\EDSL\TasManager\Directories")
         If wizardSet IsNot Nothing Then
             theApp.WzdData.UNCDirectory = CStr(wizardSet.GetValue("SharedUNCDirectory"))
+            wizardSet.Close()
         End If
 
         Try
@@ -215,8 +216,13 @@ Public Class frmMain
     End Function
 
     Private Sub wzdDaylight_Back(ByVal sender As System.Object, ByVal e As WizardForm.EventNextArgs) Handles wzdDaylight.Back
-        ' Back from the weather page outside CBDM uses the same larger step as wzdDaylight_Next.
-        If theApp.wzdType <> WorkType.CBDM AndAlso e.CurrentPage.Index = WizardPageWeather.Index Then
+        ' Back from the run page outside CBDM uses the same larger step as wzdDaylight_Next.
+        If theApp.wzdType <> WorkType.CBDM AndAlso e.CurrentPage.Index = WizardPageRunJobs.Index Then
+            e.Step += 1
+        End If
+
+        'Skipping the save CBDM page for LEED.
+        If (e.CurrentPage.Index - 1) = WizardPageSaveCBDM.Index AndAlso theApp.WzdData.CBDMCalculationType = CBDMCalcType.Leed Then
             e.Step += 1
         End If
 
