@@ -75,6 +75,7 @@ Public Class pnlStageFinish
 
 
         ' When several groups match, the one with the highest index is used.
+        If calcList.Count = 0 Then Return
         cal = calcList.Last
         Dim lr As New objLEEDCBDMCalc(CType(cal, TAS3D.WrLW_GroupCalculation), T3dActiveDoc)
         Dim t As objCBDMSettings = objCBDMSettings.GetSettings
@@ -104,8 +105,9 @@ Public Class pnlStageFinish
 
         ' Only the CBDM data at index 0 is read.
         Dim CBDMData As TAS3D.WrCBDM_Data = CType(CType(T3dActiveDoc, TAS3D.ITAS3D).GetCBDMData(0), TAS3D.WrCBDM_Data)
-        If Not IsNothing(CBDMData) Then
-            Dim currentCalc As TAS3D.WrCBDM_Calc = getCalcs(CBDMData).Last
+        Dim calcs As List(Of TAS3D.WrCBDM_Calc) = getCalcs(CBDMData)
+        If Not IsNothing(calcs) Then
+            Dim currentCalc As TAS3D.WrCBDM_Calc = calcs.Last
             Dim lr As New objNormalCBDMCalc(currentCalc, T3dActiveDoc)
             Dim t As objCBDMSettings = objCBDMSettings.GetSettings
             t.t3dDoc = T3dActiveDoc
@@ -129,6 +131,12 @@ Public Class pnlStageFinish
     ''' Raised on the thread that called RunWorkerAsync, so the controls can be updated here.
     ''' </summary>
     Private Sub finishedPreparingReport(sender As Object, e As EventArgs) Handles worker.RunWorkerCompleted
+        Dim completedArgs As RunWorkerCompletedEventArgs = DirectCast(e, RunWorkerCompletedEventArgs)
+        If completedArgs.Error IsNot Nothing Then
+            Me.StatusStrip1.Visible = False
+            System.Windows.Forms.MessageBox.Show(completedArgs.Error.Message)
+            Return
+        End If
         Me.PnlMain1.ShowReport()
         Me.PnlMain1.ReportViewer.ZoomMode = Microsoft.Reporting.WinForms.ZoomMode.PageWidth
         Me.StatusStrip1.Visible = False
