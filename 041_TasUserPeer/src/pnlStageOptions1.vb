@@ -152,10 +152,11 @@ Public Class pnlStageOptions1
         'If key value exists use it
         Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\EDSL\TasManager\Directories")
         ' When the key exists, its value replaces the UNC directory loaded above. If the
-        ' SharedUNCDirectory value is missing, GetValue gives Nothing.
+        ' SharedUNCDirectory value is missing, the loaded directory is kept.
         If key IsNot Nothing Then
-            TasUserPeerGlobals.theApp.WzdData.UNCDirectory = key.GetValue("SharedUNCDirectory")
+            TasUserPeerGlobals.theApp.WzdData.UNCDirectory = key.GetValue("SharedUNCDirectory", TasUserPeerGlobals.theApp.WzdData.UNCDirectory)
             Me.txtWorkingDirectory.Text = TasUserPeerGlobals.theApp.WzdData.UNCDirectory
+            key.Close()
         End If
 
         Select Case TasUserPeerGlobals.theApp.wzdType
@@ -286,6 +287,7 @@ Public Class pnlStageOptions1
             'Store today's dir so it will be default next time
             Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\EDSL\TasManager\Directories")
             key.SetValue("SharedUNCDirectory", txtWorkingDirectory.Text)
+            key.Close()
         End If
     End Sub
 
@@ -361,9 +363,10 @@ Public Class pnlStageOptions1
     Private Sub UpdateTimestep()
         Dim minuteSpan As Integer
         ' Only the minute parts are subtracted, not the total minutes. 09:15 to 16:45 gives 30,
-        ' whole hours give 0 (treated as 60), and 09:45 to 16:15 gives -30. For -30, Factors
-        ' returns Nothing and the list is left unchanged.
+        ' whole hours give 0 (treated as 60), and 09:45 to 16:15 gives -30, which is taken as
+        ' 30.
         minuteSpan = endTime.Minutes - startTime.Minutes
+        If minuteSpan < 0 Then minuteSpan += 60
         If minuteSpan = 0 Then minuteSpan = 60
 
         Dim factorList As List(Of Integer) = Factors(minuteSpan)
@@ -465,6 +468,8 @@ Public Class pnlStageOptions1
                 dudTimeStep.Text = 60
                 txtTargetLux.Text = 300
                 txtAcceptableLux.Text = 100
+                TasUserPeerGlobals.theApp.WzdData.TargetIlluminanceLevel = 300
+                TasUserPeerGlobals.theApp.WzdData.AcceptableIlluminanceLevel = 100
             Case CBDMCalcType.Custom
 
 
@@ -481,9 +486,9 @@ Public Class pnlStageOptions1
         Dim tbx As TextBox = CType(sender, TextBox)
         Dim userVal As Integer
 
-        ' The raw text is parsed. "50%" fails to parse and restores the previous value, so leaving
-        ' the box untouched keeps the same percentage. Values 0 and 100 are accepted.
-        If Integer.TryParse(tbx.Text, userVal) Then
+        ' The percent sign is dropped before parsing, so "50%" parses as 50 and leaving the box
+        ' untouched keeps the same percentage. Values 0 and 100 are accepted.
+        If Integer.TryParse(tbx.Text.Replace("%", "").Trim(), userVal) Then
             If userVal >= 0 AndAlso userVal <= 100 Then
                 timeFraction = userVal
                 tbx.Text = userVal & "%"
