@@ -34,6 +34,7 @@ Public Class pnlZoneSelection
             End Try
 
 		End If
+		Return True
 	End Function
 
     Private Sub setupPanel()
@@ -53,6 +54,7 @@ Public Class pnlZoneSelection
 			If T3dActiveDoc Is Nothing Then
 				checkFileAccessible(theApp.WzdData.t3dRootPath)
                 dt3d = TasPeerWCFComm.AutomationHelper.CreateInstanceT3D(10, 50)
+                bDeleteT3D = True
                 If Not dt3d.Open(theApp.WzdData.t3dRootPath) Then
                     Throw New Exception("Couldn't open T3D file")
                 End If
@@ -64,9 +66,13 @@ Public Class pnlZoneSelection
         Catch
             ' Any open failure leaves dt3d Nothing. The GetZoneSet call below then throws
             ' NullReferenceException, which Initialise swallows and returns False with no message.
+            If bDeleteT3D AndAlso dt3d IsNot Nothing Then
+                EDSL.Controls.FileAccess.ClearCOMObject(dt3d)
+            End If
             dt3d = Nothing
         End Try
 
+        Try
         TreeViewAdv1.Model = zonesModel
 
         Dim iZoneCounter As Integer = 1 'zones are one based
@@ -80,9 +86,9 @@ Public Class pnlZoneSelection
             Case TasPeerWCFComm.TasPeerWCFComm.WorkType.Solar
                 Me.grpNoZonesInGroups.Visible = True
                 txtNumberGroups.Text = theApp.WzdData.ZoneGroupSize
-                ' Uses the active document rather than dt3d, so Solar mode needs T3dActiveDoc set.
-                ' The exception this throws otherwise is caught in Initialise.
-                multipleGroups = GetSortList(TasUserPeerGlobals.T3dActiveDoc, CInt(txtNumberGroups.Text))
+                ' Uses dt3d, which is the active document or the one opened from the root path.
+                ' If dt3d is Nothing, the exception this throws is caught in Initialise.
+                multipleGroups = GetSortList(dt3d, CInt(txtNumberGroups.Text))
                 ' Max throws on an empty map, which happens when the TBD has no zones.
                 numGroups = multipleGroups.Values.Max
         End Select
@@ -168,11 +174,13 @@ Public Class pnlZoneSelection
 
         TreeViewAdv1.ExpandAll()
 
+        Finally
         ' Only a document opened here is released. The active document belongs to the caller.
-        If bDeleteT3D Then
+        If bDeleteT3D AndAlso dt3d IsNot Nothing Then
             EDSL.Controls.FileAccess.ClearCOMObject(dt3d)
         End If
         dt3d = Nothing
+        End Try
 
     End Sub
 
@@ -434,7 +442,8 @@ Public Class pnlZoneSelection
 	End Function
 
 	''' <summary>
-	''' Rebuilds only the visible children of Include1 and Exclude from each node's isIncluded flag.
+	''' Rebuilds the visible children of the include nodes and Exclude, placing each zone under the
+	''' include node whose zoneNodeCollection holds it, else by its isIncluded flag.
 	''' No zoneNodeCollection is touched.
 	''' </summary>
 	Public Sub fillUpTable(ByVal foundZoneNodes As Collection)
@@ -445,11 +454,19 @@ Public Class pnlZoneSelection
 
         'first need to clear the nodes of include and exclude nodes
 
-        tempInclude.Nodes.Clear()
+        For Each n As IncludeExcludeNode In colIncludeExclude
+            If n.IsIncluded Then n.Nodes.Clear()
+        Next
         tempExclude.Nodes.Clear()
 
         For Each kvp As KeyValuePair(Of Guid, ZoneNode) In foundZoneNodes
-            If kvp.Value.isIncluded Then
+            Dim target As IncludeExcludeNode = Nothing
+            For Each n As IncludeExcludeNode In colIncludeExclude
+                If n.IsIncluded AndAlso n.zoneNodeCollection.ContainsKey(kvp.Key) Then target = n
+            Next
+            If target IsNot Nothing Then
+                target.Nodes.Add(kvp.Value)
+            ElseIf kvp.Value.isIncluded Then
                 tempInclude.Nodes.Add(kvp.Value)
             Else
                 tempExclude.Nodes.Add(kvp.Value)
@@ -464,6 +481,7 @@ Public Class pnlZoneSelection
 
     Private Sub tbFromT3D_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
+        Dim dt3d As TAS3D.T3DDocument = Nothing
         Try
 
 
@@ -473,11 +491,12 @@ Public Class pnlZoneSelection
 
             If FileOpenDlg.ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
 
-            Dim dt3d As New TAS3D.T3DDocument
+            dt3d = New TAS3D.T3DDocument
 
             If Not dt3d.Open(FileOpenDlg.FileName) Then
                 MessageBox.Show("Failed to open t3d")
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(dt3d)
+                dt3d = Nothing
                 Return
             End If
 
@@ -526,11 +545,16 @@ Public Class pnlZoneSelection
             Next
 
             System.Runtime.InteropServices.Marshal.ReleaseComObject(dt3d)
+            dt3d = Nothing
 
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
 
+        Finally
+            If dt3d IsNot Nothing Then
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(dt3d)
+            End If
         End Try
 
     End Sub
