@@ -70,6 +70,7 @@ Public Module t3dSplit
 
         '       create t3d instance remove the zones we don't want
         editT3D = AutomationHelper.CreateInstanceT3D(10, 50)
+        Try
         For i = 1 To maxSplitNum
 
             destT3dPath = My.Computer.FileSystem.CombinePath(outDirectory, i.ToString + ".t3d")
@@ -105,9 +106,12 @@ Public Module t3dSplit
             RaiseEvent progressUpdated(CInt((i / maxSplitNum) * 100.0))
 
         Next
-        closeObject(editT3D)
+        Finally
+            closeObject(editT3D)
+        End Try
         RaiseEvent progressUpdated(100)
         RaiseEvent progressMessage("Finished.")
+        Return True
 
 
     End Function
@@ -204,6 +208,7 @@ Public Module t3dSplit
 
         Next
 
+        closeObject(utilityTBD)
         RaiseEvent progressUpdated(100)
         RaiseEvent progressMessage("Finished.")
         Return sortList
@@ -270,8 +275,10 @@ Public Module t3dSplit
 
             RaiseEvent progressUpdated(100)
             RaiseEvent progressMessage("Finished.")
+            Return True
 
-
+        Else
+            closeObject(coloured)
         End If
 
 
