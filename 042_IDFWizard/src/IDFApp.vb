@@ -20,6 +20,7 @@ Public Class IDFApp
         MyDialog.App = Me
         ' Show MyDialog as a modal dialog.
         MyDialog.ShowDialog()
+        MyDialog.Dispose()
     End Sub
     ''' <summary>
     ''' End stops the whole process at once.
