@@ -265,9 +265,9 @@ Public Class clsIDFVertexHolder
         l3 = Separation(v3, v1)
         semi = (l1 + l2 + l3) / 2.0!
         AreaVertexTriangle = semi * (semi - l1) * (semi - l2) * (semi - l3)
-        ' A zero product with three near-equal sides uses the fallback formula; any other zero
-        ' product returns 0.
-        If AreaVertexTriangle = 0 Then
+        ' A zero or negative product with three near-equal sides uses the fallback formula; any
+        ' other zero or negative product returns 0.
+        If AreaVertexTriangle <= 0 Then
             If IsWithin(0.0001!, l1, l2) AndAlso
                IsWithin(0.0001!, l2, l3) Then
                 AreaVertexTriangle = semi * semi * 0.25 * 1.73205
