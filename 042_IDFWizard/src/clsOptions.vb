@@ -39,6 +39,7 @@ Public Class clsOptions
         InternalConditions = copyOptions.InternalConditions
         InternalMass = copyOptions.InternalMass
         OpenTasFile = copyOptions.OpenTasFile
+        ReExportZeroThicknessBE = copyOptions.ReExportZeroThicknessBE
         RunningFromTas3D = copyOptions.RunningFromTas3D
         SurfaceShadingEP = copyOptions.SurfaceShadingEP
         ThermalBridging = copyOptions.ThermalBridging
