@@ -260,7 +260,7 @@ Module modExtraClasses
             For I1 As Long = 0 To NC
                 ' Starting at I1 + 2 leaves the next vertex alone, so a short edge is not
                 ' collapsed by this pass.
-                For I2 As Long = I1 + 2 To NC
+                For I2 As Long = I1 + 2 To If(I1 = 0, NC - 1, NC)
                     If Separation(I1, I2) < power Then
                         myX(I2) = myX(I1)
                         myY(I2) = myY(I1)
