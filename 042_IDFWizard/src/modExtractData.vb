@@ -529,9 +529,9 @@ Skip:
         XEnd = X0 + (x + Length) * (DX / BaseLength)
         YStart = Y0 + x * (DY / BaseLength)
         YEnd = Y0 + (x + Length) * (DY / BaseLength)
-        ' ZData is fixed at 0, so the opening always spans Z from 0 to Height.
-        ZLower = ZData
-        ZUpper = ZData + Height
+        ' ZData is fixed at 0, so the opening spans Z from y to y + Height.
+        ZLower = ZData + y
+        ZUpper = ZData + y + Height
 
         ' Rows 0 to 3 go top-start, bottom-start, bottom-end, top-end, and PaVH receives the same
         ' four rows in the loop below.
