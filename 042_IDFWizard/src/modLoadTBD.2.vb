@@ -204,16 +204,18 @@ Partial Module modLoadTBD
             zList = ZoneListFromZoneName(PM, Hu.ZoneName)
 
             If zList.ZoneNames.Count > 1 Then
-                ' Copies start at index 1. The zone at index 0 is left to the existing humidistat.
-                For J = 1 To zList.ZoneNames.Count - 1
-                    Dim HuNew As New clsIDFHumidistat
-                    ' With list zones "A", "B" and "C", this adds "B Humidistat" and "C
-                    ' Humidistat".
-                    HuNew.Name = zList.ZoneNames(J) & " " & "Humidistat"
-                    HuNew.ZoneName = zList.ZoneNames(J)
-                    HuNew.LowerLimSchedName = Hu.LowerLimSchedName
-                    HuNew.UpperLimSchedName = Hu.UpperLimSchedName
-                    PM.IDF.Humidistats.Add(HuNew)
+                ' Copies go only to list zones that have no humidistat yet.
+                For J = 0 To zList.ZoneNames.Count - 1
+                    If Not HumidistatZoneExists(PM, zList.ZoneNames(J)) Then
+                        Dim HuNew As New clsIDFHumidistat
+                        ' With a humidistat in "A" and list zones "A", "B" and "C", this adds
+                        ' "B Humidistat" and "C Humidistat".
+                        HuNew.Name = zList.ZoneNames(J) & " " & "Humidistat"
+                        HuNew.ZoneName = zList.ZoneNames(J)
+                        HuNew.LowerLimSchedName = Hu.LowerLimSchedName
+                        HuNew.UpperLimSchedName = Hu.UpperLimSchedName
+                        PM.IDF.Humidistats.Add(HuNew)
+                    End If
                 Next
             End If
         Next
@@ -487,6 +489,13 @@ Partial Module modLoadTBD
         Next
         ErrorOhHeckExport(PM, "5006")
         ZoneListFromZoneName = Nothing
+    End Function
+
+    Private Function HumidistatZoneExists(PM As clsProjectManager, zName As String) As Boolean
+        For Each H In PM.IDF.Humidistats
+            If H.ZoneName = zName Then Return True
+        Next
+        Return False
     End Function
 
     ''' <summary>
