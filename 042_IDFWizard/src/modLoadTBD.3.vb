@@ -285,10 +285,10 @@ NextWindow:
                     ' Horizontal parents (inclination 0 or 180) have no meaningful orientation, so
                     ' inclination is compared instead.
                     If ParentIn = 0.0# OrElse ParentIn = 180.0# Then
-                        If IsWithin(5.0F, FD(0), ParentIn) Then
+                        If IsWithin(5.0F, FD(1), ParentIn) Then
                             Call modPlane.ReverseVertices(.PaVH)
-                        ElseIf Not IsWithin(5.0F, FD(0), ParentIn + 180.0#) AndAlso
-                            Not IsWithin(5.0F, FD(0), ParentIn - 180.0#) Then
+                        ElseIf Not IsWithin(5.0F, FD(1), ParentIn + 180.0#) AndAlso
+                            Not IsWithin(5.0F, FD(1), ParentIn - 180.0#) Then
                             Call modMisc.DBGMSG(PM, "Window inclination does not match parent surface!")
                         End If
                     Else
@@ -316,8 +316,8 @@ NextWindow:
                             Call modPlane.ReverseVertices(.PaVH)
                             ' Pane and frame are reversed together so both keep the same winding.
                             Call modPlane.ReverseVertices(.FrVH)
-                        ElseIf Not IsWithin(5.0F, FD(0), ParentIn + 180.0#) AndAlso
-                            Not IsWithin(5.0F, FD(0), ParentIn - 180.0#) Then
+                        ElseIf Not IsWithin(5.0F, FD(1), ParentIn + 180.0#) AndAlso
+                            Not IsWithin(5.0F, FD(1), ParentIn - 180.0#) Then
                             Call modMisc.DBGMSG(PM, "Window inclination does not match parent surface!")
                         End If
                     Else
