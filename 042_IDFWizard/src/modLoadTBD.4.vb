@@ -351,7 +351,7 @@ Partial Module modLoadTBD
                 Case TBD.ProfileTypes.ticNoProfile
                 Case TBD.ProfileTypes.ticYearlyProfile, TBD.ProfileTypes.ticScheduleProfile
                     bUseFileSched = True
-                    Exit For
+                    If myProfType <> IDFGainEnum.Occupancy Then Exit For
                 Case Else
                     ErrorOhHeckExport(PM, "5008")
             End Select
