@@ -118,7 +118,7 @@ Partial Module modLoadTBD
                         ' A zero maximum gives an all-zero schedule and avoids dividing by zero.
                         If sngMaxValue = 0 Then
                             .Item(intHour - 1) = 0
-                        ElseIf Not TBDFileProfile.schedule Is Nothing AndAlso TBDFileProfile.schedule.values(intHour Mod 24) = 0 Then
+                        ElseIf Not TBDFileProfile.schedule Is Nothing AndAlso TBDFileProfile.schedule.values(((intHour - 1) Mod 24) + 1) = 0 Then
                             .Item(intHour - 1) = sngFactorT * TBDFileProfile.setbackValue / sngMaxValue
                         Else
                             ' Each hour is the factored value over the profile's extreme, so the
@@ -195,7 +195,7 @@ Partial Module modLoadTBD
                     For intHour = 1 To 8760
                         If sngMaxValue = 0 Then
                             .Item(intHour - 1) = 0
-                        ElseIf Not TBDFileProfile.schedule Is Nothing AndAlso TBDFileProfile.schedule.values(intHour Mod 24) = 0 Then
+                        ElseIf Not TBDFileProfile.schedule Is Nothing AndAlso TBDFileProfile.schedule.values(((intHour - 1) Mod 24) + 1) = 0 Then
                             .Item(intHour - 1) = sngFactorT * TBDFileProfile.setbackValue / sngMaxValue
                         ElseIf sngAandFRHo(intHour) = 0 Then
                             .Item(intHour - 1) = 0
