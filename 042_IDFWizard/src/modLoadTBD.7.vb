@@ -46,6 +46,21 @@ Partial Module modLoadTBD
                             If (PM.IDF.materials.Item(w).Name = IDFMat.Name) Then
                                 .MaterialName.Add(IDFMat.Name)
                                 n += 1
+                                ' A thick layer is repeated in as many pieces as the split below
+                                ' would give it.
+                                IDFMat.Thickness = ConNode.materialWidth(i)
+                                If IDFMat.Thickness <= 0 Then IDFMat.Thickness = TBDMat.width
+                                If SplitThickMaterialLayers AndAlso TBDMat.type <> 4 AndAlso IDFMat.Thickness > 0.5 Then
+                                    k = 2
+                                    While IDFMat.Thickness / k > 0.3
+                                        k += 1
+                                    End While
+                                    While k > 1
+                                        .MaterialName.Add(IDFMat.Name)
+                                        n += 1
+                                        k -= 1
+                                    End While
+                                End If
                                 ' The layer index has to move here because the jump skips the
                                 ' increment at the end of the loop body; without it the same layer
                                 ' would be read forever.
@@ -220,6 +235,7 @@ SkipThisWindowLayer:
 
         ' "NO" means zones and surfaces are read from the open building. Any other value is a file
         ' that is opened read-only and then deleted once reading ends.
+        Try
         If zeroBEpath = "NO" Then
             OtherBuilding = PM.TBD.Building
         Else
@@ -465,7 +481,7 @@ SkipThisWindowLayer:
                                 ' ceilings linked to an omitted zone; all other openings are
                                 ' dropped.
                                 If Not Rsrfptr.zoneSurface.type = TBD.SurfaceType.ltEXTERIOR_WALL Then
-                                    If Not (Rsrfptr.zoneSurface.type = TBD.SurfaceType.ltROOF_CEILING AndAlso Rsrfptr.zoneSurface.linkSurface.zone.fixedConvectionCoefficient = -1) Then
+                                    If Not (Rsrfptr.zoneSurface.type = TBD.SurfaceType.ltROOF_CEILING AndAlso Not Rsrfptr.zoneSurface.linkSurface Is Nothing AndAlso Rsrfptr.zoneSurface.linkSurface.zone.fixedConvectionCoefficient = -1) Then
                                         RsrfIndex += 1
                                         GoTo NextSurface
                                     End If
@@ -548,7 +564,7 @@ NextSurface:
                             If Not ZSurf.reversed Then
                                 Dim IDFMass As New clsIDFInternalMass
                                 'Store the zone name
-                                IDFMass.ZoneName = OtherZone.name
+                                IDFMass.ZoneName = IDFZone.Name
 
                                 Try
                                     If ZSurf.buildingElement.ghost <> 0 Then
@@ -592,12 +608,14 @@ NextSurface:
 
             End If
         End While
-        If Not zeroBEpath = "NO" Then
+        Finally
+        If Not zeroBEpath = "NO" AndAlso Not doc Is Nothing Then
             doc.close()
             ' The COM document is released before its file is deleted.
             If Marshal.IsComObject(doc) Then Marshal.ReleaseComObject(doc)
             File.Delete(zeroBEpath)
         End If
+        End Try
 
     End Sub
 
