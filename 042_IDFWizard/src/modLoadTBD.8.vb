@@ -983,11 +983,11 @@ Partial Module modLoadTBD
 
         ' Passing False for append overwrites any existing file. Encoding.Default is the system
         ' ANSI code page, so characters outside it are not kept as written.
-        Dim SW As New IO.StreamWriter(sFilePath, False, System.Text.Encoding.Default)
-        ' The file is written only after every section is built, so an exception earlier leaves
-        ' the target file untouched.
-        SW.Write(S)
-        SW.Close()
+        Using SW As New IO.StreamWriter(sFilePath, False, System.Text.Encoding.Default)
+            ' The file is written only after every section is built, so an exception earlier leaves
+            ' the target file untouched.
+            SW.Write(S)
+        End Using
 
 
     End Sub
