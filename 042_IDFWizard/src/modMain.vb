@@ -53,9 +53,11 @@ Module modMain
             IDFdata = Replace(IDFdata, " ;", ";")
         Loop
 
-        ' A single pass, done before the separators are padded, so that the double space later
-        ' used as the split delimiter comes mostly from that padding.
-        IDFdata = Replace(IDFdata, "  ", " ")
+        ' Repeated until no double space is left, done before the separators are padded, so that
+        ' the double space later used as the split delimiter comes only from that padding.
+        Do While IDFdata.Contains("  ")
+            IDFdata = Replace(IDFdata, "  ", " ")
+        Loop
 
 
         'Set progress bar to 52%
@@ -179,7 +181,6 @@ Module modMain
 
             Dim m_Bulding As TBD.Building = PM.TBD.Building
             Application.DoEvents()
-            Stage += 1
 
             If PM.useTas3D Then
                 ' Tas3D has already been written at this point, so the TBD building takes its
