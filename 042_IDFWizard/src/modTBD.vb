@@ -1300,7 +1300,9 @@ Module modTBD
                     WindowOut = PM.IDF.FenestrationSurfaces(CInt(mySurf.FenSurfIndex(CInt(f))))
                     WindowOutOB = PM.IDF.FenestrationSurfaces(CInt(WindowOut.OBoundCondObjIndex))
 
-                    WindowOut.TBDParentSurface = exm 'Need to do room windows too
+                    If mySurf.OBoundaryCondition = 4 Then
+                        WindowOutOB.TBDParentSurface = exm 'Need to do room windows too
+                    End If
 
                     exm.GetPerimeter.AddHole()
 
@@ -1346,6 +1348,10 @@ Module modTBD
     Public Sub TBDFrameSurfaceSetup(ByVal PM As clsProjectManager, ByRef myFS As clsIDFFenestrationSurface)
 
         'The frame is modelled as a separate surface surrounding the pane, within the same building element.
+
+        If myFS.IsTheReverseSide Then
+            Exit Sub
+        End If
 
         If myFS.FrameArea < 0.00001 Then
             ' Frame areas below 0.00001 are logged, and no frame surface is created.
@@ -1844,6 +1850,7 @@ Module modTBD
         Dim DEMWindDirection(8760) As Double
 
         myStreamReader = New StreamReader(EPWpath, System.Text.Encoding.Default)
+        Try
         ' In the LOCATION record, fields 6–9 are latitude, longitude, time zone and elevation.
         linePart = Split(myStreamReader.ReadLine, ",", -1, CompareMethod.Text)
 
@@ -1901,7 +1908,9 @@ Module modTBD
             Next
         Next
 
-        myStreamReader.Close()
+        Finally
+            myStreamReader.Close()
+        End Try
 
         'Annual mean dry bulb used as ground temperature
         avgYearTemp = dryBulbSum / 8760.0
