@@ -44,6 +44,7 @@ Public Class CategoryUseageReportGenerator
         ReportView.AddDataSourceItem(1, objAux)
         ReportView.AddDataSourceItem(1, objLights)
         ReportView.AddDataSourceItem(1, objDHW)
+        ReportView.AddDataSourceItem(1, objEquipment)
         ReportView.AddDataSourceItem(1, objDispElec)
 
         ReportView.AddParameter("FileName", fs.ParentRun.Parent.ProjectFile.FileName)
