@@ -21,7 +21,11 @@ Public Class SolarGainReportGenerator
 
             ' If any source file cannot be opened, the whole report stops here. Rows added for
             ' earlier sets stay, and the parameters below are never set.
-            If Not FileAccess.TryOpenFileReadOnly(_set.SourceTBD.FilePath, frmMain.AutomatedTest) Then Return
+            If Not FileAccess.TryOpenFileReadOnly(_set.SourceTBD.FilePath, frmMain.AutomatedTest) Then
+                FileAccess.ClearCOMObject(tbd)
+                tbd = Nothing
+                Return
+            End If
             tbd.openReadOnly(_set.SourceTBD.FilePath)
             'report on each zone when reporting on the actual
             For Each zn As UKBRData2021.Zone In _set.Zones
