@@ -24,15 +24,15 @@ Public Class TabularComparisonReport
         If run.ReferenceFileSet.ResultSet IsNot Nothing Then
             numReports = 3
         End If
+        ReportView.AddDataSource("Annual_Demand")
+        ReportView.AddDataSource("Annual_Consumption")
+        ReportView.AddDataSource("Annual_CO2")
+
         For i As Integer = 1 To numReports
 
             Dim fileSet As FileSet = Nothing
             Dim fileSetName As String = Nothing
             Dim EPCresults As EPCAnalysis
-
-            ReportView.AddDataSource("Annual_Demand")
-            ReportView.AddDataSource("Annual_Consumption")
-            ReportView.AddDataSource("Annual_CO2")
 
             GetBuildingInfoFromGroupInteger(i, run, fileSet, fileSetName, EPCresults)
 
