@@ -40,6 +40,7 @@ Public Class ZonesAndSystemsAssignReportGen
             Retry.RetryAction(Sub()
                                   oc = New TBDDocumentClass()
                               End Sub, 5, 100)
+            Try
             oc.openReadOnly(stbd.SourceTBD.FilePath)
 
             ReportView.SetReportType(CYDAFEN.ReportGenerator.reportEnums.ReportType.Building)
@@ -55,7 +56,7 @@ Public Class ZonesAndSystemsAssignReportGen
 
                 ' Only the first internal condition is reported. The condition column stays "-"
                 ' when there is none.
-                ic = zone.GetIC(0)
+                ic = If(zone IsNot Nothing, zone.GetIC(0), Nothing)
                 z = tbdZone.Name
                 ' These are reset for every zone so that values from the previous zone never carry
                 ' over into this row.
@@ -215,8 +216,10 @@ Public Class ZonesAndSystemsAssignReportGen
             Next
 
             ' The COM document is released for each source set before the next file is opened.
+            Finally
             FileAccess.ClearCOMObject(oc)
             oc = Nothing
+            End Try
 
             ' Parameters are added inside the loop, once per source set.
             ReportView.AddParameter("FileName", proj.ProjectFile.FileName)
