@@ -440,6 +440,7 @@ Public Class frmMain
                     bDayLight = True
                 End If
             End If
+            tasKey.Close()
         End If
 
         If bArch Then
@@ -1010,7 +1011,9 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            Console.WriteLine(ex.Message)
+            MsgBox(ex.Message)
+            oldIndex = UKBRWizard.PageIndex
+            lstPages.SelectedIndex = oldIndex
         End Try
     End Sub
 
@@ -1228,6 +1231,7 @@ Public Class frmMain
                     Exit Select
             End Select
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -1423,8 +1427,8 @@ Public Class frmMain
                             Dim runField As Run = CType(selTag, Run)
 
                             If IO.Directory.Exists(runField.RunDirectory) Then
+                                Dim tpdDoc As TPD.TPDDoc = Nothing
                                 Try
-                                    Dim tpdDoc As TPD.TPDDoc
                                     Dim newDir As String = ""
                                     ' Example: a run folder named Run1 suggests "copy of Run1".
                                     Dim newName As String = "copy of " & runField.GetRunDirectoryName()
@@ -1439,9 +1443,12 @@ Public Class frmMain
                                     End If
 
                                     newDir = runField.RunDirectory
-                                    ' The folder name is swapped inside the full path, so
+                                    ' The last occurrence of the folder name is swapped inside the full path, so
                                     ' C:\Proj\Run1 becomes C:\Proj\copy of Run1.
-                                    newDir = newDir.Replace(runField.GetRunDirectoryName(), newName)
+                                    Dim namePos As Integer = newDir.LastIndexOf(runField.GetRunDirectoryName(), StringComparison.Ordinal)
+                                    If namePos >= 0 Then
+                                        newDir = newDir.Remove(namePos, runField.GetRunDirectoryName().Length).Insert(namePos, newName)
+                                    End If
 
                                     ' An existing target folder stops the copy before anything is
                                     ' added or written.
@@ -1639,6 +1646,14 @@ Public Class frmMain
                                 Catch ex As Exception
                                     ' An error ends the remaining copy steps but not the refresh
                                     ' and save below.
+                                    If tpdDoc IsNot Nothing Then
+                                        Try
+                                            tpdDoc.Close()
+                                        Catch
+                                        End Try
+                                        EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
+                                        tpdDoc = Nothing
+                                    End If
                                     MsgBox(ex.Message.ToString)
                                     Cursor.Current = Cursors.Default
                                 End Try
