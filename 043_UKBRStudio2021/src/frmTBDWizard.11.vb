@@ -299,13 +299,13 @@ Partial Public Class frmTBDWizard
 
         Public ReadOnly Property TopLitSideLit() As LitType
             Get
-                Return LitTypeToString(zoneField.TopLitSideLit)
+                Return zoneField.TopLitSideLit
             End Get
         End Property
 
         Public ReadOnly Property LampType() As ZoneLampType
             Get
-                Return ZoneLampTypeToString(zoneField.CurrentLights.LampType)
+                Return zoneField.CurrentLights.LampType
             End Get
         End Property
 
