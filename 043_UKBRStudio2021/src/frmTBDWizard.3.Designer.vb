@@ -151,7 +151,7 @@ Partial Class frmTBDWizard
         'rbFoundationCalculate
         '
         Me.rbFoundationCalculate.AutoSize = True
-        Me.rbFoundationCalculate.Checked = False
+        Me.rbFoundationCalculate.Checked = True
         Me.rbFoundationCalculate.Location = New System.Drawing.Point(17, 28)
         Me.rbFoundationCalculate.Name = "rbFoundationCalculate"
         Me.rbFoundationCalculate.Size = New System.Drawing.Size(174, 17)
