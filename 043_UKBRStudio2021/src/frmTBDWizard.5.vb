@@ -86,11 +86,14 @@ Partial Public Class frmTBDWizard
         If frmMain.myProject.Building.LightSetups.Count = 1 Then Return
         If tvwLSSetups.SelectedNode Is Nothing Then Return
         Dim Setup As LightingSetup = DirectCast(tvwLSSetups.SelectedNode.Tag, LightingSetupNode).Setup
+        ' If the active setup is being deleted, the first other setup becomes active through
+        ' frmMain.SetLightingSetup. Otherwise the active setup is kept.
+        If frmMain.myProject.Building.LightingSetupSource Is Setup Then
+            Dim Deleted As LightingSetup = Setup
+            frmMain.SetLightingSetup(frmMain.myProject.Building.LightSetups.First(Function(s) s IsNot Deleted))
+        End If
         frmMain.myProject.Building.LightSetups.Remove(Setup)
         Setup = Nothing
-        ' Whichever setup was deleted, the first remaining one becomes active. It is assigned
-        ' directly, not through frmMain.SetLightingSetup.
-        frmMain.myProject.Building.LightingSetupSource = frmMain.myProject.Building.LightSetups.First
         PopulateLightSetups()
     End Sub
 
