@@ -474,7 +474,7 @@ Partial Public Class frmTBDWizard
             cmbQualifications.Items.Add(ciq)
         Next
         For iq = 0 To cmbQualifications.Items.Count - 1
-            If CType(cmbQualifications.Items(iq), ComboItem).EnumValue = 3 Then
+            If CType(cmbQualifications.Items(iq), ComboItem).EnumValue = myEPC.GENERAL.C_QUALIFICATIONS Then
                 cmbQualifications.SelectedIndex = iq
             End If
         Next
