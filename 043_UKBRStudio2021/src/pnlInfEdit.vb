@@ -273,9 +273,11 @@ Public Class pnlInfEdit
         SetSelection(selSourceSet, selZoneCol)
         If selSourceSet Is Nothing Then Return
 
+        bInit = True
         For Each z As UKBRData2021.Zone In selZoneCol
             txtAirPerm.Text = z.AirPermeability
         Next
+        bInit = False
 
         eCIBSEBuildType = selSourceSet.CIBSEBuildingType
         eCIBSEBuildSizeType = selSourceSet.CIBSEBuildingSize
