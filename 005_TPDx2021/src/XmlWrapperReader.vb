@@ -124,9 +124,8 @@ Public Class XmlWrapperReader
         Else
             ch = node.FirstChild
             While ch IsNot Nothing
-                ' Each entry element must contain text, because an empty one has no
-                ' FirstChild.
-                val.Add(ch.FirstChild.Value)
+                ' An empty entry element has no FirstChild and stands for an empty string.
+                val.Add(If(ch.FirstChild Is Nothing, "", ch.FirstChild.Value))
                 ch = ch.NextSibling
             End While
         End If
