@@ -267,6 +267,19 @@ Public Class Model
             result.Plantroom.CoolGroups.Add(newcg)
         Next
 
+        For Each rg As RefGroup In Plantroom.RefrigerantGroups
+            Dim newrg As BaseGroup = rg.Clone(result.Plantroom)
+            groupMap.Add(rg, newrg)
+            result.Plantroom.RefrigerantGroups.Add(newrg)
+        Next
+
+        For Each fg As FuelGroup In Plantroom.FuelGroups
+            Dim newfg As FuelGroup = fg.Clone(result.Plantroom)
+            If fg.FuelSource IsNot Nothing AndAlso srcs.ContainsKey(fg.FuelSource) Then newfg.FuelSource = srcs(fg.FuelSource)
+            groupMap.Add(fg, newfg)
+            result.Plantroom.FuelGroups.Add(newfg)
+        Next
+
         For Each z As Zone In Zones
             Dim newz As Zone = z.Clone(result, groupMap, zonegroupMap)
             ' Keyed by GUID, so two zones with the same GUID make Add throw. Zones held only
