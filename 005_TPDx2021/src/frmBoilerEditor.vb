@@ -386,13 +386,13 @@ Public Class frmBoilerEditor
         End Select
 
         ' The carbon curve is scaled so its peak is 1; only its shape is shown. If every point
-        ' is 0, each point becomes 0/0 = NaN.
+        ' is 0, the points stay 0.
         maxCO2 = 0
         For Each pt As ProfilePoint In ProfilePointCollectionPh
             If pt.Y > maxCO2 Then maxCO2 = pt.Y
         Next
         For Each pt As ProfilePoint In ProfilePointCollectionPh
-            pt.Y /= maxCO2
+            If maxCO2 > 0 Then pt.Y /= maxCO2
         Next
         source.Value = ProfilePointCollection
         sourcePh.Value = ProfilePointCollectionPh
