@@ -34,9 +34,11 @@ Public Class shwcircPort
             Parent.Clear()
             Return
         End If
-        SHWPanel.Circuit = Nothing
-        If PlantRoom.Renewables.Contains(SHWPanel) Then
-            PlantRoom.Renewables.Remove(SHWPanel)
+        If SHWPanel IsNot Nothing Then
+            SHWPanel.Circuit = Nothing
+            If PlantRoom.Renewables.Contains(SHWPanel) Then
+                PlantRoom.Renewables.Remove(SHWPanel)
+            End If
         End If
         SHWPanel = Nothing
     End Sub
