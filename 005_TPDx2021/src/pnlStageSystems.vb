@@ -79,9 +79,8 @@ Public Class pnlStageSystems
             c.SortOrder = SortOrder.None
         Next
 
-        ' Selects the first system node. This needs at least one shown system; an empty project,
-        ' or one with only unassigned systems, leaves Children(0) with nothing to return.
-        Me.tvwSystems.SelectedNode = Me.tvwSystems.Root.Children(0)
+        ' Selects the first system node when there is at least one shown system.
+        If Me.tvwSystems.Root.Children.Count > 0 Then Me.tvwSystems.SelectedNode = Me.tvwSystems.Root.Children(0)
 
     End Sub
 
