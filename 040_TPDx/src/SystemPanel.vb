@@ -435,12 +435,14 @@ Partial Public Class SystemPanel
         _point.Y = _point.Y - Yoffset
         ' Strict comparisons exclude the edge pixels. Example: at (100,50) with a 40x30 image and
         ' zero offsets, only x 101 to 139 and y 51 to 79 count as a hit.
-        If _point.X > _component.Location.X And
-            _point.X < (_component.Location.X + _component.Image.Width) And
-            _point.Y > _component.Location.Y And
-            _point.Y < (_component.Location.Y + _component.Image.Height) Then
-            Return True
-        End If
+        Using ci As Image = _component.Image
+            If _point.X > _component.Location.X And
+                _point.X < (_component.Location.X + ci.Width) And
+                _point.Y > _component.Location.Y And
+                _point.Y < (_component.Location.Y + ci.Height) Then
+                Return True
+            End If
+        End Using
         Return False
     End Function
 
