@@ -223,7 +223,9 @@ Partial Public Class pnlStageDesignConds
                                             cc.DesignCondition = Nothing
                                             ' Falls back to the component's group when its
                                             ' condition is no longer listed.
-                                            grpNodes(cc.CoolGroup).Nodes.Add(n)
+                                            If cc.CoolGroup IsNot Nothing Then
+                                                grpNodes(cc.CoolGroup).Nodes.Add(n)
+                                            End If
                                         End Try
                                     ElseIf cc.CoolGroup IsNot Nothing Then
                                         grpNodes(cc.CoolGroup).Nodes.Add(n)
