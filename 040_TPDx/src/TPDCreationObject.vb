@@ -13,7 +13,7 @@ Public Class TPDCreationObject
 #Region " Conastants "
     ''' <summary>
     ''' Values posted as wparam to the target window. lparam is 0, except -1 for MSG_COMPLETE
-    ''' after an abort and the system index for MSG_SETUPSYSTEM.
+    ''' after an abort or a failure and the system index for MSG_SETUPSYSTEM.
     ''' </summary>
     Public Const MSG_STARTING As Integer = 1000
     Public Const MSG_FILECREATED As Integer = 1001
@@ -825,9 +825,10 @@ Public Class TPDCreationObject
             MsgBox(String.Format(rm.GetString("FMT_FailedAtStepMsgErrorMsg"), stepID, ex.Message))
             If LaunchClient <> LaunchClientType.Systems AndAlso tpdDoc IsNot Nothing Then EDSL.Controls.FileAccess.ClearCOMObject(tpdDoc)
             tpdDoc = Nothing
+            isCancelled = True
 
         End Try
-        ' After a caught error, MSG_COMPLETE is posted here only when an abort was requested.
+        ' After a caught error, or when an abort was requested, MSG_COMPLETE is posted here with -1.
         If _genThread.CancellationPending Or isCancelled Then
             ReportProgress(MSG_COMPLETE, -1)
             Return
