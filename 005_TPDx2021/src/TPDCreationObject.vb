@@ -803,11 +803,12 @@ Imports EDSL.Controls
             MsgBox(FmtStr("FMT_FailedAtStepMsgErrorMsg", currentTask, ex.Message))
             If LaunchClient <> LaunchClientType.Systems AndAlso tpdDoc IsNot Nothing Then FileAccess.ClearCOMObject(tpdDoc)
             tpdDoc = Nothing
+            isCancelled = True
 
         End Try
 
-        ' This sits after the Try so that a cancel seen after an exception still reports
-        ' MSG_COMPLETE with -1. The host can therefore receive MSG_COMPLETE more than once when
+        ' This sits after the Try so that a failure, or a cancel seen after an exception, still
+        ' reports MSG_COMPLETE with -1. The host can therefore receive MSG_COMPLETE more than once when
         ' cancelling.
         If _genThread.CancellationPending Or isCancelled Then
             ReportProgress(MSG_COMPLETE, -1)
