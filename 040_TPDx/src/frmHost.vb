@@ -444,7 +444,7 @@ Public Class frmHost
                 Dim surf_index As Integer = 1
                 While surf_index <= litems
                     Dim litem As TPD.SurfaceLoad = zload.GetSurface(surf_index)
-                    If litem.OutputSpec & 1 And litem.Marked = 0 Then
+                    If (litem.OutputSpec And 1) <> 0 AndAlso litem.Marked = 0 Then
                         Dim sr As Surface = New Surface(z, True, True, True, litem.SurfaceNumber, litem.Area)
                         sr.BEName = litem.BEName
                         Project.Surfaces.Add(sr)
@@ -661,6 +661,7 @@ Public Class frmHost
                     Case dcc.Count > 1
                         'RESULT:
                         grp.DesignCondition = nullDC
+                        If nullDC IsNot Nothing Then HaveNull = True
                         'RESULT EXPLANATION:
                         'Wir haben mehr als eine Designcondition in der Heatgroup -> NULL DC
                     Case dcc.Contains(nullDC)
@@ -730,6 +731,7 @@ Public Class frmHost
                     Case dcc.Count > 1
                         'RESULT:
                         grp.DesignCondition = nullDC
+                        If nullDC IsNot Nothing Then HaveNull = True
                         'RESULT EXPLANATION:
                         'Wir haben mehr als eine Designcondition in der Coolgroup -> NULL DC
                     Case dcc.Contains(nullDC)
@@ -872,7 +874,7 @@ Public Class frmHost
 
     Private Sub btnImport_Click(sender As Object, e As EventArgs) Handles btnImport.Click
         If dlgTPDx.ShowDialog = Windows.Forms.DialogResult.OK Then
-            txtImport.Text = dlgTPDx.FileName
+            txtImport.Text = ""
             'load the project file to get information from it (some files named here are named in the project file)
             OpenProject(dlgTPDx.FileName)
 
@@ -1021,7 +1023,8 @@ CheckTSDVersions:
                     Exit Sub
                 End If
             Next
-            ' Next from page 3 checks only txtImport, which is set before any of these checks run.
+            ' Next from page 3 checks only txtImport, which is set only after all of these checks pass.
+            txtImport.Text = dlgTPDx.FileName
             lblImportDone.Visible = True
         End If
     End Sub
