@@ -287,6 +287,9 @@ Public Class compHeatCoil
         If (Me.ElecGroup IsNot Nothing) And (circs IsNot Nothing) Then
             btmp.ElecGroup = DirectCast(circs(ElecGroup), ElecGroup)
         End If
+        If Me.FuelGroup IsNot Nothing AndAlso circs IsNot Nothing AndAlso circs.ContainsKey(FuelGroup) Then
+            btmp.FuelGroup = DirectCast(circs(FuelGroup), FuelGroup)
+        End If
 
         Return btmp
     End Function
