@@ -272,6 +272,9 @@ Public Class compHeatCoil
         If ElecGroup IsNot Nothing AndAlso circs IsNot Nothing Then
             c.ElecGroup = CType(circs(ElecGroup), ElecGroup)
         End If
+        If FuelGroup IsNot Nothing AndAlso circs IsNot Nothing AndAlso circs.ContainsKey(FuelGroup) Then
+            c.FuelGroup = CType(circs(FuelGroup), FuelGroup)
+        End If
         Return c
     End Function
 
