@@ -38,9 +38,11 @@ Public Class shwcircPort
         End If
         ' The panel is unlinked first, then removed from the renewables list only if it is
         ' listed there.
-        SHWPanel.Circuit = Nothing
-        If PlantRoom.Renewables.Contains(SHWPanel) Then
-            PlantRoom.Renewables.Remove(SHWPanel)
+        If SHWPanel IsNot Nothing Then
+            SHWPanel.Circuit = Nothing
+            If PlantRoom.Renewables.Contains(SHWPanel) Then
+                PlantRoom.Renewables.Remove(SHWPanel)
+            End If
         End If
         SHWPanel = Nothing
     End Sub
