@@ -47,6 +47,22 @@ Public Class LibraryTests
         Assert.Same(copy.Plantroom.DesignConditions(0), DirectCast(copy.Plantroom.Renewables(0), PVPanel).DesignCondition)
     End Sub
 
+    <Fact>
+    Public Sub Clone_CopiesRefrigerantAndFuelGroups_WithTheirCircuitAndSource()
+        Dim m = MakeModel(NewFolder())
+        Dim refgrp As New RefGroup()
+        m.Plantroom.RefrigerantGroups.Add(refgrp)
+        m.Plantroom.Circuits.Add(New hcGSHeatPump() With {.RefrigerantGroup = refgrp})
+        Dim gas As New FuelSource() With {.Name = "Gas"}
+        m.Plantroom.FuelSources.Add(gas)
+        m.Plantroom.FuelGroups.Add(New FuelGroup() With {.FuelSource = gas})
+
+        Dim copy = m.Clone()
+
+        Assert.Same(copy.Plantroom.RefrigerantGroups.Single(), DirectCast(copy.Plantroom.Circuits(0), hcGSHeatPump).RefrigerantGroup)
+        Assert.Same(copy.Plantroom.FuelSources(0), copy.Plantroom.FuelGroups.Single().FuelSource)
+    End Sub
+
     ''' <summary>The studio's client: the creation object makes its own document at the model's path (no window, no
     ''' results files: straight to generation), then ReleaseAll drops the document objects.</summary>
     <Fact>

@@ -81,4 +81,17 @@ Public Class PlantroomTests
         Assert.Equal({"AHU"}, TheProject.Zones(0).ZoneGroups.Select(Function(g) g.Name))
         Assert.Null(TheProject.Zones(1).System)
     End Sub
+
+    <Fact>
+    Public Sub AddPlantroom_New_TakesOnlyTheSurfacesFlaggedForOutput()
+        Dim dir = NewFolder()
+        Dim doc = MakeDocument(dir)
+        Dim store = doc.EnergyCentre.GetTSDData(1).GetZoneLoadForGuid(ZoneGuid2)
+        store.AddSurface(1, 12).OutputSpec = 1
+        store.AddSurface(2, 8).OutputSpec = 2
+
+        RunImport(doc, 0)
+
+        Assert.Equal({1}, TheProject.Surfaces.Select(Function(s) s.Number))
+    End Sub
 End Class
