@@ -273,6 +273,8 @@ Public Class compChilledBeam
         ' Copied as display text, so under UKBRStudio the clone always gets a sized duty.
         c.Duty = Me.Duty
         c.SizeFraction = Me.SizeFraction
+        c.HeatingDutyField = Me.HeatingDutyField
+        c.HeatingSizeFraction = Me.HeatingSizeFraction
         ' The reference stays unset when no map is given. When a map is given, the current
         ' object must be a key or the lookup throws.
         If Not Me.DesignCondition Is Nothing And Not dcs Is Nothing Then
@@ -281,6 +283,12 @@ Public Class compChilledBeam
         If Not Me.CoolGroup Is Nothing And Not grps Is Nothing Then
             ' The mapped BaseGroup must be a CoolGroup for this assignment to succeed.
             c.CoolGroup = grps(Me.CoolGroup)
+        End If
+        If Not Me.HeatingDesignCondition Is Nothing And Not dcs Is Nothing Then
+            c.HeatingDesignCondition = dcs(Me.HeatingDesignCondition)
+        End If
+        If Not Me.HeatingGroup Is Nothing And Not grps Is Nothing Then
+            c.HeatingGroup = grps(Me.HeatingGroup)
         End If
 
         Return c
