@@ -456,6 +456,7 @@ Public Class compFan
 
     Overrides Function Clone(ByVal sys As HVACBase, ByVal srcs As Dictionary(Of FuelSource, FuelSource), ByVal dcs As Dictionary(Of DesignCondition, DesignCondition), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As compBase
         Dim myComp As New compFan
+        myComp.ParentObject = sys
         myComp.Name = Name
         myComp.GroupType = GroupType
         myComp.Efficiency = Efficiency
