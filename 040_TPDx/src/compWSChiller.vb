@@ -250,10 +250,8 @@ Public Class compWSChiller
         C.CapacityRight = CapacityRight
         C.DesignDeltaTLeft = DesignDeltaTLeft
         C.DesignDeltaTRight = DesignDeltaTRight
-        ' The duty field is copied, then set again as display text through the setter. Under
-        ' UKBRStudio the copy becomes sized.
+        ' The duty is copied as the stored value, so a fixed or sized duty is kept under every client.
         C.DutyField = DutyField
-        C.Duty = Duty
         C.DesignPressureDropLeft = DesignPressureDropLeft
         C.DesignPressureDropRight = DesignPressureDropRight
         C.Setpoint = Setpoint
