@@ -287,14 +287,16 @@ Public Class compCHP
         comp.GroupType = GroupType
         comp.Capacity = Capacity
         comp.DesignDeltaT = DesignDeltaT
-        ' Duty is copied through its display text. The sized label maps back to -1, and the result
-        ' depends on LaunchClient as in the setter.
-        comp.Duty = Duty
+        ' Duty is copied as its stored value, so a fixed duty or the sized marker is kept exactly,
+        ' whatever the launch client.
+        comp.DutyField = DutyField
         comp.DesignPressureDrop = DesignPressureDrop
         comp.Setpoint = Setpoint
         comp.HeatPowerRatio = HeatPowerRatio
         comp.SizeFraction = SizeFraction
         comp.SizeMethod = SizeMethod
+        comp.ProportionDHW = ProportionDHW
+        comp.ProportionHeating = ProportionHeating
 
         ' The constructor already added the two default points. Clearing first stops the copy from
         ' ending up with those points plus the copied ones.
