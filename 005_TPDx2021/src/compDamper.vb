@@ -72,7 +72,7 @@ Public Class compDamper
 
     Public Overrides Function Clone(ByVal sys As HVACBase, ByVal dcs As Dictionary(Of DesignCondition, DesignCondition), ByVal grps As Dictionary(Of BaseGroup, BaseGroup)) As compBase
         ' The clone is built through the public setters, so the same non-negative checks apply.
-        Return New compDamper(sys) With {.GroupType = Me.GroupType, .Capacity = Me.Capacity, .MinFlowRate = Me.MinFlowRate, .MaxFlowRate = Me.MaxFlowRate}
+        Return New compDamper(sys) With {.GroupType = Me.GroupType, .Name = Me.Name, .Capacity = Me.Capacity, .MinFlowRate = Me.MinFlowRate, .MaxFlowRate = Me.MaxFlowRate}
     End Function
 
     Public Overrides Function Export(ByVal schematic As Object, ByVal bAdd As Boolean) As Object
