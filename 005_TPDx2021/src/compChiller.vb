@@ -188,6 +188,7 @@ Public Class compChiller
         If DesignCondition IsNot Nothing And dcs IsNot Nothing Then
             comp.DesignCondition = dcs.Item(DesignCondition)
         End If
+        If FuelSource IsNot Nothing AndAlso srcs IsNot Nothing Then comp.FuelSource = srcs(FuelSource)
         Return comp
     End Function
 
