@@ -282,6 +282,9 @@ Public Class compCoolCoil
         If Not Me.CoolGroup Is Nothing Then
             If Not grps Is Nothing Then d.CoolGroup = DirectCast(grps(Me.CoolGroup), CoolGroup)
         End If
+        If Not Me.RefrigerantGroup Is Nothing Then
+            If Not grps Is Nothing Then d.RefrigerantGroup = DirectCast(grps(Me.RefrigerantGroup), RefGroup)
+        End If
         Return d
     End Function
 
