@@ -296,11 +296,19 @@ Public Class compChilledBeam
         comp.BypassFactor = BypassFactor
         comp.Duty = Duty
         comp.SizeFraction = SizeFraction
+        comp.HeatingDutyField = HeatingDutyField
+        comp.HeatingSizeFraction = HeatingSizeFraction
         If (DesignCondition IsNot Nothing) AndAlso (Not dcs Is Nothing) Then
             comp.DesignCondition = dcs(DesignCondition)
         End If
         If (CoolGroup IsNot Nothing) AndAlso (Not grps Is Nothing) Then
             comp.CoolGroup = CType(grps(CoolGroup), CoolGroup)
+        End If
+        If (HeatingDesignCondition IsNot Nothing) AndAlso (Not dcs Is Nothing) Then
+            comp.HeatingDesignCondition = dcs(HeatingDesignCondition)
+        End If
+        If (HeatingGroup IsNot Nothing) AndAlso (Not grps Is Nothing) Then
+            comp.HeatingGroup = CType(grps(HeatingGroup), HeatGroup)
         End If
         Return comp
     End Function
