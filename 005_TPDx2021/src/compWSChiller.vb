@@ -248,10 +248,8 @@ Public Class compWSChiller
         chiller.CapacityRight = CapacityRight
         chiller.DesignDeltaTLeft = DesignDeltaTLeft
         chiller.DesignDeltaTRight = DesignDeltaTRight
-        ' Duty is copied as the raw field, then through its display text and the
-        ' LaunchClient-dependent setter, so under UKBRStudio the clone is always sized.
+        ' Duty is copied as the raw field, so a fixed or sized duty is kept under every client.
         chiller.DutyField = DutyField
-        chiller.Duty = Duty
         chiller.DesignPressureDropLeft = DesignPressureDropLeft
         chiller.DesignPressureDropRight = DesignPressureDropRight
         chiller.Setpoint = Setpoint
