@@ -15,7 +15,9 @@ Public Class ChillerEditor
     Public Overloads Overrides Function EditValue(context As ITypeDescriptorContext, provider As IServiceProvider, value As Object) As Object
         Dim edSvc As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
         If edSvc IsNot Nothing Then
-            edSvc.ShowDialog(New frmChillerEditor(value.profiles))
+            Using frm As New frmChillerEditor(value.profiles)
+                edSvc.ShowDialog(frm)
+            End Using
         End If
         Return value
     End Function

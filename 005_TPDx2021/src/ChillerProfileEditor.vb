@@ -15,7 +15,9 @@ Public Class ChillerProfileEditor
     Public Overloads Overrides Function EditValue(context As ITypeDescriptorContext, provider As IServiceProvider, value As Object) As Object
         Dim edSvc As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
         If edSvc IsNot Nothing Then
-            edSvc.ShowDialog(New frmChillerProfileEditor(value.Project, value.profiles))
+            Using frm As New frmChillerProfileEditor(value.Project, value.profiles)
+                edSvc.ShowDialog(frm)
+            End Using
         End If
         Return value
     End Function

@@ -353,7 +353,9 @@ Public Class TurbineEditor
 
             ' value is expected to be a TurbineProfileObject; profiles is read late-bound. The
             ' form edits that list directly.
-            svc.ShowDialog(New frmTurbineEditor(CType(value.profiles, List(Of TurbinePoint))))
+            Using frm As New frmTurbineEditor(CType(value.profiles, List(Of TurbinePoint)))
+                svc.ShowDialog(frm)
+            End Using
         End If
 
         ' The same object is returned, because the edits were already made to the shared list.

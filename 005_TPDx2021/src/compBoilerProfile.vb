@@ -206,7 +206,9 @@ Public Class BoilerEditor
         ' Project and profiles.
         Dim attFields As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
         If (Not attFields Is Nothing) Then
-            attFields.ShowDialog(New frmBoilerEditor(value.Project, value.profiles))
+            Using frm As New frmBoilerEditor(value.Project, value.profiles)
+                attFields.ShowDialog(frm)
+            End Using
         End If
         Return value
     End Function

@@ -482,8 +482,9 @@ Public Class CHPEditor
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
         Dim svc As System.Windows.Forms.Design.IWindowsFormsEditorService = DirectCast(provider.GetService(GetType(System.Windows.Forms.Design.IWindowsFormsEditorService)), System.Windows.Forms.Design.IWindowsFormsEditorService)
         If svc IsNot Nothing Then
-            Dim f As New frmCHPEditor(value.profiles)
-            svc.ShowDialog(f)
+            Using f As New frmCHPEditor(value.profiles)
+                svc.ShowDialog(f)
+            End Using
         End If
 
         Return value

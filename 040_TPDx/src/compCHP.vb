@@ -475,7 +475,9 @@ Public Class CHPEditor
 
         Dim edsvc As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
         If edsvc IsNot Nothing Then
-            edsvc.ShowDialog(New frmCHPEditor(value.profiles))
+            Using frm As New frmCHPEditor(value.profiles)
+                edsvc.ShowDialog(frm)
+            End Using
         End If
 
         Return value

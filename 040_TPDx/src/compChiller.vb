@@ -387,8 +387,9 @@ Public Class ChillerEditor
         If sGrid IsNot Nothing Then
             ' Value is late-bound and must expose a profiles member, as ChillerProfilesObject
             ' does. The form edits that collection in place, so the same object is returned.
-            Dim edit As New frmChillerEditor(value.profiles)
-            sGrid.ShowDialog(edit)
+            Using edit As New frmChillerEditor(value.profiles)
+                sGrid.ShowDialog(edit)
+            End Using
         End If
         Return value
     End Function

@@ -151,8 +151,9 @@ Public Class ChillerProfileEditor
         If sGrid IsNot Nothing Then
             ' The form edits the collection held by value in place, and the same object is
             ' returned.
-            Dim edit As New frmChillerProfileEditor(value.profiles)
-            sGrid.ShowDialog(edit)
+            Using edit As New frmChillerProfileEditor(value.profiles)
+                sGrid.ShowDialog(edit)
+            End Using
         End If
         Return value
     End Function
