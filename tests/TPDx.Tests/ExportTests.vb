@@ -56,4 +56,27 @@ Public Class ExportTests
         Assert.Same(upgraded.Systems(0), upgraded.Zones(0).System)
         Assert.Equal({"Lighting"}, upgraded.Plantroom.ElectricGroups.Select(Function(g) g.Name))
     End Sub
+
+    ''' <summary>An absorption chiller circuit as added, its backup chiller's profiles never opened: the export writes
+    ''' the backup chiller with its one default profile.</summary>
+    <Fact>
+    Public Sub Export_AbsorptionCircuit_WritesTheBackupChillersDefaultProfile()
+        Dim dir = NewFolder()
+        Dim tpdxPath = Path.Combine(dir, "p.tpdx")
+        NewProject(tpdxPath)
+        TheProject.Plantroom.Circuits.Add(New ccircAbs())
+        SaveProject()
+        CloseProject()
+        Dim messages As New List(Of String)
+
+        Using closer As New Threading.Timer(Sub(state) CloseMessageBoxes(messages), Nothing, 200, 200)
+            Call New frmHost().Export(tpdxPath)
+        End Using
+
+        Assert.Equal("", String.Join(" | ", messages))
+        Using zip = Ionic.Zip.ZipFile.Read(tpdxPath & "2013")
+            Dim xml = XDocument.Load(zip("database").OpenReader())
+            Assert.Single(xml.Descendants("ChillerProfile"))
+        End Using
+    End Sub
 End Class

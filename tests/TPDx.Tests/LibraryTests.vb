@@ -63,6 +63,16 @@ Public Class LibraryTests
         Assert.Same(copy.Plantroom.FuelSources(0), copy.Plantroom.FuelGroups.Single().FuelSource)
     End Sub
 
+    ''' <summary>A CHP with a fixed duty that also serves DHW and heating, cloned: the copy keeps all three.</summary>
+    <Fact>
+    Public Sub Clone_CHP_KeepsItsFixedDutyAndProportions()
+        Dim chp As New compCHP() With {.Duty = "120", .ProportionDHW = 0.4, .ProportionHeating = 0.6}
+
+        Dim copy = CType(chp.Clone(Nothing, New Dictionary(Of FuelSource, FuelSource), Nothing, Nothing), compCHP)
+
+        Assert.Equal({chp.Duty, "0.4", "0.6"}, {copy.Duty, CStr(copy.ProportionDHW), CStr(copy.ProportionHeating)})
+    End Sub
+
     ''' <summary>The studio's client: the creation object makes its own document at the model's path (no window, no
     ''' results files: straight to generation), then ReleaseAll drops the document objects.</summary>
     <Fact>
