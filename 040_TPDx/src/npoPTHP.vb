@@ -398,6 +398,7 @@ Public Class npoPTHP
     newSys.Name = Me.Name
     newSys.GUID = Me.GUID
     newSys.ExcludeFromExport = Me.ExcludeFromExport
+    newSys.SetCirc(circField)
 
     Dim newZns As New System.Collections.ObjectModel.Collection(Of Zone)
     For Each zone1 As Zone In Me.Zones
