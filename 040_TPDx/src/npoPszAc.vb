@@ -523,6 +523,8 @@ Partial Public Class npoPSZAC
         newSystem.Name = Me.Name
         newSystem.GUID = Me.GUID
         newSystem.ExcludeFromExport = Me.ExcludeFromExport
+        newSystem.coolCircField = Me.coolCircField
+        newSystem.heatCircField = Me.heatCircField
 
         Dim cloneZones As Collection(Of Zone) = New Collection(Of Zone)
         For Each z As Zone In Me.Zones
