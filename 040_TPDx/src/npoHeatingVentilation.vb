@@ -292,7 +292,7 @@ Public Class npoHeatingVentilation
                 ' members, it keeps its own defaults.
                 If Members.Count > 0 Then
                     Dim preMem As npoHeatingVentilationMember = CType(Linq.Enumerable.First(Of HVACSystemMember)(Members), npoHeatingVentilationMember)
-                    NewMember.Description = NewMember.Description
+                    NewMember.Description = preMem.Description
                     NewMember.Damper = CType(preMem.Damper.Clone(Me, Nothing, Nothing, Nothing), compDamper)
                     ' Rebuilds the member's component list after its damper has been replaced.
                     NewMember.InitComponents()
@@ -562,8 +562,8 @@ Public Class npoHeatingVentilation
     ''' </summary>
     ''' <remarks></remarks>
     Public Overrides Function Clone(ByVal zoneLookup As Dictionary(Of String, Zone), ByVal grps As Dictionary(Of BaseGroup, BaseGroup), ByVal dcs As Dictionary(Of DesignCondition, DesignCondition)) As HVACSystem
-        ' Create the new instance
-        Dim newsys As New npoHeatingVentilation
+        ' Create the new instance, of the same class so that npoSystem9 and npoSystem10 keep their type
+        Dim newsys As npoHeatingVentilation = CType(Activator.CreateInstance(Me.GetType()), npoHeatingVentilation)
 
         ' Copy other properties
         newsys.Description = Description
@@ -573,11 +573,20 @@ Public Class npoHeatingVentilation
         newsys.ExcludeFromExport = ExcludeFromExport
 
         ' Copy our components
-        newsys.Exchanger = Exchanger
-        newsys.HeatingCoil = HeatingCoil
-        newsys.Optimiser = Optimiser
-        newsys.PreHeatCoil = PreHeatCoil
-        newsys.SupplyFan = SupplyFan
+        newsys.Exchanger = CType(Exchanger.Clone(newsys, Nothing, dcs, grps), compExchanger)
+        newsys.HeatingCoil = CType(HeatingCoil.Clone(newsys, Nothing, dcs, grps), compHeatCoil)
+        newsys.Optimiser = CType(Optimiser.Clone(newsys, Nothing, dcs, grps), compOptimiser)
+        newsys.PreHeatCoil = CType(PreHeatCoil.Clone(newsys, Nothing, dcs, grps), compPreHeat)
+        newsys.SupplyFan = CType(SupplyFan.Clone(newsys, Nothing, dcs, grps), compFan)
+        newsys.InitComponents()
+
+        ' Copy the linked groups, mapped to their cloned counterparts where available
+        If heatFuelField IsNot Nothing Then
+            newsys.heatFuelField = If(grps IsNot Nothing AndAlso grps.ContainsKey(heatFuelField), CType(grps(heatFuelField), FuelGroup), heatFuelField)
+        End If
+        If heatElecField IsNot Nothing Then
+            newsys.heatElecField = If(grps IsNot Nothing AndAlso grps.ContainsKey(heatElecField), CType(grps(heatElecField), ElecGroup), heatElecField)
+        End If
 
         ' Clear the zones
         Dim newzones As New Collections.ObjectModel.Collection(Of Zone)
