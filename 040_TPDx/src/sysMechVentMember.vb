@@ -205,7 +205,7 @@ Public Class sysMechVentMember
         ' so the base serialisation includes it.
         If Me.PreHeatCoilField Is Nothing Then
             Me.PreHeatCoilField = New compPreHeat
-            Me.InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then Me.InitComponents()
         End If
         MyBase.Serialise(node)
         node.Serialise(Of compExchanger)("Exchanger", Me.ExchangerField)

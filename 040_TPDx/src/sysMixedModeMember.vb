@@ -221,7 +221,7 @@ Public Class sysMixedModeMember
         ' component list holds.
         If Me.PreHeatCoilField Is Nothing Then
             Me.PreHeatCoilField = New compPreHeat
-            InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then InitComponents()
         End If
 
         MyBase.Serialise(node)
