@@ -73,6 +73,34 @@ Public Class LibraryTests
         Assert.Equal({chp.Duty, "0.4", "0.6"}, {copy.Duty, CStr(copy.ProportionDHW), CStr(copy.ProportionHeating)})
     End Sub
 
+    ''' <summary>Baseline systems that share plant circuits and groups: the copy keeps its circuits, its own
+    ''' components and its type, and its coils point at the copied groups.</summary>
+    <Fact>
+    Public Sub Clone_CopiesBaselineSystemsWithSharedCircuits()
+        NewProject(Path.Combine(NewFolder(), "p.tpdx"))
+        Try
+            Dim m = TheProject
+            Dim systems As HVACSystem() = {New npoPTAC(m), New npoPSZHP(m), New npoPTHP(m), New npoPSZAC(m), New npoSystem10(m)}
+            For i = 0 To systems.Length - 1
+                Dim z As New Zone("Zone " & i, 300, 100) With {.GUID = Guid.NewGuid().ToString("B")}
+                m.Zones.Add(z)
+                m.Systems.Add(systems(i))
+                systems(i).AddZone(z)
+            Next
+
+            Dim copy = m.Clone()
+
+            Assert.Equal(systems.Select(Function(x) x.GetType()), copy.Systems.Select(Function(x) x.GetType()))
+            Assert.NotNull(DirectCast(copy.Systems(0), npoPTAC).CoolCircuit)
+            Dim hv = DirectCast(copy.Systems(4), npoSystem10)
+            Assert.NotSame(DirectCast(systems(4), npoSystem10).HeatingCoil, hv.HeatingCoil)
+            Dim k = m.Plantroom.ElectricGroups.IndexOf(DirectCast(systems(4), npoSystem10).HeatElec)
+            Assert.Same(copy.Plantroom.ElectricGroups(k), hv.HeatingCoil.ElecGroup)
+        Finally
+            CloseProject()
+        End Try
+    End Sub
+
     ''' <summary>The studio's client: the creation object makes its own document at the model's path (no window, no
     ''' results files: straight to generation), then ReleaseAll drops the document objects.</summary>
     <Fact>
