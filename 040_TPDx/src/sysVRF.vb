@@ -542,7 +542,7 @@ Public Class sysVRFMember
         'initialize for BRUKL
         If LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio Then
             ' BRUKL defaults are applied only when the parent serves exactly one zone.
-            If Parent.Zones.Count() = 1 Then
+            If Parent IsNot Nothing AndAlso Parent.Zones.Count() = 1 Then
                 InitBRUKL()
             End If
         End If
