@@ -199,10 +199,12 @@ Partial Public Class sysChilledCeilingChilledBeamMember
 
     Public Overrides Sub Serialise(node As XmlWrapper)
         ' A file saved without a preheat coil still gets a default one here, before anything is
-        ' written. InitComponents then rebuilds the component list so it includes the new coil.
+        ' written. On write InitComponents then rebuilds the component list so it includes the new coil.
         If PreHeatCoilField Is Nothing Then
             PreHeatCoilField = New compPreHeat
-            InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then
+                InitComponents()
+            End If
         End If
 
         MyBase.Serialise(node)
