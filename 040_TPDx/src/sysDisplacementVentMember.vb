@@ -226,11 +226,13 @@ Public Class sysDisplacementVentMember
 
     Public Overrides Sub Serialise(node As XmlWrapper)
 
-        ' This makes sure a preheat coil exists and is in Components before the component nodes
-        ' are handled.
+        ' This makes sure a preheat coil exists, and on write is in Components, before the component
+        ' nodes are handled.
         If PreHeatCoilField Is Nothing Then
             PreHeatCoilField = New compPreHeat()
-            InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then
+                InitComponents()
+            End If
         End If
         MyBase.Serialise(node)
         node.Serialise(Of compExchanger)("Exchanger", ExchangerField)
