@@ -219,7 +219,9 @@ Public Class sysFancoilMember
         ' MyBase.Serialise means the component list already holds it when the base call runs.
         If PreHeatCoilField Is Nothing Then
             PreHeatCoilField = New compPreHeat
-            InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then
+                InitComponents()
+            End If
         End If
 		MyBase.Serialise(node)
 
