@@ -224,7 +224,9 @@ Public Class sysFancoilHeatingOnlyMember
     ' read into.
     If PreHeatCoilField Is Nothing Then
       PreHeatCoilField = New compPreHeat()
-      InitComponents()
+      If node.Type <> XmlWrapper.WRType.Read Then
+        InitComponents()
+      End If
     End If
     MyBase.Serialise(node)
     node.Serialise(Of compExchanger)("Exchanger", ExchangerField)
