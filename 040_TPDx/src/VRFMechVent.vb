@@ -324,7 +324,9 @@ Public Class sysVRFMechVentMember
         ' it includes the new coil.
         If PreHeatCoilField Is Nothing Then
             PreHeatCoilField = New compPreHeat()
-            InitComponents()
+            If node.Type <> XmlWrapper.WRType.Read Then
+                InitComponents()
+            End If
         End If
 
         MyBase.Serialise(node)
