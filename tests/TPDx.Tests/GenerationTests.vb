@@ -277,6 +277,38 @@ Public Class GenerationTests
         Assert.Equal({ZoneGuid1}, members.OfType(Of TPD.SystemZone)().Select(Function(z) z.GetZoneLoad(1).GUID))
     End Sub
 
+    ''' <summary>A "chilled beam with grouped mechanical ventilation" system serving the office, exported into a plant
+    ''' document whose calendar has two day types: every controller of the document's system, the heating coil's
+    ''' too, runs on both (the saved document lists them as each controller's links).</summary>
+    <Fact>
+    Public Sub Export_ChilledBeamWithGroupedMechVent_EveryControllerRunsOnTheDayTypes()
+        Dim dir = NewFolder()
+        NewProject(Path.Combine(dir, "p.tpdx"))
+        Try
+            Dim office As New Zone("Office", 300, 100) With {.GUID = ZoneGuid1}
+            TheProject.Zones.Add(office)
+            Dim sys As New sysChilledBeamGrp()
+            TheProject.Systems.Add(sys)
+            sys.AddZone(office)
+            office.System = sys
+            Dim doc As New TPD.TPDDoc()
+            doc.Create(Path.Combine(dir, "plant.tpd"))
+            doc.EnergyCentre.AddTSDData(MakeResults(dir), 0)
+            doc.EnergyCentre.GetCalendar().AddDayType("Weekday")
+            doc.EnergyCentre.GetCalendar().AddDayType("Weekend")
+
+            sys.Export(doc, doc.EnergyCentre.AddPlantRoom())
+            doc.Save()
+        Finally
+            CloseProject()
+        End Try
+
+        Dim saved = XDocument.Load(Path.Combine(dir, "plant.tpd"))
+        Dim controllers = saved.Descendants("System").Single().Elements("Controller").ToList()
+        Assert.NotEmpty(controllers)
+        Assert.All(controllers, Sub(c) Assert.Equal(2, c.Elements("Link").Count()))
+    End Sub
+
     ''' <summary>The rows of a property grid (three levels from its root).</summary>
     Private Shared Function GridRows(grid As PropertyGrid) As IEnumerable(Of GridItem)
         Dim root = grid.SelectedGridItem
