@@ -1,0 +1,23 @@
+Imports TPDx
+
+''' <summary>A system exported into the plant document on its own.</summary>
+Public Class SystemExportTests
+
+    ''' <summary>Mechanical ventilation with recirculation: the heating coil's controller senses the duct leaving the
+    ''' supply fan against a supply-temperature setpoint (the zones' lower limit plus the coil's DeltaT), so it senses
+    ''' temperature.</summary>
+    <Fact>
+    Public Sub Export_MechVentRecirc_SupplyDuctControllerSensesTemperature()
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(NewFolder(), "plant.tpd"))
+        Dim plant = doc.EnergyCentre.AddPlantRoom()
+        Dim s As New sysMechVentRecirc()
+
+        s.Export(doc, plant)
+
+        Dim controllers = CType(GetField(plant.GetSystem(1), "Children"), Collections.IEnumerable).OfType(Of TPD.Controller)()
+        Dim supply = controllers.Single(Function(c) c.Setpoint = -50 + s.HeatingCoil.DeltaT)
+        Assert.Equal(TPD.tpdSensorType.tpdSensorTemp, supply.SensorType)
+    End Sub
+
+End Class
