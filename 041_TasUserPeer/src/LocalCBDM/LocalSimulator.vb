@@ -421,8 +421,8 @@ Namespace LocalCBDM
                                                                     ' Each job's file is closed once its results have
                                                                     ' been read.
                                                                     job.TempT3DFile.closeT3D(False)
-                                                                    extractProgressCounter += 1
-                                                                    RaiseEvent ProgressUpdated(SimulationStage.MergingResults, extractProgressCounter / _SimulationJobs.Count * 100)
+                                                                    Dim extracted As Integer = Threading.Interlocked.Increment(extractProgressCounter)
+                                                                    RaiseEvent ProgressUpdated(SimulationStage.MergingResults, extracted / _SimulationJobs.Count * 100)
                                                                 End Sub)
 
             ' interpolation
@@ -433,8 +433,8 @@ Namespace LocalCBDM
 
                                                          czone.InterpolateValues()
 
-                                                         interpolatedCounter += 1
-                                                         RaiseEvent ProgressUpdated(SimulationStage.Interpolating, interpolatedCounter / fileResultsCBDM.Count * 100)
+                                                         Dim interpolated As Integer = Threading.Interlocked.Increment(interpolatedCounter)
+                                                         RaiseEvent ProgressUpdated(SimulationStage.Interpolating, interpolated / fileResultsCBDM.Count * 100)
                                                      End Sub)
 
             SaveResults(T3dActiveDoc, fileResultsCBDM)
