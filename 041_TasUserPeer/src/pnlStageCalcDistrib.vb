@@ -1231,7 +1231,7 @@ TerminateLoops:
             Dim timeSpanOfEndTime As TimeSpan = TimeSpan.FromMinutes(NormalisedEndTimeInMinutes)
             'return normalised endtime of the simulation
 
-            Return timeSpanOfEndTime.Hours
+            Return CInt(timeSpanOfEndTime.TotalHours)
         End Get
 
     End Property
