@@ -811,6 +811,10 @@ TerminateLoops:
 
     Private Sub bwWorkerBtnRun_Complete(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         pbarPerformingCalcs.Value = 0
+        If Not e.Error Is Nothing Then
+            MessageBox.Show("The calculation failed because " & e.Error.Message, "Calculation Failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            RaiseUnlockControlsRequest()
+        End If
         If Me.InvokeRequired Then
             Me.Invoke(New Action(Sub() btnAbort.Enabled = True))
         Else
