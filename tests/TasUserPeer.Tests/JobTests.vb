@@ -21,6 +21,18 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Options_TimestepFitsASpanFromTheQuarterToTheHour()
+        MakeModel(NewDir(), 1)
+        Dim pnl As New pnlStageOptions1
+        pnl.Initialise()
+        Find(Of TextBox)(pnl, "txtCBDMName").Text = "Run 1"
+        Find(Of DateTimePicker)(pnl, "dtStartTime").Value = New Date(2005, 1, 1, 9, 15, 0)   ' to 16:00: 6 h 45
+
+        Assert.True(pnl.ValidatePage())
+        Assert.Equal(45, theApp.WzdData.InterpolationIntervalMinutes)
+    End Sub
+
+    <Fact>
     Public Sub Weather_CalibratesOnTheEmbeddedModelAndMapsTheYear()
         MakeModel(NewDir(), 1)
         LoadWeather(MakeWeatherYear())
@@ -57,6 +69,18 @@ Public Class JobTests
         Dim chosen = theApp.cbdmData.IncludedZonesGroup.Single().includedZonesGuids
         Assert.Equal({New Guid(doc.Building.GetZone(3).GUID)}, chosen.ToArray())
         Assert.Equal("Zone 3,1|Zone 1,0|Zone 2,0", helper.ExportZoneList().Trim().Replace(Environment.NewLine, "|"))
+    End Sub
+
+    <Fact>
+    Public Sub ZoneSelection_ListExportImportKeepsANameWithAComma()
+        Dim doc = MakeModel(NewDir(), 2)
+        doc.Building.GetZone(2).name = "Hall, north"
+        Dim pnl As New pnlZoneSelection
+        pnl.Initialise()
+        Dim helper = CType(GetType(pnlZoneSelection).GetField("selectionHelper", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(pnl), ZoneSelectionHelper)
+
+        helper.ImportZoneList({"Hall, north,1", "Zone 1,0"})
+        Assert.Equal("Hall, north,1|Zone 1,0", helper.ExportZoneList().Trim().Replace(Environment.NewLine, "|"))
     End Sub
 
     <Fact>

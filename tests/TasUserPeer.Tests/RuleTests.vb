@@ -112,6 +112,14 @@ Public Class RuleTests
         Assert.Equal(25.0, d.TimeFraction, 9)
     End Sub
 
+    <Theory>
+    <InlineData(16, 20, 17)>
+    <InlineData(23, 30, 24)>
+    Public Sub LocalRun_LastHourRoundsUpAndAnEndPast23IsHour24(endH As Integer, endM As Integer, lastHour As Integer)
+        Dim args As New LocalCBDM.LocalSimulatorArgs With {.EndHour = New TimeSpan(endH, endM, 0)}
+        Assert.Equal(lastHour, args.SimulateHourUpperLimit)
+    End Sub
+
     <Fact>
     Public Sub Dates_YearDayAndBackCountFebruary29InLeapYears()
         Dim app As New TasUserPeerApp
