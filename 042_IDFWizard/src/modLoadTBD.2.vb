@@ -527,22 +527,24 @@ Partial Module modLoadTBD
         If myString <> "" Then
             ' An existing file at csvPath is overwritten.
             myStream = New IO.StreamWriter(csvPath)
-            myStream.Write(myString)
-            ' This writes 8760 rows, one per hour of a 365-day year, read through the schedule's
-            ' index. Each row starts with a line break, so the file has no trailing newline.
-            For i = 0 To 8759
-                myStream.Write(vbCrLf)
-                myString = ""
-                ' The loop walks the same collection with the same filter as the header, so each
-                ' value lands under its own name.
-                For Each AS1 As clsIDFAnnualSchedule In PM.IDF.AnnualSchedules
-                    If AS1.ASType = 3 Then
-                        myString = myString & AS1(i) & ","
-                    End If
-                Next
+            Using myStream
                 myStream.Write(myString)
-            Next
-            myStream.Close()
+                ' This writes 8760 rows, one per hour of a 365-day year, read through the
+                ' schedule's index. Each row starts with a line break, so the file has no trailing
+                ' newline.
+                For i = 0 To 8759
+                    myStream.Write(vbCrLf)
+                    myString = ""
+                    ' The loop walks the same collection with the same filter as the header, so
+                    ' each value lands under its own name.
+                    For Each AS1 As clsIDFAnnualSchedule In PM.IDF.AnnualSchedules
+                        If AS1.ASType = 3 Then
+                            myString = myString & AS1(i) & ","
+                        End If
+                    Next
+                    myStream.Write(myString)
+                Next
+            End Using
             myStream = Nothing
         End If
     End Sub

@@ -640,9 +640,9 @@ Module modMisc
         Dim LogFilePath As String = Left(FilePathTBD, Len(FilePathTBD) - 4)
         LogFilePath = FmtStr("FMT_IDFImportLogTxt", LogFilePath) & ".txt"
         ' An existing log is overwritten. Encoding.Default is the system ANSI code page.
-        Dim Writer As New IO.StreamWriter(LogFilePath, False, System.Text.Encoding.Default)
-        Writer.Write(LogString)
-        Writer.Close()
+        Using Writer As New IO.StreamWriter(LogFilePath, False, System.Text.Encoding.Default)
+            Writer.Write(LogString)
+        End Using
     End Sub
 
     Sub WriteExportLogFile(ByVal FilePathIDF As String, ByVal LogString As String)
@@ -650,9 +650,9 @@ Module modMisc
         ' "C:\a\model.idf" gives "C:\a\model idf export log.txt". This name is not localized,
         ' unlike the import log.
         LogFilePath &= " idf export log.txt"
-        Dim Writer As New IO.StreamWriter(LogFilePath, False, System.Text.Encoding.Default)
-        Writer.Write(LogString)
-        Writer.Close()
+        Using Writer As New IO.StreamWriter(LogFilePath, False, System.Text.Encoding.Default)
+            Writer.Write(LogString)
+        End Using
     End Sub
 
 
