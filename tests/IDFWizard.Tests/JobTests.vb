@@ -175,6 +175,45 @@ Public Class WindowJobTests
         Assert.Equal({20.0F, 20.0F}, Zones(OpenTbd(Path.Combine(dir, "back.tbd")).Building).Select(Function(z) CSng(Math.Round(z.floorArea, 3))).ToArray())
     End Sub
 
+    ''' <summary>A Window object stands at its Starting Z on the wall: 0.8 m up, 1.2 m high, so its pane's centre is at 1.4 m.</summary>
+    <Fact>
+    Public Sub KeywordWindowStandsAtItsStartingHeight()
+        Dim dir = NewFolder()
+        Dim idf = WriteIdf(dir, True)
+        File.AppendAllText(idf, "Window,B_Kw,DoubleGlazing,B_W,,,1,0.5,0.8,1,1.2;" & vbCrLf)
+        Dim tbdPath = Path.Combine(dir, "model.tbd")
+        Dim pm As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        pm.Import(idf, tbdPath, Path.Combine(dir, "model.t3d"), Nothing)
+        Dim zB = Zones(OpenTbd(tbdPath).Building)(1)
+        Dim pane = Enumerable.Range(0, 20).Select(Function(i) zB.GetSurface(i)).Single(Function(zs) zs IsNot Nothing AndAlso zs.buildingElement.name = "DoubleGlazing")
+        Assert.Equal(1.4F, pane.altitude, 3)
+        Assert.Equal(1.2F, pane.altitudeRange, 3)
+    End Sub
+
+    ''' <summary>Panes and frames in a wall between two zones: each side's pane and frame hang on that side's wall, and the
+    ''' frame is made once (with its twin), not again from the window on the other side.</summary>
+    <Fact>
+    Public Sub InterzoneWindowHangsOnEachZonesOwnWallWithOneFrame()
+        Dim dir = NewFolder()
+        Dim idf = WriteIdf(dir, True)
+        File.AppendAllText(idf, "WindowProperty:FrameAndDivider,Frm,0.05,0,0,5,1,0.6,0.6,0.9;" & vbCrLf &
+            "FenestrationSurface:Detailed,A_IWin,Window,DoubleGlazing,A_N,B_IWin,autocalculate,Frm,1,4,2.5,3,2,2.5,3,1,0.5,3,1,0.5,3,2;" & vbCrLf &
+            "FenestrationSurface:Detailed,B_IWin,Window,DoubleGlazing,B_S,A_IWin,autocalculate,Frm,1,4,0.5,0,2,0.5,0,1,2.5,0,1,2.5,0,2;" & vbCrLf)
+        Dim tbdPath = Path.Combine(dir, "model.tbd")
+        Dim pm As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        pm.Import(idf, tbdPath, Path.Combine(dir, "model.t3d"), Nothing)
+        Dim names As New List(Of String)
+        For Each z In Zones(OpenTbd(tbdPath).Building)
+            For Each zs In Enumerable.Range(0, 20).Select(Function(i) z.GetSurface(i)).Where(Function(s) s IsNot Nothing AndAlso s.type = TBD.SurfaceType.tbdLink AndAlso s.buildingElement.name <> "Wall")
+                names.Add(zs.buildingElement.name)
+                Dim parent = zs.GetRoomSurface(0).parentSurface
+                Assert.NotNull(parent)
+                Assert.Same(z, parent.zoneSurface.zone)
+            Next
+        Next
+        Assert.Equal({"DoubleGlazing", "DoubleGlazing", "Frm", "Frm"}, names.OrderBy(Function(n) n).ToArray())
+    End Sub
+
     Private Shared Function ExportedWindows(dir As String, tbdPath As String) As Integer
         Dim outIdf = Path.Combine(dir, "out.idf")
         Dim pm As New clsProjectManager(False, True) With {.Options = New clsOptions With {.Automation = True}}
