@@ -36,6 +36,29 @@ Public Class ExportOptionTests
         Assert.Contains("Wall,", without)
     End Sub
 
+    ''' <summary>A 0.7 m layer goes out as three 0.233 m pieces, in the second construction that uses its material as well as
+    ''' in the first.</summary>
+    <Fact>
+    Public Sub ThickLayerIsSplitAlikeInEveryConstructionThatUsesIt()
+        Dim tbdPath = ImportedTbd()
+        Dim doc As New TBD.TBDDocument
+        doc.open(tbdPath)
+        For Each n In {"Bank1", "Bank2"}
+            Dim c = doc.Building.AddConstruction(Nothing)
+            c.name = n
+            Dim m = c.AddMaterial()
+            m.name = "Earth" : m.width = 0.7F : m.conductivity = 1.5F : m.density = 1800 : m.specificHeat = 1000
+        Next
+        doc.save() : doc.close()
+
+        Dim text = ExportText(tbdPath, New clsOptions With {.UnusedConstructions = True})
+        For Each n In {"Bank1", "Bank2"}
+            Dim at = text.IndexOf("Construction," & vbCrLf & n & ",")
+            Dim obj = text.Substring(at, text.IndexOf(";"c, at) - at)
+            Assert.Equal(3, obj.Split({"Earth"}, StringSplitOptions.None).Length - 1)
+        Next
+    End Sub
+
     ''' <summary>A wall inside zone A (type 2, with its room surface, as a 3D model export gives it) is internal mass only with the option.</summary>
     <Fact>
     Public Sub InteriorWallsBecomeInternalMassWhenAsked()
