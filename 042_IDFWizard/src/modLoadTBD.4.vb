@@ -312,19 +312,19 @@ Partial Module modLoadTBD
 
         Select Case myProfType
             Case IDFGainEnum.Infiltration
-                SchedName = TBDFileZone.name & " Infiltration Schedule"
+                SchedName = HandlePunc(TBDFileZone.name) & " Infiltration Schedule"
                 MyProfile = TBD.Profiles.ticI
             Case IDFGainEnum.Lighting
-                SchedName = TBDFileZone.name & " Lighting Schedule"
+                SchedName = HandlePunc(TBDFileZone.name) & " Lighting Schedule"
                 MyProfile = TBD.Profiles.ticLG
             Case IDFGainEnum.EquipmentSensible
-                SchedName = TBDFileZone.name & " Equip. Sens. Schedule"
+                SchedName = HandlePunc(TBDFileZone.name) & " Equip. Sens. Schedule"
                 MyProfile = TBD.Profiles.ticESG
             Case IDFGainEnum.EquipmentLatent
-                SchedName = TBDFileZone.name & " Equip. Lat. Schedule"
+                SchedName = HandlePunc(TBDFileZone.name) & " Equip. Lat. Schedule"
                 MyProfile = TBD.Profiles.ticELG
             Case IDFGainEnum.Occupancy
-                SchedName = TBDFileZone.name & " Occupancy Schedule"
+                SchedName = HandlePunc(TBDFileZone.name) & " Occupancy Schedule"
                 MyProfile = TBD.Profiles.ticOSG
             Case Else
                 ErrorOhHeckExport(PM, "5008")
@@ -439,16 +439,16 @@ Partial Module modLoadTBD
             Case IDFGainEnum.Infiltration
                 ' Add the required number of infiltration objects to the collection
                 Dim NewInfiltration As New clsIDFInfiltration
-                NewInfiltration.Name = TBDFileZone.name & " Infiltration"
-                NewInfiltration.ZoneName = TBDFileZone.name
+                NewInfiltration.Name = HandlePunc(TBDFileZone.name) & " Infiltration"
+                NewInfiltration.ZoneName = HandlePunc(TBDFileZone.name)
                 NewInfiltration.SchedName = SchedName
                 NewInfiltration.AirChangesPerHour = ZoneGainValue
                 PM.IDF.Infiltrations.Add(NewInfiltration)
 
             Case IDFGainEnum.Lighting
                 Dim NewLights As New clsIDFLights
-                NewLights.Name = TBDFileZone.name & " Lights"
-                NewLights.ZoneName = TBDFileZone.name
+                NewLights.Name = HandlePunc(TBDFileZone.name) & " Lights"
+                NewLights.ZoneName = HandlePunc(TBDFileZone.name)
                 NewLights.SchedName = SchedName
                 NewLights.WattsPerFloorArea = ZoneGainValue
                 ' RadiantFraction is still -1 here when no IC had a positive lighting peak.
@@ -460,8 +460,8 @@ Partial Module modLoadTBD
 
             Case IDFGainEnum.EquipmentSensible
                 Dim NewEquipment As New clsIDFEquipment
-                NewEquipment.Name = TBDFileZone.name & " Equipment Sensible"
-                NewEquipment.ZoneName = TBDFileZone.name
+                NewEquipment.Name = HandlePunc(TBDFileZone.name) & " Equipment Sensible"
+                NewEquipment.ZoneName = HandlePunc(TBDFileZone.name)
                 NewEquipment.SchedName = SchedName
                 NewEquipment.WattsPerFloorArea = ZoneGainValue
                 NewEquipment.FractionRadiant = RadiantFraction
@@ -472,8 +472,8 @@ Partial Module modLoadTBD
 
             Case IDFGainEnum.EquipmentLatent
                 Dim NewEquipment As New clsIDFEquipment
-                NewEquipment.Name = TBDFileZone.name & " Equipment Latent"
-                NewEquipment.ZoneName = TBDFileZone.name
+                NewEquipment.Name = HandlePunc(TBDFileZone.name) & " Equipment Latent"
+                NewEquipment.ZoneName = HandlePunc(TBDFileZone.name)
                 NewEquipment.SchedName = SchedName
                 NewEquipment.WattsPerFloorArea = ZoneGainValue
                 NewEquipment.FractionRadiant = RadiantFraction
@@ -485,8 +485,8 @@ Partial Module modLoadTBD
                 ' Add the required number of Occupancy objects to the collection
                 Dim NewPeople As New clsIDFPeople
 
-                NewPeople.Name = TBDFileZone.name & " People"
-                NewPeople.ZoneName = TBDFileZone.name
+                NewPeople.Name = HandlePunc(TBDFileZone.name) & " People"
+                NewPeople.ZoneName = HandlePunc(TBDFileZone.name)
                 NewPeople.NOPSchedName = SchedName
                 ' This name must match the one CreateActivitySched builds from the same Single,
                 ' because the People object refers to that schedule only by name.

@@ -109,7 +109,7 @@ Partial Module modLoadTBD
                 '         MAKE ANN SCHED (ONLY NEED TO CONVERT ONE SET)
                 IDFFileASched = New clsIDFAnnualSchedule
                 With IDFFileASched
-                    .Name = TBDFileZone.name & strProfileName
+                    .Name = HandlePunc(TBDFileZone.name) & strProfileName
                     .ScheduleTypeLimits = "Fraction"
                     .Identifiers.Add(0)
                     .ASType = 3
@@ -135,7 +135,7 @@ Partial Module modLoadTBD
                 '       MAKE COMPACT SCHED
                 IDFFileECSched = New clsEXPCompactSchedule
                 With IDFFileECSched
-                    .Name = TBDFileZone.name & strProfileName
+                    .Name = HandlePunc(TBDFileZone.name) & strProfileName
                     .SchedTypeLimits = "Fraction"
                     IDFFileHVPList = New HourValPairList
                     For intHour = 1 To 24
@@ -186,7 +186,7 @@ Partial Module modLoadTBD
                 sngMaxValue = CSng((GetTargetLightLevelFromFunc(PM, TBDFileProfile) / 100) * GetLightEffFromFunc(PM, TBDFileProfile, TBDFileZone))
                 IDFFileASched = New clsIDFAnnualSchedule
                 With IDFFileASched
-                    .Name = TBDFileZone.name & strProfileName
+                    .Name = HandlePunc(TBDFileZone.name) & strProfileName
                     .ScheduleTypeLimits = "Fraction"
                     .Identifiers.Add(0)
                     .ASType = 3
@@ -216,7 +216,7 @@ Partial Module modLoadTBD
                 sngMaxValue = CSng((GetTargetLightLevelFromFunc(PM, TBDFileProfile) / 100) * GetLightEffFromFunc(PM, TBDFileProfile, TBDFileZone))
                 IDFFileECSched = New clsEXPCompactSchedule
                 With IDFFileECSched
-                    .Name = TBDFileZone.name & strProfileName
+                    .Name = HandlePunc(TBDFileZone.name) & strProfileName
                     .SchedTypeLimits = "Fraction"
                     .FlagExtra = 1
                     IDFFileHVPList = New HourValPairList
@@ -269,8 +269,8 @@ Partial Module modLoadTBD
             Case IDFGainEnum.Infiltration
                 Dim IDFFileInfil As New clsIDFInfiltration
                 With IDFFileInfil
-                    .Name = TBDFileZone.name & " Infiltration"
-                    .ZoneName = TBDFileZone.name
+                    .Name = HandlePunc(TBDFileZone.name) & " Infiltration"
+                    .ZoneName = HandlePunc(TBDFileZone.name)
                     .SchedName = strASahedName
                     ' The peak from the profile becomes the air change rate, and the schedule
                     ' scales it.
@@ -280,8 +280,8 @@ Partial Module modLoadTBD
             Case IDFGainEnum.Lighting
                 Dim IDFFileLights As New clsIDFLights
                 With IDFFileLights
-                    .Name = TBDFileZone.name & " Lights"
-                    .ZoneName = TBDFileZone.name
+                    .Name = HandlePunc(TBDFileZone.name) & " Lights"
+                    .ZoneName = HandlePunc(TBDFileZone.name)
                     .SchedName = strASahedName
                     ' The object carries the peak so that the peak times the fraction schedule
                     ' reproduces the profile.
@@ -292,8 +292,8 @@ Partial Module modLoadTBD
             Case IDFGainEnum.EquipmentSensible
                 Dim IDFFileEquip As New clsIDFEquipment
                 With IDFFileEquip
-                    .Name = TBDFileZone.name & " Equipment Sensible"
-                    .ZoneName = TBDFileZone.name
+                    .Name = HandlePunc(TBDFileZone.name) & " Equipment Sensible"
+                    .ZoneName = HandlePunc(TBDFileZone.name)
                     .SchedName = strASahedName
                     .WattsPerFloorArea = sngMaxValue
                     ' Sensible and latent equipment come from separate profiles. They become two
@@ -305,8 +305,8 @@ Partial Module modLoadTBD
             Case IDFGainEnum.EquipmentLatent
                 Dim IDFFileEquip As New clsIDFEquipment
                 With IDFFileEquip
-                    .Name = TBDFileZone.name & " Equipment Latent"
-                    .ZoneName = TBDFileZone.name
+                    .Name = HandlePunc(TBDFileZone.name) & " Equipment Latent"
+                    .ZoneName = HandlePunc(TBDFileZone.name)
                     .SchedName = strASahedName
                     .WattsPerFloorArea = sngMaxValue
                     .FractionLatent = 1.0#
@@ -316,8 +316,8 @@ Partial Module modLoadTBD
             Case IDFGainEnum.Occupancy
                 Dim IDFFilePeople As New clsIDFPeople
                 With IDFFilePeople
-                    .Name = TBDFileZone.name & " People"
-                    .ZoneName = TBDFileZone.name
+                    .Name = HandlePunc(TBDFileZone.name) & " People"
+                    .ZoneName = HandlePunc(TBDFileZone.name)
                     .NOPSchedName = strASahedName
                     ' The activity schedule name is built from the same person gain that is passed
                     ' to CreateActivitySched.
@@ -643,8 +643,8 @@ Partial Module modLoadTBD
 
 
         IsCompact = False
-        TBDFileScheduleName = TBDFileZone.name & " Humidification Schedule"
-        STPName = TBDFileZone.name & " Dehumidification Schedule"
+        TBDFileScheduleName = HandlePunc(TBDFileZone.name) & " Humidification Schedule"
+        STPName = HandlePunc(TBDFileZone.name) & " Dehumidification Schedule"
         ' IsCompact becomes True if any condition's dehumidification setpoint is an annual
         ' schedule. That sends all conditions to the file-schedule reader; otherwise the compact
         ' reader is used.
@@ -702,8 +702,8 @@ Partial Module modLoadTBD
 
         IDFFileHum = New clsIDFHumidistat
         With IDFFileHum
-            .Name = TBDFileZone.name & " Humidistat"
-            .ZoneName = TBDFileZone.name
+            .Name = HandlePunc(TBDFileZone.name) & " Humidistat"
+            .ZoneName = HandlePunc(TBDFileZone.name)
             ' The humidification setpoint is the lower limit and the dehumidification setpoint is
             ' the upper limit.
             .LowerLimSchedName = TBDFileScheduleName

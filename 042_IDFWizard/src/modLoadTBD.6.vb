@@ -27,7 +27,7 @@ Partial Module modLoadTBD
         Select Case MyTBDProfile.type
             Case TBD.ProfileTypes.tbdProfileByHour, TBD.ProfileTypes.tbdProfileAllHours
                 compschedule = New clsEXPCompactSchedule
-                compschedule.Name = TBDFileZone.name & " Dehumidification Schedule"
+                compschedule.Name = HandlePunc(TBDFileZone.name) & " Dehumidification Schedule"
                 compschedule.SchedTypeLimits = "RelativeHumidity"
 
                 myHourlyVals = New HourValPairList
@@ -73,7 +73,7 @@ Partial Module modLoadTBD
                 thisName = compschedule.Name
             Case TBD.ProfileTypes.tbdProfileByDay
                 schedule = New clsIDFAnnualSchedule
-                schedule.Name = TBDFileZone.name & " Dehumidification Schedule"
+                schedule.Name = HandlePunc(TBDFileZone.name) & " Dehumidification Schedule"
                 Call schedule.Identifiers.Add(0)
                 schedule.ASType = 3
                 schedule.ScheduleTypeLimits = "RelativeHumidity"
@@ -101,7 +101,7 @@ Partial Module modLoadTBD
         Select Case MyTBDProfile.type
             Case TBD.ProfileTypes.tbdProfileByHour, TBD.ProfileTypes.tbdProfileAllHours
                 compschedule = New clsEXPCompactSchedule
-                compschedule.Name = TBDFileZone.name & " Humidification Schedule"
+                compschedule.Name = HandlePunc(TBDFileZone.name) & " Humidification Schedule"
                 compschedule.SchedTypeLimits = "RelativeHumidity"
 
                 myHourlyVals = New HourValPairList
@@ -138,7 +138,7 @@ Partial Module modLoadTBD
                 thisName1 = compschedule.Name
             Case TBD.ProfileTypes.tbdProfileByDay
                 schedule1 = New clsIDFAnnualSchedule
-                schedule1.Name = TBDFileZone.name & " Humidification Schedule"
+                schedule1.Name = HandlePunc(TBDFileZone.name) & " Humidification Schedule"
                 Call schedule1.Identifiers.Add(0)
                 schedule1.ASType = 3
                 schedule1.ScheduleTypeLimits = "RelativeHumidity"
@@ -156,8 +156,8 @@ Partial Module modLoadTBD
         ' The humidistat refers to its schedules by name only, so these names must equal those
         ' given to the schedules above.
         Dim Relativehumidistat As New clsIDFHumidistat
-        Relativehumidistat.Name = TBDFileZone.name & " Humidistat"
-        Relativehumidistat.ZoneName = TBDFileZone.name
+        Relativehumidistat.Name = HandlePunc(TBDFileZone.name) & " Humidistat"
+        Relativehumidistat.ZoneName = HandlePunc(TBDFileZone.name)
         Relativehumidistat.LowerLimSchedName = thisName1
         Relativehumidistat.UpperLimSchedName = thisName
         PM.IDF.Humidistats.Add(Relativehumidistat)
@@ -237,8 +237,8 @@ Partial Module modLoadTBD
         Dim zoneThermostatControl As clsIDFThermostatZC
 
         '1. Creates two annual shedules - one for cooling setpoint creation and one for heating setpoint creation
-        schedName2 = TBDFileZone.name & " Cooling Setpoint Schedule"
-        schedName1 = TBDFileZone.name & " Heating Setpoint Schedule"
+        schedName2 = HandlePunc(TBDFileZone.name) & " Cooling Setpoint Schedule"
+        schedName1 = HandlePunc(TBDFileZone.name) & " Heating Setpoint Schedule"
         ' A single IC with a by-day cooling profile sends the whole zone's cooling schedule to the
         ' annual lookup form. Otherwise every IC is written into one compact schedule.
         For ICcount = 0 To ICCodes.Count - 1
@@ -288,7 +288,7 @@ Partial Module modLoadTBD
         '4. Create dual setpoint thermostat in IDF and corresponding zone control for this zone
         'A. Create the thermostat
         dualThermostatSetpoint = New clsIDFThermSetpoint
-        dualThermostatSetpoint.Name = "Dual Setpoint - " & TBDFileZone.name
+        dualThermostatSetpoint.Name = "Dual Setpoint - " & HandlePunc(TBDFileZone.name)
         dualThermostatSetpoint.HeatSetpointSchedName = schedName1
         dualThermostatSetpoint.CoolSetpointSchedName = schedName2
         dualThermostatSetpoint.TSType = 3
@@ -296,8 +296,8 @@ Partial Module modLoadTBD
 
         '5. Create the zone control necessary to enable that new thermostat
         zoneThermostatControl = New clsIDFThermostatZC
-        zoneThermostatControl.Name = TBDFileZone.name & " Thermostat"
-        zoneThermostatControl.ZoneName = TBDFileZone.name
+        zoneThermostatControl.Name = HandlePunc(TBDFileZone.name) & " Thermostat"
+        zoneThermostatControl.ZoneName = HandlePunc(TBDFileZone.name)
         zoneThermostatControl.ControlTypeSchedName = "Yearly Thermostat"
         zoneThermostatControl.ControlName.Add(dualThermostatSetpoint.Name)
         ' Count - 1 is the position of the setpoint just added, so this has to run straight after
@@ -461,7 +461,7 @@ Partial Module modLoadTBD
         Select Case MyTBDProfile.type
             Case TBD.ProfileTypes.tbdProfileByHour, TBD.ProfileTypes.tbdProfileAllHours
                 compschedule = New clsEXPCompactSchedule
-                compschedule.Name = TBDFileZone.name & " Cooling Setpoint Schedule"
+                compschedule.Name = HandlePunc(TBDFileZone.name) & " Cooling Setpoint Schedule"
                 compschedule.SchedTypeLimits = "Temperature"
 
                 myHourlyVals = New HourValPairList
@@ -498,7 +498,7 @@ Partial Module modLoadTBD
                 thisName = compschedule.Name
             Case TBD.ProfileTypes.tbdProfileByDay
                 schedule = New clsIDFAnnualSchedule
-                schedule.Name = TBDFileZone.name & " Cooling Setpoint Schedule"
+                schedule.Name = HandlePunc(TBDFileZone.name) & " Cooling Setpoint Schedule"
                 Call schedule.Identifiers.Add(0)
                 schedule.ASType = 3
                 schedule.ScheduleTypeLimits = "Temperature"
@@ -524,7 +524,7 @@ Partial Module modLoadTBD
         Select Case MyTBDProfile.type
             Case TBD.ProfileTypes.tbdProfileByHour, TBD.ProfileTypes.tbdProfileAllHours
                 compschedule = New clsEXPCompactSchedule
-                compschedule.Name = TBDFileZone.name & " Heating Setpoint Schedule"
+                compschedule.Name = HandlePunc(TBDFileZone.name) & " Heating Setpoint Schedule"
                 compschedule.SchedTypeLimits = "Temperature"
 
                 myHourlyVals = New HourValPairList
@@ -561,7 +561,7 @@ Partial Module modLoadTBD
                 thisName1 = compschedule.Name
             Case TBD.ProfileTypes.tbdProfileByDay
                 schedule1 = New clsIDFAnnualSchedule
-                schedule1.Name = TBDFileZone.name & " Heating Setpoint Schedule"
+                schedule1.Name = HandlePunc(TBDFileZone.name) & " Heating Setpoint Schedule"
                 Call schedule1.Identifiers.Add(0)
                 schedule1.ASType = 3
                 schedule1.ScheduleTypeLimits = "Temperature"
@@ -576,15 +576,15 @@ Partial Module modLoadTBD
         End Select
 
         dualThermostatSetpoint = New clsIDFThermSetpoint
-        dualThermostatSetpoint.Name = "Dual Setpoint - " & TBDFileZone.name
+        dualThermostatSetpoint.Name = "Dual Setpoint - " & HandlePunc(TBDFileZone.name)
         dualThermostatSetpoint.HeatSetpointSchedName = thisName1
         dualThermostatSetpoint.CoolSetpointSchedName = thisName
         dualThermostatSetpoint.TSType = 3
         PM.IDF.ThermSetpoints.Add(dualThermostatSetpoint)
 
         zoneThermostatControl = New clsIDFThermostatZC
-        zoneThermostatControl.Name = TBDFileZone.name & " Thermostat"
-        zoneThermostatControl.ZoneName = TBDFileZone.name
+        zoneThermostatControl.Name = HandlePunc(TBDFileZone.name) & " Thermostat"
+        zoneThermostatControl.ZoneName = HandlePunc(TBDFileZone.name)
         zoneThermostatControl.ControlTypeSchedName = "Yearly Thermostat"
         zoneThermostatControl.ControlName.Add(dualThermostatSetpoint.Name)
         zoneThermostatControl.ControlIndex.Add(PM.IDF.ThermSetpoints.Count - 1)
