@@ -101,4 +101,20 @@ Public Class ExportOptionTests
         Next
         Assert.Contains("Zone,", without)
     End Sub
+
+    ''' <summary>A zone named "Zone, A!" goes out as "Zone. A" (a comma would end the field, "!" start a comment), and so do
+    ''' the objects of its internal conditions that name it.</summary>
+    <Fact>
+    Public Sub ConditionsNameAZoneWithPunctuationAsTheZoneIsWritten()
+        Dim tbdPath = ImportedTbd()
+        Dim doc As New TBD.TBDDocument
+        doc.open(tbdPath)
+        doc.Building.GetZone(0).name = "Zone, A!"
+        doc.save() : doc.close()
+
+        Dim text = ExportText(tbdPath, New clsOptions With {.InternalConditions = True})
+        Assert.DoesNotContain("Zone, A", text)
+        Assert.Contains("Zone. A,	!- Name", text)
+        Assert.Contains("Zone. A,	!- Zone or ZoneList Name", text)
+    End Sub
 End Class
