@@ -164,6 +164,7 @@ Class EvolveTBDThread
                 Dim weatherDoc = New GALDAVIA.Document
                 If Not weatherDoc.openReadOnly(galdaviaPath) Then Throw New WeatherDatabaseException
 
+                Try
                 If newTBD.Building.GetWeatherYear IsNot Nothing Then
                     OriginalWeatherName = newTBD.Building.GetWeatherYear.name
                     ' Nothing when the name has no " TRY" or is not recognised. No year matches
@@ -178,6 +179,9 @@ Class EvolveTBDThread
                         WeatherWasSuccessfullyUpdated = True
                     End If
                 End If
+                Finally
+                    weatherDoc.close()
+                End Try
             End If
 
             TheThread.ReportProgress(8, "Saving")
