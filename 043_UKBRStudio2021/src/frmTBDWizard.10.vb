@@ -471,7 +471,7 @@ Partial Public Class frmTBDWizard
         item.UseItemStyleForSubItems = False
         ' Both sides are rounded to two decimals first, so 0.264 against a 0.26 limit shows as
         ' "0.26" and is not marked.
-        If Format(myWeightedUValue.WeightedUValue, "0.##") > Format(weightedLimit, "0.##") Then
+        If CDbl(Format(myWeightedUValue.WeightedUValue, "0.##")) > CDbl(Format(weightedLimit, "0.##")) Then
             ' SubItems(2) is the weighted value column: 0 is the name, 1 the limit text.
             item.SubItems(2).ForeColor = Color.Red
         End If
@@ -484,7 +484,7 @@ Partial Public Class frmTBDWizard
         item.SubItems.Add(Format(myWeightedUValue.WeightedUValue, "0.##"))
         item.UseItemStyleForSubItems = False
         ' A weightedLimit of 0 means no limit, and such rows are never marked red.
-        If Format(myWeightedUValue.WeightedUValue, "0.##") > Format(weightedLimit, "0.##") And weightedLimit <> 0 Then
+        If CDbl(Format(myWeightedUValue.WeightedUValue, "0.##")) > CDbl(Format(weightedLimit, "0.##")) And weightedLimit <> 0 Then
             item.SubItems(2).ForeColor = Color.Red
         End If
     End Sub
