@@ -210,7 +210,8 @@ Partial Public Class frmTBDWizard
   End Sub
 
   Private Sub txtExactTotalRatedOutput_LostFocus(sender As Object, e As EventArgs) Handles txtExactTotalRatedOutput.LostFocus
-    Dim kWValue As Double = Convert.ToDouble(txtExactTotalRatedOutput.Text)
+    Dim kWValue As Double = 0
+    Double.TryParse(txtExactTotalRatedOutput.Text, kWValue)
     ' Negative entries are stored as 0. For example, -5 gives 0 and 12.5 gives 12.5.
     If kWValue >= 0 Then
       frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW_EXACT = kWValue
