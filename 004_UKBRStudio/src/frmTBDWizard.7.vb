@@ -195,7 +195,7 @@ Partial Public Class frmTBDWizard
             cmbQualifications.Items.Add(it)
         Next
         For i = 0 To cmbQualifications.Items.Count - 1
-            If DirectCast(cmbQualifications.Items(i), ComboItem).EnumValue = 3 Then cmbQualifications.SelectedIndex = i
+            If DirectCast(cmbQualifications.Items(i), ComboItem).EnumValue = e.GENERAL.C_QUALIFICATIONS Then cmbQualifications.SelectedIndex = i
         Next
 
         'Employer name
