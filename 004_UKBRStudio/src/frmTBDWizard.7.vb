@@ -505,7 +505,7 @@ Partial Public Class frmTBDWizard
     Private Sub txtExactTotalRatedOutput_LostFocus(sender As Object, e As EventArgs) Handles txtExactTotalRatedOutput.LostFocus
         Dim val As Double
 
-        val = Convert.ToDouble(txtExactTotalRatedOutput.Text)
+        Double.TryParse(txtExactTotalRatedOutput.Text, val)
 
         ' Negative entries are stored as 0. For example, -2.5 stores 0 and 12.5 stores 12.5, while
         ' the box still shows the typed text.
