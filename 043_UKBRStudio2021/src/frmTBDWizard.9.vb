@@ -595,6 +595,7 @@ Partial Public Class frmTBDWizard
                             obj_tbd = Nothing
                         Else
                             myBuilding = Nothing
+                            obj_tbd.close()
                             FileAccess.ClearCOMObject(obj_tbd)
                             obj_tbd = Nothing
                             Exit Function
@@ -628,6 +629,10 @@ Partial Public Class frmTBDWizard
         Catch ex As Exception
             MsgBox(ex.Message)
             If obj_tbd IsNot Nothing Then
+                Try
+                    obj_tbd.close()
+                Catch
+                End Try
                 FileAccess.ClearCOMObject(obj_tbd)
                 obj_tbd = Nothing
             End If
