@@ -1165,15 +1165,20 @@ Public Class generationObject
             ' Messages are passed to the previous window procedure only while the hidden form
             ' exists. Terminate can be called above while handling this same message and sets
             ' msgCtrl to Nothing, so that message then returns 0 instead of reaching the destroyed
-            ' window.
+            ' window. A failed pass-on is not the task's error.
             Dim ret As Int32 = 0
             If (msgCtrl IsNot Nothing) Then
-                ret = CallWindowProc(lpPrevWndProc, hw, uMsg, wParam, lParam)
+                Try : ret = CallWindowProc(lpPrevWndProc, hw, uMsg, wParam, lParam) : Catch : End Try
             End If
             Return ret
 
-        Catch
-
+        Catch ex As Exception
+            If IsRunning Then
+                AddTaskEvent("Error: " & ex.Message, OutputInfoType.Err)
+                Terminate()
+                OnError()
+                NodeField.ParentForm.Errored()
+            End If
         End Try
         Return Nothing
     End Function
