@@ -1031,11 +1031,20 @@ Public Class generationObject
                     End If
             End Select
             Dim result As Integer = 0
-            ' Forwarding stops once Terminate has cleared msgCtrl, and the message then returns 0.
-            If msgCtrl IsNot Nothing Then result = CallWindowProc(lpPrevWndProc, hw, uMsg, wParam, lParam)
+            ' Forwarding stops once Terminate has cleared msgCtrl, and the message then returns 0. A
+            ' failed pass-on is not the task's error.
+            If msgCtrl IsNot Nothing Then
+                Try : result = CallWindowProc(lpPrevWndProc, hw, uMsg, wParam, lParam) : Catch : End Try
+            End If
             Return result
         Catch ex As Exception
             ' No exception may escape into the native message dispatch, so any failure returns 0.
+            If IsRunning Then
+                AddTaskEvent("Error: " & ex.Message, 2)
+                Terminate()
+                OnError()
+                NodeField.ParentForm.Errored()
+            End If
             Return 0
         End Try
     End Function
