@@ -2447,6 +2447,11 @@ Partial Public Class pnlReports
                             iSets = 3
                         End If
 
+                        ' The demand, consumption and CO2 objects of each pass go to items 1,
+                        ' 2 and 3, matching the order of these three data source names.
+                        ReportView.AddDataSource("Annual_Demand")
+                        ReportView.AddDataSource("Annual_Consumption")
+                        ReportView.AddDataSource("Annual_CO2")
                         For i As Integer = 1 To iSets
                             Dim col As New Collection
 
@@ -2454,12 +2459,6 @@ Partial Public Class pnlReports
                             Dim eco As epcAnalysis
                             Dim ecoPower As Double
                             Dim ecoLight As Double
-
-                            ' The demand, consumption and CO2 objects of each pass go to items 1,
-                            ' 2 and 3, matching the order of these three data source names.
-                            ReportView.AddDataSource("Annual_Demand")
-                            ReportView.AddDataSource("Annual_Consumption")
-                            ReportView.AddDataSource("Annual_CO2")
 
                             Dim d_objDemand As New objEPCEnergyUse
                             Dim d_objConsumption As New objEPCEnergyUse
