@@ -597,6 +597,7 @@ Partial Public Class pnlReports
                 ' The file check comes before the COM object is created, so an unreadable file
                 ' leaves the method without creating one.
                 Retry.RetryAction(AddressOf batch.CreateCOM, 5, 100)
+                Try
                 batch.TBD.openReadOnly(sSet.SourceTBD.FilePath)
 
                 ' These three calls sit inside the source-set loop and repeat for every set, with
@@ -611,7 +612,7 @@ Partial Public Class pnlReports
                     Dim tZone As TBD.zone = batch.TBD.Building.FindZoneNoCreate(srcZone.GUID)
                     Dim tpdZone As TPDx.Zone = p.Building.TPDxSource.ZoneByGUID(srcZone.GUID)
                     ' Only the first internal condition of the zone is reported.
-                    Dim ic As TBD.InternalCondition = tZone.GetIC(0)
+                    Dim ic As TBD.InternalCondition = If(tZone IsNot Nothing, tZone.GetIC(0), Nothing)
 
                     ' "-" stands for any value that cannot be found, so every zone still produces
                     ' a full row.
@@ -835,8 +836,10 @@ Partial Public Class pnlReports
 
                 ' The TBD COM object is released and the reference cleared before the next source
                 ' set creates its own batch, so only one document is open at a time.
+                Finally
                 FileAccess.ClearCOMObject(batch.TBD)
                 batch.TBD = Nothing
+                End Try
 
                 ' These parameters are set once per source set with the same values each time.
                 ReportView.AddParameter("FileName", p.ProjectFile.FileName)
