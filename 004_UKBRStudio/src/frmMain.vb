@@ -1177,9 +1177,11 @@ Partial Public Class frmMain
 
 
         Catch ex As Exception
-            ' Exceptions are only written to the console, and the selection stays where the user
-            ' clicked.
-            Console.WriteLine(ex.Message)
+            ' The error is shown and the selection put back on the wizard's page.
+            MsgBox(ex.Message)
+            oldIndex = UKBRWizard.PageIndex
+            lstPages.SelectedItems.Clear()
+            lstPages.Items(oldIndex).Selected = True
         End Try
 
     End Sub
@@ -1398,7 +1400,9 @@ Partial Public Class frmMain
 
             End Select
 
+        Catch ex As InvalidCastException
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
