@@ -1612,6 +1612,7 @@ Partial Public Class frmMain
                                 Dim selRun As Run = obj
 
                                 If Directory.Exists(selRun.RunDirectory) Then
+                                    Dim nTpd As TPD.TPDDoc = Nothing
                                     Try
                                         Dim newDir As String = ""
                                         Dim defaultDirName As String = "copy of " & selRun.GetRunDirectoryName()
@@ -1625,9 +1626,12 @@ Partial Public Class frmMain
                                         End If
 
                                         newDir = selRun.RunDirectory
-                                        ' The new path is the old one with the run directory name
-                                        ' replaced.
-                                        newDir = newDir.Replace(selRun.GetRunDirectoryName, defaultDirName)
+                                        ' The new path is the old one with its last occurrence of the
+                                        ' run directory name replaced.
+                                        Dim namePos As Integer = newDir.LastIndexOf(selRun.GetRunDirectoryName, StringComparison.Ordinal)
+                                        If namePos >= 0 Then
+                                            newDir = newDir.Remove(namePos, selRun.GetRunDirectoryName.Length).Insert(namePos, defaultDirName)
+                                        End If
 
                                         If Directory.Exists(newDir) Then
                                             MsgBox("Directory already exists. Unable to create copy.", MsgBoxStyle.Critical)
@@ -1657,7 +1661,7 @@ Partial Public Class frmMain
                                         ' Each TSD entry is matched to the new run by file name
                                         ' alone, and entries with no match keep their old paths.
                                         If File.Exists(nRun.ActualFileSet.TPDFile.FilePath) Then
-                                            Dim nTpd As TPD.TPDDoc = New TPD.TPDDocClass()
+                                            nTpd = New TPD.TPDDocClass()
 
                                             nTpd.Open(nRun.ActualFileSet.TPDFile.FilePath)
 
@@ -1693,7 +1697,7 @@ Partial Public Class frmMain
                                         End If
 
                                         If File.Exists(nRun.NotionalFileSet.TPDFile.FilePath) Then
-                                            Dim nTpd As TPD.TPDDoc = New TPD.TPDDocClass()
+                                            nTpd = New TPD.TPDDocClass()
 
                                             nTpd.Open(nRun.NotionalFileSet.TPDFile.FilePath)
 
@@ -1726,7 +1730,7 @@ Partial Public Class frmMain
                                         End If
 
                                         If File.Exists(nRun.ReferenceFileSet.TPDFile.FilePath) Then
-                                            Dim nTpd As TPD.TPDDoc = New TPD.TPDDocClass()
+                                            nTpd = New TPD.TPDDocClass()
 
                                             nTpd.Open(nRun.ReferenceFileSet.TPDFile.FilePath)
 
@@ -1833,6 +1837,14 @@ Partial Public Class frmMain
                                     Catch ex As Exception
                                         ' The cursor is reset here because the copy may stop
                                         ' partway. It is reset again below for the normal path.
+                                        If nTpd IsNot Nothing Then
+                                            Try
+                                                nTpd.Close()
+                                            Catch
+                                            End Try
+                                            EDSL.Controls.FileAccess.ClearCOMObject(nTpd)
+                                            nTpd = Nothing
+                                        End If
                                         MsgBox(ex.Message.ToString)
                                         Cursor.Current = Cursors.Default
                                     End Try
