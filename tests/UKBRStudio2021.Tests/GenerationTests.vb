@@ -128,6 +128,18 @@ Public Class GenerationTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>The actual building's category usage report of a generated run lists equipment among its rows.</summary>
+    <Fact>
+    Public Sub CategoryUsageReport_OfAGeneratedRun_ListsEquipment()
+        GenerateAll(NewDir(), {"_chkActGenDoc", "_chkNotGenDoc", "_chkRefGenDoc"})
+        Dim view As New CYDAFEN.ReportGenerator.pnlMain
+        Call New CategoryUseageReportGenerator(view).GenerateCategoryUseageReport(1, frmMain.myProject.CurrentRun)
+        view.ShowReport()
+        Dim rows = CType(view.ReportViewer.LocalReport.DataSources.Single().Value, IList).Cast(Of CYDAFEN.ReportGenerator.objTPDGeneric)()
+        Assert.Contains(rows, Function(r) r.Name = "Equipment")
+        frmMain.myProject.CloseProject()
+    End Sub
+
     ''' <summary>The notional TBD generated alone: its building elements carry the constructions of the user's NCM
     ''' constructions database.</summary>
     <Fact>

@@ -99,6 +99,37 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>The infiltration panel on two zones of different air permeability: Refresh reloads them and leaves
+    ''' nothing marked as changed.</summary>
+    <Fact>
+    Public Sub InfiltrationPanel_RefreshOnZonesOfDifferentAirPermeability_IsNoChange()
+        Dim dir = NewDir()
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "inf.tplp2021"))
+        Click(Wizard(f), "btnSourceTBD_Click", SourceTbd(dir))
+        Dim zones As New ObjectModel.Collection(Of UKBRData2021.Zone) From {
+            New UKBRData2021.Zone With {.AirPermeability = 5}, New UKBRData2021.Zone With {.AirPermeability = 10}}
+        Dim panel As New pnlInfEdit(CType(Wizard(f), frmTBDWizard))
+        Dim ss = frmMain.myProject.Building.SourceSets(0)
+        If ss.CIBSEBuildingType <> UKBRData2021.CIBSEBuildingUseType.CIBSE_Office Then ss.CIBSEBuildingType = UKBRData2021.CIBSEBuildingUseType.CIBSE_Office
+        panel.SetSelection(ss, zones)
+        Drive(panel, "btnRefresh_Click", {Nothing, EventArgs.Empty})
+        Assert.False(panel.Changed)
+        frmMain.myProject.CloseProject()
+    End Sub
+
+    ''' <summary>The U-value list marks a weighted U-value over its limit red, also where the value has more digits
+    ''' before the point than the limit (12 against 3).</summary>
+    <Fact>
+    Public Sub UValueList_AWeightedUValueOfTwelveAgainstALimitOfThree_IsMarkedRed()
+        Dim wiz = CType(Wizard(MainForm()), frmTBDWizard)
+        Dim u As New UKBRData2021.HelperClasses.WeightedUValueObj With {.WeightedUValue = 12, .MaxUValue = 12}
+        wiz.AddUValueItem(u, "High usage entrance doors", "3", "3", 3, 3)
+        Dim list = Field(Of ListView)(wiz, "_lvwUValues")
+        Assert.Equal(Drawing.Color.Red, list.Items(list.Items.Count - 1).SubItems(2).ForeColor)
+        list.Items.Clear()
+    End Sub
+
     ''' <summary>The lighting page's Excel buttons, all zones shown: the export (no desktop opener here, so saved as a
     ''' copy where the user says) imports back into the zone's lighting.</summary>
     <Fact>
