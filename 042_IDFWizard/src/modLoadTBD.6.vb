@@ -82,7 +82,7 @@ Partial Module modLoadTBD
                 VALUES = MyTBDProfile.GetYearlyValues
                 For Timeofyear = 1 To 8760
                     If MyTBDProfile.schedule IsNot Nothing Then
-                        If MyTBDProfile.schedule.Values(Timeofyear Mod 24) = 0 Then
+                        If MyTBDProfile.schedule.Values(((Timeofyear - 1) Mod 24) + 1) = 0 Then
                             schedule.Item(Timeofyear - 1) = MyTBDProfile.setbackValue
                         Else
                             schedule.Item(Timeofyear - 1) = VALUES(Timeofyear)
@@ -505,7 +505,7 @@ Partial Module modLoadTBD
                 VALUES = MyTBDProfile.GetYearlyValues
                 For Timeofyear = 1 To 8760
                     If MyTBDProfile.schedule IsNot Nothing Then
-                        If MyTBDProfile.schedule.Values(Timeofyear Mod 24) = 0 Then
+                        If MyTBDProfile.schedule.Values(((Timeofyear - 1) Mod 24) + 1) = 0 Then
                             schedule.Item(Timeofyear - 1) = MyTBDProfile.setbackValue
                         Else
                             schedule.Item(Timeofyear - 1) = VALUES(Timeofyear)

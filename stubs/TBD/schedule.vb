@@ -12,7 +12,7 @@ Public Class schedule
         End Set
     End Property
 
-    ' on/off value per hour 1 to 24 (index 0 is hour 24, as callers index by hour Mod 24)
+    ' on/off value per hour 1 to 24 (index 0 is read as hour 24)
     <DataMember> Private valuesField As Single() = New Single(24) {}
 
     Default Public Property values(hour As Integer) As Single
