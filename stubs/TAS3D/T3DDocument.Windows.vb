@@ -76,7 +76,7 @@ Partial Public Class T3DDocument
         Return d < 90
     End Function
 
-    Friend Sub SaveExtrasP011(x As XElement)
+    Friend Sub SaveZoneTagsAndWindowFlags(x As XElement)
         Dim zoneXml = x.Elements("Zone").ToList()
         For i = 0 To buildingField.Zones.Count - 1
             Dim z = buildingField.Zones(i)
@@ -91,7 +91,7 @@ Partial Public Class T3DDocument
         Next
     End Sub
 
-    Friend Sub LoadExtrasP011(x As XElement, b As Building)
+    Friend Sub LoadZoneTagsAndWindowFlags(x As XElement, b As Building)
         Dim zoneXml = x.Elements("Zone").ToList()
         For i = 0 To zoneXml.Count - 1
             If zoneXml(i).Attribute("external") IsNot Nothing Then b.Zones(i).external = CBool(zoneXml(i).Attribute("external"))

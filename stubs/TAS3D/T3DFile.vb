@@ -48,7 +48,7 @@ Friend Module T3DFile
             Next
             x.Add(ze)
         Next
-        doc.SaveExtras(x) : doc.SaveExtrasP011(x)
+        doc.SaveExtras(x) : doc.SaveZoneTagsAndWindowFlags(x)
         x.Save(path)
     End Sub
 
@@ -90,7 +90,7 @@ Friend Module T3DFile
                 b.Zones(i).Faces.Add(f)
             Next
         Next
-        doc.LoadExtras(x, b) : doc.LoadExtrasP011(x, b)
+        doc.LoadExtras(x, b) : doc.LoadZoneTagsAndWindowFlags(x, b)
         Return b
     End Function
 
