@@ -99,14 +99,14 @@ Public Class frmHost
             ' If every system is a base group, the air-side page (5) is skipped. The Back handler
             ' mirrors this at page 6.
             Case 4
-                Dim Onlykvtbase As Boolean = True
+                Dim OnlyBaseGroups As Boolean = True
                 For Each aSys As HVACSystem In TheProject.Systems
                     If aSys.Type <> SystemType.BaseGroup Then
-                        Onlykvtbase = False
+                        OnlyBaseGroups = False
                         Exit For
                     End If
                 Next
-                If Onlykvtbase Then e.Step = 2 Else e.Step = 1
+                If OnlyBaseGroups Then e.Step = 2 Else e.Step = 1
 
             Case 0, 13
 
@@ -281,14 +281,14 @@ Public Class frmHost
                 e.Step = 0
                 MsgBox(RM.GetString("STR_ModelAlreadyInitialised"))
             Case 6
-                Dim Onlykvtbase As Boolean = True
+                Dim OnlyBaseGroups As Boolean = True
                 For Each aSys As HVACSystem In TheProject.Systems
                     If aSys.Type <> SystemType.BaseGroup Then
-                        Onlykvtbase = False
+                        OnlyBaseGroups = False
                         Exit For
                     End If
                 Next
-                If Onlykvtbase Then e.Step = 2 Else e.Step = 1
+                If OnlyBaseGroups Then e.Step = 2 Else e.Step = 1
 
         End Select
         Dim basePanel As pnlBase
@@ -505,10 +505,10 @@ Public Class frmHost
                     ' Components that are not groups throw and are ignored.
                     Try
                         Dim tpdSysGroup As TPD.ComponentGroup = tpdComponent
-                        Dim Sysk As Collection(Of TPD.SystemZone) = GetZoneComponents(tpdSysGroup)
-                        While Sysk.Count > 0
-                            Dim tpdZone As TPD.SystemZone = Sysk.First
-                            Sysk.Remove(tpdZone)
+                        Dim zoneComponents As Collection(Of TPD.SystemZone) = GetZoneComponents(tpdSysGroup)
+                        While zoneComponents.Count > 0
+                            Dim tpdZone As TPD.SystemZone = zoneComponents.First
+                            zoneComponents.Remove(tpdZone)
 
                             If ExistingPlantroom Is Plantroom Then
                                 ExpZones.Add(tpdZone)
@@ -537,10 +537,10 @@ Public Class frmHost
         For Each tpdZone As TPD.SystemZone In ExpZones
             Dim zoneload As TPD.ZoneLoad = tpdZone.GetZoneLoad(1)
             'add the zone
-            Dim porjectZone As Zone = ZoneDict.Item(zoneload.GUID)
+            Dim ProjectZone As Zone = ZoneDict.Item(zoneload.GUID)
 
             Dim tpdSystem As TPD.System = tpdZone.GetSystem
-            porjectZone.ZoneGroups.Clear()
+            ProjectZone.ZoneGroups.Clear()
 
             Dim zGrp As ZoneGroup = NewModel.ZoneGroupByName(tpdSystem.Name)
             Dim newSystem As HVACSystem = Nothing
@@ -562,11 +562,11 @@ Public Class frmHost
 
             End If
 
-            porjectZone.System = newSystem
-            newSystem.AddZone(porjectZone)
+            ProjectZone.System = newSystem
+            newSystem.AddZone(ProjectZone)
 
-            porjectZone.ZoneGroups.Add(zGrp)
-            porjectZone.TPDObject = tpdZone
+            ProjectZone.ZoneGroups.Add(zGrp)
+            ProjectZone.TPDObject = tpdZone
         Next
 
         'Add in plantroom data
@@ -871,10 +871,10 @@ Public Class frmHost
             End Try
             Try
                 Dim tpdSysGroup As TPD.ComponentGroup = tpdComponent
-                Dim Sysk As Collection(Of TPD.SystemZone) = GetZoneComponents(tpdSysGroup)
-                While Sysk.Count > 0
-                    Dim tpdZone As TPD.SystemZone = Sysk.First
-                    Sysk.Remove(tpdZone)
+                Dim zoneComponents As Collection(Of TPD.SystemZone) = GetZoneComponents(tpdSysGroup)
+                While zoneComponents.Count > 0
+                    Dim tpdZone As TPD.SystemZone = zoneComponents.First
+                    zoneComponents.Remove(tpdZone)
                     ZoneList.Add(tpdZone)
                 End While
             Catch ex As Exception
