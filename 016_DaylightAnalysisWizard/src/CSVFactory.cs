@@ -49,7 +49,7 @@ namespace DaylightAnalysisWizard
                     // Progress is a percentage of pairs done, so the 3rd of 4 pairs gives 75. This
                     // call has no null check and throws if nothing is subscribed. Because it sits
                     // inside the try, that failure is logged once per pair.
-                    postProgrssUpdateEvent((String)"Creating Daylight Factor CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
+                    postProgrssUpdateEvent("Creating Daylight Factor CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
 
                     Zone curZone = getNonNullZone(curPair);
                     // Only curZone is tested for NaN, so a NaN on the proposed side still falls
@@ -133,7 +133,7 @@ namespace DaylightAnalysisWizard
                 try
                 {
                     x++;
-                    postProgrssUpdateEvent((String)"Creating DD CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
+                    postProgrssUpdateEvent("Creating DD CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
 
                         Zone curZone = getNonNullZone(curPair);
 
@@ -183,8 +183,7 @@ namespace DaylightAnalysisWizard
                             }
                             else
                             {
-                                String d = Math.Round((double)propArea / (double)existArea, roundingValueField).ToString();
-                                outFile.addValue(d);
+                                outFile.addValue(Math.Round((double)propArea / (double)existArea, roundingValueField).ToString());
                             }
                         }
                         else
@@ -234,7 +233,7 @@ namespace DaylightAnalysisWizard
                     x++;
                     // Unlike the other reports, this progress call is outside the try, so a
                     // missing subscriber ends the whole report.
-                    postProgrssUpdateEvent((String)"Creating EFZ CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
+                    postProgrssUpdateEvent("Creating EFZ CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
 
                     try
                     {
@@ -437,7 +436,7 @@ namespace DaylightAnalysisWizard
                 foreach (ZonePair curPair in ZonePairs.Values)
                 {
                     x++;
-                    postProgrssUpdateEvent((String)"Creating EFZ CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
+                    postProgrssUpdateEvent("Creating EFZ CSV", (int)(((double)x) / ((double)ZonePairs.Values.Count) * 100));
                     try
                     {
                         // The Simple method needs both versions. The thrown KnownProblemException
@@ -651,7 +650,7 @@ namespace DaylightAnalysisWizard
             foreach (Window curWindow in allWindows)
             {
                 x++;
-                postProgrssUpdateEvent((String)"Creating VSC CSV", (int)(((double)x) / ((double)allWindows.Count) * 100));
+                postProgrssUpdateEvent("Creating VSC CSV", (int)(((double)x) / ((double)allWindows.Count) * 100));
                 // A window with no VSC gets no row at all, so it has no empty line.
                 if (curWindow.VSC != null)
                 {
@@ -796,7 +795,7 @@ namespace DaylightAnalysisWizard
             foreach (ZonePair curZonePair in ZonePairs.Values)
             {
                 progress++;
-                postProgrssUpdateEvent((String)"Creating APSH CSV", (int)(((double)progress) / ((double)ZonePairs.Values.Count) * 100));
+                postProgrssUpdateEvent("Creating APSH CSV", (int)(((double)progress) / ((double)ZonePairs.Values.Count) * 100));
                 int resultsSummationExisting = 0;
                 int resultsSummationProposed = 0;
 

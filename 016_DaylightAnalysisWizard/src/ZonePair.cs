@@ -167,8 +167,8 @@ namespace DaylightAnalysisWizard {
       // The difference is taken as a percentage of the mean. For 100 and 104 the mean is 102,
       // giving 4/102*100 = 3.92%, which passes the default 5% tolerance.
       var average = (ExistingZone.FloorArea + ProposedZone.FloorArea) / 2;
-      var var = Math.Abs(((ExistingZone.FloorArea - ProposedZone.FloorArea) / average) * 100 );
-      return var <= tolerance;
+      var percentDifference = Math.Abs(((ExistingZone.FloorArea - ProposedZone.FloorArea) / average) * 100 );
+      return percentDifference <= tolerance;
     }
   }
 
