@@ -629,7 +629,7 @@ namespace LEEDSpreadsheetTool
         {
             // W to tons: 1 W = 3.41214 Btu/h and 1 ton = 12000 Btu/h. Example: 1,055,056 W ×
             // 3.41214 / 12000 = 300 tons, which is still a single chiller.
-            double combinedCapacity = c.Capacity * 3.41214115648838 / 12000;
+            double combinedCapacity = c.Capacity * Conversion.BTUW / 12000;
 
             double numChillers;
             string chillerType = "";
