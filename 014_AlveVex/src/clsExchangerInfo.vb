@@ -124,7 +124,7 @@ Public Class clsExchangerInfo
                 EnableBaselineExchangerDisplay = FmtStr("LBL_Enable")
             ElseIf ClimateZone = 0 Then
                 EnableBaselineExchangerDisplay = FmtStr("LBL_UnknownClimateZone")
-            ElseIf CBool(myUseExchanger) Then
+            ElseIf myUseExchanger Then
                 ' These labels only refine the text. The enabled state itself comes from
                 ' myUseExchanger alone.
                 Select Case myRegsVersion
