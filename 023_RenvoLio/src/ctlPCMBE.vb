@@ -341,9 +341,9 @@ Public Class ctlPCMBE
                 Dim matSelected As Object = PCMComboBox.SelectedItem
                 If matSelected = 1 Then
                     'Min and max values for Scherff Acoustic plaster
-                    If CDbl(tbPCMwidth.Text) < CDbl(0.08) Then
+                    If CDbl(tbPCMwidth.Text) < 0.08 Then
                         tbPCMwidth.Text = SymArith(0.08, 4)
-                    ElseIf CDbl(tbPCMwidth.Text) > CDbl(0.2) Then
+                    ElseIf CDbl(tbPCMwidth.Text) > 0.2 Then
                         tbPCMwidth.Text = SymArith(0.2, 4)
                     End If
                 ElseIf matSelected = 4 Then

@@ -906,7 +906,7 @@ Module modMain
                                 ' layers than when the split was chosen. The warning is shown,
                                 ' splitLayer1 is reset to 0 so the element counts as not set up,
                                 ' and its node is removed.
-                                If SplitLayer1 <= CInt(theExplorerForm.CtlPCMBE1.ListView2.Items.Count - 1) Then
+                                If SplitLayer1 <= theExplorerForm.CtlPCMBE1.ListView2.Items.Count - 1 Then
                                     ' An index of 0 is False here, so the inner layer is checked
                                     ' through TopItem instead of Items(0).
                                     If SplitLayer1 Then
@@ -934,7 +934,7 @@ Module modMain
                                 End If
 
                                 If PCM.twoInsertionPoints Then
-                                    If SplitLayer2 <= CInt(theExplorerForm.CtlPCMBE1.ListView2.Items.Count - 1) Then
+                                    If SplitLayer2 <= theExplorerForm.CtlPCMBE1.ListView2.Items.Count - 1 Then
                                         If SplitLayer2 Then
                                             theExplorerForm.CtlPCMBE1.ListView2.Items.Item(SplitLayer2).Checked = True
                                             theExplorerForm.CtlPCMBE1.tbnumLayers.Text = atdePCM.numPCMlayers2
