@@ -197,8 +197,7 @@ Public Class ctlZone
 
         ' One handler serves both lists, so sender may be lvAir or lvSun.
         Dim lv As ListView = sender
-        Dim theLocation As Point = e.Location
-        Dim ht As ListViewHitTestInfo = lv.HitTest(theLocation)
+        Dim ht As ListViewHitTestInfo = lv.HitTest(e.Location)
         Dim myListItem As ListViewItem
         Dim myTNode As TreeNode
         Dim myTNodes As TreeNode
