@@ -75,8 +75,7 @@ namespace DaylightAnalysisResults.data
             // keeps its default value.
             try
             {
-               DateTime dateSaved = System.IO.File.GetLastWriteTime(doc.FilePath);
-                DateSaved = dateSaved;
+                DateSaved = System.IO.File.GetLastWriteTime(doc.FilePath);
             }
             catch (Exception e)
             {
