@@ -2178,7 +2178,7 @@ Module modBuildPCM
         Dim newSurface As TBD.zoneSurface
         Dim myOrientationName As String = ""
         Dim x As Single
-        Dim fff As Single
+        Dim yCoord As Single
         Dim y1 As Single
 
         ' Stub area is a fixed fraction of the given surface area. For example, surfArea 20 gives
@@ -2273,22 +2273,22 @@ Module modBuildPCM
                         Select Case i
                             Case 1
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 1
                             Case 2
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 3
                                 x = 0
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 4
                                 x = 0
-                                fff = 0
+                                yCoord = 0
                                 y1 = 1
                         End Select
-                        myPolygon.AddCoordinate(x, fff, y1)
+                        myPolygon.AddCoordinate(x, yCoord, y1)
                     Next
                 End With
             ElseIf myCardinal = "E" Then
@@ -2314,22 +2314,22 @@ Module modBuildPCM
                         Select Case i
                             Case 1
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 1
                             Case 2
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 3
                                 x = 2
-                                fff = 2
+                                yCoord = 2
                                 y1 = 0
                             Case 4
                                 x = 2
-                                fff = 2
+                                yCoord = 2
                                 y1 = 1
                         End Select
-                        myPolygon.AddCoordinate(x, fff, y1)
+                        myPolygon.AddCoordinate(x, yCoord, y1)
                     Next
                 End With
             ElseIf myCardinal = "S" Then
@@ -2355,22 +2355,22 @@ Module modBuildPCM
                         Select Case i
                             Case 1
                                 x = 0
-                                fff = 0
+                                yCoord = 0
                                 y1 = 1
                             Case 2
                                 x = 0
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 3
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 4
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 1
                         End Select
-                        myPolygon.AddCoordinate(x, fff, y1)
+                        myPolygon.AddCoordinate(x, yCoord, y1)
                     Next
                 End With
             ElseIf myCardinal = "W" Then
@@ -2396,22 +2396,22 @@ Module modBuildPCM
                         Select Case i
                             Case 1
                                 x = 2
-                                fff = 2
+                                yCoord = 2
                                 y1 = 1
                             Case 2
                                 x = 2
-                                fff = 2
+                                yCoord = 2
                                 y1 = 0
                             Case 3
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 4
                                 x = 2
-                                fff = 0
+                                yCoord = 0
                                 y1 = 1
                         End Select
-                        myPolygon.AddCoordinate(x, fff, y1)
+                        myPolygon.AddCoordinate(x, yCoord, y1)
                     Next
                 End With
             ElseIf myCardinal = "Floor" Then
@@ -2437,22 +2437,22 @@ Module modBuildPCM
                         Select Case i
                             Case 1
                                 x = 1
-                                fff = 1
+                                yCoord = 1
                                 y1 = 0
                             Case 2
                                 x = 1
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 3
                                 x = 0
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 4
                                 x = 0
-                                fff = 1
+                                yCoord = 1
                                 y1 = 0
                         End Select
-                        myPolygon.AddCoordinate(x, fff, y1)
+                        myPolygon.AddCoordinate(x, yCoord, y1)
                     Next
                 End With
             ElseIf myCardinal = "Ceiling" Then
@@ -2478,22 +2478,22 @@ Module modBuildPCM
                         Select Case i
                             Case 1
                                 x = 0
-                                fff = 1
+                                yCoord = 1
                                 y1 = 0
                             Case 2
                                 x = 0
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 3
                                 x = 1
-                                fff = 0
+                                yCoord = 0
                                 y1 = 0
                             Case 4
                                 x = 1
-                                fff = 1
+                                yCoord = 1
                                 y1 = 0
                         End Select
-                        myPolygon.AddCoordinate(x, fff, y1)
+                        myPolygon.AddCoordinate(x, yCoord, y1)
                     Next
                 End With
             End If
