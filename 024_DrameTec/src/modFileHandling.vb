@@ -344,14 +344,14 @@ Module modFileHandling
 
     End Sub
     Public Sub ClearCOMObject(ByVal obj As Object)
-        Dim xxx As Integer = 0
+        Dim referenceCount As Integer = 0
 
         If Not obj Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(obj) Then
             ' ReleaseComObject returns the remaining reference count, so the loop repeats until it
             ' reaches zero. After this the object cannot be used through any reference.
             Do
-                xxx = System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
-            Loop While xxx > 0
+                referenceCount = System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
+            Loop While referenceCount > 0
             obj = Nothing
         End If
 
