@@ -471,8 +471,7 @@ namespace DaylightAnalysisResults
                 int j = ss.IndexOf(" ");
                 while (j != -1)
                 {
-                    string sss = ss.Substring(i, j - i);
-                    val.Add(XmlConvert.ToSingle(sss));
+                    val.Add(XmlConvert.ToSingle(ss.Substring(i, j - i)));
                     i = j + 1;
                     j = ss.IndexOf(" ", i);
                 }
@@ -512,8 +511,7 @@ namespace DaylightAnalysisResults
                 int j = ss.IndexOf(" ");
                 while (j != -1)
                 {
-                    string sss = ss.Substring(i, j - i);
-                    val.Add(XmlConvert.ToDouble(sss));
+                    val.Add(XmlConvert.ToDouble(ss.Substring(i, j - i)));
                     i = j + 1;
                     j = ss.IndexOf(" ", i);
                 }
@@ -555,11 +553,10 @@ namespace DaylightAnalysisResults
                 int j = ss.IndexOf(" ");
                 while (j != -1)
                 {
-                    string sss = ss.Substring(i, j - i);
                     // Convert.ChangeType uses the current culture, unlike the XmlConvert calls
                     // used elsewhere, so the decimal separator the file expects depends on
                     // culture.
-                    val.Add((T)Convert.ChangeType(sss, typeof(T)));
+                    val.Add((T)Convert.ChangeType(ss.Substring(i, j - i), typeof(T)));
                     i = j + 1;
                     j = ss.IndexOf(" ", i);
                 }
