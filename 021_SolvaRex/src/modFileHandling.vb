@@ -53,8 +53,7 @@ Module modFileHandling
             Dim saveDialog As New SaveFileDialog
             ' Removes the file name, leaving the folder with its trailing backslash as the dialog
             ' start.
-            Dim initialdir As String = IO.Path.GetDirectoryName(TBDPath)
-            saveDialog.InitialDirectory = initialdir
+            saveDialog.InitialDirectory = IO.Path.GetDirectoryName(TBDPath)
             saveDialog.Filter = "TBD Files (*.tbd)|*.tbd"
             'get the filename
             If saveDialog.ShowDialog = DialogResult.OK Then
@@ -196,8 +195,7 @@ Module modFileHandling
         End If
 
         ' The toolbar shows the model name, which is the copy's name when a copy was made.
-        Dim appTitle As String = GetFileName(TBDPath)
-        theExplorerForm.ToolStripTBDTextBox.Text = appTitle
+        theExplorerForm.ToolStripTBDTextBox.Text = GetFileName(TBDPath)
 
         theExplorerForm.HideProgress()
     End Sub
@@ -234,8 +232,7 @@ Module modFileHandling
         ''ask to create source tbd file
         If MsgBox("Create PCM source tbd file copy?" & vbNewLine & vbNewLine & "(This is required for PartL/EPC analysis.)", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, UtilityName) = MsgBoxResult.Yes Then
             Dim saveDialog As New SaveFileDialog
-            Dim initialdir As String = IO.Path.GetDirectoryName(TBDPath)
-            saveDialog.InitialDirectory = initialdir
+            saveDialog.InitialDirectory = IO.Path.GetDirectoryName(TBDPath)
             saveDialog.Filter = "TBD Files (*.tbd)|*.tbd"
             'get the filename
             If saveDialog.ShowDialog = DialogResult.OK Then
@@ -349,8 +346,7 @@ Module modFileHandling
             'cretate new tde file flagged as valid
         End If
 
-        Dim appTitle As String = GetFileName(TBDPath)
-        theExplorerForm.ToolStripTBDTextBox.Text = appTitle
+        theExplorerForm.ToolStripTBDTextBox.Text = GetFileName(TBDPath)
 
         theExplorerForm.HideProgress()
     End Sub
