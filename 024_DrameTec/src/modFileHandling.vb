@@ -89,8 +89,7 @@ Module modFileHandling
                 myScoopDoc.ScoopsBuilt = False
             End If
         End If
-        Dim strFileName As String = GetFileName(TBDPath)
-        theExplorerForm.ToolStripTBDTextBox.Text = strFileName
+        theExplorerForm.ToolStripTBDTextBox.Text = GetFileName(TBDPath)
         theExplorerForm.HideProgress()
     End Sub
 
@@ -117,8 +116,7 @@ Module modFileHandling
                 Case MsgBoxResult.Yes
                     Dim SaveFileDialog1 As New SaveFileDialog()
                     ' The folder of the TBD, e.g. "C:\m\site.tbd" gives "C:\m".
-                    Dim strTempPath As String = System.IO.Path.GetDirectoryName(TBDPath)
-                    SaveFileDialog1.InitialDirectory = strTempPath
+                    SaveFileDialog1.InitialDirectory = System.IO.Path.GetDirectoryName(TBDPath)
                     SaveFileDialog1.Filter = "TBD Files (*.tbd)|*.tbd"
 
                     Select Case SaveFileDialog1.ShowDialog()
@@ -210,8 +208,7 @@ Module modFileHandling
                 End If
             End If
 
-            Dim strFileName As String = GetFileName(TBDPath)
-            theExplorerForm.ToolStripTBDTextBox.Text = strFileName
+            theExplorerForm.ToolStripTBDTextBox.Text = GetFileName(TBDPath)
             theExplorerForm.HideProgress()
         End If
     End Sub
