@@ -491,7 +491,7 @@ Public Class pnlExchangers
         ' Dropping onto a selected node applies to the whole selection. Dropping anywhere else
         ' applies only to the node under the cursor.
         If tvaExchangers.DropPosition.Node.IsSelected Then
-            items = CType(tvaExchangers.SelectedNodes.ToList, List(Of TreeNodeAdv))
+            items = tvaExchangers.SelectedNodes.ToList
         Else
             items = New List(Of TreeNodeAdv)
             items.Add(tvaExchangers.DropPosition.Node)
@@ -517,7 +517,7 @@ Public Class pnlExchangers
         Dim ex As ExchangerUnitNode = CType(CType(e.Data.GetData(GetType(ReadOnlyCollection(Of TreeNodeAdv))), ReadOnlyCollection(Of TreeNodeAdv))(0).Tag, ExchangerUnitNode)
         Dim items As List(Of TreeNodeAdv)
         If tvaExchangers.DropPosition.Node.IsSelected Then
-            items = CType(tvaExchangers.SelectedNodes.ToList, List(Of TreeNodeAdv))
+            items = tvaExchangers.SelectedNodes.ToList
         Else
             items = New List(Of TreeNodeAdv)
             items.Add(tvaExchangers.DropPosition.Node)
