@@ -424,7 +424,7 @@ Public Class pnlExchangers
 
     ''' <summary>
     ''' Builds one node per component group, with a child node for each system-side component whose
-    ''' Type is 10. Each distinct AppliedUnit is then looked up by name in RecoveryVentilator. A
+    ''' Type is exchanger. Each distinct AppliedUnit is then looked up by name in RecoveryVentilator. A
     ''' missing name is reported once and cleared on every component that used it.
     ''' </summary>
     Private Sub InitCompList()
@@ -437,7 +437,7 @@ Public Class pnlExchangers
                 _group.Image = imgTreeIcons.Images("plantroom")
                 mdlCompField.Nodes.Add(_group)
                 For Each _bse As CompBase In _grp.SystemSide
-                    If _bse.Type = 10 Then
+                    If _bse.Type = tpdiEnums.ComponentType.exchanger Then
                         Dim _rv As ExchangerComp = _bse
                         Dim _rvNode As New ExchangerCompNode(_rv)
                         _rvNode.Tag = _rv
