@@ -177,7 +177,7 @@ Public Class BaseGroup
     Protected TypeField As Integer = 0
     <Browsable(False)> Public ReadOnly Property Type() As tpdxEnums.GroupType
         Get
-            Return CInt(TypeField)
+            Return TypeField
         End Get
     End Property
 

@@ -554,17 +554,17 @@ Public Class ComponentConverter
                             ' only when AirWaterFlowRatio is exactly -2000. The fan-mode-two ratio
                             ' appears in every other case, so exactly one of the two groups is
                             ' shown.
-                            If CBool(coolingTower.AirWaterFlowRatio = -2000) Then
+                            If coolingTower.AirWaterFlowRatio = -2000 Then
                                 arrayList.Add(propertyDescriptor)
                             End If
 
                         Case rm.GetString("LBL_FanModeTwoRatio")
-                            If CBool(coolingTower.AirWaterFlowRatio <> -2000) Then
+                            If coolingTower.AirWaterFlowRatio <> -2000 Then
                                 arrayList.Add(propertyDescriptor)
                             End If
 
                         Case rm.GetString("LBL_MaxAirFlowRate")
-                            If CBool(coolingTower.AirWaterFlowRatio = -2000) Then
+                            If coolingTower.AirWaterFlowRatio = -2000 Then
                                 arrayList.Add(propertyDescriptor)
                             End If
 

@@ -87,7 +87,7 @@ Public Class compAirSourceHeatPump
     Public Property ASHPType As tpdxEnums.ASHPType
         Get
             ' The type is kept as an Integer so Clone and Serialise handle it as a plain number.
-            Return CInt(TypeField)
+            Return TypeField
         End Get
         Set(ByVal value As tpdxEnums.ASHPType)
             TypeField = value

@@ -180,7 +180,7 @@ Public Class hcircOneBoiler
         ' On/off control of the pump, driven by the heating setpoint sensed at the group.
         Controller.AddControlArc(tpdP)
         Dim Controller_Arc1 As PlantSensorArc = Controller.AddSensorArcToComponent(tpdHG, 1)
-        Controller.SetPosition(CInt(offset.X + 180), CInt(offset.Y + 110))
+        Controller.SetPosition(offset.X + 180, offset.Y + 110)
         Controller.Band = 0.1
         Controller.ControlType = tpdControlType.tpdControlTypeOnOffOperation
         Controller.Gradient = 1

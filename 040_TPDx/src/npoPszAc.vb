@@ -571,7 +571,7 @@ Partial Public Class npoPSZAC
     ''' groups on read.
     ''' </summary>
     Public Sub SetCoolCirc(ByVal y As hcHeatPump)
-        coolCircField = CType(y, hcHeatPump)
+        coolCircField = y
     End Sub
 
     Public Sub SetHeatCirc(ByVal y As FuelGroup)

@@ -729,7 +729,7 @@ Public Class pnlStageCoolCircs
         End While
 
         ' The late-bound Circuit call works for any group type.
-        Dim iCirc As BaseCircuit = DirectCast(cNode.Tag, Object).Circuit
+        Dim iCirc As BaseCircuit = cNode.Tag.Circuit
 
         Dim newImage As Bitmap = Nothing
         Dim imagename As String = ""
@@ -985,7 +985,7 @@ Public Class pnlStageCoolCircs
 
         For Each g As CoolGroup In nds
             RemoveCircuit(g.Circuit)
-            Dim ocircOneChiller = New ccircOneChiller(DirectCast(g, CoolGroup))
+            Dim ocircOneChiller = New ccircOneChiller(g)
             theProject.Plantroom.Circuits.Add(ocircOneChiller)
         Next
 

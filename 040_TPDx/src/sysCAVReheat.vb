@@ -575,7 +575,7 @@ Public Class sysCAVReheat
             End If
 
             ' Damper capacity is set from the zone floor area.
-            CType(dmp, TPD.Damper).Capacity = m.Zone.GetZoneLoad(sys.GetPlantRoom().GetEnergyCentre()).FloorArea
+            dmp.Capacity = m.Zone.GetZoneLoad(sys.GetPlantRoom().GetEnergyCentre()).FloorArea
             sys.Multiplicity = m.Multiplicity
 
             ' Outside UKBRStudio, a sized fan sizes zone flow from the coil temperature

@@ -483,7 +483,7 @@ Module tpdxGlobals
         ' The result is cached in LangString, so the registry is read at most once while a
         ' language is set.
         If String.IsNullOrEmpty(LangString) Then
-            Dim langValue As Integer = CType(0, Integer)
+            Dim langValue As Integer = 0
 
             ' CreateSubKey opens the key or creates it empty, so a first run still gets a key and
             ' the default value.
