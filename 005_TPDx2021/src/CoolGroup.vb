@@ -17,7 +17,7 @@ Public Class CoolGroup
     Public Sub New(ByVal pl As Plantroom)
         MyBase.New(pl)
         Name = RM.GetString("LBL_NewCoolingGroup")
-        MyBase.TypeField = 2
+        MyBase.TypeField = tpdxEnums.GroupType.Cooling
         RegsObject = New BRUKL_CoolCirc()
         Dim cnt As Integer = 0
         Do
@@ -38,7 +38,7 @@ Public Class CoolGroup
     Public Sub New(ByVal circ As BaseCircuit)
         MyBase.New(circ)
         Name = RM.GetString("LBL_NewCoolingGroup")
-        MyBase.TypeField = 2
+        MyBase.TypeField = tpdxEnums.GroupType.Cooling
         RegsObject = New BRUKL_CoolCirc()
     End Sub
 

@@ -218,14 +218,14 @@ Public Class CoolGroup
         MyBase.New()
 
         Me.Name = rm.GetString("LBL_NewCoolingGroup")
-        TypeField = 2
+        TypeField = GroupType.Cooling
         RegsObject = New BRUKL_CoolCirc
     End Sub
     Public Sub New(circ As BaseCircuit)
         MyBase.New(circ)
 
         Me.Name = rm.GetString("LBL_NewCoolingGroup")
-        TypeField = 2
+        TypeField = GroupType.Cooling
         RegsObject = New BRUKL_CoolCirc
     End Sub
 
@@ -284,14 +284,14 @@ Public Class HeatGroup
         MyBase.New()
 
         Me.Name = rm.GetString("LBL_NewHeatingGroup")
-        TypeField = 1
+        TypeField = GroupType.Heating
         RegsObject = New BRUKL_HeatCirc
     End Sub
     Public Sub New(circ As BaseCircuit)
         MyBase.New(circ)
 
         Me.Name = rm.GetString("LBL_NewHeatingGroup")
-        TypeField = 1
+        TypeField = GroupType.Heating
         RegsObject = New BRUKL_HeatCirc
     End Sub
 
@@ -392,13 +392,13 @@ Public Class RefGroup
         Me.Name = rm.GetString("LBL_NewRefrigerantGroup")
         ' Unlike the heating and cooling groups, no RegsObject is created, so it stays Nothing
         ' unless assigned.
-        TypeField = 32
+        TypeField = GroupType.Refrigerant
     End Sub
     Public Sub New(circ As BaseCircuit)
         MyBase.New(circ)
 
         Me.Name = rm.GetString("LBL_NewRefrigerantGroup")
-        TypeField = 32
+        TypeField = GroupType.Refrigerant
     End Sub
 
     Public Overrides Function Clone() As BaseGroup
