@@ -185,8 +185,8 @@ Public Class compZoneHeating
                     CType(rd, TPD.IRadiator).Duty.Type = TPD.tpdSizedVariable.SizedVarValueUnsized
                     CType(rd, TPD.IRadiator).Duty.Value = DutyValue
                 End If
-                If Group IsNot Nothing Then CType(rd, TPD.Radiator).SetElectricalGroup1(Group.TPDObject)
-                GUID = CType(rd, TPD.Radiator).GUID
+                If Group IsNot Nothing Then rd.SetElectricalGroup1(Group.TPDObject)
+                GUID = rd.GUID
                 TPDObject = rd
                 c = CType(rd, TPD.ZoneComponent)
 
@@ -208,8 +208,8 @@ Public Class compZoneHeating
                     CType(rd, TPD.IRadiator).Duty.Type = TPD.tpdSizedVariable.SizedVarValueUnsized
                     CType(rd, TPD.IRadiator).Duty.Value = DutyValue
                 End If
-                If Group IsNot Nothing Then CType(rd, TPD.Radiator).SetHeatingGroup(Group.TPDObject)
-                GUID = CType(rd, TPD.Radiator).GUID
+                If Group IsNot Nothing Then rd.SetHeatingGroup(Group.TPDObject)
+                GUID = rd.GUID
                 TPDObject = rd
                 c = CType(rd, TPD.ZoneComponent)
 
@@ -231,8 +231,8 @@ Public Class compZoneHeating
                     CType(rd, TPD.IRadiator).Duty.Type = TPD.tpdSizedVariable.SizedVarValueUnsized
                     CType(rd, TPD.IRadiator).Duty.Value = DutyValue
                 End If
-                If Group IsNot Nothing Then CType(rd, TPD.Radiator).SetFuelGroup(Group.TPDObject)
-                GUID = CType(rd, TPD.Radiator).GUID
+                If Group IsNot Nothing Then rd.SetFuelGroup(Group.TPDObject)
+                GUID = rd.GUID
                 TPDObject = rd
                 c = CType(rd, TPD.ZoneComponent)
 

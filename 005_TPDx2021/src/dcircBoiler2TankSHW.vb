@@ -565,7 +565,7 @@ Public Class dcircBoiler2TankSHW
                 SHWCircuit.SHWPanel.MaximumEfficiency = ptsp.SHWMaxEfficiency
                 SHWCircuit.SHWPanel.Multiplicity = ptsp.SHWMultiplicity
                 SHWCircuit.SHWPanel.Orientation = ptsp.SHWOrientation
-                SHWCircuit.SHWPanel.PanelCalcType = CInt(ptsp.SHWPanelCalcType)
+                SHWCircuit.SHWPanel.PanelCalcType = ptsp.SHWPanelCalcType
                 SHWCircuit.SHWPanel.AlphaTwo = ptsp.SHWSecondOrder
                 SHWCircuit.SHWPanel.SolarReflectance = ptsp.SHWSolarReflectance
                 SHWCircuit.SHWPanel.SurfaceArea = ptsp.SHWSurfaceArea
@@ -573,7 +573,7 @@ Public Class dcircBoiler2TankSHW
 
             If ptsp.TankSet Then
                 BoilerTank.HeatLossForInsulationSizing = ptsp.TankDesignHeatLoss
-                BoilerTank.InsulationSizeType = CInt(ptsp.TankHeatLossMethod)
+                BoilerTank.InsulationSizeType = ptsp.TankHeatLossMethod
                 BoilerTank.Height = ptsp.TankHeight
                 BoilerTank.InsulationConductivity = ptsp.TankInsulationConductivity
                 BoilerTank.InsulationThickness = ptsp.TankInsulationThickness

@@ -159,7 +159,7 @@ Public Class sysExtractOnly
             Dim j = s.AddJunction()
 
             Dim efan = CType(fm.ExtractFan.Export(s, True), TPD.Fan)
-            Dim sz = CType(fm.Zone.Export(s, True, Nothing, Nothing), TPD.SystemZone)
+            Dim sz = fm.Zone.Export(s, True, Nothing, Nothing)
 
             ' Clears only the bit with value 4 and leaves the other flags as they are.
             sz.Flags = sz.Flags And (Not 4)
