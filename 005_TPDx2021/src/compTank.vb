@@ -313,7 +313,7 @@ Public Class compTank
         Return inputLossFactor / inner * 0.05
     End Function
     ''' <summary>
-    ''' Despite its name, volCubicMeters is the cross-section (lid) area: 0.001 * Volume divided by
+    ''' lidArea is the cross-section (lid) area: 0.001 * Volume divided by
     ''' Height. Example: Volume 1000 and Height 2 give a lid of 0.5, a radius of about 0.399, a side
     ''' of about 5.013, and a total of about 6.013. A Height of 0 gives Infinity.
     ''' </summary>
@@ -321,10 +321,10 @@ Public Class compTank
         'assuming circular cross sectional tank
         'Surface area of a cylinder = lid area         side area
         'PI * r^2 + PI * r ^ 2    +   PI * r * height * 2
-        Dim volCubicMeters As Double = 0.001 * Volume / Height
-        Dim radius As Double = Math.Sqrt(volCubicMeters / Math.PI)
+        Dim lidArea As Double = 0.001 * Volume / Height
+        Dim radius As Double = Math.Sqrt(lidArea / Math.PI)
         Dim sideArea As Double = Math.PI * radius * 2 * Height 'both sides of cylinder
-        Return volCubicMeters + volCubicMeters + sideArea
+        Return lidArea + lidArea + sideArea
     End Function
 
     ''' <summary>
