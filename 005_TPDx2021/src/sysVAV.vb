@@ -295,7 +295,7 @@ Public Class sysVAV
         Dim sfaDamper As Double
         Dim sfaDuct As Double
         Dim efaDamper As Double
-        Dim preHeatLen As Double
+        Dim mixingBoxDP As Double
 
         sfaDP = FreshAirFan.Pressure
         efaDP = ExtractFan.Pressure
@@ -309,15 +309,15 @@ Public Class sysVAV
         ' fans at 150, the supply damper drop is 95 and both values are (95+5)/10 = 10. With
         ' 150/300, the mixing box drop is 10 and sfaDuct is 10+300-150 = 160.
         If sfaDP > efaDP Then
-            preHeatLen = (sfaDP - efaDP) / 3
+            mixingBoxDP = (sfaDP - efaDP) / 3
             sfaDuct = 0
         ElseIf sfaDP = efaDP Then
 
             sfaDuct = (sfaDamper + 5) / 10
-            preHeatLen = sfaDuct
+            mixingBoxDP = sfaDuct
         Else
-            preHeatLen = (sfaDamper + 5) / 10
-            sfaDuct = preHeatLen + efaDP - sfaDP
+            mixingBoxDP = (sfaDamper + 5) / 10
+            sfaDuct = mixingBoxDP + efaDP - sfaDP
         End If
 
         Dim system As TPD.System = CType(plant, TPD.IPlantRoom).AddSystem()
@@ -387,8 +387,8 @@ Public Class sysVAV
 
         CType(supplyDamper, TPD.IDamper).DesignPressureDrop = sfaDamper
         CType(extractDamper, TPD.IDamper).DesignPressureDrop = efaDamper
-        ' preHeatLen is used only here, as the mixing box design pressure drop, despite its name.
-        CType(tpdOptimiser, TPD.IOptimiser).DesignPressureDrop = preHeatLen
+        ' mixingBoxDP is used only here, as the mixing box design pressure drop.
+        CType(tpdOptimiser, TPD.IOptimiser).DesignPressureDrop = mixingBoxDP
 
         If Type = tpdxEnums.SystemType.sysBaseline5 Then
             ' The minimum off-coil value is the tightest upper limit minus the coil DeltaT. Zones
