@@ -365,28 +365,28 @@ Public Class hdcircBoilerCHP
             chphgen += hd(hc)
         Next
 
-        ' Despite its name, totbh sums the DHW boiler's annual demand, and prop holds that demand
+        ' totbd sums the DHW boiler's annual demand, and prop holds that demand
         ' per profile. Add throws if two containers share the same profile.
-        Dim totbh As Double = 0
+        Dim totbd As Double = 0
         Dim prop As New Dictionary(Of compBoilerProfile, Double)
         For Each rc As ResultContainer In dbdm
-            totbh += rc.GetAnnualValue
+            totbd += rc.GetAnnualValue
             prop.Add(rc.Obj, rc.GetAnnualValue)
         Next
-        ' totbd and propd hold the same figures for the heating boiler. Only these demand
+        ' totbh and propd hold the same figures for the heating boiler. Only these demand
         ' containers are also added to the results.
-        Dim totbd As Double = 0
+        Dim totbh As Double = 0
         Dim propd As New Dictionary(Of compBoilerProfile, Double)
         For Each rc As ResultContainer In hbdm
-            totbd += rc.GetAnnualValue
+            totbh += rc.GetAnnualValue
             propd.Add(rc.Obj, rc.GetAnnualValue)
             rch.Add(rc)
         Next
 
         ' The CHP share is a percentage of all heat of that kind. For example, a CHP DHW demand of
         ' 300 against DHW boiler demand of 700 gives chpperc 30.
-        Dim totdhw As Double = chpdhwgen + totbh
-        Dim totheat As Double = chphgen + totbd
+        Dim totdhw As Double = chpdhwgen + totbd
+        Dim totheat As Double = chphgen + totbh
         Dim chpperc As Double = 0
         Dim chpheatperc As Double = 0
         If totdhw <> 0 Then chpperc = (chpdhwgen / (totdhw)) * 100.0
@@ -416,7 +416,7 @@ Public Class hdcircBoilerCHP
             Dim bpval As Double = 0
             ' Every profile in BoilerProfiles must be a key in prop, or the lookup throws. For
             ' example, 200 out of a total of 1000 gives a Capacity of 20.
-            If totbh <> 0 Then bpval = (prop(bp0) / totdhw) * 100.0
+            If totbd <> 0 Then bpval = (prop(bp0) / totdhw) * 100.0
             Dim bp0a As compBoilerProfile = bp0.Copy
             bp0a.Capacity = bpval
             DHWCircuit.Boiler.CustomBoilerProfiles.Add(bp0a)
@@ -425,7 +425,7 @@ Public Class hdcircBoilerCHP
         For Each bp0 As compBoilerProfile In HeatingCircuit.Boiler.BoilerProfiles
             Dim bpval As Double = 0
             ' Every heating boiler profile must be a key in propd, or the lookup throws.
-            If totbd <> 0 Then bpval = (propd(bp0) / totheat) * 100.0
+            If totbh <> 0 Then bpval = (propd(bp0) / totheat) * 100.0
             Dim bp0a As compBoilerProfile = bp0.Copy
             bp0a.Capacity = bpval
             HeatingCircuit.Boiler.CustomBoilerProfiles.Add(bp0a)
