@@ -243,15 +243,15 @@ Public Class sysFATVAV
             ' The starting values are sentinels. The loop keeps the lowest zone upper limit and
             ' the highest zone lower limit. With no zones they stay at 150 and -50 and go straight
             ' into the coil off-coil limits.
-            Dim minCapacity As Double = 150.0
-            Dim maxCapacity As Double = -50.0
+            Dim lowestUpperLimit As Double = 150.0
+            Dim highestLowerLimit As Double = -50.0
 
             For Each z As Zone In Zones
-                If z.UpperLimit < minCapacity Then
-                    minCapacity = z.UpperLimit
+                If z.UpperLimit < lowestUpperLimit Then
+                    lowestUpperLimit = z.UpperLimit
                 End If
-                If z.LowerLimit > maxCapacity Then
-                    maxCapacity = z.LowerLimit
+                If z.LowerLimit > highestLowerLimit Then
+                    highestLowerLimit = z.LowerLimit
                 End If
             Next
 
@@ -326,8 +326,8 @@ Public Class sysFATVAV
             ' Off-coil limits are set from the zone band. With a lowest upper limit of 24 and a
             ' cooling DeltaT of 10, the minimum off-coil is 14. With a highest lower limit of 20
             ' and a heating DeltaT of 8, the maximum off-coil is 28.
-            tpdCOOLcc.MinimumOffcoil.Value = minCapacity - CoolingCoil.DeltaT
-            tpdHEATcc.MaximumOffcoil.Value = maxCapacity + HeatingCoil.DeltaT
+            tpdCOOLcc.MinimumOffcoil.Value = lowestUpperLimit - CoolingCoil.DeltaT
+            tpdHEATcc.MaximumOffcoil.Value = highestLowerLimit + HeatingCoil.DeltaT
             ' With cooling extra option 1, the minimum off-coil varies with design reduction. For
             ' the figures above and a DehumDewpoint of 5, it is 19 at 0.5 and 14 at 0.6. The
             ' constant is set first and its modifiers are cleared, so repeated exports do not
@@ -338,8 +338,8 @@ Public Class sysFATVAV
                 mt.Multiplier = TPD.tpdProfileDataModifierMultiplier.tpdProfileDataModifierOperationMultiply
                 mt.Clear()
                 mt.SetVariable(1, TPD.tpdProfileDataVariableType.tpdProfileDataVariableDesignReduction)
-                mt.AddPoint(0.5, minCapacity - CoolingCoil.DeltaT + CoolingCoil.DehumDewpoint)
-                mt.AddPoint(0.6, minCapacity - CoolingCoil.DeltaT)
+                mt.AddPoint(0.5, lowestUpperLimit - CoolingCoil.DeltaT + CoolingCoil.DehumDewpoint)
+                mt.AddPoint(0.6, lowestUpperLimit - CoolingCoil.DeltaT)
             End If
 
             ' The preheat coil is optional. When enabled it is inserted between the inlet junction
@@ -521,7 +521,7 @@ Public Class sysFATVAV
             End If
             ctrlNotCooling.SensorArc1 = ctrlNotCoolingSensorArc
             ' The not-cooling setpoint sits 1.0 below the highest zone lower limit.
-            SetupASCtrl(ctrlNotCooling, CtrlSetup.TempLowZero, maxCapacity - 1.0, 0.5)
+            SetupASCtrl(ctrlNotCooling, CtrlSetup.TempLowZero, highestLowerLimit - 1.0, 0.5)
             ctrlPassThrough.SensorArc1 = ctrlPassThroughSensorArc
             SetupASCtrl(ctrlPassThrough, CtrlSetup.TempPassThrough, 0, 0.0)
             If LCUKBR() Then
