@@ -200,9 +200,9 @@ Public Class sysChilledBeamGrp
         Dim J1, J2 As Tpd.Junction
         Dim E As Tpd.Exchanger
         Dim F1, F2 As Tpd.Fan
-        ' Despite its name this ends as the lowest zone UpperLimit, capped at 150. Zones at 26 and
+        ' This ends as the lowest zone UpperLimit, capped at 150. Zones at 26 and
         ' 24 give 24, and with no zones it stays 150.
-        Dim ZoneAverageUL As Double = 150
+        Dim ZoneLowestUL As Double = 150
         ' Export writes the fresh-air flow into the extract fan model, so the two fans stay
         ' balanced. F2's design flow below also reads the fresh-air fan.
         ExtractFan.FlowRate = FreshAirFan.FlowRate
@@ -210,8 +210,8 @@ Public Class sysChilledBeamGrp
         ' This links the model to the plant system just created.
         GUID = Sys.GUID
         For Each Z As Zone In Zones
-            If Z.UpperLimit < ZoneAverageUL Then
-                ZoneAverageUL = Z.UpperLimit
+            If Z.UpperLimit < ZoneLowestUL Then
+                ZoneLowestUL = Z.UpperLimit
             End If
         Next
 
@@ -330,7 +330,7 @@ Public Class sysChilledBeamGrp
         CZ.SensorType = tpdSensorType.tpdSensorDryBulb
         ' The supply dry-bulb setpoint sits DeltaT below the lowest zone upper limit, e.g. 24 - 8
         ' = 16.
-        CZ.Setpoint = ZoneAverageUL - Me.CoolingCoil.DeltaT
+        CZ.Setpoint = ZoneLowestUL - Me.CoolingCoil.DeltaT
         CZ.Gradient = 1
         CZ.Max = 1
         CZ.Min = 0
