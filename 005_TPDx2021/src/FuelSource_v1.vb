@@ -35,8 +35,7 @@ Public Class FuelSource_v1
     ''' Returns the same figure the type table gives both grid electricity types.
     ''' </summary>
     Public Shared Function DisplacedElectricityCO2Factor() As Single
-        Dim f As Single = 0.519
-        Return f
+        Return 0.519
     End Function
 
     Public Sub New()

@@ -192,8 +192,7 @@ Public Class compCHP
     <OurDisplayName("LBL_SizeFraction")>
     Public Property SizeFractionConv() As String
         Get
-            Dim strCnv As String = Converter.GetStringByValue(SizeFractionField, 213, 0)
-            Return strCnv
+            Return Converter.GetStringByValue(SizeFractionField, 213, 0)
         End Get
         Set(ByVal value As String)
             ' The grid text is converted back into the stored fraction, so SizeFraction and this

@@ -466,8 +466,7 @@ Friend Module tpdxGlobals
         ' Splits only on "/", so "a/b/c.tpd" gives "c.tpd", but a path using backslashes is
         ' returned whole.
         Dim strParts() As String = strPath.Split("/"c)
-        Dim strName As String = strParts(strParts.Length - 1)
-        Return strName
+        Return strParts(strParts.Length - 1)
     End Function
 
     Private LangString As String

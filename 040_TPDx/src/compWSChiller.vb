@@ -332,13 +332,11 @@ Public Class compWSChiller
     ''' There are no results for this component, so an empty collection is returned.
     ''' </summary>
     Public Overrides Function GetResults() As Object
-        Dim resultsAll As New Collection(Of ResultContainer)
-        Return resultsAll
+        Return New Collection(Of ResultContainer)
     End Function
 
     Public Function GetDemand()
-        Dim resultsAll As New Collection(Of ResultContainer)
-        Return resultsAll
+        Return New Collection(Of ResultContainer)
     End Function
 
     ''' <summary>

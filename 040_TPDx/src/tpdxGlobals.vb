@@ -465,9 +465,7 @@ Module tpdxGlobals
         ' Only "/" is treated as a separator. The text after the last one is returned, or the
         ' whole string when there is none.
         Dim arr() As String = strPath.Split(CChar("/"))
-        Dim strRet As String = arr(arr.Length - 1)
-
-        Return strRet
+        Return arr(arr.Length - 1)
     End Function
 
     Public Property ActiveGrid() As PropertyGrid
