@@ -110,15 +110,15 @@ Public Class dcircBoilerTank
         Boiler.DesignDeltaT = 11
         Boiler.MinTemp = 60
         Boiler.Setpoint = 71
-        ' Each component was first set to 0, so += 4 leaves it at 4, the same value GroupTypes
+        ' Each component was first set to 0, so += GroupType.DHW leaves it at 4, the same value GroupTypes
         ' returns.
-        Boiler.GroupType += 4
+        Boiler.GroupType += GroupType.DHW
 
         'New, add tank defaults
         '0100, Secondary, less confusing
-        BoilerPump.GroupType += 4
-        Tank.GroupType += 4
-        GroupPump.GroupType += 4
+        BoilerPump.GroupType += GroupType.DHW
+        Tank.GroupType += GroupType.DHW
+        GroupPump.GroupType += GroupType.DHW
 
         'Initialise the circuit components
         Call InitComponents()

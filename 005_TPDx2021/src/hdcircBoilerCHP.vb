@@ -44,15 +44,15 @@ Public Class hdcircBoilerCHP
         ' The CHP group type is built as 0 + 4 + 1 = 5, the value GroupTypes returns. It combines
         ' the heating boiler's 1 and the DHW boiler's 4.
         hcircField.CHP.GroupType = 0
-        hcircField.CHP.GroupType += 4
-        hcircField.CHP.GroupType += 1
+        hcircField.CHP.GroupType += tpdxEnums.GroupType.DHW
+        hcircField.CHP.GroupType += tpdxEnums.GroupType.Heating
         hcircField.CHP.SizeMethod = CHPSizeMethod.DHW
         hcircField.CHP.SizeFraction = 1
         hcircField.Boiler.GroupType = 0
-        hcircField.Boiler.GroupType += 1
+        hcircField.Boiler.GroupType += tpdxEnums.GroupType.Heating
         hcircField.Boiler.Setpoint = 71
         dcircField.Boiler.GroupType = 0
-        dcircField.Boiler.GroupType += 4
+        dcircField.Boiler.GroupType += tpdxEnums.GroupType.DHW
         dcircField.Boiler.MinTemp = 60
         hcircField.HeatExchanger.Bypass = HeatExchangerBypassType.Left
         hcircField.HeatExchanger.Setpoint = 71

@@ -298,7 +298,7 @@ Public Class npoOneZoneCAV
 				Else
 					tpdxMisc.SetupASCtrl(ctrl_switch_op, tpdxEnums.CtrlSetup.TempLowZero, tao.Optimiser.HighLimitShutoff, 0.01)
 				End If
-				If tao.Optimiser.Behaviour = 0 Then
+				If tao.Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox Then
 					ctrl_switch_op.Min = 1
 				End If
 

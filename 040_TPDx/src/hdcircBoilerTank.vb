@@ -49,10 +49,10 @@ Public Class hdcircBoilerTank : Inherits BaseCircuit
         hcircField.Boiler.MinTemp = 60
         hcircField.Boiler.Setpoint = 71
 
-        dcircField.Pump.GroupType += 4
-        hcircField.Boiler.GroupType += 1
-        hcircField.Boiler.GroupType += 4
-        hcircField.Pump.GroupType += 1
+        dcircField.Pump.GroupType += tpdxEnums.GroupType.DHW
+        hcircField.Boiler.GroupType += tpdxEnums.GroupType.Heating
+        hcircField.Boiler.GroupType += tpdxEnums.GroupType.DHW
+        hcircField.Pump.GroupType += tpdxEnums.GroupType.Heating
 
         InitComponents()
 

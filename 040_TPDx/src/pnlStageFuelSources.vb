@@ -83,11 +83,11 @@ Partial Public Class pnlStageFuelSources
                 End If
             End Get
             Set(value As String)
-                ' Only type values 13 and 14 accept an edited factor. For every other type the
+                ' Only DistrictHeating and Custom accept an edited factor. For every other type the
                 ' typed text is dropped and the column redisplays the stored factor. Text that
                 ' does not parse as a Double under the current culture is also ignored.
                 Select Case typeField
-                    Case 13, 14
+                    Case tpdxEnums.FuelType.DistrictHeating, tpdxEnums.FuelType.Custom
                         Dim result As Double = 0.0
                         If Double.TryParse(value, result) Then
                             CO2FactorField = result
