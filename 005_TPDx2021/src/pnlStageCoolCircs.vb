@@ -138,7 +138,7 @@ Public Class pnlStageCoolCircs
                 ' For VRF and baseline 1 to 4 systems, the coil takes the refrigerant group of the
                 ' member's coil and never shows in the left tree. These branches read _member, so
                 ' they expect the coil to come from a system member.
-                If Not tpdxMisc.LCUKBR() Then ' SAPS-118
+                If Not tpdxMisc.LCUKBR() Then
                     If _system.Type = tpdxEnums.SystemType.sysVRF OrElse _system.Type = tpdxEnums.SystemType.sysVRFMechVent OrElse _system.Type = tpdxEnums.SystemType.sysVRFGrpMechVent _
 OrElse _system.Type = tpdxEnums.SystemType.sysBaseline1 OrElse _system.Type = tpdxEnums.SystemType.sysBaseline2 OrElse _system.Type = tpdxEnums.SystemType.sysBaseline3 OrElse _system.Type = tpdxEnums.SystemType.sysBaseline4 Then
                         Select Case _system.Type
