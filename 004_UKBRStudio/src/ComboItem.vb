@@ -1,4 +1,4 @@
-' ComboItem as 043_UKBRStudio2021 declares it (frmTBDWizard.11.vb): the wizard's combo-box item.
+' ComboItem as 043_UKBRStudio2021 declares it (frmTBDWizard.TreeNodes.vb): the wizard's combo-box item.
 ''' <summary>
 ''' Pairs a display name with an enum's integer value for use as a combo box item.
 ''' </summary>
