@@ -91,8 +91,8 @@ Partial Public Class frmTBDWizard
                     Next
 
                 Else
-                    If Not subsys.Zone.DHWGroup Is Nothing AndAlso Not CType(subsys.Zone.DHWGroup, TPDx.BaseGroup).Circuit Is Nothing Then
-                        Dim c As TPDx.BaseCircuit = CType(subsys.Zone.DHWGroup, TPDx.BaseGroup).Circuit
+                    If Not subsys.Zone.DHWGroup Is Nothing AndAlso Not subsys.Zone.DHWGroup.Circuit Is Nothing Then
+                        Dim c As TPDx.BaseCircuit = subsys.Zone.DHWGroup.Circuit
                         If Not c.Parent Is Nothing Then c = c.Parent
                         If hm Then
                             If Not AllHMc.Contains(c) Then AllHMc.Add(c)
@@ -202,8 +202,8 @@ Partial Public Class frmTBDWizard
                         Next
 
                     Else
-                        If Not subsys.Zone.DHWGroup Is Nothing AndAlso Not CType(subsys.Zone.DHWGroup, TPDx.BaseGroup).Circuit Is Nothing Then
-                            Dim c As TPDx.BaseCircuit = CType(subsys.Zone.DHWGroup, TPDx.BaseGroup).Circuit
+                        If Not subsys.Zone.DHWGroup Is Nothing AndAlso Not subsys.Zone.DHWGroup.Circuit Is Nothing Then
+                            Dim c As TPDx.BaseCircuit = subsys.Zone.DHWGroup.Circuit
                             If Not c.Parent Is Nothing Then c = c.Parent
                             If overlapCircuits.Contains(c) Then
                                 sys.HVACMonitoring = newHM
@@ -283,8 +283,8 @@ Partial Public Class frmTBDWizard
                     Next
 
                 Else
-                    If Not subsys.Zone.DHWGroup Is Nothing AndAlso Not CType(subsys.Zone.DHWGroup, TPDx.BaseGroup).Circuit Is Nothing Then
-                        Dim c As TPDx.BaseCircuit = CType(subsys.Zone.DHWGroup, TPDx.BaseGroup).Circuit
+                    If Not subsys.Zone.DHWGroup Is Nothing AndAlso Not subsys.Zone.DHWGroup.Circuit Is Nothing Then
+                        Dim c As TPDx.BaseCircuit = subsys.Zone.DHWGroup.Circuit
                         If Not c.Parent Is Nothing Then c = c.Parent
                         If hm Then
                             If Not AllHMc.Contains(c) Then AllHMc.Add(c)

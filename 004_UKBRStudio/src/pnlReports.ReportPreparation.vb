@@ -94,7 +94,7 @@ Partial Public Class pnlReports
                 ' Components held directly on the system are listed here. Components held on each
                 ' member are handled by the member logic below, which can collapse identical
                 ' members.
-                For Each comp As compBase In CType(sys, HVACBase).Components
+                For Each comp As compBase In sys.Components
                     Select Case comp.ComponentType
                         Case tpdxEnums.ComponentType.CoolCoil
                             Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
@@ -102,7 +102,7 @@ Partial Public Class pnlReports
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Duty", coolCoil.Duty))
                         Case tpdxEnums.ComponentType.Radiator, tpdxEnums.ComponentType.DirectElectric
                             Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
-                            ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Duty", CType(zoneHeating, compZoneObj).Duty))
+                            ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Duty", zoneHeating.Duty))
                             ReportView.AddDataSourceItem(1, New objSysData(sys, Nothing, comp.Name, "Type", zoneHeating.Type.ToString()))
                         Case tpdxEnums.ComponentType.Exchanger
                             Dim exchanger As compExchanger = CType(comp, compExchanger)
@@ -133,7 +133,7 @@ Partial Public Class pnlReports
                         ' Dictionary.Add throws ArgumentException. Component names within a member
                         ' must therefore be distinct.
                         dictComp = New Dictionary(Of String, String)
-                        For Each comp As compBase In CType(member, HVACBase).Components
+                        For Each comp As compBase In member.Components
                             Select Case comp.ComponentType
                                 Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
@@ -141,7 +141,7 @@ Partial Public Class pnlReports
                                     dictComp.Add(comp.Name & " Duty", coolCoil.Duty)
                                 Case tpdxEnums.ComponentType.Radiator, tpdxEnums.ComponentType.DirectElectric
                                     Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
-                                    dictComp.Add(comp.Name & " Duty", CType(zoneHeating, compZoneObj).Duty)
+                                    dictComp.Add(comp.Name & " Duty", zoneHeating.Duty)
                                     dictComp.Add(comp.Name & " Type", zoneHeating.Type.ToString())
                                 Case tpdxEnums.ComponentType.Exchanger
                                     Dim exchanger As compExchanger = CType(comp, compExchanger)
@@ -164,7 +164,7 @@ Partial Public Class pnlReports
                         ' KeyNotFoundException for a key that the first member did not produce.
                         ' Every member must have the same component names and types as the first
                         ' member, or this loop fails instead of reporting a difference.
-                        For Each comp As compBase In CType(member, HVACBase).Components
+                        For Each comp As compBase In member.Components
                             Select Case comp.ComponentType
                                 Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
@@ -180,7 +180,7 @@ Partial Public Class pnlReports
                                     End If
                                 Case tpdxEnums.ComponentType.Radiator, tpdxEnums.ComponentType.DirectElectric
                                     Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
-                                    If dictComp(comp.Name & " Duty") <> CType(zoneHeating, compZoneObj).Duty Then
+                                    If dictComp(comp.Name & " Duty") <> zoneHeating.Duty Then
                                         bSame = False
                                     End If
                                     If dictComp(comp.Name & " Type") <> zoneHeating.Type.ToString() Then
@@ -227,7 +227,7 @@ Partial Public Class pnlReports
                     If sys.Type = tpdxEnums.SystemType.Zonal Then
                         ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), "Zone", "Count", sys.Members.Count.ToString(), "System"))
                     Else
-                        For Each comp As compBase In CType(sys.Members.First(), HVACBase).Components
+                        For Each comp As compBase In sys.Members.First().Components
                             Select Case comp.ComponentType
                                 Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
@@ -239,7 +239,7 @@ Partial Public Class pnlReports
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Duty", coolCoil.Duty, sys.Zones.Count.ToString() & " Zones"))
                                 Case tpdxEnums.ComponentType.Radiator, tpdxEnums.ComponentType.DirectElectric
                                     Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
-                                    ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Duty", CType(zoneHeating, compZoneObj).Duty, sys.Zones.Count.ToString() & " Zones"))
+                                    ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Duty", zoneHeating.Duty, sys.Zones.Count.ToString() & " Zones"))
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, sys.Members.First(), comp.Name, "Type", zoneHeating.Type.ToString(), sys.Zones.Count.ToString() & " Zones"))
                                 Case tpdxEnums.ComponentType.Exchanger
                                     Dim exchanger As compExchanger = CType(comp, compExchanger)
@@ -259,11 +259,11 @@ Partial Public Class pnlReports
                     ' its zone name, area and volume rows first, then one row per reported
                     ' property of each of its components.
                     For Each member As HVACSystemMember In sys.Members
-                        ReportView.AddDataSourceItem(1, New objSysData(sys, member, "Zone", "Name", CType(member, HVACBase).Zone.Name))
-                        ReportView.AddDataSourceItem(1, New objSysData(sys, member, "Zone", "Area", CType(member, HVACBase).Zone.AreaConv))
-                        ReportView.AddDataSourceItem(1, New objSysData(sys, member, "Zone", "Volume", CType(member, HVACBase).Zone.VolumeConv))
+                        ReportView.AddDataSourceItem(1, New objSysData(sys, member, "Zone", "Name", member.Zone.Name))
+                        ReportView.AddDataSourceItem(1, New objSysData(sys, member, "Zone", "Area", member.Zone.AreaConv))
+                        ReportView.AddDataSourceItem(1, New objSysData(sys, member, "Zone", "Volume", member.Zone.VolumeConv))
 
-                        For Each comp As compBase In CType(member, HVACBase).Components
+                        For Each comp As compBase In member.Components
                             Select Case comp.ComponentType
                                 Case tpdxEnums.ComponentType.CoolCoil
                                     Dim coolCoil As compCoolCoil = CType(comp, compCoolCoil)
@@ -271,7 +271,7 @@ Partial Public Class pnlReports
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Duty", coolCoil.Duty))
                                 Case tpdxEnums.ComponentType.Radiator, tpdxEnums.ComponentType.DirectElectric
                                     Dim zoneHeating As compZoneHeating = CType(comp, compZoneHeating)
-                                    ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Duty", CType(zoneHeating, compZoneObj).Duty))
+                                    ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Duty", zoneHeating.Duty))
                                     ReportView.AddDataSourceItem(1, New objSysData(sys, member, comp.Name, "Type", zoneHeating.Type.ToString()))
                                 Case tpdxEnums.ComponentType.Exchanger
                                     Dim exchanger As compExchanger = CType(comp, compExchanger)
@@ -326,7 +326,7 @@ Partial Public Class pnlReports
                             ' boilers stay unchanged.
                             Dim profileNames As New System.Collections.ObjectModel.Collection(Of String)
                             For Each profile As compBoilerProfile In boiler.BoilerProfiles
-                                Dim sProfile As String = CType(profile, compBase).Name
+                                Dim sProfile As String = profile.Name
                                 Dim iCopy As Integer = 1
                                 ' Each pass rebuilds the name from the profile's own name with the
                                 ' next counter, so the first free suffix wins. For example, three
@@ -334,7 +334,7 @@ Partial Public Class pnlReports
                                 ' If the profiles are "Main", "Main (1)" and "Main", the third
                                 ' becomes "Main (2)".
                                 While profileNames.Contains(sProfile)
-                                    sProfile = CType(profile, compBase).Name & " (" & iCopy.ToString() & ")"
+                                    sProfile = profile.Name & " (" & iCopy.ToString() & ")"
                                     iCopy += 1
                                 End While
                                 ' The unique name is recorded before any rows are written, so
@@ -366,10 +366,10 @@ Partial Public Class pnlReports
 
                             Dim profileNames As New System.Collections.ObjectModel.Collection(Of String)
                             For Each profile As compChillerProfile In chiller.ChillerProfiles
-                                Dim sProfile As String = CType(profile, compBase).Name
+                                Dim sProfile As String = profile.Name
                                 Dim iCopy As Integer = 1
                                 While profileNames.Contains(sProfile)
-                                    sProfile = CType(profile, compBase).Name & " (" & iCopy.ToString() & ")"
+                                    sProfile = profile.Name & " (" & iCopy.ToString() & ")"
                                     iCopy += 1
                                 End While
                                 profileNames.Add(sProfile)
@@ -482,45 +482,45 @@ Partial Public Class pnlReports
                 Select Case circuit.Type
                     Case tpdxEnums.CircuitType.C_OneChiller
                         Dim oneChiller As ccircOneChiller = CType(circuit, ccircOneChiller)
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Cooling Group", "Distribution Efficiency", CType(oneChiller.CoolGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Cooling Group", "Distribution Efficiency", oneChiller.CoolGroup.DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.D_OneBoiler
                         Dim dhwCircuit As dcircBoilerNoTank = CType(circuit, dcircBoilerNoTank)
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(dhwCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", dhwCircuit.DHWGroup.DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.H_OneBoiler
                         Dim oneBoiler As hcircOneBoiler = CType(circuit, hcircOneBoiler)
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(oneBoiler.HeatGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", oneBoiler.HeatGroup.DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.HD_BoilerTank
                         Dim boilerTank As hdcircBoilerTank = CType(circuit, hdcircBoilerTank)
                         ' The heating circuit is cast directly to hcircOneBoiler. If a circuit of
                         ' this type holds a heating circuit of another class, CType throws
                         ' InvalidCastException and the report is not built. The SHW and trigen
                         ' cases below follow the same rule with their own classes.
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(boilerTank.HeatingCircuit, hcircOneBoiler).HeatGroup, BaseGroup).DistributionEfficiencyConv))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(boilerTank.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", boilerTank.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", boilerTank.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                         Dim shwCircuit As hdcircBoiler1TankSHW = CType(circuit, hdcircBoiler1TankSHW)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-1", shwCircuit.SHWCircuit.SHWPanel.AlphaOneConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-2", shwCircuit.SHWCircuit.SHWPanel.AlphaTwoConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Maximum Efficiency", shwCircuit.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Multiplication Factor", shwCircuit.SHWCircuit.SHWPanel.Multiplicity.ToString()))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(shwCircuit.HeatingCircuit, hcircOneBoiler).HeatGroup, BaseGroup).DistributionEfficiencyConv))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(shwCircuit.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", shwCircuit.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", shwCircuit.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                         Dim shwCircuit As hdcircBoiler2TankSHW = CType(circuit, hdcircBoiler2TankSHW)
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-1", shwCircuit.SHWCircuit.SHWPanel.AlphaOneConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Alpha-2", shwCircuit.SHWCircuit.SHWPanel.AlphaTwoConv))
                         ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Solar Panel", "Maximum Efficiency", shwCircuit.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(shwCircuit.HeatingCircuit, hcircOneBoiler).HeatGroup, BaseGroup).DistributionEfficiencyConv))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(shwCircuit.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", shwCircuit.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", shwCircuit.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.HD_BoilerCHP
                         Dim chpCircuit As hdcircBoilerCHP = CType(circuit, hdcircBoilerCHP)
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(chpCircuit.HeatingCircuit.HeatGroup, BaseGroup).DistributionEfficiencyConv))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(chpCircuit.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", chpCircuit.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", chpCircuit.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                     Case tpdxEnums.CircuitType.HDC_CHP
                         Dim trigen As trigenCHPAbs = CType(circuit, trigenCHPAbs)
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", CType(CType(trigen.HeatingCircuit, hcircBoilerCHPPort).HeatGroup, BaseGroup).DistributionEfficiencyConv))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Cooling Group", "Distribution Efficiency", CType(trigen.CoolingCircuit.CoolGroup, BaseGroup).DistributionEfficiencyConv))
-                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", CType(trigen.DHWCircuit.DHWGroup, BaseGroup).DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Heating Group", "Distribution Efficiency", trigen.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "Cooling Group", "Distribution Efficiency", trigen.CoolingCircuit.CoolGroup.DistributionEfficiencyConv))
+                        ReportView.AddDataSourceItem(2, New objPlantData(circuit.Name, iCircuit.ToString(), CInt(circuit.Type), "DHW Group", "Distribution Efficiency", trigen.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 End Select
 
                 iCircuit += 1
@@ -642,11 +642,11 @@ Partial Public Class pnlReports
                                     ' that column without losing the other. Any exception is
                                     ' discarded and the zone is still reported.
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -654,11 +654,11 @@ Partial Public Class pnlReports
                                 Dim member As sysCAVRooftopMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysCAVRooftopMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -666,11 +666,11 @@ Partial Public Class pnlReports
                                 Dim member As sysCAVTerminalMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysCAVTerminalMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -678,11 +678,11 @@ Partial Public Class pnlReports
                                 Dim member As sysChilledCeilingChilledBeamMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysChilledCeilingChilledBeamMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -690,11 +690,11 @@ Partial Public Class pnlReports
                                 Dim member As sysDisplacementVentMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysDisplacementVentMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -718,11 +718,11 @@ Partial Public Class pnlReports
                                 Dim member As sysFancoilMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysFancoilMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -732,7 +732,7 @@ Partial Public Class pnlReports
                                 Dim member As sysFancoilHeatingOnlyMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysFancoilHeatingOnlyMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -740,11 +740,11 @@ Partial Public Class pnlReports
                                 Dim member As sysFATVAVMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysFATVAVMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -764,7 +764,7 @@ Partial Public Class pnlReports
                                 Dim member As sysMechVentRecircMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysMechVentRecircMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -772,11 +772,11 @@ Partial Public Class pnlReports
                                 Dim member As sysMixedModeMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysMixedModeMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -796,11 +796,11 @@ Partial Public Class pnlReports
                                 Dim member As sysVAVMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysVAVMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -808,11 +808,11 @@ Partial Public Class pnlReports
                                 Dim member As sysVRFMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysVRFMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -820,11 +820,11 @@ Partial Public Class pnlReports
                                 Dim member As sysVRFMechVentMember = CType(tpdZone.System.FindMemberByGUID(tpdZone.GUID), sysVRFMechVentMember)
                                 If member IsNot Nothing Then
                                     Try
-                                        sHeating = CType(member.HeatingCoil.HeatingGroup, BaseGroup).Circuit.Name
+                                        sHeating = member.HeatingCoil.HeatingGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        sCooling = CType(member.CoolingCoil.CoolGroup, BaseGroup).Circuit.Name
+                                        sCooling = member.CoolingCoil.CoolGroup.Circuit.Name
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -2411,7 +2411,7 @@ Partial Public Class pnlReports
                                 Dim d_objAuxCalc As New objAuxCalc
                                 d_objAuxCalc.ZoneName = tpdZone.Name
                                 d_objAuxCalc.SystemName = tpdZone.System.Name
-                                d_objAuxCalc.SystemType = CType(tpdZone.System, HVACBase).TypeStr
+                                d_objAuxCalc.SystemType = tpdZone.System.TypeStr
                                 d_objAuxCalc.Area = srcZone.Area
                                 d_objAuxCalc.ActualFPS = srcZone.ActualFPS
                                 ' The actual pump power density is looked up from the pump
