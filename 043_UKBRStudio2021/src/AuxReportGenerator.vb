@@ -92,13 +92,13 @@ Public Class AuxReportGenerator
                         'get system group area
                         first = True
                         sys_group_area = 0.0
-                        If groupAreas.ContainsKey(CType(tZone.System, TPDx2021.HVACBase).GUID) Then
-                            sys_group_area = groupAreas(CType(tZone.System, TPDx2021.HVACBase).GUID)
+                        If groupAreas.ContainsKey(tZone.System.GUID) Then
+                            sys_group_area = groupAreas(tZone.System.GUID)
                         Else
                             For Each mem As TPDx2021.HVACSystemMember In tZone.System.Members
                                 sys_group_area += mem.Zone.Area
                             Next
-                            groupAreas.Add(CType(tZone.System, TPDx2021.HVACBase).GUID, sys_group_area)
+                            groupAreas.Add(tZone.System.GUID, sys_group_area)
                         End If
                         zone_actual_fps_share = (zone.Area / sys_group_area)
 
@@ -112,7 +112,7 @@ Public Class AuxReportGenerator
                 ' integral fan ratios are fixed at 0. The FPS fields are divided by zone area.
                 Dim objAux As New CYDAFEN.ReportGenerator.objAuxCalc2021 With {.ZoneName = tZone.Name,
                     .SystemName = tZone.System.Name,
-                    .SystemType = CType(tZone.System, TPDx2021.HVACBase).TypeStr,
+                    .SystemType = tZone.System.TypeStr,
                     .Area = zone.Area,
                     .NotionalFPS = zone.NotionalFPS / zone.Area, 'notional fps
                     .NotionalSystemSFP = zone.NotionalSystemSFP,

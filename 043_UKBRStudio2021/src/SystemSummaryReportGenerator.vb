@@ -492,13 +492,13 @@ Public Class SystemSummaryReportGenerator
                     Dim htest As hdcircBoilerTank = tpdxCircuit
                     ' The heating side must be an hcircOneBoiler to reach HeatGroup, and the DHW
                     ' side a BaseSecondaryCirculationCircuit to reach DHWGroup.
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(htest.HeatingCircuit, TPDx2021.hcircOneBoiler).HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(htest.DHWCircuit, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.D_BoilerTank
                     Dim dtest As dcircBoilerTank = tpdxCircuit
                     ' DHWGroup is reached through BaseSecondaryCirculationCircuit, so
                     ' dcircBoilerTank must derive from it or the cast throws.
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(dtest, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.D_BoilerTankSHW
                     Dim dtest As dcircBoiler1TankSHW = tpdxCircuit
                     ' Solar panel rows are labelled "Solar Panel". Because they share this
@@ -508,30 +508,30 @@ Public Class SystemSummaryReportGenerator
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", dtest.SHWCircuit.SHWPanel.AlphaTwoConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(dtest, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.D_Boiler2TankSHW
                     Dim dtest As dcircBoiler2TankSHW = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", dtest.SHWCircuit.SHWPanel.AlphaOneConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", dtest.SHWCircuit.SHWPanel.AlphaTwoConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(dtest, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                     Dim htest As hdcircBoiler1TankSHW = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", htest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", htest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(htest.HeatingCircuit, TPDx2021.hcircOneBoiler).HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(htest.DHWCircuit, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                     Dim htest As hdcircBoiler2TankSHW = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", htest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", htest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(htest.HeatingCircuit, TPDx2021.hcircOneBoiler).HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CType(htest.DHWCircuit, BaseSecondaryCirculationCircuit).DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_BoilerCHP
                     Dim CHPTest As hdcircBoilerCHP = tpdxCircuit
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CHPTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
@@ -542,7 +542,7 @@ Public Class SystemSummaryReportGenerator
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CHPTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HDC_CHP
                     Dim trigenTest As trigenCHPAbs = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CType(trigenTest.HeatingCircuit, hcircBoilerCHPPort).HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", trigenTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Cooling Group", "Distribution Efficiency", trigenTest.CoolingCircuit.CoolGroup.DistributionEfficiencyConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", trigenTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
             End Select

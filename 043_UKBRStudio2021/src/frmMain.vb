@@ -552,7 +552,7 @@ Public Class frmMain
                 tmpNameNodeT3D.Image = imgList.Images("t3d")
                 tmpNameNodeT3D.Modified = ss.SourceT3D.LastModified
                 tmpNameNodeT3D.Tag = ss.SourceT3D
-                actualSources.Nodes.Add(CType(tmpNameNodeT3D, Node))
+                actualSources.Nodes.Add(tmpNameNodeT3D)
             End If
 
             Dim tmpNameNodeTBD As FileNode
@@ -563,7 +563,7 @@ Public Class frmMain
                 tmpNameNodeTBD.Image = imgList.Images("tbd")
                 tmpNameNodeTBD.Modified = ss.SourceTBD.LastModified
                 tmpNameNodeTBD.Tag = ss.SourceTBD
-                actualSources.Nodes.Add(CType(tmpNameNodeTBD, Node))
+                actualSources.Nodes.Add(tmpNameNodeTBD)
             End If
 
             'notional source sub-folder
@@ -579,7 +579,7 @@ Public Class frmMain
                 tmpNameNodeNotionalT3D.Image = imgList.Images("t3d")
                 tmpNameNodeNotionalT3D.Modified = ss.NotionalT3D.LastModified
                 tmpNameNodeNotionalT3D.Tag = ss.NotionalT3D
-                notionalSources.Nodes.Add(CType(tmpNameNodeNotionalT3D, Node))
+                notionalSources.Nodes.Add(tmpNameNodeNotionalT3D)
             End If
 
             Dim tmpNameNodeNotionalTBD As FileNode
@@ -590,7 +590,7 @@ Public Class frmMain
                 tmpNameNodeNotionalTBD.Image = imgList.Images("tbd")
                 tmpNameNodeNotionalTBD.Modified = ss.NotionalTBD.LastModified
                 tmpNameNodeNotionalTBD.Tag = ss.NotionalTBD
-                notionalSources.Nodes.Add(CType(tmpNameNodeNotionalTBD, Node))
+                notionalSources.Nodes.Add(tmpNameNodeNotionalTBD)
             End If
 
             ' A missing PCM entry is replaced with an empty FileDetails on the project itself. The
@@ -612,7 +612,7 @@ Public Class frmMain
                 pcmSourceFN.Image = imgList.Images("tbd")
                 pcmSourceFN.Modified = ss.PCMSourceTBD.LastModified
                 pcmSourceFN.Tag = ss.PCMSourceTBD
-                pcmSources.Nodes.Add(CType(pcmSourceFN, Node))
+                pcmSources.Nodes.Add(pcmSourceFN)
             End If
 
         Next
@@ -646,7 +646,7 @@ Public Class frmMain
             tmpReportNode.Image = imgList.Images("folder")
             tmpReportNode.Text = "Reports"
             tmpReportNode.Tag = runItem
-            tmpNode.Nodes.Add(CType(tmpReportNode, Node))
+            tmpNode.Nodes.Add(tmpReportNode)
 
             For Each bldg As BuildingSet In runItem.ActualFileSet.BuildingSet
                 Dim NdChildN As FileNode = New FileNode
@@ -654,7 +654,7 @@ Public Class frmMain
                 NdChildN.Image = imgList.Images("tbd")
                 NdChildN.Modified = bldg.TBDFile.LastModified
                 NdChildN.Tag = bldg.TBDFile
-                ndkind.Nodes.Add(CType(NdChildN, Node))
+                ndkind.Nodes.Add(NdChildN)
 
                 For Each tsdFile As FileDetails In bldg.TSDFiles
                     Dim sdNode As FileNode = New FileNode
@@ -662,7 +662,7 @@ Public Class frmMain
                     sdNode.Image = imgList.Images("tsd")
                     sdNode.Modified = tsdFile.LastModified
                     sdNode.Tag = tsdFile
-                    tsdkind.Nodes.Add(CType(sdNode, Node))
+                    tsdkind.Nodes.Add(sdNode)
                 Next
             Next
             ' A TPD node is added only when that set has a TPD file name.
@@ -672,7 +672,7 @@ Public Class frmMain
                 td.Image = imgList.Images("tpd")
                 td.Modified = runItem.ActualFileSet.TPDFile.LastModified
                 td.Tag = runItem.ActualFileSet.TPDFile
-                tpdkind.Nodes.Add(CType(td, Node))
+                tpdkind.Nodes.Add(td)
             End If
 
 
@@ -682,7 +682,7 @@ Public Class frmMain
                 NdChildN.Image = imgList.Images("tbd")
                 NdChildN.Modified = bldg.TBDFile.LastModified
                 NdChildN.Tag = bldg.TBDFile
-                ndkind.Nodes.Add(CType(NdChildN, Node))
+                ndkind.Nodes.Add(NdChildN)
 
                 For Each tsdFile As FileDetails In bldg.TSDFiles
                     Dim sdNode As FileNode = New FileNode
@@ -690,7 +690,7 @@ Public Class frmMain
                     sdNode.Image = imgList.Images("tsd")
                     sdNode.Modified = tsdFile.LastModified
                     sdNode.Tag = tsdFile
-                    tsdkind.Nodes.Add(CType(sdNode, Node))
+                    tsdkind.Nodes.Add(sdNode)
 
                 Next
             Next
@@ -700,7 +700,7 @@ Public Class frmMain
                 td.Image = imgList.Images("tpd")
                 td.Modified = runItem.NotionalFileSet.TPDFile.LastModified
                 td.Tag = runItem.NotionalFileSet.TPDFile
-                tpdkind.Nodes.Add(CType(td, Node))
+                tpdkind.Nodes.Add(td)
             End If
 
             For Each bldg As BuildingSet In runItem.ReferenceFileSet.BuildingSet
@@ -709,14 +709,14 @@ Public Class frmMain
                 NdChildN.Image = imgList.Images("tbd")
                 NdChildN.Modified = bldg.TBDFile.LastModified
                 NdChildN.Tag = bldg.TBDFile
-                ndkind.Nodes.Add(CType(NdChildN, Node))
+                ndkind.Nodes.Add(NdChildN)
                 For Each tsdFile As FileDetails In bldg.TSDFiles
                     Dim sdNode As FileNode = New FileNode
                     sdNode.Text = tsdFile.FileName
                     sdNode.Image = imgList.Images("tsd")
                     sdNode.Modified = tsdFile.LastModified
                     sdNode.Tag = tsdFile
-                    tsdkind.Nodes.Add(CType(sdNode, Node))
+                    tsdkind.Nodes.Add(sdNode)
                 Next
             Next
             If runItem.ReferenceFileSet.TPDFile.FileName <> "" Then
@@ -725,7 +725,7 @@ Public Class frmMain
                 td.Image = imgList.Images("tpd")
                 td.Modified = runItem.ReferenceFileSet.TPDFile.LastModified
                 td.Tag = runItem.ReferenceFileSet.TPDFile
-                tpdkind.Nodes.Add(CType(td, Node))
+                tpdkind.Nodes.Add(td)
             End If
 
             Dim hasActual As Boolean = False
@@ -739,13 +739,13 @@ Public Class frmMain
                 ActualNode.Text = "Actual Building Reports"
                 ActualNode.Image = imgList.Images("reports")
                 ActualNode.Tag = runItem
-                tmpReportNode.Nodes.Add(CType(ActualNode, Node))
+                tmpReportNode.Nodes.Add(ActualNode)
 
                 ' The last argument is the building code stored on each report node: 1 for actual,
                 ' 2 for notional, 3 for reference. The combined Part L folders use 4.
                 AddSeperateBuildingReports(runItem, ActualNode, 1)
 
-                ActualNode.Nodes.Add(CType(New FileNode("Renewables Breakdown", imgList.Images("report"), 40, 1, runItem), Node))
+                ActualNode.Nodes.Add(New FileNode("Renewables Breakdown", imgList.Images("report"), 40, 1, runItem))
 
             End If
 
@@ -756,7 +756,7 @@ Public Class frmMain
                 NotionalNode.Text = "Notional Building Reports"
                 NotionalNode.Image = imgList.Images("reports")
                 NotionalNode.Tag = runItem
-                tmpReportNode.Nodes.Add(CType(NotionalNode, Node))
+                tmpReportNode.Nodes.Add(NotionalNode)
 
                 AddSeperateBuildingReports(runItem, NotionalNode, 2)
 
@@ -771,7 +771,7 @@ Public Class frmMain
                 ReferenceNode.Text = "Reference Building Reports"
                 ReferenceNode.Image = imgList.Images("reports")
                 ReferenceNode.Tag = runItem
-                tmpReportNode.Nodes.Add(CType(ReferenceNode, Node))
+                tmpReportNode.Nodes.Add(ReferenceNode)
 
                 AddSeperateBuildingReports(runItem, ReferenceNode, 3)
             End If
@@ -791,19 +791,19 @@ Public Class frmMain
                 CS_Node.Image = imgList.Images("reports")
                 CS_Node.Tag = runItem
 
-                tmpReportNode.Nodes.Add(CType(CS_Node, Node))
+                tmpReportNode.Nodes.Add(CS_Node)
 
                 ' Each report is keyed by the pair of report number and building code, so the same
                 ' number can mean different reports. Here 8 with building 4 is Primary Energy,
                 ' while 8 with buildings 1 to 3 is Hourly Consumption.
-                CS_Node.Nodes.Add(CType(New FileNode("Category Usage", imgList.Images("report"), 1, 4, runItem), Node))
+                CS_Node.Nodes.Add(New FileNode("Category Usage", imgList.Images("report"), 1, 4, runItem))
                 ' FileNodeLeftClick handles report number 99 by opening the workbook from the
                 ' run's Reports folder, not through the report panel.
-                CS_Node.Nodes.Add(CType(New FileNode("Comparison Report", imgList.Images("xlsx"), 99, 4, runItem), Node))
-                CS_Node.Nodes.Add(CType(New FileNode("Fuel Usage", imgList.Images("report"), 2, 4, runItem), Node))
-                CS_Node.Nodes.Add(CType(New FileNode("CO2 Emissions", imgList.Images("report"), 3, 4, runItem), Node))
-                CS_Node.Nodes.Add(CType(New FileNode("Primary Energy", imgList.Images("report"), 8, 4, runItem), Node))
-                CS_Node.Nodes.Add(CType(New FileNode("Tabular Results", imgList.Images("report"), 6, 4, runItem), Node))
+                CS_Node.Nodes.Add(New FileNode("Comparison Report", imgList.Images("xlsx"), 99, 4, runItem))
+                CS_Node.Nodes.Add(New FileNode("Fuel Usage", imgList.Images("report"), 2, 4, runItem))
+                CS_Node.Nodes.Add(New FileNode("CO2 Emissions", imgList.Images("report"), 3, 4, runItem))
+                CS_Node.Nodes.Add(New FileNode("Primary Energy", imgList.Images("report"), 8, 4, runItem))
+                CS_Node.Nodes.Add(New FileNode("Tabular Results", imgList.Images("report"), 6, 4, runItem))
 
                 Dim BRUKLNode As FileNode = New FileNode
                 BRUKLNode.Text = "BRUKL Documents"
@@ -812,7 +812,7 @@ Public Class frmMain
                 BRUKLNode.ReportType = 0
                 BRUKLNode.BuildingType = 4
                 BRUKLNode.Tag = runItem
-                tmpReportNode.Nodes.Add(CType(BRUKLNode, Node))
+                tmpReportNode.Nodes.Add(BRUKLNode)
 
                 ' Document nodes appear only for files present when the tree is built; files
                 ' created later show after the next rebuild. Numbers 10 to 13, 15 to 18, 20 and 21
@@ -824,7 +824,7 @@ Public Class frmMain
                     BRUKLPDF_Node.Image = imgList.Images("pdf")
                     BRUKLPDF_Node.ReportType = 10
                     BRUKLPDF_Node.Tag = runItem
-                    BRUKLNode.Nodes.Add(CType(BRUKLPDF_Node, Node))
+                    BRUKLNode.Nodes.Add(BRUKLPDF_Node)
                 End If
 
                 If (File.Exists(runItem.ActualFileSet.ResultSet.BRUKL2.FilePath)) Then
@@ -833,7 +833,7 @@ Public Class frmMain
                     BRUKL2_Node.Image = imgList.Images("pdf")
                     BRUKL2_Node.ReportType = 13
                     BRUKL2_Node.Tag = runItem
-                    BRUKLNode.Nodes.Add(CType(BRUKL2_Node, Node))
+                    BRUKLNode.Nodes.Add(BRUKL2_Node)
 
                 End If
 
@@ -843,7 +843,7 @@ Public Class frmMain
                     BRUKLERR_Node.Image = imgList.Images("txt")
                     BRUKLERR_Node.ReportType = 11
                     BRUKLERR_Node.Tag = runItem
-                    BRUKLNode.Nodes.Add(CType(BRUKLERR_Node, Node))
+                    BRUKLNode.Nodes.Add(BRUKLERR_Node)
                 End If
 
                 If File.Exists(runItem.ActualFileSet.ResultSet.BRUKLLOG.FilePath) Then
@@ -852,7 +852,7 @@ Public Class frmMain
                     BRUKLLOG_Node.Image = imgList.Images("txt")
                     BRUKLLOG_Node.ReportType = 12
                     BRUKLLOG_Node.Tag = runItem
-                    BRUKLNode.Nodes.Add(CType(BRUKLLOG_Node, Node))
+                    BRUKLNode.Nodes.Add(BRUKLLOG_Node)
                 End If
 
                 If File.Exists(runItem.ActualFileSet.ResultSet.EquivalentSFPFile.FilePath) Then
@@ -861,7 +861,7 @@ Public Class frmMain
                     EquivalentSFPFile.Image = imgList.Images("csv")
                     EquivalentSFPFile.ReportType = 21
                     EquivalentSFPFile.Tag = runItem
-                    BRUKLNode.Nodes.Add(CType(EquivalentSFPFile, Node))
+                    BRUKLNode.Nodes.Add(EquivalentSFPFile)
                 End If
 
             End If
@@ -873,7 +873,7 @@ Public Class frmMain
                 EPCNode.Text = "EPC Documents"
                 EPCNode.Image = imgList.Images("reports")
                 EPCNode.Tag = runItem
-                tmpReportNode.Nodes.Add(CType(EPCNode, Node))
+                tmpReportNode.Nodes.Add(EPCNode)
 
                 If File.Exists(runItem.ActualFileSet.ResultSet.EPCPDF.FilePath) Then
                     Dim EPCPDF_Node As FileNode = New FileNode
@@ -881,7 +881,7 @@ Public Class frmMain
                     EPCPDF_Node.Image = imgList.Images("pdf")
                     EPCPDF_Node.ReportType = 15
                     EPCPDF_Node.Tag = runItem
-                    EPCNode.Nodes.Add(CType(EPCPDF_Node, Node))
+                    EPCNode.Nodes.Add(EPCPDF_Node)
                 End If
 
                 If File.Exists(runItem.ActualFileSet.ResultSet.EPCEPCWPDF.FilePath) Then
@@ -890,7 +890,7 @@ Public Class frmMain
                     EPCPDF_Node.Image = imgList.Images("pdf")
                     EPCPDF_Node.ReportType = 20
                     EPCPDF_Node.Tag = runItem
-                    EPCNode.Nodes.Add(CType(EPCPDF_Node, Node))
+                    EPCNode.Nodes.Add(EPCPDF_Node)
                 End If
 
                 If File.Exists(runItem.ActualFileSet.ResultSet.EPCERR.FilePath) Then
@@ -899,7 +899,7 @@ Public Class frmMain
                     EPCERR_Node.Image = imgList.Images("txt")
                     EPCERR_Node.ReportType = 16
                     EPCERR_Node.Tag = runItem
-                    EPCNode.Nodes.Add(CType(EPCERR_Node, Node))
+                    EPCNode.Nodes.Add(EPCERR_Node)
                 End If
 
                 If File.Exists(runItem.ActualFileSet.ResultSet.EPCLOG.FilePath) Then
@@ -908,7 +908,7 @@ Public Class frmMain
                     EPCLOG_Node.Image = imgList.Images("txt")
                     EPCLOG_Node.ReportType = 17
                     EPCLOG_Node.Tag = runItem
-                    EPCNode.Nodes.Add(CType(EPCLOG_Node, Node))
+                    EPCNode.Nodes.Add(EPCLOG_Node)
                 End If
 
                 If File.Exists(runItem.ActualFileSet.ResultSet.EPCRECPDF.FilePath) Then
@@ -917,11 +917,11 @@ Public Class frmMain
                     EPCRECPDF_Node.Image = imgList.Images("pdf")
                     EPCRECPDF_Node.ReportType = 18
                     EPCRECPDF_Node.Tag = runItem
-                    EPCNode.Nodes.Add(CType(EPCRECPDF_Node, Node))
+                    EPCNode.Nodes.Add(EPCRECPDF_Node)
                 End If
             End If
         Next
-        tvwFiles.Model = CType(fileModelField, ITreeModel)
+        tvwFiles.Model = fileModelField
 
     End Sub
 
@@ -931,18 +931,18 @@ Public Class frmMain
     ''' </summary>
     Private Sub AddSeperateBuildingReports(ByVal _run As Run, ByVal parentNode As FileNode, ByVal buildingInt As Integer)
 
-        parentNode.Nodes.Add(CType(New FileNode("Category Usage", imgList.Images("report"), 1, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Fuel Usage", imgList.Images("report"), 2, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Annual Demand", imgList.Images("report"), 3, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Annual Consumption", imgList.Images("report"), 4, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Annual CO2 Emissions", imgList.Images("report"), 9, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Annual Primary Energy", imgList.Images("report"), 50, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Monthly Demand", imgList.Images("report"), 5, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Monthly Consumption", imgList.Images("report"), 6, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Monthly CO2 Emissions", imgList.Images("report"), 51, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Monthly Primary Energy", imgList.Images("report"), 52, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Hourly Demand", imgList.Images("report"), 7, buildingInt, _run), Node))
-        parentNode.Nodes.Add(CType(New FileNode("Hourly Consumption", imgList.Images("report"), 8, buildingInt, _run), Node))
+        parentNode.Nodes.Add(New FileNode("Category Usage", imgList.Images("report"), 1, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Fuel Usage", imgList.Images("report"), 2, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Annual Demand", imgList.Images("report"), 3, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Annual Consumption", imgList.Images("report"), 4, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Annual CO2 Emissions", imgList.Images("report"), 9, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Annual Primary Energy", imgList.Images("report"), 50, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Monthly Demand", imgList.Images("report"), 5, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Monthly Consumption", imgList.Images("report"), 6, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Monthly CO2 Emissions", imgList.Images("report"), 51, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Monthly Primary Energy", imgList.Images("report"), 52, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Hourly Demand", imgList.Images("report"), 7, buildingInt, _run))
+        parentNode.Nodes.Add(New FileNode("Hourly Consumption", imgList.Images("report"), 8, buildingInt, _run))
 
     End Sub
 
