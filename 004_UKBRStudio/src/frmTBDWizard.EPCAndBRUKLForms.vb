@@ -474,10 +474,10 @@ Partial Public Class frmTBDWizard
 
         ' Rated output and inspection can be edited only when AIR_CON_INSTALLED is YES. Disabling
         ' cmbRatedOutput also re-runs its handler through EnabledChanged.
-        Dim hidden As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_INSTALLED = epcAirConInstalled.YES)
+        Dim IsEnabled As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_INSTALLED = epcAirConInstalled.YES)
 
-        cmbRatedOutput.Enabled = hidden
-        cmbAirConInspection.Enabled = hidden
+        cmbRatedOutput.Enabled = IsEnabled
+        cmbAirConInspection.Enabled = IsEnabled
     End Sub
 
     ''' <summary>
@@ -489,11 +489,10 @@ Partial Public Class frmTBDWizard
 
         If val IsNot Nothing Then frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = val.EnumValue
 
-        ' The exact-output box is editable only while AIR_CON_KW equals AIR_CON_KW_0. Despite its
-        ' name, hidden is True when the box is enabled.
-        Dim hidden As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = epcAirConKw.AIR_CON_KW_0)
+        ' The exact-output box is editable only while AIR_CON_KW equals AIR_CON_KW_0.
+        Dim IsEnabled As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = epcAirConKw.AIR_CON_KW_0)
 
-        txtExactTotalRatedOutput.Enabled = hidden
+        txtExactTotalRatedOutput.Enabled = IsEnabled
     End Sub
 
     Private Sub cmbAirConInspection_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbAirConInspection.SelectedIndexChanged

@@ -277,10 +277,9 @@ Public Class generationObject
                     End If
                 Next
             Case GenerationTask.TPDGenerate
-                ' This local shadows the tsdPath field and holds the TPD path: the first building
-                ' set's TBD path with ".tbd" replaced by ".tpd". The field is not changed here.
-                Dim tsdPath As String = fileSetField.BuildingSet.First.TBDFile.FilePath.Replace(".tbd", ".tpd")
-                fileSetField.TPDFile.FilePath = tsdPath
+                ' The TPD path is the first building set's TBD path with ".tbd" replaced by ".tpd".
+                Dim path As String = fileSetField.BuildingSet.First.TBDFile.FilePath.Replace(".tbd", ".tpd")
+                fileSetField.TPDFile.FilePath = path
         End Select
 
 
