@@ -516,15 +516,11 @@ Partial Public Class frmTBDWizard
     End Sub
 
     Private Sub txtEmployerName_LostFocus(sender As Object, e As EventArgs) Handles txtEmployerName.LostFocus
-        Dim val As String = txtEmployerName.Text
-
-        frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_NAME = val
+        frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_NAME = txtEmployerName.Text
     End Sub
 
     Private Sub txtEmployerAddress_LostFocus(sender As Object, e As EventArgs) Handles txtEmployerAddress.LostFocus
-        Dim val As String = txtEmployerAddress.Text
-
-        frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_ADDRESS = val
+        frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_ADDRESS = txtEmployerAddress.Text
     End Sub
 
     Private Sub cmbRelatedPartyDisclosure_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbRelatedPartyDisclosure.SelectedIndexChanged
@@ -534,15 +530,11 @@ Partial Public Class frmTBDWizard
     End Sub
 
     Private Sub txtInsurer_LostFocus(sender As Object, e As EventArgs) Handles txtInsurer.LostFocus
-        Dim val As String = txtInsurer.Text
-
-        frmMain.myProject.EPCData.GENERAL.C_INSURER = val
+        frmMain.myProject.EPCData.GENERAL.C_INSURER = txtInsurer.Text
     End Sub
 
     Private Sub txtInsurancePolicyNumber_LostFocus(sender As Object, e As EventArgs) Handles txtInsurancePolicyNumber.LostFocus
-        Dim val As String = txtInsurancePolicyNumber.Text
-
-        frmMain.myProject.EPCData.GENERAL.C_INS_POL_NUMBER = val
+        frmMain.myProject.EPCData.GENERAL.C_INS_POL_NUMBER = txtInsurancePolicyNumber.Text
     End Sub
 
     Private Sub txtInsurancePILimit_LostFocus(sender As Object, e As EventArgs) Handles txtInsurancePILimit.LostFocus
@@ -559,21 +551,15 @@ Partial Public Class frmTBDWizard
     End Sub
 
     Private Sub dtpInsuranceStartDate_ValueChanged(sender As Object, e As EventArgs) Handles dtpInsuranceStartDate.ValueChanged
-        Dim val As Date = dtpInsuranceStartDate.Value
-
-        frmMain.myProject.EPCData.GENERAL.C_INS_EFF_DATE = val
+        frmMain.myProject.EPCData.GENERAL.C_INS_EFF_DATE = dtpInsuranceStartDate.Value
     End Sub
 
     Private Sub dtpInsuranceExpiryDate_ValueChanged(sender As Object, e As EventArgs) Handles dtpInsuranceExpiryDate.ValueChanged
-        Dim val As Date = dtpInsuranceExpiryDate.Value
-
-        frmMain.myProject.EPCData.GENERAL.C_INS_EXP_DATE = val
+        frmMain.myProject.EPCData.GENERAL.C_INS_EXP_DATE = dtpInsuranceExpiryDate.Value
     End Sub
 
     Private Sub dtpInspectionDate_ValueChanged(sender As Object, e As EventArgs) Handles dtpInspectionDate.ValueChanged
-        Dim val As Date = dtpInspectionDate.Value
-
-        frmMain.myProject.EPCData.GENERAL.B_INSP_DATE = val
+        frmMain.myProject.EPCData.GENERAL.B_INSP_DATE = dtpInspectionDate.Value
     End Sub
     Private Sub cmbTransactionType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbTransactionType.SelectedIndexChanged
         Dim val As ComboItem = cmbTransactionType.SelectedItem
@@ -622,14 +608,10 @@ Partial Public Class frmTBDWizard
         lblEPCGenCode.Visible = vis
     End Sub
     Private Sub txtEPCgenCode_LostFocus(sender As Object, e As EventArgs) Handles txtEPCgenCode.LostFocus
-        Dim val As String = txtEPCgenCode.Text
-
-        frmMain.myProject.EPCData.EPCGEN_EAC = val
+        frmMain.myProject.EPCData.EPCGEN_EAC = txtEPCgenCode.Text
     End Sub
     Private Sub txtAccreditationScheme_LostFocus(sender As Object, e As EventArgs) Handles txtAccreditationScheme.LostFocus
-        Dim val As String = txtAccreditationScheme.Text
-
-        frmMain.myProject.EPCData.GENERAL.C_ACCRED_SCHEME = val
+        frmMain.myProject.EPCData.GENERAL.C_ACCRED_SCHEME = txtAccreditationScheme.Text
     End Sub
 
 End Class

@@ -221,13 +221,11 @@ Partial Public Class frmTBDWizard
   End Sub
 
   Private Sub txtEmployerName_LostFocus(sender As Object, e As EventArgs) Handles txtEmployerName.LostFocus
-    Dim String1 As String = txtEmployerName.Text
-    frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_NAME = String1
+    frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_NAME = txtEmployerName.Text
   End Sub
 
   Private Sub txtEmployerAddress_LostFocus(sender As Object, e As EventArgs) Handles txtEmployerAddress.LostFocus
-    Dim String1 As String = txtEmployerAddress.Text
-    frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_ADDRESS = String1
+    frmMain.myProject.EPCData.GENERAL.C_EMP_TRAD_ADDRESS = txtEmployerAddress.Text
   End Sub
 
   Private Sub cmbRelatedPartyDisclosure_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbRelatedPartyDisclosure.SelectedIndexChanged
@@ -236,13 +234,11 @@ Partial Public Class frmTBDWizard
   End Sub
 
   Private Sub txtInsurer_LostFocus(sender As Object, e As EventArgs) Handles txtInsurer.LostFocus
-    Dim String1 As String = txtInsurer.Text
-    frmMain.myProject.EPCData.GENERAL.C_INSURER = String1
+    frmMain.myProject.EPCData.GENERAL.C_INSURER = txtInsurer.Text
   End Sub
 
   Private Sub txtInsurancePolicyNumber_LostFocus(sender As Object, e As EventArgs) Handles txtInsurancePolicyNumber.LostFocus
-    Dim String1 As String = txtInsurancePolicyNumber.Text
-    frmMain.myProject.EPCData.GENERAL.C_INS_POL_NUMBER = String1
+    frmMain.myProject.EPCData.GENERAL.C_INS_POL_NUMBER = txtInsurancePolicyNumber.Text
 
   End Sub
 
@@ -259,18 +255,15 @@ Partial Public Class frmTBDWizard
   End Sub
 
   Private Sub dtpInsuranceStartDate_ValueChanged(sender As Object, e As EventArgs) Handles dtpInsuranceStartDate.ValueChanged
-    Dim RecentDateTime As Date = dtpInsuranceStartDate.Value
-    frmMain.myProject.EPCData.GENERAL.C_INS_EFF_DATE = RecentDateTime
+    frmMain.myProject.EPCData.GENERAL.C_INS_EFF_DATE = dtpInsuranceStartDate.Value
   End Sub
 
   Private Sub dtpInsuranceExpiryDate_ValueChanged(sender As Object, e As EventArgs) Handles dtpInsuranceExpiryDate.ValueChanged
-    Dim RecentDateTime As Date = dtpInsuranceExpiryDate.Value
-    frmMain.myProject.EPCData.GENERAL.C_INS_EXP_DATE = RecentDateTime
+    frmMain.myProject.EPCData.GENERAL.C_INS_EXP_DATE = dtpInsuranceExpiryDate.Value
   End Sub
 
   Private Sub dtpInspectionDate_ValueChanged(sender As Object, e As EventArgs) Handles dtpInspectionDate.ValueChanged
-    Dim RecentDateTime As Date = dtpInspectionDate.Value
-    frmMain.myProject.EPCData.GENERAL.B_INSP_DATE = RecentDateTime
+    frmMain.myProject.EPCData.GENERAL.B_INSP_DATE = dtpInspectionDate.Value
   End Sub
 
   Private Sub cmbTransactionType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbTransactionType.SelectedIndexChanged
@@ -323,8 +316,7 @@ Partial Public Class frmTBDWizard
 
   Private Sub txtEPCgenCode_LostFocus(sender As Object, e As EventArgs) Handles txtEPCgenCode.LostFocus
 
-    Dim String1 As String = txtEPCgenCode.Text
-    frmMain.myProject.EPCData.EPCGEN_EAC = String1
+    frmMain.myProject.EPCData.EPCGEN_EAC = txtEPCgenCode.Text
   End Sub
 
   ''' <summary>
@@ -338,8 +330,7 @@ Partial Public Class frmTBDWizard
   End Sub
 
   Private Sub txtAccreditationSchemeWeb_LostFocus(sender As Object, e As EventArgs) Handles txtAccreditationSchemeWeb.LostFocus
-    Dim String1 As String = txtAccreditationSchemeWeb.Text
-    frmMain.myProject.EPCData.GENERAL.C_PROTOCOL_ORG_WEB = String1
+    frmMain.myProject.EPCData.GENERAL.C_PROTOCOL_ORG_WEB = txtAccreditationSchemeWeb.Text
   End Sub
 
 
@@ -407,33 +398,27 @@ Partial Public Class frmTBDWizard
 
   End Sub
   Private Sub txtAddress0_LostFocus(sender As Object, e As EventArgs) Handles txtAddress0.LostFocus
-    Dim String1 As String = txtAddress0.Text
-    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_0 = String1
+    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_0 = txtAddress0.Text
   End Sub
 
   Private Sub txtAddress1_LostFocus(sender As Object, e As EventArgs) Handles txtAddress1.LostFocus
-    Dim String1 As String = txtAddress1.Text
-    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_1 = String1
+    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_1 = txtAddress1.Text
   End Sub
 
   Private Sub txtAddress2_LostFocus(sender As Object, e As EventArgs) Handles txtAddress2.LostFocus
-    Dim String1 As String = txtAddress2.Text
-    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_2 = String1
+    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_2 = txtAddress2.Text
   End Sub
 
   Private Sub txtAddress3_LostFocus(sender As Object, e As EventArgs) Handles txtAddress3.LostFocus
-    Dim String1 As String = txtAddress3.Text
-    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_3 = String1
+    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_3 = txtAddress3.Text
   End Sub
 
   Private Sub txtProjCity_LostFocus(sender As Object, e As EventArgs) Handles txtProjCity.LostFocus
-    Dim String1 As String = txtProjCity.Text
-    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_4 = String1
+    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_4 = txtProjCity.Text
   End Sub
 
   Private Sub txtProjPostcode_LostFocus(sender As Object, e As EventArgs) Handles txtProjPostcode.LostFocus
-    Dim String1 As String = txtProjPostcode.Text
-    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_5 = String1
+    frmMain.myProject.EPCData.GENERAL.B_ADDRESS_5 = txtProjPostcode.Text
   End Sub
 
   Private Sub btnSaveCertifierDetails_Click(sender As Object, e As EventArgs) Handles btnSaveCertifierDetails.Click
