@@ -102,7 +102,7 @@ Partial Public Class frmMain
                 tpdxWizField.InitModel(myProject.Building.TPDxSource)
             End If
 
-            Return tpdxWizField.GetWizardPages(CType(1, tpdxEnums.LaunchClientType))
+            Return tpdxWizField.GetWizardPages(tpdxEnums.LaunchClientType.UKBRStudio)
         End Get
     End Property
 

@@ -180,9 +180,9 @@ Partial Public Class frmTBDWizard
     Dim AirConSetting As ComboItem = CType(cmbAirCon.SelectedItem, ComboItem)
     frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_INSTALLED = CType(AirConSetting.EnumValue, epcAirConInstalled)
 
-    ' Only the value 1 enables the follow-up combos. Changing their Enabled state raises
+    ' Only YES enables the follow-up combos. Changing their Enabled state raises
     ' cmbRatedOutput.EnabledChanged, which re-evaluates the exact-output box.
-    Dim IsEnabled As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_INSTALLED = 1)
+    Dim IsEnabled As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_INSTALLED = epcAirConInstalled.YES)
     cmbRatedOutput.Enabled = IsEnabled
     cmbAirConInspection.Enabled = IsEnabled
   End Sub
@@ -198,8 +198,8 @@ Partial Public Class frmTBDWizard
     If RatedOutput IsNot Nothing Then
       frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = CType(RatedOutput.EnumValue, epcAirConKw)
     End If
-    ' The free-text kW box is enabled only while the stored rated-output value is 0.
-    Dim IsEnabled As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = 0)
+    ' The free-text kW box is enabled only while the stored rated output is EXACT.
+    Dim IsEnabled As Boolean = (frmMain.myProject.EPCData.AIR_CON_QUESTIONNAIRE.AIR_CON_KW = epcAirConKw.EXACT)
 
     txtExactTotalRatedOutput.Enabled = IsEnabled
   End Sub
