@@ -237,11 +237,11 @@ Public Class SystemSummaryReportGenerator
         ' Every row after this point, including renewables, uses index 2.
         ReportView.AddDataSource("CYDAFEN_ReportGenerator_objPlantData")
 
-        ' Despite its name, boilerNumber is a group number for each circuit, not a count of
-        ' boilers. It goes up once per circuit at the end of the loop, so circuits are numbered 0,
-        ' 1, 2 and so on, whether or not a circuit had reportable components. Profile point rows
-        ' use the same number to attach their series to the right circuit.
-        Dim boilerNumber As Integer = 0
+        ' iCircuit is a group number for each circuit. It goes up once per circuit at the end of
+        ' the loop, so circuits are numbered 0, 1, 2 and so on, whether or not a circuit had
+        ' reportable components. Profile point rows use the same number to attach their series to
+        ' the right circuit.
+        Dim iCircuit As Integer = 0
         For Each tpdxCircuit As TPDx2021.BaseCircuit In proj.Building.TPDxSource.Plantroom.Circuits
 
             ' Components are written before the circuit's group and solar rows. For one circuit,
@@ -267,8 +267,8 @@ Public Class SystemSummaryReportGenerator
 
                         ' The suffix is part of the component label. A boiler that is both heating
                         ' and DHW therefore shows as "Name (Heating & DHW)" on all of its rows.
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, "Duty", boiler.Duty))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, "Control Strategy", boiler.ControlStrategy.ToString))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, "Duty", boiler.Duty))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, "Control Strategy", boiler.ControlStrategy.ToString))
 
                         ' The name set is new for each boiler. Profile names are only made unique
                         ' within one boiler, not across the circuit.
@@ -292,21 +292,21 @@ Public Class SystemSummaryReportGenerator
                             ' profile without one has no row for it at all, rather than an empty
                             ' row.
                             If profile.FuelSource IsNot Nothing Then
-                                ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, profileTestName & ": Fuel Source", profile.FuelSource.Name))
+                                ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, profileTestName & ": Fuel Source", profile.FuelSource.Name))
                             End If
 
 
                             ' Capacity and the heat pump flag are written with ToString. The flag
                             ' therefore appears as "True" or "False".
-                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, profileTestName & ": Capacity", profile.Capacity.ToString))
-                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, profileTestName & ": Heat Pump", profile.IsHeatPump.ToString))
+                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, profileTestName & ": Capacity", profile.Capacity.ToString))
+                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, boiler.Name & dataSuffix, profileTestName & ": Heat Pump", profile.IsHeatPump.ToString))
 
                             For Each point As TPDx2021.ProfilePoint In profile.EfficiencyProfile
                                 ' Point rows use the shorter constructor: a group number, a series
                                 ' name, then X and Y labels with their values. The series name
                                 ' joins the boiler label and the deduplicated profile name, so two
                                 ' profiles on one boiler never share a series.
-                                ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(boilerNumber.ToString, boiler.Name & dataSuffix & ": " & profileTestName, "Part Load (%)", point.X, "Efficiency (%)", point.Y))
+                                ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(iCircuit.ToString, boiler.Name & dataSuffix & ": " & profileTestName, "Part Load (%)", point.X, "Efficiency (%)", point.Y))
                             Next
                         Next
 
@@ -314,8 +314,8 @@ Public Class SystemSummaryReportGenerator
                     Case tpdxEnums.ComponentType.Chiller
                         Dim chiller As compChiller = tpdxComp
 
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chiller.Name, "Duty", chiller.Duty))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chiller.Name, "Control Strategy", chiller.Sequence.ToString))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chiller.Name, "Duty", chiller.Duty))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chiller.Name, "Control Strategy", chiller.Sequence.ToString))
                         'Make sure there are not two profiles with the same name, to avoid Reporting Services errors
                         Dim AddedNames As New Collections.ObjectModel.Collection(Of String)
                         ' Chillers deduplicate profile names the same way as boilers, within a
@@ -331,25 +331,25 @@ Public Class SystemSummaryReportGenerator
                             AddedNames.Add(profileTestName)
 
 
-                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chiller.Name, profileTestName & ": Capacity", profile.Capacity.ToString))
+                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chiller.Name, profileTestName & ": Capacity", profile.Capacity.ToString))
 
                             For Each point As TPDx2021.ProfilePoint In profile.EfficiencyProfile
                                 ' The Y label for chiller points is "COP (%)", while boilers and
                                 ' CHP use "Efficiency (%)". The report separates the series by
                                 ' name, not by that label.
-                                ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(boilerNumber.ToString, chiller.Name & ": " & profileTestName, "Part Load (%)", point.X, "COP (%)", point.Y))
+                                ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(iCircuit.ToString, chiller.Name & ": " & profileTestName, "Part Load (%)", point.X, "COP (%)", point.Y))
                             Next
                         Next
 
                     Case tpdxEnums.ComponentType.AbsChiller
                         Dim achiller As compAbsChiller = tpdxComp
 
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, achiller.Name, "Duty", achiller.Duty))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, achiller.Name, "Size Fraction", achiller.SizeFraction.ToString))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, achiller.Name, "Duty", achiller.Duty))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, achiller.Name, "Size Fraction", achiller.SizeFraction.ToString))
                         ' An absorption chiller has a single efficiency profile, so its series is
                         ' named after the chiller alone and needs no deduplication.
                         For Each point As TPDx2021.ProfilePoint In achiller.EfficiencyProfile
-                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(boilerNumber.ToString, achiller.Name, "Part Load", point.X, "COP", point.Y))
+                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(iCircuit.ToString, achiller.Name, "Part Load", point.X, "COP", point.Y))
                         Next
 
                     Case tpdxEnums.ComponentType.CHP
@@ -357,12 +357,12 @@ Public Class SystemSummaryReportGenerator
                         ' As with boiler profiles, a CHP with no fuel source gets no Fuel Source
                         ' row.
                         If chp.FuelSource IsNot Nothing Then
-                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chp.Name, "Fuel Source", chp.FuelSource.Name))
+                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chp.Name, "Fuel Source", chp.FuelSource.Name))
                         End If
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chp.Name, "Duty", chp.Duty))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chp.Name, "Heat:Power Ratio", chp.HeatPowerRatio.ToString))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chp.Name, "Size Fraction", chp.SizeFractionConv))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chp.Name, "Size Based Upon", chp.SizeMethod.ToString))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chp.Name, "Duty", chp.Duty))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chp.Name, "Heat:Power Ratio", chp.HeatPowerRatio.ToString))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chp.Name, "Size Fraction", chp.SizeFractionConv))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chp.Name, "Size Based Upon", chp.SizeMethod.ToString))
 
                         ' The priority stays empty for circuit types not listed here and for
                         ' heating circuits of any other type. The Priority row is still added,
@@ -455,20 +455,20 @@ Public Class SystemSummaryReportGenerator
                         End Select
                         ' Exactly one Priority row is added per CHP, after its fixed properties
                         ' and before its efficiency points.
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, chp.Name, "Priority", priority))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, chp.Name, "Priority", priority))
 
                         ' The CHP series is named after the CHP alone, so two CHPs with the same
                         ' name in one circuit would share a series.
                         For Each point As TPDx2021.ProfilePoint In chp.EfficiencyProfile
-                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(boilerNumber.ToString, chp.Name, "Part Load (%)", point.X, "Efficiency (%)", point.Y))
+                            ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(iCircuit.ToString, chp.Name, "Part Load (%)", point.X, "Efficiency (%)", point.Y))
                         Next
 
                     Case tpdxEnums.ComponentType.Tank
                         Dim tank As compTank = tpdxComp
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, tank.Name, "Height", tank.HeightConv))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, tank.Name, "Insulation Conductivity", tank.InsulationConductivityConv))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, tank.Name, "Insulation Thickness", tank.InsulationThicknessConv))
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, tank.Name, "Volume", tank.VolumeConv))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, tank.Name, "Height", tank.HeightConv))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, tank.Name, "Insulation Conductivity", tank.InsulationConductivityConv))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, tank.Name, "Insulation Thickness", tank.InsulationThicknessConv))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, tank.Name, "Volume", tank.VolumeConv))
 
                 End Select
             Next
@@ -481,83 +481,83 @@ Public Class SystemSummaryReportGenerator
                     ' This implicit narrowing assignment needs the runtime class to match the enum
                     ' value. A mismatch throws InvalidCastException before any row is added.
                     Dim ctest As ccircOneChiller = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Cooling Group", "Distribution Efficiency", ctest.CoolGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Cooling Group", "Distribution Efficiency", ctest.CoolGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.D_OneBoiler
                     Dim dtest As dcircBoilerNoTank = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.H_OneBoiler
                     Dim htest As hcircOneBoiler = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_BoilerTank
                     Dim htest As hdcircBoilerTank = tpdxCircuit
                     ' The heating side must be an hcircOneBoiler to reach HeatGroup, and the DHW
                     ' side a BaseSecondaryCirculationCircuit to reach DHWGroup.
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.D_BoilerTank
                     Dim dtest As dcircBoilerTank = tpdxCircuit
                     ' DHWGroup is reached through BaseSecondaryCirculationCircuit, so
                     ' dcircBoilerTank must derive from it or the cast throws.
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.D_BoilerTankSHW
                     Dim dtest As dcircBoiler1TankSHW = tpdxCircuit
                     ' Solar panel rows are labelled "Solar Panel". Because they share this
                     ' circuit's group number, they appear inside the circuit rather than under
                     ' Renewables.
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", dtest.SHWCircuit.SHWPanel.AlphaOneConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", dtest.SHWCircuit.SHWPanel.AlphaTwoConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", dtest.SHWCircuit.SHWPanel.AlphaOneConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", dtest.SHWCircuit.SHWPanel.AlphaTwoConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.D_Boiler2TankSHW
                     Dim dtest As dcircBoiler2TankSHW = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", dtest.SHWCircuit.SHWPanel.AlphaOneConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", dtest.SHWCircuit.SHWPanel.AlphaTwoConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", dtest.SHWCircuit.SHWPanel.AlphaOneConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", dtest.SHWCircuit.SHWPanel.AlphaTwoConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", dtest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", dtest.SHWCircuit.SHWPanel.Multiplicity.ToString))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", dtest.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_BoilerTankSHW
                     Dim htest As hdcircBoiler1TankSHW = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", htest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", htest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", htest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", htest.SHWCircuit.SHWPanel.Multiplicity.ToString))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_Boiler2TankSHW
                     Dim htest As hdcircBoiler2TankSHW = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", htest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", htest.SHWCircuit.SHWPanel.Multiplicity.ToString))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-1", htest.SHWCircuit.SHWPanel.AlphaOneConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Alpha-2", htest.SHWCircuit.SHWPanel.AlphaTwoConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Maximum Efficiency", htest.SHWCircuit.SHWPanel.MaximumEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Solar Panel", "Multiplication Factor", htest.SHWCircuit.SHWPanel.Multiplicity.ToString))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", htest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", htest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_BoilerCHP
                     Dim CHPTest As hdcircBoilerCHP = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CHPTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CHPTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CHPTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CHPTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HD_BoilerCHPTank
                     Dim CHPTest As hdcircBoilerCHPTank = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CHPTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CHPTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", CHPTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", CHPTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
                 Case tpdxEnums.CircuitType.HDC_CHP
                     Dim trigenTest As trigenCHPAbs = tpdxCircuit
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", trigenTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "Cooling Group", "Distribution Efficiency", trigenTest.CoolingCircuit.CoolGroup.DistributionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, boilerNumber.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", trigenTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Heating Group", "Distribution Efficiency", trigenTest.HeatingCircuit.HeatGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "Cooling Group", "Distribution Efficiency", trigenTest.CoolingCircuit.CoolGroup.DistributionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(tpdxCircuit.Name, iCircuit.ToString, tpdxCircuit.Type, "DHW Group", "Distribution Efficiency", trigenTest.DHWCircuit.DHWGroup.DistributionEfficiencyConv))
             End Select
             ' The number goes up after both the component rows and the group rows, so every row of
             ' one circuit shares a single number.
-            boilerNumber += 1
+            iCircuit += 1
         Next
 
-        ' After the loop, boilerNumber equals the number of circuits. Wind turbines use this value
+        ' After the loop, iCircuit equals the number of circuits. Wind turbines use this value
         ' and PV panels use the next one. For example, with 3 circuits numbered 0 to 2, turbines
         ' are group 3 and PV panels are group 4.
-        Dim lastNum As Integer = boilerNumber
+        Dim lastNum As Integer = iCircuit
         ' All PV panels share one group number and all turbines share another, so each kind
         ' appears as a single block under "Renewables".
-        boilerNumber += 1
+        iCircuit += 1
 
         ' One name set covers all renewables, so a PV panel and a turbine with the same name are
         ' also made distinct. For example, "Roof" and "Roof" become "Roof" and "Roof (1)".
@@ -583,10 +583,10 @@ Public Class SystemSummaryReportGenerator
                     ' The type argument is -1 for PV and -2 for wind, which keeps renewable rows
                     ' apart from the real circuit types. The inverter size is always the fixed
                     ' text "Sized".
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", boilerNumber.ToString, -1, renewableTestName, "AC Inverter Size", "Sized"))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", iCircuit.ToString, -1, renewableTestName, "AC Inverter Size", "Sized"))
 
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", boilerNumber.ToString, -1, renewableTestName, "Solar Conversion Efficiency", panel.SolarConversionEfficiencyConv))
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", boilerNumber.ToString, -1, renewableTestName, "Multiplication Factor", panel.Multiplicity.ToString))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", iCircuit.ToString, -1, renewableTestName, "Solar Conversion Efficiency", panel.SolarConversionEfficiencyConv))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", iCircuit.ToString, -1, renewableTestName, "Multiplication Factor", panel.Multiplicity.ToString))
 
                     ' The area stays 0 for any calculation type not handled below, and the Area
                     ' row is still written.
@@ -603,18 +603,18 @@ Public Class SystemSummaryReportGenerator
                         Case tpdxEnums.PanelCalcType.SpecifyValues
                             SumAreas = Math.Round(panel.SurfaceArea, 2)
                     End Select
-                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", boilerNumber.ToString, -1, renewableTestName, "Area (m²)", SumAreas.ToString))
+                    ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", iCircuit.ToString, -1, renewableTestName, "Area (m²)", SumAreas.ToString))
 
                     For Each point As TPDx2021.ProfilePoint In panel.EfficiencyProfile
                         ' The PV profile plots efficiency against irradiance, and the turbine
                         ' profile plots it against wind speed. Both use the deduplicated name as
                         ' the series name.
-                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(boilerNumber.ToString, renewableTestName, "Irradiance (W/m²)", point.X, "Efficiency (%)", point.Y))
+                        ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData(iCircuit.ToString, renewableTestName, "Irradiance (W/m²)", point.X, "Efficiency (%)", point.Y))
                     Next
 
                 Case tpdxEnums.RenewableType.Turbine
                     Dim turbine As TPDx2021.Turbine = renewable
-                    ' Turbines use lastNum, not boilerNumber, which places them in a different
+                    ' Turbines use lastNum, not iCircuit, which places them in a different
                     ' group from PV panels.
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", lastNum.ToString, -2, renewableTestName, "Hub Height", turbine.HubHeightConv))
                     ReportView.AddDataSourceItem(2, New CYDAFEN.ReportGenerator.objPlantData("Renewables", lastNum.ToString, -2, renewableTestName, "Swept Area", turbine.SweptAreaConv))
