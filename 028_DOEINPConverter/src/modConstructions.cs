@@ -359,7 +359,7 @@ namespace DOE_INP_Converter
         public static void SetUpINPGlassBEs(DOE_INP_Converter.Classes.clsProjectManager PM)
         {
             DOE_INP_Converter.Classes.clsINPWindow Win;
-            DOE_INP_Converter.Classes.clsINPGlassBE Bio, newGB;
+            DOE_INP_Converter.Classes.clsINPGlassBE GB, newGB;
             bool GBFound;
 
             int ubW, ubB;
@@ -379,19 +379,19 @@ namespace DOE_INP_Converter
                     ubB = PM.INP.GlassBEs.Count;
                     for (j = 0; j < ubB; j++)
                     {
-                        Bio = PM.INP.GlassBEs[j];
+                        GB = PM.INP.GlassBEs[j];
                         // Glazing elements are shared by windows with the same glass type name and
                         // feature shade index. This runs after SetUpINPFeatureShades so that
                         // FeatureShadeIndex is final.
-                        if (WindowAndGBMatch(Win, Bio))
+                        if (WindowAndGBMatch(Win, GB))
                         {
                             Win.GlassBEIndex = j;
-                            Win.GlassBEName = Bio.Name;
-                            if (Bio.BEType != TBD.BuildingElementType.NULLELEMENT)		// This glassBE can be used for multiple surface types
+                            Win.GlassBEName = GB.Name;
+                            if (GB.BEType != TBD.BuildingElementType.NULLELEMENT)		// This glassBE can be used for multiple surface types
                             {
-                                if (Bio.BEType != BETypeFromINPWindow(PM, Win))
+                                if (GB.BEType != BETypeFromINPWindow(PM, Win))
                                 {
-                                    Bio.BEType = TBD.BuildingElementType.NULLELEMENT;
+                                    GB.BEType = TBD.BuildingElementType.NULLELEMENT;
                                 }
                             }
                             GBFound = true;
@@ -447,7 +447,7 @@ namespace DOE_INP_Converter
         public static void SetUpINPFeatureShades(DOE_INP_Converter.Classes.clsProjectManager PM)
         {
             DOE_INP_Converter.Classes.clsINPWindow Win;
-            DOE_INP_Converter.Classes.clsINPFeatureShade Fhi, newFS;
+            DOE_INP_Converter.Classes.clsINPFeatureShade FS, newFS;
             bool FSFound;
 
             int ubWindow, ubFS;
@@ -468,9 +468,9 @@ namespace DOE_INP_Converter
                         // The loop does not break, so if several shades match, the last one wins.
                         for (j = 0; j < ubFS; j++)
                         {
-                            Fhi = PM.INP.FeatureShades[j];
+                            FS = PM.INP.FeatureShades[j];
 
-                            if (WindowAndFSMatch(Win, Fhi))
+                            if (WindowAndFSMatch(Win, FS))
                             {
                                 FSFound = true;
                                 Win.FeatureShadeIndex = j;
@@ -983,8 +983,8 @@ namespace DOE_INP_Converter
         // Populates the INP.Surfaces.ConstructionIndex and INP.Windows.DoorConstrIndex fields w.r.t its construction name
         public static void SurfaceConstructionNamesToIndices(DOE_INP_Converter.Classes.clsProjectManager PM)
         {
-            DOE_INP_Converter.Classes.clsINPSurface Soi;
-            DOE_INP_Converter.Classes.clsINPWindow Wiy;
+            DOE_INP_Converter.Classes.clsINPSurface surf;
+            DOE_INP_Converter.Classes.clsINPWindow door;
 
             int ubSs, ubWs;
             int i;
@@ -992,14 +992,14 @@ namespace DOE_INP_Converter
             ubSs = PM.INP.Surfaces.Count;
             for (i = 0; i < ubSs; i++)
             {
-                Soi = PM.INP.Surfaces[i];
+                surf = PM.INP.Surfaces[i];
                 // Every surface must name a construction. Unlike NonNullIWsToStandard's air case,
                 // an empty name stops the run with error 1005.
-                if (string.IsNullOrEmpty(Soi.ConstructionName))
+                if (string.IsNullOrEmpty(surf.ConstructionName))
                 {
-                    modMisc.ErrorAndExit(PM, DOE_INP_Converter.Properties.Strings.FMT_NoConstructionNameSpecifiedForSurface, Soi.Name, "1005");
+                    modMisc.ErrorAndExit(PM, DOE_INP_Converter.Properties.Strings.FMT_NoConstructionNameSpecifiedForSurface, surf.Name, "1005");
                 }
-                Soi.ConstructionIndex = ConstructionIndexFromName(PM, Soi.ConstructionName);
+                surf.ConstructionIndex = ConstructionIndexFromName(PM, surf.ConstructionName);
 
             }
 
@@ -1008,8 +1008,8 @@ namespace DOE_INP_Converter
             {
                 if (PM.INP.Windows[i].IsDoor == true)
                 {
-                    Wiy = PM.INP.Windows[i];
-                    Wiy.DoorConstrIndex = ConstructionIndexFromName(PM, Wiy.DoorConstrName);
+                    door = PM.INP.Windows[i];
+                    door.DoorConstrIndex = ConstructionIndexFromName(PM, door.DoorConstrName);
                 }
             }
         }
@@ -1094,9 +1094,9 @@ namespace DOE_INP_Converter
             bool foundCode = false;
             string myCode;
             string[] acDetailLine;
-            DOE_INP_Converter.Classes.clsINPGlassType GToi = PM.INP.GlassTypes[myGTIndex];
+            DOE_INP_Converter.Classes.clsINPGlassType myGT = PM.INP.GlassTypes[myGTIndex];
 
-            myCode = GToi.GlassTypeCode;
+            myCode = myGT.GlassTypeCode;
 
             ub = myLibArray.Length;
             for (j = 0; j < ub && foundCode == false; j++)
@@ -1136,7 +1136,7 @@ namespace DOE_INP_Converter
             // failing, so PanesExtractDetails then skips it.
             if (!foundCode)
             {
-                GToi.GTType = modEnums.GlassTypeType.Placeholder;
+                myGT.GTType = modEnums.GlassTypeType.Placeholder;
             }
         }
 
