@@ -353,7 +353,7 @@ namespace TM59Wizard.Panels
                 // Could be passed in some other object like a ReoGridControl. So we cast it and if it is validated it will..
                 // contain the values we need and not error.
                 if (!(sender is unvell.ReoGrid.Worksheet sheet)) { throw new Exception("The paste event was triggered by an object that is not a worksheet"); }
-                List<ErrorNodes> errorNodeddd = new List<ErrorNodes>();
+                List<ErrorNodes> errorList = new List<ErrorNodes>();
 
                 // Splits all the clip board text into an array of rows.
                 string[] rows = Clipboard.GetText().Split(new string[] { "\r\n", "\n" }, StringSplitOptions.None);
@@ -393,7 +393,7 @@ namespace TM59Wizard.Panels
                             // Column 1 is the zone name on the zones sheet and an hour column on
                             // the profile sheets. Its value labels the issue in the error list,
                             // and the header text is cut at the first "(" to drop the unit suffix.
-                            errorNodeddd.Add(new ErrorNodes(RM.FmtStr("ReoGridControl1_Validation_Warning", RM.GetString("ReoGridControl1_Validation_ReadOnlyCell")), IssueType.Warning, sheet[row, 1].ToString(), sheet.ColumnHeaders[col].Text.Split('(').First()));
+                            errorList.Add(new ErrorNodes(RM.FmtStr("ReoGridControl1_Validation_Warning", RM.GetString("ReoGridControl1_Validation_ReadOnlyCell")), IssueType.Warning, sheet[row, 1].ToString(), sheet.ColumnHeaders[col].Text.Split('(').First()));
 
                             // Moves onto the next cell after a read only cell is hit.
                             continue;
@@ -417,7 +417,7 @@ namespace TM59Wizard.Panels
                             }
                             else
                             {
-                                errorNodeddd.Add(new ErrorNodes(RM.FmtStr("ReoGridControl1_Validation_Error", RM.GetString("ReoGridControl1_Validation_Dropdown")), IssueType.Error, sheet[row, 1].ToString(), sheet.ColumnHeaders[col].Text.Split('(').First()));
+                                errorList.Add(new ErrorNodes(RM.FmtStr("ReoGridControl1_Validation_Error", RM.GetString("ReoGridControl1_Validation_Dropdown")), IssueType.Error, sheet[row, 1].ToString(), sheet.ColumnHeaders[col].Text.Split('(').First()));
                             }
                             j++;
                         }
@@ -430,7 +430,7 @@ namespace TM59Wizard.Panels
                             errorMessage = cellDataValidationAndSetting(ref sheet, values[j], row, col);
                             if (errorMessage != null)
                             {
-                                errorNodeddd.Add(new ErrorNodes(RM.FmtStr("ReoGridControl1_Validation_Error", errorMessage), IssueType.Error, sheet[row, 1].ToString(), sheet.ColumnHeaders[col].Text.Split('(').First()));
+                                errorList.Add(new ErrorNodes(RM.FmtStr("ReoGridControl1_Validation_Error", errorMessage), IssueType.Error, sheet[row, 1].ToString(), sheet.ColumnHeaders[col].Text.Split('(').First()));
                             }
                             j++;
                         }
@@ -439,9 +439,9 @@ namespace TM59Wizard.Panels
                     i++;
                 }
 
-                if(errorNodeddd.Count != 0)
+                if(errorList.Count != 0)
                 {
-                    ErrorForm error_form = new ErrorForm(errorNodeddd);
+                    ErrorForm error_form = new ErrorForm(errorList);
                     error_form.Show();
                 }
 
