@@ -95,7 +95,7 @@ namespace TasGenOpt.TabControls.tcScripting
 
             if (result != null && result.Items.Count() > 4)
             {
-                var foo = myService.GetDescriptionAsync(doc, result.Items[4]).Result;
+                var description = myService.GetDescriptionAsync(doc, result.Items[4]).Result;
 
             }
 
