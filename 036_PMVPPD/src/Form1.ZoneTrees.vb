@@ -274,17 +274,17 @@ Partial Public Class Form1
                 For Each zn In zoneItemList
                     'remove nodes from drag source
                     For Each parent As GroupItem In zn.groups.Values
-                        Dim daddy As TreeItem = parent.node
+                        Dim parentGroupTreeItem As TreeItem = parent.node
                         ' Walks backwards and removes only the first node for this zone in each
                         ' group.
-                        For i = daddy.Nodes.Count - 1 To 0 Step -1
-                            Dim mommy = CType(daddy.Nodes.Item(i), TreeItem)
-                            If mommy.ModelItem Is zn Then
-                                daddy.Nodes.Remove(mommy)
+                        For i = parentGroupTreeItem.Nodes.Count - 1 To 0 Step -1
+                            Dim parentGroupChild = CType(parentGroupTreeItem.Nodes.Item(i), TreeItem)
+                            If parentGroupChild.ModelItem Is zn Then
+                                parentGroupTreeItem.Nodes.Remove(parentGroupChild)
                                 Exit For
                             End If
                         Next
-                        If daddy.Nodes.Count = 0 Then daddy.Parent.Nodes.Remove(daddy)
+                        If parentGroupTreeItem.Nodes.Count = 0 Then parentGroupTreeItem.Parent.Nodes.Remove(parentGroupTreeItem)
                     Next
                     'add node to drop target
                     Dim dropTreeNode As New TreeItem(zn.name, treeViewImages.Images("zone"), zn)
