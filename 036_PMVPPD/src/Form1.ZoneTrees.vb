@@ -463,7 +463,7 @@ Partial Public Class Form1
                 Next
 
                 'add the new node to the report tree
-                Dim nwZoneNode As New TreeItem(zoneEntry.name, treeViewImages.Images("Zone"), CType(zoneEntry, ZoneItem))
+                Dim nwZoneNode As New TreeItem(zoneEntry.name, treeViewImages.Images("Zone"), zoneEntry)
                 zoneEntry.tsd.node2.Nodes.Add(nwZoneNode)
                 zoneEntry.export = True
 
