@@ -1202,7 +1202,7 @@ Module modTBD
             'Add windows / holes / doors with coords
             For f As Integer = 0 To mySurf.FenSurfIndex.Count - 1
 
-                WindowOut = PM.IDF.FenestrationSurfaces(CInt(mySurf.FenSurfIndex(CInt(f))))
+                WindowOut = PM.IDF.FenestrationSurfaces(CInt(mySurf.FenSurfIndex(f)))
 
                 WindowOut.TBDParentSurface = myRS 'Need to do room windows too
 
@@ -1215,7 +1215,7 @@ Module modTBD
                     sy = ZOut.YOrigin + WindowOut.FrVH(v, 1)
                     sz = ZOut.ZOrigin + WindowOut.FrVH(v, 2)
 
-                    myRS.GetPerimeter.GetHole(CInt(f)).AddCoordinate(sx, sy, sz)
+                    myRS.GetPerimeter.GetHole(f).AddCoordinate(sx, sy, sz)
 
                 Next
             Next
@@ -1297,7 +1297,7 @@ Module modTBD
 
                     Dim WindowOutOB As clsIDFFenestrationSurface
 
-                    WindowOut = PM.IDF.FenestrationSurfaces(CInt(mySurf.FenSurfIndex(CInt(f))))
+                    WindowOut = PM.IDF.FenestrationSurfaces(CInt(mySurf.FenSurfIndex(f)))
                     WindowOutOB = PM.IDF.FenestrationSurfaces(CInt(WindowOut.OBoundCondObjIndex))
 
                     If mySurf.OBoundaryCondition = 4 Then
@@ -1316,7 +1316,7 @@ Module modTBD
                             sy = zoneOB.YOrigin + WindowOutOB.FrVH(v, 1)
                             sz = zoneOB.ZOrigin + WindowOutOB.FrVH(v, 2)
 
-                            exm.GetPerimeter.GetHole(CInt(f)).AddCoordinate(sx, sy, sz)
+                            exm.GetPerimeter.GetHole(f).AddCoordinate(sx, sy, sz)
                         Next
                     Else
 
@@ -1326,7 +1326,7 @@ Module modTBD
                             sy = ZOut.YOrigin + WindowOut.FrVH(v, 1)
                             sz = ZOut.ZOrigin + WindowOut.FrVH(v, 2)
 
-                            exm.GetPerimeter.GetHole(CInt(f)).AddCoordinate(sx, sy, sz)
+                            exm.GetPerimeter.GetHole(f).AddCoordinate(sx, sy, sz)
 
                         Next
                     End If
