@@ -295,12 +295,12 @@ namespace DOE_INP_Converter
             myBuilding.timeZone = System.Convert.ToSingle(timezone);
             WYear.altitude = System.Convert.ToSingle(Altitude);
             WYear.description = Description;
-            WYear.groundTemperature = System.Convert.ToSingle(groundTemp);
+            WYear.groundTemperature = groundTemp;
             WYear.latitude = System.Convert.ToSingle(latitude);
             WYear.longitude = System.Convert.ToSingle(longitude);
             WYear.name = Name;
             WYear.timeZone = System.Convert.ToSingle(timezone);
-            WYear.year = System.Convert.ToInt32(nyears);
+            WYear.year = nyears;
             for (int d = 1; d <= 365; d++)
             {
                 for (int h = 1; h <= 24; h++)
