@@ -227,8 +227,7 @@ namespace DOE_INP_Converter
             fileInString = fileInString.Replace("..", "$");    //  Terminates a record, converted to universal terminator here.
             fileInString = fileInString.Replace("\r\n", " ");   //  Linfeeds are eliminated in this step!
             fileInString = fileInString.Replace("\t", " ");
-            var myArray = fileInString.Split(new[] { '$' }, StringSplitOptions.RemoveEmptyEntries);
-            return myArray;
+            return fileInString.Split(new[] { '$' }, StringSplitOptions.RemoveEmptyEntries);
         }
         /// <summary>
         /// Adds a construction and a building element that share the null label, so that references

@@ -760,9 +760,7 @@ namespace DOE_INP_Converter
                 myB = v1[1] - myM * v1[0];
             }
 
-            var myResult = new float[] { myM, myB, myTrig };
-
-            return myResult;
+            return new float[] { myM, myB, myTrig };
         }
 
         /// <summary>
