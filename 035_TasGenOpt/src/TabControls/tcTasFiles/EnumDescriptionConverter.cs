@@ -34,8 +34,7 @@ namespace TasGenOpt.TabControls.tcTasFiles
         object IValueConverter.Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
             Enum myEnum = (Enum)value;
-            string description = GetEnumDescription(myEnum);
-            return description;
+            return GetEnumDescription(myEnum);
         }
 
         /// <summary>

@@ -20,9 +20,7 @@ namespace TasGenOpt.TabControls.tcScripting.tcVariables
         {
             get
             {
-                String path = System.IO.Path.Combine(_fileManager.DirectoryPath, _settings.VariableFileName);
-
-                return path;
+                return System.IO.Path.Combine(_fileManager.DirectoryPath, _settings.VariableFileName);
             }
         }
 
@@ -30,9 +28,7 @@ namespace TasGenOpt.TabControls.tcScripting.tcVariables
         {
             get
             {
-                String path = System.IO.Path.Combine(_fileManager.DirectoryPath, this._settings.TasOutputsFileName);
-
-                return path;
+                return System.IO.Path.Combine(_fileManager.DirectoryPath, this._settings.TasOutputsFileName);
             }
         }
 
