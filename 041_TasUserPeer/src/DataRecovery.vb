@@ -474,7 +474,6 @@ Public Class CalcObj
     End Sub
 
     Public Function IsFinished() As Boolean
-        Dim retVal As Boolean = WorkerItem.isFinished
-        Return retVal
+        Return WorkerItem.isFinished
     End Function
 End Class

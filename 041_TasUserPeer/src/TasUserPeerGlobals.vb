@@ -24,8 +24,7 @@ Public Module TasUserPeerGlobals
     Public Function GetProjectPathFromT3DActiveDoc() As String
         ' The replacement is case-sensitive and changes every ".t3d" in the path, folder names
         ' included. A path ending ".T3D" comes back unchanged.
-        Dim p As String = T3dActiveDoc.filePath.Replace(".t3d", ".xml")
-        Return p
+        Return T3dActiveDoc.filePath.Replace(".t3d", ".xml")
     End Function
     ''' <summary>
     ''' Blocks the calling thread, polling once a second with no timeout. It first waits for the
