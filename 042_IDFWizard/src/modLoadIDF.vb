@@ -124,9 +124,7 @@ Module modLoadIDF
 
         ' Remove the part after ! if it exists
         Dim subStr As String() = thisString.Split("!"c)
-        Dim newString = subStr(0)
-
-        Return newString
+        Return subStr(0)
     End Function
 
     ''' <summary>
