@@ -47,7 +47,7 @@ Partial Class frmMain
             End If
 
             'Occupant profile
-            myProfile = ImportHrData(myTBDIC.GetInternalGain().GetProfile(ProfilePurposes.occupancyRate), CSng(SensibleIntGain), 1, False)
+            myProfile = ImportHrData(myTBDIC.GetInternalGain().GetProfile(ProfilePurposes.occupancyRate), CSng(SensibleIntGain), HrlyProfType.GainProf, False)
             If Not myProfile Is Nothing Then
                 .OccProfile = myProfile.Name
                 .OccGUID = myProfile.GUID
@@ -56,7 +56,7 @@ Partial Class frmMain
 
             myTBDProfile = myTBDIC.GetInternalGain().GetProfile(ProfilePurposes.equipmentSensibleGainRate)
             .EquipmentSensibleGainArea = CStr(myTBDProfile.GetExtremeValue(True))
-            myProfile = ImportHrData(myTBDProfile, CSng(.EquipmentSensibleGainArea), 1, False)
+            myProfile = ImportHrData(myTBDProfile, CSng(.EquipmentSensibleGainArea), HrlyProfType.GainProf, False)
             If Not myProfile Is Nothing Then
                 .EqSensProfile = myProfile.Name
                 .EqSensGUID = myProfile.GUID
@@ -65,7 +65,7 @@ Partial Class frmMain
 
             myTBDProfile = myTBDIC.GetInternalGain().GetProfile(ProfilePurposes.equipmentLatentGainRate)
             .EquipmentLatentGainArea = CStr(myTBDProfile.GetExtremeValue(True))
-            myProfile = ImportHrData(myTBDProfile, CSng(.EquipmentLatentGainArea), 1, False)
+            myProfile = ImportHrData(myTBDProfile, CSng(.EquipmentLatentGainArea), HrlyProfType.GainProf, False)
             If Not myProfile Is Nothing Then
                 .EqLatProfile = myProfile.Name
                 .EqLatGUID = myProfile.GUID
@@ -104,7 +104,7 @@ Partial Class frmMain
                 End If
             End If
 
-            myProfile = ImportHrData(myTBDProfile, CSng(.LightsPerArea), 1, False)
+            myProfile = ImportHrData(myTBDProfile, CSng(.LightsPerArea), HrlyProfType.GainProf, False)
             If Not myProfile Is Nothing Then
                 .LightsProfile = myProfile.Name
                 .LightsGUID = myProfile.GUID
@@ -126,7 +126,7 @@ Partial Class frmMain
             If minTemp = -50 Then
                 .SetHtngProfNoCheck(FmtStr("LBL_NoHeating"))
             Else
-                myProfile = ImportHrData(myTBDProfile, minTempConv, 2, False)
+                myProfile = ImportHrData(myTBDProfile, minTempConv, HrlyProfType.ThermoPrf, False)
                 If Not myProfile Is Nothing Then
                     .SetHtngProfNoCheck(myProfile.Name)
                 End If
@@ -144,7 +144,7 @@ Partial Class frmMain
             If maxTemp = 150 Then
                 .SetClngProfNoCheck(FmtStr("LBL_NoCooling"))
             Else
-                myProfile = ImportHrData(myTBDProfile, maxTempConv, 2, True)
+                myProfile = ImportHrData(myTBDProfile, maxTempConv, HrlyProfType.ThermoPrf, True)
                 If Not myProfile Is Nothing Then
                     .SetClngProfNoCheck(myProfile.Name)
                 End If
@@ -162,7 +162,7 @@ Partial Class frmMain
 
             myTBDProfile = myTBDIC.GetInternalGain().GetProfile(ProfilePurposes.pollutantSourceRate)
             .PollutantPerArea = CStr(myTBDProfile.GetExtremeValue(True))
-            myProfile = ImportHrData(myTBDProfile, CSng(.PollutantPerArea), 1, False)
+            myProfile = ImportHrData(myTBDProfile, CSng(.PollutantPerArea), HrlyProfType.GainProf, False)
             If Not myProfile Is Nothing Then
                 .PollProfile = myProfile.Name
                 .PollGUID = myProfile.GUID
@@ -172,7 +172,7 @@ Partial Class frmMain
 
             myTBDProfile = myTBDIC.GetInternalGain().GetProfile(ProfilePurposes.outdoorAirflowRate)
             .FreshAirACH = CStr(myTBDProfile.GetExtremeValue(True))
-            myProfile = ImportHrData(myTBDProfile, CSng(.FreshAirACH), 1, False)
+            myProfile = ImportHrData(myTBDProfile, CSng(.FreshAirACH), HrlyProfType.GainProf, False)
             If Not myProfile Is Nothing Then
                 .VentProfile = myProfile.Name
                 .VentGUID = myProfile.GUID
@@ -278,10 +278,10 @@ Partial Class frmMain
     ''' Nothing for a zero gain peak or a profile kind without hourly values.
     ''' </summary>
     Private Function ImportHrData(ByVal tbdProf As profile, ByVal peak As Single, ByVal hpType As Short, ByVal invert As Boolean) As clsHourlyProfile
-        Dim profForm As frmHrlyProf = If(hpType = 2, myThermoProfForm, myGainProfForm)
+        Dim profForm As frmHrlyProf = If(hpType = HrlyProfType.ThermoPrf, myThermoProfForm, myGainProfForm)
         Dim newProf As New clsHourlyProfile
         newProf.HPType = hpType
-        If hpType = 1 AndAlso peak = 0 Then Return Nothing
+        If hpType = HrlyProfType.GainProf AndAlso peak = 0 Then Return Nothing
         For i As Short = 0 To 23
             Dim hrValue As Single
             If tbdProf.type = ProfileTypes.ticHourlyProfile Then
@@ -293,7 +293,7 @@ Partial Class frmMain
                 Return Nothing
             End If
             hrValue = hrValue * tbdProf.factor
-            If hpType = 1 Then hrValue = hrValue / peak
+            If hpType = HrlyProfType.GainProf Then hrValue = hrValue / peak
             newProf.Value(i) = hrValue
         Next
 
@@ -301,7 +301,7 @@ Partial Class frmMain
         If existing IsNot Nothing Then Return existing
 
         Dim profName As String = newProf.GenerateScheduleName(invert)
-        If hpType = 2 Then
+        If hpType = HrlyProfType.ThermoPrf Then
             profName = If(newProf.AllIdentical, CStr(peak), CStr(peak) & ", " & profName)
         End If
         newProf.Name = profName
