@@ -294,7 +294,7 @@ Public Class frmMain
     Private Sub CalcImplementationMethodChangedHandler(ByVal method As CalcImplementationMethod) Handles pnlOptions1.CalculationMethodChanged
         ' A method of 0 gives distributed calculation, and any other value gives a local
         ' calculation.
-        If method = 0 Then
+        If method = CalcImplementationMethod.Distributed Then
             ' A panel is replaced only when the method changes type, so an existing panel keeps
             ' its state.
             If Not (TypeOf (pnlCalculation) Is pnlStageCalcDistrib) Then
