@@ -345,15 +345,15 @@ Public Class pnlStageOptions1
     End Sub
 
     Private Sub cbdmStartHourChanged(sender As Object, e As EventArgs) Handles dtStartTime.ValueChanged
-        Dim cbo As DateTimePicker = sender
+        Dim picker As DateTimePicker = sender
         ' Only the time-of-day is kept; the picker's date is ignored.
-        startTime = New TimeSpan(cbo.Value.Hour, cbo.Value.Minute, cbo.Value.Second)
+        startTime = New TimeSpan(picker.Value.Hour, picker.Value.Minute, picker.Value.Second)
         UpdateTimestep()
     End Sub
 
     Private Sub cbdmEndHourChanged(sender As Object, e As EventArgs) Handles dtEndTime.ValueChanged
-        Dim cbo As DateTimePicker = sender
-        endTime = New TimeSpan(cbo.Value.Hour, cbo.Value.Minute, cbo.Value.Second)
+        Dim picker As DateTimePicker = sender
+        endTime = New TimeSpan(picker.Value.Hour, picker.Value.Minute, picker.Value.Second)
         UpdateTimestep()
     End Sub
 
