@@ -553,12 +553,12 @@ L0:
         DBGVITAL("Houston, we have a problem")
     End Sub
 
-    Private Function FindDwellingNode(system As clsSurveyDwelling) As DwellingNode
+    Private Function FindDwellingNode(dwelling As clsSurveyDwelling) As DwellingNode
         ' Lookup for nodes
         Dim lookup As Generic.Dictionary(Of Object, Node) = dwellingModelField.Nodes.ToDictionary(Function(x) x.Tag)
 
-        If lookup.ContainsKey(system) Then
-            Return lookup.Item(system)
+        If lookup.ContainsKey(dwelling) Then
+            Return lookup.Item(dwelling)
         End If
         Return Nothing
     End Function
@@ -642,14 +642,14 @@ L0:
             End If
 
             Dim zone As clsTBDZone = zNode.Tag
-            Dim system As clsSurveyDwelling = zone.Dwelling
+            Dim dwelling As clsSurveyDwelling = zone.Dwelling
 
-            ' Remove from the system
+            ' Remove from the dwelling
             zone.Dwelling = Nothing
-            system.RemoveZone(zone)
+            dwelling.RemoveZone(zone)
 
             ' Remove from the tree
-            Dim dwelNode As DwellingNode = FindDwellingNode(system)
+            Dim dwelNode As DwellingNode = FindDwellingNode(dwelling)
 
             If dwelNode IsNot Nothing Then
                 dwelNode.Nodes.Remove(zNode)
@@ -876,10 +876,10 @@ L0:
                 If node.Tag.GetType() Is GetType(DwellingNode) Then
                     ' remove the dwelling and not the zone
                     Dim dwelNode As DwellingNode = node.Tag
-                    Dim system As clsSurveyDwelling = dwelNode.Tag
+                    Dim dwelling As clsSurveyDwelling = dwelNode.Tag
                     ' myDwellingData is kept in step with the tree, so the removed dwelling is
                     ' dropped from the data as well.
-                    myDwellingData.Remove(system)
+                    myDwellingData.Remove(dwelling)
                     toRemove.Add(dwelNode)
                 End If
             End If

@@ -514,15 +514,15 @@ GotIt:
                             targetStorey.Tag.AddZone(toadd)
                         End If
                     Else
-                        Dim sysnode As StoreyNode = FindStoreyNode(toadd.Storey)
-                        Dim system As clsSurveyStorey = Nothing
+                        Dim storeyTreeNode As StoreyNode = FindStoreyNode(toadd.Storey)
+                        Dim storey As clsSurveyStorey = Nothing
 
-                        If sysnode IsNot Nothing Then system = sysnode.Tag
+                        If storeyTreeNode IsNot Nothing Then storey = storeyTreeNode.Tag
 
-                        If Not system Is Nothing Then
-                            system.RemoveZone(toadd)
+                        If Not storey Is Nothing Then
+                            storey.RemoveZone(toadd)
                             targetStorey.Tag.AddZone(toadd)
-                            sysnode.Nodes.Remove(selectedTag)
+                            storeyTreeNode.Nodes.Remove(selectedTag)
                             targetStorey.Nodes.Add(selectedTag)
                         End If
                     End If
@@ -571,13 +571,13 @@ GotIt:
                         targetStorey.Nodes.Add(selectedTag)
                         targetStorey.Tag.AddZone(toadd)
                     Else
-                        Dim sysnode As StoreyNode = FindStoreyNode(toadd.Storey)
-                        Dim system As clsSurveyStorey = Nothing
+                        Dim storeyTreeNode As StoreyNode = FindStoreyNode(toadd.Storey)
+                        Dim storey As clsSurveyStorey = Nothing
 
-                        If sysnode IsNot Nothing Then system = sysnode.Tag
+                        If storeyTreeNode IsNot Nothing Then storey = storeyTreeNode.Tag
 
-                        If Not system Is Nothing Then
-                            system.RemoveZone(toadd)
+                        If Not storey Is Nothing Then
+                            storey.RemoveZone(toadd)
 
                             Dim newstorey As clsSurveyStorey = New clsSurveyStorey
                             newstorey.Name = toadd.Name
@@ -588,7 +588,7 @@ GotIt:
 
                             targetStorey.Tag.AddZone(toadd)
 
-                            sysnode.Nodes.Remove(selectedTag)
+                            storeyTreeNode.Nodes.Remove(selectedTag)
                             targetStorey.Nodes.Add(selectedTag)
                         End If
                     End If
@@ -649,14 +649,14 @@ BadException:
         Return toreturn
     End Function
 
-    Private Function FindStoreyNode(ByVal system As clsSurveyStorey) As StoreyNode
+    Private Function FindStoreyNode(ByVal storey As clsSurveyStorey) As StoreyNode
         ' Every top-level node needs a distinct, non-null Tag. ToDictionary throws on a repeated
         ' or null key.
         Dim aDict = storeyModelField.Nodes.ToDictionary(
             Function(x) x.Tag)
 
-        If aDict.ContainsKey(system) Then
-            FindStoreyNode = aDict(system)
+        If aDict.ContainsKey(storey) Then
+            FindStoreyNode = aDict(storey)
         Else
             FindStoreyNode = Nothing
         End If
