@@ -124,71 +124,71 @@ Public Class BRUKL_CHECK2
         strLine = "WALL-U-MAX = " & Format(CDbl(WALL_U_MAX), "0.00")
         oWrite.WriteLine(strLine)
         ' The MAX and MIN properties are written as they stand, with no number formatting.
-        strLine = "WALL-MAX = " & CStr(WALL_MAX)
+        strLine = "WALL-MAX = " & WALL_MAX
         oWrite.WriteLine(strLine)
         strLine = "FLOOR-U-AVE = " & Format(CDbl(FLOOR_U_AVE), "0.00")
         oWrite.WriteLine(strLine)
         strLine = "FLOOR-U-MAX = " & Format(CDbl(FLOOR_U_MAX), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "FLOOR-MAX = " & CStr(FLOOR_MAX)
+        strLine = "FLOOR-MAX = " & FLOOR_MAX
         oWrite.WriteLine(strLine)
         strLine = "ROOF-U-AVE = " & Format(CDbl(ROOF_U_AVE), "0.00")
         oWrite.WriteLine(strLine)
         strLine = "ROOF-U-MAX = " & Format(CDbl(ROOF_U_MAX), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "ROOF-MAX = " & CStr(ROOF_MAX)
+        strLine = "ROOF-MAX = " & ROOF_MAX
         oWrite.WriteLine(strLine)
         strLine = "WINROOF-U-AVE = " & Format(CDbl(WINROOF_U_AVE), "0.00")
         oWrite.WriteLine(strLine)
         strLine = "WINROOF-U-MAX = " & Format(CDbl(WINROOF_U_MAX), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "WINROOF-MAX = " & CStr(WINROOF_MAX)
+        strLine = "WINROOF-MAX = " & WINROOF_MAX
         oWrite.WriteLine(strLine)
         strLine = "P-DOOR-U-AVE = " & Format(CDbl(P_DOOR_U_AVE), "0.00")
         oWrite.WriteLine(strLine)
         strLine = "P-DOOR-U-MAX = " & Format(CDbl(P_DOOR_U_MAX), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "P-DOOR-MAX = " & CStr(P_DOOR_MAX)
+        strLine = "P-DOOR-MAX = " & P_DOOR_MAX
         oWrite.WriteLine(strLine)
         strLine = "V-DOOR-U-AVE = " & Format(CDbl(V_DOOR_U_AVE), "0.00")
         oWrite.WriteLine(strLine)
         strLine = "V-DOOR-U-MAX = " & Format(CDbl(V_DOOR_U_MAX), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "V-DOOR-MAX = " & CStr(V_DOOR_MAX)
+        strLine = "V-DOOR-MAX = " & V_DOOR_MAX
         oWrite.WriteLine(strLine)
         strLine = "H-DOOR-U-AVE = " & Format(CDbl(H_DOOR_U_AVE), "0.00")
         oWrite.WriteLine(strLine)
         strLine = "H-DOOR-U-MAX = " & Format(CDbl(H_DOOR_U_MAX), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "H-DOOR-MAX = " & CStr(H_DOOR_MAX)
+        strLine = "H-DOOR-MAX = " & H_DOOR_MAX
         oWrite.WriteLine(strLine)
         strLine = "WALL-U-MIN = " & Format(CDbl(WALL_U_MIN), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "WALL-MIN = " & CStr(WALL_MIN)
+        strLine = "WALL-MIN = " & WALL_MIN
         oWrite.WriteLine(strLine)
         strLine = "FLOOR-U-MIN = " & Format(CDbl(FLOOR_U_MIN), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "FLOOR-MIN = " & CStr(FLOOR_MIN)
+        strLine = "FLOOR-MIN = " & FLOOR_MIN
         oWrite.WriteLine(strLine)
         strLine = "ROOF-U-MIN = " & Format(CDbl(ROOF_U_MIN), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "ROOF-MIN = " & CStr(ROOF_MIN)
+        strLine = "ROOF-MIN = " & ROOF_MIN
         oWrite.WriteLine(strLine)
         strLine = "WINROOF-U-MIN = " & Format(CDbl(WINROOF_U_MIN), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "WINROOF-MIN = " & CStr(WINROOF_MIN)
+        strLine = "WINROOF-MIN = " & WINROOF_MIN
         oWrite.WriteLine(strLine)
         strLine = "P-DOOR-U-MIN = " & Format(CDbl(P_DOOR_U_MIN), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "P-DOOR-MIN = " & CStr(P_DOOR_MIN)
+        strLine = "P-DOOR-MIN = " & P_DOOR_MIN
         oWrite.WriteLine(strLine)
         strLine = "V-DOOR-U-MIN = " & Format(CDbl(V_DOOR_U_MIN), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "V-DOOR-MIN = " & CStr(V_DOOR_MIN)
+        strLine = "V-DOOR-MIN = " & V_DOOR_MIN
         oWrite.WriteLine(strLine)
         strLine = "H-DOOR-U-MIN = " & Format(CDbl(H_DOOR_U_MIN), "0.00")
         oWrite.WriteLine(strLine)
-        strLine = "H-DOOR-MIN = " & CStr(H_DOOR_MIN)
+        strLine = "H-DOOR-MIN = " & H_DOOR_MIN
         oWrite.WriteLine(strLine)
         ' These two lines are always 0.0. No property of this class supplies them.
         strLine = "S-VENT-U-AVE = 0.0"
@@ -197,7 +197,7 @@ Public Class BRUKL_CHECK2
         oWrite.WriteLine(strLine)
 
         ' Q50_INF is written as raw text, so it is not rounded like the U-values.
-        strLine = "Q50-INF = " & CStr(Q50_INF)
+        strLine = "Q50-INF = " & Q50_INF
         oWrite.WriteLine(strLine)
         strLine = "Q50-INF-CHECK = " & Q50_INF_CHECKToString(Q50_INF_CHECK)
         oWrite.WriteLine(strLine)
