@@ -300,7 +300,7 @@ Public Class ResultItem
                         ' cast to HVACSystemMember, and the cast throws if the parent is
                         ' neither.
                         If Me.tpdxCompObject.ParentObject.GetType = GetType(HVACSystem) Then
-                            Dim Parent = DirectCast(Me.tpdxCompObject.ParentObject, HVACBase)
+                            Dim Parent = Me.tpdxCompObject.ParentObject
                             sys_number = FileSet.CurrentSavingFileSet.TPDxTemplate.Systems.IndexOf(Parent)
                             memb_number = -1
                             Functions.TasAssert(sys_number <> -1)

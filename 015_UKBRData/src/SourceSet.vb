@@ -336,7 +336,7 @@ Public Class IZones
 
     Public ReadOnly Property Item(ByVal index As Integer) As Zone
         Get
-            Return CType(parent_p.Item(index), Zone)
+            Return parent_p.Item(index)
         End Get
     End Property
 
