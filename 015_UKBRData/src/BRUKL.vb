@@ -229,7 +229,7 @@ Public Class BRUKL
             ' follow the notional data. Systems with any other value are written in neither place.
             Building_DataActual.WriteOutData(strFile)
             For Each HVACSystem In HVAC_SYSTEM_DATACol
-                If HVACSystem.buildingType = 0 Then
+                If HVACSystem.buildingType = EPCAnalysis.Actual Then
                     HVACSystem.WriteCheck(strFile)
                 End If
             Next

@@ -115,7 +115,7 @@ Partial Public Class Building
                             BEType = BuildingElementType.Roof
                     End Select
                     ' A type value of zero is not reported.
-                    If BEType <> 0 Then
+                    If BEType <> BuildingElementType.Unassigned Then
                         If thread IsNot Nothing Then thread.ReportProgress(-3, currentBuildingElement.Name & " element type detected.")
                     End If
                     currentBuildingElement.BEType = BEType
