@@ -216,7 +216,7 @@ Partial Public Class Building
                         Select Case DirectCast(templateSystem.RegsObject, BRUKL_System).HVACType.Type
                             ' Only these HVAC type codes mark space heating as radiant. notDHW is
                             ' always non-radiant.
-                            Case 7, 8, 9
+                            Case TPDx.hvacType.Urh, TPDx.hvacType.Frh, TPDx.hvacType.Mrh
                                 notHeat.Radiant = True
 
                             Case Else

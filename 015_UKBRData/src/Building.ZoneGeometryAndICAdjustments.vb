@@ -358,7 +358,7 @@ doneEarly:
                             tbdThermostat.GetProfile(TBD.ProfileTypes.iSetPointMax).factor = 1
                             tbdThermostat.GetProfile(TBD.ProfileTypes.iSetPointMax).schedule = Nothing
                             SetVentilationFunction(tbdInternalCondition, False, False)
-                        Case 8, 10, 17
+                        Case TPDx.tpdxEnums.SystemType.sysMechVent, TPDx.tpdxEnums.SystemType.sysMechVentRecirc, TPDx.tpdxEnums.SystemType.sysFancoilHeatingOnly
                             tbdThermostat.GetProfile(TBD.ProfileTypes.iSetPointMax).type = CType(1, TBD.ProfileTypes)
                             tbdThermostat.GetProfile(TBD.ProfileTypes.iSetPointMax).value = 150
                             tbdThermostat.GetProfile(TBD.ProfileTypes.iSetPointMax).factor = 1
