@@ -220,8 +220,8 @@ Partial Public Class Building
                 NewTPD.Plantroom.Circuits.Add(ccirn)
                 ' Every profile made by SetFlatEfficiencyProfile is moved to the electric fuel
                 ' source.
-                For Each mih As TPDx.compChillerProfile In ccirn.Chiller.ChillerProfiles
-                    mih.FuelSource = fsElec
+                For Each chillerProfile As TPDx.compChillerProfile In ccirn.Chiller.ChillerProfiles
+                    chillerProfile.FuelSource = fsElec
                 Next
                 ccirn.Pump.FuelSource = fsElec
             End If

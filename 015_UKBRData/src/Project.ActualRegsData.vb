@@ -1259,8 +1259,8 @@ Partial Public Class Project
 gotsys:
                         ' A multiplicity of 1 applies when the zone has no system; it scales the
                         ' lighting wattage below.
-                        Dim ztmpum As Double = 1
-                        If zTmp IsNot Nothing AndAlso zTmp.System IsNot Nothing Then ztmpum = zTmp.System.Multiplicity
+                        Dim systemMultiplicity As Double = 1
+                        If zTmp IsNot Nothing AndAlso zTmp.System IsNot Nothing Then systemMultiplicity = zTmp.System.Multiplicity
 
                         ' Display-lighting efficacy is copied only when both the zone and its
                         ' activity have display lighting above zero.
@@ -1279,11 +1279,11 @@ gotsys:
 
                             To_Lum /= z.LampEfficacy
 
-                            check2zone.LIGHT_WATT = To_Lum * z.Area * (z.TargetIlluminance / 100) * ztmpum
+                            check2zone.LIGHT_WATT = To_Lum * z.Area * (z.TargetIlluminance / 100) * systemMultiplicity
                         Else
                             ' The per-100-lux figure is scaled by area, target illuminance and
                             ' multiplicity: 3 × 50 m² × (400 / 100) = 600.
-                            check2zone.LIGHT_WATT = z.LampEfficiencyPer100Lux * z.Area * (z.TargetIlluminance / 100) * ztmpum
+                            check2zone.LIGHT_WATT = z.LampEfficiencyPer100Lux * z.Area * (z.TargetIlluminance / 100) * systemMultiplicity
                         End If
 
                         BRUKLData.Check2_ZoneCol.Add(check2zone)

@@ -109,11 +109,11 @@ Partial Class Project
     Public Sub Export(filepath As String)
         ' The export goes to a copy, for example "a.ukb" becomes "a.ukb2013". File.Copy replaces
         ' any existing copy.
-        Dim db4 As String = filepath & "2013"
+        Dim exportPath As String = filepath & "2013"
         'copy file
         Call TPDx.Model.ForceClient(TPDx.tpdxEnums.LaunchClientType.VersionIndependant)
-        File.Copy(filepath, db4, True)
-        OpenProject(db4)
+        File.Copy(filepath, exportPath, True)
+        OpenProject(exportPath)
 
 
 
@@ -157,7 +157,7 @@ Partial Class Project
                     ' Rewound so the entry is read from the start of the saved XML.
                     xmlStream.Seek(0, SeekOrigin.Begin)
                     zip1.AddEntry("database", xmlStream)
-                    zip1.Save(db4)
+                    zip1.Save(exportPath)
                 End Using
             End Using
         Catch ex As Exception

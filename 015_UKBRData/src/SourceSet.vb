@@ -130,14 +130,14 @@ Public Class SourceSet
     ''' </summary>
     Public ReadOnly Property ZoneByGUID(ByVal guid As String) As Zone
         Get
-            Dim zzz As Zone = Nothing
+            Dim found As Zone = Nothing
 
             Try
-                zzz = Zones.ToDictionary(Of String)(Function(z) z.GUID)(guid)          'if throws, then not found
+                found = Zones.ToDictionary(Of String)(Function(z) z.GUID)(guid)          'if throws, then not found
             Catch ex As Exception
             End Try
 
-            Return zzz
+            Return found
         End Get
     End Property
     ''' <summary>
@@ -145,14 +145,14 @@ Public Class SourceSet
     ''' </summary>
     Public ReadOnly Property BEByGUID(ByVal guid As String) As BuildingElement
         Get
-            Dim bbb As BuildingElement = Nothing
+            Dim found As BuildingElement = Nothing
 
             Try
-                bbb = BuildingElements.ToDictionary(Of String)(Function(z) z.GUID)(guid)          'if throws, then not found
+                found = BuildingElements.ToDictionary(Of String)(Function(z) z.GUID)(guid)          'if throws, then not found
             Catch ex As Exception
             End Try
 
-            Return bbb
+            Return found
         End Get
     End Property
 
@@ -161,17 +161,17 @@ Public Class SourceSet
     ''' </summary>
     Public ReadOnly Property ZoneGroupByName(ByVal name As String) As ZoneGroup
         Get
-            Dim zzz As ZoneGroup = Nothing
+            Dim found As ZoneGroup = Nothing
 
             For i As Integer = 0 To ZoneGroups.Count - 1
                 Dim z As ZoneGroup = ZoneGroups(i)
                 If z.Name = name Then
-                    zzz = z
+                    found = z
                     Exit For
                 End If
             Next i
 
-            Return zzz
+            Return found
         End Get
     End Property
 
