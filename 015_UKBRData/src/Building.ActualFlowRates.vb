@@ -65,11 +65,10 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
                         ' Per-zone systems carry their SCR in ActualSCR and keep ActualGroupSCR at
                         ' 0. Group systems do the reverse, so at most one of the two is non-zero
                         ' for any zone.
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         ' The demand-controlled rate is worked out even when demand control is
                         ' Ignored, because the fan and optimiser flows below use it in every case.
@@ -194,8 +193,7 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
@@ -234,8 +232,7 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
@@ -281,8 +278,7 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
@@ -314,8 +310,7 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
@@ -443,8 +438,7 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 
@@ -525,8 +519,7 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         Dim ActualFlowPerSecond As Double = 0
                         currentZone.ActualFPS = ActualFlowPerSecond
@@ -552,8 +545,7 @@ Partial Public Class Building
                         Dim actualSCR As Double = NCMEquation12(PsHourly, PsCooling)
                         currentZone.ActualSCR = actualSCR
 
-                        Dim actualGSCR As Double = 0
-                        currentZone.ActualGroupSCR = actualGSCR
+                        currentZone.ActualGroupSCR = 0
 
                         Dim DemandControlledFlowRate As Double = NCMEquation13(brukl_sys.DemandControlType.Coefficient, currentZone.FARlower, currentZone.FARmax)
 

@@ -207,8 +207,7 @@ Public Class ResultItem
                     Case 31, 59, 90, 120, 151, 181, 212, 243, 273, 304, 334
                         j += 1
                 End Select
-                Dim value As Single = DailyHours(i)
-                results(j) += value
+                results(j) += DailyHours(i)
             Next
             Return results
         End Get

@@ -420,8 +420,7 @@ Public Class ResultSet
     ''' </summary>
     Public Property SBEMMonthlyAuxFanMon(ByVal month As Integer) As Double
         Get
-            Dim sum As Double = 0
-            If Me.SBEMAuxFanField.Count <> 24 Then Return sum
+            If Me.SBEMAuxFanField.Count <> 24 Then Return 0
             Return Me.SBEMAuxFanField(month + 12)
         End Get
         Set(ByVal Value As Double)
@@ -468,8 +467,7 @@ Public Class ResultSet
 
     Public Property SBEMMonthlyAuxPumpMon(ByVal month As Integer) As Double
         Get
-            Dim sum As Double = 0
-            If Me.SBEMAuxPumpField.Count <> 24 Then Return sum
+            If Me.SBEMAuxPumpField.Count <> 24 Then Return 0
             Return Me.SBEMAuxPumpField(month + 12)
         End Get
         Set(ByVal Value As Double)
