@@ -44,7 +44,6 @@ Partial Public Class Building
         Dim intSurfaceIndex As Integer
         Dim zonesfdfA As Double
         Dim lightT As Single
-        Dim gv As Single
         Dim surfaceArea As Single
         Dim surfaceInc As Single
         Dim surfaceE As Double

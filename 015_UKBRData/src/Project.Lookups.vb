@@ -95,7 +95,6 @@ Partial Public Class Project
         Dim AP2 As Double
         Dim AIR1 As Double
         Dim AIR2 As Double
-        Dim v As Double
         Dim apColumn As Integer
         Dim x As Integer
         Dim y As Integer
