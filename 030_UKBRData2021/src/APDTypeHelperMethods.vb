@@ -162,13 +162,13 @@ Public Module APDTypeHelperMethods
                 result = CDbl(1)
 
             Case APDType.ManualOnOff_WithAutoSweepingExtinctionSignal, APDType.AutoOn_Dimmed
-                result = CDbl(0.95)
+                result = 0.95
 
             Case APDType.ManualOn_Dimmed, APDType.AutoOn_AutoOff
-                result = CDbl(0.9)
+                result = 0.9
 
             Case APDType.ManualOn_AutoOff
-                result = CDbl(0.82)
+                result = 0.82
         End Select
         Return result
     End Function

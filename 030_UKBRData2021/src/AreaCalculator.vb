@@ -87,8 +87,8 @@ Public Class AreaCalculator
                             ' Each zone is rounded before it is added, so the slots can drift from
                             ' the rounded total. Example: three zones of 10.4 m² add 30 here,
                             ' while the total of 31.2 rounds to 31.
-                            ActivityAreaArray(CInt(z.ActivityID) - 1000) += CDbl(Math.Round(ZoneArea))
-                            AreaSum += CDbl(Math.Round(ZoneArea))
+                            ActivityAreaArray(z.ActivityID - 1000) += Math.Round(ZoneArea)
+                            AreaSum += Math.Round(ZoneArea)
                         End If
                     End If
                 End If

@@ -580,7 +580,7 @@ Partial Public Class Building
                                     End If
                                     Dim haveHCirc As TPDx2021.HeatGroup = Nothing
                                     If lookupHeatGroupsByUCID.ContainsKey(lookupNotionalKey) Then
-                                        haveHCirc = CType(lookupHeatGroupsByUCID(lookupNotionalKey), TPDx2021.HeatGroup)
+                                        haveHCirc = lookupHeatGroupsByUCID(lookupNotionalKey)
                                     Else
                                         haveHCirc = New TPDx2021.HeatGroup(m.Plantroom)
                                         m.Plantroom.HeatGroups.Add(haveHCirc)
@@ -611,7 +611,7 @@ Partial Public Class Building
 
                                     Dim haveHCirc As TPDx2021.HeatGroup = Nothing
                                     If lookupHeatGroupsByUCID.ContainsKey(lookupNotionalKey) Then
-                                        haveHCirc = CType(lookupHeatGroupsByUCID(lookupNotionalKey), TPDx2021.HeatGroup)
+                                        haveHCirc = lookupHeatGroupsByUCID(lookupNotionalKey)
                                     Else
                                         haveHCirc = New TPDx2021.HeatGroup(m.Plantroom)
                                         m.Plantroom.HeatGroups.Add(haveHCirc)
@@ -667,7 +667,7 @@ Partial Public Class Building
                     'Hot Water (DHW) lookupNotionalKey required:
                     Dim haveDHCirc As TPDx2021.DHWGroup = Nothing
                     If lookupDHWGroupsByUCID.ContainsKey(tmpHDict) Then
-                        haveDHCirc = CType(lookupDHWGroupsByUCID(tmpHDict), TPDx2021.DHWGroup)
+                        haveDHCirc = lookupDHWGroupsByUCID(tmpHDict)
                     Else
                         haveDHCirc = New TPDx2021.DHWGroup(m.Plantroom)
                         m.Plantroom.DHWGroups.Add(haveDHCirc)

@@ -400,11 +400,11 @@ Partial Public Class Building
                     Case BuildFileType.Design
                         ' A zone with no surfaces gives 0/0, which is NaN for Doubles rather than
                         ' an exception.
-                        myZone.CurrentLights.DesignDaylightFactor = CDbl(dDFSUm / dAreaSum)
+                        myZone.CurrentLights.DesignDaylightFactor = dDFSUm / dAreaSum
                     Case BuildFileType.Notional
-                        myZone.CurrentLights.NotionalDaylightFactor = CDbl(dDFSUm / dAreaSum)
+                        myZone.CurrentLights.NotionalDaylightFactor = dDFSUm / dAreaSum
                     Case BuildFileType.Reference
-                        myZone.CurrentLights.ReferenceDaylightFactor = CDbl(dDFSUm / dAreaSum)
+                        myZone.CurrentLights.ReferenceDaylightFactor = dDFSUm / dAreaSum
                 End Select
             End If
             zCount += 1
@@ -586,14 +586,14 @@ Partial Public Class Building
                         pcmMSg = True
                         Exit While
                     End If
-                    If tbdZone.fixedConvectionCoefficient = CInt(-4) Then
+                    If tbdZone.fixedConvectionCoefficient = -4 Then
                         bPCM = False
                         MsgBox("Source TBD file has PCM zones.", MsgBoxStyle.Exclamation, lastOP)
                         pcmMSg = True
                         Exit While
                     End If
                 Else
-                    If tbdZone.fixedConvectionCoefficient = CInt(-4) Then
+                    If tbdZone.fixedConvectionCoefficient = -4 Then
                         bPCM = True
                     End If
                 End If

@@ -174,7 +174,7 @@ Partial Public Class S63APData
             strMsg = "WEATHER = " & WeatherFileHelperMethods.ToBRUKLString(Me.WEATHER)
             oWrite.WriteLine(strMsg)
 
-            strMsg = "Q50-INF = " & Format(CDbl(Me.Q50_INF), "0.00")
+            strMsg = "Q50-INF = " & Format(Me.Q50_INF, "0.00")
             oWrite.WriteLine(strMsg)
 
             strMsg = "BUILDING-W/K = " & Format(Me.BUILDING_WPerK, "0.00")

@@ -98,7 +98,7 @@ Public Class ZoneLightingDetails
             ' Power density per 100 lux, for example 8 W/m² at 400 lux gives 8 / 4 = 2. The
             ' efficacy check above keeps a new object, with both values at 0, out of the 0/0
             ' case. The Double is turned into text with the current culture.
-            Return CDbl(LampGeneralPowerDensity / (DesignIlluminance / 100.0))
+            Return LampGeneralPowerDensity / (DesignIlluminance / 100.0)
         End Get
     End Property
     Public ReadOnly Property MinPercStr As String
@@ -291,7 +291,7 @@ Public Class ZoneLightingDetails
                 ' W/m² designed for 200 lux with a minimum of 300 and constant illuminance
                 ' control gives 10 * 1.5 * 0.9 = 13.5. With DesignIlluminance 0 and a minimum
                 ' above 0, the Double division gives positive infinity.
-                lgain = LampGeneralPowerDensity * (CDbl(NCMMinIlluminance / DesignIlluminance)) * ConIllCtrlFac
+                lgain = LampGeneralPowerDensity * (NCMMinIlluminance / DesignIlluminance) * ConIllCtrlFac
             End If
             Return lgain
         End Get
