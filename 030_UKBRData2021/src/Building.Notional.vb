@@ -132,7 +132,7 @@ Partial Public Class Building
                     Dim ActivityID As Integer = uzm.ActivityID
                     Dim SysType As TPDx2021.tpdxEnums.SystemType = srcSystem.Type
                     Dim Multiplicity As Integer = srcSystem.Multiplicity
-                    Dim ExcludeFromExport As Boolean = DirectCast(srcSystem, TPDx2021.HVACBase).ExcludeFromExport
+                    Dim ExcludeFromExport As Boolean = srcSystem.ExcludeFromExport
 
                     Dim uzmDHW As Double = uzm.dhw
 
@@ -230,7 +230,7 @@ Partial Public Class Building
                         ' This first pass reads the components of the whole source system, and the
                         ' second pass reads the zone's source member. A generator reachable from
                         ' both adds one entry from each pass.
-                        For Each c In DirectCast(srcSystem, TPDx2021.HVACBase).Components
+                        For Each c In srcSystem.Components
                             Select Case c.ComponentType
                                 Case TPDx2021.tpdxEnums.ComponentType.HeatCoil, TPDx2021.tpdxEnums.ComponentType.Radiator
                                     Dim circuitToCheck As TPDx2021.BaseCircuit
@@ -248,7 +248,7 @@ Partial Public Class Building
                                         End Try
 
                                         Dim tmpCoil As TPDx2021.compHeatCoil = CType(c, TPDx2021.compHeatCoil)
-                                        circuitToCheck = DirectCast(tmpCoil.HeatingGroup, TPDx2021.BaseGroup).Circuit
+                                        circuitToCheck = tmpCoil.HeatingGroup.Circuit
 
                                     Else
                                         Dim tmpRad As TPDx2021.compZoneHeating = CType(c, TPDx2021.compZoneHeating)
@@ -261,7 +261,7 @@ Partial Public Class Building
                                         ' the description's GUID, so the last one found wins.
                                         If fuelCirc.ComponentType = TPDx2021.tpdxEnums.ComponentType.Boiler And (fuelCirc.GroupType And GroupType.Heating) Then
                                             Dim currentfuelCircBoiler As TPDx2021.compBoiler = CType(fuelCirc, TPDx2021.compBoiler)
-                                            currentZoneNotionalPlantDesc.GUID = DirectCast(currentfuelCircBoiler, TPDx2021.compBase).GUID
+                                            currentZoneNotionalPlantDesc.GUID = currentfuelCircBoiler.GUID
                                             For Each boilerProfile As TPDx2021.compBoilerProfile In currentfuelCircBoiler.CustomBoilerProfiles
                                                 Dim highCapHPBoiCalc As New HeatingGeneratorFuelType
                                                 highCapHPBoiCalc.Capacity = boilerProfile.Capacity
@@ -328,7 +328,7 @@ Partial Public Class Building
 
                         ' Preheat coils are excluded here with a type test before the component
                         ' type is examined.
-                        For Each c In DirectCast(memberCopyPrms, TPDx2021.HVACBase).Components
+                        For Each c In memberCopyPrms.Components
                             If Not TypeOf (c) Is TPDx2021.compPreHeat Then
 
                                 Select Case c.ComponentType
@@ -336,7 +336,7 @@ Partial Public Class Building
                                         Dim circuitToCheck As TPDx2021.BaseCircuit
                                         If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.HeatCoil Then
                                             Dim tmpCoil As TPDx2021.compHeatCoil = CType(c, TPDx2021.compHeatCoil)
-                                            circuitToCheck = DirectCast(tmpCoil.HeatingGroup, TPDx2021.BaseGroup).Circuit
+                                            circuitToCheck = tmpCoil.HeatingGroup.Circuit
 
                                         Else
                                             Dim tmpRad As TPDx2021.compZoneHeating = CType(c, TPDx2021.compZoneHeating)
@@ -349,7 +349,7 @@ Partial Public Class Building
 
                                             If fuelCirc.ComponentType = TPDx2021.tpdxEnums.ComponentType.Boiler And (fuelCirc.GroupType And GroupType.Heating) Then
                                                 Dim currentfuelCircBoiler As TPDx2021.compBoiler = CType(fuelCirc, TPDx2021.compBoiler)
-                                                currentZoneNotionalPlantDesc.GUID = DirectCast(currentfuelCircBoiler, TPDx2021.compBase).GUID
+                                                currentZoneNotionalPlantDesc.GUID = currentfuelCircBoiler.GUID
                                                 For Each boilerProfile As TPDx2021.compBoilerProfile In currentfuelCircBoiler.CustomBoilerProfiles
                                                     Dim highCapHPBoiCalc As New HeatingGeneratorFuelType
                                                     highCapHPBoiCalc.Capacity = boilerProfile.Capacity
@@ -439,12 +439,12 @@ Partial Public Class Building
                     ' Every zone that has a system must have a DHW group whose circuit is set
                     ' here. If the group is missing, the Circuit access throws and the outer Catch
                     ' stops the whole build with a message.
-                    For Each c In CType(srcZone.DHWGroup, TPDx2021.BaseGroup).Circuit.Components
+                    For Each c In srcZone.DHWGroup.Circuit.Components
 
                         If c.ComponentType = TPDx2021.tpdxEnums.ComponentType.Boiler And (c.GroupType And GroupType.DHW) Then
 
                             Dim currentComp As TPDx2021.compBoiler = CType(c, TPDx2021.compBoiler)
-                            currentZoneNotionalPlantDescDHW.GUID = DirectCast(currentComp, TPDx2021.compBase).GUID
+                            currentZoneNotionalPlantDescDHW.GUID = currentComp.GUID
 
                             Dim newFactorVal As Double = 0
 
@@ -526,7 +526,7 @@ Partial Public Class Building
                     Next
 
                     If Not (destMember Is Nothing) Then
-                        For Each srcc In DirectCast(destMember, TPDx2021.HVACBase).Components
+                        For Each srcc In destMember.Components
                             Select Case srcc.ComponentType
                                 Case TPDx2021.tpdxEnums.ComponentType.Fan
                                     Dim actualFan As TPDx2021.compFan = CType(srcc, TPDx2021.compFan)
@@ -536,14 +536,14 @@ Partial Public Class Building
                                         ' The shared fan group is found only by this exact name.
                                         ' Changing it here but not where the group is created
                                         ' would make a new group for every fan.
-                                        If DirectCast(g, TPDx2021.BaseGroup).Name = "Electrical Group - Fans" Then
+                                        If g.Name = "Electrical Group - Fans" Then
                                             grpFan = g
                                             Exit For
                                         End If
                                     Next
                                     If grpFan Is Nothing Then
                                         grpFan = New TPDx2021.ElecGroup(m.Plantroom)
-                                        DirectCast(grpFan, TPDx2021.BaseGroup).Name = "Electrical Group - Fans"
+                                        grpFan.Name = "Electrical Group - Fans"
                                         grpFan.FuelSource = gasPrices
                                         m.Plantroom.ElectricGroups.Add(grpFan)
                                     End If
