@@ -316,11 +316,11 @@ Public Class BRUKL
             strFile.WriteLine(str)
 
             ' Each building data block is followed by its own HVAC systems. Systems with
-            ' buildingType 0 follow the actual data, and those equal to EPCAnalysis.Notional
+            ' buildingType EPCAnalysis.Actual follow the actual data, and those equal to EPCAnalysis.Notional
             ' follow the notional data. Systems with any other value are written in neither place.
             Building_DataActual.WriteOutData(strFile)
             For Each HVACSystem In HVAC_SYSTEM_DATACol
-                If HVACSystem.buildingType = 0 Then
+                If HVACSystem.buildingType = EPCAnalysis.Actual Then
                     HVACSystem.WriteCheck(strFile)
                 End If
             Next

@@ -265,7 +265,7 @@ Partial Public Class Building
                     Return False
                 Else
                     Select Case myZone.TopLitSideLit
-                        Case 0, 1
+                        Case LitType.No_Lit, LitType.Side_Lit
                             ' Side-lit zones with a facade over 0.1 use benchmark 1 per facade
                             ' width, e.g. 12 x 0.4 x 1000 = 4800. Shorter facades fall back to
                             ' benchmark 2 on the larger of floor area and exposed roof area.

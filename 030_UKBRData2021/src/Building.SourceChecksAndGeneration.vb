@@ -391,8 +391,8 @@ Partial Public Class Building
         If tbdBuilding.GetWeatherYear() Is Nothing = False Then
             Weather = tbdBuilding.GetWeatherYear.name
             WeatherFile = WeatherFileHelperMethods.StringToWeatherFile(Weather)
-            ' A conversion result of 0 is rejected as an unrecognised weather file.
-            If WeatherFile = 0 Then
+            ' A conversion result of Unknown is rejected as an unrecognised weather file.
+            If WeatherFile = UKBRData2021.WeatherFile.Unknown Then
                 Dim msg As String = "Unknown weather file for Part L calculations"
                 If Not thethread Is Nothing Then
                     thethread.ReportProgress(-2, msg)

@@ -399,7 +399,7 @@ Partial Public Class Building
                             Case 12 : beType = BuildingElementType.Windows
                         End Select
                     End If
-                    If beType <> 0 Then thread.ReportProgress(-3, myBE.Name & " element type detected.")
+                    If beType <> BuildingElementType.Unassigned Then thread.ReportProgress(-3, myBE.Name & " element type detected.")
                     myBE.BEType = beType
                     myBE.bRemove = False
                     myBE.Area = CalcBESurfaceArea(tbdBE)

@@ -701,10 +701,10 @@ Partial Public Class Building
                     Dim systemtype As TPDx2021.tpdxEnums.SystemType = TPDx2021.tpdxEnums.SystemType.sysUnassigned
                     If Not tpdxZone.System Is Nothing Then systemtype = tpdxZone.System.Type
 
-                    ' Zones with no system, or with type 16, have profile 8 zeroed and both
+                    ' Zones with no system, or with type sysOccupiedAndUnheated, have profile 8 zeroed and both
                     ' thermostat limits removed. Every other system type gets the fixed heating
                     ' setpoint below.
-                    If systemtype = TPDx2021.tpdxEnums.SystemType.sysUnassigned Or systemtype = 16 Then
+                    If systemtype = TPDx2021.tpdxEnums.SystemType.sysUnassigned Or systemtype = TPDx2021.tpdxEnums.SystemType.sysOccupiedAndUnheated Then
                         'de-activeate upper and lower limit
                         tbdIG.GetProfile(8).type = TBD.ProfileTypes.ptConstant
                         tbdIG.GetProfile(8).value = 0

@@ -203,12 +203,12 @@ Partial Public Class Building
     End Sub
     ''' <summary>
     ''' Throws if solar values were never loaded. Returns False with no weather file (0) or no
-    ''' lookup data. Zones whose TopLitSideLit is neither 0, 1 nor Roof_Lit keep their old limit.
+    ''' lookup data. Zones whose TopLitSideLit is neither No_Lit, Side_Lit nor Roof_Lit keep their old limit.
     ''' </summary>
     Public Function RefreshSolarLimits() As Boolean
         If gotSolarValues = False Then
             Throw New Exception
-        ElseIf Me.WeatherFile = 0 Then
+        ElseIf Me.WeatherFile = UKBRData2021.WeatherFile.Unknown Then
             Return False
         Else
             Dim mySolarLimitData As HelperClasses.SolarLimitData = Project.SolarLimitDataLookup(WeatherFile)
@@ -216,7 +216,7 @@ Partial Public Class Building
             For Each mySS As SourceSet In SourceSets
                 For Each myZ As Zone In mySS.Zones
                     Select Case myZ.TopLitSideLit
-                        Case 0, 1
+                        Case UKBRData2021.LitType.No_Lit, UKBRData2021.LitType.Side_Lit
                             ' A facade over 0.1 uses the per-width benchmark, e.g. 10 * 0.5 * 1000
                             ' = 5000.
                             If myZ.FacadeLength > 0.1 Then

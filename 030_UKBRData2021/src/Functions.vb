@@ -391,7 +391,7 @@ Public Module Functions
     Function LightingEfficacyEfficiencyLookup(z As IZone) As Double
         Dim efficacy As Double
         If z.CurrentLights.bEfficacyLightingFunc Then
-            If z.CurrentLights.LampType = 0 Then
+            If z.CurrentLights.LampType = ZoneLampType.UserDefined Then
                 efficacy = z.CurrentLights.LampEfficacy
             Else
                 ' The modular flag and country come from the global Project, not from the zone.
@@ -415,7 +415,7 @@ Public Module Functions
     ''' </summary>
     Function LampTypeEfficacyLookup(z As IZone) As Double
         Dim efficacy As Double
-        If z.CurrentLights.LampType = 0 Then
+        If z.CurrentLights.LampType = ZoneLampType.UserDefined Then
             efficacy = z.CurrentLights.LampEfficacy
         Else
             efficacy = LampTypeEfficacyLookup(z.CurrentLights.LampType, z.TopLitSideLit, Project.bModular, Project.Country)

@@ -388,9 +388,9 @@ Partial Public Class Project
         LastErrorField.strMessage = "Cannot proceed with no serviced zones specified." & _
                 vbNewLine & "Have you fully run through the regulation setup stage?"
         Dim bIgnoreSysCheck As Boolean = True
-        ' Systems of Type 0 or 16 do not count. At least one system of another type is required.
+        ' Systems of type sysUnassigned or sysOccupiedAndUnheated do not count. At least one system of another type is required.
         For Each r In Building.TPDxSource.Systems
-            If r.Type <> 0 And r.Type <> 16 Then
+            If r.Type <> TPDx2021.tpdxEnums.SystemType.sysUnassigned And r.Type <> TPDx2021.tpdxEnums.SystemType.sysOccupiedAndUnheated Then
                 bIgnoreSysCheck = False
                 Exit For
             End If
