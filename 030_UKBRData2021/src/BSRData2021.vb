@@ -498,9 +498,7 @@ Public Class NotionalPVScotland
     ' Takes the smaller of 30% of the foundation area and 15% of the conditioned area, then
     ' reduces it by the heat-pump share. For example, foundation 500 and conditioned 800 give
     ' min(150, 120) = 120, and a 25% heat pump gives 90.
-    Dim area As Double = Math.Min(area1, area2) * (1 - (heatPumpProportion / 100))
-
-    Return area
+    Return Math.Min(area1, area2) * (1 - (heatPumpProportion / 100))
 
   End Function
 

@@ -537,9 +537,8 @@ Partial Public Class Project
 
         Me.EPCData.Building_DataReference.KGPerM2_CO2 = co2em
         Me.EPCData.Building_DataReference.PRIM_KWHperM2 = pec
-        Dim sereal As Single = co2em
         ' Example: co2em 30 gives an SER of 22.95.
-        Me.EPCData.bw.SER = sereal * 0.765
+        Me.EPCData.bw.SER = co2em * 0.765
 
     End Sub
 
