@@ -195,8 +195,8 @@ Partial Public Class Building
                         ' groups. Only the hot-water description takes the activity's demand
                         ' level.
                         currentZoneNotionalPlantDesc.HighHWDemand = False
-                        Dim currentBuildBusVis As HWS_Demand = Project.HWS_DemandLookupv2021(ActivityID)
-                        currentZoneNotionalPlantDescDHW.HighHWDemand = currentBuildBusVis.IsHighDHWDemand()
+                        Dim activityHWSDemand As HWS_Demand = Project.HWS_DemandLookupv2021(ActivityID)
+                        currentZoneNotionalPlantDescDHW.HighHWDemand = activityHWSDemand.IsHighDHWDemand()
 
                         Dim regsObject As TPDx2021.BRUKL_System = srcSystem.RegsObject
                         Dim haveNotionalSystemType As TPDx2021.tpdxEnums.SystemType = -1
