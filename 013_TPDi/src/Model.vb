@@ -450,7 +450,7 @@ Public Class Model
     Public Function RetrieveDicTBDZoneValues() As Dictionary(Of String, TBDZoneValue)
         Dim ZoneDicSDDSData As New Dictionary(Of String, TBDZoneValue)
         If tpdiGlobals.tpdActiveDoc IsNot Nothing Then
-            For TSDDataCount = 1 To tpdiGlobals.tpdActiveDoc.EnergyCentre.GetTSDDataCount
+            For TSDDataCount = 1 To CInt(tpdiGlobals.tpdActiveDoc.EnergyCentre.GetTSDDataCount)
                 Dim TSDData As TPD.ITSDData = tpdiGlobals.tpdActiveDoc.EnergyCentre.GetTSDData(TSDDataCount)
 
                 Dim tbdFile As String = TSDData.TBDPath

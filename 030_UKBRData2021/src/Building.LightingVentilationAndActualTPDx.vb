@@ -101,21 +101,21 @@ Partial Public Class Building
         ' Any other profile type leaves both setpoints at 0.
         Select Case occProfile.type
             Case TBD.ProfileTypes.Constant
-                heatSetpoint = occProfile.value + 1
-                coolSetpoint = occProfile.value + 2
+                heatSetpoint = CSng(occProfile.value) + 1
+                coolSetpoint = CSng(occProfile.value) + 2
             Case TBD.ProfileTypes.Daily
                 ' The search starts at -50, so a profile entirely below -50 still gives setpoints
                 ' of -49 and -48. Hourly values are indexed 1 to 24 and yearly values 1 to 8760.
                 Dim maxTemp As Single = -50
                 For k As Integer = 1 To 24
-                    If occProfile.hourlyValues(k) > maxTemp Then maxTemp = occProfile.hourlyValues(k)
+                    If occProfile.hourlyValues(k) > maxTemp Then maxTemp = CSng(occProfile.hourlyValues(k))
                 Next k
                 heatSetpoint = maxTemp + 1
                 coolSetpoint = maxTemp + 2
             Case TBD.ProfileTypes.yearly
                 Dim maxTemp As Single = -50
                 For k As Integer = 1 To 8760
-                    If occProfile.yearlyValues(k) > maxTemp Then maxTemp = occProfile.yearlyValues(k)
+                    If occProfile.yearlyValues(k) > maxTemp Then maxTemp = CSng(occProfile.yearlyValues(k))
                 Next k
                 heatSetpoint = maxTemp + 1
                 coolSetpoint = maxTemp + 2
@@ -125,7 +125,7 @@ Partial Public Class Building
             If bOccProfileExact Then
                 Dim totalOcc As Double, minOcc As Double
                 totalOcc = zoneConstant
-                minOcc = MinOccCalcs.CalculateMinOccupancyFactor(tbdIC.GetInternalGain.GetProfile(TBD.GainTypes.people).GetYearlyValues())
+                minOcc = MinOccCalcs.CalculateMinOccupancyFactor(CType(tbdIC.GetInternalGain.GetProfile(TBD.GainTypes.people).GetYearlyValues(), Array))
                 Dim minDemandAirFlow As Double
                 ' Example: a zone constant of 1.0 and a minimum occupancy factor of 0.2 give a
                 ' minimum demand airflow of 0.2.

@@ -121,7 +121,7 @@ Public Class NotionalGeometryScotland
             ' The lit type comes from the activity of the zone's first internal condition and
             ' decides the whole glazing scheme below. Side lit glazes walls, roof lit glazes
             ' roofs, and any other type adds nothing.
-            Dim systemData As HelperClasses.ActivityData = Project.ActivityLookupv2021(theTBDZone.GetIC(0).GetInternalGain.activityID)
+            Dim systemData As HelperClasses.ActivityData = Project.ActivityLookupv2021(CType(CType(theTBDZone.GetIC(0), TBD.InternalCondition).GetInternalGain, TBD.InternalGain).activityID)
 
             theLitType = systemData.TopLitSideLit
 

@@ -128,7 +128,7 @@ Public Class NotionalGeometryWales
                     'get total glazing.  Also check for areas of walls and areas of the roof.
                     'The frontage here is the Zone Height facade.
 
-                    Dim act As HelperClasses.ActivityData = Project.ActivityLookupv2021(tbdZone.GetIC(0).GetInternalGain.activityID)
+                    Dim act As HelperClasses.ActivityData = Project.ActivityLookupv2021(DirectCast(tbdZone.GetIC(0).GetInternalGain, TBD.InternalGain).activityID)
                     ' The lit type comes from the activity of the zone's first internal condition.
                     zoneLitType = act.TopLitSideLit
 
@@ -487,8 +487,8 @@ Public Class NotionalGeometryWales
                    Not tbdBE Is _notionExposedFloor Then
 
                     'Delete the window and add the area to its parent
-                    If Not tbdSurface.GetRoomSurface(0).parentSurface Is Nothing Then
-                        tbdRoomSurface = tbdSurface.GetRoomSurface(0).parentSurface
+                    If Not CType(tbdSurface.GetRoomSurface(0), RoomSurface).parentSurface Is Nothing Then
+                        tbdRoomSurface = CType(tbdSurface.GetRoomSurface(0), RoomSurface).parentSurface
                         If Not tbdRoomSurface Is Nothing Then
 
                             Dim parentSurface As zoneSurface = tbdRoomSurface.zoneSurface
