@@ -102,7 +102,7 @@ Public Class NotionalHVACDHWEngland
         ' 3 × (1 / (3π))^(1/3) ≈ 1.42, and eight times the volume doubles the height.
         myDHWCircuit.Tank.Height = 3 * ((myDHWCircuit.Tank.Volume * 0.001) / (3 * System.Math.PI)) ^ (1 / 3)
         myDHWCircuit.Tank.InsulationThickness = _secondaryCirculation.TankInsulationThickness
-        myDHWCircuit.Tank.InsulationSizeType = TankInsulationSizeType.SetThickness
+        myDHWCircuit.Tank.InsulationSizeType = TankInsulationSizeType.PositiveValueForMinimumHeatLoss
         ' This loss is linear in volume, so doubling the tank doubles it.
         myDHWCircuit.Tank.HeatLossForInsulationSizing = _secondaryCirculation.TankLoss * myDHWCircuit.Tank.Volume * 1000 / 24
         ' Computed once, because both the distribution loss and the group pump power are derived

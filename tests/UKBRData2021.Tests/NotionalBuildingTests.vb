@@ -89,4 +89,13 @@ Public Class NotionalBuildingTests
             Assert.Equal(circuit.Tank.Volume * 0.001, Math.PI * (h / 3) ^ 2 * h, 6)
         Next
     End Sub
+    <Fact>
+    Public Sub NotionalStorageTankIsSizedToItsHeatLossInEveryCountry()
+        For Each c In {CountryType.England, CountryType.Scotland, CountryType.Wales}
+            Dim plant = New Model().Plantroom
+            Dim group As New DHWGroup(plant)
+            Dim circuit = NotionalFactory.CreateNotionalBuilding(c).HVACDHW.GenerateNotionalDHWStorageCircuit(plant, Nothing, New NotionalPlantDescription(), group, 1000)
+            Assert.Equal(tpdxEnums.TankInsulationSizeType.PositiveValueForMinimumHeatLoss, circuit.Tank.InsulationSizeType)
+        Next
+    End Sub
 End Class
