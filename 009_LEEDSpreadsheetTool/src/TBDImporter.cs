@@ -258,7 +258,7 @@ namespace LEEDSpreadsheetTool
         {
 
             int beCount = 0;
-            // This scan starts at index 0, while the value readers start at 1. The first match by
+            // This scan starts at index 0, as the value readers do. The first match by
             // name, ignoring case, is returned. Null means there is no match.
             while (buil.GetBuildingElement(beCount) != null)
             {
@@ -344,7 +344,7 @@ namespace LEEDSpreadsheetTool
         {
             var glazingList = new List<GlazingStats>();
 
-            int beCount = 1;
+            int beCount = 0;
             buildingElement beItem;
             while ((beItem = buildingModel.GetBuildingElement(beCount)) != null)
             {
@@ -407,7 +407,7 @@ namespace LEEDSpreadsheetTool
         {
             var glazingList = new List<GlazingStats>();
 
-            int beCount = 1;
+            int beCount = 0;
             buildingElement beItem;
             while ((beItem = buildingModel.GetBuildingElement(beCount)) != null)
             {

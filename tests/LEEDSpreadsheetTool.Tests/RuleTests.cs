@@ -78,5 +78,24 @@ namespace LEEDSpreadsheetTool.Tests
             Assert.Equal("Yes", Value(c.entBLOPAS, "Assemblies between conditioned and unconditioned or semiheated"));
             wizard.Close();
         }
+
+        [Fact]
+        public void VerticalGlazing_FirstBuildingElement_IsListed()
+        {
+            var file = Path.Combine(Inputs.NewDir(), "glazed.tbd");
+            var doc = new TBD.TBDDocument();
+            doc.create(file);
+            var glass = doc.Building.AddConstruction(null);
+            glass.name = "Glass con";
+            glass.AddMaterial().width = 0.01f;
+            var be = doc.Building.AddBuildingElement();
+            be.name = "Window-pane"; be.BEType = (int)TBD.BuildingElementType.GLAZING;
+            be.AssignConstruction(glass);
+            doc.save(); doc.close();
+            var tbd = new TBDImporter(file);
+            Assert.True(tbd.TBDImport());
+
+            Assert.Equal("Window-pane\nConstruction:Glass con", Assert.Single(tbd.getVerticalGlazingValues()).buildingElementName);
+        }
     }
 }
