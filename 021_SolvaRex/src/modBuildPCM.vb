@@ -1921,7 +1921,7 @@ Module modBuildPCM
                                         .externalEmissivity = eM
                                         .internalEmissivity = eM
                                     End If
-                                Else
+                                ElseIf x <> (myPCM1.splitLayer1 + 1) Then
                                     .externalEmissivity = myMat1.externalEmissivity
                                     .internalEmissivity = myMat1.internalEmissivity
                                 End If

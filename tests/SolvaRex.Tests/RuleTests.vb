@@ -58,6 +58,22 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub Build_TwoPositionsWithTwoCentralLayers_BothCutFacesOfTheCentralPartGetTheLowEmissivity()
+        Dim doc = MakeTbd(path)
+        AddLayer(doc.Building.GetConstructionByName("External wall"), "Render", 2, 0.02, 1)
+        doc.save()
+        RunPlugin(doc, path, Sub(f)
+                                 DropOnTree(f, Element(doc, "Wall").GUID)
+                                 SetUpLayers(f, "Wall", {1, 3}, "1")
+                                 f.ToolStripButtonBuild.PerformClick()
+                             End Sub)
+        Dim central = doc.Building.GetConstructionByName("Wall_Central")
+        Assert.Equal("Insulation", central.materials(1).name)
+        Assert.Equal(0.01, CDbl(central.materials(1).externalEmissivity), 6)
+        Assert.Equal(0.01, CDbl(central.materials(2).internalEmissivity), 6)
+    End Sub
+
+    <Fact>
     Public Sub BuiltTbdWithItsPcmZones_IsNotOpened()
         Dim doc = MakeTbd(path)
         RunPlugin(doc, path, Sub(f)
