@@ -368,6 +368,7 @@ Public Class npoCooling
         Dim c As New npoCooling(pl)
         c.BRUKL_HVACMonitoring = Me.BRUKL_HVACMonitoring
         c.Name = Name
+        c.SystemType = SystemType
         ' Throws if the source group has no entry in grps.
         c.CoolGroup = grps.Item(Me.CoolGroup)
         c.ChillerField = Me.Chiller.Clone(Me, srcs, Nothing)

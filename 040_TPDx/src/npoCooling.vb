@@ -317,6 +317,7 @@ Public Class npoCooling
         Dim result As New npoCooling With {
             .BRUKL_HVACMonitoring = Me.BRUKL_HVACMonitoring,
             .Name = Me.Name,
+            .SystemType = Me.SystemType,
             .CoolGroup = grps(Me.CoolGroup),
             .ChillerField = Chiller.Clone(Nothing, srcs, Nothing, Nothing),
             .ChillerPumpField = ChillerPump.Clone(Nothing, srcs, Nothing, Nothing),

@@ -101,6 +101,20 @@ Public Class LibraryTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Clone_BaselineChillerCircuitKeepsItsSystemType()
+        NewProject(Path.Combine(NewFolder(), "p.tpdx"))
+        Try
+            TheProject.Plantroom.Circuits.Add(New npoCooling(New CoolGroup, 7))
+
+            Dim copy = TheProject.Clone()
+
+            Assert.Equal(7, DirectCast(copy.Plantroom.Circuits(0), npoCooling).SystemType)
+        Finally
+            CloseProject()
+        End Try
+    End Sub
+
     ''' <summary>The studio's client: the creation object makes its own document at the model's path (no window, no
     ''' results files: straight to generation), then ReleaseAll drops the document objects.</summary>
     <Fact>
