@@ -371,10 +371,10 @@ Public Class npoCooling
         c.SystemType = SystemType
         ' Throws if the source group has no entry in grps.
         c.CoolGroup = grps.Item(Me.CoolGroup)
-        c.ChillerField = Me.Chiller.Clone(Me, srcs, Nothing)
-        c.ChillerPumpField = Me.ChillerPump.Clone(Me, srcs, Nothing)
-        c.CoolingTowerField = Me.CoolingTower.Clone(Me, srcs, Nothing)
-        c.TowerPumpField = Me.TowerPump.Clone(Me, srcs, Nothing)
+        c.ChillerField = Me.Chiller.Clone(c, srcs, Nothing)
+        c.ChillerPumpField = Me.ChillerPump.Clone(c, srcs, Nothing)
+        c.CoolingTowerField = Me.CoolingTower.Clone(c, srcs, Nothing)
+        c.TowerPumpField = Me.TowerPump.Clone(c, srcs, Nothing)
         ' Set after CoolGroup and the chiller are replaced, so the length setter's pressure
         ' updates land on the cloned group and chiller.
         c.CircuitLength = Me.CircuitLength
