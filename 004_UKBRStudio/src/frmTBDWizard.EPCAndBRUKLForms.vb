@@ -138,15 +138,13 @@ Partial Public Class frmTBDWizard
 
         'NOS LEVEL
         cmbNOSLevel.Items.Clear()
-        ' This range starts at 1, unlike the others. The loop below matches a fixed 3, not the
-        ' stored NOS_LEVEL, so loading the form sets NOS_LEVEL to 3 through
-        ' cmbNOSLevel_SelectedIndexChanged.
+        ' This range starts at 1, unlike the others.
         For i = 1 To 3
             Dim it As New ComboItem(i, Functions.NOS_LEVELToString(i))
             cmbNOSLevel.Items.Add(it)
         Next
         For i = 0 To cmbNOSLevel.Items.Count - 1
-            If DirectCast(cmbNOSLevel.Items(i), ComboItem).EnumValue = 3 Then cmbNOSLevel.SelectedIndex = i
+            If DirectCast(cmbNOSLevel.Items(i), ComboItem).EnumValue = e.EPC.NOS_LEVEL Then cmbNOSLevel.SelectedIndex = i
         Next
 
         txtAddress0.Text = e.GENERAL.B_ADDRESS_0

@@ -361,8 +361,7 @@ Partial Public Class frmTBDWizard
             cmbNOSLevel.Items.Add(cinos)
         Next
         For inos = 0 To cmbNOSLevel.Items.Count - 1
-            ' Level 3 is always selected; the stored EPC data is not consulted.
-            If CType(cmbNOSLevel.Items(inos), ComboItem).EnumValue = 3 Then
+            If CType(cmbNOSLevel.Items(inos), ComboItem).EnumValue = myEPC.bw.NOS_LEVEL Then
                 cmbNOSLevel.SelectedIndex = inos
             End If
         Next

@@ -38,6 +38,15 @@ Public Class JobTests
         Assert.Null(frmMain.myProject)
     End Sub
 
+    ''' <summary>The EPC form loaded for a project whose NOS level is Level 4 shows that level and keeps it.</summary>
+    <Fact>
+    Public Sub EpcForm_KeepsTheStoredNosLevel()
+        Dim f = NewProject(TempDir())
+        frmMain.myProject.EPCData.EPC.NOS_LEVEL = epcNOSLevel.Level4
+        Field(Of frmTBDWizard)(f, "UKBRWizField").InitializeEPCForm()
+        Assert.Equal(epcNOSLevel.Level4, frmMain.myProject.EPCData.EPC.NOS_LEVEL)
+    End Sub
+
     ''' <summary>The wizard's first page holds the user on it until a source TBD is imported, then lets them on.</summary>
     <Fact>
     Public Sub Wizard_FirstPage_NeedsASourceTbd()

@@ -99,6 +99,17 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>The EPC form loaded for a project whose NOS level is Level 4 shows that level and keeps it.</summary>
+    <Fact>
+    Public Sub EpcForm_OnAProjectOfNosLevel4_KeepsThatLevel()
+        Dim f = MainForm()
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(NewDir(), "epc.tplp2021"))
+        frmMain.myProject.EPCData.bw.NOS_LEVEL = UKBRData2021.epcNOSLevel.Level4
+        CType(Wizard(f), frmTBDWizard).InitializeEPCForm()
+        Assert.Equal(UKBRData2021.epcNOSLevel.Level4, frmMain.myProject.EPCData.bw.NOS_LEVEL)
+        frmMain.myProject.CloseProject()
+    End Sub
+
     ''' <summary>The infiltration panel on two zones of different air permeability: Refresh reloads them and leaves
     ''' nothing marked as changed.</summary>
     <Fact>
