@@ -726,9 +726,9 @@ Public Class frmLightEdit
                 ' Branches on the radio button, not on the zone's stored flag. Which box is
                 ' validated is the same for every zone.
                 If btnLightingEfficacyFunc.Checked = True Then
-                    ' Uses the zone's own lamp type when the lamp type was not flagged. Zones not
-                    ' of type User skip the efficacy check.
-                    If z.LampType = ZoneLampType.UserDefined Then
+                    ' Only a User zone while the form shows User checks the efficacy: for another
+                    ' lamp type the box holds the looked-up text.
+                    If z.LampType = ZoneLampType.UserDefined And cmbItm.EnumValue = ZoneLampType.UserDefined Then
                         If Double.TryParse(txtLightingEfficacy.Text, dNum) Then
                             If dNum > 0 Then
                                 If bLampEfficacy Then

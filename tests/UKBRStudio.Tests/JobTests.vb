@@ -225,4 +225,49 @@ Public Class LightingTests
         redo.GetType().GetMethod("OnClick", Flags).Invoke(redo, {EventArgs.Empty})
         Assert.Equal(picked, zone.LampType)
     End Sub
+
+    ''' <summary>The lighting dialog's Apply on two zones in efficacy mode, the first LED and the second User: both are
+    ''' written with no message, and the User zone keeps its lamp type and efficacy.</summary>
+    <Fact>
+    Public Sub LightEditDialog_ApplyOnAnLedThenAUserZone_WritesBoth()
+        Dim dir = TempDir()
+        Dim f = NewProject(dir)
+        Dim src = NewSourceTbd(dir)
+        Dim doc As New TBD.TBDDocument
+        doc.open(src)
+        Dim z2 = doc.Building.AddZone()
+        z2.name = "Office 2" : z2.output = -1 : z2.floorArea = 50 : z2.volume = 150
+        z2.AssignIC(doc.Building.GetIC(0), True)
+        doc.save() : doc.close()
+        Dim w As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}
+        Assert.True(frmMain.myProject.Building.LoadSourceSet(src, False, w))
+        Dim zones = frmMain.myProject.Building.SourceSets(0).Zones
+        zones(0).LampType = ZoneLampType.LED
+        For Each z In zones ' values the dialog's presence-detection and daylight-control combos list
+            z.APD = APDType.Basic : z.DaylightControl = DaylightControlType.None
+        Next
+        IO.File.WriteAllText(Path.Combine(dir, "ncm.tcd"), "")
+        frmMain.myProject.Building.TCDPath = Path.Combine(dir, "ncm.tcd")
+        Dim pages = Field(Of ListView)(f, "_lstPages")
+        Dim shown = pages.Handle
+        Dim msgs As New List(Of String)
+        Drive(Sub()
+                  pages.SelectedItems.Clear()
+                  pages.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Lighting Control").Selected = True
+              End Sub, messages:=msgs)
+        Dim wiz = Field(Of frmTBDWizard)(f, "UKBRWizField")
+        Dim filter = Field(Of ComboBox)(wiz, "_cmbZGTFilter")
+        filter.SelectedIndex = filter.Items.Cast(Of Object)().ToList().FindIndex(Function(x) x.EnumValue = -1) ' all zones
+        Dim tree = Field(Of EDSL.Controls.Tree.TreeViewAdv)(wiz, "_tvaLighting")
+        For Each z In zones ' the LED zone first
+            Dim zone = z
+            Drive(Sub() tree.AllNodes.First(Function(n) n.Tag.GetType().Name = "LightingZoneNode" AndAlso n.Tag.Zone Is zone).IsSelected = True, messages:=msgs)
+        Next
+        Dim dlg As New frmLightEdit With {.myParent = wiz}
+        dlg.InitializeForm()
+        Drive(dlg, "cmdChanges_Click", {Nothing, EventArgs.Empty}, messages:=msgs)
+        Assert.Empty(msgs)
+        Assert.Equal(ZoneLampType.UserDefined, zones(1).LampType)
+        Assert.Equal(55.0, zones(1).LampEfficacy)
+    End Sub
 End Class
