@@ -383,9 +383,8 @@ Public Class ccircAbs
         ' written as its own node.
         node.SerialiseIndex("CoolGroup", PlantRoom.CoolGroups, CoolGroupField, AddressOf SetCoolGroup)
 
-        If node.Type = XmlWrapper.WRType.Read Then
-            ' The back-link is only set on read, and CoolGroupField must be non-Nothing
-            ' by then.
+        If node.Type = XmlWrapper.WRType.Read AndAlso CoolGroupField IsNot Nothing Then
+            ' The back-link is only set on read, and only to a group the index resolved.
             CoolGroupField.Circuit = Me
         End If
     End Sub

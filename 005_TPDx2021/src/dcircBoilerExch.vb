@@ -255,10 +255,10 @@ Public Overrides ReadOnly Property GroupTypes() As Integer
         node.Serialise("Boiler", BoilerField, Me)
         node.Serialise("Exchanger", ExchangerField, Me)
         node.Serialise("Pump", PumpField, Me)
-        ' The group index is read after the components. On read, the back-reference below fails if
-        ' the index found no group.
+        ' The group index is read after the components. On read, the back-reference below is set
+        ' only when the index found a group.
         node.SerialiseIndex(Of DHWGroup)("DHWGroup", PlantRoom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso DHWGroupField IsNot Nothing Then
             DHWGroupField.Circuit = Me
         End If
     End Sub

@@ -188,9 +188,9 @@ Public Class ccircAbs
         node.Serialise("BackupChiller", BackupChillerField)
         node.Serialise("Pump", PumpField)
         node.SerialiseIndex("CoolGroup", TheProject.Plantroom.CoolGroups, CoolGroupField, AddressOf SetCoolGroup)
-        ' On read, the group is linked back to this circuit, which needs the index to have
-        ' resolved a group.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' On read, a group the index resolved is linked back to this circuit; a circuit saved
+        ' without its group loads without one.
+        If node.Type = XmlWrapper.WRType.Read AndAlso CoolGroupField IsNot Nothing Then
             CoolGroupField.Circuit = Me
         End If
     End Sub

@@ -190,7 +190,7 @@ Public Property Exchanger() As compPlantExchanger
         ' files.
         node.SerialiseIndex(Of DHWGroup)("DHWGroup", TheProject.Plantroom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
         ' The group's back link is not stored, so it is set again after reading.
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso DHWGroupField IsNot Nothing Then
             DHWGroupField.Circuit = Me
         End If
     End Sub

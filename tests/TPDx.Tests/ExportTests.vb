@@ -79,4 +79,26 @@ Public Class ExportTests
             Assert.Single(xml.Descendants("ChillerProfile"))
         End Using
     End Sub
+
+    ''' <summary>A trigeneration circuit removed on the heating page after it was exported stays in the project without
+    ''' its groups: written as the export writes it and read back, it loads with no groups.</summary>
+    <Fact>
+    Public Sub Serialise_TrigenCircuitWithoutGroups_ReadsBack()
+        NewProject(Path.Combine(NewFolder(), "p.tpdx"))
+        Try
+            Dim circ As New trigenCHPAbs(New HeatGroup(), New DHWGroup(), New CoolGroup())
+            circ.Clear()
+            Dim doc As New Xml.XmlDocument()
+            Dim writer As New XmlWrapperWriter(doc, doc.CreateElement("Circuit"))
+            circ.Serialise(writer)
+
+            Dim back As New trigenCHPAbs()
+            back.Serialise(New XmlWrapperReader(doc, writer._node, New List(Of XmlWrapperDelayLoadBase)))
+
+            Assert.Null(back.CoolingCircuit.CoolGroup)
+            Assert.Null(back.DHWCircuit.DHWGroup)
+        Finally
+            CloseProject()
+        End Try
+    End Sub
 End Class
