@@ -304,7 +304,7 @@ Public Class compWSChiller
         ' object does not stack tables.
         wsc.Efficiency.ClearModifiers()
         With wsc.Efficiency.AddModifierTable
-            .Multiplier = TPD.tpdProfileDataModifierMultiplier.tpdProfileDataModifierMultiplierLiquidPressureDrop
+            .Multiplier = TPD.tpdProfileDataModifierMultiplier.tpdProfileDataModifierMultiplierNone
             .SetVariable(1, TPD.tpdProfileDataVariableType.tpdProfileDomainLoad)
             ' The table is emptied before the profile points are added, so only the current
             ' profile is sent.

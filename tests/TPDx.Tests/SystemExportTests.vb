@@ -20,4 +20,18 @@ Public Class SystemExportTests
         Assert.Equal(TPD.tpdSensorType.tpdSensorTemp, supply.SensorType)
     End Sub
 
+    ''' <summary>A water-source chiller as added (a flat COP of 2 over the load): its efficiency goes to the plant
+    ''' document as a plain load table of COPs, not multiplied by the liquid pressure drop.</summary>
+    <Fact>
+    Public Sub Export_WaterSourceChiller_EfficiencyIsAPlainLoadTable()
+        Dim doc As New TPD.TPDDoc()
+        doc.Create(Path.Combine(NewFolder(), "plant.tpd"))
+        Dim plant = doc.EnergyCentre.AddPlantRoom()
+
+        Dim wsc = CType(New compWSChiller().Export(plant, True), TPD.WaterSourceChiller)
+
+        Dim table = CType(wsc.Efficiency.GetModifier(1), TPD.ProfileDataModifierTable)
+        Assert.Equal(TPD.tpdProfileDataModifierMultiplier.tpdProfileDataModifierMultiplierNone, table.Multiplier)
+    End Sub
+
 End Class
