@@ -340,7 +340,7 @@ Public Class compTank
     Public Function GetResultStorageLoss()
         Dim res As System.Array = CType(TPDObject, TPD.Tank).GetResultsData(TPD.tpdResultsPeriod.ResultsPeriodAnnual, TPD.tpdCombinerType.CombinerTypeNone, 5, 1, 8760)
 
-        Return New TPDx2021.ResultContainer(Me, ResultCategoryType.TankTemperature, Nothing, res)
+        Return New TPDx2021.ResultContainer(Me, ResultCategoryType.TankStorageLoss, Nothing, res)
     End Function
 
     ''' <summary>

@@ -100,6 +100,7 @@ Public Enum ResultCategoryType
     DHWDemand = 31 ' 043's name
     SpaceHeating = 32 ' 043's name
     DirectHeating = 33 ' 043's name
+    TankStorageLoss = 34
 End Enum
 
 Public Enum enumPumpPower

@@ -30,4 +30,5 @@ Public Enum ResultCategoryType
     PLANTBOILER_GROUP
     SOLARDRY_GROUP
     CVHC_SOURCE
+    TankStorageLoss
 End Enum

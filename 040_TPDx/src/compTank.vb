@@ -248,7 +248,7 @@ Public Class compTank
 
     Public Function GetResultStorageLoss()
         Dim res As Array = CType(TPDObject, TPD.Tank).GetResultsData(TPD.tpdResultsPeriod.tpdAllData, TPD.tpdCombinerType.tpdSum, 5, 1, 8760)
-        Return New ResultContainer(Me, ResultCategoryType.TankTemperature, Nothing, res)
+        Return New ResultContainer(Me, ResultCategoryType.TankStorageLoss, Nothing, res)
     End Function
 
     ''' <summary>
