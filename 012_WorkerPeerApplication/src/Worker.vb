@@ -334,9 +334,9 @@ Public Class Worker
             While Not System.IO.File.Exists(file)
                 System.Threading.Thread.Sleep(1000)
                 retry = retry + 1
-                If retry = 10 Then ' Every ten seconds, inform the user
-                    retry = 0
+                If retry = 10 Then ' After ten seconds, inform the user and give up
                     tasEventLog.addEntry("Shading calc failed because the t3d file does not exist: " + file, EventLogEntryType.Error, 12)
+                    Exit Try
                 End If ' inform the user
             End While
 
@@ -344,10 +344,10 @@ Public Class Worker
                 While EDSL.Controls.FileAccess.IsFileOpen(file)
                     System.Threading.Thread.Sleep(1000)
                     retry = retry + 1
-                    If retry = 10 Then '' Every ten seconds, inform the user
-                        retry = 0
+                    If retry = 10 Then '' After ten seconds, inform the user and give up
                         tasEventLog.addEntry("Shading calc failed because couldn't open the t3d file: " + file, EventLogEntryType.Error, 13)
-                    End If '' Every ten seconds, inform the user
+                        Exit Try
+                    End If '' After ten seconds, inform the user and give up
                 End While
             End If
             Dim t3dDoc As TAS3D.T3DDocument = AutomationHelper.CreateInstanceT3D(10, 50)
@@ -395,9 +395,9 @@ Public Class Worker
                 Do While EDSL.Controls.FileAccess.IsFileOpen(file)
                     Thread.Sleep(1000)
                     retry = retry + 1
-                    If retry = 10 Then '' Every ten seconds, inform the user
-                        retry = 0
+                    If retry = 10 Then '' After ten seconds, inform the user and give up
                         MsgBox(My.Resources.str_CannotOpenFile + file)
+                        Exit Do
                     End If
                 Loop
             End If

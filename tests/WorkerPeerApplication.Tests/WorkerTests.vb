@@ -75,6 +75,20 @@ Public Class WorkerTests
     End Sub
 
     <Fact>
+    Public Sub ShadingItem_WhoseModelIsMissing_IsGivenUpAndTheWorkerIsReadyAgain()
+        Dim dir = NewDir()
+        Dim w As New Worker()
+        Send(w, w.GUID, MakeItem(dir, "3"), EncryptionKey.getKey())
+        File.Delete(Path.Combine(dir, "school.t3d"))
+
+        Dim run = Tasks.Task.Run(Sub() RunQueued(w))
+
+        Assert.True(run.Wait(TimeSpan.FromSeconds(30)))
+        Assert.Equal(WorkerState.Ready, CType(w.State, WorkerState))
+        Assert.False(File.Exists(Path.Combine(dir, "school.tbd")))
+    End Sub
+
+    <Fact>
     Public Sub DoWork_QueuesOnlyItemsForThisWorker()
         Dim dir = NewDir()
         Dim w As New Worker()
