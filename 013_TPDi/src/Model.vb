@@ -32,6 +32,7 @@ Public Class Model
         Components.Clear() 'Clear CompList before Initialisation or Refresh
 
         Dim tpdEnergyCentre As TPD.EnergyCentre = tpdiGlobals.tpdActiveDoc.EnergyCentre
+        Dim TBDZoneDic As New Dictionary(Of String, TBDZoneValue)
         For iPlantRoom = 1 To tpdEnergyCentre.GetPlantRoomCount()
 
             HasPlantRooms = True
@@ -233,7 +234,6 @@ Public Class Model
             ' Cooling and heating groups share this dictionary, keyed by GUID. It is rebuilt for
             ' each plant room, so groups are shared only between beams in the same room.
             Dim CompGroups As New Dictionary(Of String, CompGroup)
-            Dim TBDZoneDic As New Dictionary(Of String, TBDZoneValue)
             For Each SysComp As TPD.SystemComponent In SysCompCol
                 If TypeOf (SysComp) Is TPD.Exchanger Then 'we know there will ony be AHUs or FCUs or HWS or ... referred to in the TPD structure > looping through BaseComp Types and making a duct list assumes a blank ductlist for every NOT found duct
                     Dim tpdExchanger As TPD.Exchanger = SysComp

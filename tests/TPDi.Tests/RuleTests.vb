@@ -47,4 +47,22 @@ Public Class RuleTests
             Assert.Equal({"XB-40"}, units())
         End Using
     End Sub
+
+    ''' <summary>A beam in a second plant room takes its zone and limits from the building, as the first room's beam does.</summary>
+    <Fact>
+    Public Sub Model_BeamsOfEveryPlantRoomGetTheirZoneFromTheBuilding()
+        Dim dir = NewFolder()
+        Dim doc = MakePlant(Path.Combine(dir, "plant.tpd"), MakeBuilding(Path.Combine(dir, "b.tbd")))
+        Dim room = doc.EnergyCentre.AddPlantRoom("Plant Room 2")
+        room.AddComponent(New TPD.BoilerPlant With {.Name = "Boiler 2"}).SetResultsData(1, {1.0F})
+        Dim zone = room.AddSystem("AHU 2").AddComponent(New TPD.SystemZone With {.Name = "Zone 2"})
+        zone.AddZoneLoad("Office 1", ZoneGuid)
+        zone.AddZoneComponent(New TPD.ChilledBeam With {.Name = "Beam 2"})
+        tpdiGlobals.tpdActiveDoc = doc
+        tpdiGlobals.tpdiModel.InitialiseModel()
+
+        Dim beams = tpdiGlobals.tpdiModel.ComponentGroups.SelectMany(Function(g) g.SystemSide).OfType(Of ChilledBeamComp)().ToList()
+        Assert.Equal({"Office 1", "Office 1"}, beams.Select(Function(b) b.ChilledBeamData.tpdZoneName))
+        Assert.Equal({24.0F, 24.0F}, beams.Select(Function(b) b.ChilledBeamData.tpdZoneUpperLimit))
+    End Sub
 End Class
