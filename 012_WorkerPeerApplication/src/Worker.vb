@@ -518,11 +518,9 @@ Public Class Worker
 
     Private Sub DoWork(ByVal workerId As Guid, ByVal work As WorkItem) Implements IWorker.DoWork
         Try
-            If work.isEncrypted Then
-                If Not work.Decrypt(EncryptionKey.getKey()) Then
-                    logger.getLog.addEntry("Decryption failed due to an invalid key.", EventLogEntryType.Error, 8)
-                    Exit Sub
-                End If
+            If Not work.Decrypt(EncryptionKey.getKey()) Then ' also False for an item not sent under the key
+                logger.getLog.addEntry("Decryption failed due to an invalid key.", EventLogEntryType.Error, 8)
+                Exit Sub
             End If
 
             _messageCount += 1

@@ -131,10 +131,8 @@ Public Class pnlStageCalcDistrib
 
     Public Sub Heartbeat(status As WorkerStatus) Implements TasPeerWCFComm.TasPeerWCFComm.IWorker.Heartbeat
 
-        If status.isEncrypted Then
-            If Not status.Decrypt(TasPeerWCFComm.EncryptionKey.getKey()) Then
-                Exit Sub
-            End If
+        If Not status.Decrypt(TasPeerWCFComm.EncryptionKey.getKey()) Then ' also False for a status not sent under the key
+            Exit Sub
         End If
 
 
@@ -170,10 +168,8 @@ Public Class pnlStageCalcDistrib
     End Sub
 
     Private Sub ReturnWork(workerId As Guid, work As WorkItem) Implements TasPeerWCFComm.TasPeerWCFComm.IWorker.ReturnWork
-        If work.isEncrypted Then
-            If work.Decrypt(TasPeerWCFComm.EncryptionKey.getKey()) = False Then
-                Exit Sub
-            End If
+        If work.Decrypt(TasPeerWCFComm.EncryptionKey.getKey()) = False Then ' also False for an item not sent under the key
+            Exit Sub
         End If
 
         bwReturnWork = New BackgroundWorker()

@@ -176,4 +176,20 @@ Public Class RuleTests
         Assert.True(MappedDriveResolver.isNetworkDrive("\\server\share\cbdm"))
         Assert.Equal("\\server\share\cbdm", MappedDriveResolver.ResolveToUNC("\\server\share\cbdm"))
     End Sub
+
+    ''' <summary>The distributed calculation lists a worker from its heartbeat only when the status comes under the key, as the workers send it.</summary>
+    <Fact>
+    Public Sub DistributedCalc_ListsWorkersOnlyFromHeartbeatsUnderTheKey()
+        Using pnl As New pnlStageCalcDistrib
+            Dim workers As New Dictionary(Of Guid, TasPeerWCFComm.TasPeerWCFComm.WorkerStatus)
+            Dim field = GetType(pnlStageCalcDistrib).GetField("_workers", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            field.SetValue(pnl, workers)
+            Dim sent As New TasPeerWCFComm.TasPeerWCFComm.WorkerStatus With {.WorkerID = Guid.NewGuid(), .ComputerName = "PC1", .State = TasPeerWCFComm.TasPeerWCFComm.WorkerState.Available}
+            sent.Encrypt(TasPeerWCFComm.EncryptionKey.getKey())
+            pnl.Heartbeat(sent)
+            pnl.Heartbeat(New TasPeerWCFComm.TasPeerWCFComm.WorkerStatus With {.WorkerID = Guid.NewGuid(), .ComputerName = "PC2", .State = TasPeerWCFComm.TasPeerWCFComm.WorkerState.Available})
+            field.SetValue(pnl, Nothing)   ' the panel's tree timer outlives it: leave it nothing to show
+            Assert.Equal({"PC1"}, workers.Values.Select(Function(w) w.ComputerName))
+        End Using
+    End Sub
 End Class
