@@ -342,6 +342,7 @@ TerminateLoops:
                         maxRetries = 0
                         Dim msg As String = "File " & returnedWork.PathT3D.FilePathToUse & ". " & "Does not exist."
                         Call MsgBox(msg)
+                        Throw New IO.IOException("Couldn't access one or more of the T3D files")
                     End If
                 End While
 
