@@ -132,9 +132,9 @@ Public MustInherit Class BaseSecondaryCirculationCircuit
         node.Serialise("GroupPump", GroupPump, Me)
         node.Serialise("SecondaryCirculationTimerSwitch", SecondaryCirculationTimerSwitch)
         node.Serialise("BRUKLGroupPumpPeakPower", BRUKLGroupPumpPeakPower)
-        ' On read, the group is linked back to this circuit so that each
-        ' refers to the other.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' On read, a group is linked back to this circuit so that each
+        ' refers to the other; a circuit saved without a group stays without one.
+        If node.Type = XmlWrapper.WRType.Read AndAlso DHWGroup IsNot Nothing Then
             DHWGroup.Circuit = Me
         End If
     End Sub

@@ -522,8 +522,8 @@ Public Class dcircBoiler2TankSHW
 
         node.Serialise(Of shwcircPort)("shwCirc", SHWCircuit, Me)
 
-        ' After loading, the group's back-reference is restored to this circuit.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' After loading, a group's back-reference is restored to this circuit.
+        If node.Type = XmlWrapper.WRType.Read AndAlso DHWGroup IsNot Nothing Then
             DHWGroup.Circuit = Me
         End If
     End Sub

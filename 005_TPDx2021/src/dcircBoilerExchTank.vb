@@ -268,8 +268,8 @@ Public Class dcircBoilerExchTank
         node.SerialiseIndex("DHWGroup", PlantRoom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
 
         ' The group's Circuit link back to this circuit is set only when node.Type is 0, and
-        ' DHWGroupField must not be Nothing then.
-        If node.Type = 0 Then
+        ' only when a group was read.
+        If node.Type = 0 AndAlso DHWGroupField IsNot Nothing Then
             DHWGroupField.Circuit = Me
         End If
 

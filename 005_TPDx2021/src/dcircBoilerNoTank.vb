@@ -261,10 +261,10 @@ Public Class dcircBoilerNoTank
         node.Serialise("Boiler", BoilerField, Me)
         node.Serialise("Pump", PumpField, Me)
         ' The group is stored as its index in PlantRoom.DHWGroups, so that list has to be loaded
-        ' before this circuit. After loading, the back-link is restored because SetGroup only
-        ' assigns the field.
+        ' before this circuit. After loading, a group's back-link is restored because SetGroup
+        ' only assigns the field.
         node.SerialiseIndex(Of DHWGroup)("Group", PlantRoom.DHWGroups, GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.WRType.Read Then GroupField.Circuit = Me
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then GroupField.Circuit = Me
     End Sub
 
     Public Overrides Sub ApplyPropertyTransferStorePlant(ptsp As PropertyTransferStorePlant)

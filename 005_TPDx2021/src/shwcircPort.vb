@@ -140,8 +140,8 @@ Public Class shwcircPort
         node.SerialiseIndex(Of Renewable)("SHW", PlantRoom.Renewables, SHWField, AddressOf SetSHW)
         node.Serialise(Of compPump)(NameOf(Pump), PumpField, Me)
         node.Serialise(Of compPort)(NameOf(Port), PortField, Me)
-        ' On load, restore the panel's back-reference that serialisation does not carry.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' On load, restore a panel's back-reference that serialisation does not carry.
+        If node.Type = XmlWrapper.WRType.Read AndAlso SHWField IsNot Nothing Then
             SHWField.Circuit = Me
         End If
     End Sub
