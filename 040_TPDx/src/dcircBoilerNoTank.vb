@@ -319,9 +319,9 @@ Partial Public Class dcircBoilerNoTank
         ' The group is stored as an index into TheProject.Plantroom.DHWGroups, so on load that
         ' list must already hold the groups in their saved order.
         node.SerialiseIndex("Group", TheProject.Plantroom.DHWGroups, GroupField, AddressOf SetGroup)
-        ' After loading, the group's back-link to this circuit is restored. GroupField must be
-        ' non-null at this point.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' After loading, a group's back-link to this circuit is restored; a circuit saved
+        ' without a group stays without one.
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

@@ -183,8 +183,8 @@ Public Class dcircTank
         ' The group is stored as its position in the plant room's DHW group list and restored
         ' through SetDHWGroup, so it must be in that list.
         node.SerialiseIndex("DHWGroup", TheProject.Plantroom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
-        ' On read, the group's back-reference to this circuit is restored.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' On read, a group's back-reference to this circuit is restored.
+        If node.Type = XmlWrapper.WRType.Read AndAlso DHWGroupField IsNot Nothing Then
             DHWGroupField.Circuit = Me
         End If
     End Sub

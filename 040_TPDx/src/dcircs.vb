@@ -186,8 +186,8 @@ Public Class dcirc2Tank
         ' the field directly when it is read back.
         node.SerialiseIndex("DHWGroup", TheProject.Plantroom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
 
-        ' On writing, the group's back-link is pointed at this circuit.
-        If node.Type = XmlWrapper.WRType.Write Then
+        ' On writing, a group's back-link is pointed at this circuit.
+        If node.Type = XmlWrapper.WRType.Write AndAlso DHWGroupField IsNot Nothing Then
             DHWGroupField.Circuit = Me
         End If
 
@@ -335,7 +335,7 @@ Public Class shwcircPort
         Node.Serialise("Pump", PumpField)
         Node.Serialise("Port", PortField)
 
-        If Node.Type = XmlWrapper.WRType.Write Then
+        If Node.Type = XmlWrapper.WRType.Write AndAlso SHWField IsNot Nothing Then
             SHWField.Circuit = Me
         End If
     End Sub

@@ -101,4 +101,28 @@ Public Class ExportTests
             CloseProject()
         End Try
     End Sub
+
+    ''' <summary>A heating and DHW circuit already in the TPD, removed on the heating page (cleared of its groups and
+    ''' panel, kept in the plantroom): the export writes it.</summary>
+    <Fact>
+    Public Sub Export_ExportedTwoTankCircuitRemovedFromItsGroups_IsWritten()
+        Dim dir = NewFolder()
+        Dim tpdxPath = Path.Combine(dir, "p.tpdx")
+        NewProject(tpdxPath)
+        Dim circ As New hdcircBoiler2TankSHW(New HeatGroup(), New DHWGroup(), New SHWPanel()) With {.AlreadyExported = True}
+        TheProject.Plantroom.Circuits.Add(circ)
+        circ.Clear()
+        SaveProject()
+        CloseProject()
+        Dim messages As New List(Of String)
+
+        Using closer As New Threading.Timer(Sub(state) CloseMessageBoxes(messages), Nothing, 200, 200)
+            Call New frmHost().Export(tpdxPath)
+        End Using
+
+        Assert.Equal("", String.Join(" | ", messages))
+        Using zip = Ionic.Zip.ZipFile.Read(tpdxPath & "2013")
+            Assert.Single(XDocument.Load(zip("database").OpenReader()).Descendants("dcirc"))
+        End Using
+    End Sub
 End Class
