@@ -221,8 +221,8 @@ Public Class dcirc2Tank
         ' The group is written as an index into PlantRoom.DHWGroups, so that list must already
         ' contain it.
         node.SerialiseIndex(Of DHWGroup)("DHWGroup", PlantRoom.DHWGroups, DHWGroupField, AddressOf SetDHWGroup)
-        ' When node.Type is 0, the resolved group is pointed back at this circuit.
-        If node.Type = 0 Then
+        ' When node.Type is 0, a resolved group is pointed back at this circuit.
+        If node.Type = 0 AndAlso DHWGroupField IsNot Nothing Then
             DHWGroupField.Circuit = Me
         End If
 

@@ -464,9 +464,9 @@ Imports System.ComponentModel
             node.SerialiseIndex("Group", Me.PlantRoom.DHWGroups, GroupField, AddressOf SetGroup)
             node.Serialise(Of shwcircPort)("shwCirc", shwCircField, Me)
             ' NEW 23.09.2015 : self connect!
-            If node.Type = XmlWrapper.xType.Read Then
+            If node.Type = XmlWrapper.xType.Read AndAlso GroupField IsNot Nothing Then
                 ' On read, SetGroup has already resolved the group index. A file that yields no
-                ' group makes this line throw.
+                ' group leaves the circuit without one.
                 GroupField.Circuit = Me
             End If
         End Sub

@@ -437,9 +437,8 @@ Public Class dcircBoiler2TankSHW
         node.SerialiseIndex("Group", PlantRoom.DHWGroups, GroupField, AddressOf SetGroup)
         node.Serialise("shwCirc", shwCircField, Me)
 
-        ' After a read, the group is linked back to this circuit; GroupField must have resolved by
-        ' then.
-        If node.Type = XmlWrapper.NodeType.Read Then
+        ' After a read, a group that resolved is linked back to this circuit.
+        If node.Type = XmlWrapper.NodeType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

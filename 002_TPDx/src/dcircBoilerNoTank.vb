@@ -300,8 +300,8 @@ Public Class dcircBoilerNoTank
         node.Serialise("Boiler", BoilerField, New Object() {Me})
         node.Serialise("Pump", PumpField, New Object() {Me})
         node.SerialiseIndex(Of DHWGroup)("Group", PlantRoom.DHWGroups, GroupField, AddressOf SetGroup)
-        If node.Type = SerialiseType.Loading Then
-            ' Assumes the saved index resolved to a group, and restores the group's back-link.
+        If node.Type = SerialiseType.Loading AndAlso GroupField IsNot Nothing Then
+            ' Restores the back-link of the group the saved index resolved to.
             GroupField.Circuit = Me
         End If
     End Sub

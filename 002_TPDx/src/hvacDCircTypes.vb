@@ -414,9 +414,9 @@ Public Class dcircBoilerTank
         node.Serialise("GroupPump", GroupPumpField, Me)
 
         node.SerialiseIndex("Group", PlantRoom.DHWGroups, GroupField, AddressOf Me.SetGroup)
-        ' SetGroup bypasses the back-link, so on load the group is pointed at this circuit
+        ' SetGroup bypasses the back-link, so on load a group is pointed at this circuit
         ' here.
-        If node.Type = XmlWrapper.Types.Load Then GroupField.Circuit = Me
+        If node.Type = XmlWrapper.Types.Load AndAlso GroupField IsNot Nothing Then GroupField.Circuit = Me
 
 
     End Sub

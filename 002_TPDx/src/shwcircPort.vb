@@ -159,7 +159,7 @@ Public Class shwcircPort
         node.SerialiseIndex(Of Renewable)("SHW", PlantRoom.Renewables, SHWField, AddressOf SetSHW)
         node.Serialise(Of compPump)("Pump", PumpField, Me)
         node.Serialise(Of compPort)("Port", PortField, Me)
-        If node.Type = 0 Then
+        If node.Type = 0 AndAlso SHWField IsNot Nothing Then
             SHWField.Circuit = Me
         End If
     End Sub
