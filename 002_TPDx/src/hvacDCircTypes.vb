@@ -676,7 +676,7 @@ Public Class hcHeatPumpSlinky
         node.SerialiseIndex("Group", PlantRoom.RefrigerantGroups, GroupField, AddressOf Me.SetGroup)
         ' SetGroup skips the property setter that would set Circuit, so on load the back-link
         ' is restored here.
-        If node.Type = XmlWrapper.Types.Load Then GroupField.Circuit = Me
+        If node.Type = XmlWrapper.Types.Load AndAlso GroupField IsNot Nothing Then GroupField.Circuit = Me
 
     End Sub
 

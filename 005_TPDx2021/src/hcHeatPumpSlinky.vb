@@ -220,8 +220,8 @@ Public Class hcHeatPumpSlinky
         node.Serialise(Of compWaterSourceHeatPump)("HeatPump", HeatPumpField, Me)
         node.Serialise(Of compSlinky)("Slinky", SlinkyField, Me)
         node.SerialiseIndex("Group", PlantRoom.RefrigerantGroups, GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.WRType.Read Then
-            ' On read, the saved index must resolve to a group, or this dereferences Nothing.
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
+            ' On read, a group the saved index resolved to is linked back to this circuit.
             GroupField.Circuit = Me
         End If
     End Sub

@@ -198,9 +198,8 @@ Public Class hcHeatPumpSlinky
           node.Serialise(Of compWaterSourceHeatPump)("HeatPump", HeatPumpField)
           node.Serialise(Of compSlinky)("Slinky", SlinkyField)
           node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
-          ' Reconnects the group to this circuit on load. The saved index must resolve, or
-          ' GroupField is Nothing.
-          If node.Type = XmlWrapper.WRType.Read Then
+          ' Reconnects the group to this circuit on load, when the saved index resolved to one.
+          If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
                GroupField.Circuit = Me
           End If
      End Sub
