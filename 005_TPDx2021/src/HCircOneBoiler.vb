@@ -315,8 +315,8 @@ Public Class hcircOneBoiler
         ' before circuits.
         node.SerialiseIndex("Group", PlantRoom.HeatGroups, GroupField, AddressOf SetGroup)
         ' On load, SetGroup leaves Circuit unset, so the back-reference is restored here to keep
-        ' the HeatGroup assertion true. This throws if no group was resolved.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' the HeatGroup assertion true, for a group that was resolved.
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

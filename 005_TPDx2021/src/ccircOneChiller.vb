@@ -245,7 +245,7 @@ Public Class ccircOneChiller : Inherits BaseCircuit
         ' The group is stored as its index in PlantRoom.CoolGroups, so that list must be loaded
         ' before this circuit.
         node.SerialiseIndex(Of CoolGroup)("Group", PlantRoom.CoolGroups, GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

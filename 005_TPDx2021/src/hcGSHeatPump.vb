@@ -211,7 +211,7 @@ Public Class hcGSHeatPump
         node.Serialise("Borehole", BoreholeField, Me)
 
         ' SetGroup does not link the group back, so this is done here once the group is read.
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

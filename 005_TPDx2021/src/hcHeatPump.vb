@@ -227,7 +227,7 @@ Public Class hcHeatPump
         node.Serialise("HeatPump", HeatPumpField, Me)
         node.SerialiseIndex(Of RefGroup)("Group", PlantRoom.RefrigerantGroups, GroupField, AddressOf SetGroup)
 
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

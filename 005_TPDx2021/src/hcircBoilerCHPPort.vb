@@ -427,8 +427,8 @@ Public Class hcircBoilerCHPPort
         node.Serialise("CHPPump", CHPPumpField, Me)
         node.Serialise("Port", PortField)
         node.Serialise("Priority", PriorityField)
-        ' On read, restores the group's back-reference. This throws if no group was resolved.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' On read, restores the back-reference of a group that was resolved.
+        If node.Type = XmlWrapper.WRType.Read AndAlso HeatGroupField IsNot Nothing Then
             HeatGroupField.Circuit = Me
         End If
     End Sub

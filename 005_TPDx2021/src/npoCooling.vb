@@ -475,9 +475,9 @@ Public Class npoCooling
         node.SerialiseIndex("Group", PlantRoom.CoolGroups, GroupField, AddressOf SetGroup)
         node.Serialise("SystemType", SystemTypeField)
 
-        ' SetGroup only stores the field. The back-link from the group to this circuit is
-        ' restored here, after loading.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' SetGroup only stores the field. The back-link from a group that was read to this
+        ' circuit is restored here, after loading.
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

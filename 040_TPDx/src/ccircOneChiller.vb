@@ -265,9 +265,9 @@ Public Class ccircOneChiller
         node.Serialise(Of compChiller)("Chiller", ChillerField)
         node.Serialise(Of compPump)("Pump", PumpField)
         ' The group is stored as its index in the plant room's cooling groups and restored through
-        ' SetGroup. On read, the back-reference is relinked.
+        ' SetGroup. On read, the back-reference of a group that was read is relinked.
         node.SerialiseIndex("Group", TheProject.Plantroom.CoolGroups, GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

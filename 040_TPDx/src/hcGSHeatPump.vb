@@ -205,8 +205,8 @@ Public Class hcGSHeatPump
         ' filled before this circuit loads.
         node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
         node.Serialise(Of compVerticalBorehole)("Borehole", BoreholeField)
-        ' Restores the group's back-reference on load. This needs the group to have resolved.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' Restores the back-reference on load of a group that was resolved.
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

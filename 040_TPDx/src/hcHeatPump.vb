@@ -168,7 +168,7 @@ Public Class hcHeatPump
         ' The group is resolved against the plant room's refrigerant groups, so that list must be
         ' filled before this circuit loads.
         node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

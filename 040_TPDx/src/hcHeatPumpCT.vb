@@ -202,8 +202,8 @@ Public Class hcHeatPumpCT
         ' The group is resolved against the plant room's refrigerant groups, so that list must be
         ' filled before this circuit loads.
         node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
-        ' Restores the group's back-reference on load. This needs the group to have resolved.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' Restores the back-reference on load of a group that was resolved.
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub

@@ -197,8 +197,7 @@ Public Class hcHeatPumpDC
           node.Serialise(Of compPump)("Pump", PumpField)
           node.Serialise(Of compWaterSourceHeatPump)("HeatPump", HeatPumpField)
           node.SerialiseIndex(Of RefGroup)("Group", TheProject.Plantroom.RefrigerantGroups, GroupField, AddressOf SetGroup)
-          ' Restores the back-link on load. The saved index must resolve to a group, or GroupField
-          ' is Nothing here.
-          If node.Type = XmlWrapper.WRType.Read Then GroupField.Circuit = Me
+          ' Restores the back-link on load, where the saved index resolved to a group.
+          If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then GroupField.Circuit = Me
      End Sub
 End Class

@@ -304,8 +304,8 @@ Public Overridable Property CHP() As compCHP
         ' loading that value.
         node.Serialise("Priority", PriorityField)
 
-        ' The group's back link to this circuit is not stored, so it is restored after reading.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' The group's back link to this circuit is not stored, so it is restored after reading a group.
+        If node.Type = XmlWrapper.WRType.Read AndAlso HeatGroupField IsNot Nothing Then
             HeatGroupField.Circuit = Me
         End If
     End Sub

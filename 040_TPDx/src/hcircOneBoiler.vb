@@ -293,7 +293,7 @@ Public Class hcircOneBoiler
         ' The group is stored as an index into the plant room's HeatGroups; on load SetGroup
         ' assigns it.
         node.SerialiseIndex(Of HeatGroup)("Group", TheProject.Plantroom.HeatGroups, Me.GroupField, AddressOf SetGroup)
-        If node.Type = XmlWrapper.WRType.Read Then
+        If node.Type = XmlWrapper.WRType.Read AndAlso Me.GroupField IsNot Nothing Then
             ' Re-links the loaded group to this circuit.
             Me.GroupField.Circuit = Me
         End If

@@ -419,9 +419,8 @@ Public Class npoCooling
         node.SerialiseIndex(Of CoolGroup)("Group", TheProject.Plantroom.CoolGroups, GroupField, AddressOf SetGroup)
         node.Serialise("SystemType", SystemTypeField)
 
-        ' The back-link is restored after reading. This needs the group index to have
-        ' resolved, or GroupField is Nothing here.
-        If node.Type = XmlWrapper.WRType.Read Then
+        ' The back-link is restored after reading, where the group index resolved.
+        If node.Type = XmlWrapper.WRType.Read AndAlso GroupField IsNot Nothing Then
             GroupField.Circuit = Me
         End If
     End Sub
