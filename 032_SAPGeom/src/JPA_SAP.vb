@@ -1,10 +1,10 @@
 Public Class JPASAPBuildingParts
 
     ''' <summary>
-    ''' Holds a single building part, not a list.
+    ''' Holds every building part, one element each.
     ''' </summary>
     <Xml.Serialization.XmlElement("SAP-Building-Part", GetType(JPASAPBuildingPart), Form:=Xml.Schema.XmlSchemaForm.Unqualified)>
-    Public Property SAPBuildingPart As JPASAPBuildingPart
+    Public Property SAPBuildingPart As JPASAPBuildingPart()
 
 End Class
 

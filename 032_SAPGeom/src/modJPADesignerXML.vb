@@ -145,7 +145,7 @@ Module modJPADesignerXML
         p.SAPOpeningTypes = ots
 
         DoBuildingPart(jpBP, dwel, hlec)
-        bp.SAPBuildingPart = jpBP
+        bp.SAPBuildingPart = {jpBP}
         p.SAPBuildingParts = bp
 
         'Loop through each opening, finding the matching element name in the doc, and then changing the opening

@@ -157,4 +157,13 @@ Public Class SAPGeomJobTests
         Assert.DoesNotContain("E2", types)
     End Sub
 
+    <Fact>
+    Public Sub JPABuildingParts_KeepEveryPartOnReadAndRewrite()
+        Dim xml = "<SAP-Building-Parts><SAP-Building-Part><Identifier>Main</Identifier></SAP-Building-Part><SAP-Building-Part><Identifier>Extension</Identifier></SAP-Building-Part></SAP-Building-Parts>"
+        Dim ser As New Xml.Serialization.XmlSerializer(GetType(SAPGeom.JPASAPBuildingParts), New Xml.Serialization.XmlRootAttribute("SAP-Building-Parts"))
+        Dim rewritten As New IO.StringWriter()
+        ser.Serialize(rewritten, ser.Deserialize(New IO.StringReader(xml)))
+        Assert.Equal({"Main", "Extension"}, XDocument.Parse(rewritten.ToString()).Descendants("Identifier").Select(Function(i) i.Value))
+    End Sub
+
 End Class
