@@ -750,10 +750,13 @@ jump_over270:
     End Sub
 
     Private Sub baselineSysThread_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles baselineSysThread.RunWorkerCompleted
-        ' If DoWork threw, reading e.Result rethrows the error wrapped in a
-        ' TargetInvocationException instead of showing a message. In every other case the form
+        ' If DoWork threw, its error is shown instead of the result. In every case the form
         ' closes after the message.
-        MsgBox(e.Result, MsgBoxStyle.OkOnly, rm.GetString("LBL_Tas901Studio"))
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Critical, rm.GetString("LBL_Tas901Studio"))
+        Else
+            MsgBox(e.Result, MsgBoxStyle.OkOnly, rm.GetString("LBL_Tas901Studio"))
+        End If
         Me.Close()
     End Sub
 End Class

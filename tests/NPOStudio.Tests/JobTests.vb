@@ -350,6 +350,30 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub BaselineSystems_WhenTheWorkerFails_ShowsAMessageAndCloses()
+        Dim dir = NewDir()
+        Dim f = MainWithProposed(dir)
+        Dim p = f.myProject
+        ' the same zone's results listed twice in the systems file
+        Dim tpdFile = MakeTpd(Path.Combine(dir, "sys_000.tpd"))
+        Dim tpdDoc As TPD.TPDDoc = New TPD.TPDDocClass
+        tpdDoc.Open(tpdFile)
+        tpdDoc.EnergyCentre.AddTSDData(Path.Combine(dir, "bl000.tsd"), Path.Combine(dir, "bl000.tbd")).AddZoneLoad("Office", "{Z1}")
+        tpdDoc.EnergyCentre.AddTSDData(Path.Combine(dir, "bl000b.tsd"), Path.Combine(dir, "bl000.tbd")).AddZoneLoad("Office", "{Z1}")
+        tpdDoc.Save() : tpdDoc.Close()
+        p.Baseline0Files.Add(New FileDetails(tpdFile) With {.NPOType = NPOType.Baseline0})
+        Drive(f, "PopulateFileList", {})
+        SelectNode(f, p.Baseline0Files(0))
+        Dim messages As New List(Of String)
+        ' the progress form is given 20 s to close itself
+        Dim until = DateTime.Now.AddSeconds(20)
+        Click(f, "UseForBaselineSystemsToolStripMenuItem_Click", messages:=messages, respond:=Function(w) TypeOf w Is NPOStudio.frmProgress AndAlso DateTime.Now < until)
+        Assert.Equal({"Tas901 Studio: OK"}, messages)      ' the error's box, and the progress form closed by itself
+        p.CloseProject()
+        f.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub GenerateDocumentation_WritesTheReportsAndListsThem()
         Dim dir = NewDir()
         Dim f = MainWithProposed(dir)
