@@ -140,7 +140,7 @@ Public Class pnlCustomWeatherSetup
     Public Overrides Function ValidatePage() As Boolean
         DesignDayWizard.DesignDayGlobals.SelectedHeatingDesignWeatherDict.Clear()
         DesignDayWizard.DesignDayGlobals.SelectedCoolingDesignWeatherDict.Clear()
-        If ValidateCoolingWeatherSourceTab() = False AndAlso ValidateCoolingWeatherSourceTab() = False Then Return False
+        If ValidateCoolingWeatherSourceTab() = False OrElse ValidateCoolingDesignConditionTab() = False Then Return False
         If createHDD = True Then
             ' The text is in display units and is converted to SI before the day is built.
             Dim RawTemp As Double = ntxtExtDB.Text

@@ -258,6 +258,26 @@ Public Class JobTests
         Assert.Equal(32, Enumerable.Range(1, 24).Max(Function(h) dd.GetWeatherDay().dryBulb(h)), 0)
     End Sub
 
+    <Fact>
+    Public Sub CoolingFromGaldavia_WithNoYearChosen_SaysSoOnce()
+        Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TBD\Paths").DeleteValue("WeatherFile", False)
+        Dim messages As New List(Of String)
+        Dim ticks = 0
+        RunWizard(MakeTbd(NewDir()), New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(False, True, False),
+            Act(Sub(form)
+                    Panel(Of pnlCustomWeatherSetup)(form, 2).radGALDAVIAAsSource.Checked = True
+                    form.wzdDesignDay.PerformNext()
+                End Sub),
+            WaitFor(Function()
+                        ticks += 1
+                        Return ticks > 20
+                    End Function)}, messages)
+
+        Assert.Equal({"Error"}, messages)
+    End Sub
+
     ''' <summary>Zones sharing a heating and cooling size factor go into one HVAC group that carries both factors,
     ''' also where the decimal separator is a comma.</summary>
     <Fact>
