@@ -330,6 +330,7 @@ Public Class FuelSource_v1
                 Dim temp As TPD.FuelSource = ec.AddFuelSourceFromLib(COMObject)
                 ExportGUID = temp.GUID
                 TPDObject = temp
+                AlreadyExported = True
             End If
 
         Else

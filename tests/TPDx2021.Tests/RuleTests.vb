@@ -1,6 +1,6 @@
 Imports TPDx2021
 
-''' <summary>The rules the jobs rest on: upgrading 2013 files, and the add-plantroom import's refusal of a missing building.</summary>
+''' <summary>The rules the jobs rest on: upgrading 2013 files (a 2013 library fuel source is copied into the document once), and the add-plantroom import's refusal of a missing building.</summary>
 Public Class RuleTests
 
     <Fact>
@@ -21,6 +21,15 @@ Public Class RuleTests
         Assert.Equal({"<FuelSource_v1s>", "<FuelSource_v1 Name=""Gas"" />", "</FuelSource_v1s>"}, lines.Skip(3).Take(3))
         ' hourly value lines are copied as they are
         Assert.Equal("<HourlyValues __TYPE__=""TPDx.FuelSource"" />", lines(6))
+    End Sub
+
+    <Fact>
+    Public Sub FuelSourceV1_CustomSourceExportedTwice_IsCopiedIntoTheEnergyCentreOnce()
+        Dim doc = MakeTpd(NewDir())
+        Dim src As New FuelSource_v1(doc.EnergyCentre.AddFuelSource(), True)
+        src.Export(doc.EnergyCentre)
+        src.Export(doc.EnergyCentre)
+        Assert.Equal(2, doc.EnergyCentre.GetFuelSourceCount())
     End Sub
 
     <Fact>
