@@ -279,6 +279,7 @@ Public Class pnlStageCalcDistrib
         If queueReturnWork.Count > 0 And (Not ReturnWorkProcessingInProgress) Then
             Dim w As WorkItem
             w = queueReturnWork.Dequeue
+            ReturnWorkProcessingInProgress = True
             bwReturnWork.RunWorkerAsync(New Object() {New Guid, w})
         End If
 
@@ -464,6 +465,7 @@ TerminateLoops:
             pbPerformingCalcs.Image = imglstIcons.Images(2)
             pbCollatingResults.Image = imglstIcons.Images(2)
             btnAbort.Enabled = False
+            ReturnWorkProcessingInProgress = False
             Exit Sub
         End If
         Select Case theApp.wzdType

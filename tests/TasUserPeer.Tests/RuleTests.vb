@@ -192,4 +192,31 @@ Public Class RuleTests
             Assert.Equal({"PC1"}, workers.Values.Select(Function(w) w.ComputerName))
         End Using
     End Sub
+
+    ''' <summary>Two results coming back close together are taken one at a time: the second waits while the first waits for its model, then is taken too.</summary>
+    <Fact>
+    Public Sub DistributedCalc_TakesReturnedResultsOneAtATime()
+        Dim dir = NewDir()
+        Dim doc = MakeModel(dir, 1)
+        Dim dl = TasPeerWCFComm.TasPeerWCFComm.WorkType.Daylight
+        For Each name In {"Diffuse", "Day 22 Hour 9"}
+            theApp.cbdmData.CalcObjCol.Add(New CalcObj(name, New List(Of Guid), doc.FilePath, dir, dl))
+        Next
+        Using pnl As New pnlStageCalcDistrib
+            Dim h = pnl.Handle
+            pnl.sendJobsToWorkers(theApp.cbdmData.CalcObjCol)
+            Dim firstModel = theApp.cbdmData.CalcObjCol(0).WorkerItem.PathT3D.FilePathToUse
+            File.Move(firstModel, firstModel & ".away")   ' the first result's model is not there yet
+            For Each c In theApp.cbdmData.CalcObjCol
+                Dim w = c.WorkerItem.Copy
+                w.Encrypt(TasPeerWCFComm.EncryptionKey.getKey())
+                CType(pnl, TasPeerWCFComm.TasPeerWCFComm.IWorker).ReturnWork(Guid.NewGuid(), w)
+            Next
+            Dim status = Find(Of Label)(pnl, "lblStatus")
+            Dim bothAtOnce = WaitFor(Function() status.Text.StartsWith("Recieved 2"), 3)
+            File.Move(firstModel & ".away", firstModel)
+            Assert.False(bothAtOnce)
+            Assert.True(WaitFor(Function() theApp.cbdmData.isFinished(), 20))
+        End Using
+    End Sub
 End Class
