@@ -45,14 +45,15 @@ Partial Class Project
                 Else
                     sb.AppendLine("<null>")
                 End If
-            ElseIf p.FieldType.IsGenericType Then
+            ElseIf p.FieldType.IsGenericType AndAlso TypeOf value Is IList Then
 
-                ' Count and the indexer are late-bound, so any generic field value must expose
-                ' both. An empty collection prints "<coll 0>" with no items.
+                ' Count and the indexer are late-bound, so only a generic value that is an IList
+                ' is walked here; any other (a nullable number, a dictionary) prints as below. An
+                ' empty collection prints "<coll 0>" with no items.
                 Dim cnt As Integer = value.Count ' = 8760 Then value.GetType is list(of single)
 
                 ' AndAlso means value(0) is read only when there are 8760 items.
-                If cnt = 8760 AndAlso value(0).GetType Is GetType(Single) Then
+                If cnt = 8760 AndAlso TypeOf value(0) Is Single Then
                     sb.AppendFormat("<coll 8760 singles> = ") 'PrintAll called whenever we add a single to startup result array, so it doesnt need to be printed loads of times
                     sb.AppendLine(PrintList(value))
                 Else
@@ -60,12 +61,16 @@ Partial Class Project
 
                     For i As Integer = 0 To cnt - 1
                         Dim ki As Object = value(i)
-                        Dim kt As Type = ki.GetType
+                        Dim kt As Type = If(ki Is Nothing, Nothing, ki.GetType)
 
                         sb.Append(New String(" "c, 2 * (level + 1)))
                         sb.Append(i)
                         sb.Append(" = ")
 
+                        If ki Is Nothing Then
+                            sb.AppendLine("<null>")
+                            Continue For
+                        End If
 
                         If seen.ContainsKey(ki) Then
                             sb.AppendLine(kt.Name & " (recursive " & seen(ki) & ")")

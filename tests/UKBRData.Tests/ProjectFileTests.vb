@@ -29,6 +29,15 @@ Public Class ProjectFileTests
         Assert.False(opened.DoReImport)
         opened.CloseProject()
     End Sub
+
+    ''' <summary>The project dump prints a list's null item as &lt;null&gt; and goes on.</summary>
+    <Fact>
+    Public Sub PrintAll_ListWithANullItem_PrintsIt()
+        Dim p = NewProject(TempDir())
+        p.Building.TPDxSource = New TPDx.Model
+        p.Building.TPDxSource.TSDs.Add(Nothing)
+        Assert.Contains("0 = <null>", p.PrintAll(p))
+    End Sub
 End Class
 
 Public Class ProjectExportTests
