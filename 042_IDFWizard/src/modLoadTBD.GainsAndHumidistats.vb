@@ -47,10 +47,6 @@ Partial Module modLoadTBD
         sngMaxValue = 0
 
 
-        '----- GET A CONDITION (ALWAYS IS A "0" CONDITION ) -----
-        TBDFileIC = TBDFileZone.GetIC(0)
-
-
         '------- AND GRAB THE APPROPRIATE PROFILES AND "HOW MUCH" STUFF ----
         strProfileName = ""
         Select Case myProfType

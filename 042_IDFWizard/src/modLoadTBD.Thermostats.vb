@@ -17,10 +17,6 @@ Partial Module modLoadTBD
         Dim thisName1 As String = ""
         Dim VALUES As Array = Array.CreateInstance(GetType(Single), 8760, 1)
 
-        ' The IC argument is overwritten, so only the zone's first internal condition supplies the
-        ' profiles.
-        TBDFileIC = TBDFileZone.GetIC(0)
-
         ' Profile 5 feeds the dehumidification schedule, which becomes the humidistat's upper
         ' limit. Profile 6 feeds humidification, which becomes the lower limit.
         MyTBDProfile = TBDFileIC.GetThermostat.GetProfile(5)
@@ -454,8 +450,6 @@ Partial Module modLoadTBD
         Dim thisName As String = ""
         Dim thisName1 As String = ""
         Dim VALUES As Array = Array.CreateInstance(GetType(Single), 8760, 1)
-
-        TBDFileIC = TBDFileZone.GetIC(0)
 
         MyTBDProfile = TBDFileIC.GetThermostat.GetProfile(1)
         Select Case MyTBDProfile.type

@@ -102,6 +102,27 @@ Public Class ExportOptionTests
         Assert.Contains("Zone,", without)
     End Sub
 
+    ''' <summary>Zone A's only condition on its day types is its second one: the thermostat's set points are that one's.</summary>
+    <Fact>
+    Public Sub SetpointsComeFromTheConditionOnTheDayTypes()
+        Dim tbdPath = ImportedTbd()
+        Dim doc As New TBD.TBDDocument
+        doc.open(tbdPath)
+        Dim z = doc.Building.GetZone(0), ic0 = z.GetIC(0)
+        Dim ic1 = doc.Building.AddIC(ic0)
+        ic1.name = "Later"
+        ic1.GetThermostat.GetProfile(1).type = TBD.ProfileTypes.tbdProfileAllHours : ic1.GetThermostat.GetProfile(1).value = 31
+        Do While ic0.GetDayType(0) IsNot Nothing
+            ic1.SetDayType(ic0.GetDayType(0), True) : ic0.SetDayType(ic0.GetDayType(0), False)
+        Loop
+        z.AssignIC(ic1, True)
+        doc.save() : doc.close()
+
+        Dim text = ExportText(tbdPath, New clsOptions With {.InternalConditions = True})
+        Dim at = text.IndexOf("ZoneA Cooling Setpoint Schedule")
+        Assert.Contains("31;", text.Substring(at, text.IndexOf(";"c, text.IndexOf("24:00", at)) - at + 1))
+    End Sub
+
     ''' <summary>A zone named "Zone, A!" goes out as "Zone. A" (a comma would end the field, "!" start a comment), and so do
     ''' the objects of its internal conditions that name it.</summary>
     <Fact>
