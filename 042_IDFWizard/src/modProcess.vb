@@ -3123,9 +3123,10 @@ SkipCalc:
             myZone.FacadeLength = 0
             myZone.ExposedPerimeter = 0
             Dim PerimeterFlag = False
-            For Each mysurf As clsIDFSurface In PM.IDF.Surfaces
-                ' Exposed walls (inclination 90, condition 3) add their width to FacadeLength. A
-                ' wall with no positive width stops with error 0069.
+            For Each idxS As Long In myZone.SurfaceIndex
+                Dim mysurf As clsIDFSurface = PM.IDF.Surfaces(idxS)
+                ' The zone's exposed walls (inclination 90, condition 3) add their width to
+                ' FacadeLength. A wall with no positive width stops with error 0069.
                 If mysurf.Inclination = 90 AndAlso mysurf.OBoundaryCondition = 3 Then
                     If mysurf.WallWidth <= 0 Then
                         ErrorAndExit(PM, FmtStr("FMT_FailedToAnalyseFacadeLengthZone", myZone.Name), "0069")

@@ -14,6 +14,8 @@ Public Class JobTests
         Dim zs = Zones(b)
         Assert.Equal({"ZoneA", "ZoneB"}, zs.Select(Function(z) z.name).ToArray())
         Assert.Equal(9.0F, zs(0).floorArea, 2)
+        ' each zone has three 3 m outdoor walls and a ground floor: its own facade and perimeter are 9 m
+        Assert.Equal({9.0F, 9.0F, 9.0F, 9.0F}, zs.SelectMany(Function(z) {CSng(Math.Round(z.facadeLength, 3)), CSng(Math.Round(z.exposedPerimeter, 3))}).ToArray())
         Assert.NotNull(b.GetConstructionByName("Wall"))
         Assert.Equal(51.5F, b.latitude)
         Assert.NotNull(zs(0).GetIC(0))
