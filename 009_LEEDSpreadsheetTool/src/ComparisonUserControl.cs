@@ -175,17 +175,29 @@ namespace LEEDSpreadsheetTool
             WorksheetInput writer = new WorksheetInput(importController);
             writer.MessageLogged += new MessageLoggedEventHandler(excelWriter_MessageLogged);
 
-            // The screen is unlocked only on the normal path; an exception thrown while writing
-            // skips unlockScreen.
-            writer.lockScreen();
-            writer.writeCheckedTopics(options);
-            writer.unlockScreen();
+            // An exception thrown while writing still unlocks the screen, closes the workbook
+            // unsaved and quits the spreadsheet application.
+            try
+            {
+                writer.lockScreen();
+                try
+                {
+                    writer.writeCheckedTopics(options);
+                }
+                finally
+                {
+                    writer.unlockScreen();
+                }
 
-            summaryStrings = writer.getSummaryStrings();
+                summaryStrings = writer.getSummaryStrings();
 
-            Misc.TheBook.Save();
-            Misc.TheBook.Close();
-            Misc.ExcelApp.Quit();
+                Misc.TheBook.Save();
+            }
+            finally
+            {
+                Misc.TheBook.Close();
+                Misc.ExcelApp.Quit();
+            }
 
             ////remove unused excel processes
             var excelProcesses = System.Diagnostics.Process

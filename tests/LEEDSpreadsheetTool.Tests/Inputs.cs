@@ -271,7 +271,7 @@ namespace LEEDSpreadsheetTool.Tests
 
         /// <summary>The wizard on its import page with the project, the template and the new workbook's path typed
         /// in, and Import Data pressed; returns when the import has ended.</summary>
-        internal static Wizard Import(string npo, string newWorkbook, List<string> messages, int units = 0, int version = 0)
+        internal static Wizard Import(string npo, string newWorkbook, List<string> messages, int units = 0, int version = 0, string template = null)
         {
             var wizard = new Wizard();
             wizard.Show();
@@ -280,7 +280,7 @@ namespace LEEDSpreadsheetTool.Tests
             Field<ComboBox>(iuc, "cbLeedVersion").SelectedIndex = version;
             Field<ComboBox>(iuc, "cbUnits").SelectedIndex = units;
             Field<TextBox>(iuc, "tbNPOFilePath").Text = npo;
-            Field<TextBox>(iuc, "tbOriginalXLSpath").Text = Template();
+            Field<TextBox>(iuc, "tbOriginalXLSpath").Text = template ?? Template();
             Field<TextBox>(iuc, "tbNewXLSpath").Text = newWorkbook;
             var button = Field<Button>(iuc, "importButton");
             Run(() =>

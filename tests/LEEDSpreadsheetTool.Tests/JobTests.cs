@@ -71,6 +71,27 @@ namespace LEEDSpreadsheetTool.Tests
         }
 
         [Fact]
+        public void Write_ThatThrows_UnlocksTheScreenAndClosesTheWorkbook()
+        {
+            var dir = Inputs.NewDir();
+            var template = Path.Combine(dir, "template.xlsx");
+            using (var t = new XLWorkbook(Inputs.Template()))
+            {
+                t.Worksheet("General HVAC").Delete();   // a workbook without one of the written sheets
+                t.SaveAs(template);
+            }
+            var messages = new List<string>();
+            var wizard = Inputs.Import(Inputs.MakeProject(dir), Path.Combine(dir, "out.xlsm"), messages, template: template);
+
+            Inputs.Write(wizard, messages);
+
+            Assert.Equal(2, wizard.wizardForm1.PageIndex);
+            Assert.True(Misc.ExcelApp.Interactive);
+            Assert.Equal(0, Misc.ExcelApp.Workbooks.Count);
+            wizard.Close();
+        }
+
+        [Fact]
         public void Summary_ListsWhatWasWritten()
         {
             var dir = Inputs.NewDir();
