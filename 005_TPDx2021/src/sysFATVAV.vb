@@ -538,7 +538,7 @@ Public Class sysFATVAV
             filterTemp.SensorArc1 = filterTempSA
             ' The filter controller drives the optimiser. It passes temperature through only for
             ' the Optimiser behaviour and otherwise always returns one. Day types are added below
-            ' for every behaviour except None, which is a different test.
+            ' except for a plain mixing box under UKBR.
             If Optimiser.Behaviour = MixingBoxType.Optimiser Then
                 SetupASCtrl(filterTemp, CtrlSetup.TempPassThrough, 0, 0.0)
                 filterTemp.Name = RM.GetString("LBL_PassThroughOp")
@@ -562,7 +562,7 @@ Public Class sysFATVAV
                 ctrlNotCooling.AddDayType(dayType)
                 ctrlMinman.AddDayType(dayType)
                 ctrlMax.AddDayType(dayType)
-                If Not Optimiser.Behaviour = MixingBoxType.MixingBox Then
+                If Not (LCUKBR() AndAlso Optimiser.Behaviour = MixingBoxType.MixingBox) Then
                     filterTemp.AddDayType(dayType)
                 End If
                 If FreshAirFan.UsesExtraOption(1) Then

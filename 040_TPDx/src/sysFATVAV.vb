@@ -1031,7 +1031,7 @@ Public Class sysFATVAV
             oNCCNotCool.AddDayType(dt)
             oNCCNotHeat.AddDayType(dt)
             oNCCConstant.AddDayType(dt)
-            If Optimiser.Behaviour <> tpdxEnums.MixingBoxType.MixingBox Then oNCCPassOp.AddDayType(dt)
+            If Not (tpdxGlobals.LaunchClient = tpdxEnums.LaunchClientType.UKBRStudio And Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox) Then oNCCPassOp.AddDayType(dt)
         Next i
 
         ' Set up Groups

@@ -277,17 +277,21 @@ Public Class GenerationTests
         Assert.Equal({ZoneGuid1}, members.OfType(Of TPD.SystemZone)().Select(Function(z) z.GetZoneLoad(1).GUID))
     End Sub
 
-    ''' <summary>A "chilled beam with grouped mechanical ventilation" system serving the office, exported into a plant
-    ''' document whose calendar has two day types: every controller of the document's system, the heating coil's
-    ''' too, runs on both (the saved document lists them as each controller's links).</summary>
-    <Fact>
-    Public Sub Export_ChilledBeamWithGroupedMechVent_EveryControllerRunsOnTheDayTypes()
+    ''' <summary>A "chilled beam with grouped mechanical ventilation" system, or a fan-assisted terminal VAV whose optimiser is a
+    ''' plain mixing box (its controller holds it open), serving the office, exported into a plant document whose
+    ''' calendar has two day types: every controller of the document's system, the heating coil's and the mixing
+    ''' box's too, runs on both (the saved document lists them as each controller's links).</summary>
+    <Theory>
+    <InlineData(GetType(sysChilledBeamGrp))>
+    <InlineData(GetType(sysFATVAV))>
+    Public Sub Export_GroupedSystem_EveryControllerRunsOnTheDayTypes(kind As Type)
         Dim dir = NewFolder()
         NewProject(Path.Combine(dir, "p.tpdx"))
         Try
             Dim office As New Zone("Office", 300, 100) With {.GUID = ZoneGuid1}
             TheProject.Zones.Add(office)
-            Dim sys As New sysChilledBeamGrp()
+            Dim sys = CType(Activator.CreateInstance(kind), HVACSystem)
+            If TypeOf sys Is sysFATVAV Then CType(sys, sysFATVAV).Optimiser.Behaviour = tpdxEnums.MixingBoxType.MixingBox
             TheProject.Systems.Add(sys)
             sys.AddZone(office)
             office.System = sys
