@@ -345,7 +345,7 @@ Public Class sysFancoilGrp
             .Max = 1.0
             .Min = 0.0
             .SensorArc1 = xArcB
-            .SensorType = TPD.tpdSensorType.tpdSensorZoneMoistureContent
+            .SensorType = TPD.tpdSensorType.tpdZoneTemp
             .SensorPresetType = TPD.tpdSensorPresetType.tpdSensorPresetHeatingSetpoint
         End With
 
