@@ -48,7 +48,8 @@ Public Class frmSelectWeather
         'Connect to it and then show the available files
         _leftModel.Nodes.Clear()
         _rightModel.Nodes.Clear()
-        ' Releases any previously opened weather database before another file is loaded.
+        ' Releases any previously opened weather database before another file is picked; a cancelled
+        ' pick loads nothing.
         closeDoc()
         Dim regPath = Application.UserAppDataRegistry.GetValue(regkey, "")
         Dim OpenDatabaseFileName As New OpenFileDialog
@@ -64,6 +65,8 @@ Public Class frmSelectWeather
         If DialogResponse = DialogResult.OK Then
             txtDatabasePathGALDAVIA.Text = OpenDatabaseFileName.FileName
             Application.UserAppDataRegistry.SetValue(regkey, OpenDatabaseFileName.FileName)
+        Else
+            Return
         End If
 
         ' Controls stay locked until the background load finishes, so Browse, Cancel and Continue
@@ -146,5 +149,7 @@ Public Class frmSelectWeather
         If doc IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(doc) Then
             Runtime.InteropServices.Marshal.ReleaseComObject(doc)
         End If
+        ' A cancelled Browse leaves nothing loaded: a later close must not reach the released document.
+        doc = Nothing
     End Sub
 End Class

@@ -265,6 +265,23 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
+    ''' <summary>The weather dialog's Browse, its file dialog cancelled: nothing is loaded (the remembered database was).</summary>
+    <Fact>
+    Public Sub SelectWeather_BrowseCancelled_LoadsNothing()
+        Dim galdavia = Path.Combine(NewDir(), "try.galdavia")
+        Dim weather As New GALDAVIA.Document
+        weather.create(galdavia)
+        weather.save()
+        Application.UserAppDataRegistry.SetValue("CIBSE2016TRYDatabase", galdavia)
+        Using w As New frmSelectWeather(Nothing, galdavia)
+            Dim shown = w.Handle
+            Drive(w, "btnGALDAVIABrowse_Click", {Nothing, EventArgs.Empty})
+            Threading.Thread.Sleep(500)
+            Application.DoEvents()
+            Assert.Empty(Field(Of EDSL.Controls.Tree.TreeModel)(w, "_leftModel").Nodes)
+        End Using
+    End Sub
+
     ''' <summary>A failed conversion (of a converted project, or of a .tplp2013 that is no zip) says so and puts the window
     ''' back as at the start: File/Save off and no wizard (their handlers read the project left closed and the program
     ''' died); File/New then works.</summary>
