@@ -555,7 +555,7 @@ Partial Public Class frmTBDWizard
         frmMain.myProject.Building.TPDxSetups.Add(mNew)
         If Not mOrig Is Nothing Then
             If frmMain.myProject.Building.TPDxSource IsNot mOrig Then
-                Me.lblName.Text = m.Name
+                Me.lblName.Text = mOrig.Name
                 frmMain.SetTPDxModel(mOrig)
             End If
         End If

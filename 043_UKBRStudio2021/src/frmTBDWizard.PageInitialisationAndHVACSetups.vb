@@ -637,7 +637,7 @@ Partial Public Class frmTBDWizard
       frmMain.myProject.Building.TPDxSetups.Add(mdl)
       ' 4) Switch back
       If Not activeModel Is Nothing AndAlso (Not frmMain.myProject.Building.TPDxSource Is activeModel) Then
-        lblName.Text = srcmdl.Name               ' required for hvac geometry assignment
+        lblName.Text = activeModel.Name               ' required for hvac geometry assignment
         frmMain.SetTPDxModel(activeModel)
       End If
       ' 5) update the tree
