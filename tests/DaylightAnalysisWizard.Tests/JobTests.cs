@@ -115,6 +115,25 @@ namespace DaylightAnalysisWizard.Tests
         }
 
         [Fact]
+        public void AnOvershadowingRunWhoseStepFailsFinishesWithAnError()
+        {
+            string dir;
+            WizardIO io = Wizard.Open(out dir);
+            UserSettings.get().PO_Interval_Minutes = 240;
+            var settings = new DaylightCalculationSettings(UserSettings.get().PermanentOvershadowing);
+            settings.addZone(io.ExistingT3D.getZone("Office"), CalculationTypes.permanentOvershadowing);
+            Type type = typeof(WizardIO).Assembly.GetType("DaylightAnalysisWizard.job_objects.jobjectPermOversh");
+            foreach (bool second in new[] { false, true })
+            {
+                // the second run's first step fails: the zone already holds a grid for 06:00
+                var job = (jobject)Activator.CreateInstance(type, io.ExistingT3D, settings);
+                job.start();
+                Assert.True(System.Threading.SpinWait.SpinUntil(() => job.IsFinished, 20000));
+                Assert.Equal(second, job.IsError);
+            }
+        }
+
+        [Fact]
         public void LeftoverModelCopiesAreDeletedAfterAnUncleanShutdownOnly()
         {
             FieldInfo manager = typeof(UnexpectedShutdownManager).GetField("manager", BindingFlags.NonPublic | BindingFlags.Static);

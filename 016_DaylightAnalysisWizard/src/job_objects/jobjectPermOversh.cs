@@ -83,6 +83,17 @@ namespace DaylightAnalysisWizard.job_objects
                     RaiseJobFinishedEvent();
                 }   
             }
+
+            if (e.EventType == DaylightAnalysis.EventArgs.DaylightEventType.Error)
+            {
+                // An error ends the job at that step: finished and error are both set.
+                statusField = "Error: " + e.value + " " + e.message;
+                t3dDocumentField.DaylightEvent -= this.daylightEventHandler;
+                isFinishedField = true;
+                isErrorField = true;
+                RaisePropertyChangedEvent();
+                RaiseJobFinishedEvent();
+            }
         }
 
         public void startNext(DateTime dt)
