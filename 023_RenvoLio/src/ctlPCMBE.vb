@@ -58,6 +58,8 @@ Public Class ctlPCMBE
         rbInsert.Enabled = True
         rbSubMat.Enabled = True
         rbSubCon.Enabled = True
+        ' Each product's width below is the width of one layer.
+        pcmLayers = 1
         ' The cases assume each item's value converts to its position 0–8, the same order as the
         ' name array and ProductImageList used when drawing.
         Select Case PCMComboBox.SelectedItem
@@ -69,7 +71,7 @@ Public Class ctlPCMBE
                 rbSubCon.Enabled = True
                 ' The width must be written before the count. If the count text actually changes,
                 ' tbnumLayers_TextChanged recomputes the width from it, and for variable products
-                ' it scales whatever width is already in the box.
+                ' it scales the one-layer width the box holds.
                 tbPCMwidth.Text = 0.023
                 tbnumLayers.Text = 1
                 pbProductImage.Image = My.Resources.Armstrong_CoolZone_152
@@ -258,7 +260,13 @@ Public Class ctlPCMBE
 
     End Sub
 
+    ' The layer count the width box was last worked out for (0: none), and one layer's width of a
+    ' variable product, kept while the count is cleared or out of range.
+    Private pcmLayers As Single, pcmLayerWidth As Single
+
     Private Sub tbnumLayers_TextChanged(sender As Object, e As EventArgs) Handles tbnumLayers.TextChanged
+        If pcmLayers > 0 AndAlso IsNumeric(tbPCMwidth.Text) Then pcmLayerWidth = tbPCMwidth.Text / pcmLayers
+        pcmLayers = 0
         If tbnumLayers.Text <> "" Then
             If IsNumeric(tbnumLayers.Text) Then
                 ' Under Option Strict Off these comparisons convert the text to a number. Counts
@@ -274,9 +282,9 @@ Public Class ctlPCMBE
                                 Dim protTotal As Single = 0.023 'pills
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 1 'Scherff Acoustic Plaster PCM
-                                ' Variable products scale the width currently in the box rather
-                                ' than a fixed per-layer value.
-                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'variable
+                                ' Variable products scale the one-layer width taken from the box
+                                ' (over the count it held) rather than a fixed per-layer value.
+                                Dim protTotal As Single = pcmLayerWidth 'variable
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                                 ' The result is held within 0.08–0.2 m; 1 × 0.05 becomes 0.08.
                                 If tbPCMwidth.Text < 0.08 Then
@@ -292,13 +300,13 @@ Public Class ctlPCMBE
                                 Dim protTotal As Single = 0.025 'board
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 4 'RALLETEC Elastocoat C - PCM
-                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'variable - coating
+                                Dim protTotal As Single = pcmLayerWidth 'variable - coating
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 5 'SG Weber weber.mur clima 23
-                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'plaster
+                                Dim protTotal As Single = pcmLayerWidth 'plaster
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 6 'SG Weber weber.mur clima 26
-                                Dim protTotal As Single = If(IsNumeric(tbPCMwidth.Text), CSng(tbPCMwidth.Text), 0) 'plaster
+                                Dim protTotal As Single = pcmLayerWidth 'plaster
                                 tbPCMwidth.Text = tbnumLayers.Text * protTotal
                             Case 7 'EBB PCM Clay Board 23
                                 ' 0.01 m per layer: 2 layers give 0.02 m.
@@ -311,6 +319,7 @@ Public Class ctlPCMBE
                             Case Else
                                 tbPCMwidth.Text = 0
                         End Select
+                        pcmLayers = tbnumLayers.Text
 
                     Else
                         tbPCMwidth.Text = 0

@@ -25,8 +25,13 @@ Public Class RuleTests
                                  c.tbPCMwidth.Text = "0.02"
                                  GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c.tbPCMwidth, {EventArgs.Empty})
                                  seen.Add(c.tbPCMwidth.Text)
+                                 ' two coats and back to one, then the count cleared and typed again: one 15 mm coat
+                                 For Each n In {"2", "1", "", "1"}
+                                     c.tbnumLayers.Text = n
+                                 Next
+                                 seen.Add(c.tbPCMwidth.Text)
                              End Sub)
-        Assert.Equal({"0.023|False", "0.08", "True|False", "0.015"}, seen.ToArray())
+        Assert.Equal({"0.023|False", "0.08", "True|False", "0.015", "0.015"}, seen.ToArray())
     End Sub
 
     <Fact>
