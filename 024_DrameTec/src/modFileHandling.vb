@@ -23,6 +23,11 @@ Module modFileHandling
             ' release com objects
             CloseFiles()
         End If
+        ' CloseFiles has released the document, so the file is opened again.
+        If myTBDDoc Is Nothing Then
+            myTBDDoc = New TBD.TBDDocument
+            myTBDDoc.open(TBDPath)
+        End If
         theExplorerForm.ShowProgress("Opening TBD file...")
         TBDThread = New System.ComponentModel.BackgroundWorker()
         TBDThread.RunWorkerAsync()
@@ -83,6 +88,7 @@ Module modFileHandling
                         ClearCOMObject(myTBDDoc)
                         CloseFiles()
                         ShutDown()
+                        Exit Sub
                 End Select
             Else
                 ' hasnt actually created any sunscoop objects, so it must have previously built them, aborted and retried?
@@ -136,9 +142,13 @@ Module modFileHandling
                     ' forget the setup file, as it contained base details for a tbd that isnt scooped yet?
             End Select
             ' strAnswer stays empty when the user declines the copy, so the original file is
-            ' opened instead.
+            ' used instead: the host's document, or the file opened again once CloseFiles has
+            ' released it.
             If strAnswer <> "" Then
                 TBDPath = strAnswer
+                myTBDDoc = New TBD.TBDDocument
+                myTBDDoc.open(TBDPath)
+            ElseIf myTBDDoc Is Nothing Then
                 myTBDDoc = New TBD.TBDDocument
                 myTBDDoc.open(TBDPath)
             End If

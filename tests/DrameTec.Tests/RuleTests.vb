@@ -17,6 +17,18 @@ Public Class RuleTests
         Assert.Equal("A1", OpenSetup(IO.Path.ChangeExtension(path, ".pas")).AirscoopCollection.Single().AirscoopName)
     End Sub
 
+    ''' <summary>Opening another TBD over an open setup closes the first and opens the second from its path.</summary>
+    <Fact>
+    Public Sub OpeningAnotherTbd_OverAnOpenSetup_LoadsItAndMakesItsSetupFile()
+        Dim path As String = TempPath(".tbd"), other As String = TempPath(".tbd")
+        Dim doc = MakeTbd(path)
+        MakeTbd(other).close()
+        Dim messages = RunPlugin(doc, path, Sub(f) modFileHandling.OpenTBD(other))
+        Assert.Contains("Do you want to save the current file before opening another?", messages)
+        Assert.DoesNotContain(messages, Function(m) m.Contains("weather file"))
+        Assert.Equal(2, OpenSetup(IO.Path.ChangeExtension(other, ".pas")).ZoneCollection.Count)
+    End Sub
+
     <Fact>
     Public Sub ATbdWithoutZonesOrWeather_IsRefusedWithoutASetupFile()
         Dim path As String = TempPath(".tbd")
