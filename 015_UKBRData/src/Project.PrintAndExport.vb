@@ -61,7 +61,6 @@ Partial Class Project
 
                     For i As Integer = 0 To cnt - 1
                         Dim ki As Object = value(i)
-                        Dim kt As Type = If(ki Is Nothing, Nothing, ki.GetType)
 
                         sb.Append(New String(" "c, 2 * (level + 1)))
                         sb.Append(i)
@@ -71,6 +70,7 @@ Partial Class Project
                             sb.AppendLine("<null>")
                             Continue For
                         End If
+                        Dim kt As Type = ki.GetType
 
                         If seen.ContainsKey(ki) Then
                             sb.AppendLine(kt.Name & " (recursive " & seen(ki) & ")")
