@@ -194,9 +194,10 @@ Public Class hcHeatPumpDC
     node.Serialise("Pump", _pump, Me)
     node.Serialise("HeatPump", _hpdrycooler, Me)
     ' The group is stored as its index in PlantRoom.refrigerantgroups. SetGroup writes the field
-    ' without touching group.circuit, so the branch below restores the back-reference.
+    ' without touching group.circuit, so the branch below restores the back-reference to a group
+    ' that was read.
     node.SerialiseIndex("Group", PlantRoom.refrigerantgroups, group, AddressOf SetGroup)
-    If node.Type = 0 Then
+    If node.Type = 0 AndAlso group IsNot Nothing Then
       group.circuit = Me
     End If
   End Sub
@@ -426,9 +427,9 @@ Public Class hcHeatPumpCT
     node.Serialise("CoolingTower", _coolTower, Me)
 
     ' The group is stored by index. SetGroup leaves group.circuit alone, so it is set below when
-    ' node.Type is 0.
+    ' node.Type is 0 and a group was read.
     node.SerialiseIndex("Group", PlantRoom.refrigerantgroups, group, AddressOf SetGroup)
-    If node.Type = 0 Then
+    If node.Type = 0 AndAlso group IsNot Nothing Then
       group.circuit = Me
     End If
   End Sub
