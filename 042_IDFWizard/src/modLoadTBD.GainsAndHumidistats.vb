@@ -414,18 +414,18 @@ Partial Module modLoadTBD
         maxVal = -9999
         ' Day 1's condition code is seeded into intPrevICCode above, so this loop starts at day 2
         ' and only compares against it.
-        For intDay = 2 To 365                    '<---- Don't need first value since it was stored before call
+        For intDay = 2 To 366                    '<---- Don't need first value since it was stored before call
             '       GET CURRENT PROFILE TYPE AND COMPARE WITH PREVIOUS PROFILE TYPE
             '       (IT IS ASSUMED THAT ALL PROFILES ARE THE SAME TYPE AS DAY 1 (EG. COMPACT))
-            TBDFileDayType = TBDFileSchedule.days(intDay).dayType
+            TBDFileDayType = TBDFileSchedule.days(Math.Min(intDay, 365)).dayType
             For i = 0 To DayTypes.Count - 1
                 If Not DayTypes.Item(i) Is TBDFileDayType Then
                     'NON-MATCH
                 Else
                     ' A run of days on the same condition writes nothing until the condition
-                    ' changes. Day 365 always falls through, so the block in force at year end is
-                    ' written with its closing date.
-                    If intDay <> 365 AndAlso intPrevICCode = ICCodes.Item(i) Then
+                    ' changes. The pass after day 365 (which reads day 365 again) always falls
+                    ' through, so the block in force at year end is written with its closing date.
+                    If intDay <> 366 AndAlso intPrevICCode = ICCodes.Item(i) Then
                         '-->EXIT "FOR I" BECAUSE PROFILE IS SAME AS LAST ONE
                         Exit For
                     End If
@@ -433,8 +433,8 @@ Partial Module modLoadTBD
                     '       SET CURRENT PROFILE VARIABLE TO BE CHECKED AS SAMPLE (SINCE DIFFERENT)
                     j = IDFFileECSched.Length
                     ' The block built here is for intPrevICCode, the condition in force before
-                    ' intDay, and it is closed with the date of intDay.
-                    ScheduleEnd = DayNumberToMMDD(intDay)
+                    ' intDay, and it is closed with the date of the day before intDay.
+                    ScheduleEnd = DayNumberToMMDD(intDay - 1)
                     TBDFileCondition = TBDFileZone.GetIC(intPrevICCode)
                     TBDFileProfile = TBDFileCondition.GetInternalGain.GetProfile(TBDFileProfType)
                     If myProfType = IDFGainEnum.Occupancy Then
@@ -773,24 +773,24 @@ Partial Module modLoadTBD
 
 
         '----- NOW READ IN THE DAMN THING (WITH A LITTLE HELP FROM SOME PROG BAR CALLS) -----
-        For intDay = 2 To 365                    '<---- Don't need first value since it was stored before call
+        For intDay = 2 To 366                    '<---- Don't need first value since it was stored before call
             '       GET CURRENT PROFILE TYPE AND COMPARE WITH PREVIOUS PROFILE TYPE
             '       (IT IS ASSUMED THAT ALL PROFILES ARE THE SAME TYPE AS DAY 1 (EG. COMPACT))
-            TBDFileDayType = TBDFileSchedule.days(intDay).dayType
+            TBDFileDayType = TBDFileSchedule.days(Math.Min(intDay, 365)).dayType
             For i = 0 To DayTypes.Count - 1
                 If Not DayTypes.Item(i) Is TBDFileDayType Then
                     'NON-MATCH
                 Else
-                    ' Days on the same condition write nothing until it changes. Day 365 always
-                    ' falls through, so the last block is closed at year end.
-                    If intDay <> 365 AndAlso intPrevICCode = ICCodes.Item(i) Then
+                    ' Days on the same condition write nothing until it changes. The pass after
+                    ' day 365 always falls through, so the last block is closed at year end.
+                    If intDay <> 366 AndAlso intPrevICCode = ICCodes.Item(i) Then
                         '-->EXIT "FOR I" BECAUSE PROFILE IS SAME AS LAST ONE
                         Exit For
                     End If
 
                     '       SET CURRENT PROFILE VARIABLE TO BE CHECKED AS SAMPLE (SINCE DIFFERENT)
                     j = IDFFileECSched.Length
-                    ScheduleEnd = DayNumberToMMDD(intDay)
+                    ScheduleEnd = DayNumberToMMDD(intDay - 1)
                     TBDFileCondition = TBDFileZone.GetIC(intPrevICCode)
                     ' isDehum picks the dehumidification or the humidification setpoint profile.
                     If isDehum Then

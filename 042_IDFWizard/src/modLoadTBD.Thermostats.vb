@@ -338,20 +338,21 @@ Partial Module modLoadTBD
             End If
         Next
 
-        For Daycounter As Short = 2 To 365
-            myDayType = YearlyCalendar.days(Daycounter).dayType
+        For Daycounter As Short = 2 To 366
+            myDayType = YearlyCalendar.days(Math.Min(Daycounter, 365)).dayType
             For Dtypecounter = 0 To DayTypes.Count - 1
                 If DayTypes.Item(Dtypecounter) Is myDayType = True Then
-                    ' A Through period is closed only when the IC changes, and always on day 365
-                    ' so the last period reaches the end of the year. A day whose day type is not
-                    ' in DayTypes matches nothing and is passed over.
-                    If Daycounter <> 365 AndAlso Ictrack = ICCodes.Item(Dtypecounter) Then
+                    ' A Through period is closed on the day before the IC changes, and always on
+                    ' the pass after day 365 (which reads day 365 again) so the last period reaches
+                    ' the end of the year. A day whose day type is not in DayTypes matches nothing
+                    ' and is passed over.
+                    If Daycounter <> 366 AndAlso Ictrack = ICCodes.Item(Dtypecounter) Then
                         Exit For
                     End If
                     ' RowStartNumber is the index the new row would take, so RowStartNumber - 1 is
                     ' the last row written.
                     RowStartNumber = compact.Length
-                    thrudate = DayNumberToMMDD(Daycounter)
+                    thrudate = DayNumberToMMDD(Daycounter - 1)
                     MyTBDIC = TBDFileZone.GetIC(Ictrack)
                     If isCooling Then
                         MyTBDProfile = MyTBDIC.GetThermostat.GetProfile(1)

@@ -1,4 +1,4 @@
-''' <summary>Rules the jobs rest on: the Schedule:File writers, the string-array cleaner, boundary conditions, vertex access.</summary>
+''' <summary>Rules the jobs rest on: the Schedule:File and compact schedule writers, the string-array cleaner, boundary conditions, vertex access.</summary>
 Public Class RuleTests
 
     ''' <summary>A zone whose two ICs hold on different day types (IC 0 on day type 1, IC 1 on day type 2 = day 2 only).</summary>
@@ -94,6 +94,30 @@ Public Class RuleTests
         Dim s = pm.IDF.AnnualSchedules.Single()
         Assert.Equal(30.0F, s(0))
         Assert.Equal(24.0F, s(6))
+    End Sub
+
+    ''' <summary>IC 1 holds on day 2 and, from a changed calendar, on day 365: each compact reader closes a period on the day
+    ''' before the IC changes, so days 2 and 365 get IC 1's values and the last period still runs through 12/31.</summary>
+    <Fact>
+    Public Sub CompactSchedulesCloseEachPeriodTheDayBeforeTheConditionChanges()
+        Dim pm As New clsProjectManager(False, True)
+        Dim dts As List(Of TBD.dayType) = Nothing
+        Dim z = TwoIcZone(pm, dts)
+        Dim cal = pm.TBD.Building.GetCalendar
+        cal.days(365).dayType = cal.dayTypes(2)
+        For i = 0 To 1
+            z.GetIC(i).GetThermostat.GetProfile(TBD.Profiles.ifDehumidSP).type = TBD.ProfileTypes.ifNone
+            z.GetIC(i).GetThermostat.GetProfile(TBD.Profiles.ifDehumidSP).value = 60 + i
+            z.GetIC(i).GetInternalGain.GetProfile(TBD.Profiles.ifLights).type = TBD.ProfileTypes.ifNone
+            z.GetIC(i).GetInternalGain.GetProfile(TBD.Profiles.ifLights).value = 5 + 5 * i
+        Next
+        Dim codes As New List(Of Integer) From {0, 1}
+        Dim peak As Single
+        ReadMultipleThermostatCompact(pm, z, codes, dts, "Cool", True)
+        ReadMultipleHumidistatCompact(pm, z, codes, dts, "Dehum", True)
+        ReadMultipleGainCompact(pm, z, codes, dts, "Light", IDFGainEnum.Lighting, peak)
+        Dim got = pm.IDF.EXPCompactSchedules.Select(Function(s) String.Join(" ", s.Through.Select(Function(t, k) t & "=" & s.HourInfo(k).HrValue(0)))).ToArray()
+        Assert.Equal({"1/1=24 1/2=26 12/30=24 12/31=26", "1/1=60 1/2=61 12/30=60 12/31=61", "1/1=0.5 1/2=1 12/30=0.5 12/31=1"}, got)
     End Sub
 
     <Fact>
