@@ -2594,8 +2594,8 @@ SkipCalc:
                             rev = False
                             idxDC = PriorNumber
                             Do Until idxDC > dcount
-                                If FmtStr("FMT_Ext", myS.ConstructionName) = PM.IDF.Constructions(idxDC).Name Then
-                                    myS.ConstructionIndex = idxDC
+                                If FmtStr("FMT_Ext", myF.ConstructionName) = PM.IDF.Constructions(idxDC).Name Then
+                                    myF.ConstructionIndex = idxDC
                                     rev = True
                                 End If
                                 idxDC = idxDC + 1
@@ -2623,8 +2623,8 @@ SkipCalc:
                             rev = False
                             idxDC = PriorNumber
                             Do Until idxDC > dcount
-                                If FmtStr("FMT_Int", myS.ConstructionName) = PM.IDF.Constructions(idxDC).Name Then
-                                    myS.ConstructionIndex = idxDC
+                                If FmtStr("FMT_Int", myF.ConstructionName) = PM.IDF.Constructions(idxDC).Name Then
+                                    myF.ConstructionIndex = idxDC
                                     rev = True
                                 End If
                                 idxDC = idxDC + 1

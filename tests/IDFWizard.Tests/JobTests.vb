@@ -193,7 +193,8 @@ Public Class WindowJobTests
     End Sub
 
     ''' <summary>Panes and frames in a wall between two zones: each side's pane and frame hang on that side's wall, and the
-    ''' frame is made once (with its twin), not again from the window on the other side.</summary>
+    ''' frame is made once (with its twin), not again from the window on the other side; with thermal bridging those panes take
+    ''' the internal alias of their glazing.</summary>
     <Fact>
     Public Sub InterzoneWindowHangsOnEachZonesOwnWallWithOneFrame()
         Dim dir = NewFolder()
@@ -214,6 +215,16 @@ Public Class WindowJobTests
             Next
         Next
         Assert.Equal({"DoubleGlazing", "DoubleGlazing", "Frm", "Frm"}, names.OrderBy(Function(n) n).ToArray())
+
+        ' with thermal bridging the glazing used outdoors (A_Win) first is split: the interzone panes take its internal alias
+        Dim bridged = Path.Combine(dir, "bridged.tbd")
+        pm = New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        pm.Options.ThermalBridging = True : pm.Options.AdditionalHeatTransfer = 0.5F
+        pm.Import(idf, bridged, Path.Combine(dir, "bridged.t3d"), Nothing)
+        Dim panes = Zones(OpenTbd(bridged).Building).SelectMany(Function(z) Enumerable.Range(0, 20).Select(Function(i) z.GetSurface(i))).
+            Where(Function(zs) zs IsNot Nothing AndAlso zs.buildingElement.name.Contains("DoubleGlazing"))
+        Assert.Equal({"Ext: DoubleGlazing 0.5", "Int: DoubleGlazing 0", "Int: DoubleGlazing 0"},
+                     panes.Select(Function(zs) zs.buildingElement.name & " " & zs.buildingElement.GetConstruction.additionalHeatTransfer).OrderBy(Function(n) n).ToArray())
     End Sub
 
     Private Shared Function ExportedWindows(dir As String, tbdPath As String) As Integer
