@@ -422,7 +422,7 @@ Public Class clsHourlyProfile
     Public Function IsTheSameAs(ByVal testProf As clsHourlyProfile) As Boolean
         For i As Integer = 0 To 23
             ' testProf must not be Nothing. Each hour must agree within 0.01.
-            If Not IsWithin(0.01, myValues(i), testProf.Value(CShort(i))) Then Return False
+            If Not IsWithin(0.01, myValues(i), testProf.myValues(i)) Then Return False
         Next
         Return True
     End Function

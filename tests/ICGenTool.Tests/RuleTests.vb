@@ -35,6 +35,18 @@ Public Class RuleTests
         frac(0) = 120 : frac(1) = -1
         Assert.Equal(100.0F, frac(0)) : Assert.Equal(0F, frac(1))
 
+        ' shown in °F: a thermostat profile typed as another one shows is the same as it
+        Dim units = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TasManager\Units")
+        Dim keepConvert = noConvert
+        units.SetValue("System", 1) : noConvert = False
+        Try
+            Dim copy As New clsHourlyProfile With {.HPType = 2}
+            For h As Short = 0 To 23 : copy(h) = therm(h) : Next
+            Assert.True(copy.IsTheSameAs(therm))
+        Finally
+            units.DeleteValue("System") : noConvert = keepConvert
+        End Try
+
         Dim gain As New clsHourlyProfile With {.HPType = 1}
         For h As Short = 8 To 17 : gain(h) = 1 : Next
         Assert.True(gain.IsSimple())
