@@ -73,7 +73,7 @@ Module DesignDayGlobals
         userPreCon = Building.GetGeneralDetails.numPreconDays
 
         ' The user's preconditioning day count is kept in userPreCon and set to 1 for the run. It
-        ' is put back only in the completion branch of watcher_WindowMessageReceived.
+        ' is put back in the completion branch of watcher_WindowMessageReceived, or when the setup fails.
         Building.GetGeneralDetails.numPreconDays = 1
         ' Each design day repeats at least 25 times, or one more than the user's count when that
         ' count is 25 or more. For example, 10 gives 25 and 30 gives 31. The same value scales the
@@ -166,7 +166,9 @@ Module DesignDayGlobals
     Private Sub bwDDSetup_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bwDDSetup.RunWorkerCompleted
         If e.Error IsNot Nothing Then
             MessageBox.Show(RM.GetString("bwDDSetup_ErrorDuringSetup"), RM.GetString("Error1"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            theTBD.Building.GetGeneralDetails.numPreconDays = userPreCon
             theMainForm.Close()
+            Exit Sub
         End If
         theMainForm.lblProgress.Text = RM.GetString("Wzg_PgGenerate_lblProgress_SimTBDProgress")
         setupAndReportProgress = 20

@@ -168,8 +168,9 @@ Public Class pnlCustomWeatherSetup
         ' day survives tab switches.
         If e.TabPage Is tpgCoolingDesignCondition AndAlso InvalidateCurrentCoolingWeatherData Then
             SetupCoolingWeatherDataTab()
-        ElseIf e.TabPage Is tpgHeatingDesignCondition Then
-            ' Runs on every visit, so saved heating data, when present, reloads into the text box.
+        ElseIf e.TabPage Is tpgHeatingDesignCondition AndAlso Not ntxtExtDB.Modified Then
+            ' Runs on every visit until the user types a temperature, so saved heating data, when
+            ' present, reloads into the text box without replacing what the user entered.
             SetupHeatingWeatherDataTab()
         End If
 

@@ -153,6 +153,38 @@ Public Class JobTests
         Assert.Equal(-3, doc.Building.GetHeatingDesignDay(0).GetDesignDay(0).GetWeatherDay().dryBulb(1), 3)
     End Sub
 
+    ''' <summary>With a last run's heating day saved, the heating temperature typed on the custom-weather page stays
+    ''' as typed after a visit to the cooling tab.</summary>
+    <Fact>
+    Public Sub SavedHeatingDay_TypedTemperature_SurvivesATabSwitch()
+        Dim tbd = MakeTbd(NewDir())
+        Dim messages As New List(Of String)
+        Dim shown As String = Nothing
+        RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(True, False, False),
+            NextPage,
+            SetHeatingZones("21", "0.25", "1", "1.2"),
+            AddressOf ReportsShown,
+            Finish}, messages)
+        RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(True, True, False),
+            Act(Sub(form)
+                    Dim p = Panel(Of pnlCustomWeatherSetup)(form, 2)
+                    p.TabControl1.SelectedTab = p.tpgHeatingDesignCondition
+                    ' typed, as a key press leaves the box
+                    p.ntxtExtDB.Text = "-7" : p.ntxtExtDB.Modified = True
+                    p.TabControl1.SelectedTab = p.tpgCoolingDesignCondition
+                    p.TabControl1.SelectedTab = p.tpgHeatingDesignCondition
+                    shown = p.ntxtExtDB.Text
+                End Sub),
+            WaitFor(Function() shown IsNot Nothing)}, messages)
+
+        Assert.Empty(messages)
+        Assert.Equal("-7", shown)
+    End Sub
+
     <Fact>
     Public Sub AshraeWeather_StationPickedOnTheMap_DesignConditionsGenerateAndExportToExcel()
         Dim dir = NewDir()
@@ -256,6 +288,27 @@ Public Class JobTests
         Dim dd = doc.Building.GetCoolingDesignDay(0).GetDesignDay(0)
         Assert.Equal(200, dd.yearDay)
         Assert.Equal(32, Enumerable.Range(1, 24).Max(Function(h) dd.GetWeatherDay().dryBulb(h)), 0)
+    End Sub
+
+    ''' <summary>A setup that fails (its XML report cannot be written) says so and ends the wizard: no simulation on the
+    ''' closed form, and the model keeps its own preconditioning days.</summary>
+    <Fact>
+    Public Sub SetupFailing_SaysSoAndStops_AndKeepsThePreconditioningDays()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        Directory.CreateDirectory(Path.Combine(dir, "Report XMLs", "officeDD.xml"))
+        Dim messages As New List(Of String)
+        RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(True, False, False),
+            NextPage,
+            SetHeatingZones("21", "0.25", "1", "1.2"),
+            AddressOf ReportsShown}, messages)
+
+        Assert.Equal({"Error", "stopped at step 4"}, messages)
+        Dim doc As New TBD.TBDDocument : doc.open(tbd)
+        Assert.Equal(10, doc.Building.GetGeneralDetails().numPreconDays)
+        Assert.False(File.Exists(Path.Combine(dir, "officeDD.tsd")))
     End Sub
 
     <Fact>
