@@ -105,7 +105,10 @@ Public Class frmSelectWeather
         doc = New GALDAVIA.Document()
         doc.openReadOnly(fileName)
         Dim root As GALDAVIA.WeatherFolder = doc.weatherRoot()
-        _leftModel.Nodes.Add(New FolderNode(root))
+        ' The nodes are built on the loading thread; the bound model, whose events redraw the tree, is
+        ' changed on the form's thread.
+        Dim rootNode As New FolderNode(root)
+        Invoke(New MethodInvoker(Sub() _leftModel.Nodes.Add(rootNode)))
     End Sub
 
     Private Sub btnContinue_Click(sender As Object, e As EventArgs) Handles btnContinue.Click

@@ -265,9 +265,11 @@ Public Class JobTests
         frmMain.myProject.CloseProject()
     End Sub
 
-    ''' <summary>The weather dialog's Browse, its file dialog cancelled: nothing is loaded (the remembered database was).</summary>
+    ''' <summary>The weather dialog's Browse, its file dialog cancelled: nothing is loaded (the remembered database was);
+    ''' a database chosen: its folder is shown, the tree's model changed on the form's thread (it was changed on the
+    ''' loading thread).</summary>
     <Fact>
-    Public Sub SelectWeather_BrowseCancelled_LoadsNothing()
+    Public Sub SelectWeather_BrowseCancelled_LoadsNothing_AndAChosenDatabaseFillsTheTreeOnTheFormsThread()
         Dim galdavia = Path.Combine(NewDir(), "try.galdavia")
         Dim weather As New GALDAVIA.Document
         weather.create(galdavia)
@@ -279,6 +281,17 @@ Public Class JobTests
             Threading.Thread.Sleep(500)
             Application.DoEvents()
             Assert.Empty(Field(Of EDSL.Controls.Tree.TreeModel)(w, "_leftModel").Nodes)
+            Dim tree = CType(w.Controls.Find("tvWeather", True)(0), EDSL.Controls.Tree.TreeViewAdv)
+            Dim fromOtherThread As Boolean? = Nothing
+            AddHandler Field(Of EDSL.Controls.Tree.TreeModel)(w, "_leftModel").NodesInserted, Sub() fromOtherThread = w.InvokeRequired
+            Drive(w, "btnGALDAVIABrowse_Click", {Nothing, EventArgs.Empty}, galdavia)
+            Dim t = Date.Now
+            While Not w.btnGALDAVIABrowse.Enabled AndAlso Date.Now < t.AddSeconds(10)
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.False(fromOtherThread)
+            Assert.Single(tree.AllNodes)
         End Using
     End Sub
 
