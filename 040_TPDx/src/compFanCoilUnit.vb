@@ -212,8 +212,8 @@ Public Class compFanCoilUnit
             End If
 
             lp.Name = rm.GetString("LBL_PartLoad")
-            ' Variable 1 of the table is time of day, and its values are read as percentages.
-            lp.SetVariable(1, TPD.tpdProfileDataVariableType.tpdptTimeOfDay)
+            ' Variable 1 of the table is part load, and its values are read as percentages.
+            lp.SetVariable(1, TPD.tpdProfileDataVariableType.tpdProfileDataVariablePartLoad)
             lp.Multiplier = TPD.tpdProfileDataModifierMultiplier.tpdMultiplierPercentage
             ' The table is emptied first, so only the eleven points below define it.
             lp.Clear()
