@@ -127,6 +127,12 @@ namespace LEEDSpreadsheetTool
                 System.Threading.Thread.Sleep(150);
             }
 
+            // A write that threw leaves success false; its error is shown, as "No data selected." is.
+            if (t.IsFaulted)
+            {
+                MessageBox.Show(t.Exception.InnerException.Message);
+            }
+
             lockUnlockControls(true);
             return success;
         }

@@ -86,6 +86,7 @@ namespace LEEDSpreadsheetTool.Tests
             Inputs.Write(wizard, messages);
 
             Assert.Equal(2, wizard.wizardForm1.PageIndex);
+            Assert.Contains(messages, m => m.Contains("General HVAC"));   // the error is shown
             Assert.True(Misc.ExcelApp.Interactive);
             Assert.Equal(0, Misc.ExcelApp.Workbooks.Count);
             wizard.Close();
