@@ -32,6 +32,22 @@ namespace TasGenOpt.Tests
         }
 
         [Fact]
+        public void CommandFileNamesTheInertiaWeightsAsTheOptimiserReadsThem()
+        {
+            var file = new CommandFileWriter();
+            file.AlgorithmSettings = AlgorithmType.ParticleSwarmIntertia.GetAlgorithmInstance();
+            file.AddVariable(new TasVariable("Glazing", 2, 1, 3, 0.5));
+            string path = TempFile();
+
+            file.WriteToFile(path);
+
+            string text = File.ReadAllText(path);
+            Assert.Contains("Main = PSOIW;", text);
+            Assert.Contains("InitialInertiaWeight = ", text);
+            Assert.Contains("FinalInertiaWeight = ", text);
+        }
+
+        [Fact]
         public void IniFileNamesTheFilesTasGenExecuteWrites()
         {
             string path = TempFile();

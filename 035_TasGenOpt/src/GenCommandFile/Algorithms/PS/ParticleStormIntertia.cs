@@ -21,9 +21,9 @@ namespace TasGenOpt.GenCommandFile.Algorithms.PS
             b.AppendLine("Algorithm{");
             b.AppendLine("Main = " + AlgorithmName + ";");
             WriteContent(b);
-            // The keys keep this spelling because they are written into the file verbatim.
-            b.AppendLine("InitialIntertiaWeight = " + InitialIntertiaWeight.ToString(FormatStrings.DoubleFixedPoint, FormatStrings.NumFormInfo) + ";");
-            b.AppendLine("FinalIntertiaWeight = " + FinalIntertiaWeight.ToString(FormatStrings.DoubleFixedPoint, FormatStrings.NumFormInfo) + ";");
+            // The keys are the optimiser's own names for the weights.
+            b.AppendLine("InitialInertiaWeight = " + InitialIntertiaWeight.ToString(FormatStrings.DoubleFixedPoint, FormatStrings.NumFormInfo) + ";");
+            b.AppendLine("FinalInertiaWeight = " + FinalIntertiaWeight.ToString(FormatStrings.DoubleFixedPoint, FormatStrings.NumFormInfo) + ";");
             b.AppendLine("}\r\n");
         }
 
