@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using TasGenComm;
 using TasGenOpt.GenConfigFile;
+using TasGenOpt.GenOpt;
 using TasGenOpt.GenIniFile;
 using Xunit;
 
@@ -45,6 +46,17 @@ namespace TasGenOpt.Tests
             Assert.Contains("Main = PSOIW;", text);
             Assert.Contains("InitialInertiaWeight = ", text);
             Assert.Contains("FinalInertiaWeight = ", text);
+        }
+
+        [Fact]
+        public void OutputLineStillBeingWrittenIsNoRowYet()
+        {
+            var columns = new Dictionary<string, int> { { "x", 5 }, { "y", 6 } };
+            string line = "12\t1\t2\t1\t7.5\t-0.25\t0.5\tComputed results written";
+
+            Assert.Null(GenOptOutputRow.Create(line.Substring(0, line.IndexOf("0.5")), columns)); // y not written
+            Assert.Null(GenOptOutputRow.Create(line.Substring(0, line.IndexOf("\tComputed") - 1), columns)); // y cut short
+            Assert.Equal(0.5, GenOptOutputRow.Create(line, columns).VariableValues["y"]);
         }
 
         [Fact]

@@ -36,9 +36,10 @@ namespace TasGenOpt.GenOpt
             }
 
             int UID;
-            // A non-numeric first field marks a non-result line, so it yields null; the later
-            // fields are parsed without this guard and throw on bad input.
-            if (!int.TryParse(splitted[0], out UID))
+            // A non-numeric first field marks a non-result line, so it yields null, as does a row
+            // not yet written up to its trailing text; the later fields are parsed without this
+            // guard and throw on bad input.
+            if (!int.TryParse(splitted[0], out UID) || splitted.Length <= 5 + VariableIndexes.Count)
             {
                 return null;
             }
@@ -57,8 +58,7 @@ namespace TasGenOpt.GenOpt
 
             foreach (var v in VariableIndexes)
             {
-                // The caller supplies each variable's column index; a duplicate name throws and an
-                // index past the end throws.
+                // The caller supplies each variable's column index; a duplicate name throws.
                 res.VariableValues.Add(v.Key, double.Parse(splitted[v.Value], CultureInfo.InvariantCulture));
             }
 
