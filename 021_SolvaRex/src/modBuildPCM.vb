@@ -57,7 +57,7 @@ Module modBuildPCM
     ''' Runs the build on a BackgroundWorker but does not return until it has finished. DoEvents
     ''' keeps the window responsive meanwhile, so user input is still processed during the build. An
     ''' exception in DoWork ends the worker and is passed to RunWorkerCompleted rather than raised
-    ''' here, so the loop simply ends.
+    ''' here, so the loop simply ends and the error report lists it.
     ''' </summary>
     Public Sub BuildPCMzones()
         theExplorerForm.ShowProgress("Building tbd...")
@@ -457,6 +457,21 @@ Module modBuildPCM
             End If
         Next
 
+    End Sub
+
+    ''' <summary>
+    ''' An exception that ended the build is listed in the error report as a fatal error.
+    ''' </summary>
+    Private Sub CreateThread_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CreateThread.RunWorkerCompleted
+        If Not e.Error Is Nothing Then
+            Dim myError As New clsErr
+            numErrors = numErrors + 1
+            myError.ErrMsg = "Build failed: " & e.Error.Message
+            myError.ErrRef = numErrors
+            myError.ErrType = 9
+            myError.IsFatalError = True
+            myErrorCol.Add(myError, myError.ErrRef)
+        End If
     End Sub
 
 
@@ -1640,7 +1655,7 @@ Module modBuildPCM
                                 Else
                                     .width = myCon.materialWidth(x)
                                 End If
-                                myPCMConInner.materialWidth(x) = myMat1.width
+                                myPCMConInner.materialWidth(x) = .width
                             End With
                         Next
                         If myPCMFirstLayerExposed = True Then
@@ -1756,7 +1771,7 @@ Module modBuildPCM
                                 Else
                                     .width = myCon.materialWidth(x)
                                 End If
-                                myPCMConOuter.materialWidth(n1 + novMat) = myMat1.width
+                                myPCMConOuter.materialWidth(n1 + novMat) = .width
                             End With
                         Next
                         myPCMConOuter.GetUValue()
@@ -1809,7 +1824,7 @@ Module modBuildPCM
                                 Else
                                     .width = myCon.materialWidth(x)
                                 End If
-                                myPCMConInner.materialWidth(x) = myMat1.width
+                                myPCMConInner.materialWidth(x) = .width
                             End With
                         Next
                         If myPCMFirstLayerExposed = True Then
@@ -1940,7 +1955,7 @@ Module modBuildPCM
                                 Else
                                     .width = myCon.materialWidth(x)
                                 End If
-                                myPCMConCentral.materialWidth(n + novMat) = myMat1.width
+                                myPCMConCentral.materialWidth(n + novMat) = .width
                             End With
                         Next
                         If myPCMLastLayerExposed = True Then
@@ -2059,7 +2074,7 @@ Module modBuildPCM
                                 Else
                                     .width = myCon.materialWidth(x)
                                 End If
-                                myPCMConOuter.materialWidth(n1 + novMat) = myMat1.width
+                                myPCMConOuter.materialWidth(n1 + novMat) = .width
                             End With
                         Next
                         myPCMConOuter.GetUValue()

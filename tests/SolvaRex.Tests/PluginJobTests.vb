@@ -55,6 +55,9 @@ Public Class PluginJobTests
     <Fact>
     Public Sub Build_SplitsTheElementIntoAPcmZoneAndReportsIt()
         Dim doc = MakeTbd(path)
+        ' the wall's construction builds its plaster and brick thicker than the materials' own widths
+        doc.Building.GetConstructionByName("External wall").materialWidth(1) = 0.015F
+        doc.Building.GetConstructionByName("External wall").materialWidth(3) = 0.12F
         Dim log = RunPlugin(doc, path, Sub(f)
                                            DropOnTree(f, Element(doc, "Wall").GUID)
                                            SetUpLayers(f, "Wall", {2}, "1")
@@ -65,6 +68,8 @@ Public Class PluginJobTests
         Assert.Equal(-4, pcmZone.fixedConvectionCoefficient)
         Assert.Equal({"Plaster", "Insulation"}, Layers(b.GetConstructionByName("Wall_Inner")))
         Assert.Equal({"Brick"}, Layers(b.GetConstructionByName("Wall_Outer")))
+        Assert.Equal(0.015F, b.GetConstructionByName("Wall_Inner").materialWidth(1))
+        Assert.Equal(0.12F, b.GetConstructionByName("Wall_Outer").materialWidth(1))
         ' the wall surface of the office now holds the inner part and links to the PCM zone, whose face outside takes the outer part
         Dim officeWall = b.GetZoneByName("Office").GetSurface(0)
         Assert.Equal("Wall_Inner", officeWall.buildingElement.name)

@@ -74,6 +74,19 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub Build_ThatFails_IsReportedAsAnError()
+        ' a set-up record whose insertion layer is the wall's outside layer: no layer follows the cut
+        Dim doc = MakeTbd(path)
+        Dim data As New libTDE.tdeData()
+        data.NewProject(IO.Path.ChangeExtension(path, ".tde"))
+        data.Document.PCMCollection.Add(New libTDE.tdePCM With {.guid = Element(doc, "Wall").GUID, .name = "Wall", .displayName = "Wall", .splitLayer1 = 3, .numPCMlayers1 = 1})
+        data.Save()
+        Dim log = RunPlugin(doc, path, Sub(f) f.ToolStripButtonBuild.PerformClick())
+        Assert.Equal({"Summary: 1 error(s) and 0 warning(s)", "1 Error(s)"}, log.Report.Take(2).ToArray())
+        Assert.Contains(log.Report, Function(l) l.StartsWith("Build failed: "))
+    End Sub
+
+    <Fact>
     Public Sub BuiltTbdWithItsPcmZones_IsNotOpened()
         Dim doc = MakeTbd(path)
         RunPlugin(doc, path, Sub(f)
