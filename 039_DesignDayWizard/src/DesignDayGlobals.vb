@@ -73,7 +73,8 @@ Module DesignDayGlobals
         userPreCon = Building.GetGeneralDetails.numPreconDays
 
         ' The user's preconditioning day count is kept in userPreCon and set to 1 for the run. It
-        ' is put back in the completion branch of watcher_WindowMessageReceived, or when the setup fails.
+        ' is put back in the completion and failure branches of watcher_WindowMessageReceived, or
+        ' when the setup fails.
         Building.GetGeneralDetails.numPreconDays = 1
         ' Each design day repeats at least 25 times, or one more than the user's count when that
         ' count is 25 or more. For example, 10 gives 25 and 30 gives 31. The same value scales the
@@ -510,6 +511,7 @@ Module DesignDayGlobals
                     ' progress bar.
                     RemoveHandler watcher.WindowMessageReceived, AddressOf watcher_WindowMessageReceived
                 Case 11
+                    theTBD.Building.GetGeneralDetails.numPreconDays = userPreCon
                     theMainForm.Close()
             End Select
         End If

@@ -311,6 +311,26 @@ Public Class JobTests
         Assert.False(File.Exists(Path.Combine(dir, "officeDD.tsd")))
     End Sub
 
+    ''' <summary>A simulation that fails (its results document cannot be written) ends the wizard, and the model keeps
+    ''' its own preconditioning days.</summary>
+    <Fact>
+    Public Sub SimulationFailing_Stops_AndKeepsThePreconditioningDays()
+        Dim dir = NewDir()
+        Dim tbd = MakeTbd(dir)
+        Directory.CreateDirectory(Path.Combine(dir, "officeDD.tsd"))
+        Dim messages As New List(Of String)
+        RunWizard(tbd, New List(Of Func(Of frmMain, Boolean)) From {
+            NextPage,
+            Choose(True, False, False),
+            NextPage,
+            SetHeatingZones("21", "0.25", "1", "1.2"),
+            AddressOf ReportsShown}, messages)
+
+        Assert.Equal({"stopped at step 4"}, messages)
+        Dim doc As New TBD.TBDDocument : doc.open(tbd)
+        Assert.Equal(10, doc.Building.GetGeneralDetails().numPreconDays)
+    End Sub
+
     <Fact>
     Public Sub CoolingFromGaldavia_WithNoYearChosen_SaysSoOnce()
         Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TBD\Paths").DeleteValue("WeatherFile", False)
