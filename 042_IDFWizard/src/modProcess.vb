@@ -302,8 +302,9 @@ Module modProcess
                     ' For each of Monday (1) to holiday (8), the first day schedule in list order
                     ' wins if it carries that day or, for Monday to Friday, the weekday flag. List
                     ' order therefore settles any clash between a specific day and a weekday
-                    ' entry.
-                    For idxDOW = 1 To 8
+                    ' entry. The shared weekday slot 0 is resolved too while SplitWeekdays is
+                    ' unset, since FPHourlyValuesForSchedules then reads it for Monday to Friday.
+                    For idxDOW = If(PM.IDF.SplitWeekdays, 1, 0) To 8
                         found = False
                         idxDS = 0
                         'looks first for week day types (Tue, Wed etc)
@@ -388,8 +389,8 @@ Module modProcess
                 idxas.MaxValue = idxas(0)
                 idxH = 0
                 Do
+                    If idxas(idxH) <> idxas(0) Then idxas.AllValuesIdentical = False ' the first value that differs from the array first entry identifies it here as being false
                     If idxas(idxH) > idxas.MaxValue Then
-                        idxas.AllValuesIdentical = False ' the first time a value exceeds the array first entry it will be identified here as being false
                         idxas.MaxValue = idxas(idxH)
                     End If
                     idxH += 1
@@ -1129,7 +1130,7 @@ PC100:  ErrorOhHeck(PM, "0132")
                     Case "march", "mar" : mylsd.StartMonth = 3
                     Case "april", "apr" : mylsd.StartMonth = 4
                     Case "may" : mylsd.StartMonth = 5
-                    Case "jun" : mylsd.StartMonth = 6
+                    Case "june", "jun" : mylsd.StartMonth = 6
                     Case "july", "jul" : mylsd.StartMonth = 7
                     Case "august", "aug" : mylsd.StartMonth = 8
                     Case "september", "sep" : mylsd.StartMonth = 9
@@ -1184,9 +1185,10 @@ PC100:  ErrorOhHeck(PM, "0132")
                             mymonthstart -= 1
                         Loop
                     Else                                                                    '2nd Monday (number two included).
-                        ' Steps forward one day at a time from mymonthstart, counting matching
-                        ' weekdays until the requested ordinal is reached.
+                        ' Steps forward one day at a time from the month's first day, counting
+                        ' matching weekdays until the requested ordinal is reached.
                         weekdayCount = 0
+                        mymonthstart += 1
                         Do
                             If mymonthstart Mod 7 = 0 AndAlso mylsd.StartWeekDay = 7 Then
                                 weekdayCount += 1
