@@ -35,12 +35,11 @@ namespace DaylightAnalysisWizard
         #region methods
 
         /// <summary>
-        /// Uses the field directly, so this throws if the getter has never run; a tag already
-        /// present throws from Dictionary.Add.
+        /// A tag already present throws from Dictionary.Add.
         /// </summary>
         public void addTagOverride(string TagName, DaylightSettings TagSettings)
         {
-            tagOverridesField.Add(TagName, TagSettings);
+            TagOverrides.Add(TagName, TagSettings);
             RaisePropertyChangedEvent();
         }
 
@@ -49,7 +48,7 @@ namespace DaylightAnalysisWizard
         /// </summary>
         public void removeTagOverride(string TagName)
         {
-            if (tagOverridesField.ContainsKey(TagName))
+            if (TagOverrides.ContainsKey(TagName))
                 tagOverridesField.Remove(TagName);
         }
 
@@ -59,8 +58,8 @@ namespace DaylightAnalysisWizard
         }
 
         /// <summary>
-        /// TagOverrides is the same dictionary instance, not a copy, so changes made through the
-        /// copy also change the original.
+        /// TagOverrides is a new dictionary holding the same override settings, so tags added to or
+        /// removed from the copy leave the original's list unchanged.
         /// </summary>
         public zoneCalcSettings getCopy()
         {
@@ -75,7 +74,7 @@ namespace DaylightAnalysisWizard
             s.SkyClarityField = SkyClarityField;
             s.SkyType = base.SkyType;
             s.SunAndSky = SunAndSky;
-            s.TagOverrides = base.tagOverridesField;
+            s.TagOverrides = new Dictionary<string, DaylightSettings>(TagOverrides);
             s.WorkingPlaneHeight = WorkingPlaneHeight;
             return s;
         }

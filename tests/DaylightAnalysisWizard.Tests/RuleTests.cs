@@ -59,6 +59,39 @@ namespace DaylightAnalysisWizard.Tests
         }
 
         [Fact]
+        public void TagOverridesAreAddedAndRemovedOnFreshSettings()
+        {
+            var apsh = new zoneCalcSettings();
+            apsh.setToDefaults(CalculationTypes.AnnualProbableSunlightHours);
+            apsh.addTagOverride("RU_Atrium", new DaylightSettings { WorkingPlaneHeight = 0.3f });
+            Assert.Equal(0.3f, apsh.TagOverrides["RU_Atrium"].WorkingPlaneHeight);
+
+            var vsc = new zoneCalcSettings();
+            vsc.removeTagOverride("RU_Atrium");
+            Assert.Empty(vsc.TagOverrides);
+        }
+
+        [Fact]
+        public void AnOverrideAddedToOneZonesSettingsDoesNotReachTheDefaultsOrOtherZones()
+        {
+            T3DDocument doc = TaggedModel();
+            zoneCalcSettings dd = UserSettings.get().DaylightDistribution;
+            dd.TagOverrides.Clear();
+            try
+            {
+                var office = new CalculationSettings(doc.getZone("Office"));
+                ((zoneCalcSettings)office.DaylightDistributionSettings).addTagOverride("RU_Atrium", new DaylightSettings { WorkingPlaneHeight = 0.3f });
+
+                Assert.Empty(dd.TagOverrides);
+                Assert.Equal(dd.WorkingPlaneHeight, new CalculationSettings(doc.getZone("Office")).DaylightDistributionSettings.WorkingPlaneHeight);
+            }
+            finally
+            {
+                dd.TagOverrides.Clear();
+            }
+        }
+
+        [Fact]
         public void CalculationsOfEqualSettingsShareOneRunAndEachZoneGoesToItsModelsSide()
         {
             T3DDocument existing = T3DDocument.open(Model.Make(), T3DType.Existing);
