@@ -336,6 +336,7 @@ Public Class Worker
                 retry = retry + 1
                 If retry = 10 Then ' After ten seconds, inform the user and give up
                     tasEventLog.addEntry("Shading calc failed because the t3d file does not exist: " + file, EventLogEntryType.Error, 12)
+                    wrk.isErrored = True
                     Exit Try
                 End If ' inform the user
             End While
@@ -346,6 +347,7 @@ Public Class Worker
                     retry = retry + 1
                     If retry = 10 Then '' After ten seconds, inform the user and give up
                         tasEventLog.addEntry("Shading calc failed because couldn't open the t3d file: " + file, EventLogEntryType.Error, 13)
+                        wrk.isErrored = True
                         Exit Try
                     End If '' After ten seconds, inform the user and give up
                 End While
@@ -356,6 +358,7 @@ Public Class Worker
             EDSL.Controls.FileAccess.ClearCOMObject(t3dDoc)
         Catch ex As Exception
             tasEventLog.addEntry("Failed run shading calc because: " + ex.ToString(), EventLogEntryType.Error, 11)
+            wrk.isErrored = True
         End Try
 
         Try

@@ -80,12 +80,29 @@ Public Class WorkerTests
         Dim w As New Worker()
         Send(w, w.GUID, MakeItem(dir, "3"), EncryptionKey.getKey())
         File.Delete(Path.Combine(dir, "school.t3d"))
+        Dim item = Queue(w).Peek()
 
         Dim run = Tasks.Task.Run(Sub() RunQueued(w))
 
         Assert.True(run.Wait(TimeSpan.FromSeconds(30)))
         Assert.Equal(WorkerState.Ready, CType(w.State, WorkerState))
         Assert.False(File.Exists(Path.Combine(dir, "school.tbd")))
+        Assert.True(item.isErrored)
+    End Sub
+
+    <Fact>
+    Public Sub ShadingItem_WhoseExportFails_IsReturnedMarkedErrored()
+        Dim dir = NewDir()
+        Dim w As New Worker()
+        Dim sent = MakeItem(dir, "3")
+        sent.PathTBD = New DynFilePath(Path.Combine(dir, "gone", "school.tbd"))
+        Send(w, w.GUID, sent, EncryptionKey.getKey())
+        Dim item = Queue(w).Peek()
+
+        RunQueued(w)
+
+        Assert.True(item.isErrored)
+        Assert.Equal(WorkerState.Ready, CType(w.State, WorkerState))
     End Sub
 
     <Fact>
