@@ -558,9 +558,9 @@ Partial Public Class Building
                         Project.Building.TCDThreads -= 1
                         If Project.Building.TCDThreads > 0 Then Project.Building.TCDAccess.Release(1)
                     End SyncLock
-                    Exit Sub
+                    Throw New Exception
                 End If
-                ' This path releases the same way and then throws, so the Catch reports step 2033.
+                ' This path, like the one above, releases and then throws, so the Catch reports step 2033.
                 ' tcdFile is set to Nothing first, so the cleanup after the Try does not close it
                 ' and release the count a second time.
                 If tcdFile.openReadOnly((Project.Building.TCDPath)) = False Then

@@ -37,6 +37,24 @@ Public Class GenerationTests
         p.CloseProject()
     End Sub
 
+    ''' <summary>A notional generation whose construction library cannot be opened (here: missing) reports the
+    ''' failure through its worker (-10 with the library step, 2033), as its other failures are.</summary>
+    <Fact>
+    Public Sub GenerateNotional_WithTheConstructionLibraryMissing_ReportsTheFailure()
+        Dim dir As String = Nothing
+        Dim p = ImportedProjectWithRun(dir)
+        Dim log As New List(Of String)
+        Dim old = p.Building.TCDPath
+        p.Building.TCDPath = Path.Combine(dir, "missing.tcd")
+        Try
+            Answering(Sub() p.Building.GenerateNotional(p.Building.SourceSets(0), RecordingWorker(log), 0, Nothing))
+        Finally
+            p.Building.TCDPath = old
+        End Try
+        Assert.Contains("-10: 2033", log)
+        p.CloseProject()
+    End Sub
+
     ''' <summary>004's TBD generation task for the reference building: made from the notional TBD.</summary>
     <Fact>
     Public Sub GenerateReference_WritesTheReferenceTbdFromTheNotional()
