@@ -1049,9 +1049,7 @@ Partial Public Class Building
                 If FileAccess.TryOpenFileReadOnly(Me.Project.Building.TCDPath, UKBRData.Project.AutomatedTest) = False Then
 
                     ' The file could not be opened read-only, so the COM document is released
-                    ' and the thread slot given back before returning. This path returns
-                    ' without reporting progress, and the notional elements are left with no
-                    ' constructions.
+                    ' and the thread slot given back before throwing.
                     tbdConstructionFile.close()
                     FileAccess.ClearCOMObject(tbdConstructionFile)
                     tbdConstructionFile = Nothing
@@ -1060,9 +1058,8 @@ Partial Public Class Building
                         If Me.Project.Building.TCDThreads > 0 Then Me.Project.Building.TCDAccess.Release(1)
                     End SyncLock
 
-                    ' The method returns here without copying constructions or reporting
-                    ' progress.
-                    Exit Sub
+                    ' The Catch below receives this throw and reports the current stage code.
+                    Throw New Exception()
 
                 End If
 
