@@ -175,9 +175,11 @@ Public Module Evolution
                 End Using
             End Using
         Catch e As Exception
-            ' Errors are shown to the user rather than thrown, and ConvertedPath is returned
-            ' either way.
+            ' Errors are shown to the user, the unconverted copy is removed and the error is
+            ' thrown on, so ConvertedPath is returned only after a conversion.
             MsgBox($"Error Opening File: {e.Message}")
+            File.Delete(ConvertedPath)
+            Throw
         Finally
             ' The temp file is removed on success and on failure.
             File.Delete(temppath)

@@ -49,4 +49,25 @@ Public Class EvolutionTests
             Directory.Delete(dir, True)
         End Try
     End Sub
+
+    ''' <summary>A .tplp2013 that cannot be converted (here: no zip) fails the upgrade: the error reaches the caller
+    ''' (043 then abandons the open), and no unconverted .tplp2021 copy is left behind as if converted.</summary>
+    <Fact>
+    Public Sub Tplp2013ThatIsNoZip_FailsTheUpgradeAndLeavesNoCopy()
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        ' closes the error's message box, as the user would
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList().ForEach(Sub(f) f.Close())
+        Try
+            Dim old = IO.Path.Combine(dir, "x.tplp2013")
+            File.WriteAllText(old, "not a project")
+            t.Start()
+            Assert.ThrowsAny(Of Exception)(Function() Evolution.EvolveIfNecessary(old, ""))
+            Assert.False(File.Exists(IO.Path.Combine(dir, "x.tplp2021")))
+        Finally
+            t.Stop()
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
 End Class
