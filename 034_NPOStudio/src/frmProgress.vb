@@ -390,8 +390,9 @@ jump_over270:
             End If
 
             ' The name is the project path with ".npo" swapped for "_<label>.pdf", e.g.
-            ' "C:\Jobs\Tower.npo" becomes "C:\Jobs\Tower_<label>.pdf".
-            Dim docPath As String = projField.ProjectFile.FilePath
+            ' "C:\Jobs\Tower.npo" becomes "C:\Jobs\Tower_<label>.pdf". The extension is set to
+            ' ".npo" first, so "Tower.NPO" gives the same names.
+            Dim docPath As String = Path.ChangeExtension(projField.ProjectFile.FilePath, ".npo")
             Select Case type
                 Case CYDAFEN.ReportGenerator.reportEnums.ReportType.CarbonComparison
                     docPath = docPath.Replace(".npo", "_" & rm.GetString("LBL_CarbonComparison") & ".pdf")
@@ -525,7 +526,7 @@ jump_over270:
     ''' </summary>
     Private Sub DoNPOXLS()
         Dim frmMain As New CYDAFEN.ReportGenerator.pnlMain
-        Dim XLSPath As String = projField.ProjectFile.FilePath.Replace(".npo", "_" & rm.GetString("LBL_Spreadsheet") & ".xls")
+        Dim XLSPath As String = Path.ChangeExtension(projField.ProjectFile.FilePath, ".npo").Replace(".npo", "_" & rm.GetString("LBL_Spreadsheet") & ".xls")
         If File.Exists(XLSPath) Then
             ' An existing file is deleted only if the user agrees and the file can be opened.
             ' Otherwise the chain is aborted through DocumentComplete.

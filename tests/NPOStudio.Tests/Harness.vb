@@ -66,10 +66,10 @@ Friend Module Harness
         Return CType(forms.GetType().GetProperty("frmMain").GetValue(forms), NPOStudio.frmMain)
     End Function
 
-    ''' <summary>My.Forms.frmMain with a new project job.npo in dir holding the proposed TBD (Fixture.MakeTbd).</summary>
-    Friend Function MainWithProposed(dir As String) As NPOStudio.frmMain
+    ''' <summary>My.Forms.frmMain with a new project (job.npo unless named) in dir holding the proposed TBD (Fixture.MakeTbd).</summary>
+    Friend Function MainWithProposed(dir As String, Optional name As String = "job.npo") As NPOStudio.frmMain
         Dim f = MainForm()
-        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, "job.npo"))
+        Click(f, "NewToolStripMenuItem_Click", Path.Combine(dir, name))
         f.myProject.ProposedFiles.Add(New FileDetails(MakeTbd(dir)) With {.NPOType = NPOType.Proposed})
         Return f
     End Function

@@ -373,11 +373,14 @@ Public Class JobTests
         f.Dispose()
     End Sub
 
-    <Fact>
-    Public Sub GenerateDocumentation_WritesTheReportsAndListsThem()
+    <Theory>
+    <InlineData("job.npo")>
+    <InlineData("job.NPO")>
+    Public Sub GenerateDocumentation_WritesTheReportsAndListsThem(name As String)
         Dim dir = NewDir()
-        Dim f = MainWithProposed(dir)
+        Dim f = MainWithProposed(dir, name)
         Dim p = f.myProject
+        Assert.Equal(name, Path.GetFileName(p.ProjectFile.FilePath))     ' as typed in the save dialog
         p.Name = "Tower" : p.Client = "Client A"
         p.WzdGeometry.proposedWindowArea = 37.5
         SaveSetting("NPOStudio", "Details", "Company", "Firm")
