@@ -138,7 +138,7 @@ Module DesignDayGlobals
         orderedZoneNameList.Sort(declarationComp)
 
         ' For example, "C:\Jobs\Office.tbd" gives "C:\Jobs\OfficeDD.tsd".
-        TSDFilePath = TBDFilePath.Replace(".tbd", "DD.tsd")
+        TSDFilePath = Replace(TBDFilePath, ".tbd", "DD.tsd", Compare:=CompareMethod.Text)
 
         Dim DDXML As New DesignDayXML
         DDXML.CreateCDD = createCDD
@@ -153,7 +153,7 @@ Module DesignDayGlobals
         Dim lastDirIdx As Integer = TBDFilePath.LastIndexOf(Path.DirectorySeparatorChar)
         Dim xmlReportDir As String = TBDFilePath.Substring(0, lastDirIdx).Insert(lastDirIdx, Path.DirectorySeparatorChar & "Report XMLs")
         ' Splitting on both slash kinds takes the file name whichever separator the path uses.
-        Dim xmlReportPath As String = (TBDFilePath.Replace("\", "/").Split("/"c)).Last.Replace(".tbd", "DD.xml")
+        Dim xmlReportPath As String = Replace((TBDFilePath.Replace("\", "/").Split("/"c)).Last, ".tbd", "DD.xml", Compare:=CompareMethod.Text)
 
         If Not My.Computer.FileSystem.DirectoryExists(xmlReportDir) Then My.Computer.FileSystem.CreateDirectory(xmlReportDir)
         Dim xmlReportSavePath As String = xmlReportDir.Insert(xmlReportDir.Length, Path.DirectorySeparatorChar & xmlReportPath)

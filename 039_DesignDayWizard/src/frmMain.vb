@@ -88,7 +88,7 @@ Public Class frmMain
             ' without a backslash makes Substring throw, which ends in the Catch below.
             Dim tbdDirectory = TBDFilePath.LastIndexOf(Path.DirectorySeparatorChar)
             Dim xmlReportDirectory As String = TBDFilePath.Substring(0, tbdDirectory).Insert(tbdDirectory, Path.DirectorySeparatorChar & "Report XMLs")
-            Dim xmlReportFilename As String = TBDFilePath.Replace("\", "/").Split("/"c).Last.Replace(".tbd", "DD.xml")
+            Dim xmlReportFilename As String = Replace(TBDFilePath.Replace("\", "/").Split("/"c).Last, ".tbd", "DD.xml", Compare:=CompareMethod.Text)
 
             XMLExists = File.Exists(xmlReportDirectory.Insert(xmlReportDirectory.Length, Path.DirectorySeparatorChar + xmlReportFilename))
             If XMLExists Then

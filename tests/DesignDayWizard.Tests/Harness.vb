@@ -8,10 +8,10 @@ Public Module Harness
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ddw-" & Guid.NewGuid().ToString("N"))).FullName
     End Function
 
-    ''' <summary>A building of two zones (one wall each), an "Office" IC on the weekday, and a weather year whose
+    ''' <summary>A building (office.tbd unless named) of two zones (one wall each), an "Office" IC on the weekday, and a weather year whose
     ''' dry bulb peaks in summer (day 172 hottest).</summary>
-    Public Function MakeTbd(dir As String) As String
-        Dim file = Path.Combine(dir, "office.tbd")
+    Public Function MakeTbd(dir As String, Optional name As String = "office.tbd") As String
+        Dim file = Path.Combine(dir, name)
         Dim doc As New TBD.TBDDocument : doc.create(file)
         Dim b = doc.Building : b.name = "Test building"
         b.latitude = 51.5F : b.longitude = -0.1F

@@ -256,10 +256,12 @@ Public Class JobTests
         Assert.Equal({"12.6", "14.4"}, ranges.Distinct().OrderBy(Function(r) r))
     End Sub
 
-    <Fact>
-    Public Sub CustomWeatherFromGaldavia_ThenFromTheLastRunsXml()
+    <Theory>
+    <InlineData("office.tbd")>
+    <InlineData("office.TBD")>
+    Public Sub CustomWeatherFromGaldavia_ThenFromTheLastRunsXml(name As String)
         Dim dir = NewDir()
-        Dim tbd = MakeTbd(dir)
+        Dim tbd = MakeTbd(dir, name)
         MakeGaldavia(dir, 51.55F, -0.05F, 200)
         Dim messages As New List(Of String)
         Dim coolingOnly = Function(source As Action(Of pnlCustomWeatherSetup)) New List(Of Func(Of frmMain, Boolean)) From {
@@ -280,6 +282,7 @@ Public Class JobTests
         Dim doc As New TBD.TBDDocument : doc.open(tbd)
         Assert.Equal(200, doc.Building.GetCoolingDesignDay(0).GetDesignDay(0).yearDay)
         doc.close()
+        Assert.True(File.Exists(Path.Combine(dir, "officeDD.tsd")) AndAlso File.Exists(Path.Combine(dir, "Report XMLs", "officeDD.xml")))
         ' second run: the saved XML is the source (chosen by the page itself); the TBD's own peak is day 172
         Registry.CurrentUser.CreateSubKey("Software\CYDAFEN\TBD\Paths").DeleteValue("WeatherFile")
         RunWizard(tbd, coolingOnly(Sub(p) Assert.True(p.radXMLAsSource.Checked)), messages)
