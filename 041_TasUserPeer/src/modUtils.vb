@@ -137,12 +137,17 @@ Public Class QueueEvents(Of T)
     Inherits Queue
 
     Public Overrides Sub Enqueue(obj As Object)
-        MyBase.Enqueue(obj)
-        RaiseEvent ItemAdded()
+        SyncLock Me ' the lock its users take: it is filled and emptied from several threads
+            MyBase.Enqueue(obj)
+            RaiseEvent ItemAdded()
+        End SyncLock
         RaiseEvent SizeChanged(Me.Count)
     End Sub
     Public Overrides Function Dequeue() As Object
-        Dim obj As Object = MyBase.Dequeue()
+        Dim obj As Object
+        SyncLock Me
+            obj = MyBase.Dequeue()
+        End SyncLock
         RaiseEvent SizeChanged(Me.Count)
         Return obj
     End Function

@@ -270,6 +270,7 @@ Public Class pnlStageCalcDistrib
         If Not e.Cancelled Then
             SyncLock (pendingWorkQueue)
                 AddHandler pendingWorkQueue.ItemAdded, AddressOf pendingWorkQueueItemAdded
+                If pendingWorkQueue.Count > 0 Then pendingWorkQueueItemAdded() ' a job queued after the monitor found the queue empty raised ItemAdded to no handler
             End SyncLock
         End If
     End Sub
@@ -308,11 +309,13 @@ Public Class pnlStageCalcDistrib
 
                 If returnedWork.isAborted = False And returnedWork.isErrored = True And bAbortAllPressed = False And bUserInformedOfFailure = False Then
                     bUserInformedOfFailure = True
-                    MessageBox.Show("One or more daylight calculations have failed to simulate. The calculation has failed.", "Calculation Failed!", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    sendAbortMessage()
-                    pbPerformingCalcs.Image = imglstIcons.Images(2)
-                    pbCollatingResults.Image = imglstIcons.Images(2)
-                    btnAbort.Enabled = False
+                    Me.Invoke(New Action(Sub() ' on the page's thread: the abort below changes its controls
+                        MessageBox.Show("One or more daylight calculations have failed to simulate. The calculation has failed.", "Calculation Failed!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        sendAbortMessage()
+                        pbPerformingCalcs.Image = imglstIcons.Images(2)
+                        pbCollatingResults.Image = imglstIcons.Images(2)
+                        btnAbort.Enabled = False
+                    End Sub))
                     Exit Sub
                 End If
 
@@ -867,7 +870,9 @@ TerminateLoops:
                 End If
             End If
 
-            pendingWorkQueue.Clear()
+            SyncLock (pendingWorkQueue)
+                pendingWorkQueue.Clear()
+            End SyncLock
             btnAbort.Enabled = False
             sendAbortMessage()
             MessageBox.Show("The calculation has been cancelled.", "Aborted", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -889,6 +894,10 @@ TerminateLoops:
     End Sub
 
     Private Sub statusEventRaised(ByVal status As String) Handles Me.statusUpdate
+        If Me.InvokeRequired Then ' the picture boxes below are set on the page's thread too
+            Me.Invoke(New SetTextCallback(AddressOf statusEventRaised), New Object() {status})
+            Exit Sub
+        End If
         If StrComp(status.ToString, "Jobs Sent", CompareMethod.Text) = 0 Then
             pbSendingJobs.Image = imglstIcons.Images(1)
         ElseIf StrComp(status.ToString, "Interpolating", CompareMethod.Text) = 0 Then

@@ -213,7 +213,9 @@ Public Class pnlStageWeather
 
                                 MessageBox.Show("This weather file cannot be used for CBDM calculations, as it failed the quality check.", "Unsuitable Weather", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                                 galdaviaWeatherYear = Nothing
-                                finishedLoadingWeather = True
+                                txtWeatherYear.Text = ""
+                                finishedLoadingWeather = False ' so ValidatePage refuses the page until a suitable year is loaded
+                                frmMain.wzdDaylight.WizardButtons = Wizard.WizardForm.TWizardsButtons.Cancel Or Wizard.WizardForm.TWizardsButtons.Next Or Wizard.WizardForm.TWizardsButtons.Finish
                                 btnSelectWeather.Enabled = True
                                 Exit Sub ' the weather file is unuseable so go ttop start
                             End If

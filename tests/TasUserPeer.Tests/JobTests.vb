@@ -160,4 +160,83 @@ Public Class JobTests
         Assert.Contains("Day 22 Hour 9.t3d", invalid)
         Assert.DoesNotContain("Diffuse.t3d", invalid)
     End Sub
+
+    Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+
+    ''' <summary>The distributed run's page with its window made on this thread, as the wizard's.</summary>
+    Private Shared Function DistribPanel() As pnlStageCalcDistrib
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim f As New Form
+        Dim pnl As New pnlStageCalcDistrib
+        f.Controls.Add(pnl)
+        f.Show()
+        Return pnl
+    End Function
+
+    Private Shared Function Field(name As String) As Reflection.FieldInfo
+        Return GetType(pnlStageCalcDistrib).GetField(name, Flags)
+    End Function
+
+    <Fact>
+    Public Sub DistributedCalc_AJobQueuedAsTheQueueMonitorEndsIsStillTaken()
+        MakeModel(NewDir(), 1)
+        Dim pnl = DistribPanel()
+        Field("_workers").SetValue(pnl, New Dictionary(Of Guid, TasPeerWCFComm.TasPeerWCFComm.WorkerStatus))   ' no idle worker yet
+        Dim queue = CType(Field("_pendingWorkQueue").GetValue(pnl), Collections.Queue)
+        queue.Enqueue(New TasPeerWCFComm.TasPeerWCFComm.WorkItem)   ' starts the monitor, which takes it and waits
+        Assert.True(WaitFor(Function() Find(Of Label)(pnl, "lblPendingQueueSize").Text = "Queue: 0", 5))
+        CType(Field("_pendingWorker").GetValue(pnl), ComponentModel.BackgroundWorker).CancelAsync()
+        Threading.Thread.Sleep(1500)   ' the monitor has found the queue empty; its completion waits for this thread
+        queue.Enqueue(New TasPeerWCFComm.TasPeerWCFComm.WorkItem)   ' the next job comes in between
+
+        Dim taken = WaitFor(Function() queue.Count = 0, 5)
+        Dim monitor = CType(Field("_pendingWorker").GetValue(pnl), ComponentModel.BackgroundWorker)
+        monitor.CancelAsync()
+        WaitFor(Function() Not monitor.IsBusy, 5)
+        pnl.FindForm().Close()
+        Assert.True(taken)
+    End Sub
+
+    <Fact>
+    Public Sub DistributedCalc_StatusFromTheJobSendingThreadMarksTheStepOnTheWindowsThread()
+        MakeModel(NewDir(), 1)
+        Dim pnl = DistribPanel()
+        Dim raise = CType(Field("statusUpdateEvent").GetValue(pnl), [Delegate])
+        Dim check = Control.CheckForIllegalCrossThreadCalls
+        Control.CheckForIllegalCrossThreadCalls = True   ' a window touched from another thread throws, as under Windows' debugger
+        Try
+            Dim t = Task.Run(Sub() raise.DynamicInvoke("Jobs Sent"))
+            Assert.True(WaitFor(Function() t.IsCompleted, 10))
+            Assert.Null(t.Exception)
+            Assert.Equal("Jobs Sent", Find(Of Label)(pnl, "lblStatus").Text)
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = check
+            pnl.FindForm().Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DistributedCalc_AFailedDaylightResultStopsTheRunOnTheWindowsThread()
+        Dim dir = NewDir()
+        Dim doc = MakeModel(dir, 1)
+        Dim pnl = DistribPanel()
+        Field("_clientChannel").SetValue(pnl, pnl)   ' the abort goes out on the mesh: here to the page itself
+        Dim item = New CalcObj("Diffuse", New List(Of Guid), doc.FilePath, dir, TasPeerWCFComm.TasPeerWCFComm.WorkType.Daylight).WorkerItem
+        item.isErrored = True
+        Field("myJobGuids").SetValue(pnl, New List(Of Guid) From {item.guid})
+        item.Encrypt(TasPeerWCFComm.EncryptionKey.getKey)
+        Dim messages As New List(Of String)
+        Dim abort = Find(Of Button)(pnl, "btnAbort")
+        Dim check = Control.CheckForIllegalCrossThreadCalls
+        Control.CheckForIllegalCrossThreadCalls = True   ' a window touched from another thread throws, as under Windows' debugger
+        Try
+            Answer(Sub() CType(pnl, TasPeerWCFComm.TasPeerWCFComm.IWorker).ReturnWork(Guid.NewGuid, item), messages, Function(f) f Is pnl.FindForm())
+            WaitFor(Function() Not CBool(Field("ReturnWorkProcessingInProgress").GetValue(pnl)), 10)
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = check
+            pnl.FindForm().Close()
+        End Try
+        Assert.Equal({"Calculation Failed!"}, messages.Select(Function(m) m.Split(":"c)(0)))
+        Assert.False(abort.Enabled)
+    End Sub
 End Class

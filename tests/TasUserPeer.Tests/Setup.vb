@@ -62,4 +62,30 @@ Public Module Setup
         End While
         Return done()
     End Function
+
+    ''' <summary>Runs act while a timer closes the windows that open, save those that respond takes: each is a message,
+    ''' whose title and text go to messages.</summary>
+    Public Sub Answer(act As Action, messages As List(Of String), Optional respond As Func(Of Form, Boolean) = Nothing)
+        Dim timer As New Timer With {.Interval = 150}
+        Dim seen As New HashSet(Of Form)
+        AddHandler timer.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If Not f.Visible OrElse (respond IsNot Nothing AndAlso respond(f)) Then Continue For
+                    If seen.Add(f) Then messages.Add(f.Text & ": " & String.Join(" ", AllControls(f).Select(Function(c) c.Text)))
+                    f.BeginInvoke(New Action(AddressOf f.Close))
+                Next
+            End Sub
+        timer.Start()
+        Try
+            act()
+            WaitFor(Function() False, 1)
+        Finally
+            timer.Stop()
+        End Try
+    End Sub
+
+    Public Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
 End Module
