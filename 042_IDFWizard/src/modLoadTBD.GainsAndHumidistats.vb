@@ -546,6 +546,7 @@ Partial Module modLoadTBD
         Dim TBDFileZone As TBD.zone
         Dim t As Long                           '= temp T variable
         Dim AllICFound As List(Of Integer) = New List(Of Integer)
+        Dim ICDayTypes As List(Of TBD.dayType) = New List(Of TBD.dayType)
         Dim n As Long
         Dim k As Long                       '= how many Diff Aspects to a Zone  
         Dim TBDFileBuilding As TBD.Building
@@ -563,6 +564,7 @@ Partial Module modLoadTBD
             'MAKE SURE IT IS "COND" TYPE
             t = 0
             AllICFound.Clear()
+            ICDayTypes.Clear()
             k = 0
             ' Zones with fixedConvectionCoefficient of -1 are skipped, and no progress is reported
             ' for them.
@@ -578,12 +580,14 @@ Partial Module modLoadTBD
                 '--    GET THE IDF CONDITIONS FOR IDF FIDDLEING
                 For Each DayType As TBD.dayType In DayTypes
                     ' For each day type, only the first matching condition is kept. AllICFound
-                    ' therefore holds at most one code per day type, in day type order.
+                    ' therefore holds at most one code per day type, in day type order, and
+                    ' ICDayTypes the day types found.
                     For n = 0 To t - 1
 
                         '        IF THIS ZONE IS THIS DAYTYPE THEN GET THE DAYTYPE CODE (VIA INDEX)
                         If ICIsOnDayType(TBDFileZone.GetIC(n), DayType) Then
                             AllICFound.Add(CInt(n))
+                            ICDayTypes.Add(DayType)
                             Exit For
                         End If
                     Next n
@@ -601,7 +605,7 @@ Partial Module modLoadTBD
                         If k = 1 Then  '<-- it was a multiple gain w/ no change
                             ReadSingleHumidistat(PM, TBDFileZone, TBDFileZone.GetIC(AllICFound.Item(0)))
                         Else  '< -- more than one change
-                            ReadMultipleHumidistat(PM, TBDFileZone, AllICFound, DayTypes)
+                            ReadMultipleHumidistat(PM, TBDFileZone, AllICFound, ICDayTypes)
                         End If
 
                         ' This is the percentage of zone lists done. For example, the 3rd of 12

@@ -226,6 +226,7 @@ Partial Module modLoadTBD
         Dim ZoneListIndex As Long
         Dim ICSetCount As Long
         Dim ICIndices As List(Of Integer) = New List(Of Integer)
+        Dim ICDayTypes As List(Of TBD.dayType) = New List(Of TBD.dayType)
         Dim ZoneListCounter As Integer = 0
 
         For Each ZoneList As clsIDFZoneList In PM.IDF.ZoneLists
@@ -240,6 +241,7 @@ Partial Module modLoadTBD
 
             'Initialization
             ICIndices.Clear()
+            ICDayTypes.Clear()
 
             ICSetCount = 0
 
@@ -254,10 +256,11 @@ Partial Module modLoadTBD
                 For Each DayType As TBD.dayType In DayTypes
                     ' Each day type adds at most one entry: the lowest-index IC active on it. A
                     ' day type no IC covers adds nothing, so ICIndices can be shorter than
-                    ' DayTypes and its positions then no longer match day types.
+                    ' DayTypes; ICDayTypes holds the day types found, in line with ICIndices.
                     For IntCondIndex As Long = 0 To ZoneListIndex - 1
                         If ICIsOnDayType(zoneTbd.GetIC(IntCondIndex), DayType) Then
                             ICIndices.Add(IntCondIndex)
+                            ICDayTypes.Add(DayType)
                             Exit For
                         End If
                     Next
@@ -276,7 +279,7 @@ Partial Module modLoadTBD
                             'More ICs than one day types in a zone but same in gain
                             ReadSingleGain(PM, zoneTbd, zoneTbd.GetIC(ICIndices.Item(0)), myProfType)
                         Else
-                            ReadMultipleGain(PM, zoneTbd, ICIndices, DayTypes, myProfType)
+                            ReadMultipleGain(PM, zoneTbd, ICIndices, ICDayTypes, myProfType)
                         End If
 
                         ' The percentage counts skipped lists too; with 3 of 4 lists done it shows

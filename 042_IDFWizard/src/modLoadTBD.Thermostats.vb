@@ -140,7 +140,11 @@ Partial Module modLoadTBD
                 schedule1.ScheduleTypeLimits = "RelativeHumidity"
                 VALUES = MyTBDProfile.GetYearlyValues
                 For Timeofyear = 1 To 8760
-                    schedule1.Item(Timeofyear - 1) = VALUES(Timeofyear)
+                    If MyTBDProfile.schedule IsNot Nothing AndAlso MyTBDProfile.schedule.Values(((Timeofyear - 1) Mod 24) + 1) = 0 Then
+                        schedule1.Item(Timeofyear - 1) = MyTBDProfile.setbackValue
+                    Else
+                        schedule1.Item(Timeofyear - 1) = VALUES(Timeofyear)
+                    End If
                 Next
                 PM.IDF.AnnualSchedules.Add(schedule1)
                 thisName1 = schedule1.Name
@@ -167,6 +171,7 @@ Partial Module modLoadTBD
         Dim DiffRoomICCount As Long
         'convert to IDF
         Dim ICCodes As New List(Of Integer)
+        Dim ICDayTypes As New List(Of TBD.dayType)
         ' Only the first zone index of each zone list is read.
         For Each zoneHolder As clsIDFZoneList In PM.IDF.ZoneLists
             ZoneCount += 1
@@ -174,6 +179,7 @@ Partial Module modLoadTBD
             ICCodeCount = 0
 
             ICCodes.Clear()
+            ICDayTypes.Clear()
             DiffRoomICCount = 0
             ' -1 marks a zone with no conditioning. Such a zone gets no thermostat and no progress
             ' update.
@@ -189,8 +195,9 @@ Partial Module modLoadTBD
                 For ICCode As Long = 0 To ICCodeCount - 1
                     If ICIsOnDayType(tbdZone.GetIC(ICCode), DT) Then
                         ' Only the first IC that covers a day type is kept, so ICCodes holds one
-                        ' entry per matched day type, in DayTypes order.
+                        ' entry per matched day type, in DayTypes order, and ICDayTypes that day type.
                         ICCodes.Add(ICCode)
+                        ICDayTypes.Add(DT)
                         Exit For
                     End If
                 Next
@@ -205,7 +212,7 @@ Partial Module modLoadTBD
                 ElseIf DiffRoomICCount = 1 Then
                     ReadSingleThermostat(PM, tbdZone, tbdZone.GetIC(ICCodes.Item(0)))
                 Else
-                    ReadMultipleThermostat(PM, tbdZone, ICCodes, DayTypes)
+                    ReadMultipleThermostat(PM, tbdZone, ICCodes, ICDayTypes)
                 End If
             Else
                 Continue For
@@ -330,9 +337,8 @@ Partial Module modLoadTBD
         myDayType = YearlyCalendar.days(1).dayType
         For Dtypecounter = 0 To DayTypes.Count - 1
             If DayTypes.Item(Dtypecounter) Is myDayType = True Then
-                ' ICCodes is looked up by day type position. That matches DayTypes only when
-                ' ReadAllThermostats found an IC for every day type; otherwise later entries
-                ' shift.
+                ' ICCodes is looked up by day type position. ReadAllThermostats passes only the
+                ' day types it found an IC for, so the two lists line up.
                 Ictrack = ICCodes.Item(Dtypecounter) 'Cooling Profile Value
                 Exit For
             End If
@@ -562,7 +568,11 @@ Partial Module modLoadTBD
                 schedule1.ScheduleTypeLimits = "Temperature"
                 VALUES = MyTBDProfile.GetYearlyValues
                 For Timeofyear = 1 To 8760
-                    schedule1.Item(Timeofyear - 1) = VALUES(Timeofyear)
+                    If MyTBDProfile.schedule IsNot Nothing AndAlso MyTBDProfile.schedule.Values(((Timeofyear - 1) Mod 24) + 1) = 0 Then
+                        schedule1.Item(Timeofyear - 1) = MyTBDProfile.setbackValue
+                    Else
+                        schedule1.Item(Timeofyear - 1) = VALUES(Timeofyear)
+                    End If
                 Next
                 PM.IDF.AnnualSchedules.Add(schedule1)
                 thisName1 = schedule1.Name

@@ -753,16 +753,17 @@ PC100:  ErrorOhHeck(PM, "0132")
 
             'Correct coordinates for keyword windows, which are given relative to the base surface
             If myFS.KeywordWindow Then
-                ' Keyword windows give heights relative to the base surface, so its MinZ is added.
+                ' Keyword windows give heights relative to the base surface, so its MinZ is added
+                ' (with absolute coordinates also its zone's Z origin, which is taken off below).
                 ' Only four vertices are shifted.
                 For i As Integer = 0 To 3
-                    myFS.FrVH(i, 2) += myBaseS.MinZ
+                    myFS.FrVH(i, 2) += myBaseS.MinZ + If(PM.IDF.CoordsRelative, 0, myBaseS.ParentZone(PM).ZOrigin)
                 Next
             End If
 
             'revise coordinates, record maximum or minimum Z values
             myZone = myFS.ParentZone(PM)
-            distMin = myFS.FrVH(0, 2)
+            distMin = If(PM.IDF.CoordsRelative, myFS.FrVH(0, 2), myFS.FrVH(0, 2) - myZone.ZOrigin)
             distMax = distMin
             For idxV = 0 To myFS.noVertices - 1
                 'Make coordinate revisions if the model is not allowed to have relative coordinates
@@ -1239,7 +1240,7 @@ PC100:  ErrorOhHeck(PM, "0132")
             myZone = myS.ParentZone(PM)
 
             'revise coordinates if in create relative coordinates
-            distMin = myS.VH(0, 2)
+            distMin = If(PM.IDF.CoordsRelative, myS.VH(0, 2), myS.VH(0, 2) - myZone.ZOrigin)
             distMax = distMin
             For idxV = 0 To myS.noVertices - 1
                 'Make coordinate revisions if the model is not allowed to have relative coordinates
@@ -1797,7 +1798,7 @@ SkipCalc:
 
         ' Needs at least one surface. The height is the highest MaxZ minus the lowest MaxZ across
         ' surfaces.
-        dLo = PM.IDF.Surfaces(0).VH(0, 2)
+        dLo = PM.IDF.Surfaces(0).MaxZ + PM.IDF.Surfaces(0).ParentZone(PM).ZOrigin
         dHi = dLo
         For idxS As Long = 0 To SurfMax
             'The required height is the host Zone's height + zone's relative height to the datum
@@ -3268,7 +3269,7 @@ SkipCalc:
         Select Case Surf.OBoundaryCondition
             Case 4, 5 : GoTo NoSplitAllowed
             Case Else
-                If Surf.FenSurfIndex.Count > 0 Then GoTo NoSplitAllowed
+                If PM.IDF.FenestrationSurfaces.Exists(Function(fs) fs.ParentSurface(PM) Is Surf) Then GoTo NoSplitAllowed
                 If Not (Surf.Inclination = 0 OrElse Surf.Inclination = 180) Then GoTo NoSplitAllowed
         End Select
 

@@ -20,6 +20,39 @@ Public Class JobTests
         Assert.Equal(51.5F, b.latitude)
         Assert.NotNull(zs(0).GetIC(0))
     End Sub
+
+    ''' <summary>A flat 10 x 10 x 0.5 m zone at Z origin 10 in absolute coordinates, with a 2 x 2 m rooflight and a Window object
+    ''' 0.2 m up its south wall: the building is 0.5 m high with its surfaces at 10 to 10.5 m, and its roof (over 45% of the
+    ''' zone's surface area) is not split, so the rooflight's roof keeps its 4 corners and 100 - 4 = 96 m².</summary>
+    <Fact>
+    Public Sub FlatZoneAboveTheDatumKeepsItsHeightAndItsRooflightsRoof()
+        Dim dir = NewFolder()
+        Dim s As New Text.StringBuilder("Version,9.4;" & vbCrLf & "GlobalGeometryRules,UpperLeftCorner,Counterclockwise,Absolute;" & vbCrLf &
+            "Material,Brick,Rough,0.1,0.89,1920,790,0.9,0.7,0.7;" & vbCrLf & "Construction,Wall,Brick;" & vbCrLf & "Construction,Floor,Brick;" & vbCrLf &
+            "WindowMaterial:SimpleGlazingSystem,SimpleGlz,2.8,0.6,0.7;" & vbCrLf & "Construction,SimpleWindow,SimpleGlz;" & vbCrLf &
+            "Zone,Flat,0,0,0,10,1,1,0.5,autocalculate,autocalculate;" & vbCrLf)
+        For Each w In {({"S", "0,0,10.5,0,0,10,10,0,10,10,0,10.5"}), ({"E", "10,0,10.5,10,0,10,10,10,10,10,10,10.5"}),
+                       ({"N", "10,10,10.5,10,10,10,0,10,10,0,10,10.5"}), ({"W", "0,10,10.5,0,10,10,0,0,10,0,0,10.5"})}
+            s.AppendLine($"BuildingSurface:Detailed,F_{w(0)},Wall,Wall,Flat,Outdoors,,SunExposed,WindExposed,autocalculate,4,{w(1)};")
+        Next
+        s.AppendLine("BuildingSurface:Detailed,F_Floor,Floor,Floor,Flat,Ground,,NoSun,NoWind,autocalculate,4,10,10,10,10,0,10,0,0,10,0,10,10;")
+        s.AppendLine("BuildingSurface:Detailed,F_Roof,Roof,Wall,Flat,Outdoors,,SunExposed,WindExposed,autocalculate,4,10,0,10.5,10,10,10.5,0,10,10.5,0,0,10.5;")
+        s.AppendLine("FenestrationSurface:Detailed,F_Light,Window,SimpleWindow,F_Roof,,autocalculate,,1,4,8,1,10.5,8,3,10.5,6,3,10.5,6,1,10.5;")
+        s.AppendLine("Window,F_Kw,SimpleWindow,F_S,,,1,2,0.2,2,0.2;")
+        Dim idf = Path.Combine(dir, "flat.idf")
+        File.WriteAllText(idf, s.ToString())
+        Dim tbdPath = Path.Combine(dir, "flat.tbd")
+        Dim pm As New clsProjectManager(False, True) With {.Options = ImportOptions()}
+        pm.Import(idf, tbdPath, Path.Combine(dir, "flat.t3d"), Nothing)
+        Dim b = OpenTbd(tbdPath).Building
+        Assert.Equal(0.5F, b.maxBuildingAltitude, 3)
+        ' every surface of the zone, its rooflight and window included, stands between 10 and 10.5 m
+        Dim alts As New List(Of Single)
+        Do While b.GetZone(0).GetSurface(alts.Count) IsNot Nothing : alts.Add(b.GetZone(0).GetSurface(alts.Count).altitude) : Loop
+        Assert.Equal({10.0F, 10.5F}, {alts.Min(), alts.Max()})
+        Dim roof = pm.IDF.FenestrationSurfaces.Single(Function(f) f.Name = "F_Light").ParentSurface(pm)
+        Assert.Equal({4.0F, 96.0F}, {CSng(roof.VH.NumVerts), CSng(Math.Round(roof.SurfaceArea, 3))})
+    End Sub
 End Class
 
 Public Class ExportJobTests

@@ -120,6 +120,60 @@ Public Class RuleTests
         Assert.Equal({"1/1=24 1/2=26 12/30=24 12/31=26", "1/1=60 1/2=61 12/30=60 12/31=61", "1/1=0.5 1/2=1 12/30=0.5 12/31=1"}, got)
     End Sub
 
+    ''' <summary>Day type 2 (day 2) is covered by no IC, IC 0 holds on day type 1 and IC 1 on day type 3 (day 3): the
+    ''' uncovered day keeps the previous day's IC and day 3 takes IC 1's set point, humidity and lights.</summary>
+    <Fact>
+    Public Sub DayTypeThatNoConditionCoversKeepsThePreviousDaysCondition()
+        Dim pm As New clsProjectManager(False, True) With {.Options = New clsOptions With {.Automation = True}}
+        Dim dts As List(Of TBD.dayType) = Nothing
+        Dim z = TwoIcZone(pm, dts)
+        Dim cal = pm.TBD.Building.GetCalendar
+        cal.days(3).dayType = cal.dayTypes(3)
+        dts.Add(cal.dayTypes(3))
+        For i = 0 To 1
+            z.GetIC(i).SetDayType(cal.dayTypes(1 + 2 * i), True)
+            z.GetIC(i).GetThermostat.GetProfile(TBD.Profiles.ifDehumidSP).value = 60 + i
+        Next
+        Dim zl As New clsIDFZoneList
+        zl.ZoneIndex.Add(0)
+        pm.IDF.ZoneLists.Add(zl)
+        ReadAllThermostats(pm, dts)
+        ReadAllHumidistats(pm, dts)
+        Dim got = pm.IDF.EXPCompactSchedules.Where(Function(s) s.Name.Contains("Cooling") OrElse s.Name.Contains("Dehum")).Select(Function(s) String.Join(" ", s.Through.Select(Function(t, k) t & "=" & s.HourInfo(k).HrValue(0)))).ToArray()
+        Assert.Equal({"1/2=24 1/3=26 12/31=24", "1/2=60 1/3=61 12/31=60"}, got)
+        ReadAllGains(pm, dts, IDFGainEnum.Lighting)
+        Dim light = pm.IDF.AnnualSchedules.Single()
+        Assert.Equal({0.5F, 0.5F, 1.0F, 0.5F}, {light(0), light(24), light(48), light(72)})
+    End Sub
+
+    ''' <summary>By-day heating and humidification profiles with a schedule off for hours 1 to 6 take their setback there, as
+    ''' cooling and dehumidification do.</summary>
+    <Fact>
+    Public Sub ByDaySetbackHoursReachHeatingAndHumidification()
+        Dim pm As New clsProjectManager(False, True)
+        Dim dts As List(Of TBD.dayType) = Nothing
+        Dim z = TwoIcZone(pm, dts)
+        Dim sch = pm.TBD.Building.AddSchedule()
+        For h = 1 To 24
+            sch.values(h) = If(h <= 6, 0, 1)
+        Next
+        Dim y(8760) As Single
+        For Each p In {1, 2, 5, 6}
+            For h = 1 To 8760
+                y(h) = 20 + p
+            Next
+            With z.GetIC(0).GetThermostat.GetProfile(p)
+                .type = TBD.ProfileTypes.tbdProfileByDay
+                .SetYearlyValues(y)
+                .schedule = sch
+                .setbackValue = 10 + p
+            End With
+        Next
+        ReadSingleThermostat(pm, z, z.GetIC(0))
+        ReadSingleHumidistat(pm, z, z.GetIC(0))
+        Assert.Equal({"11/21", "12/22", "15/25", "16/26"}, pm.IDF.AnnualSchedules.Select(Function(s) s(0) & "/" & s(6)).ToArray())
+    End Sub
+
     <Fact>
     Public Sub BlankEntriesAndTabsAreRemovedFromTheSplitText()
         Dim arr = {"Zone,", "  ", "A" & vbTab & ";", ""}
