@@ -1,8 +1,8 @@
 ' Stand-in for the host's TBD type library: the kinds of profile of internal gains and thermostats, under the callers' names.
 Public Enum Profiles
-    ' thermostat
-    ifHumidSP = 5
-    ifDehumidSP = 6
+    ' thermostat: 5 is the humidity upper limit (dehumidification), 6 the lower (humidification)
+    ifDehumidSP = 5
+    ifHumidSP = 6
     ' internal gains
     ticI = 7
     ifInfiltration = 7

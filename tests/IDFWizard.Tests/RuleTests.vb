@@ -132,7 +132,7 @@ Public Class RuleTests
         dts.Add(cal.dayTypes(3))
         For i = 0 To 1
             z.GetIC(i).SetDayType(cal.dayTypes(1 + 2 * i), True)
-            z.GetIC(i).GetThermostat.GetProfile(TBD.Profiles.ifDehumidSP).value = 60 + i
+            z.GetIC(i).GetThermostat.GetProfile(5).value = 60 + i   ' the humidity upper limit, as the import writes it
         Next
         Dim zl As New clsIDFZoneList
         zl.ZoneIndex.Add(0)
